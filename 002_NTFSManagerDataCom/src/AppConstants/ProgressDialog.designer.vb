@@ -1,0 +1,147 @@
+Imports NTFSManagerDataCom
+Namespace Global.AppConstants
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class ProgressDialog
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(ProgressDialog))
+        Me.CancelButton = New System.Windows.Forms.Button
+        Me.CurrentDescriptionLabel = New System.Windows.Forms.Label
+        Me.OverallDescriptionLabel = New System.Windows.Forms.Label
+        Me.ProgressBar = New System.Windows.Forms.ProgressBar
+        Me.HiddenTextBox = New System.Windows.Forms.TextBox
+        Me.OverallDescriptionBox = New System.Windows.Forms.RichTextBox
+        Me.txtCurrentProcessDescription = New System.Windows.Forms.RichTextBox
+        Me.Picture1 = New System.Windows.Forms.PictureBox
+        CType(Me.Picture1, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'CancelButton
+        '
+        Me.CancelButton.Location = New System.Drawing.Point(108, 115)
+        Me.CancelButton.Name = "cmdCancel"
+        Me.CancelButton.Size = New System.Drawing.Size(75, 25)
+        Me.CancelButton.TabIndex = 0
+        Me.CancelButton.Text = "Cancel"
+        Me.CancelButton.UseMnemonic = False
+        Me.CancelButton.UseVisualStyleBackColor = True
+        '
+        'CurrentDescriptionLabel
+        '
+        Me.CurrentDescriptionLabel.Location = New System.Drawing.Point(15, 68)
+        Me.CurrentDescriptionLabel.Name = "lblCurrentProcessDescription"
+        Me.CurrentDescriptionLabel.Size = New System.Drawing.Size(271, 20)
+        Me.CurrentDescriptionLabel.TabIndex = 2
+        '
+        'OverallDescriptionLabel
+        '
+        Me.OverallDescriptionLabel.Location = New System.Drawing.Point(44, 10)
+        Me.OverallDescriptionLabel.Name = "lblOverallProcessDescription"
+        Me.OverallDescriptionLabel.Size = New System.Drawing.Size(233, 59)
+        Me.OverallDescriptionLabel.TabIndex = 1
+        '
+        'ProgressBar
+        '
+        Me.ProgressBar.Location = New System.Drawing.Point(11, 86)
+        Me.ProgressBar.Name = "pbrProgress"
+        Me.ProgressBar.Size = New System.Drawing.Size(255, 20)
+        Me.ProgressBar.TabIndex = 6
+        '
+        'HiddenTextBox
+        '
+        Me.HiddenTextBox.Location = New System.Drawing.Point(12, 132)
+        Me.HiddenTextBox.Multiline = True
+        Me.HiddenTextBox.Name = "txtHidden"
+        Me.HiddenTextBox.Size = New System.Drawing.Size(75, 21)
+        Me.HiddenTextBox.TabIndex = 6
+        Me.HiddenTextBox.Visible = False
+        '
+        'OverallDescriptionBox
+        '
+        Me.OverallDescriptionBox.Location = New System.Drawing.Point(44, 14)
+        Me.OverallDescriptionBox.Name = "txtOverallProcessDescription"
+        Me.OverallDescriptionBox.Size = New System.Drawing.Size(207, 31)
+        Me.OverallDescriptionBox.TabIndex = 7
+        Me.OverallDescriptionBox.Text = ""
+        '
+        'txtCurrentProcessDescription
+        '
+        Me.txtCurrentProcessDescription.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.txtCurrentProcessDescription.Location = New System.Drawing.Point(44, 70)
+        Me.txtCurrentProcessDescription.Name = "txtCurrentProcessDescription"
+        Me.txtCurrentProcessDescription.ScrollBars = System.Windows.Forms.RichTextBoxScrollBars.None
+        Me.txtCurrentProcessDescription.Size = New System.Drawing.Size(19, 29)
+        Me.txtCurrentProcessDescription.TabIndex = 8
+        Me.txtCurrentProcessDescription.Text = ""
+        '
+        'Picture1
+        '
+        Me.Picture1.BackColor = System.Drawing.SystemColors.Control
+        Me.Picture1.Cursor = System.Windows.Forms.Cursors.Default
+        Me.Picture1.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Picture1.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.Picture1.Image = CType(resources.GetObject("Picture1.Image"), System.Drawing.Image)
+        Me.Picture1.Location = New System.Drawing.Point(7, 8)
+        Me.Picture1.Name = "Picture1"
+        Me.Picture1.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.Picture1.Size = New System.Drawing.Size(33, 31)
+        Me.Picture1.TabIndex = 9
+        Me.Picture1.TabStop = False
+        '
+        'ProgressDialog
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 14.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(280, 141)
+        Me.ControlBox = False
+        Me.Controls.Add(Me.Picture1)
+        Me.Controls.Add(Me.txtCurrentProcessDescription)
+        Me.Controls.Add(Me.OverallDescriptionBox)
+        Me.Controls.Add(Me.HiddenTextBox)
+        Me.Controls.Add(Me.ProgressBar)
+        Me.Controls.Add(Me.OverallDescriptionLabel)
+        Me.Controls.Add(Me.CurrentDescriptionLabel)
+        Me.Controls.Add(Me.CancelButton)
+        Me.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "frmProgressDialog"
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.Text = "0% "
+        CType(Me.Picture1, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend Shadows WithEvents CancelButton As System.Windows.Forms.Button
+    Friend WithEvents CurrentDescriptionLabel As System.Windows.Forms.Label
+    Friend WithEvents OverallDescriptionLabel As System.Windows.Forms.Label
+    Friend WithEvents ProgressBar As System.Windows.Forms.ProgressBar
+    Friend WithEvents HiddenTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents OverallDescriptionBox As System.Windows.Forms.RichTextBox
+    Public WithEvents txtCurrentProcessDescription As System.Windows.Forms.RichTextBox
+    Public WithEvents Picture1 As System.Windows.Forms.PictureBox
+End Class
+End Namespace

@@ -1,0 +1,1169 @@
+Namespace NTFSMANAGER
+Partial Class frmBRWizardForPermission
+	Inherits System.Windows.Forms.Form
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me._components = New System.ComponentModel.Container()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmBRWizardForPermission))
+        Me.MainLayoutPanel = New System.Windows.Forms.TableLayoutPanel()
+        Me.TitleLabel = New System.Windows.Forms.Label()
+        Me.lblBanner = New System.Windows.Forms.Label()
+        Me.cmdClose = New System.Windows.Forms.Button()
+        Me.cmdOK = New System.Windows.Forms.Button()
+        Me.cmdCancel = New System.Windows.Forms.Button()
+        Me.ButtonLayoutPanel = New System.Windows.Forms.TableLayoutPanel()
+        Me.frUserListServerSelection = New System.Windows.Forms.Panel()
+        Me.BannerLabel = New System.Windows.Forms.Label()
+        Me.ProfileComboBox = New System.Windows.Forms.ComboBox()
+        Me.MainToolStrip = New System.Windows.Forms.ToolStrip()
+        Me.EnumerateToolButton = New System.Windows.Forms.ToolStripButton()
+        Me.NavigateButton = New System.Windows.Forms.Button()
+        Me.DescriptionLabel = New System.Windows.Forms.Label()
+        Me.NextButton = New System.Windows.Forms.Button()
+        Me.ServerRadioButton = New System.Windows.Forms.RadioButton()
+        Me.BrowseFoldersButton = New System.Windows.Forms.Button()
+        Me.ReportButton = New System.Windows.Forms.Button()
+        Me.UserRadioButton = New System.Windows.Forms.RadioButton()
+        Me.GroupRadioButton = New System.Windows.Forms.RadioButton()
+        Me.tvwUserListServers = New System.Windows.Forms.TreeView()
+        Me.img16by16 = New System.Windows.Forms.ImageList(Me._components)
+        Me.tvwSelected = New System.Windows.Forms.TreeView()
+        Me.lblUserSelection = New System.Windows.Forms.Label()
+        Me.StatusMessageLabel = New System.Windows.Forms.Label()
+        Me.ReportComboBox = New System.Windows.Forms.ComboBox()
+        Me.ServerComboBox = New System.Windows.Forms.ComboBox()
+        Me.frShareListServerSelection = New System.Windows.Forms.Panel()
+        Me.tvwSharedFolderListServers = New System.Windows.Forms.TreeView()
+        Me.lblShareSelection = New System.Windows.Forms.Label()
+        Me.frSelectAccounts = New System.Windows.Forms.Panel()
+        Me.ExportButton = New System.Windows.Forms.Button()
+        Me.ViewPermissionsButton = New System.Windows.Forms.Button()
+        Me.StatusLabel = New System.Windows.Forms.Label()
+        Me.ServerLabel = New System.Windows.Forms.Label()
+        Me.AccountProfileComboBox = New System.Windows.Forms.ComboBox()
+        Me.RefreshButton2 = New System.Windows.Forms.Button()
+        Me.RefreshButton = New System.Windows.Forms.Button()
+        Me.ShowPermissionsButton = New System.Windows.Forms.Button()
+        Me.FileNameTextBox = New System.Windows.Forms.TextBox()
+        Me.PermissionLabel = New System.Windows.Forms.Label()
+        Me.cmdRemoveAccntFromList = New System.Windows.Forms.Button()
+        Me.lvwSelectedAccounts = New System.Windows.Forms.ListView()
+        Me.Label6 = New System.Windows.Forms.Label()
+        Me.HideInheritedCheckBox = New System.Windows.Forms.CheckBox()
+        Me.lvwAccountsList = New System.Windows.Forms.ListView()
+        Me.cmdAddAccntToList = New System.Windows.Forms.Button()
+        Me.Frame12 = New System.Windows.Forms.GroupBox()
+        Me.cmdShowAccounts = New System.Windows.Forms.Button()
+        Me.chkUser = New System.Windows.Forms.CheckBox()
+        Me.chkLocalGroup = New System.Windows.Forms.CheckBox()
+        Me.chkGlobalGroup = New System.Windows.Forms.CheckBox()
+        Me.Label9 = New System.Windows.Forms.Label()
+        Me.Label3 = New System.Windows.Forms.Label()
+        Me.frFolders = New System.Windows.Forms.Panel()
+        Me.ShowFoldersButton = New System.Windows.Forms.Button()
+        Me.chkIncludeSID = New System.Windows.Forms.CheckBox()
+        Me.chkIncludeMembership = New System.Windows.Forms.CheckBox()
+        Me.AddServer = New System.Windows.Forms.Button()
+        Me.cmdImportFolderUNCPathFromFile = New System.Windows.Forms.Button()
+        Me.chkHideIdenticalPermissions = New System.Windows.Forms.CheckBox()
+        Me.chkSelectAllFolders = New System.Windows.Forms.CheckBox()
+        Me.cmdEditFolderSettings = New System.Windows.Forms.Button()
+        Me.txtFolderPath = New System.Windows.Forms.TextBox()
+        Me.cmdAddFolder = New System.Windows.Forms.Button()
+        Me.lvwFolders = New System.Windows.Forms.ListView()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.lblInfo = New System.Windows.Forms.Label()
+        Me.fraReportSelection = New System.Windows.Forms.Panel()
+        Me.SelectionGroupBox = New System.Windows.Forms.GroupBox()
+        Me.PathTextBox = New System.Windows.Forms.TextBox()
+        Me.tvwBuiltinReport = New System.Windows.Forms.TreeView()
+        Me.HelpToolTip = New System.Windows.Forms.ToolTip(Me._components)
+        Me.HelpToolTip2 = New System.Windows.Forms.ToolTip(Me._components)
+        Me.HelpButton = New System.Windows.Forms.Button()
+        Me.SharePictureBox = New System.Windows.Forms.PictureBox()
+        Me.UserPictureBox = New System.Windows.Forms.PictureBox()
+        Me.StatusToolTip = New System.Windows.Forms.ToolTip(Me._components)
+        Me.frUserListServerSelection.SuspendLayout()
+        Me.MainToolStrip.SuspendLayout()
+        Me.frShareListServerSelection.SuspendLayout()
+        Me.frSelectAccounts.SuspendLayout()
+        Me.Frame12.SuspendLayout()
+        Me.frFolders.SuspendLayout()
+        Me.fraReportSelection.SuspendLayout()
+        Me.SelectionGroupBox.SuspendLayout()
+        CType(Me.SharePictureBox, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.UserPictureBox, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'MainLayoutPanel
+        '
+        Me.MainLayoutPanel.CellBorderStyle = System.Windows.Forms.TableLayoutPanelCellBorderStyle.OutsetPartial
+        Me.MainLayoutPanel.ColumnCount = 1
+        Me.MainLayoutPanel.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.MainLayoutPanel.Location = New System.Drawing.Point(0, 5)
+        Me.MainLayoutPanel.Name = "Sep1"
+        Me.MainLayoutPanel.RowCount = 1
+        Me.MainLayoutPanel.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.MainLayoutPanel.Size = New System.Drawing.Size(682, 3)
+        Me.MainLayoutPanel.TabIndex = 13
+        '
+        'TitleLabel
+        '
+        Me.TitleLabel.BackColor = System.Drawing.Color.White
+        Me.TitleLabel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.TitleLabel.Location = New System.Drawing.Point(20, 18)
+        Me.TitleLabel.Name = "lblDescription"
+        Me.TitleLabel.Size = New System.Drawing.Size(586, 58)
+        Me.TitleLabel.TabIndex = 15
+        Me.TitleLabel.Text = "Label2"
+        '
+        'lblBanner
+        '
+        Me.lblBanner.BackColor = System.Drawing.Color.White
+        Me.lblBanner.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblBanner.Location = New System.Drawing.Point(76, 0)
+        Me.lblBanner.Name = "lblBanner"
+        Me.lblBanner.Size = New System.Drawing.Size(530, 18)
+        Me.lblBanner.TabIndex = 14
+        Me.lblBanner.Text = "Label1"
+        Me.lblBanner.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        '
+        'cmdClose
+        '
+        Me.cmdClose.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdClose.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdClose.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdClose.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdClose.Location = New System.Drawing.Point(601, 390)
+        Me.cmdClose.Name = "cmdClose"
+        Me.cmdClose.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdClose.Size = New System.Drawing.Size(73, 25)
+        Me.cmdClose.TabIndex = 20
+        Me.cmdClose.Text = "C&lose"
+        Me.cmdClose.UseVisualStyleBackColor = True
+        '
+        'cmdOK
+        '
+        Me.cmdOK.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdOK.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdOK.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdOK.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdOK.Location = New System.Drawing.Point(443, 390)
+        Me.cmdOK.Name = "cmdOK"
+        Me.cmdOK.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdOK.Size = New System.Drawing.Size(73, 25)
+        Me.cmdOK.TabIndex = 19
+        Me.cmdOK.Text = "&OK"
+        Me.cmdOK.UseVisualStyleBackColor = True
+        '
+        'cmdCancel
+        '
+        Me.cmdCancel.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdCancel.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdCancel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdCancel.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdCancel.Location = New System.Drawing.Point(522, 390)
+        Me.cmdCancel.Name = "cmdCancel"
+        Me.cmdCancel.Size = New System.Drawing.Size(73, 25)
+        Me.cmdCancel.TabIndex = 18
+        Me.cmdCancel.Text = "&Cancel"
+        Me.cmdCancel.UseVisualStyleBackColor = True
+        '
+        'ButtonLayoutPanel
+        '
+        Me.ButtonLayoutPanel.CellBorderStyle = System.Windows.Forms.TableLayoutPanelCellBorderStyle.OutsetPartial
+        Me.ButtonLayoutPanel.ColumnCount = 1
+        Me.ButtonLayoutPanel.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.ButtonLayoutPanel.Location = New System.Drawing.Point(0, 381)
+        Me.ButtonLayoutPanel.Name = "Sep2"
+        Me.ButtonLayoutPanel.RowCount = 1
+        Me.ButtonLayoutPanel.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.ButtonLayoutPanel.Size = New System.Drawing.Size(689, 3)
+        Me.ButtonLayoutPanel.TabIndex = 17
+        '
+        'frUserListServerSelection
+        '
+        Me.frUserListServerSelection.BackColor = System.Drawing.SystemColors.Control
+        Me.frUserListServerSelection.Controls.Add(Me.BannerLabel)
+        Me.frUserListServerSelection.Controls.Add(Me.ProfileComboBox)
+        Me.frUserListServerSelection.Controls.Add(Me.MainToolStrip)
+        Me.frUserListServerSelection.Controls.Add(Me.NavigateButton)
+        Me.frUserListServerSelection.Controls.Add(Me.DescriptionLabel)
+        Me.frUserListServerSelection.Controls.Add(Me.NextButton)
+        Me.frUserListServerSelection.Controls.Add(Me.ServerRadioButton)
+        Me.frUserListServerSelection.Controls.Add(Me.BrowseFoldersButton)
+        Me.frUserListServerSelection.Controls.Add(Me.ReportButton)
+        Me.frUserListServerSelection.Controls.Add(Me.UserRadioButton)
+        Me.frUserListServerSelection.Controls.Add(Me.GroupRadioButton)
+        Me.frUserListServerSelection.Controls.Add(Me.tvwUserListServers)
+        Me.frUserListServerSelection.Controls.Add(Me.tvwSelected)
+        Me.frUserListServerSelection.Controls.Add(Me.lblUserSelection)
+        Me.frUserListServerSelection.Cursor = System.Windows.Forms.Cursors.Default
+        Me.frUserListServerSelection.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.frUserListServerSelection.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.frUserListServerSelection.Location = New System.Drawing.Point(0, 73)
+        Me.frUserListServerSelection.Name = "frUserListServerSelection"
+        Me.frUserListServerSelection.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.frUserListServerSelection.Size = New System.Drawing.Size(681, 308)
+        Me.frUserListServerSelection.TabIndex = 84
+        Me.frUserListServerSelection.Text = "Domains/Servers: "
+        '
+        'BannerLabel
+        '
+        Me.BannerLabel.AutoSize = True
+        Me.BannerLabel.Location = New System.Drawing.Point(20, 11)
+        Me.BannerLabel.Name = "Label5"
+        Me.BannerLabel.Size = New System.Drawing.Size(81, 14)
+        Me.BannerLabel.TabIndex = 106
+        Me.BannerLabel.Text = "Select a option:"
+        '
+        'ProfileComboBox
+        '
+        Me.ProfileComboBox.FormattingEnabled = True
+        Me.ProfileComboBox.Location = New System.Drawing.Point(113, 8)
+        Me.ProfileComboBox.Name = "ComboBox1"
+        Me.ProfileComboBox.Size = New System.Drawing.Size(226, 22)
+        Me.ProfileComboBox.TabIndex = 105
+        '
+        'MainToolStrip
+        '
+        Me.MainToolStrip.AutoSize = False
+        Me.MainToolStrip.CanOverflow = False
+        Me.MainToolStrip.Dock = System.Windows.Forms.DockStyle.None
+        Me.MainToolStrip.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
+        Me.MainToolStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.EnumerateToolButton})
+        Me.MainToolStrip.Location = New System.Drawing.Point(457, 27)
+        Me.MainToolStrip.Name = "tsAdd"
+        Me.MainToolStrip.Size = New System.Drawing.Size(91, 20)
+        Me.MainToolStrip.TabIndex = 104
+        Me.MainToolStrip.Text = "ToolStrip1"
+        '
+        'EnumerateToolButton
+        '
+        Me.EnumerateToolButton.Image = CType(resources.GetObject("tsbAddDomain.Image"), System.Drawing.Image)
+        Me.EnumerateToolButton.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.EnumerateToolButton.Name = "tsbAddDomain"
+        Me.EnumerateToolButton.Size = New System.Drawing.Size(89, 17)
+        Me.EnumerateToolButton.Text = "Add Domains"
+        '
+        'NavigateButton
+        '
+        Me.NavigateButton.Image = CType(resources.GetObject("cmdAddDomain.Image"), System.Drawing.Image)
+        Me.NavigateButton.ImageAlign = System.Drawing.ContentAlignment.TopLeft
+        Me.NavigateButton.Location = New System.Drawing.Point(661, 192)
+        Me.NavigateButton.Name = "cmdAddDomain"
+        Me.NavigateButton.Size = New System.Drawing.Size(10, 19)
+        Me.NavigateButton.TabIndex = 103
+        Me.NavigateButton.Text = "Add Domains"
+        Me.NavigateButton.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.NavigateButton.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageBeforeText
+        Me.NavigateButton.UseVisualStyleBackColor = True
+        Me.NavigateButton.Visible = False
+        '
+        'DescriptionLabel
+        '
+        Me.DescriptionLabel.Location = New System.Drawing.Point(664, 229)
+        Me.DescriptionLabel.Name = "Label4"
+        Me.DescriptionLabel.Size = New System.Drawing.Size(10, 10)
+        Me.DescriptionLabel.TabIndex = 102
+        Me.DescriptionLabel.Text = "Profile Name:"
+        Me.DescriptionLabel.Visible = False
+        '
+        'NextButton
+        '
+        Me.NextButton.Image = CType(resources.GetObject("cmdNewAccountProf.Image"), System.Drawing.Image)
+        Me.NextButton.Location = New System.Drawing.Point(668, 295)
+        Me.NextButton.Name = "cmdNewAccountProf"
+        Me.NextButton.Size = New System.Drawing.Size(10, 10)
+        Me.NextButton.TabIndex = 99
+        Me.HelpToolTip2.SetToolTip(Me.NextButton, "New Profile")
+        Me.NextButton.UseVisualStyleBackColor = True
+        Me.NextButton.Visible = False
+        '
+        'ServerRadioButton
+        '
+        Me.ServerRadioButton.Location = New System.Drawing.Point(660, 254)
+        Me.ServerRadioButton.Name = "optProfUserGroup"
+        Me.ServerRadioButton.Size = New System.Drawing.Size(11, 18)
+        Me.ServerRadioButton.TabIndex = 97
+        Me.ServerRadioButton.TabStop = True
+        Me.ServerRadioButton.Text = "Select a Scan Profile (Users / Groups)"
+        Me.ServerRadioButton.UseVisualStyleBackColor = True
+        Me.ServerRadioButton.Visible = False
+        '
+        'BrowseFoldersButton
+        '
+        Me.BrowseFoldersButton.Image = CType(resources.GetObject("cmdEditProfile.Image"), System.Drawing.Image)
+        Me.BrowseFoldersButton.Location = New System.Drawing.Point(667, 244)
+        Me.BrowseFoldersButton.Name = "cmdEditProfile"
+        Me.BrowseFoldersButton.Size = New System.Drawing.Size(10, 10)
+        Me.BrowseFoldersButton.TabIndex = 90
+        Me.HelpToolTip2.SetToolTip(Me.BrowseFoldersButton, "Edit Profile")
+        Me.BrowseFoldersButton.UseVisualStyleBackColor = True
+        Me.BrowseFoldersButton.Visible = False
+        '
+        'ReportButton
+        '
+        Me.ReportButton.Image = CType(resources.GetObject("cmdNewProfile.Image"), System.Drawing.Image)
+        Me.ReportButton.Location = New System.Drawing.Point(664, 176)
+        Me.ReportButton.Name = "cmdNewProfile"
+        Me.ReportButton.Size = New System.Drawing.Size(10, 10)
+        Me.ReportButton.TabIndex = 89
+        Me.HelpToolTip2.SetToolTip(Me.ReportButton, "New Profile")
+        Me.ReportButton.UseVisualStyleBackColor = True
+        Me.ReportButton.Visible = False
+        '
+        'UserRadioButton
+        '
+        Me.UserRadioButton.Location = New System.Drawing.Point(664, 217)
+        Me.UserRadioButton.Name = "optProfComputer"
+        Me.UserRadioButton.Size = New System.Drawing.Size(10, 18)
+        Me.UserRadioButton.TabIndex = 87
+        Me.UserRadioButton.Text = "Select a Scan Profile (Computers)"
+        Me.UserRadioButton.UseVisualStyleBackColor = True
+        Me.UserRadioButton.Visible = False
+        '
+        'GroupRadioButton
+        '
+        Me.GroupRadioButton.Checked = True
+        Me.GroupRadioButton.Location = New System.Drawing.Point(659, 36)
+        Me.GroupRadioButton.Name = "optSelectServer"
+        Me.GroupRadioButton.Size = New System.Drawing.Size(10, 10)
+        Me.GroupRadioButton.TabIndex = 86
+        Me.GroupRadioButton.TabStop = True
+        Me.GroupRadioButton.Text = "Select a server to view all the available accounts"
+        Me.GroupRadioButton.UseVisualStyleBackColor = True
+        Me.GroupRadioButton.Visible = False
+        '
+        'tvwUserListServers
+        '
+        Me.tvwUserListServers.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.tvwUserListServers.HideSelection = False
+        Me.tvwUserListServers.ImageIndex = 0
+        Me.tvwUserListServers.ImageList = Me.img16by16
+        Me.tvwUserListServers.Indent = 24
+        Me.tvwUserListServers.ItemHeight = 20
+        Me.tvwUserListServers.Location = New System.Drawing.Point(19, 50)
+        Me.tvwUserListServers.Name = "tvwUserListServers"
+        Me.tvwUserListServers.SelectedImageIndex = 0
+        Me.tvwUserListServers.Size = New System.Drawing.Size(529, 239)
+        Me.tvwUserListServers.TabIndex = 24
+        '
+        'img16by16
+        '
+        Me.img16by16.ImageStream = CType(resources.GetObject("img16by16.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        Me.img16by16.TransparentColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(192, Byte), Integer))
+        Me.img16by16.Images.SetKeyName(0, "computers")
+        Me.img16by16.Images.SetKeyName(1, "report")
+        Me.img16by16.Images.SetKeyName(2, "new")
+        Me.img16by16.Images.SetKeyName(3, "refresh1")
+        Me.img16by16.Images.SetKeyName(4, "export_old")
+        Me.img16by16.Images.SetKeyName(5, "ipsecurity")
+        Me.img16by16.Images.SetKeyName(6, "password")
+        Me.img16by16.Images.SetKeyName(7, "lockout")
+        Me.img16by16.Images.SetKeyName(8, "saasanam")
+        Me.img16by16.Images.SetKeyName(9, "key")
+        Me.img16by16.Images.SetKeyName(10, "printer")
+        Me.img16by16.Images.SetKeyName(11, "print")
+        Me.img16by16.Images.SetKeyName(12, "props")
+        Me.img16by16.Images.SetKeyName(13, "net1")
+        Me.img16by16.Images.SetKeyName(14, "preview_old")
+        Me.img16by16.Images.SetKeyName(15, "event")
+        Me.img16by16.Images.SetKeyName(16, "net")
+        Me.img16by16.Images.SetKeyName(17, "computer")
+        Me.img16by16.Images.SetKeyName(18, "user")
+        Me.img16by16.Images.SetKeyName(19, "share")
+        Me.img16by16.Images.SetKeyName(20, "share1")
+        Me.img16by16.Images.SetKeyName(21, "users")
+        Me.img16by16.Images.SetKeyName(22, "close_all")
+        Me.img16by16.Images.SetKeyName(23, "minimize_all")
+        Me.img16by16.Images.SetKeyName(24, "service")
+        Me.img16by16.Images.SetKeyName(25, "restore_all")
+        Me.img16by16.Images.SetKeyName(26, "print_setup")
+        Me.img16by16.Images.SetKeyName(27, "props1")
+        Me.img16by16.Images.SetKeyName(28, "torch")
+        Me.img16by16.Images.SetKeyName(29, "computererror")
+        Me.img16by16.Images.SetKeyName(30, "stand")
+        Me.img16by16.Images.SetKeyName(31, "domainerror")
+        Me.img16by16.Images.SetKeyName(32, "custom")
+        Me.img16by16.Images.SetKeyName(33, "filter_old")
+        Me.img16by16.Images.SetKeyName(34, "filterold1")
+        Me.img16by16.Images.SetKeyName(35, "customize")
+        Me.img16by16.Images.SetKeyName(36, "exportplus")
+        Me.img16by16.Images.SetKeyName(37, "printplus")
+        Me.img16by16.Images.SetKeyName(38, "favorites")
+        Me.img16by16.Images.SetKeyName(39, "warn")
+        Me.img16by16.Images.SetKeyName(40, "clock")
+        Me.img16by16.Images.SetKeyName(41, "unchecked1")
+        Me.img16by16.Images.SetKeyName(42, "checked1")
+        Me.img16by16.Images.SetKeyName(43, "greencomputersel")
+        Me.img16by16.Images.SetKeyName(44, "greencomputer")
+        Me.img16by16.Images.SetKeyName(45, "dots")
+        Me.img16by16.Images.SetKeyName(46, "dotsexp")
+        Me.img16by16.Images.SetKeyName(47, "branch_old")
+        Me.img16by16.Images.SetKeyName(48, "value")
+        Me.img16by16.Images.SetKeyName(49, "error")
+        Me.img16by16.Images.SetKeyName(50, "cancelled")
+        Me.img16by16.Images.SetKeyName(51, "export1")
+        Me.img16by16.Images.SetKeyName(52, "preview1")
+        Me.img16by16.Images.SetKeyName(53, "branch")
+        Me.img16by16.Images.SetKeyName(54, "systeminfo")
+        Me.img16by16.Images.SetKeyName(55, "preview3")
+        Me.img16by16.Images.SetKeyName(56, "filter2")
+        Me.img16by16.Images.SetKeyName(57, "email")
+        Me.img16by16.Images.SetKeyName(58, "find")
+        Me.img16by16.Images.SetKeyName(59, "filter1")
+        Me.img16by16.Images.SetKeyName(60, "refresh")
+        Me.img16by16.Images.SetKeyName(61, "filter")
+        Me.img16by16.Images.SetKeyName(62, "export")
+        Me.img16by16.Images.SetKeyName(63, "preview")
+        Me.img16by16.Images.SetKeyName(64, "Forest")
+        '
+        'tvwSelected
+        '
+        Me.tvwSelected.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.tvwSelected.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.tvwSelected.Indent = 24
+        Me.tvwSelected.ItemHeight = 20
+        Me.tvwSelected.Location = New System.Drawing.Point(629, 201)
+        Me.tvwSelected.Name = "tvwSelected"
+        Me.tvwSelected.Size = New System.Drawing.Size(10, 10)
+        Me.tvwSelected.TabIndex = 84
+        Me.tvwSelected.Visible = False
+        '
+        'lblUserSelection
+        '
+        Me.lblUserSelection.BackColor = System.Drawing.SystemColors.Control
+        Me.lblUserSelection.Cursor = System.Windows.Forms.Cursors.Default
+        Me.lblUserSelection.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblUserSelection.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.lblUserSelection.Location = New System.Drawing.Point(662, 11)
+        Me.lblUserSelection.Name = "lblUserSelection"
+        Me.lblUserSelection.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.lblUserSelection.Size = New System.Drawing.Size(10, 22)
+        Me.lblUserSelection.TabIndex = 85
+        Me.lblUserSelection.Text = "Select a server to view all the available accounts"
+        Me.lblUserSelection.Visible = False
+        '
+        'StatusMessageLabel
+        '
+        Me.StatusMessageLabel.AutoSize = True
+        Me.StatusMessageLabel.Location = New System.Drawing.Point(284, 396)
+        Me.StatusMessageLabel.Name = "Label2"
+        Me.StatusMessageLabel.Size = New System.Drawing.Size(70, 13)
+        Me.StatusMessageLabel.TabIndex = 101
+        Me.StatusMessageLabel.Text = "Profile Name:"
+        Me.StatusMessageLabel.Visible = False
+        '
+        'ReportComboBox
+        '
+        Me.ReportComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.ReportComboBox.FormattingEnabled = True
+        Me.ReportComboBox.Location = New System.Drawing.Point(358, 390)
+        Me.ReportComboBox.Name = "cboSavedAccProfile"
+        Me.ReportComboBox.Size = New System.Drawing.Size(10, 21)
+        Me.ReportComboBox.TabIndex = 98
+        Me.ReportComboBox.Visible = False
+        '
+        'ServerComboBox
+        '
+        Me.ServerComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.ServerComboBox.FormattingEnabled = True
+        Me.ServerComboBox.Location = New System.Drawing.Point(287, 385)
+        Me.ServerComboBox.Name = "cboSavedProfiles"
+        Me.ServerComboBox.Size = New System.Drawing.Size(10, 21)
+        Me.ServerComboBox.TabIndex = 88
+        Me.ServerComboBox.Visible = False
+        '
+        'frShareListServerSelection
+        '
+        Me.frShareListServerSelection.BackColor = System.Drawing.SystemColors.Control
+        Me.frShareListServerSelection.Controls.Add(Me.tvwSharedFolderListServers)
+        Me.frShareListServerSelection.Controls.Add(Me.lblShareSelection)
+        Me.frShareListServerSelection.Cursor = System.Windows.Forms.Cursors.Default
+        Me.frShareListServerSelection.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.frShareListServerSelection.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.frShareListServerSelection.Location = New System.Drawing.Point(0, 70)
+        Me.frShareListServerSelection.Name = "frShareListServerSelection"
+        Me.frShareListServerSelection.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.frShareListServerSelection.Size = New System.Drawing.Size(655, 308)
+        Me.frShareListServerSelection.TabIndex = 85
+        Me.frShareListServerSelection.Text = "Domains/Servers: "
+        '
+        'tvwSharedFolderListServers
+        '
+        Me.tvwSharedFolderListServers.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.tvwSharedFolderListServers.Indent = 24
+        Me.tvwSharedFolderListServers.Location = New System.Drawing.Point(13, 36)
+        Me.tvwSharedFolderListServers.Name = "tvwSharedFolderListServers"
+        Me.tvwSharedFolderListServers.Size = New System.Drawing.Size(268, 266)
+        Me.tvwSharedFolderListServers.TabIndex = 25
+        '
+        'lblShareSelection
+        '
+        Me.lblShareSelection.AutoSize = True
+        Me.lblShareSelection.BackColor = System.Drawing.SystemColors.Control
+        Me.lblShareSelection.Cursor = System.Windows.Forms.Cursors.Default
+        Me.lblShareSelection.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblShareSelection.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.lblShareSelection.Location = New System.Drawing.Point(13, 14)
+        Me.lblShareSelection.Name = "lblShareSelection"
+        Me.lblShareSelection.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.lblShareSelection.Size = New System.Drawing.Size(284, 13)
+        Me.lblShareSelection.TabIndex = 81
+        Me.lblShareSelection.Text = "Select one or more server(s) to enumerate shared folders"
+        '
+        'frSelectAccounts
+        '
+        Me.frSelectAccounts.BackColor = System.Drawing.SystemColors.Control
+        Me.frSelectAccounts.Controls.Add(Me.ExportButton)
+        Me.frSelectAccounts.Controls.Add(Me.ViewPermissionsButton)
+        Me.frSelectAccounts.Controls.Add(Me.StatusLabel)
+        Me.frSelectAccounts.Controls.Add(Me.ServerLabel)
+        Me.frSelectAccounts.Controls.Add(Me.AccountProfileComboBox)
+        Me.frSelectAccounts.Controls.Add(Me.RefreshButton2)
+        Me.frSelectAccounts.Controls.Add(Me.RefreshButton)
+        Me.frSelectAccounts.Controls.Add(Me.ShowPermissionsButton)
+        Me.frSelectAccounts.Controls.Add(Me.FileNameTextBox)
+        Me.frSelectAccounts.Controls.Add(Me.PermissionLabel)
+        Me.frSelectAccounts.Controls.Add(Me.cmdRemoveAccntFromList)
+        Me.frSelectAccounts.Controls.Add(Me.lvwSelectedAccounts)
+        Me.frSelectAccounts.Controls.Add(Me.Label6)
+        Me.frSelectAccounts.Cursor = System.Windows.Forms.Cursors.Default
+        Me.frSelectAccounts.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.frSelectAccounts.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.frSelectAccounts.Location = New System.Drawing.Point(0, 70)
+        Me.frSelectAccounts.Name = "frSelectAccounts"
+        Me.frSelectAccounts.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.frSelectAccounts.Size = New System.Drawing.Size(681, 308)
+        Me.frSelectAccounts.TabIndex = 86
+        Me.frSelectAccounts.Text = "Domains/Servers: "
+        '
+        'ExportButton
+        '
+        Me.ExportButton.AutoSize = True
+        Me.ExportButton.BackColor = System.Drawing.SystemColors.Control
+        Me.ExportButton.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.ExportButton.FlatAppearance.BorderSize = 0
+        Me.ExportButton.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Transparent
+        Me.ExportButton.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.ExportButton.Image = CType(resources.GetObject("Button1.Image"), System.Drawing.Image)
+        Me.ExportButton.ImageAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.ExportButton.Location = New System.Drawing.Point(465, 80)
+        Me.ExportButton.Name = "Button1"
+        Me.ExportButton.Size = New System.Drawing.Size(22, 22)
+        Me.ExportButton.TabIndex = 164
+        Me.ExportButton.UseVisualStyleBackColor = False
+        '
+        'ViewPermissionsButton
+        '
+        Me.ViewPermissionsButton.Location = New System.Drawing.Point(601, 150)
+        Me.ViewPermissionsButton.Name = "cmdReset"
+        Me.ViewPermissionsButton.Size = New System.Drawing.Size(68, 23)
+        Me.ViewPermissionsButton.TabIndex = 163
+        Me.ViewPermissionsButton.Text = "Re&set"
+        Me.ViewPermissionsButton.UseVisualStyleBackColor = True
+        '
+        'StatusLabel
+        '
+        Me.StatusLabel.AutoSize = True
+        Me.StatusLabel.Location = New System.Drawing.Point(90, 47)
+        Me.StatusLabel.Name = "Label8"
+        Me.StatusLabel.Size = New System.Drawing.Size(154, 14)
+        Me.StatusLabel.TabIndex = 162
+        Me.StatusLabel.Text = "Accounts from domain\server:"
+        '
+        'ServerLabel
+        '
+        Me.ServerLabel.AutoSize = True
+        Me.ServerLabel.Location = New System.Drawing.Point(135, 12)
+        Me.ServerLabel.Name = "Label7"
+        Me.ServerLabel.Size = New System.Drawing.Size(109, 14)
+        Me.ServerLabel.TabIndex = 161
+        Me.ServerLabel.Text = "Enter account name :"
+        '
+        'AccountProfileComboBox
+        '
+        Me.AccountProfileComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.AccountProfileComboBox.FormattingEnabled = True
+        Me.AccountProfileComboBox.Location = New System.Drawing.Point(250, 77)
+        Me.AccountProfileComboBox.Name = "cboSavedUserProfiiles"
+        Me.AccountProfileComboBox.Size = New System.Drawing.Size(199, 22)
+        Me.AccountProfileComboBox.TabIndex = 158
+        '
+        'RefreshButton2
+        '
+        Me.RefreshButton2.Location = New System.Drawing.Point(250, 43)
+        Me.RefreshButton2.Name = "cmdBrowse"
+        Me.RefreshButton2.Size = New System.Drawing.Size(199, 23)
+        Me.RefreshButton2.TabIndex = 92
+        Me.RefreshButton2.Text = "B&rowse and Select"
+        Me.RefreshButton2.UseVisualStyleBackColor = True
+        '
+        'RefreshButton
+        '
+        Me.RefreshButton.AutoSize = True
+        Me.RefreshButton.BackColor = System.Drawing.SystemColors.Control
+        Me.RefreshButton.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.RefreshButton.FlatAppearance.BorderSize = 0
+        Me.RefreshButton.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Transparent
+        Me.RefreshButton.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.RefreshButton.Image = CType(resources.GetObject("cmdInfoHelp.Image"), System.Drawing.Image)
+        Me.RefreshButton.ImageAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.RefreshButton.Location = New System.Drawing.Point(557, 10)
+        Me.RefreshButton.Name = "cmdInfoHelp"
+        Me.RefreshButton.Size = New System.Drawing.Size(22, 22)
+        Me.RefreshButton.TabIndex = 91
+        Me.RefreshButton.UseVisualStyleBackColor = False
+        '
+        'ShowPermissionsButton
+        '
+        Me.ShowPermissionsButton.Image = CType(resources.GetObject("cmdSpecifyAccountName.Image"), System.Drawing.Image)
+        Me.ShowPermissionsButton.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.ShowPermissionsButton.Location = New System.Drawing.Point(465, 9)
+        Me.ShowPermissionsButton.Name = "cmdSpecifyAccountName"
+        Me.ShowPermissionsButton.Size = New System.Drawing.Size(86, 23)
+        Me.ShowPermissionsButton.TabIndex = 90
+        Me.ShowPermissionsButton.Text = "A&dd to list"
+        Me.ShowPermissionsButton.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageBeforeText
+        Me.ShowPermissionsButton.UseVisualStyleBackColor = True
+        '
+        'FileNameTextBox
+        '
+        Me.FileNameTextBox.Location = New System.Drawing.Point(250, 8)
+        Me.FileNameTextBox.Name = "txtSpecifyAccountName"
+        Me.FileNameTextBox.Size = New System.Drawing.Size(199, 20)
+        Me.FileNameTextBox.TabIndex = 89
+        '
+        'PermissionLabel
+        '
+        Me.PermissionLabel.AutoSize = True
+        Me.PermissionLabel.Location = New System.Drawing.Point(16, 80)
+        Me.PermissionLabel.Name = "lblSpecifyAccountName"
+        Me.PermissionLabel.Size = New System.Drawing.Size(228, 14)
+        Me.PermissionLabel.TabIndex = 88
+        Me.PermissionLabel.Text = "Accounts from Scan Profiles (Users/Groups):"
+        '
+        'cmdRemoveAccntFromList
+        '
+        Me.cmdRemoveAccntFromList.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdRemoveAccntFromList.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdRemoveAccntFromList.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdRemoveAccntFromList.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdRemoveAccntFromList.Location = New System.Drawing.Point(601, 119)
+        Me.cmdRemoveAccntFromList.Name = "cmdRemoveAccntFromList"
+        Me.cmdRemoveAccntFromList.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdRemoveAccntFromList.Size = New System.Drawing.Size(67, 25)
+        Me.cmdRemoveAccntFromList.TabIndex = 34
+        Me.cmdRemoveAccntFromList.Text = "Re&move"
+        Me.cmdRemoveAccntFromList.UseVisualStyleBackColor = True
+        '
+        'lvwSelectedAccounts
+        '
+        Me.lvwSelectedAccounts.BackColor = System.Drawing.SystemColors.Window
+        Me.lvwSelectedAccounts.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lvwSelectedAccounts.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.lvwSelectedAccounts.LabelEdit = True
+        Me.lvwSelectedAccounts.Location = New System.Drawing.Point(16, 119)
+        Me.lvwSelectedAccounts.Name = "lvwSelectedAccounts"
+        Me.lvwSelectedAccounts.Size = New System.Drawing.Size(579, 183)
+        Me.lvwSelectedAccounts.TabIndex = 33
+        Me.lvwSelectedAccounts.UseCompatibleStateImageBehavior = False
+        '
+        'Label6
+        '
+        Me.Label6.BackColor = System.Drawing.SystemColors.Control
+        Me.Label6.Cursor = System.Windows.Forms.Cursors.Default
+        Me.Label6.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label6.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.Label6.Location = New System.Drawing.Point(15, 104)
+        Me.Label6.Name = "Label6"
+        Me.Label6.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.Label6.Size = New System.Drawing.Size(145, 18)
+        Me.Label6.TabIndex = 78
+        Me.Label6.Text = "Selected Accounts:"
+        '
+        'HideInheritedCheckBox
+        '
+        Me.HideInheritedCheckBox.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.HideInheritedCheckBox.Location = New System.Drawing.Point(41, 400)
+        Me.HideInheritedCheckBox.Name = "chkUsethisEnum"
+        Me.HideInheritedCheckBox.Size = New System.Drawing.Size(10, 10)
+        Me.HideInheritedCheckBox.TabIndex = 87
+        Me.HideInheritedCheckBox.Text = "&Use this enumeration for future use"
+        Me.HideInheritedCheckBox.UseVisualStyleBackColor = False
+        Me.HideInheritedCheckBox.Visible = False
+        '
+        'lvwAccountsList
+        '
+        Me.lvwAccountsList.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lvwAccountsList.LabelEdit = True
+        Me.lvwAccountsList.Location = New System.Drawing.Point(70, 401)
+        Me.lvwAccountsList.Name = "lvwAccountsList"
+        Me.lvwAccountsList.Size = New System.Drawing.Size(10, 10)
+        Me.lvwAccountsList.TabIndex = 31
+        Me.lvwAccountsList.UseCompatibleStateImageBehavior = False
+        Me.lvwAccountsList.Visible = False
+        '
+        'cmdAddAccntToList
+        '
+        Me.cmdAddAccntToList.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdAddAccntToList.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdAddAccntToList.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdAddAccntToList.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdAddAccntToList.Location = New System.Drawing.Point(95, 400)
+        Me.cmdAddAccntToList.Name = "cmdAddAccntToList"
+        Me.cmdAddAccntToList.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdAddAccntToList.Size = New System.Drawing.Size(10, 10)
+        Me.cmdAddAccntToList.TabIndex = 32
+        Me.cmdAddAccntToList.Text = "Ad&d ->"
+        Me.cmdAddAccntToList.UseVisualStyleBackColor = True
+        Me.cmdAddAccntToList.Visible = False
+        '
+        'Frame12
+        '
+        Me.Frame12.BackColor = System.Drawing.SystemColors.Control
+        Me.Frame12.Controls.Add(Me.cmdShowAccounts)
+        Me.Frame12.Controls.Add(Me.chkUser)
+        Me.Frame12.Controls.Add(Me.chkLocalGroup)
+        Me.Frame12.Controls.Add(Me.chkGlobalGroup)
+        Me.Frame12.Controls.Add(Me.Label9)
+        Me.Frame12.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Frame12.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.Frame12.Location = New System.Drawing.Point(35, 401)
+        Me.Frame12.Name = "Frame12"
+        Me.Frame12.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.Frame12.Size = New System.Drawing.Size(10, 10)
+        Me.Frame12.TabIndex = 76
+        Me.Frame12.TabStop = False
+        Me.Frame12.Visible = False
+        '
+        'cmdShowAccounts
+        '
+        Me.cmdShowAccounts.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdShowAccounts.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdShowAccounts.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdShowAccounts.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdShowAccounts.Location = New System.Drawing.Point(442, 7)
+        Me.cmdShowAccounts.Name = "cmdShowAccounts"
+        Me.cmdShowAccounts.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdShowAccounts.Size = New System.Drawing.Size(10, 24)
+        Me.cmdShowAccounts.TabIndex = 29
+        Me.cmdShowAccounts.Text = "Re&fresh Accounts"
+        Me.cmdShowAccounts.UseVisualStyleBackColor = True
+        '
+        'chkUser
+        '
+        Me.chkUser.AutoSize = True
+        Me.chkUser.BackColor = System.Drawing.SystemColors.Control
+        Me.chkUser.Cursor = System.Windows.Forms.Cursors.Default
+        Me.chkUser.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.chkUser.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.chkUser.Location = New System.Drawing.Point(90, 11)
+        Me.chkUser.Name = "chkUser"
+        Me.chkUser.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.chkUser.Size = New System.Drawing.Size(90, 17)
+        Me.chkUser.TabIndex = 26
+        Me.chkUser.Text = "User Account"
+        Me.chkUser.UseVisualStyleBackColor = False
+        '
+        'chkLocalGroup
+        '
+        Me.chkLocalGroup.AutoSize = True
+        Me.chkLocalGroup.BackColor = System.Drawing.SystemColors.Control
+        Me.chkLocalGroup.Cursor = System.Windows.Forms.Cursors.Default
+        Me.chkLocalGroup.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.chkLocalGroup.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.chkLocalGroup.Location = New System.Drawing.Point(186, 12)
+        Me.chkLocalGroup.Name = "chkLocalGroup"
+        Me.chkLocalGroup.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.chkLocalGroup.Size = New System.Drawing.Size(82, 17)
+        Me.chkLocalGroup.TabIndex = 27
+        Me.chkLocalGroup.Text = "Local Group"
+        Me.chkLocalGroup.UseVisualStyleBackColor = False
+        '
+        'chkGlobalGroup
+        '
+        Me.chkGlobalGroup.AutoSize = True
+        Me.chkGlobalGroup.BackColor = System.Drawing.SystemColors.Control
+        Me.chkGlobalGroup.Cursor = System.Windows.Forms.Cursors.Default
+        Me.chkGlobalGroup.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.chkGlobalGroup.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.chkGlobalGroup.Location = New System.Drawing.Point(274, 12)
+        Me.chkGlobalGroup.Name = "chkGlobalGroup"
+        Me.chkGlobalGroup.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.chkGlobalGroup.Size = New System.Drawing.Size(87, 17)
+        Me.chkGlobalGroup.TabIndex = 28
+        Me.chkGlobalGroup.Text = "Global Group"
+        Me.chkGlobalGroup.UseVisualStyleBackColor = False
+        '
+        'Label9
+        '
+        Me.Label9.BackColor = System.Drawing.SystemColors.Control
+        Me.Label9.Cursor = System.Windows.Forms.Cursors.Default
+        Me.Label9.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label9.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.Label9.Location = New System.Drawing.Point(10, 12)
+        Me.Label9.Name = "Label9"
+        Me.Label9.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.Label9.Size = New System.Drawing.Size(82, 16)
+        Me.Label9.TabIndex = 87
+        Me.Label9.Text = "Account Type:"
+        '
+        'Label3
+        '
+        Me.Label3.BackColor = System.Drawing.SystemColors.Control
+        Me.Label3.Cursor = System.Windows.Forms.Cursors.Default
+        Me.Label3.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label3.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.Label3.Location = New System.Drawing.Point(20, 401)
+        Me.Label3.Name = "Label3"
+        Me.Label3.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.Label3.Size = New System.Drawing.Size(10, 10)
+        Me.Label3.TabIndex = 77
+        Me.Label3.Text = "To view only a desired set of accounts, select the account type using the checkbo" &
+    "xes given below and then click Refresh Accounts."
+        Me.Label3.Visible = False
+        '
+        'frFolders
+        '
+        Me.frFolders.BackColor = System.Drawing.SystemColors.Control
+        Me.frFolders.Controls.Add(Me.ShowFoldersButton)
+        Me.frFolders.Controls.Add(Me.chkIncludeSID)
+        Me.frFolders.Controls.Add(Me.chkIncludeMembership)
+        Me.frFolders.Controls.Add(Me.AddServer)
+        Me.frFolders.Controls.Add(Me.cmdImportFolderUNCPathFromFile)
+        Me.frFolders.Controls.Add(Me.chkHideIdenticalPermissions)
+        Me.frFolders.Controls.Add(Me.chkSelectAllFolders)
+        Me.frFolders.Controls.Add(Me.cmdEditFolderSettings)
+        Me.frFolders.Controls.Add(Me.txtFolderPath)
+        Me.frFolders.Controls.Add(Me.cmdAddFolder)
+        Me.frFolders.Controls.Add(Me.lvwFolders)
+        Me.frFolders.Controls.Add(Me.Label1)
+        Me.frFolders.Cursor = System.Windows.Forms.Cursors.Default
+        Me.frFolders.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.frFolders.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.frFolders.Location = New System.Drawing.Point(0, 70)
+        Me.frFolders.Name = "frFolders"
+        Me.frFolders.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.frFolders.Size = New System.Drawing.Size(681, 308)
+        Me.frFolders.TabIndex = 87
+        Me.frFolders.Text = "Domains/Servers: "
+        '
+        'ShowFoldersButton
+        '
+        Me.ShowFoldersButton.Location = New System.Drawing.Point(609, 103)
+        Me.ShowFoldersButton.Name = "cmdRemove"
+        Me.ShowFoldersButton.Size = New System.Drawing.Size(62, 23)
+        Me.ShowFoldersButton.TabIndex = 78
+        Me.ShowFoldersButton.Text = "Re&move"
+        Me.ShowFoldersButton.UseVisualStyleBackColor = True
+        '
+        'chkIncludeSID
+        '
+        Me.chkIncludeSID.AutoSize = True
+        Me.chkIncludeSID.BackColor = System.Drawing.SystemColors.Control
+        Me.chkIncludeSID.Cursor = System.Windows.Forms.Cursors.Default
+        Me.chkIncludeSID.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.chkIncludeSID.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.chkIncludeSID.Location = New System.Drawing.Point(17, 288)
+        Me.chkIncludeSID.Name = "chkIncludeSID"
+        Me.chkIncludeSID.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.chkIncludeSID.Size = New System.Drawing.Size(81, 17)
+        Me.chkIncludeSID.TabIndex = 77
+        Me.chkIncludeSID.Text = "Include &SID"
+        Me.chkIncludeSID.UseVisualStyleBackColor = False
+        '
+        'chkIncludeMembership
+        '
+        Me.chkIncludeMembership.AutoSize = True
+        Me.chkIncludeMembership.BackColor = System.Drawing.SystemColors.Control
+        Me.chkIncludeMembership.Cursor = System.Windows.Forms.Cursors.Default
+        Me.chkIncludeMembership.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.chkIncludeMembership.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.chkIncludeMembership.Location = New System.Drawing.Point(16, 265)
+        Me.chkIncludeMembership.Name = "chkIncludeMembership"
+        Me.chkIncludeMembership.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.chkIncludeMembership.Size = New System.Drawing.Size(209, 17)
+        Me.chkIncludeMembership.TabIndex = 76
+        Me.chkIncludeMembership.Text = "Include &group membership information"
+        Me.chkIncludeMembership.UseVisualStyleBackColor = False
+        '
+        'AddServer
+        '
+        Me.AddServer.BackColor = System.Drawing.SystemColors.ControlLight
+        Me.AddServer.Location = New System.Drawing.Point(609, 30)
+        Me.AddServer.Name = "AddServer"
+        Me.AddServer.Size = New System.Drawing.Size(63, 25)
+        Me.AddServer.TabIndex = 75
+        Me.AddServer.Text = "&Add From"
+        Me.AddServer.UseVisualStyleBackColor = True
+        '
+        'cmdImportFolderUNCPathFromFile
+        '
+        Me.cmdImportFolderUNCPathFromFile.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdImportFolderUNCPathFromFile.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdImportFolderUNCPathFromFile.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdImportFolderUNCPathFromFile.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdImportFolderUNCPathFromFile.Location = New System.Drawing.Point(609, 67)
+        Me.cmdImportFolderUNCPathFromFile.Name = "cmdImportFolderUNCPathFromFile"
+        Me.cmdImportFolderUNCPathFromFile.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdImportFolderUNCPathFromFile.Size = New System.Drawing.Size(63, 25)
+        Me.cmdImportFolderUNCPathFromFile.TabIndex = 38
+        Me.cmdImportFolderUNCPathFromFile.Text = "&Import"
+        Me.cmdImportFolderUNCPathFromFile.UseVisualStyleBackColor = True
+        '
+        'chkHideIdenticalPermissions
+        '
+        Me.chkHideIdenticalPermissions.AutoSize = True
+        Me.chkHideIdenticalPermissions.BackColor = System.Drawing.SystemColors.Control
+        Me.chkHideIdenticalPermissions.Cursor = System.Windows.Forms.Cursors.Default
+        Me.chkHideIdenticalPermissions.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.chkHideIdenticalPermissions.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.chkHideIdenticalPermissions.Location = New System.Drawing.Point(16, 244)
+        Me.chkHideIdenticalPermissions.Name = "chkHideIdenticalPermissions"
+        Me.chkHideIdenticalPermissions.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.chkHideIdenticalPermissions.Size = New System.Drawing.Size(370, 17)
+        Me.chkHideIdenticalPermissions.TabIndex = 40
+        Me.chkHideIdenticalPermissions.Text = "&Do not display files that have the same permissions as the parent folder"
+        Me.chkHideIdenticalPermissions.UseVisualStyleBackColor = False
+        '
+        'chkSelectAllFolders
+        '
+        Me.chkSelectAllFolders.BackColor = System.Drawing.SystemColors.Control
+        Me.chkSelectAllFolders.Cursor = System.Windows.Forms.Cursors.Default
+        Me.chkSelectAllFolders.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.chkSelectAllFolders.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.chkSelectAllFolders.Location = New System.Drawing.Point(312, 282)
+        Me.chkSelectAllFolders.Name = "chkSelectAllFolders"
+        Me.chkSelectAllFolders.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.chkSelectAllFolders.Size = New System.Drawing.Size(10, 10)
+        Me.chkSelectAllFolders.TabIndex = 39
+        Me.chkSelectAllFolders.Text = "&Select all"
+        Me.chkSelectAllFolders.UseVisualStyleBackColor = False
+        Me.chkSelectAllFolders.Visible = False
+        '
+        'cmdEditFolderSettings
+        '
+        Me.cmdEditFolderSettings.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdEditFolderSettings.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdEditFolderSettings.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdEditFolderSettings.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdEditFolderSettings.Location = New System.Drawing.Point(496, 238)
+        Me.cmdEditFolderSettings.Name = "cmdEditFolderSettings"
+        Me.cmdEditFolderSettings.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdEditFolderSettings.Size = New System.Drawing.Size(107, 26)
+        Me.cmdEditFolderSettings.TabIndex = 41
+        Me.cmdEditFolderSettings.Text = "&Edit Folder Options"
+        Me.cmdEditFolderSettings.UseVisualStyleBackColor = True
+        '
+        'txtFolderPath
+        '
+        Me.txtFolderPath.AcceptsReturn = True
+        Me.txtFolderPath.BackColor = System.Drawing.SystemColors.Window
+        Me.txtFolderPath.Cursor = System.Windows.Forms.Cursors.IBeam
+        Me.txtFolderPath.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.txtFolderPath.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.txtFolderPath.Location = New System.Drawing.Point(142, 5)
+        Me.txtFolderPath.MaxLength = 0
+        Me.txtFolderPath.Name = "txtFolderPath"
+        Me.txtFolderPath.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.txtFolderPath.Size = New System.Drawing.Size(395, 21)
+        Me.txtFolderPath.TabIndex = 35
+        '
+        'cmdAddFolder
+        '
+        Me.cmdAddFolder.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdAddFolder.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdAddFolder.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdAddFolder.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdAddFolder.Location = New System.Drawing.Point(543, 3)
+        Me.cmdAddFolder.Name = "cmdAddFolder"
+        Me.cmdAddFolder.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdAddFolder.Size = New System.Drawing.Size(60, 23)
+        Me.cmdAddFolder.TabIndex = 36
+        Me.cmdAddFolder.Text = "Ad&d"
+        Me.cmdAddFolder.UseVisualStyleBackColor = True
+        '
+        'lvwFolders
+        '
+        Me.lvwFolders.BackColor = System.Drawing.SystemColors.Window
+        Me.lvwFolders.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lvwFolders.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.lvwFolders.HideSelection = False
+        Me.lvwFolders.LabelEdit = True
+        Me.lvwFolders.Location = New System.Drawing.Point(16, 30)
+        Me.lvwFolders.Name = "lvwFolders"
+        Me.lvwFolders.Size = New System.Drawing.Size(587, 202)
+        Me.lvwFolders.TabIndex = 37
+        Me.lvwFolders.UseCompatibleStateImageBehavior = False
+        '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.BackColor = System.Drawing.SystemColors.Control
+        Me.Label1.Cursor = System.Windows.Forms.Cursors.Default
+        Me.Label1.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label1.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.Label1.Location = New System.Drawing.Point(16, 9)
+        Me.Label1.Name = "Label1"
+        Me.Label1.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.Label1.Size = New System.Drawing.Size(122, 13)
+        Me.Label1.TabIndex = 74
+        Me.Label1.Text = "Share/Folder UNC Path:"
+        '
+        'lblInfo
+        '
+        Me.lblInfo.BackColor = System.Drawing.Color.White
+        Me.lblInfo.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblInfo.Location = New System.Drawing.Point(7, 0)
+        Me.lblInfo.Name = "lblInfo"
+        Me.lblInfo.Size = New System.Drawing.Size(73, 21)
+        Me.lblInfo.TabIndex = 88
+        Me.lblInfo.Text = "Step 2 of 3"
+        Me.lblInfo.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        '
+        'fraReportSelection
+        '
+        Me.fraReportSelection.BackColor = System.Drawing.SystemColors.Control
+        Me.fraReportSelection.Controls.Add(Me.SelectionGroupBox)
+        Me.fraReportSelection.Controls.Add(Me.tvwBuiltinReport)
+        Me.fraReportSelection.Controls.Add(Me.MainLayoutPanel)
+        Me.fraReportSelection.Cursor = System.Windows.Forms.Cursors.Default
+        Me.fraReportSelection.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.fraReportSelection.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.fraReportSelection.Location = New System.Drawing.Point(0, 70)
+        Me.fraReportSelection.Name = "fraReportSelection"
+        Me.fraReportSelection.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.fraReportSelection.Size = New System.Drawing.Size(681, 308)
+        Me.fraReportSelection.TabIndex = 86
+        Me.fraReportSelection.Text = "Domains/Servers: "
+        '
+        'SelectionGroupBox
+        '
+        Me.SelectionGroupBox.Controls.Add(Me.PathTextBox)
+        Me.SelectionGroupBox.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.SelectionGroupBox.Location = New System.Drawing.Point(522, 9)
+        Me.SelectionGroupBox.Name = "grpDescription"
+        Me.SelectionGroupBox.Size = New System.Drawing.Size(156, 296)
+        Me.SelectionGroupBox.TabIndex = 27
+        Me.SelectionGroupBox.TabStop = False
+        Me.SelectionGroupBox.Text = "Description"
+        '
+        'PathTextBox
+        '
+        Me.PathTextBox.BackColor = System.Drawing.SystemColors.Window
+        Me.PathTextBox.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.PathTextBox.Location = New System.Drawing.Point(3, 16)
+        Me.PathTextBox.Multiline = True
+        Me.PathTextBox.Name = "txtDescription"
+        Me.PathTextBox.ReadOnly = True
+        Me.PathTextBox.Size = New System.Drawing.Size(150, 277)
+        Me.PathTextBox.TabIndex = 26
+        '
+        'tvwBuiltinReport
+        '
+        Me.tvwBuiltinReport.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.tvwBuiltinReport.HideSelection = False
+        Me.tvwBuiltinReport.Indent = 24
+        Me.tvwBuiltinReport.ItemHeight = 20
+        Me.tvwBuiltinReport.Location = New System.Drawing.Point(10, 12)
+        Me.tvwBuiltinReport.Name = "tvwBuiltinReport"
+        Me.tvwBuiltinReport.Size = New System.Drawing.Size(506, 290)
+        Me.tvwBuiltinReport.TabIndex = 25
+        '
+        'HelpButton
+        '
+        Me.HelpButton.Image = CType(resources.GetObject("cmdEditAccountProf.Image"), System.Drawing.Image)
+        Me.HelpButton.Location = New System.Drawing.Point(257, 395)
+        Me.HelpButton.Name = "cmdEditAccountProf"
+        Me.HelpButton.Size = New System.Drawing.Size(27, 23)
+        Me.HelpButton.TabIndex = 100
+        Me.HelpToolTip2.SetToolTip(Me.HelpButton, "Edit Profile")
+        Me.HelpButton.UseVisualStyleBackColor = True
+        Me.HelpButton.Visible = False
+        '
+        'SharePictureBox
+        '
+        Me.SharePictureBox.BackColor = System.Drawing.Color.White
+        Me.SharePictureBox.Image = CType(resources.GetObject("PictureBox2.Image"), System.Drawing.Image)
+        Me.SharePictureBox.Location = New System.Drawing.Point(612, 18)
+        Me.SharePictureBox.Name = "PictureBox2"
+        Me.SharePictureBox.Size = New System.Drawing.Size(41, 37)
+        Me.SharePictureBox.TabIndex = 16
+        Me.SharePictureBox.TabStop = False
+        '
+        'UserPictureBox
+        '
+        Me.UserPictureBox.BackColor = System.Drawing.Color.White
+        Me.UserPictureBox.Dock = System.Windows.Forms.DockStyle.Top
+        Me.UserPictureBox.Location = New System.Drawing.Point(0, 0)
+        Me.UserPictureBox.Name = "PictureBox1"
+        Me.UserPictureBox.Size = New System.Drawing.Size(681, 76)
+        Me.UserPictureBox.TabIndex = 12
+        Me.UserPictureBox.TabStop = False
+        '
+        'frmBRWizardForPermission
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(681, 420)
+        Me.Controls.Add(Me.frSelectAccounts)
+        Me.Controls.Add(Me.frFolders)
+        Me.Controls.Add(Me.fraReportSelection)
+        Me.Controls.Add(Me.frUserListServerSelection)
+        Me.Controls.Add(Me.StatusMessageLabel)
+        Me.Controls.Add(Me.ReportComboBox)
+        Me.Controls.Add(Me.frShareListServerSelection)
+        Me.Controls.Add(Me.HelpButton)
+        Me.Controls.Add(Me.lvwAccountsList)
+        Me.Controls.Add(Me.cmdAddAccntToList)
+        Me.Controls.Add(Me.HideInheritedCheckBox)
+        Me.Controls.Add(Me.lblBanner)
+        Me.Controls.Add(Me.lblInfo)
+        Me.Controls.Add(Me.ServerComboBox)
+        Me.Controls.Add(Me.cmdClose)
+        Me.Controls.Add(Me.cmdOK)
+        Me.Controls.Add(Me.cmdCancel)
+        Me.Controls.Add(Me.Frame12)
+        Me.Controls.Add(Me.Label3)
+        Me.Controls.Add(Me.ButtonLayoutPanel)
+        Me.Controls.Add(Me.SharePictureBox)
+        Me.Controls.Add(Me.TitleLabel)
+        Me.Controls.Add(Me.UserPictureBox)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "frmBRWizardForPermission"
+        Me.ShowIcon = False
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "frmBRWizardForPermission"
+        Me.frUserListServerSelection.ResumeLayout(False)
+        Me.frUserListServerSelection.PerformLayout()
+        Me.MainToolStrip.ResumeLayout(False)
+        Me.MainToolStrip.PerformLayout()
+        Me.frShareListServerSelection.ResumeLayout(False)
+        Me.frShareListServerSelection.PerformLayout()
+        Me.frSelectAccounts.ResumeLayout(False)
+        Me.frSelectAccounts.PerformLayout()
+        Me.Frame12.ResumeLayout(False)
+        Me.Frame12.PerformLayout()
+        Me.frFolders.ResumeLayout(False)
+        Me.frFolders.PerformLayout()
+        Me.fraReportSelection.ResumeLayout(False)
+        Me.SelectionGroupBox.ResumeLayout(False)
+        Me.SelectionGroupBox.PerformLayout()
+        CType(Me.SharePictureBox, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.UserPictureBox, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,368 @@
+Imports System.Security
+Imports Microsoft.Win32
+Imports System.Security.AccessControl
+Imports VB = Microsoft.VisualBasic
+Imports System.Security.Permissions
+Imports Pelvera.NTFSManager.Common
+Imports Pelvera.DirectoryServices
+Imports Pelvera.Windows.Application
+Imports System.ComponentModel
+Imports Pelvera.Common
+Imports Pelvera.NTFSManager
+Imports NTFSManagerCommon
+Imports ReportScheduling
+
+Namespace NTFSMANAGER
+Partial Public Class frmGrantPermissionWizard
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>
+    ''' Saves the list view's accounts as the search task's rows, all with the same server and
+    ''' report ID. The backend is picked by BackEndDatabase.
+    ''' </summary>
+    Public Sub SaveAccountsListForSearch(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
+        Dim objRS As Object = Nothing
+        Dim objConnection As Object = Nothing
+        Dim iCount As Short
+        Dim bResult As Boolean = False
+        ' A BackEndDatabase of 0 selects the Access tables. Any other value selects the SQL Server
+        ' tables, whose names carry a prefix.
+        If (ADConnectionManager.BackEndDatabase = 0) Then
+            ' The task's old rows are deleted before the connection opens, so saving replaces the
+            ' list rather than adding to it. If the open fails afterwards, the task is left with
+            ' no accounts.
+            DomainTreeHelpers.Zap("tblAccountsList", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+            objConnection = CreateObject("ADODB.Connection")
+            bResult = DomainTreeHelpers.OpenConnection(objConnection, strDBName)
+        Else
+            DomainTreeHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+            bResult = DomainTreeHelpers.OpenDBConnectionEx(objConnection, strDBName)
+        End If
+        If (bResult = True) Then
+            Dim blnOpenRecordset As Boolean = False
+            If (ADConnectionManager.BackEndDatabase = 0) Then
+                objRS = CreateObject("ADODB.Recordset")
+                ' The condition 1=2 matches no row, so the recordset holds only the table's
+                ' columns for AddNew and no existing rows are fetched.
+                blnOpenRecordset = DomainTreeHelpers.OpenRecordSet(objRS, "Select * from [tblAccountsList] where 1=2", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+            Else
+                blnOpenRecordset = DomainTreeHelpers.OpenRecordsetEx(objConnection, objRS, "Select * from [PowerSearchtblAccountsList] where 1=2")
+            End If
+            If (blnOpenRecordset = True) Then
+                ' iCount is a Short, so the list can hold at most 32767 items. An empty list
+                ' writes no rows, which leaves the task with no accounts once the delete above has
+                ' run.
+                For iCount = 0 To objListView.Items.Count - 1
+                    objRS.AddNew()
+                    ' A blank or whitespace-only task name leaves TaskName unassigned on the new
+                    ' row.
+                    If Not (DomainTreeHelpers.ISEmpty(Trim$(strTaskName))) Then
+                        objRS!TaskName.Value = strTaskName
+                    End If
+                    objRS!ServerName.Value = strHostName
+                    objRS("Account Name").Value = objListView.Items(iCount).Text
+                    objRS!ReportID.Value = strReportID
+                    ' Each Update writes one row at once, so rows saved before a failure stay in
+                    ' the table.
+                    objRS.Update()
+                Next
+                If (ADConnectionManager.BackEndDatabase = 0) Then
+                    DomainTreeHelpers.CloseRecordset(objRS, True)
+                Else
+                    DomainTreeHelpers.CloseRecordsetEx(objRS)
+                End If
+
+            End If
+            If (ADConnectionManager.BackEndDatabase = 0) Then
+                DomainTreeHelpers.CloseConnection(objConnection)
+            Else
+                DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+            End If
+        End If
+
+        ' This runs on every path, including when the connection or recordset never opened.
+        If (ADConnectionManager.BackEndDatabase = 0) Then
+            DomainTreeHelpers.CloseRecordset(objRS, True)
+        Else
+            DomainTreeHelpers.CloseRecordsetEx(objRS)
+        End If
+
+        If (ADConnectionManager.BackEndDatabase = 0) Then
+            DomainTreeHelpers.CloseConnection(objConnection)
+        Else
+            DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Same as SaveAccountsListForSearch but always on the SQL Server table, with exceptions logged
+    ''' instead of raised.
+    ''' </summary>
+    Public Sub SaveAccountsListSQLSearch(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
+        Dim objRS As Object = Nothing
+        Dim objConnection As Object = Nothing
+        Dim iCount As Short
+        Dim strSQL As String = String.Empty
+        Try
+            DomainTreeHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+            If (DomainTreeHelpers.OpenDBConnectionEx(objConnection, strDBName) = True) Then
+                If (DomainTreeHelpers.OpenRecordsetEx(objConnection, objRS, "Select * from [PowerSearchtblAccountsList] where 1=2") = True) Then
+                    For iCount = 0 To objListView.Items.Count - 1
+                        objRS.AddNew()
+                        If Not (DomainTreeHelpers.ISEmpty(Trim$(strTaskName))) Then
+                            objRS!TaskName.Value = strTaskName
+                        End If
+                        objRS!ServerName.Value = strHostName
+                        objRS("Account Name").Value = objListView.Items(iCount).Text
+                        objRS!ReportID.Value = strReportID
+                        objRS.Update()
+                    Next
+                    DomainTreeHelpers.CloseRecordsetEx(objRS)
+                End If
+                DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+            End If
+        Catch ex As Exception
+            ' The error is logged from Err, and both objects are closed here because the closes
+            ' inside the Try are skipped once an exception is thrown.
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveAccountsListSQLSearch")
+            DomainTreeHelpers.CloseRecordsetEx(objRS)
+            DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+        Finally
+            objRS = Nothing
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Saves the search task's accounts on the SQL Server table. Each row takes its server from the
+    ''' list item instead of a host name parameter.
+    ''' </summary>
+    Public Sub SaveAccountsListForScanProfileSQLSearch(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
+
+        ' Errors are not reported here; each failing statement is skipped and execution goes on. A
+        ' row can therefore be saved with some fields unset, and nothing is logged.
+        On Error Resume Next
+
+        Dim iCount As Short
+        Dim strServerName As String
+        Dim objRS As Object = Nothing
+        Dim objConnection As Object = Nothing
+
+        DomainTreeHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+        If (DomainTreeHelpers.OpenDBConnectionEx(objConnection, strDBName) = True) Then
+            If (DomainTreeHelpers.OpenRecordsetEx(objConnection, objRS, "Select * from [PowerSearchtblAccountsList] where 1=2") = True) Then
+                For iCount = 0 To objListView.Items.Count - 1
+                    objRS.AddNew()
+                    If Not (DomainTreeHelpers.ISEmpty(Trim$(strTaskName))) Then
+                        objRS!TaskName.Value = strTaskName
+                    End If
+                    strServerName = String.Empty
+                    ' The server comes from each row's second column Tag, not from a parameter, so
+                    ' every account can carry its own server. A leading "\\" is dropped, so
+                    ' "\\FS01" is stored as "FS01". A Tag without that prefix is stored as it is.
+                    strServerName = objListView.Items.Item(iCount).SubItems.Item(1).Tag
+                    If Not String.IsNullOrEmpty(strServerName) Then
+                        If strServerName.StartsWith("\\") Then
+                            strServerName = strServerName.Remove(0, 2)
+                        End If
+                    End If
+                    objRS!ServerName.Value = strServerName
+                    objRS("Account Name").Value = objListView.Items(iCount).Text
+                    objRS!ReportID.Value = strReportID
+                    objRS.Update()
+                Next
+                DomainTreeHelpers.CloseRecordsetEx(objRS)
+            End If
+            DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+        End If
+        objRS = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Saves the list view's accounts as the grant task's rows, all with the same server and report
+    ''' ID. The backend is picked by BackEndDatabase.
+    ''' </summary>
+    Public Sub SaveAccountsListForGrant(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
+        Dim objRS As Object = Nothing
+        Dim objConnection As Object = Nothing
+        Dim iCount As Short
+        Dim bResult As Boolean = False
+        If (ADConnectionManager.BackEndDatabase = 0) Then
+            DomainTreeHelpers.Zap("tblGrantAccountsList", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+            objConnection = CreateObject("ADODB.Connection")
+            bResult = DomainTreeHelpers.OpenConnection(objConnection, strDBName)
+        Else
+            DomainTreeHelpers.ZapSQLTable("[PermissionManagertblGrantAccountsList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+            bResult = DomainTreeHelpers.OpenDBConnectionEx(objConnection, strDBName)
+        End If
+        If (bResult = True) Then
+            Dim blnOpenRecordset As Boolean = False
+            If (ADConnectionManager.BackEndDatabase = 0) Then
+                objRS = CreateObject("ADODB.Recordset")
+                blnOpenRecordset = DomainTreeHelpers.OpenRecordSet(objRS, "Select * from [tblGrantAccountsList] where 1=2", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+            Else
+                blnOpenRecordset = DomainTreeHelpers.OpenRecordsetEx(objConnection, objRS, "Select * from [PermissionManagertblGrantAccountsList] where 1=2")
+            End If
+            If (blnOpenRecordset = True) Then
+                For iCount = 0 To objListView.Items.Count - 1
+                    objRS.AddNew()
+                    If Not (DomainTreeHelpers.ISEmpty(Trim$(strTaskName))) Then
+                        objRS!TaskName.Value = strTaskName
+                    End If
+                    objRS!ServerName.Value = strHostName
+                    objRS("Account Name").Value = objListView.Items(iCount).Text
+                    objRS!ReportID.Value = strReportID
+                    objRS.Update()
+                Next
+                If (ADConnectionManager.BackEndDatabase = 0) Then
+                    DomainTreeHelpers.CloseRecordset(objRS, True)
+                Else
+                    DomainTreeHelpers.CloseRecordsetEx(objRS)
+                End If
+            End If
+            If (ADConnectionManager.BackEndDatabase = 0) Then
+                DomainTreeHelpers.CloseConnection(objConnection)
+            Else
+                DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+            End If
+        End If
+        If (ADConnectionManager.BackEndDatabase = 0) Then
+            DomainTreeHelpers.CloseRecordset(objRS, True)
+        Else
+            DomainTreeHelpers.CloseRecordsetEx(objRS)
+        End If
+        If (ADConnectionManager.BackEndDatabase = 0) Then
+            DomainTreeHelpers.CloseConnection(objConnection)
+        Else
+            DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+        End If
+    End Sub
+
+
+    ''' <summary>
+    ''' Same as SaveAccountsListForGrant but always on the SQL Server table, with exceptions logged
+    ''' instead of raised.
+    ''' </summary>
+    Public Sub SaveAccountsListSQLforGrant(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
+        Dim objRS As Object = Nothing
+        Dim objConnection As Object = Nothing
+        Dim iCount As Short
+        Dim strSQL As String = String.Empty
+        Try
+            DomainTreeHelpers.ZapSQLTable("[PermissionManagertblGrantAccountsList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+            If (DomainTreeHelpers.OpenDBConnectionEx(objConnection, strDBName) = True) Then
+                If (DomainTreeHelpers.OpenRecordsetEx(objConnection, objRS, "Select * from [PermissionManagertblGrantAccountsList] where 1=2") = True) Then
+                    For iCount = 0 To objListView.Items.Count - 1
+                        objRS.AddNew()
+                        If Not (DomainTreeHelpers.ISEmpty(Trim$(strTaskName))) Then
+                            objRS!TaskName.Value = strTaskName
+                        End If
+                        objRS!ServerName.Value = strHostName
+                        objRS("Account Name").Value = objListView.Items(iCount).Text
+                        objRS!ReportID.Value = strReportID
+                        ' Each Update writes one row at once, so rows saved before a failure stay
+                        ' in the table.
+                        objRS.Update()
+                    Next
+                    DomainTreeHelpers.CloseRecordsetEx(objRS)
+                End If
+                DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+            End If
+        Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveAccountsListSQLforGrant")
+            DomainTreeHelpers.CloseRecordsetEx(objRS)
+            DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+        Finally
+            objRS = Nothing
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Saves the grant task's accounts on the Access table, taking each row's server from the list
+    ''' item.
+    ''' </summary>
+    Public Sub SaveAccountsListForScanProfileGrant(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
+
+        On Error Resume Next
+
+        Dim iCount As Short
+        Dim strServerName As String
+        Dim objRS As Object = Nothing
+        Dim objConnection As Object = Nothing
+
+        ' This routine always uses the Access table and connection, whatever BackEndDatabase
+        ' holds.
+        DomainTreeHelpers.Zap("tblGrantAccountsList", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+        objConnection = CreateObject("ADODB.Connection")
+        If (DomainTreeHelpers.OpenConnection(objConnection, strDBName) = True) Then
+            objRS = CreateObject("ADODB.Recordset")
+            If (DomainTreeHelpers.OpenRecordSet(objRS, "Select * from [tblGrantAccountsList] where 1=2", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic) = True) Then
+                For iCount = 0 To objListView.Items.Count - 1
+                    objRS.AddNew()
+                    If Not (DomainTreeHelpers.ISEmpty(Trim$(strTaskName))) Then
+                        objRS!TaskName.Value = strTaskName
+                    End If
+                    strServerName = String.Empty
+                    ' Each row takes its server from its own second column Tag, and a leading "\\"
+                    ' is removed below.
+                    strServerName = objListView.Items.Item(iCount).SubItems.Item(1).Tag
+
+                    If Not String.IsNullOrEmpty(strServerName) Then
+                        If strServerName.StartsWith("\\") Then
+                            strServerName = strServerName.Remove(0, 2)
+                        End If
+                    End If
+                    objRS!ServerName.Value = strServerName
+                    objRS("Account Name").Value = objListView.Items(iCount).Text
+                    objRS!ReportID.Value = strReportID
+                    objRS.Update()
+                Next
+                DomainTreeHelpers.CloseRecordset(objRS, True)
+            End If
+            DomainTreeHelpers.CloseConnection(objConnection)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Saves the grant task's accounts on the SQL Server table, taking each row's server from the
+    ''' list item.
+    ''' </summary>
+    Public Sub SaveAccountsListForScanProfileSQLGrant(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
+
+        On Error Resume Next
+
+        Dim iCount As Short
+        Dim strServerName As String
+        Dim objRS As Object = Nothing
+        Dim objConnection As Object = Nothing
+
+        DomainTreeHelpers.ZapSQLTable("[PermissionManagertblGrantAccountsList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+        If (DomainTreeHelpers.OpenDBConnectionEx(objConnection, strDBName) = True) Then
+            If (DomainTreeHelpers.OpenRecordsetEx(objConnection, objRS, "Select * from [PermissionManagertblGrantAccountsList] where 1=2") = True) Then
+                For iCount = 0 To objListView.Items.Count - 1
+                    objRS.AddNew()
+                    If Not (DomainTreeHelpers.ISEmpty(Trim$(strTaskName))) Then
+                        objRS!TaskName.Value = strTaskName
+                    End If
+                    strServerName = String.Empty
+                    ' Each row takes its server from its own second column Tag, and a leading "\\"
+                    ' is removed below.
+                    strServerName = objListView.Items.Item(iCount).SubItems.Item(1).Tag
+                    If Not String.IsNullOrEmpty(strServerName) Then
+                        If strServerName.StartsWith("\\") Then
+                            strServerName = strServerName.Remove(0, 2)
+                        End If
+                    End If
+                    objRS!ServerName.Value = strServerName
+                    objRS("Account Name").Value = objListView.Items(iCount).Text
+                    objRS!ReportID.Value = strReportID
+                    objRS.Update()
+                Next
+                DomainTreeHelpers.CloseRecordsetEx(objRS)
+            End If
+            DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+        End If
+        objRS = Nothing
+    End Sub
+
+End Class
+End Namespace

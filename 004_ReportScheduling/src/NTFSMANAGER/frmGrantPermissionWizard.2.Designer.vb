@@ -1,0 +1,71 @@
+Namespace NTFSMANAGER
+Partial Class frmGrantPermissionWizard
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents WizardIcon As System.Windows.Forms.PictureBox
+    Friend WithEvents SubtitleLabel As System.Windows.Forms.Label
+    Public WithEvents cmdClose As System.Windows.Forms.Button
+    Public WithEvents cmdOK As System.Windows.Forms.Button
+    Public WithEvents cmdCancel As System.Windows.Forms.Button
+    Friend WithEvents ButtonLayoutPanel As System.Windows.Forms.TableLayoutPanel
+    Public WithEvents pnlFolders As System.Windows.Forms.Panel
+    Public WithEvents cmdImportFolderUNCPathFromFile As System.Windows.Forms.Button
+    Public WithEvents txtFolderPath As System.Windows.Forms.TextBox
+    Public WithEvents cmdAddFolder As System.Windows.Forms.Button
+    Public WithEvents lvwFolders As System.Windows.Forms.ListView
+    Public WithEvents Label1 As System.Windows.Forms.Label
+    Public WithEvents lblBanner As System.Windows.Forms.Label
+    Friend WithEvents AddServerButton As System.Windows.Forms.Button
+    Friend WithEvents HelpToolTip As System.Windows.Forms.ToolTip
+    Friend WithEvents ErrorToolTip As System.Windows.Forms.ToolTip
+    Friend WithEvents DetailsPanel As System.Windows.Forms.Panel
+    Friend WithEvents _txtAccountName As System.Windows.Forms.TextBox
+    Friend WithEvents _txtAccountFilter As System.Windows.Forms.TextBox
+    Friend WithEvents _lblFolderPath As System.Windows.Forms.Label
+    Friend WithEvents _lblPageTitle As System.Windows.Forms.Label
+    Friend WithEvents FolderLayoutPanel As System.Windows.Forms.TableLayoutPanel
+    Public WithEvents pnlAccountsSelection As System.Windows.Forms.Panel
+    Friend WithEvents _cboAccountType As System.Windows.Forms.ComboBox
+    Friend WithEvents _cmdRemoveAccount As System.Windows.Forms.Button
+    Friend WithEvents _cmdMoveUp As System.Windows.Forms.Button
+    Friend WithEvents _txtAccountSearch As System.Windows.Forms.TextBox
+    Public WithEvents lvwSelectedAccounts As System.Windows.Forms.ListView
+    Public WithEvents ListView3 As System.Windows.Forms.ListView
+    Public WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents _cmdSelectAll As System.Windows.Forms.Button
+    Friend WithEvents _cmdDeselectAll As System.Windows.Forms.Button
+    Friend WithEvents _cmdRemoveSelected As System.Windows.Forms.Button
+    Friend WithEvents _cmdAddAccount As System.Windows.Forms.Button
+    Friend WithEvents _cmdEditAccount As System.Windows.Forms.Button
+    Friend WithEvents _cmdRefresh As System.Windows.Forms.Button
+    Friend WithEvents _lblAccountCount As System.Windows.Forms.Label
+    Friend WithEvents _lblFolderCount As System.Windows.Forms.Label
+    Friend WithEvents _lblStatus As System.Windows.Forms.Label
+    Friend WithEvents ToolTipInfo As System.Windows.Forms.ToolTip
+    Friend WithEvents OptionsPanel As System.Windows.Forms.Panel
+    Friend WithEvents _cmdApply As System.Windows.Forms.Button
+    Friend WithEvents _chkInheritPermissions As System.Windows.Forms.CheckBox
+    Friend WithEvents RadioPanel As System.Windows.Forms.Panel
+    Friend WithEvents _lblPermissionLevel As System.Windows.Forms.Label
+    Friend WithEvents _chkApplyToSubfolders As System.Windows.Forms.CheckBox
+    Friend WithEvents _cboPermissionLevel As System.Windows.Forms.ComboBox
+    Friend WithEvents _grpAccessType As System.Windows.Forms.GroupBox
+    Friend WithEvents _folderTree As System.Windows.Forms.TreeView
+    Friend WithEvents _optReadOnly As System.Windows.Forms.RadioButton
+    Friend WithEvents _optReadWrite As System.Windows.Forms.RadioButton
+    Friend WithEvents _optFullControl As System.Windows.Forms.RadioButton
+    Friend WithEvents _optDeny As System.Windows.Forms.RadioButton
+    Friend WithEvents _grpInheritance As System.Windows.Forms.GroupBox
+    Friend WithEvents _optThisFolderOnly As System.Windows.Forms.RadioButton
+    Friend WithEvents _optSubfoldersOnly As System.Windows.Forms.RadioButton
+    Friend WithEvents _cmdBack As System.Windows.Forms.Button
+    Friend WithEvents _cmdNext As System.Windows.Forms.Button
+    Friend WithEvents _cmdFinish As System.Windows.Forms.Button
+    Friend WithEvents _cmdHelp As System.Windows.Forms.Button
+    Friend WithEvents ToolTipNavigation As System.Windows.Forms.ToolTip
+    Friend WithEvents _cmdPreview As System.Windows.Forms.Button
+    Friend WithEvents _cmdReset As System.Windows.Forms.Button
+    Friend WithEvents _cmdSkip As System.Windows.Forms.Button
+    Public WithEvents Label3 As System.Windows.Forms.Label
+End Class
+End Namespace

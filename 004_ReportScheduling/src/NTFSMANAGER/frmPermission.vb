@@ -1,0 +1,47 @@
+Imports Pelvera.NTFSManager.Analyser
+Imports NTFSManagerCommon
+
+Namespace NTFSMANAGER
+Public Class frmPermission
+
+    ''' <summary>
+    ''' This handles Load, so it runs once; FillDataReportonGrid must run before the form is shown.
+    ''' </summary>
+    Private Sub Form_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' RowCount is an Integer, so any nonzero count counts as True and zero rows shows the
+        ' notice. Both panels fill the same area; BringToFront decides which one is seen.
+        If Grd1.RowCount Then
+            pnlPermissionReport.Visible = True
+            pnlPermissionReport.BringToFront()
+        Else
+            EmptyReportPanel.Visible = True
+            EmptyReportPanel.BringToFront()
+        End If
+    End Sub
+
+    Public Sub FillDataReportonGrid()
+        AccountProfileManager.InitializeDataGridView(Grd1, False)
+
+        Dim PermissionQuery As String = String.Empty
+        Dim backendpath As String = String.Empty
+        ' For any other backend type, backendpath stays empty and no rows load.
+        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+            backendpath = CurrentPath("PermissionManager.dat", True)
+        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Sqlserver Then
+            backendpath = "NTFSSecurityManager-" & My.Computer.Name
+        End If
+        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+            PermissionQuery = "Select [Path],[AccountName],[Security],[AccessType],[Inherited],[ApplyTo] from [tblManagerReports] Where [Path] like '%\\testhost.example\test folder%'"
+            AccountProfileManager.FillDGrid(Grd1, PermissionQuery, backendpath, "", False, False)
+        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Sqlserver Then
+            AccountProfileManager.FillDGridSQL(Grd1, PermissionQuery, backendpath, "Permission Report", False, False)
+        End If
+    End Sub
+
+    Private Sub grd1_CellPainting(ByVal sender As Object, ByVal e As DataGridViewCellPaintingEventArgs)
+        Dim dg As DataGridView = CType(sender, DataGridView)
+        AccountProfileManager.MergeSelectedRow_orginal(dg, 0, e, False)
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,75 @@
+Namespace NTFSMANAGER
+Partial Class frmPermissionsModifier
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents FirstActionButton As System.Windows.Forms.Button
+    Friend WithEvents SecondActionButton As System.Windows.Forms.Button
+    Friend WithEvents IconImageList As System.Windows.Forms.ImageList
+    Friend WithEvents MainPanel As System.Windows.Forms.Panel
+    Friend WithEvents MainSplitContainer2 As System.Windows.Forms.SplitContainer
+    Friend WithEvents SecondaryPanel As System.Windows.Forms.Panel
+    Friend WithEvents InnerSplitContainer As System.Windows.Forms.SplitContainer
+    Friend WithEvents OuterSplitContainer As System.Windows.Forms.SplitContainer
+    Friend WithEvents TopPanel As System.Windows.Forms.Panel
+    Friend WithEvents BottomPanel As System.Windows.Forms.Panel
+    Friend WithEvents GrantsGrid As System.Windows.Forms.DataGridView
+    Friend WithEvents FilterPanel As System.Windows.Forms.Panel
+    Friend WithEvents ListSplitContainer As System.Windows.Forms.SplitContainer
+    Friend WithEvents StatusLabel As System.Windows.Forms.Label
+    Friend WithEvents OptionCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents ButtonsPanel As System.Windows.Forms.Panel
+    Friend WithEvents IconColumn As System.Windows.Forms.DataGridViewImageColumn
+    Friend WithEvents StatusIconColumn As System.Windows.Forms.DataGridViewImageColumn
+    Friend WithEvents PreviewColumn As System.Windows.Forms.DataGridViewImageColumn
+    Friend WithEvents WarningColumn As System.Windows.Forms.DataGridViewImageColumn
+    Friend WithEvents NameColumn As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents LockColumn As System.Windows.Forms.DataGridViewImageColumn
+    Friend WithEvents AccessColumn As System.Windows.Forms.DataGridViewImageColumn
+    Friend WithEvents PathColumn As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents OwnerColumn As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents FolderTree As System.Windows.Forms.TreeView
+    Friend WithEvents FolderBrowser2 As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents TreeSplitContainer As System.Windows.Forms.SplitContainer
+    Friend WithEvents AuxiliaryButtonOne As System.Windows.Forms.Button
+    Friend WithEvents AuxiliaryButtonTwo As System.Windows.Forms.Button
+    Friend WithEvents ToolbarPanel As System.Windows.Forms.Panel
+    Friend WithEvents ContextMenu As System.Windows.Forms.ContextMenuStrip
+    Public WithEvents MnuPopupRefresh As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AuxiliaryButtonThree As System.Windows.Forms.Button
+    Friend WithEvents GrantsLayout As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents LayoutGridTwo As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents LayoutGridThree As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents DescriptionLabel As System.Windows.Forms.Label
+    Friend WithEvents DetailPanel As System.Windows.Forms.Panel
+    Friend WithEvents ContainerPanel As System.Windows.Forms.Panel
+    Friend WithEvents LayoutGridFour As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents HintLabel As System.Windows.Forms.Label
+    Friend WithEvents RightSplitContainer As System.Windows.Forms.SplitContainer
+    Friend WithEvents SecondaryGrid As System.Windows.Forms.DataGridView
+    Friend WithEvents SearchPanel As System.Windows.Forms.Panel
+    Friend WithEvents ResultsGrid As System.Windows.Forms.DataGridView
+    Friend WithEvents ProgressPanel As System.Windows.Forms.Panel
+    Friend WithEvents MessageLabel As System.Windows.Forms.Label
+    Friend WithEvents SubfolderCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents AuxiliaryButtonFour As System.Windows.Forms.Button
+    Friend WithEvents LayoutGridFive As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents HelpToolTip2 As System.Windows.Forms.ToolTip
+    Friend WithEvents LayoutGridSix As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents AuxiliaryButtonFive As System.Windows.Forms.Button
+    Friend WithEvents AuxiliaryButtonSix As System.Windows.Forms.Button
+    Friend WithEvents ToolbarButtonOne As System.Windows.Forms.ToolStripButton
+    Public WithEvents tbrTools As System.Windows.Forms.ToolStrip
+    Public WithEvents AddDomains As System.Windows.Forms.ToolStripButton
+    Public WithEvents Refresh As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolbarButtonTwo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolbarSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolbarButtonThree As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ThirdGrid As System.Windows.Forms.DataGridView
+    Friend WithEvents DescriptionColumn As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents StateColumn As System.Windows.Forms.DataGridViewImageColumn
+    Friend WithEvents ActionColumn As System.Windows.Forms.DataGridViewImageColumn
+    Friend WithEvents SizeColumn As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DateColumn As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents TypeColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn
+End Class
+End Namespace

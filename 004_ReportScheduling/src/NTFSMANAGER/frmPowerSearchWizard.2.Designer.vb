@@ -1,0 +1,71 @@
+Namespace NTFSMANAGER
+Partial Class frmPowerSearchWizard
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents PictureBoxSearchIcon As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBoxWarningIcon As System.Windows.Forms.PictureBox
+    Friend WithEvents LabelStatus As System.Windows.Forms.Label
+    Public WithEvents cmdClose As System.Windows.Forms.Button
+    Public WithEvents cmdOK As System.Windows.Forms.Button
+    Public WithEvents cmdCancel As System.Windows.Forms.Button
+    Friend WithEvents LayoutButtons As System.Windows.Forms.TableLayoutPanel
+    Public WithEvents pnlFolders As System.Windows.Forms.Panel
+    Public WithEvents cmdImportFolderUNCPathFromFile As System.Windows.Forms.Button
+    Public WithEvents chkHideIdenticalPermissions As System.Windows.Forms.CheckBox
+    Public WithEvents chkSelectAllFolders As System.Windows.Forms.CheckBox
+    Public WithEvents cmdEditFolderSettings As System.Windows.Forms.Button
+    Public WithEvents txtFolderPath As System.Windows.Forms.TextBox
+    Public WithEvents cmdAddFolder As System.Windows.Forms.Button
+    Public WithEvents lvwFolders As System.Windows.Forms.ListView
+    Public WithEvents Label1 As System.Windows.Forms.Label
+    Public WithEvents lblBanner As System.Windows.Forms.Label
+    Friend WithEvents cmdFolderHelp As System.Windows.Forms.Button
+    Friend WithEvents ToolTipHelp As System.Windows.Forms.ToolTip
+    Friend WithEvents ToolTipInfo As System.Windows.Forms.ToolTip
+    Friend WithEvents _chkIncludeSubfolders As System.Windows.Forms.CheckBox
+    Friend WithEvents _pnlOptions As System.Windows.Forms.Panel
+    Friend WithEvents _grpSearchScope As System.Windows.Forms.GroupBox
+    Friend WithEvents _chkSearchSubfolders As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkIncludeHidden As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkMatchCase As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkMatchWholeWord As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkIncludeSystem As System.Windows.Forms.CheckBox
+    Friend WithEvents _pnlSearchOptions As System.Windows.Forms.Panel
+    Friend WithEvents _txtSearchFilter As System.Windows.Forms.TextBox
+    Friend WithEvents _txtSearchPattern As System.Windows.Forms.TextBox
+    Friend WithEvents _lblSearchHint As System.Windows.Forms.Label
+    Friend WithEvents _lblProgress As System.Windows.Forms.Label
+    Friend WithEvents LayoutResults As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents _treeAccounts As System.Windows.Forms.TreeView
+    Public WithEvents pnlAccountsSelection As System.Windows.Forms.Panel
+    Friend WithEvents _cboFilter As System.Windows.Forms.ComboBox
+    Friend WithEvents _cmdRemove As System.Windows.Forms.Button
+    Friend WithEvents _cmdReset As System.Windows.Forms.Button
+    Friend WithEvents _cmdCreate As System.Windows.Forms.Button
+    Friend WithEvents _txtAccountFilter As System.Windows.Forms.TextBox
+    Public WithEvents lvwSelectedAccounts As System.Windows.Forms.ListView
+    Public WithEvents ListView3 As System.Windows.Forms.ListView
+    Public WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents _cmdStartSearch As System.Windows.Forms.Button
+    Friend WithEvents _cmdStop As System.Windows.Forms.Button
+    Friend WithEvents _cmdSelectAccounts As System.Windows.Forms.Button
+    Friend WithEvents _treeSearchScope As System.Windows.Forms.TreeView
+    Friend WithEvents _rbAllFolders As System.Windows.Forms.RadioButton
+    Friend WithEvents _rbSelectedFolders As System.Windows.Forms.RadioButton
+    Friend WithEvents _rbIncludeNone As System.Windows.Forms.RadioButton
+    Friend WithEvents _rbShowAll As System.Windows.Forms.RadioButton
+    Friend WithEvents _rbShowDifferences As System.Windows.Forms.RadioButton
+    Friend WithEvents _grpOutput As System.Windows.Forms.GroupBox
+    Friend WithEvents _cmdSaveReport As System.Windows.Forms.Button
+    Friend WithEvents _cmdExportCsv As System.Windows.Forms.Button
+    Friend WithEvents _cmdPrint As System.Windows.Forms.Button
+    Friend WithEvents _lblFooter As System.Windows.Forms.Label
+    Friend WithEvents _lblStatus As System.Windows.Forms.Label
+    Friend WithEvents _lblDetails As System.Windows.Forms.Label
+    Friend WithEvents ToolTipGeneral As System.Windows.Forms.ToolTip
+    Friend WithEvents _cmdHelp As System.Windows.Forms.Button
+    Public WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents _cboSortOrder As System.Windows.Forms.ComboBox
+    Private WithEvents mobjProcessingDialog As ReportScheduling.ProcessingDialog
+End Class
+End Namespace

@@ -1,0 +1,72 @@
+Namespace NTFSMANAGER
+Partial Class frmRevokePermissionWizard
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents IconPictureBox As System.Windows.Forms.PictureBox
+    Friend WithEvents DescriptionLabel2 As System.Windows.Forms.Label
+    Public WithEvents cmdClose As System.Windows.Forms.Button
+    Public WithEvents cmdOK As System.Windows.Forms.Button
+    Public WithEvents cmdCancel As System.Windows.Forms.Button
+    Friend WithEvents MainLayoutPanel2 As System.Windows.Forms.TableLayoutPanel
+    Public WithEvents pnlFolders As System.Windows.Forms.Panel
+    Public WithEvents cmdImportFolderUNCPathFromFile As System.Windows.Forms.Button
+    Public WithEvents txtFolderPath As System.Windows.Forms.TextBox
+    Public WithEvents cmdAddFolder As System.Windows.Forms.Button
+    Public WithEvents lvwFolders As System.Windows.Forms.ListView
+    Public WithEvents Label1 As System.Windows.Forms.Label
+    Public WithEvents lblBanner As System.Windows.Forms.Label
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents FolderToolTip2 As System.Windows.Forms.ToolTip
+    Friend WithEvents AccountToolTip As System.Windows.Forms.ToolTip
+    Friend WithEvents DetailsPanel As System.Windows.Forms.Panel
+    Friend WithEvents SearchTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents NameTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents CaptionLabel As System.Windows.Forms.Label
+    Friend WithEvents TitleLabel As System.Windows.Forms.Label
+    Friend WithEvents AccountLayoutPanel As System.Windows.Forms.TableLayoutPanel
+    Public WithEvents pnlSelectAccount As System.Windows.Forms.Panel
+    Friend WithEvents AccountComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents AddAccountButton As System.Windows.Forms.Button
+    Friend WithEvents RemoveAccountButton As System.Windows.Forms.Button
+    Friend WithEvents BrowseButton2 As System.Windows.Forms.Button
+    Friend WithEvents AccountSearchTextBox As System.Windows.Forms.TextBox
+    Public WithEvents lvwSelectedAccounts As System.Windows.Forms.ListView
+    Public WithEvents ListView3 As System.Windows.Forms.ListView
+    Public WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents NextButton As System.Windows.Forms.Button
+    Friend WithEvents BackButton As System.Windows.Forms.Button
+    Friend WithEvents RemoveFolderButton As System.Windows.Forms.Button
+    Friend WithEvents ClearButton As System.Windows.Forms.Button
+    Friend WithEvents SelectAllButton As System.Windows.Forms.Button
+    Friend WithEvents DeselectAllButton As System.Windows.Forms.Button
+    Friend WithEvents StatusLabel As System.Windows.Forms.Label
+    Friend WithEvents DetailLabel As System.Windows.Forms.Label
+    Friend WithEvents InstructionLabel As System.Windows.Forms.Label
+    Friend WithEvents HelpToolTip As System.Windows.Forms.ToolTip
+    Friend WithEvents OptionsPanel As System.Windows.Forms.Panel
+    Friend WithEvents ApplyToFolderRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents ApplyToFilesRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents OptionsDetailPanel As System.Windows.Forms.Panel
+    Friend WithEvents NoteLabel As System.Windows.Forms.Label
+    Friend WithEvents NotesTextBox As System.Windows.Forms.RichTextBox
+    Friend WithEvents HelpButton As System.Windows.Forms.Button
+    Friend WithEvents FolderTreeView As System.Windows.Forms.TreeView
+    Friend WithEvents PermissionsGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents InheritCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents PermissionsPanel2 As System.Windows.Forms.Panel
+    Friend WithEvents ReplaceCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents ApplyToSubfoldersRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents ApplyToAllRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents SummaryPanel As System.Windows.Forms.Panel
+    Friend WithEvents ConfirmPanel As System.Windows.Forms.Panel
+    Friend WithEvents InheritRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents ReplaceRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents ScopeGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents ApplyButton As System.Windows.Forms.Button
+    Public WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents PermissionComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents ViewButton As System.Windows.Forms.Button
+    Friend WithEvents PreviewButton As System.Windows.Forms.Button
+    Friend WithEvents FinishButton As System.Windows.Forms.Button
+End Class
+End Namespace

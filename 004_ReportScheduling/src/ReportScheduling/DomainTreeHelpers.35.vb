@@ -1,0 +1,234 @@
+Imports NTFSManagerCommon.mGlob
+Imports NTFSManagerCommon.ADConnectionManager
+
+Namespace ReportScheduling
+Partial Module DomainTreeHelpers
+
+    ''' <summary>
+    ''' Replaces the folder-permission options saved for one report. It does nothing when the
+    ''' database name or report ID is empty. Flags are stored as "Y" or "N".
+    ''' </summary>
+    Public Sub SaveFolderPermBuiltinReportLevelOptionsSQL(ByVal strDBFullPath As String, ByVal strReportID As String, ByRef blnHideIdenticalPermissions As Boolean, ByVal strResName As String, ByVal blnIncludeMemberShip As Boolean, ByVal blnIncludeSID As Boolean)
+
+        On Error GoTo ErrCode
+
+        Dim conADO1 As Object
+        Dim rs1 As Object
+        Dim lngReportID As Long
+        Dim strIncludeMemberShip As String = String.Empty
+        Dim strIncludeSID As String = String.Empty
+
+        If Not ISEmpty(strDBFullPath) And Not ISEmpty(strReportID) Then
+            'Delete Existing
+            ZapSQLTable("[BRtblFolderPermReportLevelOptions]", strDBFullPath, "[ReportID] = " & Quotes(strReportID))
+
+            If OpenDBConnectionEx(conADO1, strDBFullPath) Then
+                'Fix for 413 Code Review: Query formation crashes if the value contains single/double quotes like reports saved with name as AD's and NTFS's
+                If OpenRecordsetEx(conADO1, rs1, "SELECT * FROM [BRtblFolderPermReportLevelOptions] WHERE 1=2") Then
+                    'Insert Current Report
+                    Dim strHide As String
+                    strHide = IIf(blnHideIdenticalPermissions, "Y", "N")
+                    strIncludeMemberShip = IIf(blnIncludeMemberShip = True, "Y", "N")
+                    strIncludeSID = IIf(blnIncludeSID = True, "Y", "N")
+                    rs1.AddNew()
+                    rs1("ReportID").Value = strReportID
+                    rs1("Hide Identical Permissions").Value = strHide
+                    rs1("Include Membership").Value = strIncludeMemberShip
+                    rs1("Include SID").Value = strIncludeSID
+                    rs1.Update()
+                    CloseRecordsetEx(rs1)
+                End If
+                CloseDBConnectionEx(conADO1)
+            End If
+        End If
+' Both close helpers set their ByRef argument to Nothing, so on success these checks skip. After
+' an error they close whatever was still open.
+lets_return:
+        If Not rs1 Is Nothing Then
+            CloseRecordsetEx(rs1)
+        End If
+
+        If Not conADO1 Is Nothing Then
+            CloseDBConnectionEx(conADO1)
+        End If
+        Exit Sub
+ErrCode:
+        WriteToLog(Err.Number, Err.Description, "mGlob", "SaveFolderPermBuiltinReportLevelOptionsSQL")
+        Resume lets_return
+
+    End Sub
+
+    ''' <summary>
+    ''' Returns True only when BackEndDatabase is 1 and Open succeeds. strDestDBId becomes the
+    ''' Initial Catalog. If CurrentAuthMode is neither 0 nor 1, no connection string is set, so Open
+    ''' fails and False is returned.
+    ''' </summary>
+    Public Function OpenDBConnectionEx(ByRef objCnSrc As Object, ByVal strDestDBId As String) As Boolean
+        Dim strDBPath As String
+        Dim lngErrNumber As Integer
+        Dim strErrDescription As String
+        Dim strExecSQL As String = String.Empty
+        Dim strMode As String = String.Empty
+        strDBPath = String.Empty
+        OpenDBConnectionEx = False
+        objCnSrc = Nothing
+        Try
+            If BackEndDatabase = 1 Then
+                objCnSrc = CreateObject("ADODB.Connection")
+                If CurrentAuthMode = 1 Then
+                    objCnSrc.ConnectionString = "Provider=sqloledb;Data Source=" & SQLServerName & ";Initial Catalog=" & strDestDBId & ";User ID=" & SQLServerUserName & ";Password=" & SQLServerUserPassword
+                ElseIf CurrentAuthMode = 0 Then
+                    objCnSrc.ConnectionString = "Provider=sqloledb;Data Source=" & SQLServerName & ";Initial Catalog=" & strDestDBId & ";Integrated Security=SSPI"
+                End If
+                objCnSrc.open()
+                'Executes the connection string to open database connection for Writing
+                'The user should have select, read and write permission on the tables selected to read and write data.   
+                OpenDBConnectionEx = True
+            End If
+        Catch ex As Exception
+            lngErrNumber = Err.Number
+            strErrDescription = Err.Description
+            OpenDBConnectionEx = False
+            WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "OpenDBConnectionEx")
+        End Try
+    End Function
+
+    Public Sub CloseDBConnectionEx(ByRef objCnSrc As Object)
+        On Error GoTo CloseDBConnectionErrorExit
+        If BackEndDatabase = 1 Then
+            Err.Clear()
+            If Not objCnSrc Is Nothing Then
+                Err.Clear()
+
+                ' For ETA-654 and ETA-655, need to check whether connection state is open or not
+                If objCnSrc.state = 1 Then
+                    objCnSrc.Close()
+                End If
+
+                Err.Clear()
+                objCnSrc = Nothing
+            End If
+        End If
+        Exit Sub
+CloseDBConnectionErrorExit:
+        WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "CloseDBConnectionEx")
+        ' Resume Next goes on to the following lines, so the reference is still cleared after a
+        ' failed Close.
+        Resume Next      ' Resume the execution so that an application-defined or object-defined error can occur.
+    End Sub
+
+    Public Sub CloseRecordsetEx(ByRef objRsSrc As Object)
+
+        On Error GoTo CloseRecordsetExError
+
+        If BackEndDatabase = 1 Then
+            Err.Clear()
+            If Not objRsSrc Is Nothing Then
+                Err.Clear()
+
+                ' For ETA-654 and ETA-655, need to check whether recordset state is open or not
+                If objRsSrc.state = 1 Then
+                    objRsSrc.Close()
+                End If
+
+                Err.Clear()
+                objRsSrc = Nothing
+            End If
+        End If
+        Exit Sub
+
+CloseRecordsetExError:
+        WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "CloseRecordsetEx")
+        Resume Next      ' Resume the execution so that an application-defined or object-defined error can occur.
+    End Sub
+
+    Public Function OpenRecordsetEx(ByRef objCnSrc As Object, ByRef objRsSrc As Object, ByVal strQuery As String) As Boolean
+
+        OpenRecordsetEx = False
+
+        Try
+
+            If BackEndDatabase = 1 Then
+                If objRsSrc Is Nothing Then
+                    objRsSrc = CreateObject("ADODB.Recordset")
+                End If
+
+                ' A recordset passed back in for reuse must be closed before it can be opened with
+                ' a new query.
+                If objRsSrc.state = 1 Then
+                    objRsSrc.Close()
+                End If
+                Err.Clear()
+                ' A keyset cursor with optimistic locking gives an updatable recordset, which
+                ' callers need for AddNew and Update.
+                objRsSrc.open(strQuery, objCnSrc, CursorType.adOpenKeyset, LockType.adLockOptimistic)
+                OpenRecordsetEx = True
+            End If
+
+        Catch ex As Exception
+
+            OpenRecordsetEx = False
+            WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "OpenRecordsetEx")
+
+        End Try
+
+    End Function
+
+    Public Function OpenRecordsetEx_WithLocation(ByRef objCnSrc As Object, ByRef objRsSrc As Object, ByVal strQuery As String, ByVal Location As CursorLocation) As Boolean
+
+        OpenRecordsetEx_WithLocation = False
+
+        Try
+            If BackEndDatabase = 1 Then
+
+                If objRsSrc Is Nothing Then
+                    ' CursorLocation is set only on a newly created recordset. A recordset passed
+                    ' in keeps its own location.
+                    objRsSrc = CreateObject("ADODB.Recordset")
+                    ' Need to set the Location property to Client, "From MicroSoft" 
+                    ' this can reduce the memory usage
+                    objRsSrc.CursorLocation = Location
+                End If
+
+                If objRsSrc.state = 1 Then
+                    objRsSrc.Close()
+                End If
+
+                Err.Clear()
+                objRsSrc.open(strQuery, objCnSrc, CursorType.adOpenKeyset, LockType.adLockOptimistic)
+
+                OpenRecordsetEx_WithLocation = True
+
+            End If
+
+        Catch ex As Exception
+
+            OpenRecordsetEx_WithLocation = False
+
+
+            WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "OpenRecordsetExWithLocation")
+        End Try
+    End Function
+
+    Public Function GetSQLRecordSet(ByRef objCnSRC As Object, ByRef objSQLRS As Object, ByVal strSQLDatabaseName As String, ByVal strQuery As String) As Boolean
+
+        GetSQLRecordSet = False
+
+        ' Fix for ETA-1046 
+        Try
+
+            ' True means only that the connection opened. A failure to open the recordset is only
+            ' logged.
+            If (OpenDBConnectionEx(objCnSRC, strSQLDatabaseName)) Then
+                OpenRecordsetEx(objCnSRC, objSQLRS, strQuery)
+                GetSQLRecordSet = True
+            End If
+
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetSQLRecordSet")
+        End Try
+
+    End Function
+
+End Module
+End Namespace

@@ -1,0 +1,420 @@
+Imports NTFSManagerCommon
+Imports Microsoft.VisualBasic.Compatibility.VB6
+
+Namespace ReportScheduling
+Partial Friend Class EnterpriseForm
+    Inherits System.Windows.Forms.Form
+
+    Public WithEvents addstrip As System.Windows.Forms.ToolStrip
+    Friend WithEvents AddDomainsButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents InfoButton As System.Windows.Forms.Button
+    Friend WithEvents InfoToolTip As System.Windows.Forms.ToolTip
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me._components = New System.ComponentModel.Container
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(EnterpriseForm))
+        Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me._components)
+        Me.cmdEditProfile = New System.Windows.Forms.Button
+        Me.cmdNewProfile = New System.Windows.Forms.Button
+        Me.optScanOption1 = New System.Windows.Forms.RadioButton
+        Me.cboScanProfiles = New System.Windows.Forms.ComboBox
+        Me.tvwEnterprise = New System.Windows.Forms.TreeView
+        Me.optScanOption0 = New System.Windows.Forms.RadioButton
+        Me.Frame2 = New System.Windows.Forms.GroupBox
+        Me.cmdApplyTo = New System.Windows.Forms.Button
+        Me.cmdCancel = New System.Windows.Forms.Button
+        Me.cmdOK = New System.Windows.Forms.Button
+        Me.FraSeparator = New System.Windows.Forms.GroupBox
+        Me.tvwSelected = New System.Windows.Forms.TreeView
+        Me.tvwApplyToReports = New System.Windows.Forms.TreeView
+        Me.lblDescription = New System.Windows.Forms.Label
+        Me.addstrip = New System.Windows.Forms.ToolStrip
+        Me.AddDomainsButton = New System.Windows.Forms.ToolStripButton
+        Me.InfoButton = New System.Windows.Forms.Button
+        Me.InfoToolTip = New System.Windows.Forms.ToolTip(Me._components)
+        Me.addstrip.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'cmdEditProfile
+        '
+        Me.cmdEditProfile.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdEditProfile.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdEditProfile.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdEditProfile.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdEditProfile.Image = CType(resources.GetObject("cmdEditProfile.Image"), System.Drawing.Image)
+        Me.cmdEditProfile.Location = New System.Drawing.Point(152, 355)
+        Me.cmdEditProfile.Name = "cmdEditProfile"
+        Me.cmdEditProfile.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdEditProfile.Size = New System.Drawing.Size(27, 23)
+        Me.cmdEditProfile.TabIndex = 5
+        Me.cmdEditProfile.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.ToolTip1.SetToolTip(Me.cmdEditProfile, "Edit Profile")
+        Me.cmdEditProfile.UseVisualStyleBackColor = False
+        Me.cmdEditProfile.Visible = False
+        '
+        'cmdNewProfile
+        '
+        Me.cmdNewProfile.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdNewProfile.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdNewProfile.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdNewProfile.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdNewProfile.Image = CType(resources.GetObject("cmdNewProfile.Image"), System.Drawing.Image)
+        Me.cmdNewProfile.Location = New System.Drawing.Point(122, 355)
+        Me.cmdNewProfile.Name = "cmdNewProfile"
+        Me.cmdNewProfile.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdNewProfile.Size = New System.Drawing.Size(27, 23)
+        Me.cmdNewProfile.TabIndex = 4
+        Me.cmdNewProfile.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.ToolTip1.SetToolTip(Me.cmdNewProfile, "New Profile")
+        Me.cmdNewProfile.UseVisualStyleBackColor = False
+        Me.cmdNewProfile.Visible = False
+        '
+        'optScanOption1
+        '
+        Me.optScanOption1.AutoSize = True
+        Me.optScanOption1.BackColor = System.Drawing.SystemColors.Control
+        Me.optScanOption1.Cursor = System.Windows.Forms.Cursors.Default
+        Me.optScanOption1.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.optScanOption1.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.optScanOption1.Location = New System.Drawing.Point(4, 320)
+        Me.optScanOption1.Name = "optScanOption1"
+        Me.optScanOption1.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.optScanOption1.Size = New System.Drawing.Size(117, 17)
+        Me.optScanOption1.TabIndex = 2
+        Me.optScanOption1.TabStop = True
+        Me.optScanOption1.Text = "Select Scan &Profile:"
+        Me.optScanOption1.UseVisualStyleBackColor = False
+        '
+        'cboScanProfiles
+        '
+        Me.cboScanProfiles.BackColor = System.Drawing.SystemColors.Window
+        Me.cboScanProfiles.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cboScanProfiles.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cboScanProfiles.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cboScanProfiles.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.cboScanProfiles.Location = New System.Drawing.Point(122, 318)
+        Me.cboScanProfiles.Name = "cboScanProfiles"
+        Me.cboScanProfiles.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cboScanProfiles.Size = New System.Drawing.Size(193, 21)
+        Me.cboScanProfiles.TabIndex = 3
+        '
+        'tvwEnterprise
+        '
+        Me.tvwEnterprise.CheckBoxes = True
+        Me.tvwEnterprise.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.tvwEnterprise.Indent = 20
+        Me.tvwEnterprise.ItemHeight = 20
+        Me.tvwEnterprise.Location = New System.Drawing.Point(24, 108)
+        Me.tvwEnterprise.Name = "tvwEnterprise"
+        Me.tvwEnterprise.Size = New System.Drawing.Size(323, 200)
+        Me.tvwEnterprise.TabIndex = 1
+        '
+        'optScanOption0
+        '
+        Me.optScanOption0.AutoSize = True
+        Me.optScanOption0.BackColor = System.Drawing.SystemColors.Control
+        Me.optScanOption0.Cursor = System.Windows.Forms.Cursors.Default
+        Me.optScanOption0.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.optScanOption0.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.optScanOption0.Location = New System.Drawing.Point(4, 71)
+        Me.optScanOption0.Name = "optScanOption0"
+        Me.optScanOption0.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.optScanOption0.Size = New System.Drawing.Size(128, 17)
+        Me.optScanOption0.TabIndex = 0
+        Me.optScanOption0.TabStop = True
+        Me.optScanOption0.Text = "&Select Domain/Server"
+        Me.optScanOption0.UseVisualStyleBackColor = False
+        '
+        'Frame2
+        '
+        Me.Frame2.BackColor = System.Drawing.SystemColors.Control
+        Me.Frame2.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Frame2.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.Frame2.Location = New System.Drawing.Point(0, 68)
+        Me.Frame2.Name = "Frame2"
+        Me.Frame2.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.Frame2.Size = New System.Drawing.Size(427, 2)
+        Me.Frame2.TabIndex = 13
+        Me.Frame2.TabStop = False
+        '
+        'cmdApplyTo
+        '
+        Me.cmdApplyTo.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdApplyTo.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdApplyTo.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdApplyTo.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdApplyTo.Location = New System.Drawing.Point(4, 355)
+        Me.cmdApplyTo.Name = "cmdApplyTo"
+        Me.cmdApplyTo.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdApplyTo.Size = New System.Drawing.Size(109, 23)
+        Me.cmdApplyTo.TabIndex = 6
+        Me.cmdApplyTo.Text = "&Apply to Reports..."
+        Me.cmdApplyTo.UseVisualStyleBackColor = True
+        '
+        'cmdCancel
+        '
+        Me.cmdCancel.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdCancel.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.cmdCancel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdCancel.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdCancel.Location = New System.Drawing.Point(277, 355)
+        Me.cmdCancel.Name = "cmdCancel"
+        Me.cmdCancel.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdCancel.Size = New System.Drawing.Size(71, 23)
+        Me.cmdCancel.TabIndex = 8
+        Me.cmdCancel.Text = "&Cancel"
+        Me.cmdCancel.UseVisualStyleBackColor = True
+        '
+        'cmdOK
+        '
+        Me.cmdOK.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdOK.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdOK.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdOK.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdOK.Location = New System.Drawing.Point(202, 355)
+        Me.cmdOK.Name = "cmdOK"
+        Me.cmdOK.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdOK.Size = New System.Drawing.Size(71, 23)
+        Me.cmdOK.TabIndex = 7
+        Me.cmdOK.Text = "&OK"
+        Me.cmdOK.UseVisualStyleBackColor = True
+        '
+        'FraSeparator
+        '
+        Me.FraSeparator.BackColor = System.Drawing.SystemColors.Control
+        Me.FraSeparator.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.FraSeparator.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.FraSeparator.Location = New System.Drawing.Point(-2, 347)
+        Me.FraSeparator.Name = "FraSeparator"
+        Me.FraSeparator.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.FraSeparator.Size = New System.Drawing.Size(425, 2)
+        Me.FraSeparator.TabIndex = 9
+        Me.FraSeparator.TabStop = False
+        '
+        'tvwSelected
+        '
+        Me.tvwSelected.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.tvwSelected.Indent = 20
+        Me.tvwSelected.ItemHeight = 20
+        Me.tvwSelected.Location = New System.Drawing.Point(0, 122)
+        Me.tvwSelected.Name = "tvwSelected"
+        Me.tvwSelected.Size = New System.Drawing.Size(333, 171)
+        Me.tvwSelected.TabIndex = 10
+        Me.tvwSelected.Visible = False
+        '
+        'tvwApplyToReports
+        '
+        Me.tvwApplyToReports.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.tvwApplyToReports.Indent = 24
+        Me.tvwApplyToReports.Location = New System.Drawing.Point(0, 122)
+        Me.tvwApplyToReports.Name = "tvwApplyToReports"
+        Me.tvwApplyToReports.Size = New System.Drawing.Size(329, 177)
+        Me.tvwApplyToReports.TabIndex = 11
+        Me.tvwApplyToReports.Visible = False
+        '
+        'lblDescription
+        '
+        Me.lblDescription.BackColor = System.Drawing.SystemColors.Window
+        Me.lblDescription.Cursor = System.Windows.Forms.Cursors.Default
+        Me.lblDescription.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblDescription.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.lblDescription.Location = New System.Drawing.Point(1, 0)
+        Me.lblDescription.Name = "lblDescription"
+        Me.lblDescription.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.lblDescription.Size = New System.Drawing.Size(356, 66)
+        Me.lblDescription.TabIndex = 12
+        Me.lblDescription.Text = resources.GetString("lblDescription.Text")
+        '
+        'addstrip
+        '
+        Me.addstrip.AutoSize = False
+        Me.addstrip.CanOverflow = False
+        Me.addstrip.Dock = System.Windows.Forms.DockStyle.None
+        Me.addstrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AddDomainsButton})
+        Me.addstrip.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.Flow
+        Me.addstrip.Location = New System.Drawing.Point(254, 84)
+        Me.addstrip.Name = "addstrip"
+        Me.addstrip.Size = New System.Drawing.Size(92, 22)
+        Me.addstrip.TabIndex = 15
+        Me.addstrip.Text = "ToolStrip1"
+        '
+        'AddDomainsButton
+        '
+        Me.AddDomainsButton.Image = CType(resources.GetObject("ToolStripButton1.Image"), System.Drawing.Image)
+        Me.AddDomainsButton.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.AddDomainsButton.Name = "ToolStripButton1"
+        Me.AddDomainsButton.Size = New System.Drawing.Size(89, 20)
+        Me.AddDomainsButton.Text = "Add Domains"
+        '
+        'InfoButton
+        '
+        Me.InfoButton.BackColor = System.Drawing.Color.Transparent
+        Me.InfoButton.Image = CType(resources.GetObject("cmdInfo.Image"), System.Drawing.Image)
+        Me.InfoButton.ImageAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.InfoButton.Location = New System.Drawing.Point(319, 317)
+        Me.InfoButton.Name = "cmdInfo"
+        Me.InfoButton.Size = New System.Drawing.Size(27, 23)
+        Me.InfoButton.TabIndex = 107
+        Me.InfoButton.UseVisualStyleBackColor = False
+        '
+        'frmEnterprise
+        '
+        Me.AcceptButton = Me.cmdOK
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 14.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.BackColor = System.Drawing.SystemColors.Control
+        Me.CancelButton = Me.cmdCancel
+        Me.ClientSize = New System.Drawing.Size(355, 382)
+        Me.Controls.Add(Me.InfoButton)
+        Me.Controls.Add(Me.cmdEditProfile)
+        Me.Controls.Add(Me.optScanOption1)
+        Me.Controls.Add(Me.cboScanProfiles)
+        Me.Controls.Add(Me.cmdNewProfile)
+        Me.Controls.Add(Me.tvwEnterprise)
+        Me.Controls.Add(Me.optScanOption0)
+        Me.Controls.Add(Me.Frame2)
+        Me.Controls.Add(Me.cmdApplyTo)
+        Me.Controls.Add(Me.cmdCancel)
+        Me.Controls.Add(Me.cmdOK)
+        Me.Controls.Add(Me.FraSeparator)
+        Me.Controls.Add(Me.tvwSelected)
+        Me.Controls.Add(Me.tvwApplyToReports)
+        Me.Controls.Add(Me.lblDescription)
+        Me.Controls.Add(Me.addstrip)
+        Me.Cursor = System.Windows.Forms.Cursors.Default
+        Me.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.Location = New System.Drawing.Point(3, 22)
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "frmEnterprise"
+        Me.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.Tag = "enterprise"
+        Me.Text = "Select Domain(s)/Server(s)"
+        Me.addstrip.ResumeLayout(False)
+        Me.addstrip.PerformLayout()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+#Region "----------Methods----------"
+    Private Sub ApplyProfileToReports(ByRef vTreeView As Object, ByRef g_CheckHostInputOption As ReportConstants.HostInputOption2, ByRef g_sServerName As String, ByRef g_CheckHostInputAssociatedOption As ReportConstants.ComputerListType)
+        On Error GoTo ErrHandler
+        Dim iCount As Short
+        Dim sStab As String
+        Dim iDbConHandle As Object = Nothing
+        Dim oRs As Object = Nothing
+        Dim sRLevel As String
+
+        iDbConHandle = CreateObject("ADODB.Connection")
+        oRs = CreateObject("ADODB.Recordset")
+
+        If Not OpenConnection(iDbConHandle, GObj_DataHandler.DbName("TempScheduleInfo")) Then GoTo Cleanup
+
+        'delete the existing schedule entries if any
+        For iCount = 0 To vTreeView.Nodes.Count - 1
+            sStab = vTreeView.Nodes(iCount).Name
+            ' Each report's old rows are deleted before the new row is added, so a report keeps a
+            ' single schedule row. Option 128 is ADO's adExecuteNoRecords, so the delete returns
+            ' no recordset.
+            iDbConHandle.Execute("Delete from tblSchedules where [STab] = " & Quotes(sStab), , CShort(128))
+            SetReportHostInputOption(sStab, Nothing, True, g_CheckHostInputOption, g_sServerName, g_CheckHostInputAssociatedOption)
+
+            ' The "WHERE 1=2" filter returns an empty recordset that is only used for its columns,
+            ' so AddNew can insert a row.
+            If OpenRecordSet(oRs, "SELECT * FROM tblSchedules WHERE 1=2", iDbConHandle, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic) Then
+                oRs.AddNew()
+                oRs("Src Name") = g_sServerName
+                If sStab.Contains("-") Then
+                    ' RLevel is the text before the first hyphen. For example, "Domains-Trust"
+                    ' gives "Domains", and a name without a hyphen is used whole.
+                    sRLevel = Mid(sStab, 1, InStr(sStab, "-") - 1)
+                Else
+                    sRLevel = sStab
+                End If
+                oRs("RLevel") = sRLevel
+                oRs("STab") = sStab
+                oRs("Host Input Option") = g_CheckHostInputOption
+                oRs.Update()
+                oRs.Close()
+            End If
+        Next
+
+Cleanup:
+        CloseConnection(oRs)
+
+        CloseConnection(iDbConHandle)
+
+        Exit Sub
+ErrHandler:
+        Call WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmEnterprise", "ApplyScanProfileToSelectedReports")
+        ' An error at any node skips the remaining nodes and goes to Cleanup, so both ADO objects
+        ' are always closed.
+        Resume Cleanup
+
+    End Sub
+
+    Private Function AllNodesSupportProfile(ByRef vTreeView As Object, ByRef vRootselected As Boolean) As Boolean
+        Dim bValid As Boolean = True
+
+        ' When the root is not selected, this returns the Boolean default False, not bValid.
+        If vRootselected = False Then Exit Function
+        Dim iCount As Short
+
+        ' The loop does not stop at the first trust report, so the message appears once for each
+        ' match.
+        For iCount = 0 To vTreeView.Nodes.Count - 1
+            If vTreeView.Nodes(iCount).text = "Domains-Trust" Then
+                MsgBox("A Scan Profile cannot be applied to " & Quotes(vTreeView.Nodes(iCount).Text) & " report.", MsgBoxStyle.Information, "NTFS Security Manager")
+                bValid = False
+            End If
+        Next iCount
+        AllNodesSupportProfile = bValid
+    End Function
+	
+	Private Sub UpdateButtonStates()
+		Select Case True
+			Case optScanOption0.Checked
+				cmdOK.Enabled = True
+			Case optScanOption1.Checked
+				If cboScanProfiles.Items.Count > 0 Then
+					' An item data value of -1 marks an entry that is not a profile. With an empty
+					' list, the button states stay as they were.
+					If GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) = -1 Then
+						cmdOK.Enabled = False
+						cmdEditProfile.Enabled = False
+					Else
+						cmdOK.Enabled = True
+						cmdEditProfile.Enabled = True
+					End If
+				End If
+		End Select
+	End Sub
+	
+	Private Sub EditSelectedProfile(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdEditProfile.Click
+		Dim sRef As String
+		Dim sProfileName As String
+		sProfileName = ""
+		sRef = ""
+		If cboScanProfiles.Items.Count > 0 Then
+			' SelectedIndex is -1 when nothing is chosen.
+			If cboScanProfiles.SelectedIndex >= 0 Then
+				If GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
+					sProfileName = GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
+                    InvokeScanProfileDialog(cboScanProfiles, sProfileName, ReportConstants.DispositionMode.spDispositionEditExisting, sRef, 1)
+				End If
+			End If
+		End If
+		If cmdEditProfile.Enabled And cmdEditProfile.Visible Then cmdEditProfile.Focus()
+	End Sub
+#End Region
+End Class
+End Namespace

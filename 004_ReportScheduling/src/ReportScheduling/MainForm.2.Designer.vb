@@ -1,0 +1,6 @@
+Namespace ReportScheduling
+Partial Class MainForm
+    Inherits System.Windows.Forms.Form
+
+End Class
+End Namespace

@@ -1,0 +1,345 @@
+Imports Microsoft.VisualBasic.Compatibility
+
+Namespace ReportScheduling
+Partial Class PowerExportForm
+    Inherits System.Windows.Forms.Form
+
+    Private Sub SelectCriteriaNode(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvwCriteriaSettings.NodeMouseClick
+        Dim Nde As System.Windows.Forms.TreeNode = eventArgs.Node
+        tvwCriteriaSettings.SelectedNode = Nde
+        ' The settings button is enabled only for leaf nodes.
+        If (tvwCriteriaSettings.SelectedNode.GetNodeCount(False) = 0) Then
+            cmdCriteriaSettings.Enabled = True
+        Else
+            cmdCriteriaSettings.Enabled = False
+        End If
+        LoadReportCriteriaDescription(Nde.Name, _pendingFolders)
+    End Sub
+    Private Sub LoadReportCriteriaDescription(ByRef RPN As String, ByRef CC As Collection)
+        On Error Resume Next
+        Dim CRI As String
+        txtCriteriaDesc.Text = "Not Applicable"
+        _currentNode.Initialize()
+        _currentNode.ReportName = RPN
+        ' A report missing from the collection raises an error that is skipped, so CRI stays
+        ' empty. That case, and a blank description, both leave "Not Applicable" shown.
+        CRI = CC.Item(RPN).CriteriaDesc
+        If (Len(Trim(CRI)) > 0) Then
+            txtCriteriaDesc.Text = CRI
+            _currentNode.CriteriaDesc = CRI
+        End If
+
+    End Sub
+    Private Sub DomainListButton0Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles tvwDomainReports.DoubleClick
+        If (_hasUnsavedChanges) Then Exit Sub
+        HandleReportSelection(cmdDomainList0, New System.EventArgs())
+    End Sub
+    Private Sub NoteRightButtonDown(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles tvwDomainReports.MouseDown
+        ' MouseButtons values are bit flags, so dividing by &H100000 gives 1 for the left button
+        ' and 2 for the right.
+        Dim Button As Short = eventArgs.Button \ &H100000
+        Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
+        Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
+        Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
+        ' A right-button press sets the flag, which makes the double-click and node-click handlers
+        ' on this tree return early. Any other button clears it.
+        _hasUnsavedChanges = (Button = &H2S)
+    End Sub
+    Private Sub DomainGridNodeClick(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvwDomainReports.NodeMouseClick
+        Dim Nde As System.Windows.Forms.TreeNode = eventArgs.Node
+        If (_hasUnsavedChanges) Then Exit Sub
+        ' Standard reports are looked up by node Text, others by node Name.
+        If (_isStandardReport) Then
+            LoadSelectedHostsForReport(grdDomains, Nde.Text, _isStandardReport, ReportConstants.ReportHostType.ReportHostTypeDomain)
+        Else
+            LoadSelectedHostsForReport(grdDomains, Nde.Name, _isStandardReport, ReportConstants.ReportHostType.ReportHostTypeDomain)
+        End If
+    End Sub
+
+    Private Sub DomainListButton1Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles tvwServerReports.DoubleClick
+        If (_hasUnsavedChanges) Then Exit Sub
+        HandleReportSelection(cmdDomainList1, New System.EventArgs())
+    End Sub
+    Private Sub NoteRightButtonUp(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles tvwServerReports.MouseDown
+        Dim Button As Short = eventArgs.Button \ &H100000
+        Dim Shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
+        Dim X As Single = VB6.PixelsToTwipsX(eventArgs.X)
+        Dim Y As Single = VB6.PixelsToTwipsY(eventArgs.Y)
+        _hasUnsavedChanges = (Button = &H2S)
+    End Sub
+
+
+    Private Sub ServerGridNodeClick(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvwServerReports.NodeMouseClick
+        Dim Nde As System.Windows.Forms.TreeNode = eventArgs.Node
+        If (_hasUnsavedChanges) Then Exit Sub
+        If (_isStandardReport) Then
+            LoadSelectedHostsForReport(grdServers, Nde.Name, _isStandardReport, ReportConstants.ReportHostType.ReportHostTypeComputer)
+        Else
+            LoadSelectedHostsForReport(grdServers, Nde.Name, _isStandardReport, ReportConstants.ReportHostType.ReportHostTypeComputer)
+        End If
+    End Sub
+    Private Sub ReportTreeAfterSelect(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.TreeViewEventArgs) Handles tvwReports.AfterCheck
+        Dim Cat As ReportCategory = GetSelectedCategory()
+        ' This runs on every check change, whatever the step, and applies the builtin-node test
+        ' only to the domain-user-resource category.
+        If (Cat = ReportCategory.BuiltinReportCategory_DOMAIN_USER_RESOURCE_REPORTS) Then
+            cmdNext.Enabled = HasCheckedBuiltinNode(tvwReports)
+        Else
+            cmdNext.Enabled = HasCheckedNode(tvwReports)
+        End If
+    End Sub
+    Private Sub ReportTreeBeforeSelect(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.TreeViewCancelEventArgs) Handles tvwReports.BeforeExpand
+    End Sub
+    Private Sub ReportTreeKeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles tvwReports.KeyDown
+        Dim KeyCode As Short = eventArgs.KeyCode
+        Dim Nde As System.Windows.Forms.TreeNode
+        Dim Shift As Short = eventArgs.KeyData \ &H10000
+
+        ' When the helper asks to ignore this key, the flag also makes the next node click skip
+        ' its check handling once.
+        _ignoreNextSelection = False
+        If Not tvwReports.SelectedNode Is Nothing Then
+            ' Nodes with ImageKey "Report" take no part in check propagation. A click on one only
+            ' focuses and selects it.
+            If (tvwReports.SelectedNode.ImageKey <> "Report") Then
+                _ignoreNextSelection = IgnoreKeyboardInputForNodeSelection(KeyCode)
+                If Not _ignoreNextSelection Then
+                    KeyCode = 0
+                    Nde = tvwReports.SelectedNode
+                    ' The node is flipped only so that children and parents can be set to its new
+                    ' state. Its own Checked value is then restored to what it was before.
+                    Nde.Checked = CBool(IIf(Nde.Checked, False, True))
+                    If (Nde.GetNodeCount(False) = 0) Then
+                        SetParentNode(Nde)
+                    Else
+                        SetChildNodes(Nde, (Nde.Checked))
+                        If Not Nde.Parent Is Nothing Then SetParentNode(Nde)
+                    End If
+                    Nde.Checked = CBool(IIf(Nde.Checked, False, True))
+                End If
+            End If
+        End If
+    End Sub
+    Private Sub ReportTreeNodeCheck(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvwReports.NodeMouseClick
+        Dim Nde As System.Windows.Forms.TreeNode = eventArgs.Node
+        Dim Cnt As Short
+
+        If _ignoreNextSelection Then _ignoreNextSelection = False : Exit Sub
+
+        _categoryChanged = True
+        If (Nde.ImageKey <> "Report") Then
+            If (Nde.GetNodeCount(False) = 0) Then
+                SetParentNode(Nde)
+                If Nde.Checked Then
+                    ' _categoryIndex counts checked reports. A leaf changes it by one, and a
+                    ' parent changes it by the number of children that SetChildNodes reports.
+                    _categoryIndex = _categoryIndex + 1
+                Else
+                    _categoryIndex = _categoryIndex - 1
+                End If
+            Else
+                Cnt = SetChildNodes(Nde, (Nde.Checked))
+                If Not Nde.Parent Is Nothing Then SetParentNode(Nde)
+                If Nde.Checked Then
+                    _categoryIndex = _categoryIndex + Cnt
+                Else
+                    _categoryIndex = _categoryIndex - Cnt
+                End If
+            End If
+        Else
+            tvwReports.Focus()
+            tvwReports.SelectedNode = Nde
+        End If
+        UpdateNextButtonState()
+    End Sub
+    Private Sub UpdateNextButtonState()
+        Dim Cat As ReportCategory
+        ' Steps 2 to 7 always allow Next. Any step not listed leaves the button as it is.
+        Select Case _currentStep
+            Case 2, 3, 4, 5, 6, 7
+                cmdNext.Enabled = True
+            Case 1
+                ' In step 1, the domain-user-resource category needs a checked builtin node and
+                ' the permissions category always passes. Every other category keeps Next
+                ' disabled.
+                If Not (_isStandardReport) Then
+                    Cat = GetSelectedCategory()
+                    cmdNext.Enabled = False
+                    If (Cat = ReportCategory.BuiltinReportCategory_DOMAIN_USER_RESOURCE_REPORTS) Then
+                        cmdNext.Enabled = HasCheckedBuiltinNode(tvwReports)
+                    ElseIf (Cat = ReportCategory.BuiltinReportCategory_PERMISSIONS_REPORTS) Then
+                        cmdNext.Enabled = True
+                    End If
+                Else
+                    cmdNext.Enabled = HasCheckedNode(tvwReports)
+                End If
+        End Select
+    End Sub
+    Private Sub SaveReportCriteria(ByRef WS As Object)
+
+        Dim CriteriaAvailable1 As Boolean
+        Dim RSTC1, RSTC2 As Object
+        Dim IDC1 As Boolean
+        Dim DBConn As Object = Nothing
+        Dim CriteriaRetOK As Boolean
+        Dim Echelon, ReportNo As Short
+        Dim RID, TRN As String
+        Dim TStr As String
+        Dim CRCreated As Boolean
+        Dim QryC1 As String
+        Dim WType As Boolean
+        Dim IsDomainReport As Boolean
+        Dim ReportObj As Object
+        Dim TabPrefix As String = String.Empty
+
+        CriteriaRetOK = False : CRCreated = False
+
+        ' Values 0 and 1 pick the two back ends, and only 1 uses a table prefix. Any other value
+        ' leaves CriteriaRetOK False, so nothing is saved.
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            DBConn = CreateObject("ADODB.Connection")
+            CriteriaRetOK = OpenConnection(DBConn, GObj_DataHandler.DbName("TempScheduleInfo"))
+
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            CriteriaRetOK = OpenDBConnectionEx(DBConn, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+            TabPrefix = GObj_DataHandler.GetTableResName("TempScheduleInfo")
+
+        End If
+
+        If (CriteriaRetOK) Then
+            ReportObj = New NTFSManagerAnalyser.Reports()
+            ReportObj.GObj_DataHandler = GObj_DataHandler
+
+
+            For Echelon = 0 To WS.Nodes.Count - 1
+                RID = WS.Nodes(Echelon).Name
+                ' The report number is the ID with "Report" removed, e.g. "Report150" gives 150.
+                ' An ID that does not reduce to a number raises an error here, and this method has
+                ' no error handler.
+                ReportNo = CShort(Replace(RID, "Report", ""))
+                WType = False
+                ' Reports numbered 101 to 299 get ".." in front of the first default criteria2
+                ' entry. Reports numbered 300 or more are skipped entirely and save nothing.
+                If ReportNo > 100 And ReportNo < 300 Then WType = True
+                If (ReportNo < 300) Then
+                    GObj_DataHandler.GStr_Tab = "Reports-" & RID
+                    QryC1 = "Select * from [" & TabPrefix & "tblCriteria1] where [ReportID] = " & Quotes(RID)
+                    TStr = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+                    IDC1 = HasData(QryC1, TStr)
+
+
+                    ' The flag is True when the temporary database has no criteria rows for this
+                    ' report, so the defaults from the Reports object are used. It is False when
+                    ' stored rows are reloaded instead.
+                    CriteriaAvailable1 = Not (IDC1)
+                    If Not (IDC1) Then
+                        ' CopyArray gives a separate array, so prefixing element 0 below leaves
+                        ' the array held by the Reports object unchanged.
+                        RSTC1 = VB6.CopyArray(ReportObj.GetCriteria1())
+                    Else
+                        GetCriteriaSettings(RID, RSTC1, Nothing, "2")
+                    End If
+
+                    IsDomainReport = False
+                    If (ReportObj.IsCriteria2Required(RID)) Then
+                        IsDomainReport = True
+                        If Not IDC1 Then
+                            RSTC2 = VB6.CopyArray(ReportObj.GetCriteria2())
+                            If WType Then
+                                RSTC2(0) = ".." & RSTC2(0)
+                            End If
+                        Else
+                            GetCriteriaSettings(RID, Nothing, RSTC2, "1")
+                        End If
+                    End If
+
+                    If Not IsDomainReport Then
+                        TRN = ReportObj.GetCriteriaDescription(RID, RSTC1, RSTC2, CriteriaAvailable1)
+                        Call WriteCriteriaRecords(DBConn, RID, RSTC1, CriteriaAvailable1, TRN, TabPrefix)
+                    Else
+                        TRN = ReportObj.GetCriteriaDescription(RID, RSTC1, RSTC2, CriteriaAvailable1)
+                        Call WriteCriteriaRecords(DBConn, RID, RSTC1, CriteriaAvailable1, TRN, TabPrefix, RSTC2)
+                    End If
+
+                End If
+            Next Echelon
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+                CloseConnection(DBConn)
+            Else
+                CloseDBConnectionEx(DBConn)
+            End If
+
+            ReportObj = Nothing : RSTC1 = Nothing : RSTC2 = Nothing
+
+        End If
+    End Sub
+    Private Sub WriteCriteriaRecords(ByRef DBConn As Object, ByRef RID As String, ByRef RST As Object, ByRef CriteriaAvailable1 As Boolean, ByRef TECC As String, ByVal TabPrefix As String, Optional ByRef RSTMultiDomName As Object = Nothing, Optional ByRef RSTMultiDomServ As Object = Nothing)
+        On Error Resume Next
+        Dim WCount1, WCount2, WCnt1, WCnt2 As Short
+        Dim WCritObj As New ReportSettings
+
+        ' A closed connection returns before any write, and _pendingFolders is not updated either.
+        If (DBConn.state = 0) Then Exit Sub
+        ' When defaults are used, both counts stay 0, so only element 0 of each criteria array is
+        ' written. Otherwise every element is written, and the old rows are deleted first so that
+        ' the HasData checks below find nothing and the inserts run.
+        If (CriteriaAvailable1) Then
+            WCount1 = 0 : WCount2 = 0
+        Else
+            WCount1 = UBound(RST)
+
+            If Not IsNothing(RSTMultiDomName) Then WCount2 = UBound(RSTMultiDomName)
+            DBConn.Execute("Delete from [" & TabPrefix & "tblCriteria1] where [ReportID] = " & Quotes(RID))
+            DBConn.Execute("Delete from [" & TabPrefix & "tblCriteria2] where [ReportID] = " & Quotes(RID))
+        End If
+
+        Dim QriC1 As String = "Select [Criteria1] from [" & TabPrefix & "tblCriteria1] where ReportID = " & Quotes(RID)
+        Dim WRT As String = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+        Dim WC As Boolean = HasData(QriC1, WRT)
+        If Not WC Then
+            For WCnt1 = 0 To WCount1
+                DBConn.Execute("Insert into [" & TabPrefix & "tblCriteria1] ([ReportID], [Criteria1]) values(" & Quotes(RID) & "," & Quotes(RST(WCnt1)) & ")")
+            Next WCnt1
+        End If
+
+
+        If Not IsNothing(RSTMultiDomName) Then
+            ' An empty first entry means no domain is enabled, so no criteria2 rows are written.
+            If (RSTMultiDomName(0) <> "") Then '' Check for first enabled domain
+                QriC1 = "Select [Criteria2] from [" & TabPrefix & "tblCriteria2] where ReportID = " & Quotes(RID)
+                WRT = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+                WC = HasData(QriC1, WRT)
+                If Not WC Then
+                    For WCnt2 = 0 To WCount2
+                        DBConn.Execute("Insert into [" & TabPrefix & "tblCriteria2] ([ReportID],[Criteria2]) values(" & Quotes(RID) & "," & Quotes(RSTMultiDomName(WCnt2)) & ")")
+                    Next WCnt2
+                End If
+            End If
+        End If
+
+        If Not IsNothing(RSTMultiDomServ) Then
+            If (RSTMultiDomServ(0) <> "") Then '' to check enabled server
+                ' Custom list rows for the report are always replaced, not merged. Each entry must
+                ' hold a "|": the text before it becomes NodeText and the rest becomes NodeTag,
+                ' e.g. "D|S" gives "D" and "S".
+                DBConn.Execute("Delete from [" & TabPrefix & "tbltCustomList] where ReportID = " & Quotes(RID))
+                For WCnt2 = 0 To UBound(RSTMultiDomServ)
+                    Dim WIndx As Short = InStr(RSTMultiDomServ(WCnt2), "|")
+                    Dim ST As String = Mid(RSTMultiDomServ(WCnt2), 1, WIndx - 1) '' Domain Name
+                    Dim WVal As String = Mid(RSTMultiDomServ(WCnt2), WIndx + 1) '' Domain Servers
+                    DBConn.Execute("Insert into [" & TabPrefix & "tbltCustomList] ([ReportID],[NodeText],[NodeTag]) values(" & Quotes(RID) & "," & Quotes(ST) & "," & Quotes(WVal) & " )")
+                Next WCnt2
+            End If
+        End If
+        WCritObj.ReportName = RID
+        WCritObj.CriteriaDesc = TECC
+        ' With On Error Resume Next, Remove fails quietly when RID is not yet in the collection.
+        ' Clearing Err around it lets Add always store this description, so _pendingFolders holds
+        ' one ReportSettings per report ID.
+        Err.Clear() : _pendingFolders.Remove(RID)
+        Err.Clear() : _pendingFolders.Add(WCritObj, RID)
+        WCritObj = Nothing
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,1006 @@
+Option Strict Off
+Option Explicit On
+
+Imports NTFSManagerCommon
+Imports NTFSManagerDataCom
+Imports Pelvera.Windows.Application.UI
+Imports System.IO
+Imports System.Security.AccessControl
+Imports System.Windows.Forms
+
+''' <summary>
+''' Runs one permission job per call on a single PermissionManager, takes its inputs from bx and
+''' writes the outcome to bx.IsErrorFreeStatus and bx.ErrorDescription. This object's own
+''' IsErrorFreeStatus is only ever set to True at the start of a job and never gets the result, so
+''' callers read bx, not this object.
+''' </summary>
+Public Class PermissionAnalyser
+
+    Dim bx As New NTFSManagerCommon.PermissionManagerinfo
+    Dim minmPermissionRpt As New NTFSManagerDataCom.PermissionManager
+    Private WithEvents objStatusUpdater As New ProcessStatusUpdater(False)
+    Private WithEvents objProcessingDlg As New NTFSManagerDataCom.StatusDialogManager
+
+    Public Property PermissionReportFolderTexbox As RichTextBox
+    Public Property PermissionReportFolderProcessingTexbox As RichTextBox
+    Public Property PermissionReportCurrentProcessingTaskTexbox As RichTextBox
+
+    Dim objbuitinreport As New NTFSManagerDataCom.BuiltinReports
+    Property AddwithExistAccPermissions As Boolean
+    Property CopyInheritance As Boolean
+    Dim strSourceFoldername As String
+    Dim strFolderowner As String
+    Dim rslt As Boolean
+    Dim strpolicyname As String = String.Empty
+    Property ResetAllPermissions As Boolean
+    Property ResetExistAccPermissions As Boolean
+    Property AllowInheritance As Boolean
+    Property RemoveInheritance As Boolean
+    Dim stbllst As ListView
+    Property RemoveChildExplicity As Boolean
+    Dim flgApplynow As Boolean
+    Property ExactMatchPermissions As Boolean
+    Property RemoveAllAccount As Boolean
+    Property RemoveSelectedAccount As Boolean
+    Property RemoveallPermissionsEntry As Boolean
+    Property RemoveselectedPermissionsEntry As Boolean
+    Property RemoveAllAccountoption As Boolean
+    Property RemoveSelectedAccountoption As Boolean
+    Property RemoveoptionAllAccount As Boolean
+    Property RemoveoptionselectedAccount As Boolean
+
+    Dim allowpermission As FileSystemRights
+    Dim denypermission As FileSystemRights
+    Dim shtInheritenceflag As Short
+    Dim shtPropagationflag As Short
+    Dim flgbasicpermission As Boolean
+    Dim FlagSpecialBasicAllowper As Boolean
+    Dim FlagSpecialBasicDenyper As Boolean
+
+    Dim intSharedFolderCounter As Integer
+
+    ''' <summary>
+    ''' This replaces the PermissionManagerinfo created with the field. Set it before starting a
+    ''' job, because every job reads its inputs from bx and writes its result back there.
+    ''' </summary>
+    Public WriteOnly Property BRSelectionInfoObject As PermissionManagerinfo
+        Set(ByVal value As PermissionManagerinfo)
+            Me.bx = value
+        End Set
+    End Property
+
+    Public Property PermissionsReportFolderNameWindowHandle As Integer
+
+    Public Property CheckeditemCount As List(Of String)
+    Public Property ApplySubDirs As Boolean
+    Public Property ApplySubFiles As Boolean
+    Public Property ApplyLeafNodes As Boolean
+    Public Property RevokeCAP As Boolean
+    Public Property RevokeSpecifiedCAP As Boolean
+    Public Property SelectedShare As List(Of String)
+    Property PolicyName() As String
+        Get
+            PolicyName = strpolicyname
+        End Get
+        Set(ByVal Value As String)
+            strpolicyname = Value
+        End Set
+    End Property
+    Property SourceFolderName() As String
+        Get
+            SourceFolderName = strSourceFoldername
+        End Get
+        Set(ByVal Value As String)
+            strSourceFoldername = Value
+        End Set
+    End Property
+    Property SourceFolderOwner() As String
+        Get
+            SourceFolderOwner = strFolderowner
+        End Get
+        Set(ByVal Value As String)
+            strFolderowner = Value
+        End Set
+    End Property
+    Property Allowpermissions As FileSystemRights
+        Get
+            Allowpermissions = allowpermission
+        End Get
+        Set(ByVal Value As FileSystemRights)
+            allowpermission = Value
+        End Set
+    End Property
+    Property Denypermissions As FileSystemRights
+        Get
+            Denypermissions = denypermission
+        End Get
+        Set(ByVal Value As FileSystemRights)
+            denypermission = Value
+        End Set
+    End Property
+    Property Inheritenceflag As Short
+        Get
+            Inheritenceflag = shtInheritenceflag
+        End Get
+        Set(ByVal Value As Short)
+            shtInheritenceflag = Value
+        End Set
+    End Property
+    Property Propagationflag As Short
+        Get
+            Propagationflag = shtPropagationflag
+        End Get
+        Set(ByVal Value As Short)
+            shtPropagationflag = Value
+        End Set
+    End Property
+
+    Property Basicpermission As Boolean
+        Get
+            Basicpermission = flgbasicpermission
+        End Get
+        Set(ByVal Value As Boolean)
+            flgbasicpermission = Value
+        End Set
+    End Property
+
+    Property SpecialBasicAllowper As Boolean
+        Get
+            SpecialBasicAllowper = FlagSpecialBasicAllowper
+        End Get
+        Set(ByVal Value As Boolean)
+            FlagSpecialBasicAllowper = Value
+        End Set
+    End Property
+    Property SpecialBasicDenyper As Boolean
+        Get
+            SpecialBasicDenyper = FlagSpecialBasicDenyper
+        End Get
+        Set(ByVal Value As Boolean)
+            FlagSpecialBasicDenyper = Value
+        End Set
+    End Property
+
+    Property IsErrorFreeStatus As Boolean
+        Get
+            IsErrorFreeStatus = flgErrorFreeStatus
+        End Get
+        Set(ByVal Value As Boolean)
+            flgErrorFreeStatus = Value
+        End Set
+    End Property
+    ''' <summary>
+    ''' The list is created here so that Clear at the start of the first job has a list to clear.
+    ''' Setting ErrorDescription to Nothing makes that Clear throw, and the job then only logs the
+    ''' error.
+    ''' </summary>
+    Dim lstErrorDescription As New List(Of String)
+    Property ErrorDescription As List(Of String)
+        Get
+            ErrorDescription = lstErrorDescription
+        End Get
+        Set(ByVal value As List(Of String))
+            lstErrorDescription = value
+        End Set
+    End Property
+
+    'Grant permission
+    Dim flgErrorFreeStatus As Boolean
+    Public Sub GrantRules()
+        Try
+            Me.IsErrorFreeStatus = True
+            Me.ErrorDescription.Clear()
+            objProcessingDlg.ShowProgressBar(False)
+            objProcessingDlg.ShowCancelButton(False)
+            objProcessingDlg.SetTitle("Grant Permissions...")
+            objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportTasknameTextControl.Refresh()
+            Me.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl
+            Me.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
+            Me.PermissionReportCurrentProcessingTaskTexbox = objProcessingDlg.GetReportTasknameTextControl
+            Me.ResetAllPermissions = bx.ResetAllPermissions
+            Me.AddwithExistAccPermissions = bx.AddwithExistAccPermissions
+            Me.ResetExistAccPermissions = bx.ResetExistAccPermissions
+            Me.RemoveChildExplicity = bx.RemoveChildExplicity
+            Me.IncludeDescendants = bx.IncludeDescendants
+            Me.AllowInheritance = bx.AllowInheritance
+            Me.CopyInheritance = bx.CopyInheritance
+            Me.RemoveInheritance = bx.RemoveInheritance
+
+            ' The dialog's text controls and the window handle are handed to PermissionManager
+            ' before any permission work starts.
+            minmPermissionRpt.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
+            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
+            minmPermissionRpt.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
+            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+
+            ' This copies the error list and status from this object into PermissionManager. It
+            ' must follow the reset at the top of this method, or the previous job's errors are
+            ' carried in.
+            GetPermissionGrantDetailfor_searchselectedpath()
+            'here we are doing eight process
+            'First process is reset all permission and applying permission on selected folder path
+            If ResetAllPermissions Then
+                minmPermissionRpt.RemoveAllExplicitPermission()
+                minmPermissionRpt.ApplyPermissiontoshare()
+                'Second Process is apply permissions to selected folder path
+            ElseIf AddwithExistAccPermissions Then
+                minmPermissionRpt.ApplyPermissiontoshare()
+                'Third Process is Reset existing permission and applying permission to all folder path
+            ElseIf ResetExistAccPermissions Then
+                minmPermissionRpt.ResetExistpermission()
+            End If
+            'Fourth Process is Remove explicit permission from all sub node
+            If RemoveChildExplicity Then
+                minmPermissionRpt.RemoveExplicitPermissionfromSubNode()
+            End If
+            'Fifth Process is apply permission all sub nodes explicity
+            If IncludeDescendants Then
+                ' The descendants get the same three mode flags that chose the top-level step.
+                minmPermissionRpt.ApplyPermissionOnDescendants(AddwithExistAccPermissions, ResetExistAccPermissions, ResetAllPermissions)
+            End If
+            'Sixth Process is enabling Inheritance on folder or sub nodes
+            If AllowInheritance Then
+                minmPermissionRpt.AllowInheritance()
+                'Seveth Process is Copy parent inheritance settings to sub nodes
+            ElseIf CopyInheritance Then
+                minmPermissionRpt.CopyInheritance()
+                'Eith Process is remove inheritance for all selected path
+            ElseIf RemoveInheritance Then
+                minmPermissionRpt.RemoveInheritance()
+            End If
+            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objProcessingDlg.CloseDialog()
+        Catch ex As Exception
+            ' Err holds the caught exception here. A failure anywhere above skips both the
+            ' copy-back to bx and CloseDialog. It is only logged, and bx keeps whatever status it
+            ' had before this job.
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "GrantRules")
+        End Try
+    End Sub
+
+    'Revoke permission
+    Public Sub RevokeRules()
+        Try
+            Me.IsErrorFreeStatus = True
+            Me.ErrorDescription.Clear()
+            objProcessingDlg.ShowProgressBar(False)
+            objProcessingDlg.ShowCancelButton(False)
+            objProcessingDlg.SetTitle("Revoke Permissions...")
+            objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportTasknameTextControl.Refresh()
+            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+
+            Me.ExactMatchPermissions = bx.ExactMatch
+            Me.RemoveSelectedAccount = bx.RemoveSelectedAccount
+            Me.RemoveAllAccount = bx.RemoveAllAccount
+            Me.RemoveallPermissionsEntry = bx.RemoveallPermissionsEntry
+            Me.RemoveselectedPermissionsEntry = bx.RemoveselectedPermissionsEntry
+            Me.RemoveoptionAllAccount = bx.RemoveoptionAllAccount
+            Me.RemoveoptionselectedAccount = bx.RemoveoptionselectedAccount
+            Me.ApplySubDirs = bx.ApplySubDirs
+            Me.ApplySubFiles = bx.ApplySubFiles
+            GetpermissionRevokeDetailfor_searchselectedpath()
+            'First method is Removing all accounts without permission selection
+            If Me.RemoveAllAccount Then
+                minmPermissionRpt.RemoveallAccountswithoutPermissionSelection(Me.ApplySubDirs, Me.ApplySubFiles)
+            ElseIf Not Me.ExactMatchPermissions Then
+                If Me.RemoveoptionAllAccount And Me.RemoveallPermissionsEntry Then
+                    'First method is Removing all accounts without permission selection
+                    minmPermissionRpt.RemoveallAccountswithoutPermissionSelection(Me.ApplySubDirs, Me.ApplySubFiles)
+                ElseIf Me.RemoveoptionAllAccount And Me.RemoveselectedPermissionsEntry Then
+                    'second method is Remove all account with selected permissions
+                    minmPermissionRpt.RemoveAllaccountwithselectedPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
+                ElseIf Me.RemoveoptionselectedAccount And Me.RemoveallPermissionsEntry Then
+                    'third method is Remove selected account without permission selection
+                    minmPermissionRpt.RemoveselectedAccountwithoutpermissionSelection(Me.ApplySubDirs, Me.ApplySubFiles)
+                ElseIf Me.RemoveSelectedAccount And Me.RemoveselectedPermissionsEntry Then
+                    'fourth method is Remove selected account with option selected permissions
+                    minmPermissionRpt.RemoveSelectedAccountandPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
+                End If
+            Else
+                ' With exact match, only RemoveoptionselectedAccount is tested. The
+                ' permission-entry options are not read on this path.
+                If Me.RemoveoptionselectedAccount Then
+                    'fifth method is Remove selected account with option selected exact permission
+                    minmPermissionRpt.RemoveSelectedAccountwithExactPermission(Me.ApplySubDirs, Me.ApplySubFiles)
+                    'sixth method is Remove all account with option selected exact permission
+                Else
+                    minmPermissionRpt.RemoveAllAccountwithExactPermission(Me.ApplySubDirs, Me.ApplySubFiles)
+                End If
+            End If
+            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objProcessingDlg.CloseDialog()
+        Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "RevokeRules")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' IsGrantActive True and IsCopyActive False mark a grant for PermissionManager. The copy setup
+    ''' below sets the opposite pair.
+    ''' </summary>
+    Private Sub GetPermissionGrantDetailfor_searchselectedpath()
+        minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
+        minmPermissionRpt.SharedFolderCounter = bx.SharedFolderCounter
+
+        minmPermissionRpt.SharedFolderList = bx.SharedFolderList
+        minmPermissionRpt.SelectedAceTypes = bx.SelectedAceTypes
+        minmPermissionRpt.SelectedApplyonto = bx.SelectedApplyonto
+        minmPermissionRpt.SearchReportName = bx.SearchReportName
+        minmPermissionRpt.ApplyImmediate = bx.ApplyImmediate
+        minmPermissionRpt.ApplyPermissions = bx.ApplyPermissions
+        minmPermissionRpt.IsGrantActive = True
+        minmPermissionRpt.IsCopyActive = False
+        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
+        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+    End Sub
+
+    ''' <summary>
+    ''' This method sets neither IsGrantActive nor IsCopyActive, so PermissionManager keeps the
+    ''' values left by an earlier grant or copy job.
+    ''' </summary>
+    Private Sub GetpermissionRevokeDetailfor_searchselectedpath()
+        'getting required object from PermissionManagerinfo class.
+        objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
+        minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
+        minmPermissionRpt.SharedFolderCounter = bx.SharedFolderCounter
+        minmPermissionRpt.SharedFolderList = bx.SharedFolderList
+        minmPermissionRpt.SelectedAceTypelist = bx.SelectedAceTypeList
+        minmPermissionRpt.SearchReportName = bx.SearchReportName
+        minmPermissionRpt.ApplyPermissions = bx.ApplyPermissions
+        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
+        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+    End Sub
+
+    ''' <summary>
+    ''' The job itself runs in the ProcessStart handler below, chosen by this name.
+    ''' </summary>
+    Public Sub StartProcess(ByVal processname As String)
+        Try
+            objStatusUpdater.StartProcess(Nothing, processname, Nothing)
+        Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "StartProcess")
+        End Try
+    End Sub
+
+
+    ''' <summary>
+    ''' The process name picks the job. "Collect" runs GrantReport, not a method of that name, and a
+    ''' name not listed here runs nothing and gives no error.
+    ''' </summary>
+    Private Sub StartProcess(ByVal sender As System.Object, ByVal e As Pelvera.Windows.Application.UI.ProcessStartEventArgs) Handles objStatusUpdater.ProcessStart
+        objStatusUpdater.MarqueeStyle = True
+        Select Case e.ProcessName
+            Case "GRANT"
+                GrantRules()
+            Case "COPY"
+                CopyRules()
+            Case "REVOKE"
+                RevokeRules()
+            Case "Collect"
+                GrantReport()
+            Case "CollectRevokeReport"
+                RevokeReport()
+            Case "Updatepermissions"
+                Updatepermissions()
+            Case "RemoveAccounts"
+                RemoveAccountforModifier()
+            Case "AddAccounts"
+                AddAccountintoSharesPermissionlist()
+            Case "ReplaceAccounts"
+                ReplaceAccountinSharesPermissionlist()
+            Case "InheritanceRules"
+                ApplyselectedInheritanceoptions()
+            Case "ApplyCAP"
+                ApplyCAP()
+            Case "RevokeCAP"
+                RevokeCAPRules()
+            Case "CAPReport"
+                CAPReport()
+        End Select
+    End Sub
+    ''' <summary>
+    ''' The error state is not reset before this report, but it is copied back to bx afterwards.
+    ''' </summary>
+    Public Sub GrantReport()
+        Try
+            objProcessingDlg.ShowProgressBar(False)
+            objProcessingDlg.ShowCancelButton(False)
+            objProcessingDlg.SetTitle("Collecting data...")
+            objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportTasknameTextControl.Refresh()
+            Me.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl
+            Me.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
+            Me.PermissionReportCurrentProcessingTaskTexbox = objProcessingDlg.GetReportTasknameTextControl
+
+            minmPermissionRpt.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
+            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
+            minmPermissionRpt.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
+            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            minmPermissionRpt.SharedFolderList = bx.SharedFolderList
+            Me.IncludeDescendants = bx.IncludeDescendants
+            minmPermissionRpt.SearchShareSubnodeExplicitpermissions(Me.IncludeDescendants)
+            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objProcessingDlg.CloseDialog()
+        Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "GrantReport")
+        End Try
+    End Sub
+    ''' <summary>
+    ''' No error state is copied back to bx here, so bx keeps the status from whatever ran before.
+    ''' </summary>
+    Public Sub CAPReport()
+        Try
+            objProcessingDlg.ShowProgressBar(False)
+            objProcessingDlg.ShowCancelButton(False)
+            objProcessingDlg.SetTitle("Collecting data...")
+            objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportTasknameTextControl.Refresh()
+            Me.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl
+            Me.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
+            Me.PermissionReportCurrentProcessingTaskTexbox = objProcessingDlg.GetReportTasknameTextControl
+
+            minmPermissionRpt.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
+            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
+            minmPermissionRpt.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
+            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            minmPermissionRpt.PolicyName = bx.PolicyName
+            Me.RevokeCAP = bx.RevokeCAP
+            Me.RevokeSpecifiedCAP = bx.RevokeSpecifiedCAP
+            Me.ApplySubDirs = bx.ApplySubDirs
+            Me.ApplySubFiles = bx.ApplySubFiles
+            minmPermissionRpt.SharedFolderList = bx.SharedFolderList
+
+            minmPermissionRpt.SearchselectedpathCAP(Me.ApplySubDirs, Me.ApplySubFiles, Me.RevokeSpecifiedCAP)
+            objProcessingDlg.CloseDialog()
+        Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "RevokeCAPReport")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Neither the error list nor the status is reset or copied back here.
+    ''' </summary>
+    Public Sub RevokeReport()
+        Try
+            objProcessingDlg.ShowProgressBar(False)
+            objProcessingDlg.ShowCancelButton(False)
+            objProcessingDlg.SetTitle("Collecting data...")
+            objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportTasknameTextControl.Refresh()
+            Me.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl
+            Me.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
+            Me.PermissionReportCurrentProcessingTaskTexbox = objProcessingDlg.GetReportTasknameTextControl
+
+            minmPermissionRpt.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
+            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
+            minmPermissionRpt.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
+            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            Me.RemoveSelectedAccount = bx.RemoveSelectedAccount
+            Me.RemoveAllAccount = bx.RemoveAllAccount
+            ' The two *option properties are filled from the same bx values that RevokeRules loads
+            ' into the Removeoption* pair.
+            Me.RemoveSelectedAccountoption = bx.RemoveoptionselectedAccount
+            Me.RemoveAllAccountoption = bx.RemoveoptionAllAccount
+            Me.ApplySubDirs = bx.ApplySubDirs
+            Me.ApplySubFiles = bx.ApplySubFiles
+            ' A search by account needs both RemoveSelectedAccount and the selected-account
+            ' option. Any other combination searches the paths for all accounts.
+            If Me.RemoveSelectedAccount And Me.RemoveSelectedAccountoption Then
+                minmPermissionRpt.SharedFolderList = bx.SharedFolderList
+                minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
+                minmPermissionRpt.SearchselectedAccountpathPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
+            Else
+                minmPermissionRpt.SharedFolderList = bx.SharedFolderList
+                minmPermissionRpt.SearchselectedpathPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
+            End If
+            objProcessingDlg.CloseDialog()
+        Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "RevokeReport")
+        End Try
+    End Sub
+    Public Sub Updatepermissions()
+        Try
+            Me.IsErrorFreeStatus = True
+            Me.ErrorDescription.Clear()
+            objProcessingDlg.ShowProgressBar(False)
+            objProcessingDlg.ShowCancelButton(False)
+            objProcessingDlg.SetTitle("Modify Permissions...")
+            objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportTasknameTextControl.Refresh()
+            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+
+            ' This fills Allowpermissions, Denypermissions, Basicpermission and the special flags
+            ' on this object. The tests below read them, so this call must come first.
+            Getpermissiongrantdetailsforupdation()
+            ' Basicpermission False selects the advanced path, and True selects the basic path
+            ' with its special-permission flags.
+            If Basicpermission = False Then
+                'Advanced account
+                If Allowpermissions = 0 And _
+                    Denypermissions = 0 Then
+                    ' Both masks are 0, so the account's advanced entry is removed. When this
+                    ' branch is not taken, the ElseIf below is always true.
+                    minmPermissionRpt.RemoveAdvancedEmptyRightsAccount()
+                ElseIf Allowpermissions <> 0 Or _
+                    Denypermissions <> 0 Then
+                    ' Allow and deny are handled separately. A change with both masks non-zero
+                    ' runs both updates, allow first.
+                    If Allowpermissions <> 0 Then
+                        'GrantRules advanced allow permissions to existing account
+                        minmPermissionRpt.UpdateAdvancedAllowpermissiononAccount()
+                    End If
+                    If Denypermissions <> 0 Then
+                        'GrantRules advanced deny permissions to existing account
+                        minmPermissionRpt.UpdateAdvancedDenypermissiononAccount()
+                    End If
+                End If
+            Else
+                'Basic account
+                If Allowpermissions = 0 And _
+                SpecialBasicAllowper = 0 And _
+                Denypermissions = 0 And _
+                SpecialBasicDenyper = 0 Then
+                    ' This runs only when both masks are 0 and both special flags are False. Under
+                    ' Option Strict Off, False compares equal to 0. For example, Allow 0, Deny 0
+                    ' and both flags False removes both the allow entry and the deny entry.
+                    minmPermissionRpt.RemoveBasicEmptyAllowRightsAccount()
+                    minmPermissionRpt.RemoveBasicEmptyDenyRightsAccount()
+                Else
+                    ' With Allowpermissions 0, the allow entry is removed even when
+                    ' SpecialBasicAllowper is True.
+                    If Allowpermissions <> 0 Then
+                        ' A special allow runs the same update as a plain one, then persists the
+                        ' special rights afterwards.
+                        If SpecialBasicAllowper = True Then
+                            'GrantRules special basic allow permission 
+                            minmPermissionRpt.UpdateBasicAllowpermissiononAccount()
+                            minmPermissionRpt.PersistSpecialAllowpermissions()
+                        Else
+                            'GrantRules basic allow permission 
+                            minmPermissionRpt.UpdateBasicAllowpermissiononAccount()
+                        End If
+                    Else
+                        'Remove empty permissio from container
+                        minmPermissionRpt.RemoveBasicEmptyAllowRightsAccount()
+                    End If
+                    ' The deny side differs from the allow side. With Denypermissions 0 and
+                    ' SpecialBasicDenyper True, nothing is updated or removed for deny.
+                    If Denypermissions <> 0 Then
+                        If SpecialBasicDenyper = True Then
+                            'GrantRules special basic deny permission 
+                            minmPermissionRpt.UpdateBasicDenypermissiononAccount()
+                            minmPermissionRpt.PersistSpecialDenypermissions()
+                        Else
+                            'GrantRules basic deny permission 
+                            minmPermissionRpt.UpdateBasicDenypermissiononAccount()
+                        End If
+                    ElseIf SpecialBasicDenyper = False Then
+                        'Remove empty permissio from container
+                        minmPermissionRpt.RemoveBasicEmptyDenyRightsAccount()
+                    End If
+                End If
+            End If
+            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objProcessingDlg.CloseDialog()
+            minmPermissionRpt = Nothing
+        Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "Updatepermissions")
+        End Try
+    End Sub
+    Public Sub RemoveAccountforModifier()
+        Try
+            Me.IsErrorFreeStatus = True
+            Me.ErrorDescription.Clear()
+            objProcessingDlg.ShowProgressBar(False)
+            objProcessingDlg.ShowCancelButton(False)
+            objProcessingDlg.SetTitle("Modify Permissions...")
+            objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportTasknameTextControl.Refresh()
+            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+
+            GetaccountRemovePermissionDetails()
+            minmPermissionRpt.RemoveSelectedModifierAccountstoRemove()
+            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objProcessingDlg.CloseDialog()
+        Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "RemoveAccountforModifier")
+        End Try
+    End Sub
+    Public Sub AddAccountintoSharesPermissionlist()
+        Try
+            Me.IsErrorFreeStatus = True
+            Me.ErrorDescription.Clear()
+            objProcessingDlg.ShowProgressBar(False)
+            objProcessingDlg.ShowCancelButton(False)
+            objProcessingDlg.SetTitle("Modify Permissions...")
+            objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportTasknameTextControl.Refresh()
+            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+
+            GetaccountAddPermissionDetails()
+            minmPermissionRpt.AddSelectedModifierAccounts()
+            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objProcessingDlg.CloseDialog()
+        Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "AddAccountintoSharespermissionlist")
+        End Try
+    End Sub
+    ''' <summary>
+    ''' This method has no Try block. An exception leaves the method before the copy-back to bx and
+    ''' before CloseDialog.
+    ''' </summary>
+    Public Sub ReplaceAccountinSharesPermissionlist()
+        Me.IsErrorFreeStatus = True
+        Me.ErrorDescription.Clear()
+        objProcessingDlg.ShowProgressBar(False)
+        objProcessingDlg.ShowCancelButton(False)
+        objProcessingDlg.SetTitle("Replace accounts permissions...")
+        objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
+        objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
+        objProcessingDlg.GetReportTasknameTextControl.Refresh()
+        minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+        minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+        minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+        minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+        'Get the permission for replacing account in all shares
+        GetreplaceAccountinSharesPermissionlist_Detail()
+        Me.ApplySubDirs = bx.ApplySubDirs
+        Me.ApplySubFiles = bx.ApplySubFiles
+        Me.ApplyLeafNodes = bx.ApplyLeafNodes
+        ' The account SID is passed as an argument here, not set as a property during the setup
+        ' call above.
+        minmPermissionRpt.ReplaceSelectedModifierAccounts(bx.SelectedAccountsid, Me.ApplySubDirs, Me.ApplySubFiles, Me.ApplyLeafNodes)
+        bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+        bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+        'Close the Status display window
+        objProcessingDlg.CloseDialog()
+    End Sub
+    ''' <summary>
+    ''' The error state is not reset before this job, unlike the grant, revoke and modify jobs.
+    ''' </summary>
+    Public Sub ApplyselectedInheritanceoptions()
+        Try
+            Dim inheritanceoption As Integer = 0
+            objProcessingDlg.ShowProgressBar(False)
+            objProcessingDlg.ShowCancelButton(False)
+            objProcessingDlg.SetTitle("Modify Permissions...")
+            objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportTasknameTextControl.Refresh()
+            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+
+            GetuserInheritanceoptions()
+            inheritanceoption = bx.inheritanceoptions
+            ' Only 0, 1 and 3 trigger an action. Any other value, 2 included, makes no change, but
+            ' the status is still copied back to bx.
+            If inheritanceoption = 0 Then
+                minmPermissionRpt.CopyinheritanceforModifier()
+                'Copy parent inheritance settings to sub nodes
+            ElseIf inheritanceoption = 1 Then
+                minmPermissionRpt.RemoveinheritanceforModifier()
+                'Remove inheritance
+            ElseIf inheritanceoption = 3 Then
+                minmPermissionRpt.AllowinheritanceforModifier()
+                'Enable Inheritance
+            End If
+            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objProcessingDlg.CloseDialog()
+        Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "ApplyselectedInheritanceoptions")
+        End Try
+    End Sub
+    Private Sub GetuserInheritanceoptions()
+        objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
+        ' The error state here comes from bx, not from this object, and the method above does not
+        ' reset it first. Whatever bx held after the previous job is what PermissionManager starts
+        ' with.
+        minmPermissionRpt.IsErrorFreeStatus = bx.IsErrorFreeStatus
+        minmPermissionRpt.ErrorDescription = bx.ErrorDescription
+        minmPermissionRpt.SharedFolder = bx.SharedFolder
+        minmPermissionRpt.selectedinheritanceoption = bx.inheritanceoptions
+    End Sub
+    ''' <summary>
+    ''' Accounts are picked by lstSelectedIndex and SelectedAccountIndex. SelectedAccounts is not
+    ''' passed on this path.
+    ''' </summary>
+    Private Sub GetaccountRemovePermissionDetails()
+        objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
+        minmPermissionRpt.SharedFolder = bx.SharedFolder
+        minmPermissionRpt.lstSelectedIndex = bx.lstSelectedIndex
+        minmPermissionRpt.SelectedAccountIndex = bx.SelectedAccountIndex
+        minmPermissionRpt.IslocalDrive = bx.IslocalDrive
+        'Error Handling component
+        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
+        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+    End Sub
+    Private Sub GetaccountAddPermissionDetails()
+        objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
+        minmPermissionRpt.SharedFolder = bx.SharedFolder
+        minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
+        minmPermissionRpt.IslocalDrive = bx.IslocalDrive
+        'Error Handling component 
+        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
+        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+    End Sub
+    ''' <summary>
+    ''' Besides the account and folder, this passes the search strings and the sub-folder level
+    ''' options that limit where the replacement applies.
+    ''' </summary>
+    Private Sub GetreplaceAccountinSharesPermissionlist_Detail()
+        'getting required object from PermissionManagerinfo class.
+        objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
+        minmPermissionRpt.lstSelectedIndex = bx.lstSelectedIndex
+        minmPermissionRpt.SelectedAccountIndex = bx.SelectedAccountIndex
+        minmPermissionRpt.SharedFolder = bx.SharedFolder
+        minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
+
+        minmPermissionRpt.IslocalDrive = bx.IslocalDrive
+        minmPermissionRpt.SearchStartString = bx.SearchStartString
+        minmPermissionRpt.SearchEndString = bx.SearchEndString
+        minmPermissionRpt.Subfolderlevel = bx.Subfolderlevel
+        minmPermissionRpt.IncludeLevels = bx.IncludeLevels
+        minmPermissionRpt.ApplyonNlevel = bx.ApplyonNlevel
+        minmPermissionRpt.ApplyUptoNlevel = bx.ApplyUptoNlevel
+        minmPermissionRpt.ApplyafterNlevel = bx.ApplyafterNlevel
+        'Error Handling component 
+        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
+        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+    End Sub
+    Private Sub Getpermissiongrantdetailsforupdation()
+        'getting required object from PermissionManagerinfo class.
+        objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
+        Me.Allowpermissions = bx.Allowpermissions
+        Me.Denypermissions = bx.Denypermissions
+        Me.Basicpermission = bx.Basicpermission
+        ' The bx names SpecialAllowper and SpecialDenyper map onto SpecialBasicAllowper and
+        ' SpecialBasicDenyper here.
+        Me.SpecialBasicAllowper = bx.SpecialAllowper
+        Me.SpecialBasicDenyper = bx.SpecialDenyper
+        minmPermissionRpt.Allowpermissions = bx.Allowpermissions
+        minmPermissionRpt.Denypermissions = bx.Denypermissions
+        minmPermissionRpt.Inheritenceflag = bx.Inheritenceflag
+        minmPermissionRpt.Propagationflag = bx.Propagationflag
+        minmPermissionRpt.SelectedAccountname = bx.SelectedAccountname
+        minmPermissionRpt.SelectedAccountSid = bx.SelectedAccountsid
+        minmPermissionRpt.SharedFolder = bx.SharedFolder
+        minmPermissionRpt.ApplyImmediate = bx.ApplyImmediate
+        minmPermissionRpt.lstSelectedIndex = bx.lstSelectedIndex
+        minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
+        minmPermissionRpt.IslocalDrive = bx.IslocalDrive
+        'Error Handling component
+        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
+        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+    End Sub
+    Public Sub ApplyCAP()
+        Try
+            Me.IsErrorFreeStatus = True
+            Me.ErrorDescription.Clear()
+            objProcessingDlg.ShowProgressBar(False)
+            objProcessingDlg.ShowCancelButton(False)
+            objProcessingDlg.SetTitle("Apply Central Access Policy...")
+            objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportTasknameTextControl.Refresh()
+            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            minmPermissionRpt.ErrorDescription = Me.ErrorDescription
+            minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+            ' The apply path passes both the policy name and PolicySid. The revoke path passes
+            ' only the name.
+            minmPermissionRpt.PolicyName = bx.PolicyName
+            minmPermissionRpt.PolicySid = bx.PolicySid
+            minmPermissionRpt.SharedFolderList = bx.SharedFolderList
+            Me.ApplySubDirs = bx.ApplySubDirs
+            Me.ApplySubFiles = bx.ApplySubFiles
+            ' The share itself is always done first. Sub-folders and then files are done only when
+            ' their flag is set, each independently.
+            minmPermissionRpt.ApplyCAPtoshare()
+            If Me.ApplySubDirs Then
+                minmPermissionRpt.ApplyingCAPtoSubNode()
+            End If
+            If Me.ApplySubFiles Then
+                minmPermissionRpt.ApplyingCAPtoSubFiles()
+            End If
+            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objProcessingDlg.CloseDialog()
+        Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "ApplyCAP")
+        End Try
+    End Sub
+    ''' <summary>
+    ''' This method has no Try block, unlike most jobs. An exception leaves the method, CloseDialog
+    ''' is not reached, and bx is not updated.
+    ''' </summary>
+    Public Sub RevokeCAPRules()
+        Me.IsErrorFreeStatus = True
+        Me.ErrorDescription.Clear()
+        objProcessingDlg.ShowProgressBar(False)
+        objProcessingDlg.ShowCancelButton(False)
+        objProcessingDlg.SetTitle("Revoke Central Access Policy...")
+        objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
+        objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
+        objProcessingDlg.GetReportTasknameTextControl.Refresh()
+        minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+        minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+        minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+        minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
+        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+        minmPermissionRpt.PolicyName = bx.PolicyName
+        minmPermissionRpt.SharedFolderList = bx.SharedFolderList
+        Me.ApplySubDirs = bx.ApplySubDirs
+        Me.ApplySubFiles = bx.ApplySubFiles
+        Me.RevokeCAP = bx.RevokeCAP
+        Me.RevokeSpecifiedCAP = bx.RevokeSpecifiedCAP
+        ' At share level both flags can run, all policies first and then the named one. Below
+        ' share level the named policy takes precedence, so only one revoke runs per level.
+        If Me.RevokeCAP Then
+            minmPermissionRpt.RevokeCAPfromshare()
+        End If
+        If Me.RevokeSpecifiedCAP Then
+            ' The policy name is read back from minmPermissionRpt, where it was set from
+            ' bx.PolicyName a few lines up.
+            minmPermissionRpt.RevokeSpecifiedCAPfromshare(minmPermissionRpt.PolicyName)
+        End If
+        If Me.ApplySubDirs Then
+            If Me.RevokeSpecifiedCAP Then
+                minmPermissionRpt.RevokingSpecifiedCAPfromSubNode(minmPermissionRpt.PolicyName)
+            ElseIf Me.RevokeCAP Then
+                minmPermissionRpt.RevokingCAPfromSubNode()
+            End If
+        End If
+        If Me.ApplySubFiles Then
+            If Me.RevokeSpecifiedCAP Then
+                minmPermissionRpt.RevokingSpecifiedCAPfromSubFiles(minmPermissionRpt.PolicyName)
+            ElseIf Me.RevokeCAP Then
+                minmPermissionRpt.RevokingCAPfromSubFiles()
+            End If
+        End If
+        bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+        bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+        objProcessingDlg.CloseDialog()
+    End Sub
+    Property IncludeDescendants As Boolean
+    'Copy permission
+    Public Sub CopyRules()
+        Try
+            Me.IsErrorFreeStatus = True
+            Me.ErrorDescription.Clear()
+            objProcessingDlg.ShowProgressBar(False)
+            objProcessingDlg.ShowCancelButton(False)
+            objProcessingDlg.SetTitle("Copy Permissions...")
+            objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
+            objProcessingDlg.GetReportTasknameTextControl.Refresh()
+
+            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+
+            Me.CheckeditemCount = bx.Count
+            Me.SourceFolderName = bx.SourceFolderName
+            Me.ResetAllPermissions = bx.ResetAllPermissions
+            Me.AddwithExistAccPermissions = bx.AddwithExistAccPermissions
+            Me.ResetExistAccPermissions = bx.ResetExistAccPermissions
+            Me.RemoveChildExplicity = bx.RemoveChildExplicity
+            Me.IncludeDescendants = bx.IncludeDescendants
+            Me.AllowInheritance = bx.AllowInheritance
+            Me.CopyInheritance = bx.CopyInheritance
+            Me.RemoveInheritance = bx.RemoveInheritance
+            GetPermissionCopyDetailsfor_searchselectedpath()
+
+            ' This follows the same order and precedence as GrantRules. The copy variants of the
+            ' top-level calls are used.
+            If ResetAllPermissions Then
+                minmPermissionRpt.RemoveAllExplicitPermission()
+                minmPermissionRpt.AddPermissiontoshare()
+            ElseIf AddwithExistAccPermissions Then
+                minmPermissionRpt.AddPermissiontoshare()
+            ElseIf ResetExistAccPermissions Then
+                minmPermissionRpt.ResetExistpermissionforCopy()
+            End If
+
+            If RemoveChildExplicity Then
+                minmPermissionRpt.RemoveExplicitPermissionfromSubNode()
+            End If
+
+            If IncludeDescendants Then
+                minmPermissionRpt.ApplyPermissionOnDescendants(AddwithExistAccPermissions, ResetExistAccPermissions, ResetAllPermissions)
+            End If
+
+            If AllowInheritance Then
+                minmPermissionRpt.AllowInheritance()
+            ElseIf CopyInheritance Then
+                minmPermissionRpt.CopyInheritance()
+            ElseIf RemoveInheritance Then
+                minmPermissionRpt.RemoveInheritance()
+            End If
+            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objProcessingDlg.CloseDialog()
+        Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "CopyRules")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' IsCopyActive True and IsGrantActive False mark a copy. Both flags are set here so a previous
+    ''' grant on the same PermissionManager does not leave IsGrantActive on.
+    ''' </summary>
+    Private Sub GetPermissionCopyDetailsfor_searchselectedpath()
+        'getting required object from PermissionManagerinfo class.
+        objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
+        minmPermissionRpt.SourceFolder = bx.SourceFolderName
+        minmPermissionRpt.CheckedCount = bx.Count
+        minmPermissionRpt.CopyPermission = bx.CopyPermission
+        minmPermissionRpt.FlagsList = bx.Flaglist
+        minmPermissionRpt.SID = bx.SID
+        minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
+        minmPermissionRpt.SharedFolderCounter = bx.SharedFolderCounter
+        minmPermissionRpt.SharedFolderList = bx.SharedFolderList
+        minmPermissionRpt.SelectedACE = bx.SelectedACE
+        minmPermissionRpt.ApplyOnTo = bx.ApplyOnTo
+        minmPermissionRpt.SearchReportName = bx.SearchReportName
+        minmPermissionRpt.Rights = bx.Rights
+        minmPermissionRpt.IsGrantActive = False
+        minmPermissionRpt.IsCopyActive = True
+        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
+        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+    End Sub
+    ''' <summary>
+    ''' Runs a job under a modal status dialog. The new StatusDialogManager gets this object and the
+    ''' task name, and it replaces the instance created with the field. The field is Nothing once
+    ''' ShowDialog returns, so the job methods that use objProcessingDlg must run while the dialog
+    ''' is still open.
+    ''' </summary>
+    Public Sub Collect(ByVal strTaskname As String)
+
+        Dim statusDialog As Object = New NTFSManagerDataCom.frmStatusDialogManager
+        objProcessingDlg = New NTFSManagerDataCom.StatusDialogManager
+        objProcessingDlg.ProgressDialog = statusDialog
+        objProcessingDlg.CallBackProcedureName = strTaskname
+        objProcessingDlg.DataCollectorObject = Me
+        objProcessingDlg.ShowDialog()
+        ' From here on objProcessingDlg is Nothing until the next Collect call.
+        objProcessingDlg = Nothing
+        statusDialog = Nothing
+    End Sub
+    Public Function SetStausText(ByVal Foldertext As String, ByVal Processingtext As String, ByVal uitext As String) As Boolean
+    End Function
+End Class

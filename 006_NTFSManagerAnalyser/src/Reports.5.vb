@@ -1,0 +1,630 @@
+Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
+Imports NTFSManagerCommon
+Imports Data
+
+Partial Public Class Reports
+
+
+    Public Sub Collect(ByVal strReportID As String, ByRef WndHandle As Integer, ByVal ABForced As Boolean, Optional ByRef varDomains As Object = Nothing, Optional ByRef varServers As Object = Nothing, Optional ByRef varGroups As Object = Nothing, Optional ByRef varSharedFolders As Object = Nothing, Optional ByRef collectionstatus As String = Nothing, Optional ByVal TaskName As String = Nothing, Optional ByVal IsPowerSearch As Boolean = False)
+
+        On Error Resume Next
+
+        Dim ix As Int16
+        Dim switch As Int16
+
+        '------added for batch collection-----------
+
+        Dim strcond As String
+        Dim varServerVariant() As Object = Nothing
+        Dim varDomainVariant() As Object = Nothing
+        Dim varComputerDomain() As Object = Nothing
+        Dim varComputer() As Object = Nothing
+        Dim i As Int16
+        Dim lngcount As Long
+        Dim servername As String
+        Dim arrControlPath As String
+        Dim UnionServername As String
+        Dim strServerName As String
+
+
+        With _dataHandler.GGrid
+            .ColumnCount = 0
+        End With
+
+        Dim dlgTmp As Object
+
+        ix = 0
+        switch = 0
+
+        If strReportID = "Report222" Or strReportID = "Report211" _
+        Or strReportID = "Report213" Or strReportID = "Report214" Or _
+        strReportID = "Report224" Then
+
+            CollectSharedPermissions(strReportID, WndHandle, ABForced, ObjectTypeEnum.ObjectTypeFolders, varSharedFolders, collectionstatus)
+            Exit Sub
+
+        ElseIf IsPowerSearch = True And strReportID = "Report255" Then
+
+            RunBuiltinReport(ReportName, WndHandle, ABForced, ObjectTypeEnum.ObjectTypeFolders, varSharedFolders, collectionstatus)
+            Exit Sub
+
+        ElseIf IsPowerSearch = True And strReportID = "Report256" Then
+
+            SearchSharedFolderPermissions(ReportName, WndHandle, ABForced, collectionstatus)
+            Exit Sub
+
+        ElseIf strReportID = "Report223" Or strReportID = "Report212" Or _
+        strReportID = "Report215" Or strReportID = "Report225" Then
+
+            CollectSharedPermissions(strReportID, WndHandle, ABForced, ObjectTypeEnum.ObjectTypeFiles, varSharedFolders, collectionstatus)
+            Exit Sub
+
+        ElseIf strReportID <> "Report114" Then
+
+            If ABForced = True Then
+
+                If ADConnectionManager.BackEndDatabase = 0 Then
+
+                    '------------------------------------------------------------
+
+                    If Not IsNothing(varServers) And IsArray(varServers) Then
+
+                        For serverscount As Int16 = 0 To UBound(varServers)
+
+                            If Not Trim(varServers(serverscount)) = "" Then
+
+                                For newSharedPathIndex As Int16 = 0 To UBound(Tables)
+
+                                    strServerName = String.Empty
+
+                                    strServerName = varServers(serverscount)
+
+                                    If strServerName.StartsWith("\\") Then
+                                        strServerName = strServerName.Replace("\\", "").Trim()
+                                    End If
+
+                                    strcond = "DomainName = ' ' And ServerName = " & Quotes(Replace(strServerName, "\", "")) & BuildReportIdCondition(strReportID)
+
+                                    DeleteTableRows(Tables(newSharedPathIndex), _dataHandler.DbName("."), strcond)
+
+                                    DeleteTableRows("tblStatus", _dataHandler.DbName("."), "Src=" & Quotes(varServers(serverscount)) & " And ReportName Like " & Quotes(strReportID & "%"))
+
+                                Next 'newSharedPath
+
+                            End If
+
+                        Next 'server
+
+                    End If
+                    '------------------------------------------------------------
+                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    '------------------------------------------------------------
+
+                    If Not IsNothing(varServers) And IsArray(varServers) Then
+
+                        For serverscount As Int16 = 0 To UBound(varServers)
+
+                            If Not Trim(varServers(serverscount)) = "" Then
+
+                                For newSharedPathIndex As Int16 = 0 To UBound(Tables)
+
+                                    strServerName = String.Empty
+
+                                    strServerName = varServers(serverscount)
+
+                                    If strServerName.StartsWith("\\") Then
+                                        strServerName = strServerName.Replace("\\", "").Trim()
+                                    End If
+
+                                    strcond = "DomainName = ' ' And ServerName = " & Quotes(Replace(strServerName, "\", "")) & BuildReportIdCondition(strReportID)
+
+                                    ZapSQLTable(Tables(newSharedPathIndex), "NTFSSecurityManager" & CStr("-") & System.Environment.MachineName, strcond)
+
+                                    ZapSQLTable(CStr("[BRtblStatus]"), "NTFSSecurityManager" & CStr("-") & System.Environment.MachineName, "Src=" & Quotes(varServers(serverscount)) & " And ReportName Like " & Quotes(strReportID & "%"))
+
+                                Next 'newSharedPathIndex
+
+                            End If
+
+                        Next 'serverscount
+
+                    ElseIf Not IsNothing(varDomains) And IsArray(varDomains) Then
+
+                        DeleteDomainShareCollection(CType(varDomains, Object()), strReportID)
+
+                    End If
+
+                End If
+                '------------------------------------------------------------
+            End If
+
+        End If
+
+        '-------- Added for Batch collection ,28-09------------
+
+        If strReportID = "Report114" Then
+            SyncReportAccess(strReportID, WndHandle, ABForced, varDomains, varServers, varGroups)
+            Exit Sub
+
+        ElseIf strReportID = "Report16" Or strReportID = "Report17" Then
+            UnionServername = String.Empty
+            UnionServername = CStr(VB6.Format(Today(), " dd mmm yyyy") & " " & TimeOfDay())
+            Call GatherReportShares(strReportID, WndHandle, UnionServername, varDomains, varServers, Nothing, Nothing, Nothing, Nothing)
+            Exit Sub
+        Else
+            If Not IsNothing(varServers) And IsArray(varServers) Then
+
+                For serverscount As Int16 = 0 To UBound(varServers)
+
+                    If Not Trim(varServers(serverscount)) = "" Then
+
+                        strcond = "Select ReportStatus from tblStatus Where Src=" & Quotes(varServers(serverscount)) & "And ReportName=" & Quotes(strReportID)
+
+                        If Not HasData(strcond, _dataHandler.DbName(".")) Then
+                            ix = ix + 1
+                            ReDim Preserve varServerVariant(ix)
+                            varServerVariant(ix - 1) = varServers(serverscount)
+                        End If
+
+                    End If
+
+                Next 'serverscount
+
+            End If
+        End If
+
+        '-------------------------------------------------------
+
+
+        If EnumMode = 1 Then
+
+            If strReportID = "Report2" Or strReportID = "Report3" Or _
+               strReportID = "Report5" Or strReportID = "Report6" Or _
+               strReportID = "Report7" Then
+
+                lngcount = 0
+                For serverscount As Int16 = 0 To UBound(varServers)
+
+                    servername = String.Empty
+                    arrControlPath = String.Empty
+                    UnionServername = String.Empty
+
+                    If Not Trim(varServers(serverscount)) = "" Then
+
+                        UnionServername = varServers(serverscount)
+
+                        If InStr(UnionServername, "\") Then
+
+                            servername = Mid(UnionServername, InStr(UnionServername, "\") + 1)
+                            servername = "\\" & servername
+                            arrControlPath = Mid(UnionServername, 1, InStr(UnionServername, "\") - 1)
+
+                        End If
+
+                        strcond = "Select ReportStatus from tblStatus Where Src=" & Quotes(servername) & "And ReportName=" & Quotes(strReportID)
+
+                        If Not HasData(strcond, _dataHandler.DbName(".")) Then
+
+                            lngcount = lngcount + 1
+                            ReDim Preserve varComputer(lngcount)
+                            ReDim Preserve varComputerDomain(lngcount)
+                            varComputer(lngcount - 1) = servername
+                            varComputerDomain(lngcount - 1) = arrControlPath
+
+                        End If
+                    End If
+
+                Next 'serverscount
+
+            End If
+        End If
+
+
+        If Not IsNothing(varDomains) And IsArray(varDomains) Then
+
+            For domaincount As Int16 = 0 To UBound(varDomains)
+
+                If Not Trim(varDomains(domaincount)) = "" Then
+
+                    strcond = "Select ReportStatus from tblStatus Where Src=" & Quotes(varDomains(domaincount)) & "And ReportName=" & Quotes(strReportID)
+
+                    If Not HasData(strcond, _dataHandler.DbName(".")) Then
+                        switch = switch + 1
+                        ReDim Preserve varDomainVariant(switch)
+                        varDomainVariant(switch - 1) = varDomains(domaincount)
+                    End If
+
+                End If
+
+            Next
+
+        End If
+
+        If ix = 0 And switch = 0 Then
+            Exit Sub
+        End If
+
+        Select Case strReportID
+
+            Case "Report1"
+
+                dlgTmp = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
+                dlgTmp.WndHandle = WndHandle
+                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                If Not IsNothing(varDomains) And IsArray(varDomains) Then
+                    Call dlgTmp.GetTrustDetails(varDomainVariant)
+                End If
+                dlgTmp = Nothing
+
+            Case "Report2"
+
+                dlgTmp = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
+                dlgTmp.WndHandle = WndHandle
+                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                dlgTmp.DBFileName = _dataHandler.DbName(".")
+
+                If EnumMode = 1 Then
+                    If Not IsNothing(varServers) And IsArray(varServers) Then
+                        Call dlgTmp.GetADHostInfo(varComputer, varComputerDomain, False)
+                    End If
+                End If
+
+                If Not IsNothing(varDomains) And IsArray(varDomains) Then
+                    Call dlgTmp.GetHostsInfo(varDomainVariant)
+                End If
+
+                dlgTmp = Nothing
+
+            Case "Report3"
+
+                dlgTmp = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
+                dlgTmp.WndHandle = WndHandle
+                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                dlgTmp.DBFileName = _dataHandler.DbName(".")
+
+                If EnumMode = 1 Then
+                    If Not IsNothing(varServers) And IsArray(varServers) Then
+                        Call dlgTmp.GetADOSType(varComputer, varComputerDomain, False)
+                    End If
+                End If
+
+                If Not IsNothing(varDomains) And IsArray(varDomains) Then
+                    Call dlgTmp.GetOSType(varDomainVariant)
+                End If
+
+                dlgTmp = Nothing
+
+            Case "Report4"
+
+                dlgTmp = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
+                dlgTmp.WndHandle = WndHandle
+                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                If Not IsNothing(varDomains) And IsArray(varDomains) Then
+                    Call dlgTmp.GetDomainInfo(varDomainVariant)
+                End If
+                dlgTmp = Nothing
+
+            Case "Report5"
+
+                dlgTmp = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
+                dlgTmp.WndHandle = WndHandle
+                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                dlgTmp.DBFileName = _dataHandler.DbName(".")
+
+                If EnumMode = 1 Then
+                    If Not IsNothing(varServers) And IsArray(varServers) Then
+                        Call dlgTmp.GetADApplicationServers(varComputer, varComputerDomain, False)
+                    End If
+                End If
+
+                If Not IsNothing(varDomains) And IsArray(varDomains) Then
+                    Call dlgTmp.GetApplicationServers(varDomainVariant)
+                End If
+                dlgTmp = Nothing
+
+            Case "Report6"
+
+                dlgTmp = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
+                dlgTmp.WndHandle = WndHandle
+                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                dlgTmp.DBFileName = _dataHandler.DbName(".")
+
+                If EnumMode = 1 Then
+                    If Not IsNothing(varServers) And IsArray(varServers) Then
+                        Call dlgTmp.GetADServiceInfo(varComputer, varComputerDomain, False)
+                    End If
+                End If
+
+                If Not IsNothing(varDomains) And IsArray(varDomains) Then
+                    Call dlgTmp.GetServiceInfo(varDomainVariant)
+                End If
+
+                dlgTmp = Nothing
+
+            Case "Report7"
+
+                dlgTmp = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
+                dlgTmp.WndHandle = WndHandle
+                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                dlgTmp.DBFileName = _dataHandler.DbName(".")
+
+                If EnumMode = 1 Then
+                    If Not IsNothing(varServers) And IsArray(varServers) Then
+                        Call dlgTmp.GetADAuditStatus(varComputer, varComputerDomain, False)
+                    End If
+                End If
+
+                If Not IsNothing(varDomains) And IsArray(varDomains) Then
+                    Call dlgTmp.GetAuditStatus(varDomainVariant)
+                End If
+
+                dlgTmp = Nothing
+
+            Case "Report8"
+
+                dlgTmp = CreateObject("ARKRpt70.UsersGroups")
+                dlgTmp.WndHandle = WndHandle
+                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                dlgTmp.ReportID = strReportID
+
+                If Not IsNothing(varServers) And IsArray(varServers) Then
+                    Call dlgTmp.GetServerUsers(varServerVariant, False)
+                    Call dlgTmp.GetServerGroups(varServerVariant, False)
+                End If
+
+                If Not IsNothing(varDomains) And IsArray(varDomains) Then
+                    Call dlgTmp.GetServerUsers(varDomainVariant, True)
+                    Call dlgTmp.GetServerGroups(varDomainVariant, True)
+                End If
+
+                dlgTmp = Nothing
+
+            Case "Report9", "Report11", "Report12"
+
+                dlgTmp = CreateObject("ARKRpt70.UsersGroups")
+                dlgTmp.WndHandle = WndHandle
+                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                dlgTmp.ReportID = strReportID
+
+                If Not IsNothing(varServers) And IsArray(varServers) Then
+                    Call dlgTmp.GetServerUsers(varServerVariant, False)
+                End If
+
+                If Not IsNothing(varDomains) And IsArray(varDomains) Then
+                    Call dlgTmp.GetServerUsers(varDomainVariant, True)
+                End If
+
+                dlgTmp = Nothing
+
+            Case "Report13"
+
+                dlgTmp = CreateObject("ARKRpt70.UsersGroups")
+                dlgTmp.WndHandle = WndHandle
+                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                dlgTmp.ReportID = strReportID
+
+                If Not IsNothing(varServers) And IsArray(varServers) Then
+                    Call dlgTmp.GetPasswordSettings(varServerVariant, False)
+                End If
+
+                If Not IsNothing(varDomains) And IsArray(varDomains) Then
+                    Call dlgTmp.GetPasswordSettings(varDomainVariant, True)
+                End If
+
+
+                dlgTmp = Nothing
+
+            Case "Report10"
+
+                dlgTmp = CreateObject("ARKRpt70.UsersGroups")
+                dlgTmp.WndHandle = WndHandle
+                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                dlgTmp.ReportID = strReportID
+
+                If Not IsNothing(varServers) And IsArray(varServers) Then
+                    Call dlgTmp.GetServerGroups(varServerVariant, False)
+                End If
+
+                If Not IsNothing(varDomains) And IsArray(varDomains) Then
+                    Call dlgTmp.GetServerGroups(varDomainVariant, True)
+                End If
+
+                dlgTmp = Nothing
+
+            Case "Report15"
+
+                dlgTmp = CreateObject("ARKRpt70.UsersGroups")
+                dlgTmp.WndHandle = WndHandle
+                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                dlgTmp.ReportID = strReportID
+
+                If Not IsNothing(varServers) And IsArray(varServers) Then
+                    Call dlgTmp.GetSplLogonUsers(varServerVariant, False)
+                End If
+
+                If Not IsNothing(varDomains) And IsArray(varDomains) Then
+                    Call dlgTmp.GetSplLogonUsers(varDomainVariant, True)
+                End If
+
+                dlgTmp = Nothing
+
+            Case "Report301"
+
+                dlgTmp = CreateObject("ARKRpt70.UsersGroups")
+                dlgTmp.WndHandle = WndHandle
+                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                dlgTmp.ReportID = strReportID
+
+                If Not IsNothing(varServers) And IsArray(varServers) Then
+                    Call dlgTmp.GetLoggedOnUsers(varServerVariant, False)
+                End If
+
+                If Not IsNothing(varDomains) And IsArray(varDomains) Then
+                    Call dlgTmp.GetLoggedOnUsers(varDomainVariant, True)
+                End If
+
+                dlgTmp = Nothing
+
+            Case "Report302"
+
+                dlgTmp = CreateObject("NTFSSecurityManagerRPT.Resources")
+                dlgTmp.WndHandle = WndHandle
+                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                dlgTmp.DBFileName = _dataHandler.DbName(".")
+
+                If Not IsNothing(varServers) And IsArray(varServers) Then
+                    Call dlgTmp.GetPrinters(varServerVariant, False)
+                End If
+
+                If Not IsNothing(varDomains) And IsArray(varDomains) Then
+                    Call dlgTmp.GetPrinters(varDomainVariant, True)
+                End If
+
+                dlgTmp = Nothing
+
+            Case "Report303"
+
+                dlgTmp = CreateObject("NTFSSecurityManagerRPT.Resources")
+                dlgTmp.WndHandle = WndHandle
+                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                dlgTmp.DBFileName = _dataHandler.DbName(".")
+
+                If Not IsNothing(varServers) And IsArray(varServers) Then
+                    Call dlgTmp.GetDrives(varServerVariant, False)
+                End If
+
+                If Not IsNothing(varDomains) And IsArray(varDomains) Then
+                    Call dlgTmp.GetDrives(varDomainVariant, True)
+                End If
+
+                dlgTmp = Nothing
+
+            Case "Report304"
+
+                dlgTmp = CreateObject("NTFSSecurityManagerRPT.Resources")
+                dlgTmp.WndHandle = WndHandle
+                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                dlgTmp.DBFileName = _dataHandler.DbName(".")
+
+                If Not IsNothing(varServers) And IsArray(varServers) Then
+                    Call dlgTmp.GetScheduledTasks(varServerVariant, False)
+                End If
+
+                If Not IsNothing(varDomains) And IsArray(varDomains) Then
+                    Call dlgTmp.GetScheduledTasks(varDomainVariant, True)
+                End If
+
+                dlgTmp = Nothing
+
+            Case "Report305"
+
+                dlgTmp = CreateObject("ARKRpt70.SystemInfo")
+                dlgTmp.WndHandle = WndHandle
+                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                dlgTmp.DBFileName = _dataHandler.DbName(".")
+
+                If Not IsNothing(varServers) And IsArray(varServers) Then
+                    Call dlgTmp.GetApplications(varServerVariant, False)
+                End If
+
+                If Not IsNothing(varDomains) And IsArray(varDomains) Then
+                    Call dlgTmp.GetApplications(varDomainVariant, True)
+                End If
+
+                dlgTmp = Nothing
+
+            Case "Report318"
+
+                dlgTmp = CreateObject("ARKRpt70.UsersGroups")
+                dlgTmp.WndHandle = WndHandle
+                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                dlgTmp.DBFileName = _dataHandler.DbName(".")
+
+                If Not IsNothing(varServers) And IsArray(varServers) Then
+                    Call dlgTmp.GetPrivileges(varServerVariant, False)
+                End If
+
+                If Not IsNothing(varDomains) And IsArray(varDomains) Then
+                    Call dlgTmp.GetPrivileges(varDomainVariant, True)
+                End If
+
+                dlgTmp = Nothing
+
+
+        End Select
+
+        If EnumMode <> 1 Then
+            If ix > 0 Then
+                If strReportID <> "Report114" Then
+                    For i = 0 To ix - 1
+                        If Not Trim(varServerVariant(i)) = "" Then
+                            Call SetStatus(varServerVariant(i), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("."), _dataHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                        End If
+                    Next i
+                End If
+            End If
+            If switch > 0 Then
+                If strReportID <> "Report114" Then
+                    For i = 0 To switch - 1
+                        If Not Trim(varDomainVariant(i)) = "" Then
+                            Call SetStatus(varDomainVariant(i), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("."), _dataHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                        End If
+                    Next i
+                End If
+            End If
+
+        Else
+            If strReportID = "Report2" Or strReportID = "Report3" Or _
+               strReportID = "Report5" Or strReportID = "Report6" Or _
+               strReportID = "Report7" Then
+                If ix > 0 Then
+                    If strReportID <> "Report114" Then
+                        For i = 0 To ix - 1
+                            If Not Trim(varComputer(i)) = "" Then
+                                Call SetStatus(varComputer(i), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("."), _dataHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                            End If
+
+                        Next i
+                    End If
+                End If
+            Else
+                If ix > 0 Then
+                    If strReportID <> "Report114" Then
+                        For i = 0 To ix - 1
+                            If Not Trim(varServerVariant(i)) = "" Then
+                                Call SetStatus(varServerVariant(i), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("."), _dataHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                            End If
+                        Next i
+                    End If
+                End If
+
+                If switch > 0 Then
+                    If strReportID <> "Report114" Then
+                        For i = 0 To switch - 1
+                            If Not Trim(varDomainVariant(i)) = "" Then
+                                Call SetStatus(varDomainVariant(i), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("."), _dataHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                            End If
+                        Next i
+                    End If
+                End If
+
+            End If
+        End If
+
+        varServerVariant = Nothing
+        varDomainVariant = Nothing
+        varComputer = Nothing
+
+        Exit Sub
+
+    End Sub
+
+End Class
