@@ -511,7 +511,7 @@ Partial Public Class Reports
                         ' [NTFSSecurityManager-PC1].dbo.[T_tblShare]. Only DomainName and
                         ' ServerName are qualified, so the other columns are left bare and
                         ' each must name a column found in only one table of the query.
-                        strReturn = " (Select Case when ([NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].[DomainName]='') THEN [NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].[ServerName] else [NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].[DomainName] + '\'+ [NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].[ServerName] END )as [Domain/Server], [ShareName],[Path], [UserName], [Security], [MaximumUses], [Comment]"
+                        strReturn = " (Select Case when ([NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].[DomainName]='') THEN [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].[ServerName] else [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].[DomainName] + '\'+ [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].[ServerName] END )as [Domain/Server], [ShareName],[Path], [UserName], [Security], [MaximumUses], [Comment]"
                     End If
 
                 Case "Report222"

@@ -84,10 +84,10 @@ Partial Public Class Reports
                         For lcVar = 0 To UBound(tableList)
                             If Trim$(tableList(lcVar)) <> "" Then
                                 For tableIndex = 0 To UBound(Tables)
-                                    DatabaseModule.ZapSQLTable(Tables(tableIndex), ("NTFSSecurityManager-") & HostEnvironment.Computer.Name, "")
+                                    DatabaseModule.ZapSQLTable(Tables(tableIndex), ("NTFSSecurityManager-") & My.Computer.Name, "")
                                     ' The status table name carries the timestamp prefix and is
                                     ' bracketed as one identifier.
-                                    DatabaseModule.ZapSQLTable("[" & _dataHandler.Gstr_TableTimeStamp & "tblStatus]", ("NTFSSecurityManager-") & HostEnvironment.Computer.Name, "ReportName = " & DatabaseModule.Quotes(sReportID))
+                                    DatabaseModule.ZapSQLTable("[" & _dataHandler.Gstr_TableTimeStamp & "tblStatus]", ("NTFSSecurityManager-") & My.Computer.Name, "ReportName = " & DatabaseModule.Quotes(sReportID))
                                 Next
                             End If
                         Next
@@ -189,11 +189,11 @@ Partial Public Class Reports
                     ' Where 1=2 returns no rows and only opens a recordset with the table's
                     ' columns for the component to fill. A failure here returns without
                     ' collecting.
-                    If Not NTFSManagerCommon.mGlob.GetSQLRecordSet(sqlConnection, rsShareProp, "NTFSSecurityManager-" & HostEnvironment.Computer.Name, "Select * from " & tableNames(0) & " Where 1=2") Then
+                    If Not NTFSManagerCommon.mGlob.GetSQLRecordSet(sqlConnection, rsShareProp, "NTFSSecurityManager-" & My.Computer.Name, "Select * from " & tableNames(0) & " Where 1=2") Then
                         Exit Sub
                     End If
 
-                    If Not NTFSManagerCommon.mGlob.GetSQLRecordSet(sqlConnection, rsShareSecurity, "NTFSSecurityManager-" & HostEnvironment.Computer.Name, "Select * from " & tableNames(1) & " Where 1=2") Then
+                    If Not NTFSManagerCommon.mGlob.GetSQLRecordSet(sqlConnection, rsShareSecurity, "NTFSSecurityManager-" & My.Computer.Name, "Select * from " & tableNames(1) & " Where 1=2") Then
                         Exit Sub
                     End If
 

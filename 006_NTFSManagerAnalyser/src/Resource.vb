@@ -183,7 +183,7 @@ Public Class Resource
                             ' this code, not the target host. Each table name carries the
                             ' Gstr_TableTimeStamp prefix inside brackets, so prefix and table name
                             ' form one identifier.
-                            ALStr_From = " From [NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDisk],[NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDiskSecurity] Where [NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDisk].[Host Name]=" & Quotes(("\\" & .GStr_Host)) & " And [NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDisk].[Host Name] =[NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDiskSecurity].[Host Name] And [Share Name]=SecShareName"
+                            ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDisk],[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDiskSecurity] Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDisk].[Host Name]=" & Quotes(("\\" & .GStr_Host)) & " And [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDisk].[Host Name] =[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDiskSecurity].[Host Name] And [Share Name]=SecShareName"
                         End If
 
                     Case "Folders"
@@ -197,16 +197,16 @@ Public Class Resource
                             End If
                         Else
                             If ListOption = "Contents" Then
-                                ALStr_From = " From [NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.tblFolders Where [NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.tblFolders.[Host Name]=" & Quotes(("\\" & .GStr_Host))
+                                ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.tblFolders Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.tblFolders.[Host Name]=" & Quotes(("\\" & .GStr_Host))
                             Else
-                                ALStr_From = " From [NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolders],[NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolderSecurity] Where [NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolders].[Host Name]=" & Quotes(("\\" & .GStr_Host)) & " And [NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolders].[Host Name] =[NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolderSecurity].[Host Name] And [Sub-Folders]= [SecFolderName] And [Folder Path]=[SecFolderPath] And [Share Name]=[SecShareName]"
+                                ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolders],[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolderSecurity] Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolders].[Host Name]=" & Quotes(("\\" & .GStr_Host)) & " And [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolders].[Host Name] =[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolderSecurity].[Host Name] And [Sub-Folders]= [SecFolderName] And [Folder Path]=[SecFolderPath] And [Share Name]=[SecShareName]"
                             End If
                         End If
                     Case "Files"
                         If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
                             ALStr_From = " From tblFiles, tblFileSecurity Where tblFiles.[Host Name]=" & Quotes(("\\" & .GStr_Host)) & " And tblFiles.[Host Name] = tblFileSecurity.[Host Name] And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]= [SecFolder/FilePath] And [Share Name]=[SecShareName]"
                         Else
-                            ALStr_From = " From [NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFiles],[NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFileSecurity] Where [NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFiles].[Host Name]=" & Quotes(("\\" & .GStr_Host)) & " And [NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFiles].[Host Name] =[NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFileSecurity].[Host Name] And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]= [SecFolder/FilePath] And [Share Name]=[SecShareName]"
+                            ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFiles],[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFileSecurity] Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFiles].[Host Name]=" & Quotes(("\\" & .GStr_Host)) & " And [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFiles].[Host Name] =[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFileSecurity].[Host Name] And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]= [SecFolder/FilePath] And [Share Name]=[SecShareName]"
                         End If
 
                     ' Disks, Replication, Data Sources and Scheduled Tasks use the bare table name
@@ -217,13 +217,13 @@ Public Class Resource
                         If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
                             ALStr_From = " From tblPrinter Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
                         Else
-                            ALStr_From = " From [NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblPrinter] Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
+                            ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblPrinter] Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
                         End If
                     Case "Current Sessions"
                         If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
                             ALStr_From = " From tblCurrent Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
                         Else
-                            ALStr_From = " From [NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblCurrent] Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
+                            ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblCurrent] Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
                         End If
                     Case "Replication"
                         ALStr_From = " From tblReplications Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
@@ -232,7 +232,7 @@ Public Class Resource
                         If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
                             ALStr_From = " From tblOpenFiles Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
                         Else
-                            ALStr_From = " From [NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblOpenFiles] Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
+                            ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblOpenFiles] Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
                         End If
                     Case "Data Sources"
                         ALStr_From = " From tblDSN Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
@@ -242,7 +242,7 @@ Public Class Resource
                         If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
                             ALStr_From = " From tblOther Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
                         Else
-                            ALStr_From = " From [NTFSSecurityManager-" & HostEnvironment.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblOther] Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
+                            ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblOther] Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
                         End If
                     Case Else
                         ALStr_From = ""
@@ -599,22 +599,22 @@ CreateInfo:
                             ' "where 1=2" matches no row. It only opens a recordset with the
                             ' table's columns, which is handed to the collector object together
                             ' with the shared connection.
-                            If mGlob.GetSQLRecordSet(ALObj_Connection, ARstSQLConnect, "NTFSSecurityManager-" & HostEnvironment.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblDisk] where 1=2") = False Then GoTo Es
+                            If mGlob.GetSQLRecordSet(ALObj_Connection, ARstSQLConnect, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblDisk] where 1=2") = False Then GoTo Es
 
-                            If mGlob.GetSQLRecordSet(ALObj_Connection, ARstSQLconSec, "NTFSSecurityManager-" & HostEnvironment.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblDiskSecurity] where 1=2") = False Then GoTo Es
+                            If mGlob.GetSQLRecordSet(ALObj_Connection, ARstSQLconSec, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblDiskSecurity] where 1=2") = False Then GoTo Es
 
-                            If mGlob.GetSQLRecordSet(ALObj_Connection, ARstBlankSQL, "NTFSSecurityManager-" & HostEnvironment.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblOther] where 1=2") = False Then GoTo Es
+                            If mGlob.GetSQLRecordSet(ALObj_Connection, ARstBlankSQL, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblOther] where 1=2") = False Then GoTo Es
                             ALObj_Out.rsSQLConnct = ARstSQLConnect
                             ALObj_Out.rsSQLConSec = ARstSQLconSec
                             ALObj_Out.rsShareothers = ARstBlankSQL
 
                         Case Else
-                            If mGlob.GetSQLRecordSet(ALObj_Connection, ARstSQLConnect, "NTFSSecurityManager-" & HostEnvironment.Computer.Name, "Select * from " & Tables(0) & " where 1=2") = False Then GoTo Es
+                            If mGlob.GetSQLRecordSet(ALObj_Connection, ARstSQLConnect, "NTFSSecurityManager-" & My.Computer.Name, "Select * from " & Tables(0) & " where 1=2") = False Then GoTo Es
                             ALObj_Out.rsSQLConnct = ARstSQLConnect
                     End Select
 
-                    If mGlob.GetSQLRecordSet(ALObj_Connection, ARstStatusSQL, "NTFSSecurityManager-" & HostEnvironment.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblStatus] where 1=2") = False Then GoTo Es
-                    If mGlob.GetSQLRecordSet(ALObj_Connection, ARstErrorSQL, "NTFSSecurityManager-" & HostEnvironment.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblError] where 1=2") = False Then GoTo Es
+                    If mGlob.GetSQLRecordSet(ALObj_Connection, ARstStatusSQL, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblStatus] where 1=2") = False Then GoTo Es
+                    If mGlob.GetSQLRecordSet(ALObj_Connection, ARstErrorSQL, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblError] where 1=2") = False Then GoTo Es
                     ' IsMDB tells the collector which back end it is writing for. Only the SQL
                     ' Server branch hands it recordsets.
                     ALObj_Out.IsMDB = False
@@ -741,10 +741,10 @@ CreateInfo:
             ALObj_Object.bstrInteractive = .GStr_Interactive
             ALObj_Object.ErrorLogFileName = .GStr_Path & "NTFSSecurityManagerErrorLog.Log"
             If ADConnectionManager.BackEndDatabase = eBackEnd.enSQLServer Then
-                If mGlob.GetSQLRecordSet(ALObj_Connection, ARstSQLConnect, "NTFSSecurityManager-" & HostEnvironment.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblFolders] where 1=2") = False Then GoTo Es
-                If mGlob.GetSQLRecordSet(ALObj_Connection, ARstSQLconSec, "NTFSSecurityManager-" & HostEnvironment.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblFolderSecurity] where 1=2") = False Then GoTo Es
-                If mGlob.GetSQLRecordSet(ALObj_Connection, ARstStatusSQL, "NTFSSecurityManager-" & HostEnvironment.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblStatus] where 1=2") = False Then GoTo Es
-                If mGlob.GetSQLRecordSet(ALObj_Connection, ARstErrorSQL, "NTFSSecurityManager-" & HostEnvironment.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblError] where 1=2") = False Then GoTo Es
+                If mGlob.GetSQLRecordSet(ALObj_Connection, ARstSQLConnect, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblFolders] where 1=2") = False Then GoTo Es
+                If mGlob.GetSQLRecordSet(ALObj_Connection, ARstSQLconSec, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblFolderSecurity] where 1=2") = False Then GoTo Es
+                If mGlob.GetSQLRecordSet(ALObj_Connection, ARstStatusSQL, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblStatus] where 1=2") = False Then GoTo Es
+                If mGlob.GetSQLRecordSet(ALObj_Connection, ARstErrorSQL, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblError] where 1=2") = False Then GoTo Es
                 ALObj_Object.IsMDB = False
                 ALObj_Object.rsSQLConnct = ARstSQLConnect
                 ALObj_Object.rsSQLConSec = ARstSQLconSec
@@ -842,10 +842,10 @@ CreateInfo:
             ALObj_Object.ErrorLogFileName = .GStr_Path & "NTFSSecurityManagerErrorLog.Log"
 
             If ADConnectionManager.BackEndDatabase = eBackEnd.enSQLServer Then
-                If mGlob.GetSQLRecordSet(ALObj_Connection, ARstSQLConnect, "NTFSSecurityManager-" & HostEnvironment.Computer.Name, "Select * from  [" & .Gstr_TableTimeStamp & "tblFiles] where 1=2") = False Then GoTo Es
-                If mGlob.GetSQLRecordSet(ALObj_Connection, ARstSQLconSec, "NTFSSecurityManager-" & HostEnvironment.Computer.Name, "Select * from  [" & .Gstr_TableTimeStamp & "tblFileSecurity] where 1=2") = False Then GoTo Es
-                If mGlob.GetSQLRecordSet(ALObj_Connection, ARstStatusSQL, "NTFSSecurityManager-" & HostEnvironment.Computer.Name, "Select * from  [" & .Gstr_TableTimeStamp & "tblStatus] where 1=2") = False Then GoTo Es
-                If mGlob.GetSQLRecordSet(ALObj_Connection, ARstErrorSQL, "NTFSSecurityManager-" & HostEnvironment.Computer.Name, "Select * from  [" & .Gstr_TableTimeStamp & "tblError] where 1=2") = False Then GoTo Es
+                If mGlob.GetSQLRecordSet(ALObj_Connection, ARstSQLConnect, "NTFSSecurityManager-" & My.Computer.Name, "Select * from  [" & .Gstr_TableTimeStamp & "tblFiles] where 1=2") = False Then GoTo Es
+                If mGlob.GetSQLRecordSet(ALObj_Connection, ARstSQLconSec, "NTFSSecurityManager-" & My.Computer.Name, "Select * from  [" & .Gstr_TableTimeStamp & "tblFileSecurity] where 1=2") = False Then GoTo Es
+                If mGlob.GetSQLRecordSet(ALObj_Connection, ARstStatusSQL, "NTFSSecurityManager-" & My.Computer.Name, "Select * from  [" & .Gstr_TableTimeStamp & "tblStatus] where 1=2") = False Then GoTo Es
+                If mGlob.GetSQLRecordSet(ALObj_Connection, ARstErrorSQL, "NTFSSecurityManager-" & My.Computer.Name, "Select * from  [" & .Gstr_TableTimeStamp & "tblError] where 1=2") = False Then GoTo Es
 
                 ALObj_Object.IsMDB = False
                 ALObj_Object.rsSQLConnct = ARstSQLConnect

@@ -47,4 +47,16 @@ Public Structure CREDUI_INFO
     Public hbmBanner As IntPtr
 End Structure
 
+''' <summary>
+''' Win32 codes the credential prompt functions return, as the callers compare them.
+''' </summary>
+Public Enum CredUIReturnCodes
+    NO_ERROR = 0
+    ERROR_INSUFFICIENT_BUFFER = 122
+    ERROR_INVALID_FLAGS = 1004
+    ERROR_NOT_FOUND = 1168
+    ERROR_CANCELLED = 1223
+    ERROR_INVALID_ACCOUNT_NAME = 1315
+End Enum
+
 End Namespace

@@ -93,7 +93,7 @@ Module DatabaseModule
                 ' separator.
                 conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & .GStr_Path & "NTFSManagerInfo.src")
             Else
-                NTFSManagerCommon.OpenDBConnectionEx(conn, "NTFSSecurityManager-" & a.HostEnvironment.Computer.Name)
+                NTFSManagerCommon.OpenDBConnectionEx(conn, "NTFSSecurityManager-" & My.Computer.Name)
                 ' SQL Server keeps these tables under an "Info" prefix, for example InfotblFilter.
                 ' Access uses the bare names in NTFSManagerInfo.src.
                 strTablePrefix = "Info"
@@ -180,7 +180,7 @@ eeOpen:
 
                 conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & .GStr_Path & "NTFSManagerInfo.src")
             Else
-                NTFSManagerCommon.OpenDBConnectionEx(conn, "NTFSSecurityManager-" & a.HostEnvironment.Computer.Name)
+                NTFSManagerCommon.OpenDBConnectionEx(conn, "NTFSSecurityManager-" & My.Computer.Name)
                 strTablePrefix = "Info"
             End If
 

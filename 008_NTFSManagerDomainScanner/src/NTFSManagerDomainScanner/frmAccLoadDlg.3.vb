@@ -22,8 +22,6 @@ Partial Public Class frmAccLoadDlg
 
 #Region " Member Variables "
 
-    Public Property ServerName As String
-
 #End Region
 
 #Region " Public Methods "
@@ -319,7 +317,7 @@ Partial Public Class frmAccLoadDlg
 
     End Sub
 
-    Private Sub OnSearchButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Find.Click
+    Private Sub OnSearchButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles FindButton.Click
 
         If String.IsNullOrEmpty(SearchTextBox.Text.Trim()) = False Then
             FindTreeViewItem(SearchTextBox.Text, tvwUserListServers, False)
