@@ -28,6 +28,8 @@ Public Module mVariables
     ''' </summary>
     Public gvarAppEvaluationDomainList As Object
     Public giAppEvaluationDomainCount As Short
+    Public EvalComputers As New Dictionary(Of String, String)
+    Public giAppEvaluationComputerCount As Short
     ''' <summary>
     ''' A count of evaluation domains is capped at one.
     ''' </summary>

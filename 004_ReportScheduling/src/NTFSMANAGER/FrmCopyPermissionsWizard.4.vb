@@ -25,10 +25,10 @@ Partial Public Class FrmCopyPermissionsWizard
         Else
             _searchInfo.EnumObjectType = CStr(2)
         End If
-        App.AppServices.Forms.frmEnterpriseWithShares.gobjReportInfo = _searchInfo
-        dlgResult = App.AppServices.Forms.frmEnterpriseWithShares.ShowDialog()
+        My.Forms.ShareSelectionForm.gobjReportInfo = _searchInfo
+        dlgResult = My.Forms.ShareSelectionForm.ShowDialog()
         If dlgResult = DialogResult.Cancel Then
-            App.AppServices.Forms.frmEnterpriseWithShares = Nothing
+            My.Forms.ShareSelectionForm = Nothing
             Exit Sub
         End If
         ' Shares are gathered into SearchCollection only while it is empty. Later selections only
@@ -41,8 +41,8 @@ Partial Public Class FrmCopyPermissionsWizard
         End If
         ' Passing False for the cancelled flag means checked shares are also added to the source
         ' or target list.
-        CollectSelectedShares(App.AppServices.Forms.frmEnterpriseWithShares.tvwEnterprise, False, blnCollect)
-        App.AppServices.Forms.frmEnterpriseWithShares = Nothing
+        CollectSelectedShares(My.Forms.ShareSelectionForm.tvwEnterprise, False, blnCollect)
+        My.Forms.ShareSelectionForm = Nothing
         If Not IsInputFromProgram Then
             ' Keys 222 to 225 use the specific-user path, and all others the server path.
             If _permissionManagerInfo.ReportKey = "Report222" Or _permissionManagerInfo.ReportKey = "Report223" Or _permissionManagerInfo.ReportKey = "Report224" Or _permissionManagerInfo.ReportKey = "Report225" Then

@@ -246,9 +246,9 @@ Partial Public Class frmPowerSearchWizard
             If ADConnectionManager.BackEndDatabase = BackEndType.AccessDB Then
                 ' Tables are checked only for the Access and SQL backends. Any other backend skips
                 ' both checks.
-                DataAccess.GObj_DataHandler.CheckDb("Enumerator")
+                StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
             ElseIf ADConnectionManager.BackEndDatabase = BackEndType.SQLDB Then
-                DataAccess.GObj_DataHandler.CheckSQLDBTables("Enumerator")
+                StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
             ' Set before any banner code runs, because UpdateStepBannerForLegacySteps parses this
@@ -256,9 +256,9 @@ Partial Public Class frmPowerSearchWizard
             _builtinReportSelection.ReportKey = REPORT_ID
 
             If ADConnectionManager.BackEndDatabase = BackEndType.AccessDB Then
-                DataAccess.GObj_DataHandler.CheckDb("Power Search")
+                StartupHelpers.GObj_DataHandler.CheckDb("Power Search")
             ElseIf ADConnectionManager.BackEndDatabase = BackEndType.SQLDB Then
-                DataAccess.GObj_DataHandler.CheckSQLDBTables("Power Search")
+                StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Power Search")
             End If
 
             InitFolderListColumns(lvwFolders)
@@ -272,7 +272,7 @@ Partial Public Class frmPowerSearchWizard
 
             ' IIf is an ordinary function, so both DbName and SingleSQLDbName are evaluated
             ' whatever the backend. Only the chosen result is passed on.
-            GetFolderPermBuiltinReportLevelOptions(CStr(IIf(ADConnectionManager.BackEndDatabase = BackEndType.AccessDB, DataAccess.GObj_DataHandler.DbName("Power Search"), DataAccess.GObj_DataHandler.SingleSQLDbName("Power Search"))), DBName, bResult, DataAccess.GObj_DataHandler.GetTableResName("Power Search"), "")
+            GetFolderPermBuiltinReportLevelOptions(CStr(IIf(ADConnectionManager.BackEndDatabase = BackEndType.AccessDB, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))), DBName, bResult, StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"), "")
 
             ' Default name from the current date and time. Colons are replaced so a time rendered
             ' as 14:05:09 becomes 14.05.09.

@@ -405,9 +405,9 @@ Public Class frmAccountSelectionforReplace
             ' Only the values 0 and 1 trigger a table check for "Enumerator". Any other value
             ' skips the check, and loading continues.
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DataAccess.GObj_DataHandler.CheckDb("Enumerator")
+                StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                DataAccess.GObj_DataHandler.CheckSQLDBTables("Enumerator")
+                StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             LoadListViewUserDetails()
             AccountProfileManager.LoadSavedAccountProfiles(SavedProfilesComboBox)

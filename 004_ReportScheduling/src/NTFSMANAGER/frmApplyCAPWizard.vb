@@ -756,12 +756,12 @@ ErrHandler:
             _searchInfo.EnumObjectType = 2
         End If
 
-        App.AppServices.Forms.frmEnterpriseWithShares.gobjReportInfo = _searchInfo
-        objresult = App.AppServices.Forms.frmEnterpriseWithShares.ShowDialog
+        My.Forms.ShareSelectionForm.gobjReportInfo = _searchInfo
+        objresult = My.Forms.ShareSelectionForm.ShowDialog
 
         ' The form reference is cleared on both outcomes, so each browse works with a new form.
         If objresult = Windows.Forms.DialogResult.Cancel Then
-            App.AppServices.Forms.frmEnterpriseWithShares = Nothing
+            My.Forms.ShareSelectionForm = Nothing
             Exit Sub
         Else
 
@@ -775,8 +775,8 @@ ErrHandler:
             End If
 
             ' The selected shares must be read from the tree before the form reference is cleared.
-            CollectSelectedShares(App.AppServices.Forms.frmEnterpriseWithShares.tvwEnterprise, False, blnRemoveAllItems)
-            App.AppServices.Forms.frmEnterpriseWithShares = Nothing
+            CollectSelectedShares(My.Forms.ShareSelectionForm.tvwEnterprise, False, blnRemoveAllItems)
+            My.Forms.ShareSelectionForm = Nothing
 
             If Not IsInputFromProgram Then
                 If _permissionInfo.ReportKey = "Report222" Or _permissionInfo.ReportKey = "Report223" Or _permissionInfo.ReportKey = "Report224" Or _permissionInfo.ReportKey = "Report225" Then

@@ -147,9 +147,9 @@ Partial Public Class frmBRWizardForPermission
         _isBuildingReport = False
 
         If ADConnectionManager.BackEndDatabase = DatabaseType.Database Then
-            DataAccess.GObj_DataHandler.CheckDb("Reports")
+            StartupHelpers.GObj_DataHandler.CheckDb("Reports")
         ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.SQLServerDatabase Then
-            DataAccess.GObj_DataHandler.CheckSQLDBTables("Reports")
+            StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Reports")
         End If
 
         If IsInputFromActionPane = True Then
@@ -191,9 +191,9 @@ Partial Public Class frmBRWizardForPermission
         cmdCancel.Enabled = False
 
         If ADConnectionManager.BackEndDatabase = DatabaseType.Database Then
-            DataAccess.GObj_DataHandler.CheckDb("Enumerator")
+            StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
         ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.SQLServerDatabase Then
-            DataAccess.GObj_DataHandler.CheckSQLDBTables("Enumerator")
+            StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
         End If
         tvwUserListServers.HideSelection = False
         chkUser.CheckState = System.Windows.Forms.CheckState.Checked
@@ -278,7 +278,7 @@ Partial Public Class frmBRWizardForPermission
     Private Sub LoadReportTree(ByVal ReportCategory As String)
         Dim report As Short
         Dim objReports As New Reports
-        objReports.GObj_DataHandler = DataAccess.GObj_DataHandler
+        objReports.GObj_DataHandler = StartupHelpers.GObj_DataHandler
 
         Dim ArrstrReportKeys() As String
 
@@ -290,7 +290,7 @@ Partial Public Class frmBRWizardForPermission
         Dim nod As TreeNode = tvwBuiltinReport.Nodes.Add("", ReportCategory, ReportCategory, ReportCategory)
         ' The tab is set before GetReportTitles so that the titles are read with this category's
         ' tab value.
-        DataAccess.GObj_DataHandler.GStr_Tab = "Reports-" & ReportCategory
+        StartupHelpers.GObj_DataHandler.GStr_Tab = "Reports-" & ReportCategory
 
         ReportTitles = objReports.GetReportTitles
 

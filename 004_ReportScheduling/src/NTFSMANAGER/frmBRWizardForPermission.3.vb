@@ -43,7 +43,7 @@ Partial Public Class frmBRWizardForPermission
                 ' This prompt appears only for file reports when the user cleared the default hide
                 ' option.
                 If Me.cmdCancel.Text = "&Finish" Then
-                    If _reportObjectType = ReportScheduling.ReportConstants.ReportObjectType.ObjectTypeFiles Then
+                    If _reportObjectType = ReportScheduling.NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFiles Then
 
                         If _hideIdenticalPending = True Then
 
@@ -85,7 +85,7 @@ Partial Public Class frmBRWizardForPermission
                     ' account panel in step 2.
                     If lngObjectType > 220 Then
                         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                            ReportScheduling.AccountProfileManager.SaveAccountsListForScanProfile(lvwSelectedAccounts, "", _reportSelection.ReportKey, ReportScheduling.DataAccess.GObj_DataHandler.DbName("Reports"))
+                            ReportScheduling.AccountProfileManager.SaveAccountsListForScanProfile(lvwSelectedAccounts, "", _reportSelection.ReportKey, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Reports"))
                         ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
                             ReportScheduling.AccountProfileManager.SaveAccountsListForScanProfileSQL(lvwSelectedAccounts, "", _reportSelection.ReportKey, "NTFSSecurityManager-" & My.Computer.Name)
                         End If
@@ -94,14 +94,14 @@ Partial Public Class frmBRWizardForPermission
                     ' With a back end of 0, each save gets the Access store path. With 1, it gets
                     ' a name built from this computer's name.
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                        SaveSharedFolders(lvwFolders, _reportSelection.ReportKey, _sharedFolderCollection, ReportScheduling.DataAccess.GObj_DataHandler.DbName("Reports"))
+                        SaveSharedFolders(lvwFolders, _reportSelection.ReportKey, _sharedFolderCollection, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Reports"))
                     ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
                         SaveSharedFolders2(lvwFolders, _reportSelection.ReportKey, _sharedFolderCollection, "NTFSSecurityManager-" & My.Computer.Name)
                     End If
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                        ReportScheduling.AccountProfileManager.SaveFolderPermBuiltinReportLevelOptions(ReportScheduling.DataAccess.GObj_DataHandler.DbName("Reports"), _reportSelection.ReportKey, (chkHideIdenticalPermissions.CheckState = CheckState.Checked), ReportScheduling.DataAccess.GObj_DataHandler.GetTableResName("Reports"), (chkIncludeMembership.CheckState = CheckState.Checked), (chkIncludeSID.CheckState = CheckState.Checked))
+                        ReportScheduling.AccountProfileManager.SaveFolderPermBuiltinReportLevelOptions(ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Reports"), _reportSelection.ReportKey, (chkHideIdenticalPermissions.CheckState = CheckState.Checked), ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Reports"), (chkIncludeMembership.CheckState = CheckState.Checked), (chkIncludeSID.CheckState = CheckState.Checked))
                     ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                        ReportScheduling.AccountProfileManager.SaveFolderPermBuiltinReportLevelOptionsSQL("NTFSSecurityManager-" & My.Computer.Name, _reportSelection.ReportKey, (chkHideIdenticalPermissions.CheckState = CheckState.Checked), ReportScheduling.DataAccess.GObj_DataHandler.GetTableResName("Reports"), (chkIncludeMembership.CheckState = CheckState.Checked), (chkIncludeSID.CheckState = CheckState.Checked))
+                        ReportScheduling.AccountProfileManager.SaveFolderPermBuiltinReportLevelOptionsSQL("NTFSSecurityManager-" & My.Computer.Name, _reportSelection.ReportKey, (chkHideIdenticalPermissions.CheckState = CheckState.Checked), ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Reports"), (chkIncludeMembership.CheckState = CheckState.Checked), (chkIncludeSID.CheckState = CheckState.Checked))
                     End If
 
                     CollectSelectedFolders(_reportSelection.ReportKey, lvwFolders)
@@ -144,9 +144,9 @@ Partial Public Class frmBRWizardForPermission
                         ' The hide option starts checked, so the memory warning is only asked for
                         ' once the user unchecks it.
                         _hideIdenticalPending = True
-                        If _reportObjectType = ReportScheduling.ReportConstants.ReportObjectType.ObjectTypeFolders Then
+                        If _reportObjectType = ReportScheduling.NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFolders Then
                             chkHideIdenticalPermissions.Text = "&Do not display folders that have the same permissions as the parent folder"
-                        ElseIf _reportObjectType = ReportScheduling.ReportConstants.ReportObjectType.ObjectTypeFiles Then
+                        ElseIf _reportObjectType = ReportScheduling.NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFiles Then
                             chkHideIdenticalPermissions.Text = "&Do not display files that have the same permissions as the parent folder"
                         End If
 
@@ -167,7 +167,7 @@ Partial Public Class frmBRWizardForPermission
                         Me.chkLocalGroup.CheckState = CheckState.Checked
                         Me.chkGlobalGroup.CheckState = CheckState.Checked
 
-                        strDtstorePath = ReportScheduling.DataAccess.GObj_DataHandler.DbName("Enumerator")
+                        strDtstorePath = ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Enumerator")
 
                         ' The extra attributes let Dir also match a read-only, hidden or system
                         ' file. An empty result means the enumerator store is missing and must be
@@ -175,9 +175,9 @@ Partial Public Class frmBRWizardForPermission
                         If Len(Dir(strDtstorePath, FileAttribute.ReadOnly + FileAttribute.Hidden + FileAttribute.System)) = 0 Then
 
                             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                                ReportScheduling.DataAccess.GObj_DataHandler.CheckDb("Enumerator")
+                                ReportScheduling.StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
                             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                                ReportScheduling.DataAccess.GObj_DataHandler.CheckSQLDBTables("Enumerator")
+                                ReportScheduling.StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                             End If
 
                         End If

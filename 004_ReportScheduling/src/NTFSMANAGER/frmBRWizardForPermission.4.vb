@@ -64,11 +64,11 @@ Partial Public Class frmBRWizardForPermission
                         If Not tvwSelected.Nodes("dc").FirstNode Is Nothing Then
                             domainName = tvwSelected.Nodes("dc").FirstNode.Text
                             If InStr(domainName, "\") <> 0 Then domainName = Mid(domainName, InStr(domainName, "\") + 1)
-                            AccountProfileManager.SaveAccountsList(lvwSelectedAccounts, String.Empty, _reportSelection.ReportKey, domainName, DataAccess.GObj_DataHandler.DbName("Reports"), "")
+                            AccountProfileManager.SaveAccountsList(lvwSelectedAccounts, String.Empty, _reportSelection.ReportKey, domainName, StartupHelpers.GObj_DataHandler.DbName("Reports"), "")
                         End If
                     End If
-                    SaveSharedFolders(lvwFolders, _reportSelection.ReportKey, _sharedFolderCollection, DataAccess.GObj_DataHandler.DbName("Reports"))
-                    AccountProfileManager.SaveFolderPermBuiltinReportLevelOptions(DataAccess.GObj_DataHandler.DbName("Reports"), _reportSelection.ReportKey, chkHideIdenticalPermissions.CheckState = CheckState.Checked, "", chkIncludeMembership.CheckState = CheckState.Checked, chkIncludeSID.CheckState = CheckState.Checked)
+                    SaveSharedFolders(lvwFolders, _reportSelection.ReportKey, _sharedFolderCollection, StartupHelpers.GObj_DataHandler.DbName("Reports"))
+                    AccountProfileManager.SaveFolderPermBuiltinReportLevelOptions(StartupHelpers.GObj_DataHandler.DbName("Reports"), _reportSelection.ReportKey, chkHideIdenticalPermissions.CheckState = CheckState.Checked, "", chkIncludeMembership.CheckState = CheckState.Checked, chkIncludeSID.CheckState = CheckState.Checked)
                     ' The form closes only if at least one folder is checked. Otherwise a message
                     ' is shown and the wizard stays open with the buttons enabled again.
                     CollectSelectedFolders(_reportSelection.ReportKey, lvwFolders)
@@ -121,10 +121,10 @@ Partial Public Class frmBRWizardForPermission
                         chkUser.CheckState = CheckState.Checked
                         chkLocalGroup.CheckState = CheckState.Checked
                         chkGlobalGroup.CheckState = CheckState.Checked
-                        enumeratorDb = DataAccess.GObj_DataHandler.DbName("Enumerator")
+                        enumeratorDb = StartupHelpers.GObj_DataHandler.DbName("Enumerator")
                         ' Dir returns an empty string when the enumerator database file is not
                         ' found, even if it is hidden or system. CheckDb is called then.
-                        If Len(Dir(enumeratorDb, FileAttribute.ReadOnly Or FileAttribute.Hidden Or FileAttribute.System)) = 0 Then DataAccess.GObj_DataHandler.CheckDb("Enumerator")
+                        If Len(Dir(enumeratorDb, FileAttribute.ReadOnly Or FileAttribute.Hidden Or FileAttribute.System)) = 0 Then StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
                     End If
                 End If
                 If reportNumber > 200 And reportNumber < 300 Then
@@ -172,10 +172,10 @@ Partial Public Class frmBRWizardForPermission
                         ' Enumeration runs only when some selected server has no status row for
                         ' this tab. Backend 0 checks the file path from DbName, and other backends
                         ' check the name from SingleSQLDbName.
-                        If NeedsEnumeration(tvwSelected.Nodes("dc"), "Reports-Enumeration-UserGroups", CStr(IIf(ADConnectionManager.BackEndDatabase = 0, DataAccess.GObj_DataHandler.DbName("Enumerator"), DataAccess.GObj_DataHandler.SingleSQLDbName("Enumerator")))) Then
+                        If NeedsEnumeration(tvwSelected.Nodes("dc"), "Reports-Enumeration-UserGroups", CStr(IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))) Then
                             If Not tvwSelected.Nodes("dc").FirstNode Is Nothing Then EnumerateUserGroups()
                         End If
-                        BuildAccountFilter(lvwAccountsList, domainName, DataAccess.GObj_DataHandler.DbName("Enumerator"))
+                        BuildAccountFilter(lvwAccountsList, domainName, StartupHelpers.GObj_DataHandler.DbName("Enumerator"))
                         Cursor.Current = Cursors.Default
                         If lvwSelectedAccounts.Items.Count > 0 Then
                             cmdCancel.Enabled = True
@@ -184,8 +184,8 @@ Partial Public Class frmBRWizardForPermission
                         End If
                     Else
                         Cursor.Current = Cursors.WaitCursor
-                        If NeedsEnumeration(tvwSelected.Nodes("shares"), "Reports-Enumeration-Shares", CStr(IIf(ADConnectionManager.BackEndDatabase = 0, DataAccess.GObj_DataHandler.DbName("Enumerator"), DataAccess.GObj_DataHandler.SingleSQLDbName("Enumerator")))) Then EnumerateShares()
-                        PopulateFoldersFromDatabase(lvwFolders, DataAccess.GObj_DataHandler.DbName("Enumerator"), _sharedFolderCollection)
+                        If NeedsEnumeration(tvwSelected.Nodes("shares"), "Reports-Enumeration-Shares", CStr(IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))) Then EnumerateShares()
+                        PopulateFoldersFromDatabase(lvwFolders, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _sharedFolderCollection)
                         UpdateFolderButtons()
                         cmdCancel.Enabled = AccountProfileManager.IsAnySharedFolderSelectedInListview(lvwFolders)
                         Cursor.Current = Cursors.Default
@@ -223,8 +223,8 @@ Partial Public Class frmBRWizardForPermission
                 If reportNumber > 200 And reportNumber < 300 Then
                     If reportNumber > 220 Then
                         Cursor.Current = Cursors.WaitCursor
-                        If NeedsEnumeration(tvwSelected.Nodes("shares"), "Reports-Enumeration-Shares", CStr(IIf(ADConnectionManager.BackEndDatabase = 0, DataAccess.GObj_DataHandler.DbName("Enumerator"), DataAccess.GObj_DataHandler.SingleSQLDbName("Enumerator")))) Then EnumerateShares()
-                        PopulateFoldersFromDatabase(lvwFolders, DataAccess.GObj_DataHandler.DbName("Enumerator"), _sharedFolderCollection)
+                        If NeedsEnumeration(tvwSelected.Nodes("shares"), "Reports-Enumeration-Shares", CStr(IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))) Then EnumerateShares()
+                        PopulateFoldersFromDatabase(lvwFolders, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _sharedFolderCollection)
                         UpdateFolderButtons()
                         cmdCancel.Enabled = AccountProfileManager.IsAnySharedFolderSelectedInListview(lvwFolders)
                         Cursor.Current = Cursors.Default
@@ -379,10 +379,10 @@ L1:
         Dim servers() As String = Nothing
         ' The shared data handler is pointed at the user-group tab before the enumerator is given
         ' that handler.
-        DataAccess.GObj_DataHandler.GStr_Resource = "Reports"
-        DataAccess.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
+        StartupHelpers.GObj_DataHandler.GStr_Resource = "Reports"
+        StartupHelpers.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
         userEnumerator = New Enumerator()
-        userEnumerator.GObj_DataHandler = DataAccess.GObj_DataHandler
+        userEnumerator.GObj_DataHandler = StartupHelpers.GObj_DataHandler
         parentNode = tvwSelected.Nodes("dc")
         If Not parentNode Is Nothing Then
             ' The array is sized only when servers exist. With none the loop does not run, so
@@ -398,9 +398,9 @@ L1:
                 index = index + 1
             Loop
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DataAccess.GObj_DataHandler.CheckDb("Enumerator")
+                StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                DataAccess.GObj_DataHandler.CheckSQLDBTables("Enumerator")
+                StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
         End If
         userEnumerator = Nothing
@@ -432,10 +432,10 @@ L1:
         Dim credentials As List(Of DomainUserNameandPasswordInfo)
         Dim servers() As String = Nothing
         credentials = New List(Of DomainUserNameandPasswordInfo)()
-        DataAccess.GObj_DataHandler.GStr_Resource = "Reports"
-        DataAccess.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
+        StartupHelpers.GObj_DataHandler.GStr_Resource = "Reports"
+        StartupHelpers.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
         shareEnumerator = New Enumerator()
-        shareEnumerator.GObj_DataHandler = DataAccess.GObj_DataHandler
+        shareEnumerator.GObj_DataHandler = StartupHelpers.GObj_DataHandler
         ' A Nothing list collects no shares.
         If Not computers Is Nothing Then
             Dim index As Integer
@@ -462,9 +462,9 @@ L1:
             ' The enumerator store is checked for the current backend before shares are collected
             ' into it.
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DataAccess.GObj_DataHandler.CheckDb("Enumerator")
+                StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                DataAccess.GObj_DataHandler.CheckSQLDBTables("Enumerator")
+                StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             shareEnumerator.CollectFolderWithDictionary(credentials, False)
         End If

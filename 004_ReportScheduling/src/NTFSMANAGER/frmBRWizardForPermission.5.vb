@@ -543,11 +543,11 @@ Partial Public Class frmBRWizardForPermission
          End If
          objShrFldrInfo.SharedFoldersListCollection = _sharedFolderCollection
          objShrFldrInfo.SourceSharedFoldersListview = Me.lvwFolders
-         frmFolderOptions.gSharedFolderInfo = objShrFldrInfo
-         frmFolderOptions.ShowDialog()
+         FolderOptionsForm.gSharedFolderInfo = objShrFldrInfo
+         FolderOptionsForm.ShowDialog()
 
          ' Clearing the default instance makes the next access create a fresh dialog.
-         frmFolderOptions = Nothing
+         FolderOptionsForm = Nothing
 
          objShrFldrInfo = Nothing
 

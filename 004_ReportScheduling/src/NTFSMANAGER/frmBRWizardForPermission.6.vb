@@ -370,13 +370,13 @@ L1:
         Else
             _searchInfo.EnumObjectType = 2
         End If
-        frmEnterpriseWithShares.gobjReportInfo = _searchInfo
+        ShareSelectionForm.gobjReportInfo = _searchInfo
         Dim objresults As DialogResult = Windows.Forms.DialogResult.None
-        objresults = frmEnterpriseWithShares.ShowDialog()
+        objresults = ShareSelectionForm.ShowDialog()
         If objresults = Windows.Forms.DialogResult.OK Then
-            CollectSelectedShares(frmEnterpriseWithShares.tvwEnterprise, False, True)
+            CollectSelectedShares(ShareSelectionForm.tvwEnterprise, False, True)
         End If
-        frmEnterpriseWithShares = Nothing
+        ShareSelectionForm = Nothing
 
         If Not Me.IsInputFromProgram Then
 

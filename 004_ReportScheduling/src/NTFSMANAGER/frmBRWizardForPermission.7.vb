@@ -121,7 +121,7 @@ Partial Public Class frmBRWizardForPermission
             If ServerComboBox.Items.Count > 0 Then
                 If ServerComboBox.SelectedIndex >= 0 Then
                     strProfileName = GetItemString(ServerComboBox, ServerComboBox.SelectedIndex)
-                    InvokeScanProfileDialog(ServerComboBox, strProfileName, ReportConstants.DispositionMode.spDispositionCreateNew, strMessage, 1)
+                    InvokeScanProfileDialog(ServerComboBox, strProfileName, NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionCreateNew, strMessage, 1)
                 End If
             End If
         Catch ex As Exception
@@ -140,7 +140,7 @@ Partial Public Class frmBRWizardForPermission
                     ' so editing opens only for entries that carry a data value.
                     If GetItemData(ServerComboBox, ServerComboBox.SelectedIndex) <> -1 Then
                         strProfileName = GetItemString(ServerComboBox, ServerComboBox.SelectedIndex)
-                        InvokeScanProfileDialog(ServerComboBox, strProfileName, ReportConstants.DispositionMode.spDispositionEditExisting, strMessage, 1)
+                        InvokeScanProfileDialog(ServerComboBox, strProfileName, NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionEditExisting, strMessage, 1)
                     End If
                 End If
             End If

@@ -200,14 +200,14 @@ Public Class frmCAPHistory
                 tbl = New DataTable()
                 SavePermissionDataInTableForReportViwer(dgvReportViewer, tbl)
                 ShowReportViewerForPermissionChangeReports(Me, tbl, DateTime.Parse(strFromDate), DateTime.Parse(strToDate), cmbSelect.Text, _
-                        ReportConstants.ReportViewAction.ShowExportDialog, m_ReportHeaderName, "Nothing", "Nothing", ReportDate)
+                        NTFSManagerCommon.ReportViewerShowTypeEnum.ShowExportDialog, m_ReportHeaderName, "Nothing", "Nothing", ReportDate)
             Case "preview"
                 ShowEvalMessageForPrint()
                 tbl = New DataTable()
                 SavePermissionDataInTableForReportViwer(dgvReportViewer, tbl)
                 ReportHeaderName = "Change History"
                 ShowReportViewerForPermissionChangeReports(Me, tbl, DateTime.Parse(strFromDate), DateTime.Parse(strToDate), cmbSelect.Text, _
-                        ReportConstants.ReportViewAction.ShowReportViewWindow, m_ReportHeaderName, "Nothing", "Nothing", ReportDate)
+                        NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow, m_ReportHeaderName, "Nothing", "Nothing", ReportDate)
 
             Case "print"
 

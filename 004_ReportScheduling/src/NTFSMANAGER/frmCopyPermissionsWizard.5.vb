@@ -180,12 +180,12 @@ Partial Public Class FrmCopyPermissionsWizard
         End If
 
 
-        AppServices.Forms.frmEnterpriseWithShares.gobjReportInfo = _searchInfo
-        dlgResult = AppServices.Forms.frmEnterpriseWithShares.ShowDialog()
+        AppServices.Forms.ShareSelectionForm.gobjReportInfo = _searchInfo
+        dlgResult = AppServices.Forms.ShareSelectionForm.ShowDialog()
         ' On cancel the dialog reference is cleared and nothing is collected, leaving the current
         ' lists untouched.
         If dlgResult = DialogResult.Cancel Then
-            AppServices.Forms.frmEnterpriseWithShares = Nothing
+            AppServices.Forms.ShareSelectionForm = Nothing
             Exit Sub
         End If
 
@@ -197,8 +197,8 @@ Partial Public Class FrmCopyPermissionsWizard
             blnAllSharesSelected = False
         End If
 
-        CollectSelectedShares(AppServices.Forms.frmEnterpriseWithShares.tvwEnterprise, False, blnAllSharesSelected)
-        AppServices.Forms.frmEnterpriseWithShares = Nothing
+        CollectSelectedShares(AppServices.Forms.ShareSelectionForm.tvwEnterprise, False, blnAllSharesSelected)
+        AppServices.Forms.ShareSelectionForm = Nothing
 
         ' Input given from the program skips the per-user or per-server share processing; only the
         ' remove button is refreshed.

@@ -381,7 +381,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
                 ' This runs once the connection has opened, even if the recordset did not. It runs
                 ' after the connection is closed, so this call does not share that connection.
-                SavePermissionReportHostInputOption(strReportName, ReportConstants.HostInputOption2.HostInputOptionFromNetwork, _
+                SavePermissionReportHostInputOption(strReportName, NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork, _
                Nothing, Nothing, 0, True, strDBName)
 
             End If

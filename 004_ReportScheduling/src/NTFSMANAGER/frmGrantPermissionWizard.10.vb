@@ -30,18 +30,18 @@ Partial Public Class frmGrantPermissionWizard
 
                 ' The old rows for this task are deleted before the connection is opened. If the
                 ' open or the insert fails later, the task is left with no rows at all.
-                AccountProfileManager.Zap("tblGrantSelectedAceTypes", DataAccess.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+                AccountProfileManager.Zap("tblGrantSelectedAceTypes", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
 
                 cn = CreateObject("ADODB.Connection")
-                RetVal = AccountProfileManager.OpenConnection(cn, DataAccess.GObj_DataHandler.DbName("Permission Manager"))
+                RetVal = AccountProfileManager.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
 
             Else
                 ' On SQL Server the table name carries the "PermissionManager" prefix and the
                 ' database comes from SingleSQLDbName. The Access path uses the bare table name in
                 ' the database from DbName.
-                AccountProfileManager.ZapSQLTable("[PermissionManagertblGrantSelectedAceTypes]", DataAccess.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+                AccountProfileManager.ZapSQLTable("[PermissionManagertblGrantSelectedAceTypes]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
 
-                RetVal = AccountProfileManager.OpenDBConnectionEx(cn, DataAccess.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                RetVal = AccountProfileManager.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
 
             If RetVal Then
@@ -113,15 +113,15 @@ Partial Public Class frmGrantPermissionWizard
 
                 ' The delete runs even when BasicPermissions is empty, so clearing every basic
                 ' selection also clears the stored rows for the task.
-                AccountProfileManager.Zap("tblSelectedBasicPermissions", DataAccess.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+                AccountProfileManager.Zap("tblSelectedBasicPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
 
                 cn = CreateObject("ADODB.Connection")
-                RetVal = AccountProfileManager.OpenConnection(cn, DataAccess.GObj_DataHandler.DbName("Power Search"))
+                RetVal = AccountProfileManager.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
 
             Else
-                AccountProfileManager.ZapSQLTable("[PowerSearchtblSelectedBasicPermissions]", DataAccess.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+                AccountProfileManager.ZapSQLTable("[PowerSearchtblSelectedBasicPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
 
-                RetVal = AccountProfileManager.OpenDBConnectionEx(cn, DataAccess.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                RetVal = AccountProfileManager.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
             If RetVal Then
@@ -187,14 +187,14 @@ Partial Public Class frmGrantPermissionWizard
         Try
 
             If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
-                AccountProfileManager.Zap("tblSelectedAdvancedPermissions", DataAccess.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+                AccountProfileManager.Zap("tblSelectedAdvancedPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
 
                 cn = CreateObject("ADODB.Connection")
-                RetVal = AccountProfileManager.OpenConnection(cn, DataAccess.GObj_DataHandler.DbName("Power Search"))
+                RetVal = AccountProfileManager.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
-                AccountProfileManager.ZapSQLTable("[PowerSearchtblSelectedAdvancedPermissions]", DataAccess.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+                AccountProfileManager.ZapSQLTable("[PowerSearchtblSelectedAdvancedPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
 
-                RetVal = AccountProfileManager.OpenDBConnectionEx(cn, DataAccess.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                RetVal = AccountProfileManager.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
             If RetVal Then
@@ -256,14 +256,14 @@ Partial Public Class frmGrantPermissionWizard
         Try
 
             If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
-                AccountProfileManager.Zap("tblSelectedCommonPermissions", DataAccess.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+                AccountProfileManager.Zap("tblSelectedCommonPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
 
                 cn = CreateObject("ADODB.Connection")
-                RetVal = AccountProfileManager.OpenConnection(cn, DataAccess.GObj_DataHandler.DbName("Power Search"))
+                RetVal = AccountProfileManager.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
-                AccountProfileManager.ZapSQLTable("[PowerSearchtblSelectedCommonPermissions]", DataAccess.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+                AccountProfileManager.ZapSQLTable("[PowerSearchtblSelectedCommonPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
 
-                RetVal = AccountProfileManager.OpenDBConnectionEx(cn, DataAccess.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                RetVal = AccountProfileManager.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
             If RetVal Then
@@ -326,15 +326,15 @@ Partial Public Class frmGrantPermissionWizard
         Try
 
             If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
-                AccountProfileManager.Zap("tblGrantSearchReports", DataAccess.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+                AccountProfileManager.Zap("tblGrantSearchReports", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
 
                 cn = CreateObject("ADODB.Connection")
-                RetVal = AccountProfileManager.OpenConnection(cn, DataAccess.GObj_DataHandler.DbName("Permission Manager"))
+                RetVal = AccountProfileManager.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
 
             Else
-                AccountProfileManager.ZapSQLTable("[PermissionManagertblGrantSearchReports]", DataAccess.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+                AccountProfileManager.ZapSQLTable("[PermissionManagertblGrantSearchReports]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
 
-                RetVal = AccountProfileManager.OpenDBConnectionEx(cn, DataAccess.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                RetVal = AccountProfileManager.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
 
 

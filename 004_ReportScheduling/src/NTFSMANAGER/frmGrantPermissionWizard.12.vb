@@ -212,10 +212,10 @@ Partial Public Class frmGrantPermissionWizard
                 End If
 
                 ''Get this profile hosts = input option as NetOption
-                Dim strNetOption As ReportConstants.HostInputOption2 = ReportConstants.HostInputOption2.HostInputOptionFromNetwork
+                Dim strNetOption As NTFSManagerCommon.ReportHostInputOptionEnum = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork
                 ''Get all host input proifle name
                 Dim strAccountNamesProfile As String = Nothing
-                Dim intConnectionOption As ReportConstants.ComputerListType = vbNullString
+                Dim intConnectionOption As NTFSManagerCommon.ScanProfileTypeEnum = vbNullString
 
                 ''Save it to DB
                 SavePermissionReportHostInputOption(strReportName$, strNetOption, strAccountNamesProfile, intConnectionOption, 0, True, strReportID)

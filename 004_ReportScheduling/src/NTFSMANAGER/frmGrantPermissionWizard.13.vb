@@ -189,8 +189,8 @@ Partial Public Class frmGrantPermissionWizard
                                               lvwSelectedAccounts, _
                                               strValue, _
                                               IIf(ADConnectionManager.BackEndDatabase = 0, _
-                                                 ReportScheduling.DataAccess.GObj_DataHandler.DbName("Enumerator"), _
-                                                 ReportScheduling.DataAccess.GObj_DataHandler.SingleSQLDbName("Enumerator")), _
+                                                 ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _
+                                                 ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), _
                                               IsUser, _
                                               IsLocalGroup, _
                                               isGlobalGroup)
@@ -216,10 +216,10 @@ Partial Public Class frmGrantPermissionWizard
                         CollectServersMissingStatus(lstComputers, _
                                           "Reports-Enumeration-UserGroups", _
                                           IIf(ADConnectionManager.BackEndDatabase = 0, _
-                                             ReportScheduling.DataAccess.GObj_DataHandler.DbName("Enumerator"), _
-                                             ReportScheduling.DataAccess.GObj_DataHandler.SingleSQLDbName("Enumerator")), _
+                                             ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _
+                                             ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), _
                                           lstPrinciples, _
-                                          ReportScheduling.DataAccess.GObj_DataHandler.GetTableResName("Enumerator"))
+                                          ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Enumerator"))
 
                         ' PrepareEnumerationTables runs only when CollectServersMissingStatus put
                         ' at least one name in lstPrinciples.
@@ -238,8 +238,8 @@ Partial Public Class frmGrantPermissionWizard
                                           lvwSelectedAccounts, _
                                           strValue, _
                                           IIf(ADConnectionManager.BackEndDatabase = 0, _
-                                             ReportScheduling.DataAccess.GObj_DataHandler.DbName("Enumerator"), _
-                                             ReportScheduling.DataAccess.GObj_DataHandler.SingleSQLDbName("Enumerator")), _
+                                             ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _
+                                             ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), _
                                           IsUser, _
                                           IsLocalGroup, _
                                           isGlobalGroup)
@@ -250,8 +250,8 @@ Partial Public Class frmGrantPermissionWizard
                     BuildAccountTypeFilter(lvwSelectedAccounts, _
                                           lstComputers, _
                                           IIf(ADConnectionManager.BackEndDatabase = 0, _
-                                             ReportScheduling.DataAccess.GObj_DataHandler.DbName("Enumerator"), _
-                                             ReportScheduling.DataAccess.GObj_DataHandler.SingleSQLDbName("Enumerator")), _
+                                             ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _
+                                             ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), _
                                           IsUser, _
                                           IsLocalGroup, _
                                           isGlobalGroup)
@@ -282,11 +282,11 @@ Partial Public Class frmGrantPermissionWizard
         Dim strDomainName As String
         Try
 
-            ReportScheduling.DataAccess.GObj_DataHandler.GStr_Resource = "Power Search"
-            ReportScheduling.DataAccess.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
+            ReportScheduling.StartupHelpers.GObj_DataHandler.GStr_Resource = "Power Search"
+            ReportScheduling.StartupHelpers.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
             ObjEnumerator = New NTFSManagerAnalyser.Enumerator( _
             )
-            ObjEnumerator.GObj_DataHandler = ReportScheduling.DataAccess.GObj_DataHandler
+            ObjEnumerator.GObj_DataHandler = ReportScheduling.StartupHelpers.GObj_DataHandler
             CountOfDomainPerRoot = 0
 
             ReDim strVals(CountOfDomainPerRoot + 1)
@@ -300,9 +300,9 @@ Partial Public Class frmGrantPermissionWizard
 
             'Check whether the table is already present or not
             If ADConnectionManager.BackEndDatabase = 0 Then
-                ReportScheduling.DataAccess.GObj_DataHandler.CheckDb("Enumerator")
+                ReportScheduling.StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                ReportScheduling.DataAccess.GObj_DataHandler.CheckSQLDBTables("Enumerator")
+                ReportScheduling.StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
         Catch ex As Exception

@@ -197,7 +197,7 @@ Partial Public Class frmGrantPermissionWizard
 
             If ADConnectionManager.BackEndDatabase = BEDatabase.AccessDatabase Then
                 mobjConnection = CreateObject("ADODB.Connection")
-                mconflag = ReportScheduling.AccountProfileManager.OpenConnection(mobjConnection, ReportScheduling.DataAccess.GObj_DataHandler.DbName("Permission Manager"))
+                mconflag = ReportScheduling.AccountProfileManager.OpenConnection(mobjConnection, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
 
                 If mconflag Then
 
@@ -228,8 +228,8 @@ Partial Public Class frmGrantPermissionWizard
                     ReportScheduling.AccountProfileManager.CloseDBConnectionEx(mobjConnection)
                 End If
             Else
-                mconflag = ReportScheduling.AccountProfileManager.OpenDBConnectionEx(mobjConnection, ReportScheduling.DataAccess.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
-                strTableResName = ReportScheduling.DataAccess.GObj_DataHandler.GetTableResName("Permission Manager")
+                mconflag = ReportScheduling.AccountProfileManager.OpenDBConnectionEx(mobjConnection, ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                strTableResName = ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
                 If mconflag Then
                     mobjRs = CreateObject("ADODB.Recordset")
                     ' The table name is the resource prefix plus tblGrantSearchReports. Only the
@@ -285,20 +285,20 @@ Partial Public Class frmGrantPermissionWizard
 
             ' These values are set on the shared data handler before enumeration, and they stay
             ' set for any later user of that handler.
-            ReportScheduling.DataAccess.GObj_DataHandler.GStr_Resource = "Reports"
-            ReportScheduling.DataAccess.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
+            ReportScheduling.StartupHelpers.GObj_DataHandler.GStr_Resource = "Reports"
+            ReportScheduling.StartupHelpers.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
 
             'Create an instance of the enumerator class and call the method which will collect the user/group
             Dim ObjEnumeration As New NTFSManagerAnalyser.Enumerator
-            ObjEnumeration.GObj_DataHandler = ReportScheduling.DataAccess.GObj_DataHandler
-            ObjEnumeration.ConnectionMGRObject = ReportScheduling.ReportConstants.gobjConnectionMGR
+            ObjEnumeration.GObj_DataHandler = ReportScheduling.StartupHelpers.GObj_DataHandler
+            ObjEnumeration.ConnectionMGRObject = ReportScheduling.NTFSManagerCommon.gobjConnectionMGR
             ObjEnumeration.PermissionsReportFolderNameWindowHandle = Handle.ToInt32
             If ADConnectionManager.BackEndDatabase = BEDatabase.AccessDatabase Then
                 ' The enumerator tables are checked for the current backend before any accounts
                 ' are collected.
-                ReportScheduling.DataAccess.GObj_DataHandler.CheckDb("Enumerator")
+                ReportScheduling.StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
             ElseIf ADConnectionManager.BackEndDatabase = BEDatabase.SQLServer Then
-                ReportScheduling.DataAccess.GObj_DataHandler.CheckSQLDBTables("Enumerator")
+                ReportScheduling.StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
 
@@ -411,12 +411,12 @@ Partial Public Class frmGrantPermissionWizard
                     For Each mintKey In SelectedDC.Keys
                         ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both
                         ' called on every pass, whichever backend is in use.
-                        AddDCAllAccountsListToListView(mintKey, IIf(ADConnectionManager.BackEndDatabase = BEDatabase.AccessDatabase, ReportScheduling.DataAccess.GObj_DataHandler.DbName("Enumerator"), ReportScheduling.DataAccess.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        AddDCAllAccountsListToListView(mintKey, IIf(ADConnectionManager.BackEndDatabase = BEDatabase.AccessDatabase, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Enumerator"), ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))
 
                     Next
 
                     For Each mstrServer In SelectedWk.Keys
-                        AddAllWksAccountsListToListView(mstrServer, IIf(ADConnectionManager.BackEndDatabase = BEDatabase.AccessDatabase, ReportScheduling.DataAccess.GObj_DataHandler.DbName("Enumerator"), ReportScheduling.DataAccess.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        AddAllWksAccountsListToListView(mstrServer, IIf(ADConnectionManager.BackEndDatabase = BEDatabase.AccessDatabase, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Enumerator"), ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
 
 

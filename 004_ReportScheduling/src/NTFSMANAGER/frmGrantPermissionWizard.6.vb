@@ -111,11 +111,11 @@ Partial Public Class frmGrantPermissionWizard
         Else
             CurrentSearch.EnumObjectType = 2
         End If
-        frmEnterpriseWithShares.gobjReportInfo = CurrentSearch
-        intRet = frmEnterpriseWithShares.ShowDialog
+        ShareSelectionForm.gobjReportInfo = CurrentSearch
+        intRet = ShareSelectionForm.ShowDialog
         ' On Cancel, the current share selection and button states are left untouched.
         If intRet = Windows.Forms.DialogResult.Cancel Then
-            frmEnterpriseWithShares = Nothing
+            ShareSelectionForm = Nothing
             Exit Sub
         End If
 
@@ -126,8 +126,8 @@ Partial Public Class frmGrantPermissionWizard
         Else
             AllSuccess = False
         End If
-        Call CollectSelectedShares(frmEnterpriseWithShares.tvwEnterprise, False, AllSuccess)
-        frmEnterpriseWithShares = Nothing
+        Call CollectSelectedShares(ShareSelectionForm.tvwEnterprise, False, AllSuccess)
+        ShareSelectionForm = Nothing
 
         If Not Me.IsInputFromProgram Then
             ' Reports 222 to 225 read hosts through the search or temporary report, and all others

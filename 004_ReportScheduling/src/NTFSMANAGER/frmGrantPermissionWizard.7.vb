@@ -378,7 +378,7 @@ L1:
                                     Dim strDomainName As String = String.Empty
                                     SelectedUserEnumMode.TryGetValue(intProfileType, strDomainName)
 
-                                    Dim strPfType As ReportConstants.ComputerListType
+                                    Dim strPfType As NTFSManagerCommon.ScanProfileTypeEnum
 
                                     ' Exit Sub here skips every later save, including folders,
                                     ' rules and servers. Profile types handled earlier in the loop

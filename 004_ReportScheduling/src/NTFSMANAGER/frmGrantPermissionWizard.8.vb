@@ -388,13 +388,13 @@ ErrHandler:
         Try
             If ADConnectionManager.BackEndDatabase = 0 Then
                 objADOConnection = CreateObject("ADODB.Connection")
-                blnOK = AccountProfileManager.OpenConnection(objADOConnection, DataAccess.GObj_DataHandler.DbName("Permission Manager"))
+                blnOK = AccountProfileManager.OpenConnection(objADOConnection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
                 ' The Access table name has no prefix. The SQL Server name below is prefixed with
                 ' the resource name from GetTableResName.
                 strSQL = "Update [tblGrantHostsListForObjectEnum] Set [TaskName]=" + AccountProfileManager.Quotes(strTaskName) + "where [TaskName]=" + AccountProfileManager.Quotes(Me._currentDomain)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                blnOK = AccountProfileManager.OpenDBConnectionEx(objADOConnection, DataAccess.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
-                strTableName = DataAccess.GObj_DataHandler.GetTableResName("Permission Manager")
+                blnOK = AccountProfileManager.OpenDBConnectionEx(objADOConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                strTableName = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
                 strSQL = "Update [" + strTableName + "tblGrantHostsListForObjectEnum] Set [TaskName]=" + AccountProfileManager.Quotes(strTaskName) + "where [TaskName]=" + AccountProfileManager.Quotes(Me._currentDomain)
             End If
 

@@ -63,7 +63,7 @@ Partial Public Class frmGrantPermissionWizard
     ''' </summary>
     Private _sharedFolders As Collection
     Private SelectedServer As String
-    Private mobjTopDSO As ReportScheduling.ReportConstants.ReportObjectType
+    Private mobjTopDSO As ReportScheduling.NTFSManagerCommon.ObjectTypeEnum
     Private _includeInheritedFiles As Boolean
     Private _importFilePath As String
     ''' <summary>

@@ -428,7 +428,7 @@ Public Class frmManagerReport
                 ReportHeaderName = "New search(unsaved)"
                 Dim resultTable As New DataTable
                 SavePermissionDataInTableForReportViwer(Grd1, resultTable)
-                Call ShowReportViewerForPermissionReports(Me, resultTable, ReportConstants.ReportViewAction.ShowExportDialog, Me.mstrFieldDisplayName, "Nothing", "Nothing", ReportDate)
+                Call ShowReportViewerForPermissionReports(Me, resultTable, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowExportDialog, Me.mstrFieldDisplayName, "Nothing", "Nothing", ReportDate)
 
             Case "preview"
                 Call ShowEvalMessageForPrint()
@@ -443,9 +443,9 @@ Public Class frmManagerReport
                 If mobjSelectionInfo.IspermissionReport = True Then
                     Dim resultTable As New DataTable
                     SavePermissionDataInTableForReportViwer(Grd1, resultTable)
-                    Call ShowReportViewerForPermissionReports(Me, resultTable, ReportConstants.ReportViewAction.ShowReportViewWindow, Me.mstrFieldDisplayName, "Nothing", "Nothing", ReportDate)
+                    Call ShowReportViewerForPermissionReports(Me, resultTable, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow, Me.mstrFieldDisplayName, "Nothing", "Nothing", ReportDate)
                 Else
-                    Call ShowReportViewerEX(Me, mstrReportViewerSQLQuery, mstrReportDBName, ReportConstants.ReportViewAction.ShowReportViewWindow, Me.mstrFieldDisplayName, "Nothing", "Nothing", , ReportDate)
+                    Call ShowReportViewerEX(Me, mstrReportViewerSQLQuery, mstrReportDBName, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow, Me.mstrFieldDisplayName, "Nothing", "Nothing", , ReportDate)
                 End If
 
             ' print, filter and customize are hidden in the designer and have no action here.

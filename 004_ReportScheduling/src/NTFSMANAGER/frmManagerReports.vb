@@ -446,7 +446,7 @@ Public Class frmManagerReports
             strReportGen = objSelectioninfo.ReportKey
 
             If Not objSelectioninfo.IsSearchReport And String.Equals(strReportGen, "Report214") Then
-                objR.ConnectionMGRObject = ReportConstants.gobjConnectionMGR
+                objR.ConnectionMGRObject = NTFSManagerCommon.gobjConnectionMGR
                 If txtStatus.Visible = True Then
                     objR.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl()
                     objR.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl()
@@ -456,7 +456,7 @@ Public Class frmManagerReports
                 End If
 
             ElseIf Not objSelectioninfo.IsSearchReport And String.Equals(strReportGen, "Report215") Or String.Equals(strReportGen, "Report225") Then
-                objR.ConnectionMGRObject = ReportConstants.gobjConnectionMGR
+                objR.ConnectionMGRObject = NTFSManagerCommon.gobjConnectionMGR
                 If txtStatus.Visible = True Then
                     objR.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl()
                     objR.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl()
@@ -467,7 +467,7 @@ Public Class frmManagerReports
 
 
             ElseIf objSelectioninfo.IsSearchReport And String.Equals(strReportGen, "Report255") Then
-                objR.ConnectionMGRObject = ReportConstants.gobjConnectionMGR
+                objR.ConnectionMGRObject = NTFSManagerCommon.gobjConnectionMGR
                 ' Report255 copies the saved search criteria onto the collector before it runs.
                 objR.SelectedAceTypes = objSelectioninfo.SelectedAceTypes
                 objR.BasicPermissions = objSelectioninfo.BasicPermissions

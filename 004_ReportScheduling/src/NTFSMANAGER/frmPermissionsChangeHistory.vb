@@ -205,7 +205,7 @@ Public Class frmPermissionsChangeHistory
                 ReportHeaderName = "Change History"
                 Dim ReportDBName As New DataTable
                 SavePermissionDataInTableForReportViwer(Me.dgvReportViewer, ReportDBName)
-                ShowReportViewerForPermissionChangeReports(Me, ReportDBName, CDate(dimFromDate), CDate(dimToDate), ReportSelector.Text, ReportConstants.ReportViewAction.ShowExportDialog, ReportTitle, "Nothing", "Nothing", ReportDate)
+                ShowReportViewerForPermissionChangeReports(Me, ReportDBName, CDate(dimFromDate), CDate(dimToDate), ReportSelector.Text, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowExportDialog, ReportTitle, "Nothing", "Nothing", ReportDate)
             Case "preview"
 
                 ShowEvalMessageForPrint()
@@ -213,7 +213,7 @@ Public Class frmPermissionsChangeHistory
                 Dim ReportDBName As New DataTable
                 SavePermissionDataInTableForReportViwer(Me.dgvReportViewer, ReportDBName)
                 ReportHeaderName = "Change History"
-                ShowReportViewerForPermissionChangeReports(Me, ReportDBName, CDate(dimFromDate), CDate(dimToDate), ReportSelector.Text, ReportConstants.ReportViewAction.ShowReportViewWindow, ReportTitle, "Nothing", "Nothing", ReportDate)
+                ShowReportViewerForPermissionChangeReports(Me, ReportDBName, CDate(dimFromDate), CDate(dimToDate), ReportSelector.Text, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow, ReportTitle, "Nothing", "Nothing", ReportDate)
             Case "print"
             Case "filter"
 

@@ -326,7 +326,7 @@ err_cmdAddFolder_Click:
         mobjProcessingDialog = New ReportScheduling.ProgressDialogController
         mobjProcessingDialog.DialogCaption = "Enumerating..."
         mobjProcessingDialog.DataCollectorObject = Me
-        mobjProcessingDialog.ProgressDialog = App.AppServices.Forms.frmStatusDialog
+        mobjProcessingDialog.ProgressDialog = My.Forms.frmStatusDialog
         mobjProcessingDialog.ShowDialog()
     End Sub
 

@@ -268,9 +268,9 @@ Partial Public Class frmPermissionsModifier
 
     Private _isSelectingFolder As Boolean
     Private _isSharedFolder As Boolean
-    Private _folderInfo As ReportScheduling.ReportConstants.HostInputOption2
+    Private _folderInfo As ReportScheduling.NTFSManagerCommon.ReportHostInputOptionEnum
     Private _folderPath2 As String
-    Private _rightsInfo As ReportScheduling.ReportConstants.ComputerListType
+    Private _rightsInfo As ReportScheduling.NTFSManagerCommon.ScanProfileTypeEnum
     ''' <summary>
     ''' A Visual Basic Collection indexes from 1, not 0. The field stays Nothing until it is
     ''' assigned.

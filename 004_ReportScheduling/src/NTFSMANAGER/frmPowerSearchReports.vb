@@ -295,7 +295,7 @@ Public Class frmPowerSearchReports
                 End If
                 If PermissionReportFromReportMenu = 1 Then
 
-                    objShareFolderpermReports.ConnectionMGRObject = ReportConstants.gobjConnectionMGR
+                    objShareFolderpermReports.ConnectionMGRObject = NTFSManagerCommon.gobjConnectionMGR
                     objShareFolderpermReports.SelectedAceTypes = BRSelectionInfoObject.SelectedAceTypes
                     objShareFolderpermReports.BasicPermissions = BRSelectionInfoObject.BasicPermissions
                     objShareFolderpermReports.AdvancedPermissions = BRSelectionInfoObject.AdvancedPermissions
@@ -328,7 +328,7 @@ Public Class frmPowerSearchReports
                         End If
                     End If
                     If AuditReportFromReportMenu = 1 Then
-                        objShareFolderpermReports.ConnectionMGRObject = ReportConstants.gobjConnectionMGR
+                        objShareFolderpermReports.ConnectionMGRObject = NTFSManagerCommon.gobjConnectionMGR
                         objShareFolderpermReports.ReportName = BRSelectionInfoObject.SearchReportName
                         objShareFolderpermReports.IsSearchReport = True 'indicates that this is called for quick search report from table name combobox(power search dialog)
                         objShareFolderpermReports.IsAuditReport = True 'indicates that it is an audit report

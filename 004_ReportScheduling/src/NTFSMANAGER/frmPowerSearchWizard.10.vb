@@ -178,9 +178,9 @@ Partial Public Class frmPowerSearchWizard
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 'Open Connection
                 objADOCmd = CreateObject("ADODB.Connection")
-                blnOpen = AccountProfileManager.OpenConnection(objADOCmd, DataAccess.GObj_DataHandler.DbName("Power Search"))
+                blnOpen = AccountProfileManager.OpenConnection(objADOCmd, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                blnOpen = AccountProfileManager.OpenDBConnectionEx(objADOCmd, DataAccess.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                blnOpen = AccountProfileManager.OpenDBConnectionEx(objADOCmd, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
 
@@ -270,10 +270,10 @@ Partial Public Class frmPowerSearchWizard
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 'Open Connection
                 objADOCmd = CreateObject("ADODB.Connection")
-                blnOpen = AccountProfileManager.OpenConnection(objADOCmd, DataAccess.GObj_DataHandler.DbName("Power Search"))
+                blnOpen = AccountProfileManager.OpenConnection(objADOCmd, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
 
             Else
-                blnOpen = AccountProfileManager.OpenDBConnectionEx(objADOCmd, DataAccess.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                blnOpen = AccountProfileManager.OpenDBConnectionEx(objADOCmd, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
             If blnOpen = True Then
@@ -356,9 +356,9 @@ Partial Public Class frmPowerSearchWizard
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 'Open Connection
                 objADOCmd = CreateObject("ADODB.Connection")
-                blnOpen = AccountProfileManager.OpenConnection(objADOCmd, DataAccess.GObj_DataHandler.DbName("Power Search"))
+                blnOpen = AccountProfileManager.OpenConnection(objADOCmd, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                blnOpen = AccountProfileManager.OpenDBConnectionEx(objADOCmd, DataAccess.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                blnOpen = AccountProfileManager.OpenDBConnectionEx(objADOCmd, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
             If blnOpen = True Then
@@ -415,7 +415,7 @@ Partial Public Class frmPowerSearchWizard
 
                 ' This runs only when the connection opened, and after it has been closed. It
                 ' records that the report's hosts come from the network input option.
-                Call AccountProfileManager.SavePermissionReportHostInputOption(strTaskName, ReportConstants.HostInputOption2.HostInputOptionFromNetwork, Nothing, vbNullString, _
+                Call AccountProfileManager.SavePermissionReportHostInputOption(strTaskName, NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, vbNullString, _
                                                                     0, True, strReportName)
 
             End If

@@ -497,7 +497,7 @@ Partial Public Class frmPowerSearchWizard
             objADEnumerator = New NTFSManagerAnalyser.Enumerator
 
             objADEnumerator.GObj_DataHandler = StartupHelpers.GObj_DataHandler
-            objADEnumerator.ConnectionMGRObject = ReportConstants.gobjConnectionMGR
+            objADEnumerator.ConnectionMGRObject = NTFSManagerCommon.gobjConnectionMGR
             objADEnumerator.PermissionsReportFolderNameWindowHandle = Handle.ToInt32
 
             ' The enumerator's database or SQL tables are checked before collection begins,

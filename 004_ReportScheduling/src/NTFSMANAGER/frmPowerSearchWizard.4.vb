@@ -372,8 +372,8 @@ Partial Public Class frmPowerSearchWizard
             sfi.SourceSharedFoldersListview = lvwFolders
             ' The options dialog edits this object directly; its values are read back after
             ' ShowDialog returns.
-            frmFolderOptions.gSharedFolderInfo = sfi
-            frmFolderOptions.ShowDialog()
+            FolderOptionsForm.gSharedFolderInfo = sfi
+            FolderOptionsForm.ShowDialog()
 
             'Check the traverse folder options value
             lvwFolders.SelectedItems.Item(0).SubItems(1).Text = CStr(sfi.IncludeSubFolders)
@@ -388,7 +388,7 @@ Partial Public Class frmPowerSearchWizard
             _collectedFolders = sfi.SharedFoldersListCollection
             ' Setting the default instance to Nothing disposes it, so the next use opens a fresh
             ' form.
-            frmFolderOptions = Nothing
+            FolderOptionsForm = Nothing
             sfi = Nothing
         Else
             System.Windows.Forms.MessageBox.Show("Select a folder in the list", "NTFS Security Manager", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)

@@ -136,13 +136,13 @@ Partial Public Class frmPowerSearchWizard
         Else
             _searchInfo.EnumObjectType = BuiltinReportTypes.reportFiles
         End If
-        frmEnterpriseWithShares.gobjReportInfo = _searchInfo
-        RetVal = frmEnterpriseWithShares.ShowDialog
+        ShareSelectionForm.gobjReportInfo = _searchInfo
+        RetVal = ShareSelectionForm.ShowDialog
 
         ' Cancel returns before any shares are collected. The dialog reference is cleared on both
         ' paths.
         If RetVal = Windows.Forms.DialogResult.Cancel Then
-            frmEnterpriseWithShares = Nothing
+            ShareSelectionForm = Nothing
             Exit Sub
         End If
         boolAllSharesSelection = False
@@ -152,8 +152,8 @@ Partial Public Class frmPowerSearchWizard
         Else
             boolAllSharesSelection = False
         End If
-        CollectSelectedShares(frmEnterpriseWithShares.tvwEnterprise, False, boolAllSharesSelection)
-        frmEnterpriseWithShares = Nothing
+        CollectSelectedShares(ShareSelectionForm.tvwEnterprise, False, boolAllSharesSelection)
+        ShareSelectionForm = Nothing
         ' When the input came from the program, the share and status processing below is skipped.
         If Not IsInputFromProgram Then
             ' Reports 222 to 225 use the saved report's host list; all others use REPORT_ID's.

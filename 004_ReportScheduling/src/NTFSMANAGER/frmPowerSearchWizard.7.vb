@@ -23,7 +23,7 @@ Partial Public Class frmPowerSearchWizard
             Dim intDomain As Integer
             Dim intComputer As Integer
             Dim intResponse As Short
-            Dim enmEnumType As ReportConstants.ComputerListType
+            Dim enmEnumType As NTFSManagerCommon.ScanProfileTypeEnum
 
             'Save search
             If intVerCulture > 200 And intVerCulture < 300 Then

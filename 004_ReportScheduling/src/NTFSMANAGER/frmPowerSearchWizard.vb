@@ -119,7 +119,7 @@ Partial Public Class frmPowerSearchWizard
 	Private Const SelectServerHint As String = "Select one or more server(s) to enumerate the shared folders and a server to view all the user/group accounts available."
 	Private _collectedFolders As Collection
 	Dim _selectedServer As String
-	Dim _reportProfile As ReportScheduling.ReportConstants.ReportObjectType
+	Dim _reportProfile As ReportScheduling.NTFSManagerCommon.ObjectTypeEnum
 	Dim _showParentPermissionWarning As Boolean
 	Dim _importFilePath As String
 	Dim _selectedDomain As String

@@ -24,17 +24,17 @@ Partial Public Class frmRevokePermissionWizard
                 ' Every row for this task is deleted before the new ones are written, so saving
                 ' the same task again replaces its permissions rather than adding to them. If the
                 ' list is empty, the task ends up with no rows.
-                AccountProfileManager.Zap("tblSelectedAdvancedPermissions", DataAccess.GObj_DataHandler.DbName("Power Search"), ("[TaskName] = " & AccountProfileManager.Quotes(strTaskName)))
+                AccountProfileManager.Zap("tblSelectedAdvancedPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), ("[TaskName] = " & AccountProfileManager.Quotes(strTaskName)))
                 adoCon = CreateObject("ADODB.Connection")
-                blnConnection = AccountProfileManager.OpenConnection(adoCon, DataAccess.GObj_DataHandler.DbName("Power Search"))
+                blnConnection = AccountProfileManager.OpenConnection(adoCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
                 ' SQL Server table names carry the database name as a prefix, for example
                 ' PowerSearchtblSelectedAdvancedPermissions in place of the Access name
                 ' tblSelectedAdvancedPermissions.
-                AccountProfileManager.ZapSQLTable("[PowerSearchtblSelectedAdvancedPermissions]", DataAccess.GObj_DataHandler.SingleSQLDbName("Power Search"), ("[TaskName] = " & AccountProfileManager.Quotes(strTaskName)))
+                AccountProfileManager.ZapSQLTable("[PowerSearchtblSelectedAdvancedPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), ("[TaskName] = " & AccountProfileManager.Quotes(strTaskName)))
                 ' On SQL Server no connection object is created here; adoCon is passed in as
                 ' Nothing.
-                blnConnection = AccountProfileManager.OpenDBConnectionEx(adoCon, DataAccess.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                blnConnection = AccountProfileManager.OpenDBConnectionEx(adoCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnConnection Then
                 If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
@@ -92,12 +92,12 @@ Partial Public Class frmRevokePermissionWizard
 
         Try
             If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
-                AccountProfileManager.Zap("tblSelectedCommonPermissions", DataAccess.GObj_DataHandler.DbName("Power Search"), ("[TaskName] = " & AccountProfileManager.Quotes(strTaskName)))
+                AccountProfileManager.Zap("tblSelectedCommonPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), ("[TaskName] = " & AccountProfileManager.Quotes(strTaskName)))
                 adoCon = CreateObject("ADODB.Connection")
-                blnConnection = AccountProfileManager.OpenConnection(adoCon, DataAccess.GObj_DataHandler.DbName("Power Search"))
+                blnConnection = AccountProfileManager.OpenConnection(adoCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
-                AccountProfileManager.ZapSQLTable("[PowerSearchtblSelectedCommonPermissions]", DataAccess.GObj_DataHandler.SingleSQLDbName("Power Search"), ("[TaskName] = " & AccountProfileManager.Quotes(strTaskName)))
-                blnConnection = AccountProfileManager.OpenDBConnectionEx(adoCon, DataAccess.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                AccountProfileManager.ZapSQLTable("[PowerSearchtblSelectedCommonPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), ("[TaskName] = " & AccountProfileManager.Quotes(strTaskName)))
+                blnConnection = AccountProfileManager.OpenDBConnectionEx(adoCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnConnection Then
                 If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
@@ -149,12 +149,12 @@ Partial Public Class frmRevokePermissionWizard
             If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
                 ' Report details go to the "Permission Manager" database, while the permission
                 ' lists go to "Power Search". Only one report row is kept per task.
-                AccountProfileManager.Zap("tblRevokeSearchReports", DataAccess.GObj_DataHandler.DbName("Permission Manager"), ("[TaskName] = " & AccountProfileManager.Quotes(strTaskName)))
+                AccountProfileManager.Zap("tblRevokeSearchReports", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), ("[TaskName] = " & AccountProfileManager.Quotes(strTaskName)))
                 adoCon = CreateObject("ADODB.Connection")
-                blnConnection = AccountProfileManager.OpenConnection(adoCon, DataAccess.GObj_DataHandler.DbName("Permission Manager"))
+                blnConnection = AccountProfileManager.OpenConnection(adoCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
             Else
-                AccountProfileManager.ZapSQLTable("[PermissionManagertblRevokeSearchReports]", DataAccess.GObj_DataHandler.SingleSQLDbName("Permission Manager"), ("[TaskName] = " & AccountProfileManager.Quotes(strTaskName)))
-                blnConnection = AccountProfileManager.OpenDBConnectionEx(adoCon, DataAccess.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                AccountProfileManager.ZapSQLTable("[PermissionManagertblRevokeSearchReports]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), ("[TaskName] = " & AccountProfileManager.Quotes(strTaskName)))
+                blnConnection = AccountProfileManager.OpenDBConnectionEx(adoCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If blnConnection Then
                 If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then

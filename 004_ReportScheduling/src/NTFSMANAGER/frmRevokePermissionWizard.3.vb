@@ -562,12 +562,12 @@ ErrHandler:
 
         If ADConnectionManager.BackEndDatabase = 0 Then
             DbConnection = CreateObject("ADODB.Connection")
-            NoError = ReportScheduling.AccountProfileManager.OpenConnection(DbConnection, ReportScheduling.DataAccess.GObj_DataHandler.DbName("Power Search"))
+            NoError = ReportScheduling.AccountProfileManager.OpenConnection(DbConnection, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Power Search"))
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            NoError = ReportScheduling.AccountProfileManager.OpenDBConnectionEx(DbConnection, ReportScheduling.DataAccess.GObj_DataHandler.SingleSQLDbName("Power Search"))
+            NoError = ReportScheduling.AccountProfileManager.OpenDBConnectionEx(DbConnection, ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             ' Only backend 1 prefixes table names. For backend 0 the prefix stays empty and plain
             ' table names are used.
-            ReportResStatusTableName = ReportScheduling.DataAccess.GObj_DataHandler.GetTableResName("Power Search")
+            ReportResStatusTableName = ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
         End If
 
         ' If the backend value is neither 0 nor 1, or the open failed, nothing is queried and the

@@ -27,7 +27,7 @@ Partial Public Class frmRevokePermissionWizard
 
     Public Sub SaveSearch(blnProceedDataCollection As Boolean, Optional ByRef strSearchReportName As String = Nothing)
         Dim mnCurrentMenuID As Short
-        Dim intProfileType As ReportConstants.ComputerListType
+        Dim intProfileType As NTFSManagerCommon.ScanProfileTypeEnum
         Dim strFromDateSch As String = ""
         Dim strToDateSch As String = ""
         Dim strSearchName As String = ""

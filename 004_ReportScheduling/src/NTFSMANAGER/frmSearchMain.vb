@@ -414,7 +414,7 @@ ExitHandler:
                     ' The SQL database name is built from the computer name, for example
                     ' "NTFSSecurityManager-PC01".
                     DomainTreeHelpers.ZapSQLTable(TableName, _
-                     "NTFSSecurityManager-" & App.AppServices.Computer.Name, _
+                     "NTFSSecurityManager-" & My.Computer.Name, _
                        "[TaskName]=" & DomainTreeHelpers.Quotes(SearchName))
                 End If
             Next

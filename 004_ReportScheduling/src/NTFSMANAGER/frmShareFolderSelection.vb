@@ -264,9 +264,9 @@ Public Class frmShareFolderSelection
         IsInputAlreadyGiven = True
         m_objReportInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
         m_objReportInfo.EnumObjectType = "Reports-Enumeration-Shares"
-        My.Forms.frmEnterprise.gobjReportInfo = OBJReportInfo
-        My.Forms.frmEnterprise.ShowDialog()
-        My.Forms.frmEnterprise = Nothing
+        My.Forms.EnterpriseForm.gobjReportInfo = OBJReportInfo
+        My.Forms.EnterpriseForm.ShowDialog()
+        My.Forms.EnterpriseForm = Nothing
 
         If Not Me.m_blnHasNetServerEnumExCancelled Then
             If m_objReportInfo.IsSearchReport Then

@@ -1566,7 +1566,7 @@ Partial Public Class frmStartupWizard
             mGlob.CheckEval(False)
             'Evaluation part:
             If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.FENNODEX_LIMITEDEVAL Then
-                DomainTreeHelpers.GetAppEvalComputerListCount(ReportConstants.giAppEvaluationComputerCount)
+                DomainTreeHelpers.GetAppEvalComputerListCount(NTFSManagerCommon.giAppEvaluationComputerCount)
             End If
 
             ' The result is False only when an exception was logged before this line.

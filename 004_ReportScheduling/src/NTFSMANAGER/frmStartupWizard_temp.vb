@@ -1292,13 +1292,13 @@ Public Class frmStartupWizard_temp
             mGlob.CheckEval(False)
 
             If mGlob.gVssEvalType = mGlob.VSSEvalType.ForAppEval Then
-                ReportConstants.giAppEvaluationDomainCount = 0
+                NTFSManagerCommon.giAppEvaluationDomainCount = 0
 
-                GetAppEvalDomainList(ReportConstants.gvarAppEvaluationDomainList)
+                GetAppEvalDomainList(NTFSManagerCommon.gvarAppEvaluationDomainList)
 
-                If IsNothing(ReportConstants.gvarAppEvaluationDomainList) = False Then
+                If IsNothing(NTFSManagerCommon.gvarAppEvaluationDomainList) = False Then
                     ' UBound is the last index, so a list of three domains gives a count of 3.
-                    SetAppEvalDomainCount(UBound(ReportConstants.gvarAppEvaluationDomainList) + 1)
+                    SetAppEvalDomainCount(UBound(NTFSManagerCommon.gvarAppEvaluationDomainList) + 1)
                 End If
             End If
 
@@ -1306,7 +1306,7 @@ Public Class frmStartupWizard_temp
             If mGlob.gVssEvalType = mGlob.VSSEvalType.ForAppEval Then
                 ' With no evaluation domains recorded, the user must pick one. Cancelling that
                 ' dialog makes the result False.
-                If ReportConstants.giAppEvaluationDomainCount < 1 Then
+                If NTFSManagerCommon.giAppEvaluationDomainCount < 1 Then
                     Dim oTempSettingsObject As New DomainSelectionSettings
                     frmAppEvalDomainSelection.DomainSelectionObject = oTempSettingsObject
                     frmAppEvalDomainSelection.ShowDialog()

@@ -136,7 +136,7 @@ Public Class frmUserListServerSelection
                 If Me.SavedProfilesComboBox.SelectedIndex >= 0 Then
                     'valid item is selected
                     chosen_profile = Microsoft.VisualBasic.Compatibility.VB6.Support.GetItemString(Me.SavedProfilesComboBox, Me.SavedProfilesComboBox.SelectedIndex)
-                    Call DomainTreeHelpers.InvokeScanProfileDialog(Me.SavedProfilesComboBox, chosen_profile, ReportConstants.DispositionMode.spDispositionCreateNew, new_profile_name, 1)
+                    Call DomainTreeHelpers.InvokeScanProfileDialog(Me.SavedProfilesComboBox, chosen_profile, NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionCreateNew, new_profile_name, 1)
                 End If
                 'end of checking selected item
             End If
@@ -159,7 +159,7 @@ Public Class frmUserListServerSelection
                     If Microsoft.VisualBasic.Compatibility.VB6.Support.GetItemData(Me.SavedProfilesComboBox, Me.SavedProfilesComboBox.SelectedIndex) <> -1 Then
                         'then the item is valid
                         chosen_profile = Microsoft.VisualBasic.Compatibility.VB6.Support.GetItemString(Me.SavedProfilesComboBox, Me.SavedProfilesComboBox.SelectedIndex)
-                        Call DomainTreeHelpers.InvokeScanProfileDialog(Me.SavedProfilesComboBox, chosen_profile, ReportConstants.DispositionMode.spDispositionEditExisting, new_profile_name, 1)
+                        Call DomainTreeHelpers.InvokeScanProfileDialog(Me.SavedProfilesComboBox, chosen_profile, NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionEditExisting, new_profile_name, 1)
                     End If
                 End If
             End If

@@ -22,7 +22,7 @@ Friend Class AboutForm
 	Private Const cCommandStart As String = "&Start"
 	
 	'Property Variables
-	Private mDialogButtonStyle As ReportConstants.DialogButton
+	Private mDialogButtonStyle As NTFSManagerCommon.DialogButtonStyleEnum
 	#End Region
 	
 #Region "Properties"
@@ -31,8 +31,8 @@ Friend Class AboutForm
 	'                            Properties Section                                '
 	''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
-	Public WriteOnly Property DialogButtonStyle() As ReportConstants.DialogButton
-		Set(ByVal Value As ReportConstants.DialogButton)
+	Public WriteOnly Property DialogButtonStyle() As NTFSManagerCommon.DialogButtonStyleEnum
+		Set(ByVal Value As NTFSManagerCommon.DialogButtonStyleEnum)
 			mDialogButtonStyle = Value
 		End Set
 	End Property
@@ -85,10 +85,10 @@ Friend Class AboutForm
 		
 		' Any other style keeps the designer caption "Close" and font. The style is read only
 		' here, so it must be set before the form loads.
-		If mDialogButtonStyle = ReportConstants.DialogButton.DialogButtonClose Then
+		If mDialogButtonStyle = NTFSManagerCommon.DialogButtonStyleEnum.DialogButtonClose Then
 			cmdClose.Text = cCommandClose
 			cmdClose.Font = New System.Drawing.Font(Control.DefaultFont, FontStyle.Regular)
-		ElseIf mDialogButtonStyle = ReportConstants.DialogButton.DialogButtonStart Then 
+		ElseIf mDialogButtonStyle = NTFSManagerCommon.DialogButtonStyleEnum.DialogButtonStart Then 
 			cmdClose.Text = cCommandStart
 			cmdClose.Font = New System.Drawing.Font(Control.DefaultFont, FontStyle.Bold)
 		End If

@@ -189,7 +189,7 @@ Partial Class AccountSelectionForm
                     ' An empty domain is refused rather than compared against the evaluation list.
                     If Not ISEmpty(o_Domain) Then
                         ' Make sure that the eval domain falls under the accessible domains list
-                        If LookupEvaluationDomainList(o_Domain, ReportConstants.gvarAppEvaluationDomainList) = False Then
+                        If LookupEvaluationDomainList(o_Domain, NTFSManagerCommon.gvarAppEvaluationDomainList) = False Then
                             ShowAppEvalDomainRestrictionMessage()
                             Exit Sub
                         End If
@@ -308,8 +308,8 @@ errHandler:
             SharedFolderInfo.SourceSharedFoldersListview = lvwFolders
 
             ' Edit folder properties 
-            frmFolderOptions.gSharedFolderInfo = SharedFolderInfo
-            frmFolderOptions.ShowDialog()
+            FolderOptionsForm.gSharedFolderInfo = SharedFolderInfo
+            FolderOptionsForm.ShowDialog()
             SharedFolderInfo = Nothing
         End If
 
@@ -322,7 +322,7 @@ errHandler:
     Private Sub ShowReport(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdExport.Click
         ' Exports the report data in the selected export format
         ReportHeaderName = Trim(txtTitle.Text)
-        ShowReportViewer(Me, ReportViewerSQLQuery, ReportDBName, ReportConstants.ReportViewAction.ShowExportDialog, "Nothing", Nothing)
+        ShowReportViewer(Me, ReportViewerSQLQuery, ReportDBName, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowExportDialog, "Nothing", Nothing)
     End Sub
 
     ''' <summary>
@@ -419,7 +419,7 @@ errHandler:
                 If GetComputerDomainName(Trim(txtServerName.Text), Nothing, Nothing, True, Me.Handle.ToInt32(), o_Domain, strErrDescription2, SerialNumber) = True Then
                     If Not ISEmpty(o_Domain) Then
                         ' Make sure that the eval domain falls under the accessible domains list
-                        If LookupEvaluationDomainList(o_Domain, ReportConstants.gvarAppEvaluationDomainList) = False Then
+                        If LookupEvaluationDomainList(o_Domain, NTFSManagerCommon.gvarAppEvaluationDomainList) = False Then
                             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                             ShowAppEvalDomainRestrictionMessage()
                             Exit Sub
@@ -546,7 +546,7 @@ errHandler:
         Try
             ReportHeaderName = Trim(txtTitle.Text)
 
-            ShowReportViewer(Me, ReportViewerSQLQuery, ReportDBName, ReportConstants.ReportViewAction.ShowReportViewWindow, "Nothing", Nothing)
+            ShowReportViewer(Me, ReportViewerSQLQuery, ReportDBName, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow, "Nothing", Nothing)
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "frmARKBuiltinReport", "cmdPreview_Click")
         End Try

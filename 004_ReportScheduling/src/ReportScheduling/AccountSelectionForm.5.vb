@@ -43,7 +43,7 @@ Partial Friend Class AccountSelectionForm
         ' step. Yes clears _isProcessing, so the question is asked only once per loaded report.
         If mSelectedSubReportID > 200 And mSelectedSubReportID < 300 Then
             If cmdCancel.Text = "&Finish" Then
-                If _reportObjectType = ReportConstants.ObjectType.ObjectTypeFiles Then
+                If _reportObjectType = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFiles Then
                     If _isProcessing = True Then
                         If chkHideIdenticalPermissions.CheckState = CheckState.Unchecked Then
                             mReply = MsgBox("You have chosen to include files that have the same permissions as that " & _
@@ -210,9 +210,9 @@ Partial Friend Class AccountSelectionForm
                         ' the memory warning armed again.
                         chkHideIdenticalPermissions.CheckState = CheckState.Checked
                         _isProcessing = True
-                        If _reportObjectType = ReportConstants.ObjectType.ObjectTypeFolders Then
+                        If _reportObjectType = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFolders Then
                             chkHideIdenticalPermissions.Text = "&Do not display folders that have the same permissions as the parent folder"
-                        ElseIf _reportObjectType = ReportConstants.ObjectType.ObjectTypeFiles Then
+                        ElseIf _reportObjectType = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFiles Then
                             chkHideIdenticalPermissions.Text = "&Do not display files that have the same permissions as the parent folder"
                         End If
                         If _folderOptions Is Nothing Then

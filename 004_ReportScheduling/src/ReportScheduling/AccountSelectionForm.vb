@@ -109,7 +109,7 @@ Partial Friend Class AccountSelectionForm
 	''' </summary>
 	Private _folderOptions As Collection
 	Private _lastSelectedName As String
-	Private _reportObjectType As ReportConstants.ObjectType
+	Private _reportObjectType As NTFSManagerCommon.ObjectTypeEnum
 	Private _isProcessing As Boolean
 	Private _currentFolder As String
 	Private _selectedAccount As String

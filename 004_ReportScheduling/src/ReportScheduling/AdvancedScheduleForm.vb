@@ -106,7 +106,7 @@ Friend Class AdvancedScheduleForm
     Private Sub UpDownEvery_Validating(sender As Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs)
         Dim Cancel As Boolean = eventArgs.Cancel
         If UpDownEvery.Value = 0 Then
-            MsgBox("Enter the time interval", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, App.AppServices.Application.Info.Title)
+            MsgBox("Enter the time interval", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, My.Application.Info.Title)
             Cancel = True
         End If
         eventArgs.Cancel = Cancel

@@ -286,7 +286,7 @@ Partial Friend Class ArchiveExportForm
         strCSVreportid = Microsoft.VisualBasic.Left(strCSVreportid, Len(strCSVreportid) - 1)
         arrRec = CreateObject("ADODB.Connection")
         ' The connection is closed only when it opened. If opening fails, no rows are deleted.
-        If DatabaseHelper.OpenConnection(arrRec, AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
+        If DatabaseHelper.OpenConnection(arrRec, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
             ' With a task name, only that task's rows are pruned. With an empty name, every row
             ' whose report is not in the list is deleted, across all tasks.
             If Not DatabaseHelper.ISEmpty(strTN) Then

@@ -32,7 +32,7 @@ Partial Friend Class ArchiveExportForm
         statusReportName = Mid(objectType, InStr(objectType, "-") + 1)
 
         VarDbObj = CreateObject("ADODB.Connection")
-        isOpen = DatabaseHelper.OpenConnection(VarDbObj, AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo"))
+        isOpen = DatabaseHelper.OpenConnection(VarDbObj, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 
         If isOpen = True Then
             VarSelRS = CreateObject("ADODB.Recordset")
@@ -103,7 +103,7 @@ NextPart:
         hosts = Nothing
 
         VarDbObj = CreateObject("ADODB.Connection")
-        isOpen = DatabaseHelper.OpenConnection(VarDbObj, AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo"))
+        isOpen = DatabaseHelper.OpenConnection(VarDbObj, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 
         If isOpen = True Then
             VarSelRS = CreateObject("ADODB.Recordset")
@@ -119,16 +119,16 @@ NextPart:
 
                 If noHosts = False Then
                     ' The tab value is the same object type that LoadAccountsForReport filters on.
-                    AppGlobals.GObj_DataHandler.GStr_Resource = "Reports"
-                    AppGlobals.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
+                    StartupHelpers.GObj_DataHandler.GStr_Resource = "Reports"
+                    StartupHelpers.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
 
                     enumerator = New NTFSManagerAnalyser.Enumerator()
-                    enumerator.GObj_DataHandler = AppGlobals.GObj_DataHandler
+                    enumerator.GObj_DataHandler = StartupHelpers.GObj_DataHandler
                     ' Only back-end values 0 and 1 run a table check; any other value skips it.
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        AppGlobals.GObj_DataHandler.CheckDb("Enumerator")
+                        StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
                     ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                        AppGlobals.GObj_DataHandler.CheckSQLDBTables("Enumerator")
+                        StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                     End If
 
                     ' One slot per host row, e.g. 3 rows give indices 0 to 2; hostIndex starts at
@@ -208,7 +208,7 @@ NextPart:
 
         VarDbObj = CreateObject("ADODB.Connection")
 
-        If DatabaseHelper.OpenConnection(VarDbObj, AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
+        If DatabaseHelper.OpenConnection(VarDbObj, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
             VarSelRS = CreateObject("ADODB.Recordset")
             ' The host list here is always the user-and-group enumeration type, whatever object
             ' type was collected elsewhere.
@@ -471,7 +471,7 @@ NextPart:
 
                         ' Runs once per newly added account and saves the whole list each time; a
                         ' report node must be selected in tvwReports.
-                        SaveSelectedAccounts(Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo"))
+                        SaveSelectedAccounts(Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
                     End If
                 Next
 
@@ -500,7 +500,7 @@ NextPart:
                 ' The database row is deleted before the list item, because the name is read from
                 ' the selection that removing the item would change; only the first selected item
                 ' is removed per click.
-                DatabaseHelper.Zap("tblAccountsList", AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo"), "[ReportID] = " & DatabaseHelper.Quotes(tvwReports.SelectedNode.Name) & " And [Account Name] = " & DatabaseHelper.Quotes(lvwSelectedAccounts.SelectedItems(0).Text))
+                DatabaseHelper.Zap("tblAccountsList", StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), "[ReportID] = " & DatabaseHelper.Quotes(tvwReports.SelectedNode.Name) & " And [Account Name] = " & DatabaseHelper.Quotes(lvwSelectedAccounts.SelectedItems(0).Text))
                 RemoveListItemAt(lvwSelectedAccounts, lvwSelectedAccounts.SelectedItems(0).Index)
 
                 If lvwSelectedAccounts.Items.Count > 0 Then
@@ -602,7 +602,7 @@ NextPart:
             If DatabaseHelper.GetComputerNameFromUncPath(folderPath, computerName) = True Then
                 If DatabaseHelper.GetComputerDomainName(computerName, Nothing, Nothing, True, Handle.ToInt32, domainName, domainComputerName, errorInfo) = True Then
                     If DatabaseHelper.ISEmpty(domainName) = False Then
-                        If DatabaseHelper.LookupEvaluationDomainList(domainName, ReportConstants.gvarAppEvaluationDomainList) = False Then
+                        If DatabaseHelper.LookupEvaluationDomainList(domainName, NTFSManagerCommon.gvarAppEvaluationDomainList) = False Then
                             DatabaseHelper.ShowAppEvalDomainRestrictionMessage()
                             Exit Sub
                         End If

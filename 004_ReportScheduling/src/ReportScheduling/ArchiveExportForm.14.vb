@@ -107,11 +107,11 @@ Partial Friend Class ArchiveExportForm
                 ' the edited folder.
                 .SharedFoldersListCollection = _folderCollection
                 .SourceSharedFoldersListview = Me.lvwFolders
-                My.Forms.frmFolderOptions.gSharedFolderInfo = folderEntry
-                My.Forms.frmFolderOptions.ShowDialog()
+                My.Forms.FolderOptionsForm.gSharedFolderInfo = folderEntry
+                My.Forms.FolderOptionsForm.ShowDialog()
                 ' Assigning Nothing disposes the default instance, so the next edit opens a newly
                 ' created dialog.
-                My.Forms.frmFolderOptions = Nothing
+                My.Forms.FolderOptionsForm = Nothing
             End With
             folderEntry = Nothing
 
@@ -182,7 +182,7 @@ Partial Friend Class ArchiveExportForm
 
         connection = CreateObject("ADODB.Connection")
 
-        If DatabaseHelper.OpenConnection(connection, AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo")) Then
+        If DatabaseHelper.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
             recordset = CreateObject("ADODB.Recordset")
 
             ' 3 is adUseClient; a client-side cursor makes RecordCount known before the loop, and
@@ -192,15 +192,15 @@ Partial Friend Class ArchiveExportForm
 
                 isEmptyResult = recordset.EOF
                 If Not isEmptyResult Then
-                    AppGlobals.GObj_DataHandler.GStr_Resource = "Reports"
-                    AppGlobals.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
+                    StartupHelpers.GObj_DataHandler.GStr_Resource = "Reports"
+                    StartupHelpers.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
                     folderEnumerator = New Enumerator()
-                    folderEnumerator.GObj_DataHandler = AppGlobals.GObj_DataHandler
+                    folderEnumerator.GObj_DataHandler = StartupHelpers.GObj_DataHandler
                     ' Only 0 and 1 select a table check; any other value checks neither.
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        AppGlobals.GObj_DataHandler.CheckDb("Enumerator")
+                        StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
                     ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
-                        AppGlobals.GObj_DataHandler.CheckSQLDBTables("Enumerator")
+                        StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                     End If
                     ReDim hostNames(recordset.recordcount - 1)
                 End If
@@ -289,7 +289,7 @@ Partial Friend Class ArchiveExportForm
         recordset = Nothing
         connection = CreateObject("ADODB.Connection")
 
-        If DatabaseHelper.OpenConnection(connection, AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo")) Then
+        If DatabaseHelper.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
             recordset = CreateObject("ADODB.Recordset")
             ' Unlike LoadReportFolders, this query does not filter on [Enum Object Type], so every
             ' host row for the report is included.

@@ -197,35 +197,35 @@ EventErrHandler:
                 strReportName = CType(grdSummary.CurrentRow.Cells(0).Value, String)
                 strReportName = GetInternalTabNameFromDisplayTabName(strReportName)
             End If
-            My.Forms.frmReportHosts.gstrReportID = strReportName
-            My.Forms.frmReportHosts.gblnIsForSchdule = True
+            My.Forms.ReportHostsForm.gstrReportID = strReportName
+            My.Forms.ReportHostsForm.gblnIsForSchdule = True
             ' The grid's report flag is passed on, so standard reports open as TaskTypeStandard
             ' and all others as TaskTypeBuiltin.
-            My.Forms.frmReportHosts.gTaskType = IIf(_isStandardReport = True, TaskType2.TaskTypeStandard, TaskType2.TaskTypeBuiltin)
-            My.Forms.frmReportHosts.gstrReportTitle = grdSummary.CurrentRow.Cells(0).Value
-            My.Forms.frmReportHosts.gstrTaskName = Trim(TxtTaskName.Text)
+            My.Forms.ReportHostsForm.gTaskType = IIf(_isStandardReport = True, TaskType2.TaskTypeStandard, TaskType2.TaskTypeBuiltin)
+            My.Forms.ReportHostsForm.gstrReportTitle = grdSummary.CurrentRow.Cells(0).Value
+            My.Forms.ReportHostsForm.gstrTaskName = Trim(TxtTaskName.Text)
 
             ' With no reports, any clickable cell opens the default host selection. Otherwise
             ' column 1 opens user and group selection and column 2 opens shared folder selection.
             ' When the user and group column is hidden, only a set password chooses shared folder
             ' selection. Any other case leaves gCurrentAction as the host form already had it.
             If _hasReports = False Then
-                My.Forms.frmReportHosts.gCurrentAction = SearchInfo.PowerExportActionEnum.PowerExportActionDefaultHostSelection
+                My.Forms.ReportHostsForm.gCurrentAction = SearchInfo.PowerExportActionEnum.PowerExportActionDefaultHostSelection
             Else
                 If _includeUserGroupColumn Then
                     If e.ColumnIndex = 1 Then
-                        My.Forms.frmReportHosts.gCurrentAction = SearchInfo.PowerExportActionEnum.PowerExportActionUserAndGroupSelection
+                        My.Forms.ReportHostsForm.gCurrentAction = SearchInfo.PowerExportActionEnum.PowerExportActionUserAndGroupSelection
                     ElseIf e.ColumnIndex = 2 Then
-                        My.Forms.frmReportHosts.gCurrentAction = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
+                        My.Forms.ReportHostsForm.gCurrentAction = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
                     End If
                 ElseIf _isPasswordSet Then
-                    My.Forms.frmReportHosts.gCurrentAction = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
+                    My.Forms.ReportHostsForm.gCurrentAction = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
                 End If
             End If
-            My.Forms.frmReportHosts.ShowDialog()
+            My.Forms.ReportHostsForm.ShowDialog()
             ' Assigning Nothing to a My.Forms default instance disposes it, so the next click
             ' starts from a fresh form with no leftover action or IDs.
-            My.Forms.frmReportHosts = Nothing
+            My.Forms.ReportHostsForm = Nothing
         End If
     End Sub
 

@@ -268,7 +268,7 @@ Partial Friend Class ArchiveExportForm
             If _cboAccountType.Items.Count > 0 Then
                 If Not _cboAccountType.SelectedIndex < 0 Then
                     name = VB6.GetItemString(_cboAccountType, _cboAccountType.SelectedIndex)
-                    Call DatabaseHelper.InvokeScanProfileDialog(_cboAccountType, name, ReportConstants.DispositionMode.spDispositionCreateNew, tagValue, 1)
+                    Call DatabaseHelper.InvokeScanProfileDialog(_cboAccountType, name, NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionCreateNew, tagValue, 1)
                 End If
             End If
         Catch ex As Exception
@@ -294,7 +294,7 @@ Partial Friend Class ArchiveExportForm
                     ' entries carrying another value.
                     If Not VB6.GetItemData(_cboAccountType, _cboAccountType.SelectedIndex) = -1 Then
                         name = VB6.GetItemString(_cboAccountType, _cboAccountType.SelectedIndex)
-                        Call DatabaseHelper.InvokeScanProfileDialog(_cboAccountType, name, ReportConstants.DispositionMode.spDispositionEditExisting, tagValue, 1)
+                        Call DatabaseHelper.InvokeScanProfileDialog(_cboAccountType, name, NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionEditExisting, tagValue, 1)
                     End If
                 End If
             End If
@@ -379,7 +379,7 @@ Partial Friend Class ArchiveExportForm
 
         ' If the connection cannot be opened, nothing is stored and no error is reported to the
         ' caller.
-        If DatabaseHelper.OpenConnection(conTempScheduleInfo, AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
+        If DatabaseHelper.OpenConnection(conTempScheduleInfo, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
             ReportName = ReportName
             ' Rows for this report and object type are deleted first, so repeated calls replace
             ' the host list instead of adding to it. The ADO option 128 (adExecuteNoRecords) means
@@ -483,10 +483,10 @@ Partial Friend Class ArchiveExportForm
         strServer = String.Empty
         ' The shared data handler's resource and tab are set before it is handed to the
         ' enumerator. The tab value matches the object type used when hosts are stored.
-        AppGlobals.GObj_DataHandler.GStr_Resource = "Reports"
-        AppGlobals.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
+        StartupHelpers.GObj_DataHandler.GStr_Resource = "Reports"
+        StartupHelpers.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
         objEnumerator = New NTFSManagerAnalyser.Enumerator()
-        objEnumerator.GObj_DataHandler = AppGlobals.GObj_DataHandler
+        objEnumerator.GObj_DataHandler = StartupHelpers.GObj_DataHandler
         intIndex = 0
         ' The array is sized once to the list count, and every entry fills one slot in order. An
         ' empty list sizes nothing and runs no collection.
@@ -502,7 +502,7 @@ Partial Friend Class ArchiveExportForm
                 intIndex = intIndex + 1
             Next
             ' The enumerator database is checked before collection starts.
-            AppGlobals.GObj_DataHandler.CheckDb("Enumerator")
+            StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
             objEnumerator.Collect(strServerNames, False)
         End If
         objEnumerator = Nothing

@@ -46,7 +46,7 @@ Partial Friend Class ArchiveExportForm
 
         strSQL = "Select distinct * from tblHostsListForObjectEnum where [Report Name] = " & DatabaseHelper.Quotes(strReportName) & " And [Enum Object Type] = " & DatabaseHelper.Quotes(strEnumObjectType)
 
-        bResult = DatabaseHelper.OpenConnection(adoConn, AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo"))
+        bResult = DatabaseHelper.OpenConnection(adoConn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
         If bResult = True Then
 
 

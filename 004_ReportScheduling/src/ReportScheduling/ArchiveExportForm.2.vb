@@ -195,7 +195,7 @@ Partial Class ArchiveExportForm
             MsgBox("Select an account type", MsgBoxStyle.Exclamation, "NTFS Security Manager")
             Exit Sub
         End If
-        LoadAccountsForReport(lvwAccountsList, tvwReports.SelectedNode.Name, AppGlobals.GObj_DataHandler.DbName("Enumerator"))
+        LoadAccountsForReport(lvwAccountsList, tvwReports.SelectedNode.Name, StartupHelpers.GObj_DataHandler.DbName("Enumerator"))
 
 
         ' Selects the first loaded account so a row is active; an empty list is left alone.

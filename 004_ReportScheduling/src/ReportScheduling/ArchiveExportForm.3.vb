@@ -172,11 +172,11 @@ Partial Friend Class ArchiveExportForm
 #End Region
 #Region "Common methods"
     Private Sub OnAdvancedClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdAdvanced.Click
-        My.Forms.frmAdvanced.m_AdvTaskInfo = _scheduleInfo
-        My.Forms.frmAdvanced.ShowDialog()
+        My.Forms.AdvancedScheduleForm.m_AdvTaskInfo = _scheduleInfo
+        My.Forms.AdvancedScheduleForm.ShowDialog()
         ' Assigning Nothing to a My.Forms default instance disposes it, so the next use creates a
         ' fresh dialog.
-        My.Forms.frmAdvanced = Nothing
+        My.Forms.AdvancedScheduleForm = Nothing
         ' The summary is rebuilt after the dialog closes so it reflects any edits made there.
         BuildScheduleSummary()
     End Sub
@@ -201,22 +201,22 @@ Partial Friend Class ArchiveExportForm
         If value > 200 Then
             MsgBox("Criteria settings do not apply to this report", MsgBoxStyle.Exclamation, "NTFS Security Manager")
         Else
-            My.Forms.frmCriteria.gReportSettings = _currentCriteria
-            My.Forms.frmCriteria.ShowDialog()
-            My.Forms.frmCriteria = Nothing
+            My.Forms.CriteriaSettingsForm.gReportSettings = _currentCriteria
+            My.Forms.CriteriaSettingsForm.ShowDialog()
+            My.Forms.CriteriaSettingsForm = Nothing
 
             ' Criteria are written back only when the criteria dialog marked them dirty.
             If (_currentCriteria.IsDirty = True) Then
                 ' The connection is created late bound. It is closed only inside the branch where
                 ' opening succeeded.
                 ReportID = CreateObject("ADODB.Connection")
-                If DatabaseHelper.OpenConnection(ReportID, AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
+                If DatabaseHelper.OpenConnection(ReportID, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
 
                     Dim strReportName As String = _currentCriteria.ReportName
                     NewReport = New NTFSManagerAnalyser.Reports
-                    NewReport.GObj_DataHandler = AppGlobals.GObj_DataHandler
+                    NewReport.GObj_DataHandler = StartupHelpers.GObj_DataHandler
 
-                    AppGlobals.GObj_DataHandler.GStr_Tab = "Reports-" & strReportName
+                    StartupHelpers.GObj_DataHandler.GStr_Tab = "Reports-" & strReportName
                     IsCriteria1 = NewReport.IsCriteria2Required(strReportName)
 
 
@@ -371,9 +371,9 @@ Partial Friend Class ArchiveExportForm
             End If
         End If
 
-        My.Forms.frmEnterprise.gobjReportInfo = objSearchInfo
-        My.Forms.frmEnterprise.ShowDialog()
-        My.Forms.frmEnterprise = Nothing
+        My.Forms.EnterpriseForm.gobjReportInfo = objSearchInfo
+        My.Forms.EnterpriseForm.ShowDialog()
+        My.Forms.EnterpriseForm = Nothing
         objSearchInfo = Nothing
         If _isDomainReport Then
             If tvwDomainReports.SelectedNode IsNot Nothing Then
@@ -387,10 +387,10 @@ Partial Friend Class ArchiveExportForm
             Me.Refresh()
             Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             ' A BackEndDatabase of 0 selects DbName, and any other value selects SingleSQLDbName.
-            If CheckReportStatus(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, AppGlobals.GObj_DataHandler.DbName("Enumerator"), AppGlobals.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
+            If CheckReportStatus(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
                 LoadReportFolders(tvwReports.SelectedNode.Name)
             End If
-            LoadSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, AppGlobals.GObj_DataHandler.DbName("Enumerator"), _folderCollection)
+            LoadSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _folderCollection)
             UpdateControlStates()
             Cursor.Current = Cursors.Default
         Else
@@ -403,8 +403,8 @@ Partial Friend Class ArchiveExportForm
 
 
     Private Sub OnMonthsClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdMonths.Click
-        My.Forms.frmMonths.m_TaskMonthsSel = _scheduleInfo
-        My.Forms.frmMonths.ShowDialog()
+        My.Forms.MonthSelectionForm.m_TaskMonthsSel = _scheduleInfo
+        My.Forms.MonthSelectionForm.ShowDialog()
         BuildScheduleSummary()
     End Sub
 

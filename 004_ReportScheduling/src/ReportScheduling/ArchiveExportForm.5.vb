@@ -119,9 +119,9 @@ Partial Friend Class ArchiveExportForm
 						LoadReportList()
 						UpdatePermissionTitles()
 						_exporter = DatabaseHelper.GetPermReportObjectTypeForID(tvwReports.SelectedNode.Name)
-						If _exporter = ReportConstants.ObjectType.ObjectTypeFolders Then
+						If _exporter = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFolders Then
 							lblHideIdenticalPerm.Text = "&Do not display folders that have the same permissions as the parent folder"
-						ElseIf _exporter = ReportConstants.ObjectType.ObjectTypeFiles Then
+						ElseIf _exporter = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFiles Then
 							lblHideIdenticalPerm.Text = "&Do not display files that have the same permissions as the parent folder"
 						End If
 					End If
@@ -164,10 +164,10 @@ Partial Friend Class ArchiveExportForm
 						End If
 					ElseIf _isPasswordSet Then
 						System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-						If CheckReportStatus(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", AppGlobals.GObj_DataHandler.DbName("Enumerator")) Then
+						If CheckReportStatus(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", StartupHelpers.GObj_DataHandler.DbName("Enumerator")) Then
 							LoadReportFolders(tvwReports.SelectedNode.Name)
 						End If
-						LoadSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, AppGlobals.GObj_DataHandler.DbName("Enumerator"), _folderCollection)
+						LoadSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _folderCollection)
 						' The second load runs only on the first visit, so later visits do not add
 						' the same folders again.
 						If Not _isEditing Then
@@ -188,10 +188,10 @@ Partial Friend Class ArchiveExportForm
 					If _includeUserGroupColumn Then
 						System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 						If OptSelectedAccounts.Checked Then
-							If CheckReportStatus(tvwReports.SelectedNode.Name, "Reports-Enumeration-UserGroups", AppGlobals.GObj_DataHandler.DbName("Enumerator")) Then
+							If CheckReportStatus(tvwReports.SelectedNode.Name, "Reports-Enumeration-UserGroups", StartupHelpers.GObj_DataHandler.DbName("Enumerator")) Then
 								CollectReportHosts(tvwReports.SelectedNode.Name, "Reports-Enumeration-UserGroups")
 							End If
-							LoadAccountsForReport(lvwAccountsList, tvwReports.SelectedNode.Name, AppGlobals.GObj_DataHandler.DbName("Enumerator"))
+							LoadAccountsForReport(lvwAccountsList, tvwReports.SelectedNode.Name, StartupHelpers.GObj_DataHandler.DbName("Enumerator"))
 						ElseIf OptAllAccounts.Checked Then
 							' The placeholder item means no profile was chosen. hostList then
 							' stays empty.
@@ -199,7 +199,7 @@ Partial Friend Class ArchiveExportForm
 								DatabaseHelper.GetComputerListView(_cboAccountType.SelectedItem.ToString(), hostList)
 								unscannedHosts = New List(Of String)
 								' Backend type 0 uses DbName; any other type uses SingleSQLDbName.
-								CollectUnscannedHosts(hostList, "Reports-Enumeration-UserGroups", CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, AppGlobals.GObj_DataHandler.DbName("Enumerator"), AppGlobals.GObj_DataHandler.SingleSQLDbName("Enumerator"))), unscannedHosts)
+								CollectUnscannedHosts(hostList, "Reports-Enumeration-UserGroups", CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))), unscannedHosts)
 								' Only hosts missing from the enumeration data are collected
 								' again. The selected list is cleared first.
 								If unscannedHosts.Count > 0 Then
@@ -207,10 +207,10 @@ Partial Friend Class ArchiveExportForm
 									RunEnumerationCollect(unscannedHosts)
 								End If
 							End If
-							LoadAccountsFromCheckedTypes(lvwAccountsList, hostList, AppGlobals.GObj_DataHandler.DbName("Enumerator"))
+							LoadAccountsFromCheckedTypes(lvwAccountsList, hostList, StartupHelpers.GObj_DataHandler.DbName("Enumerator"))
 						End If
 						If lvwAccountsList.Items.Count > 0 Then lvwAccountsList.Items(0).Selected = True
-						LoadAccountsList(lvwSelectedAccounts, tvwReports.SelectedNode.Name, AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo"))
+						LoadAccountsList(lvwSelectedAccounts, tvwReports.SelectedNode.Name, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 						' Selection is set again after LoadAccountsList fills the other list.
 						If lvwAccountsList.Items.Count > 0 Then lvwAccountsList.Items(0).Selected = True
 						System.Windows.Forms.Cursor.Current = Cursors.Default
@@ -224,10 +224,10 @@ Partial Friend Class ArchiveExportForm
 				Case 4
 					If _includeUserGroupColumn Then
 						System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-						If CheckReportStatus(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", AppGlobals.GObj_DataHandler.DbName("Enumerator")) Then
+						If CheckReportStatus(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", StartupHelpers.GObj_DataHandler.DbName("Enumerator")) Then
 							LoadReportFolders(tvwReports.SelectedNode.Name)
 						End If
-						LoadSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, AppGlobals.GObj_DataHandler.DbName("Enumerator"), _folderCollection)
+						LoadSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _folderCollection)
 						If Not _isEditing Then
 							LoadSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, _folderCollection)
 							_isEditing = True
@@ -261,8 +261,8 @@ Partial Friend Class ArchiveExportForm
 						ChkExport.Focus()
 						_isExportStepActive = True
 					ElseIf _isPasswordSet Then
-						SaveSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), _folderCollection, AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo"))
-						DatabaseHelper.SaveFolderPermBuiltinReportLevelOptions(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo"), AppGlobals.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = CheckState.Checked, "", False, False)
+						SaveSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), _folderCollection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+						DatabaseHelper.SaveFolderPermBuiltinReportLevelOptions(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = CheckState.Checked, "", False, False)
 						RefreshSummary()
 						fraSummary.Visible = True
 						txtSchedule.Focus()
@@ -284,9 +284,9 @@ Partial Friend Class ArchiveExportForm
 					End If
 				Case 7
 					If _includeUserGroupColumn Then
-						SaveSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), _folderCollection, AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo"))
-						DatabaseHelper.SaveFolderPermBuiltinReportLevelOptions(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo"), AppGlobals.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = CheckState.Checked, "", False, False)
-						SaveSelectedAccounts(Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo"))
+						SaveSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), _folderCollection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+						DatabaseHelper.SaveFolderPermBuiltinReportLevelOptions(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = CheckState.Checked, "", False, False)
+						SaveSelectedAccounts(Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 						RefreshSummary()
 						fraSummary.Visible = True
 						txtSchedule.Focus()

@@ -12,7 +12,7 @@ Partial Friend Class ArchiveExportForm
         Dim vstrMails As List(Of String)
 
         cnn = CreateObject("ADODB.Connection")
-        If Not DatabaseHelper.OpenConnection(cnn, AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo")) Then
+        If Not DatabaseHelper.OpenConnection(cnn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
             Exit Sub
         End If
 
@@ -28,7 +28,7 @@ Partial Friend Class ArchiveExportForm
         ' On create, a row of defaults is written only if no row with this report name exists yet.
         ' A duplicate name leaves the existing row untouched.
         If m_flgIsCreate Then
-            If Not DatabaseHelper.HasData("Select [Report Name] from tblScheduledReports where [Report Name] = " & DatabaseHelper.Quotes(strTaskName), AppGlobals.GObj_DataHandler.DbName("TempScheduleInfo")) Then
+            If Not DatabaseHelper.HasData("Select [Report Name] from tblScheduledReports where [Report Name] = " & DatabaseHelper.Quotes(strTaskName), StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
                 rs.AddNew()
                 rs("Report Name") = strTaskName
                 rs("Export") = "Y"

@@ -255,7 +255,7 @@ Partial Friend Class ArchiveExportForm
     ''' delivery is never chosen.
     ''' </summary>
     Private _mailSettingsForm As New NTFSMANAGER.frmAdditionalMailSettings
-    Private _exporter As ReportConstants.ObjectType
+    Private _exporter As NTFSManagerCommon.ObjectTypeEnum
     Private _currentFolderPath As String
     Private _isFinishAllowed As Boolean
     Private _isShuttingDown As Boolean

@@ -53,7 +53,7 @@ Friend Class ChooseComputersForm
                 Me.Text = "Select Servers for " & DomainTreeHelpers.Quotes(GStrDomainName)
                 Dim snp As Object
                 If GStr_SrcFrmName = "frmSelectHosts" Then
-                    snp = App.AppServices.Forms.frmSelectHosts.lstFavourites
+                    snp = My.Forms.HostSelectionForm.lstFavourites
                 End If
                 Dim iLoop As Short
                 ' Each favourite becomes the key "D" & domain & "\" & item. For example, domain
@@ -75,7 +75,7 @@ Friend Class ChooseComputersForm
         Select Case GStr_SrcFrmName
             Case "frmSelectHosts"
                 If GStr_SrcFrmName = "frmSelectHosts" Then
-                    snp = App.AppServices.Forms.frmSelectHosts.lstFavourites
+                    snp = My.Forms.HostSelectionForm.lstFavourites
                 End If
                 ' The favourites list is cleared and rebuilt from SelectedTree, in SelectedTree's
                 ' order. In every other mode OK only closes the form.
@@ -103,7 +103,7 @@ Friend Class ChooseComputersForm
         ' Other expansions do nothing here.
         If Node.ImageKey = "net" Then
         ElseIf Node.FirstNode.ImageKey = "torch" Then
-            App.AppServices.Forms.MainForm.msg.Text = "Searching servers in '" & Node.Text & "' domain..."
+            My.Forms.MainForm.msg.Text = "Searching servers in '" & Node.Text & "' domain..."
             ' Comparison mode loads servers with "greencomputer", an image the click handler never
             ' toggles.
             If GStr_SrcFrmName = "frmComparison1" Then
@@ -117,7 +117,7 @@ Friend Class ChooseComputersForm
                 FillTreeWithComputers(Node)
             End If
             System.Windows.Forms.Application.DoEvents()
-            App.AppServices.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.msg.Text = ""
         End If
     End Sub
 #End Region

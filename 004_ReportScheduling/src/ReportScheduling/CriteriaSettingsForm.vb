@@ -156,9 +156,9 @@ Friend Class CriteriaSettingsForm
     Private Sub cmdAdd_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdAdd.Click
         ' The add dialog is handed tvwAccounts itself, not a copy. Setting the My.Forms default
         ' instance to Nothing disposes it, so the next Add gets a new form.
-        My.Forms.frmGroupInfo.gAcctNamesTree = tvwAccounts
-        My.Forms.frmGroupInfo.ShowDialog()
-        My.Forms.frmGroupInfo = Nothing
+        My.Forms.AddGroupForm.gAcctNamesTree = tvwAccounts
+        My.Forms.AddGroupForm.ShowDialog()
+        My.Forms.AddGroupForm = Nothing
     End Sub
 
     Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click

@@ -66,10 +66,10 @@ Friend Class DomainSelectionForm
 	''' </summary>
 	Public Sub EvalSelection()
         Dim varLocalNameSpace As String
-        If ReportConstants.giAppEvaluationDomainCount < 1 Then
+        If NTFSManagerCommon.giAppEvaluationDomainCount < 1 Then
             varLocalNameSpace = Trim(cboDomain.Text)
             If Not DomainTreeHelpers.ISEmpty(varLocalNameSpace) Then
-                If Not DomainTreeHelpers.LookupEvaluationDomainList(varLocalNameSpace, ReportConstants.gvarAppEvaluationDomainList) Then
+                If Not DomainTreeHelpers.LookupEvaluationDomainList(varLocalNameSpace, NTFSManagerCommon.gvarAppEvaluationDomainList) Then
                     ' DefaultButton2 makes "No" the default, so pressing Enter does not commit the
                     ' one-time domain choice.
                     If MsgBox("This evaluation version of NTFS Security Manager generates reports for a single domain only. The domain you select now will be the only domain used by this application for evaluation purposes." & vbNewLine & vbNewLine & "Do you wish to select " & DomainTreeHelpers.Quotes(varLocalNameSpace) & " domain for evaluating NTFS Security Manager?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "NTFS Security Manager") = MsgBoxResult.Yes Then
@@ -78,7 +78,7 @@ Friend Class DomainSelectionForm
                             ' change only if the save succeeds, so a failed save leaves both
                             ' untouched.
                             If DomainTreeHelpers.SaveEvaluationDomainName(varLocalNameSpace) Then
-                                DomainTreeHelpers.UpdateAppEvalDomainList(ReportConstants.gvarAppEvaluationDomainList, varLocalNameSpace)
+                                DomainTreeHelpers.UpdateAppEvalDomainList(NTFSManagerCommon.gvarAppEvaluationDomainList, varLocalNameSpace)
                                 mobjDomainSelectionObject.DomainName = varLocalNameSpace
                                 mobjDomainSelectionObject.IsDialogCanceled = False
                                 Me.Close()

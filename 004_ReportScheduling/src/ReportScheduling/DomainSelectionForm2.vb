@@ -83,16 +83,16 @@ Friend Class DomainSelectionForm2
 		
 		' The list is cleared first so a second OK click does not add to the names from an earlier
 		' attempt.
-		ReportConstants.EvalComputers.Clear()
+		NTFSManagerCommon.EvalComputers.Clear()
 		Call CollectSelectedEvalServers()
 		
 		' Exactly three are required. The count is of distinct computer names, because
 		' AddSelecetedPermisisonstoDictionary skips a name already present.
-		If ReportConstants.EvalComputers.Count = 3 Then
+		If NTFSManagerCommon.EvalComputers.Count = 3 Then
 			' DefaultButton2 makes No the default, so pressing Enter does not confirm the choice.
 			If MsgBox("This evaluation version of NTFS Security Manager generates reports for three computers only. The computers you select now will be used by this application for evaluation purposes." & vbCrLf & vbCrLf & "Do you wish to select " & DomainTreeHelpers.Quotes(DomainTreeHelpers.MakeFormattedEvalServerName()) & " computers for evaluating NTFS Security Manager?", MsgBoxStyle.ApplicationModal + MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "NTFS Security Manager") = MsgBoxResult.Yes Then
-				If Not (ReportConstants.EvalComputers Is Nothing) Then
-					If DomainTreeHelpers.SaveEvaluationComputersName(ReportConstants.EvalComputers) Then
+				If Not (NTFSManagerCommon.EvalComputers Is Nothing) Then
+					If DomainTreeHelpers.SaveEvaluationComputersName(NTFSManagerCommon.EvalComputers) Then
                         ' The flag is set before Close so whoever reads the object sees the choice
                         ' as confirmed.
                         DomainSelectionFormObject.IsDialogCanceled = False
@@ -116,8 +116,8 @@ Friend Class DomainSelectionForm2
 		' IIf evaluates both branches, so both the list-file path and the connection name are
 		' built every time. Access uses the .lst file path. Otherwise the name is
 		' "NTFSSecurityManager-" followed by the computer name.
-		Call DomainTreeHelpers.GetDomainList(IIf(ADConnectionManager.BackEndDatabase = BackEndType.Access, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & App.AppServices.Computer.Name), True)
-		LoadAllDomains(IIf(ADConnectionManager.BackEndDatabase = BackEndType.Access, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & App.AppServices.Computer.Name))
+		Call DomainTreeHelpers.GetDomainList(IIf(ADConnectionManager.BackEndDatabase = BackEndType.Access, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name), True)
+		LoadAllDomains(IIf(ADConnectionManager.BackEndDatabase = BackEndType.Access, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name))
 		
         ' Passing 0 releases the lock taken above. Drawing stays frozen until this call.
         DomainTreeHelpers.LockWindowUpdate(0)
@@ -223,7 +223,7 @@ frmAppEvalDomainSelectionForm_Activate_Err:
 			End If
 		Else
 			If (ADConnectionManager.BackEndDatabase = BackEndType.SQLServer) Then
-				DomnCreated = DomainTreeHelpers.OpenDBConnectionEx(dbDomains, "NTFSSecurityManager-" & App.AppServices.Computer.Name)
+				DomnCreated = DomainTreeHelpers.OpenDBConnectionEx(dbDomains, "NTFSSecurityManager-" & My.Computer.Name)
 				If DomnCreated = True Then
 					If (ADConnectionManager.EnumerationMode = ADPropertiesMode) Then
 						RecOpen = DomainTreeHelpers.OpenRecordsetEx(dbDomains, rsDomains, "Select * from [" & StrMDom & "tblDomains]")
@@ -329,7 +329,7 @@ LoadAllDomains_Err:
         Dim ClickedNodeAt As TreeNode
 
         ClickedNodeAt = e.Node
-        App.AppServices.Forms.MainForm.msg.Text = "Searching servers in '" & ClickedNodeAt.Text & "' domain..."
+        My.Forms.MainForm.msg.Text = "Searching servers in '" & ClickedNodeAt.Text & "' domain..."
 
         ' Computers are filled only while the first child carries the "torch" image key.
         If ClickedNodeAt.FirstNode.ImageKey = "torch" Then
@@ -341,7 +341,7 @@ LoadAllDomains_Err:
 
         ' Pending messages are processed before the status text is cleared.
         Application.DoEvents()
-        App.AppServices.Forms.MainForm.msg.Text = ""
+        My.Forms.MainForm.msg.Text = ""
 
         'Go Check or uncheck all the children nodes too.
         If ClickedNodeAt.Checked Then
@@ -485,8 +485,8 @@ LoadAllDomains_Err:
 
                 ' The computer name is the key and the parent domain text is the value. If the
                 ' same name is checked under two domains, the first one found is kept.
-                If Not ReportConstants.EvalComputers.ContainsKey(CheckedNodeText) Then
-                    ReportConstants.EvalComputers.Add(CheckedNodeText, DomainName)
+                If Not NTFSManagerCommon.EvalComputers.ContainsKey(CheckedNodeText) Then
+                    NTFSManagerCommon.EvalComputers.Add(CheckedNodeText, DomainName)
                 End If
             End If
         Catch ex As Exception

@@ -374,18 +374,18 @@ SubError:
     ''' Maps a permission report ID to the object type it covers. An empty or blank ID, or one not
     ''' listed, gives ObjectTypeUnknown.
     ''' </summary>
-    Public Function GetPermReportObjectTypeForID(ByVal strReportID As Object) As ReportConstants.ObjectType
-        GetPermReportObjectTypeForID = ReportConstants.ObjectType.ObjectTypeUnknown
+    Public Function GetPermReportObjectTypeForID(ByVal strReportID As Object) As NTFSManagerCommon.ObjectTypeEnum
+        GetPermReportObjectTypeForID = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeUnknown
         If ISEmpty(Trim(strReportID)) Then Exit Function
         Select Case strReportID
             ' Select Case takes the first match, so an ID in this list counts as files even if
             ' REPORT_ID holds the same value.
             Case "Report212", "Report223", "Report215", "Report225"
-                GetPermReportObjectTypeForID = ReportConstants.ObjectType.ObjectTypeFiles
+                GetPermReportObjectTypeForID = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFiles
             Case "Report211", "Report222", "Report213", "Report214", "Report224", REPORT_ID
-                GetPermReportObjectTypeForID = ReportConstants.ObjectType.ObjectTypeFolders
+                GetPermReportObjectTypeForID = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFolders
             Case Else
-                GetPermReportObjectTypeForID = ReportConstants.ObjectType.ObjectTypeUnknown
+                GetPermReportObjectTypeForID = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeUnknown
         End Select
     End Function
 

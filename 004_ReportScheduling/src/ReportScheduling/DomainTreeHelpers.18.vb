@@ -241,10 +241,10 @@ Err_Handler:
         WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "LoadSavedProfiles")
         Resume Exit_Path
     End Sub
-    Public Function ShowProfileManagerDialog(ByVal dialogButtons As ReportConstants.DialogStyle, ByRef varProfileInfo As Object, Optional ByVal spFlags As Integer = 1) As ReportConstants.ProgressDialogResult
+    Public Function ShowProfileManagerDialog(ByVal dialogButtons As ReportConstants.DialogStyle, ByRef varProfileInfo As Object, Optional ByVal spFlags As Integer = 1) As NTFSManagerCommon.ScanProfileDialogResultEnum
         On Error GoTo Err_Handler
         ' Cancel is returned when Initialize fails or any error is logged.
-        Dim varResult As ReportConstants.ProgressDialogResult = ReportConstants.ProgressDialogResult.spDialogResultCancel
+        Dim varResult As NTFSManagerCommon.ScanProfileDialogResultEnum = NTFSManagerCommon.ScanProfileDialogResultEnum.spDialogResultCancel
         Dim S As New ScanProfile
         If S.Initialize(CurrentPath(Nothing, True), CurrentPath("NTFSSecurityManagerErrorLog.Log", True), "2.2.00") Then
             ' Buttons and flags must be set before the dialog is shown.
@@ -259,9 +259,9 @@ Err_Handler:
         WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "ShowProfileManagerDialog")
         Resume Exit_Path
     End Function
-    Public Function ShowScanProfileDialog(ByVal creationDisposition As ReportConstants.DispositionMode, ByVal strProfileName As String, ByRef varProfileInfo As Object, Optional ByVal spFlags As Object = 1) As ReportConstants.ProgressDialogResult
+    Public Function ShowScanProfileDialog(ByVal creationDisposition As NTFSManagerCommon.ScanProfileCreationDispositionEnum, ByVal strProfileName As String, ByRef varProfileInfo As Object, Optional ByVal spFlags As Object = 1) As NTFSManagerCommon.ScanProfileDialogResultEnum
         On Error GoTo Err_Handler
-        Dim varResult As ReportConstants.ProgressDialogResult = ReportConstants.ProgressDialogResult.spDialogResultCancel
+        Dim varResult As NTFSManagerCommon.ScanProfileDialogResultEnum = NTFSManagerCommon.ScanProfileDialogResultEnum.spDialogResultCancel
         Dim S As New ScanProfile
         If S.Initialize(CurrentPath(Nothing, True), CurrentPath("NTFSSecurityManagerErrorLog.Log", True), "2.2.00") Then
             S.Flags = spFlags

@@ -64,7 +64,7 @@ Err_Renamed:
             ' Clearing first makes the root node added below Nodes(0), which LoadProfileDomainList
             ' relies on when it adds domains under the root.
             objTreeview.Nodes.Clear()
-            objTreeview.ImageList = App.AppServices.Forms.MainForm.img16by16
+            objTreeview.ImageList = My.Forms.MainForm.img16by16
             If blnAddRootNode Then
                 If AddRootTreeNode(objTreeview, StartupHelpers.GObj_DataHandler.GStr_Resource, ProfileNode, "favorites") Then
                     ProfileNode.ForeColor = SystemColors.Highlight
@@ -143,7 +143,7 @@ Err_Renamed:
             On Error GoTo Err_Renamed
             Dim blnReturn As Boolean = False
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-            objTreeview.ImageList = App.AppServices.Forms.MainForm.img16by16
+            objTreeview.ImageList = My.Forms.MainForm.img16by16
             objTreeview.Refresh()
             Dim treeViewHandle As System.IntPtr = objTreeview.FindForm.Handle
             LockWindowUpdate(treeViewHandle.ToInt32)
@@ -216,13 +216,13 @@ Err_Renamed:
         ''' changed, or when the previously applied profile is gone from the list and the combo
         ''' falls back to its first item.
         ''' </summary>
-        Public Function InvokeScanProfileMgr(ByVal dialogButtons As ReportConstants.DialogStyle, ByRef dialogResult As ReportConstants.ProgressDialogResult, Optional ByRef objProfilesCombo As System.Windows.Forms.ComboBox = Nothing, Optional ByVal strCurrentlyAppliedProfileName As String = "IsMissing", Optional ByRef varNewlyAppliedProfileName As String = "IsMissing") As Boolean
+        Public Function InvokeScanProfileMgr(ByVal dialogButtons As ReportConstants.DialogStyle, ByRef dialogResult As NTFSManagerCommon.ScanProfileDialogResultEnum, Optional ByRef objProfilesCombo As System.Windows.Forms.ComboBox = Nothing, Optional ByVal strCurrentlyAppliedProfileName As String = "IsMissing", Optional ByRef varNewlyAppliedProfileName As String = "IsMissing") As Boolean
             On Error GoTo Err_Renamed
             Dim objNewProfile As Object = Nothing, dlgReturnValue As Boolean
             dlgReturnValue = False
             If Not varNewlyAppliedProfileName = "IsMissing" Then varNewlyAppliedProfileName = ""
             dialogResult = ShowProfileManagerDialog(dialogButtons, objNewProfile, 1)
-            If dialogResult = ReportConstants.ProgressDialogResult.spDialogResultApply Then
+            If dialogResult = NTFSManagerCommon.ScanProfileDialogResultEnum.spDialogResultApply Then
                 If Not varNewlyAppliedProfileName = "IsMissing" Then varNewlyAppliedProfileName = objNewProfile.ProfileName
                 dlgReturnValue = objNewProfile.IsDirty
             End If
@@ -256,18 +256,18 @@ Err_Renamed:
         ''' strCurrentlyAppliedProfileName. strNewlyAppliedProfileName stays Nothing unless the
         ''' dialog is applied, and the return value follows the same rules as InvokeScanProfileMgr.
         ''' </summary>
-        Public Function InvokeScanProfileDialog(ByRef objProfilesCombo As System.Windows.Forms.ComboBox, ByVal strCurrentlyAppliedProfileName As String, ByVal creationDisposition As ReportConstants.DispositionMode, ByRef strNewlyAppliedProfileName As String, Optional ByVal spFlags As Integer = 1) As Boolean
-            Dim fDialogResult As ReportConstants.ProgressDialogResult
+        Public Function InvokeScanProfileDialog(ByRef objProfilesCombo As System.Windows.Forms.ComboBox, ByVal strCurrentlyAppliedProfileName As String, ByVal creationDisposition As NTFSManagerCommon.ScanProfileCreationDispositionEnum, ByRef strNewlyAppliedProfileName As String, Optional ByVal spFlags As Integer = 1) As Boolean
+            Dim fDialogResult As NTFSManagerCommon.ScanProfileDialogResultEnum
             On Error GoTo Err_Renamed
             Dim objNewProfile As Object = Nothing, dlgReturnValue As Boolean
             dlgReturnValue = False
             strNewlyAppliedProfileName = Nothing
-            If creationDisposition = ReportConstants.DispositionMode.spDispositionCreateNew Then
+            If creationDisposition = NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionCreateNew Then
                 fDialogResult = ShowScanProfileDialog(creationDisposition, Nothing, objNewProfile, spFlags)
-            ElseIf creationDisposition = ReportConstants.DispositionMode.spDispositionEditExisting Then
+            ElseIf creationDisposition = NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionEditExisting Then
                 fDialogResult = ShowScanProfileDialog(creationDisposition, strCurrentlyAppliedProfileName, objNewProfile, spFlags)
             End If
-            If fDialogResult = ReportConstants.ProgressDialogResult.spDialogResultApply Then
+            If fDialogResult = NTFSManagerCommon.ScanProfileDialogResultEnum.spDialogResultApply Then
                 strNewlyAppliedProfileName = objNewProfile.ProfileName
                 dlgReturnValue = True
             End If
@@ -301,7 +301,7 @@ Err_Renamed:
         ''' with strProfileName Nothing and ProfileType spTypeUnknown, when no row is found or the
         ''' query fails.
         ''' </summary>
-        Public Function GetReportHostInputOption(ByVal strReportName As String, ByVal strTaskName As String, ByVal blnFromSchedule As Boolean, ByRef strProfileName As String, ByRef ProfileType As ReportConstants.ComputerListType) As Short
+        Public Function GetReportHostInputOption(ByVal strReportName As String, ByVal strTaskName As String, ByVal blnFromSchedule As Boolean, ByRef strProfileName As String, ByRef ProfileType As NTFSManagerCommon.ScanProfileTypeEnum) As Short
             On Error GoTo Err_Renamed
             Dim Connection As Object, Recordset As Object, ConnectionOpened As Boolean, RecordsetOpened As Boolean, Query As String, strWhereClause As String, ReturnValue As Short
             Dim TableResName As String = String.Empty, ScheduleTable As String
@@ -312,7 +312,7 @@ Err_Renamed:
             RecordsetOpened = False
 
             strProfileName = Nothing
-            ProfileType = ReportConstants.ComputerListType.spTypeUnknown
+            ProfileType = NTFSManagerCommon.ScanProfileTypeEnum.spTypeUnknown
 
             ' Backend 0 opens a separate database per table name. Any other backend uses one SQL
             ' database and prefixes the table name with the resource name from GetTableResName.

@@ -14,9 +14,9 @@ Namespace ReportScheduling
 ByVal strReportName As String, _
 ByVal strTaskName As String, _
 ByVal blnFromSchedule As Boolean, _
-ByVal HostInputOption As ReportConstants.HostInputOption2, _
+ByVal HostInputOption As NTFSManagerCommon.ReportHostInputOptionEnum, _
 ByVal strProfileName As String, _
-ByVal ProfileType As ReportConstants.ComputerListType _
+ByVal ProfileType As NTFSManagerCommon.ScanProfileTypeEnum _
 )
             On Error GoTo ReportError
             Dim objConn As Object
@@ -144,7 +144,7 @@ ReportError:
         'Purpose            :   Gets the Profile's type
         '----------------------------------------------------------------------
 
-        Public Function GetScanProfileType(ByVal strProfileName As String, ByRef ProfileType As ReportConstants.ComputerListType) As Boolean
+        Public Function GetScanProfileType(ByVal strProfileName As String, ByRef ProfileType As NTFSManagerCommon.ScanProfileTypeEnum) As Boolean
             On Error GoTo ReportError
 
             Dim blnResult As Boolean
@@ -152,7 +152,7 @@ ReportError:
             Dim strPath As String
 
             ' Reset first so a failed Initialize or lookup leaves the caller with spTypeUnknown.
-            ProfileType = ReportConstants.ComputerListType.spTypeUnknown
+            ProfileType = NTFSManagerCommon.ScanProfileTypeEnum.spTypeUnknown
 
             blnResult = False
 
@@ -294,7 +294,7 @@ ReportError:
         ByVal strProfileName As String, _
         ByVal strDomainName As String) As Boolean
 
-            Dim ProfileType As ReportConstants.ComputerListType
+            Dim ProfileType As NTFSManagerCommon.ScanProfileTypeEnum
             On Error GoTo ReportError
 
             Dim intIndex As Integer
@@ -425,9 +425,9 @@ ReportError:
                             ByRef strReportName As String, _
                             ByRef strTaskName As String, _
                             ByRef blnFromSchedule As Boolean, _
-                            ByRef ReportHostInputOption As ReportConstants.HostInputOption2, _
+                            ByRef ReportHostInputOption As NTFSManagerCommon.ReportHostInputOptionEnum, _
                             ByRef strProfileName As String, _
-                            ByRef ScanProfileType As ReportConstants.ComputerListType _
+                            ByRef ScanProfileType As NTFSManagerCommon.ScanProfileTypeEnum _
         )
             ' No error handler here, so database errors reach the caller.
             Dim strDBName As String
@@ -476,7 +476,7 @@ ReportError:
             ' Only a scan-profile option is stored; any other option leaves the report with no row
             ' after the delete above. SetReportHostInputOption runs its own delete first, keyed on
             ' report name and, if given, task name.
-            If ReportHostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromScanProfile Then
+            If ReportHostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                 SetReportHostInputOption(strReportName, strTaskName, blnFromSchedule, ReportHostInputOption, strProfileName, ScanProfileType)
             End If
 
@@ -562,7 +562,7 @@ ReportError:
             End If
 
             If blnRefreshTree Then
-                RefreshData(116, ReportConstants.SourceControlMode.SourceControlTreeView)
+                RefreshData(116, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
             End If
 
             ' True means no error occurred, not that the tree was refreshed.

@@ -64,7 +64,7 @@ CommitError:
     Public Function SetAppEvalDomainCount(ByVal iDomainCount As Short) As Boolean
         ' A zero or negative count leaves giAppEvaluationDomainCount unchanged and returns False.
         If iDomainCount > 0 Then
-            ReportConstants.giAppEvaluationDomainCount = iDomainCount
+            NTFSManagerCommon.giAppEvaluationDomainCount = iDomainCount
             SetAppEvalDomainCount = True
         Else
             SetAppEvalDomainCount = False
@@ -145,7 +145,7 @@ CommitError:
     Public Function IsValidComboHostSelection(ByRef strDomainName As String) As Boolean
         ' A blank name returns False without searching the evaluation domain list.
         If Not ISEmpty(strDomainName) Then
-            IsValidComboHostSelection = LookupEvaluationDomainList(strDomainName, ReportConstants.gvarAppEvaluationDomainList)
+            IsValidComboHostSelection = LookupEvaluationDomainList(strDomainName, NTFSManagerCommon.gvarAppEvaluationDomainList)
         End If
     End Function
 
@@ -200,10 +200,10 @@ CommitError:
     Public Sub ShowAppEvalDomainRestrictionMessage()
         ' The evaluation computer list is loaded only when it is empty, so repeated calls reuse
         ' the list already loaded.
-        If ReportConstants.EvalComputers.Count = 0 Then
-            GetAppEvalComputerList(ReportConstants.EvalComputers)
+        If NTFSManagerCommon.EvalComputers.Count = 0 Then
+            GetAppEvalComputerList(NTFSManagerCommon.EvalComputers)
         End If
-        If Not IsNothing(ReportConstants.EvalComputers) Then
+        If Not IsNothing(NTFSManagerCommon.EvalComputers) Then
             MsgBox("This evaluation version of NTFS Security Manager generates" + " " + "reports for three computers only. This version generates reports" + " " + "only for the " + Quotes(MakeFormattedEvalServerName()) + " computers (based on the computers you had selected during the first run of the application).", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "NTFS Security Manager")
         End If
     End Sub
@@ -278,7 +278,7 @@ CommitError:
                         ' This empty recordset gives the enumerator the column layout of
                         ' MainDBtblDomains. If it cannot be opened, the function returns False
                         ' without enumerating.
-                        If Not GetSQLRecordSet(objSQLConnct, RsSQLConnct, "NTFSSecurityManager-" & App.AppServices.Computer.Name, "Select * from [MainDBtblDomains] where 1=2") Then Exit Function
+                        If Not GetSQLRecordSet(objSQLConnct, RsSQLConnct, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [MainDBtblDomains] where 1=2") Then Exit Function
                         o.rsSQLConnct = RsSQLConnct
                     End If
                 End If
@@ -353,21 +353,21 @@ CommitError:
 
     ' Function to encode string to desired format 
     ' and return the string according to given encode type
-    Private Function ConvertTextCase(ByVal Str As String, ByVal EncodeType As ReportConstants.CaseConversion) As String
+    Private Function ConvertTextCase(ByVal Str As String, ByVal EncodeType As NTFSManagerCommon.ConversionEnum) As String
 
         Dim ByArray() As Byte, temp() As Byte
-        If EncodeType = ReportConstants.CaseConversion.TOLowerCase Then
+        If EncodeType = NTFSManagerCommon.ConversionEnum.TOLowerCase Then
             ConvertTextCase = Str.ToLower
-        ElseIf EncodeType = ReportConstants.CaseConversion.ToUpperCase Then
+        ElseIf EncodeType = NTFSManagerCommon.ConversionEnum.ToUpperCase Then
             ConvertTextCase = Str.ToUpper
-        ElseIf EncodeType = ReportConstants.CaseConversion.ToUnicode Then
+        ElseIf EncodeType = NTFSManagerCommon.ConversionEnum.ToUnicode Then
             ByArray = Text.Encoding.Unicode.GetBytes(Str)
 
             temp = Text.Encoding.Convert(Text.Encoding.Default, _
                                          Text.Encoding.Unicode, _
                                          ByArray)
             ConvertTextCase = Text.Encoding.Unicode.GetString(temp)
-        ElseIf EncodeType = ReportConstants.CaseConversion.FromUniCode Then
+        ElseIf EncodeType = NTFSManagerCommon.ConversionEnum.FromUniCode Then
             ' The text is encoded with code page 1252, and those bytes are then read back as
             ' UTF-16.
             temp = Text.Encoding.GetEncoding(1252).GetBytes(Str)
@@ -406,7 +406,7 @@ CommitError:
 
     Public Function ShowReportViewer(ByVal ObjFrm As Object, ByVal strQuery As String, _
                                      ByVal strDBFullPath As String, _
-                                     ByVal iReportViewerShowType As ReportConstants.ReportViewAction, _
+                                     ByVal iReportViewerShowType As NTFSManagerCommon.ReportViewerShowTypeEnum, _
                                      Optional ByVal FieldDisplayName As String = "Nothing", _
                                      Optional ByVal ReportGeneratedDate As String = Nothing) As Boolean
 
@@ -468,7 +468,7 @@ CommitError:
                     End If
 
                     '~~> Checking report view type is showing in viewer window
-                    If iReportViewerShowType = ReportConstants.ReportViewAction.ShowReportViewWindow Then
+                    If iReportViewerShowType = NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow Then
                         objRV = New Pelvera.ReportViewer.Manager.Main("NTFS Security Manager", _
                                                      "2.2", _
                                                      NTFS_AUDITOR, _
@@ -514,7 +514,7 @@ CommitError:
 
                     If objRV.CreateReportUsingRecordSet(objadoRecordSet) Then
 
-                        If iReportViewerShowType = ReportConstants.ReportViewAction.ShowReportViewWindow Then
+                        If iReportViewerShowType = NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow Then
                             If objRV.LoadReportViewer Then
                                 intViewerStatus = True
                             End If

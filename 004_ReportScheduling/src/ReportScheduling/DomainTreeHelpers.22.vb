@@ -12,7 +12,7 @@ Namespace ReportScheduling
 Partial Module DomainTreeHelpers
 
 #Region "Report related Function"
-    Public Function ShowReportViewerEX(ByVal ObjFrm As Object, ByVal strQuery As String, ByVal strDBFullPath As String, ByVal iReportViewerShowType As ReportConstants.ReportViewAction, Optional ByVal FieldDisplayName As String = "", Optional ByVal strDomainName As String = "Nothing", Optional ByVal strHostName As String = "Nothing", Optional ByVal IsPermissionReport As Boolean = False, Optional ByVal ReportGeneratedDate As String = Nothing) As Boolean
+    Public Function ShowReportViewerEX(ByVal ObjFrm As Object, ByVal strQuery As String, ByVal strDBFullPath As String, ByVal iReportViewerShowType As NTFSManagerCommon.ReportViewerShowTypeEnum, Optional ByVal FieldDisplayName As String = "", Optional ByVal strDomainName As String = "Nothing", Optional ByVal strHostName As String = "Nothing", Optional ByVal IsPermissionReport As Boolean = False, Optional ByVal ReportGeneratedDate As String = Nothing) As Boolean
         Dim dbConnectsql As SqlConnection = Nothing
         Dim MyDataAdapter As OleDbDataAdapter = Nothing
         Dim MyDataAdaptersql As SqlDataAdapter = Nothing
@@ -109,7 +109,7 @@ Partial Module DomainTreeHelpers
                 Else
                     IsFullLicence = True
                 End If
-                If iReportViewerShowType = ReportConstants.ReportViewAction.ShowReportViewWindow Then
+                If iReportViewerShowType = NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow Then
                     objReport = New Pelvera.ReportViewer.Manager.Main("NTFS Security Manager", "2.2", NTFS_AUDITOR, mGlob.CurrentPath("", False), mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True), IsFullLicence, mGlob.gstrLicenseDisplayName, 10, True, False, True, False)
                 Else
                     objReport = New Pelvera.ReportViewer.Manager.Main("NTFS Security Manager", "2.2", NTFS_AUDITOR, mGlob.CurrentPath("", False), mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True), IsFullLicence, mGlob.gstrLicenseDisplayName, 10, False, True, True, False)
@@ -135,7 +135,7 @@ Partial Module DomainTreeHelpers
                     End If
                 End If
                 If objReport.CreateReportUsingDataTable(Ds.Tables("ResultTable")) = True Then
-                    If iReportViewerShowType = ReportConstants.ReportViewAction.ShowReportViewWindow Then
+                    If iReportViewerShowType = NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow Then
                         If objReport.LoadReportViewer = True Then
                             Int_Counter = -1
                         End If

@@ -53,7 +53,7 @@ ExitPoint:
     ''' error is logged. The profile name and type are reset to Nothing and spTypeUnknown first, so
     ''' callers see those values in every such case.
     ''' </summary>
-    Public Function GetPermissionReportHostInputOption(ByVal strReportName As String, ByRef strProfileName As String, ByRef ProfileType As ReportConstants.ComputerListType) As Short
+    Public Function GetPermissionReportHostInputOption(ByVal strReportName As String, ByRef strProfileName As String, ByRef ProfileType As NTFSManagerCommon.ScanProfileTypeEnum) As Short
         On Error GoTo ErrHandler
         Dim RetVal As Boolean
         Dim HostInputOption As Short
@@ -65,7 +65,7 @@ ExitPoint:
         RetVal = False
         Dim RetVal1 As Boolean = False
         strProfileName = Nothing
-        ProfileType = ReportConstants.ComputerListType.spTypeUnknown
+        ProfileType = NTFSManagerCommon.ScanProfileTypeEnum.spTypeUnknown
 
         Dim strTableName As String = String.Empty
         If ADConnectionManager.BackEndDatabase = 0 Then
@@ -160,7 +160,7 @@ ErrHandler:
         Resume ExitPoint
     End Function
 
-    Public Sub SetPermissionReportHostInputOption(ByVal strReportName As String, ByVal HostInputOption As ReportConstants.HostInputOption2, ByVal strProfileName As String, ByVal ProfileType As ReportConstants.ComputerListType, ByVal strSearchReportName As String)
+    Public Sub SetPermissionReportHostInputOption(ByVal strReportName As String, ByVal HostInputOption As NTFSManagerCommon.ReportHostInputOptionEnum, ByVal strProfileName As String, ByVal ProfileType As NTFSManagerCommon.ScanProfileTypeEnum, ByVal strSearchReportName As String)
         On Error GoTo ErrHandler
         Dim RetVal As Boolean
         Dim cnnConnectionObject As Object = Nothing
@@ -272,7 +272,7 @@ ErrHandler:
     ''' HostInputOptionFromScanProfile, so any other option leaves no row and
     ''' GetPermissionReportHostInputOption then returns 0 for this report.
     ''' </summary>
-    Public Sub SavePermissionReportHostInputOption(ByRef strReportName As String, ByRef ReportHostInputOption As ReportConstants.HostInputOption2, ByRef strProfileName As String, ByRef ScanProfileType As ReportConstants.ComputerListType, ByVal Stepno As Integer, Optional ByVal IsSearchReport As Boolean = False, Optional ByVal strSearchReportName As String = Nothing)
+    Public Sub SavePermissionReportHostInputOption(ByRef strReportName As String, ByRef ReportHostInputOption As NTFSManagerCommon.ReportHostInputOptionEnum, ByRef strProfileName As String, ByRef ScanProfileType As NTFSManagerCommon.ScanProfileTypeEnum, ByVal Stepno As Integer, Optional ByVal IsSearchReport As Boolean = False, Optional ByVal strSearchReportName As String = Nothing)
         Dim strSQL As String
         Dim strDBFullName As String
         Dim strTableFullName As String
@@ -314,7 +314,7 @@ ErrHandler:
             ZapSQLTable(strTableFullName, strDBFullName, strSQL)
         End If
 
-        If ReportHostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromScanProfile Then
+        If ReportHostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
             ' SetPermissionReportHostInputOption picks its database and filter from the shared
             ' IsSearchReport, not from this method's IsSearchReport parameter, so both must agree
             ' or the delete and the insert hit different tables.

@@ -336,12 +336,12 @@ Partial Module DomainTreeHelpers
     ''' an error occurs. The ByRef outputs are reset first, so on failure they stay Nothing and
     ''' spTypeUnknown.
     ''' </summary>
-    Public Function GetReportHostInputOption_UserScanProfile(ByVal strReportName As String, ByVal strTaskName As String, ByVal blnFromSchedule As Boolean, ByRef strProfileName As String, ByRef ProfileType As ReportConstants.ComputerListType) As Short
+    Public Function GetReportHostInputOption_UserScanProfile(ByVal strReportName As String, ByVal strTaskName As String, ByVal blnFromSchedule As Boolean, ByRef strProfileName As String, ByRef ProfileType As NTFSManagerCommon.ScanProfileTypeEnum) As Short
         On Error GoTo L1
         Dim oConnection As Object = Nothing
         Dim oRecordSet As Object = Nothing
         strProfileName = Nothing
-        ProfileType = ReportConstants.ComputerListType.spTypeUnknown
+        ProfileType = NTFSManagerCommon.ScanProfileTypeEnum.spTypeUnknown
         Dim strDBName As String
         ' Scheduled runs read the temporary schedule database; otherwise the saved schedule
         ' database is used.

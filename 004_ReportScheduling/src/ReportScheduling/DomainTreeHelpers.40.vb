@@ -37,7 +37,7 @@ Partial Module DomainTreeHelpers
         Dim data As Object = Nothing
         Dim Rs As Object = Nothing
         Dim Result As Boolean
-        Dim nProfileType As ReportConstants.ComputerListType
+        Dim nProfileType As NTFSManagerCommon.ScanProfileTypeEnum
         Dim CN As Object = Nothing
         Rs = Nothing
         SaveComputerListForScanProfileSQL = False
@@ -321,7 +321,7 @@ L1:
 #End Region
 
 #Region "Report Viewer"
-    Function ShowReportViewerForPermissionReports(ByVal ObjFrm As Object, ByVal ResultTable As DataTable, ByVal iReportViewerShowType As ReportConstants.ReportViewAction,
+    Function ShowReportViewerForPermissionReports(ByVal ObjFrm As Object, ByVal ResultTable As DataTable, ByVal iReportViewerShowType As NTFSManagerCommon.ReportViewerShowTypeEnum,
                                                      Optional ByVal FieldDisplayName As String = "",
                                                      Optional ByVal strDomainName As String = "Nothing", Optional ByVal strHostName As String = "Nothing", Optional ByVal ReportGeneratedDate As String = Nothing) As Boolean
         Dim blnerror As Boolean
@@ -354,7 +354,7 @@ L1:
             ReportInPreviewMode = IIf(ResultTable.Rows.Count > 0, True, False)
             If ReportInPreviewMode Then
                 Err.Clear()
-                If iReportViewerShowType = ReportConstants.ReportViewAction.ShowReportViewWindow Then
+                If iReportViewerShowType = NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow Then
                     ' The two constructions differ only in two Boolean arguments, chosen by
                     ' iReportViewerShowType.
                     ReportviewerControl = New Pelvera.ReportViewer.Manager.Main("NTFS Security Manager", "2.2", "NTFS Security Manager", _
@@ -384,7 +384,7 @@ L1:
                 End If
                 blnerror = ReportviewerControl.CreateReportUsingDataTable(ResultTable)
                 If blnerror Then
-                    If iReportViewerShowType = ReportConstants.ReportViewAction.ShowReportViewWindow Then
+                    If iReportViewerShowType = NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow Then
                         If (ReportviewerControl.LoadReportViewer()) Then
                             ' intResult is a Short, so True is stored as -1. Any nonzero value
                             ' converts back to True when the function returns.

@@ -134,9 +134,9 @@ Partial Module DomainTreeHelpers
             If gHandler.GStr_Tab = "Resources-Folders" Or gHandler.GStr_Tab = "Resources-Files" Then
                 Dim fResources As New FolderPermissionsDialog
                 If gHandler.GStr_Tab = "Resources-Folders" Then
-                    fResources.objectType = ReportConstants.ObjectType.ObjectTypeFolders
+                    fResources.objectType = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFolders
                 ElseIf gHandler.GStr_Tab = "Resources-Files" Then
-                    fResources.objectType = ReportConstants.ObjectType.ObjectTypeFiles
+                    fResources.objectType = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFiles
                 End If
                 fResources.DomainName = gHandler.GstrCustomDomainName
                 ' Screen updates to the report form are frozen while the dialog is open.
@@ -158,10 +158,10 @@ Partial Module DomainTreeHelpers
             If gHandler.GStr_Tab = "Domains-Summary" Or gHandler.GStr_Tab = "Domains-Shares" Or gHandler.GStr_Tab = "Domains-Applications" Then
 
                 Call LockWindowUpdate(My.Forms.MainForm.ActiveMdiChild.Handle.ToInt32)
-                My.Forms.frmSelectHosts.ShowDialog()
-                My.Forms.frmSelectHosts = Nothing
+                My.Forms.HostSelectionForm.ShowDialog()
+                My.Forms.HostSelectionForm = Nothing
                 Call LockWindowUpdate(0)
-                My.Forms.frmSelectHosts = Nothing
+                My.Forms.HostSelectionForm = Nothing
                 ' ScanOption and the profile name are read from the report form after the host
                 ' dialog closes. They stay 0 and empty when no dialog is shown.
                 ScanOption = gHandler.GFrm.ScanOption
@@ -231,13 +231,13 @@ Partial Module DomainTreeHelpers
 
             ElseIf gHandler.GStr_Resource = "Domains" And (gHandler.GStr_Tab = "Domains-Summary" Or gHandler.GStr_Tab = "Domains-Shares" Or gHandler.GStr_Tab = "Domains-Applications") Then
 
-                o.ConnectionMGRObject = ReportConstants.gobjConnectionMGR
+                o.ConnectionMGRObject = NTFSManagerCommon.gobjConnectionMGR
                 Dim cDomain As String = GObj_DataHandler.GStr_Domain
                 ' Stored credentials for the domain go to the collector. Without them both values
                 ' are Nothing.
-                If ReportConstants.gobjConnectionMGR.GetConnectionObject(cDomain, oConnection) Then
-                    o.ConnectAsUserName = oConnection.GetInfo(ReportConstants.ConnectionProperty.ConMGRPropertyUserName)
-                    o.ConnectAsUserPassword = oConnection.GetInfo(ReportConstants.ConnectionProperty.ConMGRPropertyPassword)
+                If NTFSManagerCommon.gobjConnectionMGR.GetConnectionObject(cDomain, oConnection) Then
+                    o.ConnectAsUserName = oConnection.GetInfo(NTFSManagerCommon.ConMGRPropertyEnum.ConMGRPropertyUserName)
+                    o.ConnectAsUserPassword = oConnection.GetInfo(NTFSManagerCommon.ConMGRPropertyEnum.ConMGRPropertyPassword)
                     oConnection = Nothing
                 Else
                     o.ConnectAsUserName = Nothing

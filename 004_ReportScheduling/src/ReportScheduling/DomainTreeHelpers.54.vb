@@ -484,19 +484,19 @@ errhandler:
     End Function
 
     ''' <summary>
-    ''' Returns True only if every key in ComputerNames is in ReportConstants.EvalComputers. An
+    ''' Returns True only if every key in ComputerNames is in NTFSManagerCommon.EvalComputers. An
     ''' empty ComputerNames returns False. Any missing name stops the loop with False.
     ''' </summary>
     Public Function LookupEvaluationListtoSelectedList(ByVal ComputerNames As Dictionary(Of String, String)) As Boolean
         On Error GoTo errhandler
 
         LookupEvaluationListtoSelectedList = False
-        ' Rows are added to ReportConstants.EvalComputers without clearing it first, so entries
+        ' Rows are added to NTFSManagerCommon.EvalComputers without clearing it first, so entries
         ' from earlier calls remain.
-        GetAppEvalComputerList(ReportConstants.EvalComputers)
+        GetAppEvalComputerList(NTFSManagerCommon.EvalComputers)
         Dim strComputerList As String
         For Each strComputerList In ComputerNames.Keys
-            If ReportConstants.EvalComputers.ContainsKey(strComputerList) Then
+            If NTFSManagerCommon.EvalComputers.ContainsKey(strComputerList) Then
                 LookupEvaluationListtoSelectedList = True
             Else
                 LookupEvaluationListtoSelectedList = False
@@ -524,10 +524,10 @@ errhandler:
 
         Try
 
-            For Each keyComputer In ReportConstants.EvalComputers.Keys
+            For Each keyComputer In NTFSManagerCommon.EvalComputers.Keys
                 varComputerList = String.Empty
 
-                ReportConstants.EvalComputers.TryGetValue(keyComputer, varComputerList)
+                NTFSManagerCommon.EvalComputers.TryGetValue(keyComputer, varComputerList)
                 varData = varComputerList & "\" & keyComputer & " , " & varData
             Next
             If varData.EndsWith(" , ") Then

@@ -38,7 +38,7 @@ Partial Module DomainTreeHelpers
         If AB_Forced Then
             ATTreeView.Nodes.Clear()
         End If
-        ATTreeView.ImageList = App.AppServices.Forms.MainForm.img16by16
+        ATTreeView.ImageList = My.Forms.MainForm.img16by16
         If ABWithRoot = True Then
             If AddRootTreeNode(ATTreeView, StartupHelpers.GObj_DataHandler.GStr_Resource, nodRoot, "net") Then
                 ' Only the form with this exact name shows the root as "Enterprise".
@@ -148,7 +148,7 @@ Partial Module DomainTreeHelpers
 
         ' Share profiles hang under their own "Custom" header, not under "SCANROOTSlash".
         Processing = True
-        ATTreeView.ImageList = App.AppServices.Forms.MainForm.img16by16
+        ATTreeView.ImageList = My.Forms.MainForm.img16by16
         DomainProfileName = String.Empty
         If GetSavedShareProfiles(NetScanProfiles) = True Then
             If NetScanProfiles Is Nothing Then

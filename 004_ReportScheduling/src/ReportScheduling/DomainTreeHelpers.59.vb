@@ -93,7 +93,7 @@ Partial Module DomainTreeHelpers
         ' When the store holds no row for this domain, the computers are first collected from the
         ' domain into the store, so the reads below find them. The connection target is the Access
         ' file path for back end 0, otherwise a data source name built from this computer's name.
-        If HasData(sQUERY, IIf(ADConnectionManager.BackEndDatabase = 0, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & App.AppServices.Computer.Name)) = False Then
+        If HasData(sQUERY, IIf(ADConnectionManager.BackEndDatabase = 0, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
             ARKObject = CreateObject("NTFSManagerSupport.ARKInfo")
             'mentioned in documentation that in case of ARKInfo object, user should set the logpath of ARKInfo object before using it
             ' v 2.1 - If this is not set there will be no loging at all and no messages too 
@@ -110,7 +110,7 @@ Partial Module DomainTreeHelpers
                 ' The where 1=2 clause returns no rows, only the table's columns, so the ARKInfo
                 ' object gets an empty recordset to add into. If it cannot be opened, the function
                 ' returns at once and the tree is left unchanged.
-                If GetSQLRecordSet(objConnect, objRecordSet, "NTFSSecurityManager-" & App.AppServices.Computer.Name, "Select * from [MainDBtblServers] where 1=2") = False Then
+                If GetSQLRecordSet(objConnect, objRecordSet, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [MainDBtblServers] where 1=2") = False Then
                     Return bRetValue
                 End If
                 ARKObject.rsSQLConnct = objRecordSet
@@ -140,7 +140,7 @@ Partial Module DomainTreeHelpers
             OpenRecordSet(adorecnodes, "Select * from tblServers where [Domain Name]='" & Replace(domName, "'", "''") & "'", adoconnect, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
 
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            If OpenDBConnectionEx(adoconnect, "NTFSSecurityManager-" & App.AppServices.Computer.Name) = True Then
+            If OpenDBConnectionEx(adoconnect, "NTFSSecurityManager-" & My.Computer.Name) = True Then
                 OpenRecordsetEx(adoconnect, adorecnodes, "Select * from [MainDBtblServers] where [Domain Name]='" & Replace(domName, "'", "''") & "'")
             End If
 

@@ -284,7 +284,7 @@ ErrHand:
             lfrm_Parent.MnuPopupSep4.Visible = AStr_Type = "Grid"
             lfrm_Parent = Nothing
         End Sub
-        Public Sub RefreshData(ByRef KeyCode As Integer, Optional ByRef refreshWhat As ReportConstants.SourceControlMode = ReportConstants.SourceControlMode.SourceControlNothing)
+        Public Sub RefreshData(ByRef KeyCode As Integer, Optional ByRef refreshWhat As NTFSManagerCommon.SourceControlEnum = NTFSManagerCommon.SourceControlEnum.SourceControlNothing)
             Dim lBln_RepForDomain As Boolean
             Dim lStr_Report As String = ""
             Dim ReportDate As String = String.Empty
@@ -300,7 +300,7 @@ ErrHand:
                 Else
                     ' The domain tree is rebuilt only when the refresh targets the tree or the
                     ' tree has focus.
-                    If refreshWhat = ReportConstants.SourceControlMode.SourceControlTreeView Or lStr_Report = "tvwEnterprise" Then
+                    If refreshWhat = NTFSManagerCommon.SourceControlEnum.SourceControlTreeView Or lStr_Report = "tvwEnterprise" Then
                         Dim lBln_NRFD As Boolean = False
                         ' Domain and environment reports are not tied to a scan profile, so the
                         ' profile name stays Nothing and all domains are loaded.

@@ -121,7 +121,7 @@ Partial Friend Module DomainTreeHelpers
                                                                                             ByVal FromDate As Date, _
                                                                                             ByVal ToDate As Date, _
                                                                                             ByVal SelectionMode As String, _
-                                                                                            ByVal iReportViewerShowType As ReportConstants.ReportViewAction, _
+                                                                                            ByVal iReportViewerShowType As NTFSManagerCommon.ReportViewerShowTypeEnum, _
                                                                                             Optional ByVal FieldDisplayName As String = "", _
                                                                                             Optional ByVal strDomainName As String = "Nothing", _
                                                                                             Optional ByVal strHostName As String = "Nothing", _
@@ -151,7 +151,7 @@ Partial Friend Module DomainTreeHelpers
             IsResultExists = IIf(ResultTable.Rows.Count > 0, True, False)
             If IsResultExists = True Then
                 Err.Clear()
-                If iReportViewerShowType = ReportConstants.ReportViewAction.ShowReportViewWindow Then
+                If iReportViewerShowType = NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow Then
                     ' The two constructor calls differ only in two Boolean arguments, True/False
                     ' here and False/True for export.
                     mReportViewer = New Pelvera.ReportViewer.Manager.Main("NTFS Security Manager", "2.2", "NTFS Security Manager", NTFSManagerCommon.mGlob.CurrentPath(, False), NTFSManagerCommon.mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True), EvalMode, NTFSManagerCommon.mGlob.gstrLicenseDisplayName, 10, True, False, True, False)
@@ -192,7 +192,7 @@ Partial Friend Module DomainTreeHelpers
 
                 Result = mReportViewer.CreateReportUsingDataTable(ResultTable)
                 If Result Then
-                    If iReportViewerShowType = ReportConstants.ReportViewAction.ShowReportViewWindow Then
+                    If iReportViewerShowType = NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow Then
                         If mReportViewer.LoadReportViewer Then
                             sngToDisplay = -1
                         End If

@@ -47,7 +47,7 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
     Public Sub New()
         InitializeComponent()
         ' Me.Parent in Load depends on this being set before the form is shown.
-        MdiParent = App.AppServices.Forms.MainForm
+        MdiParent = My.Forms.MainForm
     End Sub
 
 #Region "Public properties and functions"
@@ -169,7 +169,7 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
         ' code read GObj_DataHandler.GStr_Resource and GStr_Tab.
         SetDataHandler(Me, C_DomainsSection)
         SetStatus()
-        App.AppServices.Forms.MainForm.MnuViewTree.Enabled = True
+        My.Forms.MainForm.MnuViewTree.Enabled = True
     End Sub
 
     Private Sub DomainsForm2_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
@@ -181,7 +181,7 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
         Select Case KeyCode
             Case System.Windows.Forms.Keys.F5
                 ' KeyPreview is set on the form, so F5 refreshes whichever control has focus.
-                RefreshData(KeyCode, ReportConstants.SourceControlMode.SourceControlNothing)
+                RefreshData(KeyCode, NTFSManagerCommon.SourceControlEnum.SourceControlNothing)
         End Select
 
         ' Enter is acted on only while the find box has focus; elsewhere it is left to the focused
@@ -212,7 +212,7 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
             GObj_DataHandler.CheckSQLDBTables(".")
         End If
 
-        Dim lIcon As Bitmap = App.AppServices.Forms.MainForm.ImgToolBar.Images("domains")
+        Dim lIcon As Bitmap = My.Forms.MainForm.ImgToolBar.Images("domains")
 
         GSin_OldPannelPosition = PannelRes.Left()
 
@@ -223,9 +223,9 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
         End If
 
         'Set the connectors for the tree
-        SetImages(Me, App.AppServices.Forms.MainForm.iml16by16BMP)
+        SetImages(Me, My.Forms.MainForm.iml16by16BMP)
 
-        SetToolBarButtonsImage(tbrTools, App.AppServices.Forms.MainForm.img16by16)
+        SetToolBarButtonsImage(tbrTools, My.Forms.MainForm.img16by16)
 
         'Refresh and set up grid
         Grd1.ColumnCount = 0    'Reset any previous selections
@@ -244,11 +244,11 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
 
         GI_ActiveWindows = GI_ActiveWindows + 1
 
-        If App.AppServices.Forms.MainForm.tmrAction.Enabled Then
+        If My.Forms.MainForm.tmrAction.Enabled Then
             ' Width is five sixths of the MDI client area, adjusted by the action pane when its
             ' timer runs. For example, a client area 1200 wide gives 1200 - 200 = 1000, plus
             ' fraActionPane.Width - hjj.Width - 3 when tmrAction is enabled.
-            Me.Width = Me.Parent.DisplayRectangle.Width - (Me.Parent.DisplayRectangle.Width / 6) + App.AppServices.Forms.MainForm.fraActionPane.Width - App.AppServices.Forms.MainForm.hjj.Width - 3
+            Me.Width = Me.Parent.DisplayRectangle.Width - (Me.Parent.DisplayRectangle.Width / 6) + My.Forms.MainForm.fraActionPane.Width - My.Forms.MainForm.hjj.Width - 3
         Else
             Me.Width = Me.Parent.DisplayRectangle.Width - Me.Parent.DisplayRectangle.Width / 6
         End If
@@ -438,7 +438,7 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
                     bl_IsTypeGrid = True
 
                     If bl_IsTypeGrid Then
-                        RefreshData(Windows.Forms.Keys.F5, ReportConstants.SourceControlMode.SourceControlNothing)
+                        RefreshData(Windows.Forms.Keys.F5, NTFSManagerCommon.SourceControlEnum.SourceControlNothing)
                     End If
 
                 Else
@@ -448,7 +448,7 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
                         bl_IsTypeGrid = True
                     End If
                     If bl_IsTypeGrid Then
-                        RefreshData(Windows.Forms.Keys.F5, ReportConstants.SourceControlMode.SourceControlTreeView)
+                        RefreshData(Windows.Forms.Keys.F5, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
                     End If
 
                 End If
@@ -456,12 +456,12 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
 
             Case "export", "MnuPopupExport"
                 GetDomainHost(tvwEnterprise, GObj_DataHandler.GStr_Resource, lStrRemoteNode, lStrGrandParentNode)
-                ShowReportViewerEX(Me, ReportViewerSQLQuery, ReportDBName, ReportConstants.ReportViewAction.ShowExportDialog, "", lStrRemoteNode, lStrGrandParentNode, False, ReportDate)
+                ShowReportViewerEX(Me, ReportViewerSQLQuery, ReportDBName, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowExportDialog, "", lStrRemoteNode, lStrGrandParentNode, False, ReportDate)
 
             Case "preview", "MnuPopupPreview"
                 ShowEvalMessageForPrint()
                 GetDomainHost(tvwEnterprise, GObj_DataHandler.GStr_Resource, lStrRemoteNode, lStrGrandParentNode)
-                ShowReportViewerEX(Me, ReportViewerSQLQuery, ReportDBName, ReportConstants.ReportViewAction.ShowReportViewWindow, "", lStrRemoteNode, lStrGrandParentNode, False, ReportDate)
+                ShowReportViewerEX(Me, ReportViewerSQLQuery, ReportDBName, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow, "", lStrRemoteNode, lStrGrandParentNode, False, ReportDate)
 
             Case "print"
 
@@ -474,8 +474,8 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
                 lFrmFilter = Nothing
 
             Case "customize", "MnuPopupCustomize"
-                App.AppServices.Forms.frmCustomView.ShowDialog()
-                App.AppServices.Forms.frmCustomView = Nothing
+                My.Forms.CustomViewForm.ShowDialog()
+                My.Forms.CustomViewForm = Nothing
             Case "email"
 
                 GetDomainHost(tvwEnterprise, GObj_DataHandler.GStr_Resource, lStrRemoteNode, lStrGrandParentNode)
@@ -611,7 +611,7 @@ ErrHandler:
     End Sub
 
     Private Sub MnuPopupPowerExport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuPopupPowerExport.Click
-        App.AppServices.Forms.frmSchedule.ShowDialog()
+        My.Forms.ScheduledTasksForm.ShowDialog()
     End Sub
 
     Private Sub fraBanner_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
@@ -671,7 +671,7 @@ ErrHandler:
         NTFSManagerCommon.ADConnectionManager.GetBindingOptions(lStrHost, lBlnIPMode, Nothing)
 
         'Refresh the data
-        RefreshData(Keys.F5, ReportConstants.SourceControlMode.SourceControlTreeView)
+        RefreshData(Keys.F5, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
 
     End Sub
 
@@ -686,7 +686,7 @@ ErrHandler:
                 NTFSManagerCommon.ADConnectionManager.GetBindingOptions(lStrHost, lBlnIPMode, Nothing)
 
                 'Refresh the data
-                RefreshData(Keys.F5, ReportConstants.SourceControlMode.SourceControlTreeView)
+                RefreshData(Keys.F5, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
             Else
                 MessageBox.Show("This option is applicable for enumerating computers in a domain using Active Directory Services.", NTFSManagerCommon.mGlob.PRODUCT_NAME, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If

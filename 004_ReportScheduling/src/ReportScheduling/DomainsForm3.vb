@@ -161,7 +161,7 @@ Partial Friend Class DomainsForm3
         Dim j As Short = eventArgs.KeyCode
         Dim Shift As Short = eventArgs.KeyData \ &H10000
         If (j = System.Windows.Forms.Keys.F5) Then
-            RefreshData(j, ReportConstants.SourceControlMode.SourceControlNothing)
+            RefreshData(j, NTFSManagerCommon.SourceControlEnum.SourceControlNothing)
         End If
         If (j = System.Windows.Forms.Keys.Enter) And txtFind.Focused Then
             SearchData(txtFind.Text.Trim, Grd1)
@@ -344,7 +344,7 @@ Partial Friend Class DomainsForm3
                     If ClickStatus Then
                         ' 116 is the key code of Keys.F5, so a toolbar or menu refresh takes the
                         ' same path as pressing F5.
-                        Call RefreshData(116, ReportConstants.SourceControlMode.SourceControlNothing)
+                        Call RefreshData(116, NTFSManagerCommon.SourceControlEnum.SourceControlNothing)
                     End If
                 Else
                     If (tvwEnterprise.Visible = True) And (tvwEnterprise.Enabled = True) Then
@@ -352,7 +352,7 @@ Partial Friend Class DomainsForm3
                         ClickStatus = True
                     End If
                     If ClickStatus Then
-                        Call RefreshData(116, ReportConstants.SourceControlMode.SourceControlTreeView)
+                        Call RefreshData(116, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
                     End If
                 End If
 
@@ -360,12 +360,12 @@ Partial Friend Class DomainsForm3
 
             Case "export", "MnuPopupExport"
                 GetDomainHost(tvwEnterprise, GObj_DataHandler.GStr_Resource, LStr_DomainHostName, LSrc_DataProvider)
-                ShowReportViewerEX(Me, ReportViewerSQLQuery, ReportDBName, ReportConstants.ReportViewAction.ShowExportDialog, "", LStr_DomainHostName, LSrc_DataProvider, False, ReportDate)
+                ShowReportViewerEX(Me, ReportViewerSQLQuery, ReportDBName, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowExportDialog, "", LStr_DomainHostName, LSrc_DataProvider, False, ReportDate)
 
             Case "preview", "MnuPopupPreview"
                 ShowEvalMessageForPrint()
                 GetDomainHost(tvwEnterprise, GObj_DataHandler.GStr_Resource, LStr_DomainHostName, LSrc_DataProvider)
-                ShowReportViewerEX(Me, ReportViewerSQLQuery, ReportDBName, ReportConstants.ReportViewAction.ShowReportViewWindow, "", LStr_DomainHostName, LSrc_DataProvider, False, ReportDate)
+                ShowReportViewerEX(Me, ReportViewerSQLQuery, ReportDBName, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow, "", LStr_DomainHostName, LSrc_DataProvider, False, ReportDate)
             Case "print"
 
             Case "filter", "MnuPopupFilter"
@@ -374,10 +374,10 @@ Partial Friend Class DomainsForm3
                 Lfrm_Filter = Nothing
 
             Case "customize", "MnuPopupCustomize"
-                My.Forms.frmCustomView.ShowDialog()
+                My.Forms.CustomViewForm.ShowDialog()
                 ' Setting a My.Forms default instance to Nothing disposes it, so the next
                 ' Customize builds a fresh dialog.
-                My.Forms.frmCustomView = Nothing
+                My.Forms.CustomViewForm = Nothing
 
             Case "email"
                 GetDomainHost(tvwEnterprise, GObj_DataHandler.GStr_Resource, LStr_DomainHostName, LSrc_DataProvider)
@@ -517,7 +517,7 @@ L1:
     End Sub
 
     Private Sub MnuPopupPowerExport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuPopupPowerExport.Click
-        My.Forms.frmSchedule.ShowDialog()
+        My.Forms.ScheduledTasksForm.ShowDialog()
     End Sub
 
 
@@ -562,7 +562,7 @@ L1:
 
     Private Sub tsbAddComputer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Call NTFSManagerCommon.ADConnectionManager.GetBindingOptions("", False, Nothing)
-        RefreshData(116, ReportConstants.SourceControlMode.SourceControlTreeView)
+        RefreshData(116, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
     End Sub
 
     Private Sub cmdAddDomain_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddDomainButton.Click
@@ -571,7 +571,7 @@ L1:
             If (ADConnectionManager.EnumerationMode = 1) Then
 
                 Call ADConnectionManager.GetBindingOptions("", False, Nothing)
-                RefreshData(116, ReportConstants.SourceControlMode.SourceControlTreeView)
+                RefreshData(116, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
 
             Else
 

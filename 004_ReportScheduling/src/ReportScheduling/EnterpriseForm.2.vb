@@ -306,7 +306,7 @@ Partial Friend Class EnterpriseForm
     End Sub
 
 #Region "----------Methods----------"
-    Private Sub ApplyProfileToReports(ByRef vTreeView As Object, ByRef g_CheckHostInputOption As ReportConstants.HostInputOption2, ByRef g_sServerName As String, ByRef g_CheckHostInputAssociatedOption As ReportConstants.ComputerListType)
+    Private Sub ApplyProfileToReports(ByRef vTreeView As Object, ByRef g_CheckHostInputOption As NTFSManagerCommon.ReportHostInputOptionEnum, ByRef g_sServerName As String, ByRef g_CheckHostInputAssociatedOption As NTFSManagerCommon.ScanProfileTypeEnum)
         On Error GoTo ErrHandler
         Dim iCount As Short
         Dim sStab As String
@@ -409,7 +409,7 @@ ErrHandler:
 			If cboScanProfiles.SelectedIndex >= 0 Then
 				If GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
 					sProfileName = GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
-                    InvokeScanProfileDialog(cboScanProfiles, sProfileName, ReportConstants.DispositionMode.spDispositionEditExisting, sRef, 1)
+                    InvokeScanProfileDialog(cboScanProfiles, sProfileName, NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionEditExisting, sRef, 1)
 				End If
 			End If
 		End If

@@ -35,7 +35,7 @@ Partial Friend Class EnterpriseForm
             End If
         End If
         DomainTreeHelpers.InvokeScanProfileDialog(cboScanProfiles, strProfileName, _
-                                ReportConstants.DispositionMode.spDispositionCreateNew, _
+                                NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionCreateNew, _
                                 strProfilePath, 1)
     End Sub
 
@@ -108,9 +108,9 @@ Partial Friend Class EnterpriseForm
                                 ByVal eventArgs As System.EventArgs) Handles cmdApplyTo.Click
         ' Both trees are assigned before ShowDialog so they are in place while the modal dialog
         ' runs.
-        App.AppServices.Forms.frmApplyTo.gApplyToReportsTree = tvwApplyToReports
-        App.AppServices.Forms.frmApplyTo.gSourceTree = gobjReportInfo.ReportsTreeview
-        App.AppServices.Forms.frmApplyTo.ShowDialog()
+        My.Forms.SelectReportsForm.gApplyToReportsTree = tvwApplyToReports
+        My.Forms.SelectReportsForm.gSourceTree = gobjReportInfo.ReportsTreeview
+        My.Forms.SelectReportsForm.ShowDialog()
     End Sub
 
     Private Sub OnCancelClicked(ByVal eventSender As System.Object, _

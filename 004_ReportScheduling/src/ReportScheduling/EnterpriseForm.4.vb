@@ -19,7 +19,7 @@ Partial Class EnterpriseForm
     ''' </summary>
     Private Sub OnOkClick(sender As System.Object, e As System.EventArgs) Handles cmdOK.Click
 
-        Dim objprofiletype As ReportConstants.ComputerListType
+        Dim objprofiletype As NTFSManagerCommon.ScanProfileTypeEnum
         Dim strReportName, strComputer, strDomain As String
         Dim strDomainList As List(Of String)
         Dim objOBJCOL, objOBJCOLL, strDomainsList, strComputerList As Object
@@ -34,7 +34,7 @@ Partial Class EnterpriseForm
 
 
         ' Early check, so an empty network selection is reported before any trial-limit message.
-        If _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromNetwork Then
+        If _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
 
             If Not HasCheckedNode() Then
 
@@ -55,7 +55,7 @@ Partial Class EnterpriseForm
         ' SelectedNode, not the checked set. If no node is focused, nothing is checked here.
         If NTFSManagerCommon.mGlob.GB_FullVersion = False Then
             If Not gobjReportInfo.IsPermissionsReport Then
-                If _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromNetwork Then
+                If _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
 
                     If Not EnumerateAndValidateHostSelection(tvwEnterprise, False) Then
                         DomainTreeHelpers.ShowAppEvalDomainRestrictionMessage()
@@ -63,7 +63,7 @@ Partial Class EnterpriseForm
                     End If
 
 
-                ElseIf _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromScanProfile Then
+                ElseIf _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
 
                     If (Me.cboScanProfiles.Items.Count > 0) Then
                         If (Me.cboScanProfiles.SelectedIndex > -1) Then
@@ -83,7 +83,7 @@ Partial Class EnterpriseForm
                     End If
                 End If
             Else
-                If _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromNetwork Then
+                If _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
 
                     If Not gobjReportInfo.AllowDomainSelection Then
                         If Not Me.tvwEnterprise.SelectedNode Is Nothing Then
@@ -104,7 +104,7 @@ Partial Class EnterpriseForm
 
 
 
-                ElseIf _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromScanProfile Then
+                ElseIf _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
 
                     If (Me.cboScanProfiles.Items.Count > 0) Then
                         If (Me.cboScanProfiles.SelectedIndex > -1) Then
@@ -141,7 +141,7 @@ Partial Class EnterpriseForm
 
         ' Checked again because this point is also reached by full-version runs.
         ' PopulateSelectedNodes is only called once a checked node is known to exist.
-        If _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromNetwork Then
+        If _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
 
             If Not HasCheckedNode() Then
 
@@ -156,13 +156,13 @@ Partial Class EnterpriseForm
         End If
 
         If gobjReportInfo.IsDomainReport Then
-            If _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromNetwork Then
+            If _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                 ' Domain reports from the network must pass the trust check before anything is
                 ' saved. A False result leaves the dialog open.
                 If Not CheckDomainTrustNodes(Me.tvwApplyToReports, gobjReportInfo.IsDomainReport) Then Exit Sub
 
-                SaveScheduleEntries(Me.tvwApplyToReports, Me.tvwSelected, gobjReportInfo.IsStandardReport, _hostInputOption, "", ReportConstants.ComputerListType.spTypeUnknown)
-            ElseIf _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromScanProfile Then
+                SaveScheduleEntries(Me.tvwApplyToReports, Me.tvwSelected, gobjReportInfo.IsStandardReport, _hostInputOption, "", NTFSManagerCommon.ScanProfileTypeEnum.spTypeUnknown)
+            ElseIf _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
 
 
                 ' A False result leaves the dialog open without applying the profile.
@@ -195,9 +195,9 @@ Partial Class EnterpriseForm
             End If
         ElseIf Not gobjReportInfo.IsPermissionsReport Then      ''non domain report
 
-            If _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromNetwork Then
-                SaveScheduleEntriesFallback(Me.tvwApplyToReports, Me.tvwSelected, gobjReportInfo.IsStandardReport, _hostInputOption, "", ReportConstants.ComputerListType.spTypeUnknown)
-            ElseIf _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromScanProfile Then
+            If _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
+                SaveScheduleEntriesFallback(Me.tvwApplyToReports, Me.tvwSelected, gobjReportInfo.IsStandardReport, _hostInputOption, "", NTFSManagerCommon.ScanProfileTypeEnum.spTypeUnknown)
+            ElseIf _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
 
                 If (Me.cboScanProfiles.Items.Count > 0) Then
                     If (Me.cboScanProfiles.SelectedIndex > -1) Then
@@ -229,7 +229,7 @@ Partial Class EnterpriseForm
             ' reports.
             If Not gobjReportInfo.OperationMode Then
 
-                If _hostInputOption <> ReportConstants.HostInputOption2.HostInputOptionFromScanProfile Then
+                If _hostInputOption <> NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
 
                     Call SaveHostsForObjectEnum(Me.tvwApplyToReports, Me.tvwSelected, gobjReportInfo.EnumObjectType)
                 Else
@@ -310,7 +310,7 @@ Partial Class EnterpriseForm
             Else
 
                 ' Non-profile input saves the tree selection directly.
-                If Not _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromScanProfile Then
+                If Not _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
 
                     ''Here pass the tmp report name.
                     If gobjReportInfo.IsSearchReport Then

@@ -17,7 +17,7 @@ Partial Friend Class EnterpriseForm
     ''' Nothing is written if the backend is neither Access nor SQL Server, or if the connection
     ''' fails.
     ''' </summary>
-    Private Sub SaveScheduleEntries(ByRef pobjSourceTreeView As Object, ByRef pobjDestTreeView As Object, ByRef pbolItemSelected As Boolean, ByRef pintHostInputOption As ReportConstants.HostInputOption2, Optional ByVal sReportName As String = "", Optional ByVal intlevel As ReportConstants.ComputerListType = ReportConstants.ComputerListType.spTypeUnknown)
+    Private Sub SaveScheduleEntries(ByRef pobjSourceTreeView As Object, ByRef pobjDestTreeView As Object, ByRef pbolItemSelected As Boolean, ByRef pintHostInputOption As NTFSManagerCommon.ReportHostInputOptionEnum, Optional ByVal sReportName As String = "", Optional ByVal intlevel As NTFSManagerCommon.ScanProfileTypeEnum = NTFSManagerCommon.ScanProfileTypeEnum.spTypeUnknown)
         Dim bolIsDomain As Boolean
         Dim bolIsNeedToDeleteDomainEntry As Boolean
 
@@ -146,7 +146,7 @@ Partial Friend Class EnterpriseForm
     ''' Same rewrite as SaveScheduleEntries, except every tab is always cleared with no trust check,
     ''' and Src Name gets the full node name rather than the part before "\".
     ''' </summary>
-    Private Sub SaveScheduleEntriesFallback(ByRef pobjSourceTreeView As Object, ByRef pobjDestTreeView As Object, ByRef pbolItemSelected As Boolean, ByRef pintHostInputOption As ReportConstants.HostInputOption2, Optional ByVal sReportName As String = "", Optional ByVal intlevel As ReportConstants.ComputerListType = ReportConstants.ComputerListType.spTypeUnknown)
+    Private Sub SaveScheduleEntriesFallback(ByRef pobjSourceTreeView As Object, ByRef pobjDestTreeView As Object, ByRef pbolItemSelected As Boolean, ByRef pintHostInputOption As NTFSManagerCommon.ReportHostInputOptionEnum, Optional ByVal sReportName As String = "", Optional ByVal intlevel As NTFSManagerCommon.ScanProfileTypeEnum = NTFSManagerCommon.ScanProfileTypeEnum.spTypeUnknown)
         Dim bolIsDomain As Boolean
         Dim bolIsNeedToDeleteDomainEntry As Boolean
 
@@ -294,7 +294,7 @@ Partial Friend Class EnterpriseForm
         If Not _isLoaded Then
             Me._isLoaded = True
             Me.Refresh()
-            App.AppServices.Forms.MainForm.msg.Text = "Loading available domains..."
+            My.Forms.MainForm.msg.Text = "Loading available domains..."
 
             Me._allowDomainSelection = Me.gobjReportInfo.AllowDomainSelection
             ' A MaximumServerSelection of -1 means no limit. Any other value makes HasCheckedNode
@@ -317,7 +317,7 @@ Partial Friend Class EnterpriseForm
                 Me.tvwEnterprise.HideSelection = True
             End If
 
-            App.AppServices.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.msg.Text = ""
             If Me.gobjReportInfo.IsSearchReport = False Then
                 ' Keeps the text after the first "|", so "Group|Share Report" gives "Share
                 ' Report". With no "|" the whole name is kept.
@@ -328,32 +328,32 @@ Partial Friend Class EnterpriseForm
             ' Filled before the branch below, which passes this same combo box to
             ' LoadSelectedScanProfile.
             DomainTreeHelpers.LoadSavedProfiles(Me.cboScanProfiles)
-            If Me._hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromNetwork Then
+            If Me._hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                 If Me.gobjReportInfo.IsDomainReport Then
-                    App.AppServices.Forms.MainForm.msg.Text = "Loading selected domains..."
+                    My.Forms.MainForm.msg.Text = "Loading selected domains..."
 
                     Me.LoadScheduledHosts(Me.tvwEnterprise, strReportName, Me.gobjReportInfo.IsStandardReport)
 
                 Else
                     If Me.gobjReportInfo.IsSearchReport = True Then
-                        App.AppServices.Forms.MainForm.msg.Text = "Loading selected servers..."
+                        My.Forms.MainForm.msg.Text = "Loading selected servers..."
                         Me.CheckHostsForTask(Me.tvwEnterprise, Me.gobjReportInfo.TempReportName)
                     Else
-                        App.AppServices.Forms.MainForm.msg.Text = "Loading selected servers..."
+                        My.Forms.MainForm.msg.Text = "Loading selected servers..."
                         ' Permissions reports load no saved servers into the tree.
                         If Not (Me.gobjReportInfo.IsPermissionsReport) Then
                             Me.LoadServerReportsFromDBIntoTreeView(Me.tvwEnterprise, strReportName, Me.gobjReportInfo.IsStandardReport)
                         End If
                     End If
                 End If
-            ElseIf Me._hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromScanProfile Then
+            ElseIf Me._hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
 
                 DomainTreeHelpers.LoadSelectedScanProfile(Me._hostInputValue, Me.cboScanProfiles)
             End If
 
             ' An error jumps past this line, so the last "Loading..." text can remain in the
             ' status bar.
-            App.AppServices.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.msg.Text = ""
 
             ' Scrolls to the first node only when the tree has more than one node.
             If Me.tvwEnterprise.Nodes.Count > 1 Then

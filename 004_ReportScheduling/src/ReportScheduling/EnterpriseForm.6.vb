@@ -87,7 +87,7 @@ Partial Friend Class EnterpriseForm
         End If
 
         ' Any stored option other than FromNetwork selects the second radio button.
-        If _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromNetwork Then
+        If _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
             optScanOption0.Checked = True
         Else
             optScanOption1.Checked = True
@@ -135,7 +135,7 @@ Partial Friend Class EnterpriseForm
 
 
             If Index = 2 Then
-                _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromScanProfile
+                _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile
             Else
                 _hostInputOption = Index
             End If

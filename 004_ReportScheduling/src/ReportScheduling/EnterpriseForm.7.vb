@@ -182,7 +182,7 @@ Partial Friend Class EnterpriseForm
 
             Dim strTempHostsListForObjectEnum As String = Nothing
             ' Runs once after all reports are saved and marks the network as the host source.
-            SaveReportHostInputOption(strNode, strTempHostsListForObjectEnum, True, ReportConstants.HostInputOption2.HostInputOptionFromNetwork, Nothing, vbNullString)
+            SaveReportHostInputOption(strNode, strTempHostsListForObjectEnum, True, NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, vbNullString)
 
         End If
     End Sub

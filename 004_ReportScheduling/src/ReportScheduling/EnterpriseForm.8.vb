@@ -109,7 +109,7 @@ Partial Friend Class EnterpriseForm
             End If
 
             ' Save Option used for entering hosts in host input dialog
-            SavePermissionReportHostInputOption(strBackEndDbName, ReportConstants.HostInputOption2.HostInputOptionFromNetwork, vbNullString, vbNullString, 0, gobjReportInfo.IsSearchReport, gobjReportInfo.TempReportName)
+            SavePermissionReportHostInputOption(strBackEndDbName, NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork, vbNullString, vbNullString, 0, gobjReportInfo.IsSearchReport, gobjReportInfo.TempReportName)
         End If
     End Sub
 
@@ -198,7 +198,7 @@ Partial Friend Class EnterpriseForm
     ''' SQL Server only. For each child node, its single schedule row in tblSchedules (matched on
     ''' STab = node name) is replaced with a new one holding the hosts string and input option.
     ''' </summary>
-    Private Sub ApplyScanProfileToReportsSql(ByRef nwNode As Object, ByRef nHostOption As ReportConstants.HostInputOption2, ByRef strHosts As String, ByRef nHostsListOption As ReportConstants.ComputerListType)
+    Private Sub ApplyScanProfileToReportsSql(ByRef nwNode As Object, ByRef nHostOption As NTFSManagerCommon.ReportHostInputOptionEnum, ByRef strHosts As String, ByRef nHostsListOption As NTFSManagerCommon.ScanProfileTypeEnum)
 
         ' Create scan schedule for each report 
 

@@ -45,9 +45,9 @@ Partial Friend Class EnterpriseForm
     Public gobjReportInfo As NTFSMANAGER.SearchInfo
     Private _allowDomainSelection As Boolean
     Private _fillUnchecked As Boolean
-    Private _hostInputOption As ReportConstants.HostInputOption2
+    Private _hostInputOption As NTFSManagerCommon.ReportHostInputOptionEnum
     Private _hostInputValue As String
-    Private _hostInputInfo As ReportConstants.ComputerListType
+    Private _hostInputInfo As NTFSManagerCommon.ScanProfileTypeEnum
 
     Private Shared _trackedInstances As New List(Of WeakReference)
 

@@ -179,9 +179,9 @@ Friend Class FolderOptionsForm
         If ApplyToAllCheckBox.Checked Then
             ' The apply dialog fills lvwApplyToFolders through this reference.
             gSharedFolderInfo.ApplyToSharedFoldersListview = lvwApplyToFolders
-            frmApplyFolderOptions.gSharedFolderInfo = gSharedFolderInfo
-            frmApplyFolderOptions.ShowDialog()
-            frmApplyFolderOptions = Nothing
+            FolderSelectionForm.gSharedFolderInfo = gSharedFolderInfo
+            FolderSelectionForm.ShowDialog()
+            FolderSelectionForm = Nothing
         End If
     End Sub
 

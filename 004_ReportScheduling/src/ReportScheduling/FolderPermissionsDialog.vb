@@ -5,7 +5,7 @@ Friend Class FolderPermissionsDialog
 	Private mbInLoad As Boolean
 	Private mbKeyNav As Boolean
 	Private mbFormLoadComplete As Boolean
-    Private mObjectType As ReportConstants.ObjectType
+    Private mObjectType As NTFSManagerCommon.ObjectTypeEnum
 
 	Const ModuleName As String = "frmFolder"
 
@@ -27,11 +27,11 @@ Friend Class FolderPermissionsDialog
     ''' Read in Load to choose the title, label and icon, so set it before the dialog is shown;
     ''' other values keep the designer's title and label.
     ''' </summary>
-    Public Property objectType() As ReportConstants.ObjectType
+    Public Property objectType() As NTFSManagerCommon.ObjectTypeEnum
         Get
             Return mObjectType
         End Get
-        Set(ByVal value As ReportConstants.ObjectType)
+        Set(ByVal value As NTFSManagerCommon.ObjectTypeEnum)
             mObjectType = value
         End Set
     End Property
@@ -132,7 +132,7 @@ Friend Class FolderPermissionsDialog
         End If
 
         If chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Unchecked Then
-            If mObjectType = ReportConstants.ObjectType.ObjectTypeFiles Then
+            If mObjectType = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFiles Then
                 ' Asked only for file reports; DefaultButton2 makes No the default, so Enter does
                 ' not start the run.
                 sMsg = MsgBox("You have chosen to include files that have the same permissions as that of the parent folder for viewing. This may consume significantly high memory resources depending on the number of files processed." + vbCrLf + vbCrLf + "Do you wish to proceed?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "NTFS Security Manager")
@@ -223,13 +223,13 @@ Friend Class FolderPermissionsDialog
         ' between reads as a cancel.
         My.Forms.MainForm.ActiveMdiChild.IsCancelled = True
 
-        If mObjectType = ReportConstants.ObjectType.ObjectTypeFiles Then
+        If mObjectType = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFiles Then
 
             Me.Text = c_FILES
             Me.lblHideIdenticalPerm.Text = "&Do not display files that have the same permissions as the parent folder"
             Dim bmpSL As Bitmap = CType(My.Forms.MainForm.iml16by16BMP.Images("files"), System.Drawing.Bitmap)
             Me.Icon = System.Drawing.Icon.FromHandle(bmpSL.GetHicon())
-        ElseIf mObjectType = ReportConstants.ObjectType.ObjectTypeFolders Then
+        ElseIf mObjectType = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFolders Then
 
             Me.Text = c_FOLDERS
             Me.lblHideIdenticalPerm.Text = "&Do not display folders that have the same permissions as the parent folder"

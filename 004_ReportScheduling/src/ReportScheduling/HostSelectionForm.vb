@@ -17,9 +17,9 @@ Partial Friend Class HostSelectionForm
     Public GStrSrcTaskName As String
     Public GStrDomain As String
     Private Const GStrFFMT As String = "NTFSMANAGER-Main-frmSelectHosts"
-    Private GInputOption As ReportConstants.HostInputOption2
+    Private GInputOption As NTFSManagerCommon.ReportHostInputOptionEnum
     Private GStrScanProfileName As String
-    Private GExpProfileType As ReportConstants.ComputerListType
+    Private GExpProfileType As NTFSManagerCommon.ScanProfileTypeEnum
     Private GStrReportHostInputOption As String = String.Empty
     Private GStrReportProfileName As String
 
@@ -35,7 +35,7 @@ Partial Friend Class HostSelectionForm
             If cboScanProfiles.SelectedIndex >= 0 Then
                 If GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
                     LStrProfileName = GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
-                    InvokeScanProfileDialog(cboScanProfiles, LStrProfileName, ReportConstants.DispositionMode.spDispositionEditExisting, LStrEditedProfileName, 1)
+                    InvokeScanProfileDialog(cboScanProfiles, LStrProfileName, NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionEditExisting, LStrEditedProfileName, 1)
                 End If
             End If
         End If
@@ -59,7 +59,7 @@ Partial Friend Class HostSelectionForm
             End If
         End If
 
-        InvokeScanProfileDialog(cboScanProfiles, LStrProfileName, ReportConstants.DispositionMode.spDispositionCreateNew, LStrNewProfileName, 1)
+        InvokeScanProfileDialog(cboScanProfiles, LStrProfileName, NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionCreateNew, LStrNewProfileName, 1)
 
     End Sub
 
@@ -479,7 +479,7 @@ LOCAL_ERR:
 
         GInputOption = GetReportHostInputOption(GStrReportProfileName, Nothing, False, GStrScanProfileName, GExpProfileType)
 
-        If GInputOption = ReportConstants.HostInputOption2.HostInputOptionFromNetwork Then
+        If GInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
             IGShwSelectionOption = GetDomainScanOption(GStrDomain, GStrReportProfileName, "", False)
         Else
             IGShwSelectionOption = 2
@@ -582,9 +582,9 @@ LOCAL_ERR:
             End If
 
             If LStrTabIndex = 10 Then
-                GInputOption = ReportConstants.HostInputOption2.HostInputOptionFromScanProfile
+                GInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile
             Else
-                GInputOption = ReportConstants.HostInputOption2.HostInputOptionFromNetwork
+                GInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork
             End If
 
             Call InitCtlLocks(True)
@@ -761,7 +761,7 @@ LOCAL_EXIT:
     End Sub
 
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
-        Dim LExpProfileType As ReportConstants.ComputerListType
+        Dim LExpProfileType As NTFSManagerCommon.ScanProfileTypeEnum
         On Error GoTo LOCAL_ERR
 
         Dim Ln_Ctl As System.Windows.Forms.Control
@@ -797,7 +797,7 @@ LOCAL_EXIT:
 
         My.Forms.MainForm.msg.Text = "Preparing server-list ..."
 
-        If GInputOption = ReportConstants.HostInputOption2.HostInputOptionFromNetwork Then
+        If GInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
 
             If IGShwSelectionOption = 1 Then
 
@@ -810,7 +810,7 @@ LOCAL_EXIT:
 
             SetDomainScanOption(GStrDomain, IGShwSelectionOption, GStrReportProfileName, "", False)
 
-        ElseIf GInputOption = ReportConstants.HostInputOption2.HostInputOptionFromScanProfile Then
+        ElseIf GInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
 
             If cboScanProfiles.Items.Count > 0 Then
                 If cboScanProfiles.SelectedIndex > -1 Then

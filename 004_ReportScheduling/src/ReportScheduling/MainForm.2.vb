@@ -36,7 +36,7 @@ Partial Class MainForm
             If CObj(ActiveMdiChild).BRSelectionInfoObject.IspermissionReport And Not CObj(ActiveMdiChild).BRSelectionInfoObject.IsSearchReport Then
                 Dim Phdt As New System.Data.DataTable
                 Call DomainTreeHelpers.SavePermissionDataInTableForReportViwer(CObj(ActiveMdiChild).Grd1, Phdt)
-                DomainTreeHelpers.ShowReportViewerForPermissionReports(ActiveMdiChild, Phdt, ReportConstants.ReportViewAction.ShowExportDialog, CObj(ActiveMdiChild).FieldDisplayName, "Nothing", "Nothing", CObj(ActiveMdiChild).ReportDate)
+                DomainTreeHelpers.ShowReportViewerForPermissionReports(ActiveMdiChild, Phdt, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowExportDialog, CObj(ActiveMdiChild).FieldDisplayName, "Nothing", "Nothing", CObj(ActiveMdiChild).ReportDate)
             Else
                 If CObj(ActiveMdiChild).BRSelectionInfoObject.IsSearchReport Then
                     ' The unsaved placeholder is matched without regard to case, and the header
@@ -49,7 +49,7 @@ Partial Class MainForm
                 End If
                 Dim dt As New System.Data.DataTable
                 Call DomainTreeHelpers.SavePermissionDataInTableForReportViwer(CObj(ActiveMdiChild).Grd1, dt)
-                DomainTreeHelpers.ShowReportViewerForPermissionReports(ActiveMdiChild, dt, ReportConstants.ReportViewAction.ShowExportDialog, CObj(ActiveMdiChild).FieldDisplayName, "Nothing", "Nothing", CObj(ActiveMdiChild).ReportDate)
+                DomainTreeHelpers.ShowReportViewerForPermissionReports(ActiveMdiChild, dt, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowExportDialog, CObj(ActiveMdiChild).FieldDisplayName, "Nothing", "Nothing", CObj(ActiveMdiChild).ReportDate)
             End If
         ElseIf ActiveMdiChild.Name = "frmPermissionsChangeHistory" Or ActiveMdiChild.Name = "frmCAPHistory" Then
             ' History forms keep their rows in dgvReportViewer, not Grd1, and also pass their date
@@ -62,7 +62,7 @@ Partial Class MainForm
             FromDate = CObj(ActiveMdiChild).Fromdate
             TodateDate = CObj(ActiveMdiChild).Todate
             Call DomainTreeHelpers.SavePermissionDataInTableForReportViwer(CObj(ActiveMdiChild).dgvReportViewer, totdt)
-            DomainTreeHelpers.ShowReportViewerForPermissionChangeReports(ActiveMdiChild, totdt, FromDate, TodateDate, CObj(ActiveMdiChild).Viewmode, ReportConstants.ReportViewAction.ShowExportDialog, HistoryDomain, "Nothing", "Nothing", CObj(ActiveMdiChild).ReportDate)
+            DomainTreeHelpers.ShowReportViewerForPermissionChangeReports(ActiveMdiChild, totdt, FromDate, TodateDate, CObj(ActiveMdiChild).Viewmode, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowExportDialog, HistoryDomain, "Nothing", "Nothing", CObj(ActiveMdiChild).ReportDate)
         Else
             ' The tree is read into a typed local for the call and then assigned back to the
             ' child. Dm_Host and Dm_Domain start empty and reach the viewer as GetDomainHost
@@ -70,7 +70,7 @@ Partial Class MainForm
             Dim Trv As TreeView = CObj(ActiveMdiChild).tvwEnterprise
             DomainTreeHelpers.GetDomainHost(Trv, StartupHelpers.GObj_DataHandler.GStr_Resource, Dm_Host, Dm_Domain)
             CObj(ActiveMdiChild).tvwEnterprise = Trv
-            DomainTreeHelpers.ShowReportViewerEX(ActiveMdiChild, CObj(ActiveMdiChild).ReportViewerSQLQuery, CObj(ActiveMdiChild).ReportDBName, ReportConstants.ReportViewAction.ShowExportDialog, "", Dm_Host, Dm_Domain, False, Nothing)
+            DomainTreeHelpers.ShowReportViewerEX(ActiveMdiChild, CObj(ActiveMdiChild).ReportViewerSQLQuery, CObj(ActiveMdiChild).ReportDBName, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowExportDialog, "", Dm_Host, Dm_Domain, False, Nothing)
         End If
         DomainTreeHelpers.LockWindowUpdate(0)
     End Sub
@@ -90,9 +90,9 @@ Partial Class MainForm
     Private Sub ShowScheduleDialog()
         Dim ObjDataHandler As Object = New DataHandler
         ObjDataHandler.Copy(StartupHelpers.GObj_DataHandler)
-        frmSchedule.ShowDialog()
+        ScheduledTasksForm.ShowDialog()
         ' Clearing the default instance makes the next call show a new schedule form.
-        frmSchedule = Nothing
+        ScheduledTasksForm = Nothing
         StartupHelpers.GObj_DataHandler.Copy(ObjDataHandler)
         ObjDataHandler = Nothing
     End Sub

@@ -29,16 +29,16 @@ Partial Friend Class MainForm
 			
 			If gVssEvalType = VSSEvalType.eTrial Or gVssEvalType = VSSEvalType.eValueEdition Or gVssEvalType = VSSEvalType.eNotStarted Or gblnEvalExpired Then
 				'show modal form
-				Dim dialogStyle As ReportConstants.DialogButton
+				Dim dialogStyle As NTFSManagerCommon.DialogButtonStyleEnum
 				' Not started or expired gets only a Close button; trial and value edition get a
 				' Start button.
 				If gVssEvalType = VSSEvalType.eNotStarted Or gblnEvalExpired = True Then
-					dialogStyle = ReportConstants.DialogButton.DialogButtonClose
+					dialogStyle = NTFSManagerCommon.DialogButtonStyleEnum.DialogButtonClose
 				Else
-					dialogStyle = ReportConstants.DialogButton.DialogButtonStart
+					dialogStyle = NTFSManagerCommon.DialogButtonStyleEnum.DialogButtonStart
 				End If
 				
-				My.Forms.frmAbout.DialogButtonStyle = dialogStyle
+				My.Forms.AboutForm.DialogButtonStyle = dialogStyle
 				ShowAboutDialog(Me, My.Resources.ntfsmanagerabtlogo, True)
 				' Reinitialise once if the path flag is set after the dialog, then clear it so it
 				' does not run again.
@@ -94,7 +94,7 @@ Partial Friend Class MainForm
 	End Sub
 	
 	Public Sub MnuPopupPowerExport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
-		My.Forms.frmSchedule.ShowDialog()
+		My.Forms.ScheduledTasksForm.ShowDialog()
 	End Sub
 	
 	Public Sub MnuPopupPreview_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
@@ -499,7 +499,7 @@ Partial Friend Class MainForm
 	
 	Private Sub OpenScanProfileManager(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
 		Dim intretval As Boolean
-		Dim enmProgressResult As ReportConstants.ProgressDialogResult
+		Dim enmProgressResult As NTFSManagerCommon.ScanProfileDialogResultEnum
 		Dim strJobPermaLink As String = ""
 		Dim strTaskName As String = ""
 		Dim intProfileType As Integer = 2

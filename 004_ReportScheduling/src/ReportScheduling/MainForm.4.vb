@@ -130,24 +130,24 @@ Partial Friend Class MainForm
             ' Only these three tags set a report name. Any other tag leaves
             ' SelectedBuiltinReportName as it was.
             If sender.Tag = "arkhivebuiltinresourcereports" Then
-                App.AppServices.Forms.frmArchiveExport.SelectedBuiltinReportName = "Shares and Resources"
+                My.Forms.ArchiveExportForm.SelectedBuiltinReportName = "Shares and Resources"
             ElseIf sender.Tag = "arkhivebuiltinusergroupreports" Then
-                App.AppServices.Forms.frmArchiveExport.SelectedBuiltinReportName = "Users and Groups"
+                My.Forms.ArchiveExportForm.SelectedBuiltinReportName = "Users and Groups"
             ElseIf sender.Tag = "arkhivebuiltindomainreports" Then
-                App.AppServices.Forms.frmArchiveExport.SelectedBuiltinReportName = "Domains"
+                My.Forms.ArchiveExportForm.SelectedBuiltinReportName = "Domains"
             End If
         End If
 
         DomainTreeHelpers.MoveDataForTaskEx("Temp", taskSettings)
 
-        App.AppServices.Forms.frmArchiveExport.gTaskSettings = taskSettings
+        My.Forms.ArchiveExportForm.gTaskSettings = taskSettings
 
         ' ShowDialog blocks until the dialog closes, so the references below are cleared only
         ' after the user is done with it.
-        App.AppServices.Forms.frmArchiveExport.ShowDialog()
+        My.Forms.ArchiveExportForm.ShowDialog()
 
         taskSettings = Nothing
-        App.AppServices.Forms.frmArchiveExport = Nothing
+        My.Forms.ArchiveExportForm = Nothing
     End Sub
 
     ''' <summary>
@@ -167,10 +167,10 @@ Partial Friend Class MainForm
             DomainTreeHelpers.MoveDataForTaskEx("Temp", taskSettings)
 
             objSaveTask = New ArchiveExportForm
-            App.AppServices.Forms.frmArchiveExport.gTaskSettings = taskSettings
-            App.AppServices.Forms.frmArchiveExport.ShowDialog()
+            My.Forms.ArchiveExportForm.gTaskSettings = taskSettings
+            My.Forms.ArchiveExportForm.ShowDialog()
             taskSettings = Nothing
-            App.AppServices.Forms.frmArchiveExport = Nothing
+            My.Forms.ArchiveExportForm = Nothing
         Catch ex As Exception
             ' Inside a Catch block Visual Basic also fills Err, so Err.Number and Err.Description
             ' describe the caught exception.
@@ -205,8 +205,8 @@ Partial Friend Class MainForm
     End Sub
 
     Private Sub OpenConfigurationSettings(ByVal sender As Object, ByVal e As System.EventArgs)
-        App.AppServices.Forms.frmConfigurationSettings.ShowDialog()
-        App.AppServices.Forms.frmConfigurationSettings = Nothing
+        My.Forms.frmConfigurationSettings.ShowDialog()
+        My.Forms.frmConfigurationSettings = Nothing
     End Sub
 
     ''' <summary>
@@ -260,13 +260,13 @@ Partial Friend Class MainForm
 
     Private Sub OpenScanProfileManager2(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim blnResult As Boolean
-        Dim dlgResult As ReportConstants.ProgressDialogResult
+        Dim dlgResult As NTFSManagerCommon.ScanProfileDialogResultEnum
 
         blnResult = DomainTreeHelpers.InvokeScanProfileMgr(CType(2, ReportConstants.DialogStyle), dlgResult, Nothing, "IsMissing", "IsMissing")
     End Sub
 
     Private Sub OpenScanProfilesMenu(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim dlgResult As ReportConstants.ProgressDialogResult
+        Dim dlgResult As NTFSManagerCommon.ScanProfileDialogResultEnum
 
         On Error GoTo ErrorHandler
 

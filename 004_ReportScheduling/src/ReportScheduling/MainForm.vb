@@ -133,7 +133,7 @@ ErrHandler:
         Dim strPath As String = ""
         ' Deletes every .ark file in the folder returned by CurrentPath.
         Kill(mGlob.CurrentPath(strPath, False) & "\*.ark")
-        ReportConstants.gobjConnectionMGR = Nothing
+        NTFSManagerCommon.gobjConnectionMGR = Nothing
         frmSplash.Close()
     End Sub
 
@@ -189,8 +189,8 @@ ErrHandler:
     End Sub
 
     Public Sub MnuHelpTips_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuHelpTips.Click
-        frmTips.ShowDialog()
-        frmTips = Nothing
+        StartupTipsForm.ShowDialog()
+        StartupTipsForm = Nothing
     End Sub
 
 #End Region
@@ -349,7 +349,7 @@ ErrHandler:
 
             Case "scheduledtasks"
 
-                frmSchedule.ShowDialog()
+                ScheduledTasksForm.ShowDialog()
             Case "arkhivestandardreports"
                 Dim objTaskSettings As ScheduledTask
                 objTaskSettings = New ScheduledTask

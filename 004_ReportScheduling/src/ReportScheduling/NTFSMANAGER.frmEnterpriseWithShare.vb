@@ -13,7 +13,7 @@ Partial Friend Class ShareSelectionForm
 
 #Region " User Defined Functions Starts Here"
 
-    Private Sub SaveReportHostInputs(ByRef ReportTree As Object, ByRef HostTree As Object, ByRef SaveHostInput As Boolean, ByRef HostInputOption As ReportConstants.HostInputOption2, Optional ByVal ScanProfileName As String = "", Optional ByVal ListType As ReportConstants.ComputerListType = ReportConstants.ComputerListType.spTypeUnknown)
+    Private Sub SaveReportHostInputs(ByRef ReportTree As Object, ByRef HostTree As Object, ByRef SaveHostInput As Boolean, ByRef HostInputOption As NTFSManagerCommon.ReportHostInputOptionEnum, Optional ByVal ScanProfileName As String = "", Optional ByVal ListType As NTFSManagerCommon.ScanProfileTypeEnum = NTFSManagerCommon.ScanProfileTypeEnum.spTypeUnknown)
 
         Dim TrustNodesOK, TabSaveOK, LocalSaveOK As Boolean
         Dim ParentCount, ChildCount As Int16
@@ -134,7 +134,7 @@ Partial Friend Class ShareSelectionForm
     ''' Same save as above, except the node key is stored unchanged as the host name, and every tab
     ''' is cleared with no trust check.
     ''' </summary>
-    Private Sub SaveReportHostInputsFromTree(ByRef ReportTree As Object, ByRef HostTree As Object, ByRef SaveHostInput As Boolean, ByRef HostInputOption As ReportConstants.HostInputOption2, Optional ByVal ScanProfileName As String = "", Optional ByVal ListType As ReportConstants.ComputerListType = ReportConstants.ComputerListType.spTypeUnknown)
+    Private Sub SaveReportHostInputsFromTree(ByRef ReportTree As Object, ByRef HostTree As Object, ByRef SaveHostInput As Boolean, ByRef HostInputOption As NTFSManagerCommon.ReportHostInputOptionEnum, Optional ByVal ScanProfileName As String = "", Optional ByVal ListType As NTFSManagerCommon.ScanProfileTypeEnum = NTFSManagerCommon.ScanProfileTypeEnum.spTypeUnknown)
 
         Dim LocalSaveOK As Boolean
         Dim ParentCount, ChildCount As Int16
@@ -321,7 +321,7 @@ Partial Friend Class ShareSelectionForm
             'Load saved profiles
             DomainTreeHelpers.LoadSavedProfiles(cboScanProfiles)
 
-            If _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromNetwork Then
+            If _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                 If gobjReportInfo.IsDomainReport Then
                     My.Forms.MainForm.msg.Text = "Loading selected domains..."
                     LoadDomainHostChecks(tvwEnterprise, ScanProfileName, gobjReportInfo.IsStandardReport)
@@ -339,7 +339,7 @@ Partial Friend Class ShareSelectionForm
 
                     End If
                 End If
-            ElseIf _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromScanProfile Then
+            ElseIf _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                 DomainTreeHelpers.LoadSelectedScanProfile(_profileName, cboScanProfiles)
             End If
 

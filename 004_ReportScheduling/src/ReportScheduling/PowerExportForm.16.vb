@@ -299,9 +299,9 @@ L0:
 			' the same objects this form reads.
 			objFolderSettings.SharedFoldersListCollection = _addedShares
 			objFolderSettings.SourceSharedFoldersListview = lvwFolders
-			frmFolderOptions.gSharedFolderInfo = objFolderSettings
-			frmFolderOptions.ShowDialog()
-			frmFolderOptions = Nothing
+			FolderOptionsForm.gSharedFolderInfo = objFolderSettings
+			FolderOptionsForm.ShowDialog()
+			FolderOptionsForm = Nothing
 			objFolderSettings = Nothing
 		Else
 			MessageBox.Show("Select a folder in the list", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Information)

@@ -526,28 +526,28 @@ ErrorHandler:
                 strReportID = GetInternalTabNameFromDisplayTabName(strReportID)
             End If
 
-            My.Forms.frmReportHosts.gstrReportID = strReportID
-            My.Forms.frmReportHosts.gblnIsForSchdule = True
-            My.Forms.frmReportHosts.gTaskType = IIf(_isStandardReport, TaskType2.TaskTypeStandard, TaskType2.TaskTypeBuiltin)
-            My.Forms.frmReportHosts.gstrReportTitle = CStr(grdSummary.CurrentRow.Cells(0).Value)
-            My.Forms.frmReportHosts.gstrTaskName = Trim(TxtTaskName.Text)
+            My.Forms.ReportHostsForm.gstrReportID = strReportID
+            My.Forms.ReportHostsForm.gblnIsForSchdule = True
+            My.Forms.ReportHostsForm.gTaskType = IIf(_isStandardReport, TaskType2.TaskTypeStandard, TaskType2.TaskTypeBuiltin)
+            My.Forms.ReportHostsForm.gstrReportTitle = CStr(grdSummary.CurrentRow.Cells(0).Value)
+            My.Forms.ReportHostsForm.gstrTaskName = Trim(TxtTaskName.Text)
 
             If Not _includeSelectedReport Then
-                My.Forms.frmReportHosts.gCurrentAction = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExportActionDefaultHostSelection
+                My.Forms.ReportHostsForm.gCurrentAction = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExportActionDefaultHostSelection
             ElseIf _includeUserGroupColumn Then
                 If e.ColumnIndex = 1 Then
-                    My.Forms.frmReportHosts.gCurrentAction = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExportActionUserAndGroupSelection
+                    My.Forms.ReportHostsForm.gCurrentAction = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExportActionUserAndGroupSelection
                 ElseIf e.ColumnIndex = 2 Then
-                    My.Forms.frmReportHosts.gCurrentAction = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
+                    My.Forms.ReportHostsForm.gCurrentAction = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
                 End If
             ElseIf _folderSelectionMade Then
-                My.Forms.frmReportHosts.gCurrentAction = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
+                My.Forms.ReportHostsForm.gCurrentAction = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
             End If
 
-            My.Forms.frmReportHosts.ShowDialog()
+            My.Forms.ReportHostsForm.ShowDialog()
             ' Assigning Nothing disposes the default instance. The next access builds a new form,
             ' so the g* settings above never carry over between clicks.
-            My.Forms.frmReportHosts = Nothing
+            My.Forms.ReportHostsForm = Nothing
         End If
     End Sub
 

@@ -64,7 +64,7 @@ Partial Friend Class PowerExportForm
                 If SortOrderComboBox.SelectedIndex >= 0 Then
                     strProfileName = Compatibility.VB6.Support.GetItemString(SortOrderComboBox, SortOrderComboBox.SelectedIndex)
 
-                    DomainTreeHelpers.InvokeScanProfileDialog(Me.SortOrderComboBox, strProfileName, ReportConstants.DispositionMode.spDispositionCreateNew, strDefaultEvents, 1)
+                    DomainTreeHelpers.InvokeScanProfileDialog(Me.SortOrderComboBox, strProfileName, NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionCreateNew, strDefaultEvents, 1)
                 End If
             End If
         Catch ex As Exception
@@ -82,7 +82,7 @@ Partial Friend Class PowerExportForm
                     If Compatibility.VB6.Support.GetItemData(SortOrderComboBox, SortOrderComboBox.SelectedIndex) <> -1 Then
                         strProfileName = Compatibility.VB6.Support.GetItemString(SortOrderComboBox, SortOrderComboBox.SelectedIndex)
 
-                        DomainTreeHelpers.InvokeScanProfileDialog(Me.SortOrderComboBox, strProfileName, ReportConstants.DispositionMode.spDispositionEditExisting, strDefaultEvents, 1)
+                        DomainTreeHelpers.InvokeScanProfileDialog(Me.SortOrderComboBox, strProfileName, NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionEditExisting, strDefaultEvents, 1)
                     End If
                 End If
             End If

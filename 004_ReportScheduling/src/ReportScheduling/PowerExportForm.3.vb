@@ -410,10 +410,10 @@ Partial Friend Class PowerExportForm
     End Sub
 
     Private Sub OnAdvancedScheduleClicked(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdAdvanced.Click
-        My.Forms.frmAdvanced.m_AdvTaskInfo = _scheduleSettings
-        My.Forms.frmAdvanced.ShowDialog()
+        My.Forms.AdvancedScheduleForm.m_AdvTaskInfo = _scheduleSettings
+        My.Forms.AdvancedScheduleForm.ShowDialog()
         ' Assigning Nothing disposes the default instance, so the next open creates a new form.
-        My.Forms.frmAdvanced = Nothing
+        My.Forms.AdvancedScheduleForm = Nothing
         UpdateScheduleText()
     End Sub
 
@@ -446,10 +446,10 @@ Partial Friend Class PowerExportForm
             Exit Sub
         End If
 
-        My.Forms.frmCriteria.gReportSettings = _currentNode
+        My.Forms.CriteriaSettingsForm.gReportSettings = _currentNode
 
-        My.Forms.frmCriteria.ShowDialog()
-        My.Forms.frmCriteria = Nothing
+        My.Forms.CriteriaSettingsForm.ShowDialog()
+        My.Forms.CriteriaSettingsForm = Nothing
 
         ' Nothing is written when the dialog left the report unchanged.
         If Not _currentNode.IsDirty Then

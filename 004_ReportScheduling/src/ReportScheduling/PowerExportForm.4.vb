@@ -93,17 +93,17 @@ Partial Friend Class PowerExportForm
         ' Built-in permission reports use the shares dialog. Shares are read from its tree only
         ' when it returns OK, and only before the form reference is cleared below.
         If gTaskSettings.TaskType = DomainTreeHelpers.TaskType2.TaskTypeBuiltin And gTaskSettings.ScheduledReportCategory = ReportCategory.BuiltinReportCategory_PERMISSIONS_REPORTS Then
-            App.AppServices.Forms.frmEnterpriseWithShares.gobjReportInfo = popH
+            My.Forms.ShareSelectionForm.gobjReportInfo = popH
             Dim drs As System.Windows.Forms.DialogResult = Nothing
-            drs = App.AppServices.Forms.frmEnterpriseWithShares.ShowDialog
+            drs = My.Forms.ShareSelectionForm.ShowDialog
             If drs = Windows.Forms.DialogResult.OK Then
-                CollectSelectedShares(App.AppServices.Forms.frmEnterpriseWithShares.tvwEnterprise, False, True)
+                CollectSelectedShares(My.Forms.ShareSelectionForm.tvwEnterprise, False, True)
             End If
-            App.AppServices.Forms.frmEnterpriseWithShares = Nothing
+            My.Forms.ShareSelectionForm = Nothing
         Else
-            App.AppServices.Forms.frmEnterprise.gobjReportInfo = popH
-            App.AppServices.Forms.frmEnterprise.ShowDialog()
-            App.AppServices.Forms.frmEnterprise = Nothing
+            My.Forms.EnterpriseForm.gobjReportInfo = popH
+            My.Forms.EnterpriseForm.ShowDialog()
+            My.Forms.EnterpriseForm = Nothing
         End If
 
         popH = Nothing
@@ -148,21 +148,21 @@ Partial Friend Class PowerExportForm
 	End Sub
 
 	Private Sub OpenMonthsDialog(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdMonths.Click
-		App.AppServices.Forms.frmMonths.m_TaskMonthsSel = _scheduleSettings
-		App.AppServices.Forms.frmMonths.ShowDialog()
+		My.Forms.MonthSelectionForm.m_TaskMonthsSel = _scheduleSettings
+		My.Forms.MonthSelectionForm.ShowDialog()
         UpdateScheduleText()
 	End Sub
 
 	Private Sub OpenPasswordDialog(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSetpassword.Click
-		App.AppServices.Forms.frmPassword.m_TaskPWD = _scheduleSettings
-        With App.AppServices.Forms.frmPassword
+		My.Forms.frmPassword.m_TaskPWD = _scheduleSettings
+        With My.Forms.frmPassword
             ' The password dialog is placed in twips relative to the schedule panel and the task
             ' label, then converted back to pixels. The +15 and +30 are twip offsets.
             .Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(Me.Top) + (VB6.PixelsToTwipsY(Me.ClientRectangle.Height) - VB6.PixelsToTwipsY(fraScheduleSettings.Height)) + (VB6.PixelsToTwipsY(lblScheduledTask.Top) - VB6.PixelsToTwipsY(lblScheduledTask.Height)) + 15)
             .Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(Me.Left) + VB6.PixelsToTwipsX(fraScheduleSettings.Left) + VB6.PixelsToTwipsX(lblScheduledTask.Left) + 30)
             .ShowDialog()
         End With
-        App.AppServices.Forms.frmPassword = Nothing
+        My.Forms.frmPassword = Nothing
 		Me.Refresh()
 	End Sub
 
@@ -281,10 +281,10 @@ Partial Friend Class PowerExportForm
         Call SetupGridColumns(grdDomains, True, "")
         Call SetupGridColumns(grdServers, False, "")
 
-        tvwDomainReports.ImageList = App.AppServices.Forms.MainForm.img16by16
-        tvwServerReports.ImageList = App.AppServices.Forms.MainForm.img16by16
+        tvwDomainReports.ImageList = My.Forms.MainForm.img16by16
+        tvwServerReports.ImageList = My.Forms.MainForm.img16by16
 
-        tvwCriteriaSettings.ImageList = App.AppServices.Forms.MainForm.img16by16
+        tvwCriteriaSettings.ImageList = My.Forms.MainForm.img16by16
 
 		_hasRefreshed = False
 		_isDirty = False
@@ -385,7 +385,7 @@ Partial Friend Class PowerExportForm
         ' The Next handler runs as if clicked, only after every control and flag above has been
         ' prepared.
         OnNextButtonClick(cmdNext, New System.EventArgs())
-		App.AppServices.Forms.MainForm.msg.Text = ""
+		My.Forms.MainForm.msg.Text = ""
 
 	End Sub
 

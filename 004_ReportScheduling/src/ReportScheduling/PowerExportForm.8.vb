@@ -302,8 +302,8 @@ Partial Friend Class PowerExportForm
     Private Sub LoadSelectedHostsForReport(ByRef dgd As Object, _
                                            ByRef sDisplayTabName As String, _
                                            ByRef blnisScheduleEnabled As Boolean, _
-                                           ByRef eHostType As ReportConstants.ReportHostType)
-        Dim eHostInputType As ReportConstants.ComputerListType
+                                           ByRef eHostType As NTFSManagerCommon.ReportHostTypeEnum)
+        Dim eHostInputType As NTFSManagerCommon.ScanProfileTypeEnum
         ' On any error the failure is logged and control resumes at errLabel, so the lock and
         ' cursor are always restored.
         On Error GoTo err_trap
@@ -322,9 +322,9 @@ Partial Friend Class PowerExportForm
         ' other value leaves the grid as SetupGridColumns last left it, or untouched.
         Select Case iHostInputType
             Case HostInputType.HostList
-                If eHostType = ReportConstants.ReportHostType.ReportHostTypeDomain Then
+                If eHostType = NTFSManagerCommon.ReportHostTypeEnum.ReportHostTypeDomain Then
                     Call LoadDomainScanRows(dgd, sInternalTabName, blnisScheduleEnabled)
-                ElseIf eHostType = ReportConstants.ReportHostType.ReportHostTypeComputer Then
+                ElseIf eHostType = NTFSManagerCommon.ReportHostTypeEnum.ReportHostTypeComputer Then
                     Call LoadServerRows(dgd, sInternalTabName, blnisScheduleEnabled)
                 End If
 
@@ -347,7 +347,7 @@ err_trap:
                                      ByRef sDisplayTabName As String, _
                                      ByRef blnisScheduleEnabled As Boolean, _
                                      ByRef sTableQualifier As String, _
-                                     ByRef eHostInputType As ReportConstants.ComputerListType)
+                                     ByRef eHostInputType As NTFSManagerCommon.ScanProfileTypeEnum)
 
         Dim adoCon As Object = Nothing
         Dim adoRs As Object = Nothing

@@ -50,9 +50,9 @@ Partial Class PowerExportForm
         If (_hasUnsavedChanges) Then Exit Sub
         ' Standard reports are looked up by node Text, others by node Name.
         If (_isStandardReport) Then
-            LoadSelectedHostsForReport(grdDomains, Nde.Text, _isStandardReport, ReportConstants.ReportHostType.ReportHostTypeDomain)
+            LoadSelectedHostsForReport(grdDomains, Nde.Text, _isStandardReport, NTFSManagerCommon.ReportHostTypeEnum.ReportHostTypeDomain)
         Else
-            LoadSelectedHostsForReport(grdDomains, Nde.Name, _isStandardReport, ReportConstants.ReportHostType.ReportHostTypeDomain)
+            LoadSelectedHostsForReport(grdDomains, Nde.Name, _isStandardReport, NTFSManagerCommon.ReportHostTypeEnum.ReportHostTypeDomain)
         End If
     End Sub
 
@@ -73,9 +73,9 @@ Partial Class PowerExportForm
         Dim Nde As System.Windows.Forms.TreeNode = eventArgs.Node
         If (_hasUnsavedChanges) Then Exit Sub
         If (_isStandardReport) Then
-            LoadSelectedHostsForReport(grdServers, Nde.Name, _isStandardReport, ReportConstants.ReportHostType.ReportHostTypeComputer)
+            LoadSelectedHostsForReport(grdServers, Nde.Name, _isStandardReport, NTFSManagerCommon.ReportHostTypeEnum.ReportHostTypeComputer)
         Else
-            LoadSelectedHostsForReport(grdServers, Nde.Name, _isStandardReport, ReportConstants.ReportHostType.ReportHostTypeComputer)
+            LoadSelectedHostsForReport(grdServers, Nde.Name, _isStandardReport, NTFSManagerCommon.ReportHostTypeEnum.ReportHostTypeComputer)
         End If
     End Sub
     Private Sub ReportTreeAfterSelect(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.TreeViewEventArgs) Handles tvwReports.AfterCheck

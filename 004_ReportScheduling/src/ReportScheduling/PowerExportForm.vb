@@ -210,7 +210,7 @@ Namespace ReportScheduling
         Private _isGroupSelected As Boolean
         Private _isFolderSelected As Boolean
         Private _isShareSelected As Boolean
-        Private _exportFormat As ReportConstants.ObjectType
+        Private _exportFormat As NTFSManagerCommon.ObjectTypeEnum
         Private _exportFolder As String
         Private _isNavigating As Boolean
         Private _isLoaded As Boolean

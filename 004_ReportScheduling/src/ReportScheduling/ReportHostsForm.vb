@@ -35,7 +35,7 @@ Friend Class ReportHostsForm
     Private mblnIsOnlyDomainReportSelection As Boolean
     Private m_VB6FormInitialized As Boolean
 
-    Private mobjObjectType As ReportConstants.ObjectType
+    Private mobjObjectType As NTFSManagerCommon.ObjectTypeEnum
     Private miBottomDistance As Integer
 
     Private Const iMinFormWidth As Short = 1750
@@ -66,7 +66,7 @@ Friend Class ReportHostsForm
                                             ByRef blnIsOnlyDomainReportSelection As Boolean, ByVal strResName As String)
         Dim strServerName As String
         Dim lOption As Short
-        Dim rsScanProfile As ReportConstants.ComputerListType
+        Dim rsScanProfile As NTFSManagerCommon.ScanProfileTypeEnum
 
         strServerName = ""
 
@@ -88,7 +88,7 @@ Friend Class ReportHostsForm
         End If
     End Sub
 
-    Private Sub LoadHostsInfoScanProfileIsApplied(ByRef tstrAppliedScanProfile As String, ByRef strServerName As String, ByRef rsScanProfile As ReportConstants.ComputerListType)
+    Private Sub LoadHostsInfoScanProfileIsApplied(ByRef tstrAppliedScanProfile As String, ByRef strServerName As String, ByRef rsScanProfile As NTFSManagerCommon.ScanProfileTypeEnum)
         On Error GoTo ErrHandler
 
         ' This replaces the columns with two headers, and the preview link goes in the last one.
@@ -409,9 +409,9 @@ ErrHandler:
             Text = "Selected shared folders"
             mobjObjectType = GetPermReportObjectTypeForID(gstrReportID)
 
-            If (mobjObjectType = ReportConstants.ObjectType.ObjectTypeFolders) Then
+            If (mobjObjectType = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFolders) Then
                 lblHideIdenticalPerm.Text = "&Do not display folders that have the same permissions as the parent folder"
-            ElseIf (mobjObjectType = ReportConstants.ObjectType.ObjectTypeFiles) Then
+            ElseIf (mobjObjectType = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFiles) Then
                 lblHideIdenticalPerm.Text = "&Do not display files that have the same permissions as the parent folder"
             End If
             chkHideIdenticalPermissions.Visible = True

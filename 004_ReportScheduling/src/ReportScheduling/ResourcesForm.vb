@@ -177,7 +177,7 @@ Partial Friend Class ResourcesForm
     Private Sub PopupScanProfiles_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles applyprofile.Click, clearprofile.Click
 
         Dim lBln_Cancelled As Boolean
-        Dim lenmScanProfile As ReportConstants.ProgressDialogResult
+        Dim lenmScanProfile As NTFSManagerCommon.ScanProfileDialogResultEnum
 
         Dim lstr_Profilename As String = ""
         Dim mstr_binddomain As String = ""
@@ -191,7 +191,7 @@ Partial Friend Class ResourcesForm
                 lBln_Cancelled = InvokeScanProfileMgr(ReportConstants.DialogStyle.cResourceProfile, lenmScanProfile, cboScanProfiles, ScanProfileName, lstr_Profilename)
                 ' The profile is applied both when the dialog returns Apply and when the call
                 ' reports cancelled; the cancelled flag is passed on to ApplyScanProfileToTree.
-                If lenmScanProfile = ReportConstants.ProgressDialogResult.spDialogResultApply Or lBln_Cancelled Then
+                If lenmScanProfile = NTFSManagerCommon.ScanProfileDialogResultEnum.spDialogResultApply Or lBln_Cancelled Then
                     Refresh()
                     ApplyScanProfileToTree(Me, tvwEnterprise, ScanProfileName, lstr_Profilename, lBln_Cancelled, mstr_binddomain)
                 End If
@@ -221,7 +221,7 @@ Partial Friend Class ResourcesForm
 
         ' Every key press on the form goes to RefreshData; it decides which keys matter, such as
         ' F5 (116).
-        Call RefreshData(KeyCode, ReportConstants.SourceControlMode.SourceControlNothing)
+        Call RefreshData(KeyCode, NTFSManagerCommon.SourceControlEnum.SourceControlNothing)
 
         ' 13 is the Enter key code. Enter searches the grid only while the find box has focus.
         If KeyCode = 13 And Me.txtFind.Focused Then
@@ -451,13 +451,13 @@ Partial Friend Class ResourcesForm
                         ' (Keys.F5 = &H74), so RefreshData treats this like an F5 press. The
                         ' second argument sets the refresh source: here the tab or grid side,
                         ' below the tree.
-                        If bRefresh Then Call RefreshData(116, ReportConstants.SourceControlMode.SourceControlNothing)
+                        If bRefresh Then Call RefreshData(116, NTFSManagerCommon.SourceControlEnum.SourceControlNothing)
                     Else
                         If tvwEnterprise.Visible = True And tvwEnterprise.Enabled = True Then
                             tvwEnterprise.Focus()
                             bRefresh = True
                         End If
-                        If bRefresh Then Call RefreshData(116, ReportConstants.SourceControlMode.SourceControlTreeView)
+                        If bRefresh Then Call RefreshData(116, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
                     End If
 
                     ' The toolbar stays disabled after a refresh unless the grid ends up with at
@@ -468,22 +468,22 @@ Partial Friend Class ResourcesForm
                     ' The domain and computer are read from the tree before each report action, so
                     ' the export, preview or e-mail matches the current selection.
                     GetDomainHost(tvwEnterprise, GObj_DataHandler.GStr_Resource, lstr_Domain, lStr_Computername)
-                    ShowReportViewerEX(Me, Me.ReportViewerSQLQuery, Me.ReportDBName, ReportConstants.ReportViewAction.ShowExportDialog, "", lstr_Domain, lStr_Computername, False, Me.ReportDate)
+                    ShowReportViewerEX(Me, Me.ReportViewerSQLQuery, Me.ReportDBName, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowExportDialog, "", lstr_Domain, lStr_Computername, False, Me.ReportDate)
 
                 Case "preview", "MnuPopupPreview"
                     'For showing the evaluation message in print preview window 
                     ShowEvalMessageForPrint()
                     GetDomainHost(tvwEnterprise, GObj_DataHandler.GStr_Resource, lstr_Domain, lStr_Computername)
-                    ShowReportViewerEX(Me, Me.ReportViewerSQLQuery, Me.ReportDBName, ReportConstants.ReportViewAction.ShowReportViewWindow, "", lstr_Domain, lStr_Computername, False, Me.ReportDate)
+                    ShowReportViewerEX(Me, Me.ReportViewerSQLQuery, Me.ReportDBName, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow, "", lstr_Domain, lStr_Computername, False, Me.ReportDate)
                 Case "print"
                 Case "filter", "MnuPopupFilter"
-                    frmFilter.ShowDialog(Me)
+                    FilterForm.ShowDialog(Me)
                     ' Assigning Nothing to the default instance disposes it, so the next use
                     ' starts from a fresh form.
-                    frmFilter = Nothing
+                    FilterForm = Nothing
                 Case "customize", "MnuPopupCustomize"
-                    frmCustomView.ShowDialog()
-                    frmFilter = Nothing
+                    CustomViewForm.ShowDialog()
+                    FilterForm = Nothing
                 Case "email"
                     GetDomainHost(tvwEnterprise, GObj_DataHandler.GStr_Resource, lstr_Domain, lStr_Computername)
                     EmailReportViewerDataEX(Me, Me.ReportViewerSQLQuery, Me.ReportDBName, "", lstr_Domain, lStr_Computername, False, False, Me.ReportDate)
@@ -597,7 +597,7 @@ ErrorHandler:
     End Sub
 
     Private Sub MnuPopupPowerExport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuPopupPowerExport.Click
-        frmSchedule.ShowDialog()
+        ScheduledTasksForm.ShowDialog()
     End Sub
     Private Sub AddForestMenu_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
         Try
@@ -649,7 +649,7 @@ ErrorHandler:
         Dim DomainName As String = ""
         Dim bUseCurrentCredential As Boolean
         ADConnectionManager.GetBindingOptions(DomainName, bUseCurrentCredential, Nothing)
-        Call RefreshData(116, ReportConstants.SourceControlMode.SourceControlTreeView)
+        Call RefreshData(116, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
     End Sub
 
     Private Sub AddDomainButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles AddDomainButton.Click
@@ -662,7 +662,7 @@ ErrorHandler:
                 ADConnectionManager.GetBindingOptions(DomainName, bUseCurrentCredential, Nothing)
                 ' After the binding options are read, the tree is refreshed through the F5 path
                 ' (116).
-                Call RefreshData(116, ReportConstants.SourceControlMode.SourceControlTreeView)
+                Call RefreshData(116, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
             Else
                 MessageBox.Show("This option is applicable for enumerating computers in a domain using Active Directory Services.", mGlob.PRODUCT_NAME, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If

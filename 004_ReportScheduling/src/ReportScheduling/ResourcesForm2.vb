@@ -220,7 +220,7 @@ Friend Class ResourcesForm2
         Dim Abln_Applyprofile As Boolean
         Dim mnuItem As System.Windows.Forms.ToolStripItem
         mnuItem = eventSender
-        Dim Ann_DialogResult As ReportConstants.ProgressDialogResult
+        Dim Ann_DialogResult As NTFSManagerCommon.ScanProfileDialogResultEnum
         Dim AStr_ProfileName As String = ""
         Dim AStr_ErrMsg As String = "" 'Contains the errors after applying profile on the tree.
 
@@ -229,7 +229,7 @@ Friend Class ResourcesForm2
                 Abln_Applyprofile = InvokeScanProfileMgr(ReportConstants.DialogStyle.eResourceMode, Ann_DialogResult, cboScanProfiles, ScanProfileName, AStr_ProfileName)
                 ' Or evaluates both sides; the tree is updated when the dialog returned Apply or
                 ' the profile manager returned True.
-                If Ann_DialogResult = ReportConstants.ProgressDialogResult.spDialogResultApply Or Abln_Applyprofile Then
+                If Ann_DialogResult = NTFSManagerCommon.ScanProfileDialogResultEnum.spDialogResultApply Or Abln_Applyprofile Then
                     Me.Refresh()
                     'Show the sticky notes for the computers selected in the profile
                     ApplyScanProfileToTree(Me, tvwEnterprise, ScanProfileName, AStr_ProfileName, Abln_Applyprofile, AStr_ErrMsg)
@@ -258,7 +258,7 @@ Friend Class ResourcesForm2
 
         ' Every key reaches RefreshData first, including Enter in the find box; KeyPreview is on,
         ' so keys typed into child controls arrive here too.
-        RefreshData(KeyCode, ReportConstants.SourceControlMode.SourceControlNothing)
+        RefreshData(KeyCode, NTFSManagerCommon.SourceControlEnum.SourceControlNothing)
 
         If KeyCode = System.Windows.Forms.Keys.Enter And txtFind.Focused Then
             SearchData(txtFind.Text.Trim(), Grd1)
@@ -520,7 +520,7 @@ Friend Class ResourcesForm2
                     flag = True
 
                     If flag Then
-                        RefreshData(Keys.F5, ReportConstants.SourceControlMode.SourceControlNothing)
+                        RefreshData(Keys.F5, NTFSManagerCommon.SourceControlEnum.SourceControlNothing)
                     End If
                 Else
                     If tvwEnterprise.Visible And tvwEnterprise.Enabled Then
@@ -529,7 +529,7 @@ Friend Class ResourcesForm2
                     End If
 
                     If flag Then
-                        RefreshData(Keys.F5, ReportConstants.SourceControlMode.SourceControlTreeView)
+                        RefreshData(Keys.F5, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
                     End If
                 End If
 
@@ -537,22 +537,22 @@ Friend Class ResourcesForm2
 
             Case "export", "MnuPopupExport"
                 GetDomainHost(tvwEnterprise, GObj_DataHandler.GStr_Resource, mstr_DomainName, mstr_DomainHostName)
-                ShowReportViewerEX(Me, ReportViewerSQLQuery, ReportDBName, ReportConstants.ReportViewAction.ShowExportDialog, "", mstr_DomainName, mstr_DomainHostName, False, ReportDate)
+                ShowReportViewerEX(Me, ReportViewerSQLQuery, ReportDBName, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowExportDialog, "", mstr_DomainName, mstr_DomainHostName, False, ReportDate)
 
             Case "preview", "MnuPopupPreview"
                 ShowEvalMessageForPrint()
                 GetDomainHost(tvwEnterprise, GObj_DataHandler.GStr_Resource, mstr_DomainName, mstr_DomainHostName)
-                ShowReportViewerEX(Me, ReportViewerSQLQuery, ReportDBName, ReportConstants.ReportViewAction.ShowReportViewWindow, "", mstr_DomainName, mstr_DomainHostName, False, ReportDate)
+                ShowReportViewerEX(Me, ReportViewerSQLQuery, ReportDBName, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow, "", mstr_DomainName, mstr_DomainHostName, False, ReportDate)
 
             Case "print"
 
             Case "filter", "MnuPopupFilter"
-                frmFilter.ShowDialog(Me)
-                frmFilter = Nothing
+                FilterForm.ShowDialog(Me)
+                FilterForm = Nothing
 
             Case "customize", "MnuPopupCustomize"
-                frmCustomView.ShowDialog()
-                frmFilter = Nothing
+                CustomViewForm.ShowDialog()
+                FilterForm = Nothing
 
             Case "email"
                 GetDomainHost(tvwEnterprise, GObj_DataHandler.GStr_Resource, mstr_DomainName, mstr_DomainHostName)
@@ -675,7 +675,7 @@ RTVErrs:
 
     'Opens the scheduled tasks
     Private Sub MnuPopupPowerExport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuPopupPowerExport.Click
-        frmSchedule.ShowDialog()
+        ScheduledTasksForm.ShowDialog()
     End Sub
 
     Private Sub tsbmnuAddForest_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
@@ -726,7 +726,7 @@ RTVErrs:
     Private Sub mnuBindingOptions_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
         Dim Str_UserPwd As String = ""
         ADConnectionManager.GetBindingOptions(Str_UserPwd, False, Nothing)
-        RefreshData(Keys.F5, ReportConstants.SourceControlMode.SourceControlTreeView)
+        RefreshData(Keys.F5, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
     End Sub
 
     Private Sub cmdAddDomain_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles AddDomainButton.Click
@@ -737,7 +737,7 @@ RTVErrs:
                 Dim Str_UserPwd As String
                 Str_UserPwd = ""
                 ADConnectionManager.GetBindingOptions(Str_UserPwd, False, Nothing)
-                RefreshData(Keys.F5, ReportConstants.SourceControlMode.SourceControlTreeView)
+                RefreshData(Keys.F5, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
             Else
                 MessageBox.Show("This option is applicable for enumerating computers in a domain using Active Directory Services.", mGlob.PRODUCT_NAME, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If

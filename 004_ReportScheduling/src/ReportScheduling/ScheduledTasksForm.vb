@@ -999,28 +999,28 @@ ErrHandler:
                     ' folders. Without it, any link opens shared folders.
                     If mblnPermissionReportsRequireUsersAndGroupsSelection Then
                         If eventArgs.ColumnIndex = 1 Then
-                            My.Forms.frmReportHosts.gCurrentAction = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExportActionUserAndGroupSelection
+                            My.Forms.ReportHostsForm.gCurrentAction = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExportActionUserAndGroupSelection
                         ElseIf eventArgs.ColumnIndex = 2 Then
-                            My.Forms.frmReportHosts.gCurrentAction = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
+                            My.Forms.ReportHostsForm.gCurrentAction = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
                         End If
                     Else
                         If mblnPermissionReportsRequireSharedFolderSelection Then
-                            My.Forms.frmReportHosts.gCurrentAction = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
+                            My.Forms.ReportHostsForm.gCurrentAction = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
                         End If
                     End If
                 Else
                     strDisplayReportName = flxSchDetails.CurrentRow.Cells(0).Value
                     strDisplayReportName = GetInternalTabNameFromDisplayTabName(strDisplayReportName)
-                    My.Forms.frmReportHosts.gCurrentAction = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExportActionDefaultHostSelection
+                    My.Forms.ReportHostsForm.gCurrentAction = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExportActionDefaultHostSelection
                 End If
-                My.Forms.frmReportHosts.gstrReportID = strDisplayReportName
-                My.Forms.frmReportHosts.gblnIsForSchdule = False
-                My.Forms.frmReportHosts.gTaskType = IIf(tvwEnterprise.SelectedNode.Tag = "S", DomainTreeHelpers.TaskType2.TaskTypeStandard, DomainTreeHelpers.TaskType2.TaskTypeBuiltin)
-                My.Forms.frmReportHosts.gstrReportTitle = flxSchDetails.CurrentRow.Cells(0).Value
-                My.Forms.frmReportHosts.gstrTaskName = tvwEnterprise.SelectedNode.Text
-                My.Forms.frmReportHosts.ShowDialog(Me)
+                My.Forms.ReportHostsForm.gstrReportID = strDisplayReportName
+                My.Forms.ReportHostsForm.gblnIsForSchdule = False
+                My.Forms.ReportHostsForm.gTaskType = IIf(tvwEnterprise.SelectedNode.Tag = "S", DomainTreeHelpers.TaskType2.TaskTypeStandard, DomainTreeHelpers.TaskType2.TaskTypeBuiltin)
+                My.Forms.ReportHostsForm.gstrReportTitle = flxSchDetails.CurrentRow.Cells(0).Value
+                My.Forms.ReportHostsForm.gstrTaskName = tvwEnterprise.SelectedNode.Text
+                My.Forms.ReportHostsForm.ShowDialog(Me)
                 ' Disposes the default instance so each click opens a new dialog.
-                My.Forms.frmReportHosts = Nothing
+                My.Forms.ReportHostsForm = Nothing
             End If
         End If
     End Sub

@@ -39,7 +39,7 @@ Friend Class SearchSettingsForm
 
     Private mInitializeServerColumnWidth As Boolean
     Private mInitializeshareColumnWidth As Boolean
-    Private mObjectType As ReportConstants.ObjectType
+    Private mObjectType As NTFSManagerCommon.ObjectTypeEnum
     Private mlngServersCount As Integer
     Private Const FORM_ID As Short = 1750
     Private mintObjectColIndex As Short
@@ -76,7 +76,7 @@ Friend Class SearchSettingsForm
     Private Sub LoadSearchSummaryonHostTable(ByRef strSeverListTableName As String, ByRef strSeverNameIdentifier As String, ByRef blnAllServerSelected As Boolean, ByRef strSourceBDName As String, ByRef powercreatedtimestamp As Boolean)
 
         Dim intInputOption As Short
-        Dim eListType As ReportConstants.ComputerListType
+        Dim eListType As NTFSManagerCommon.ScanProfileTypeEnum
         Dim strScanProfile As String = ""
 
         If blnAllServerSelected Then
@@ -98,7 +98,7 @@ Friend Class SearchSettingsForm
     ''' it. Errors are written to the log and the method returns, so a failure after the row is
     ''' added leaves it partly filled.
     ''' </summary>
-    Private Sub LoadAppliedScanProfileForReport(ByRef strReportName As String, ByRef strScanProfile As String, ByRef eListType As ReportConstants.ComputerListType)
+    Private Sub LoadAppliedScanProfileForReport(ByRef strReportName As String, ByRef strScanProfile As String, ByRef eListType As NTFSManagerCommon.ScanProfileTypeEnum)
         On Error GoTo ErrorHandler
 
         LoadSummaryList(True, "Applied Scan Profile" & vbTab & "Servers/Domains", 2)

@@ -291,7 +291,7 @@ Partial Friend Class ShareSelectionForm
 	''' For each node in the tree, writes one tblSchedules row holding the scan profile name,
 	''' RLevel, STab and host input option.
 	''' </summary>
-	Private Sub ApplyScanProfileToSelectedReports(ByRef objTreeNodes As Object, ByRef lngHostInputOption As ReportConstants.HostInputOption2, ByRef strOldScanProfile As String, ByRef lngComputerListType As ReportConstants.ComputerListType)
+	Private Sub ApplyScanProfileToSelectedReports(ByRef objTreeNodes As Object, ByRef lngHostInputOption As NTFSManagerCommon.ReportHostInputOptionEnum, ByRef strOldScanProfile As String, ByRef lngComputerListType As NTFSManagerCommon.ScanProfileTypeEnum)
 		On Error GoTo ErrHandler
 		Dim objADOCon As Object
 		Dim objRS As Object
@@ -397,7 +397,7 @@ ErrHandler:
 			If cboScanProfiles.SelectedIndex >= 0 Then
 				If Not (VB6.GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) = -1) Then
 					vOldScanProfile = VB6.GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
-					InvokeScanProfileDialog(cboScanProfiles, vOldScanProfile, ReportConstants.DispositionMode.spDispositionEditExisting, vNewProfile, 1)
+					InvokeScanProfileDialog(cboScanProfiles, vOldScanProfile, NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionEditExisting, vNewProfile, 1)
 				End If
 			End If
 		End If
@@ -421,7 +421,7 @@ ErrHandler:
 			End If
 		End If
 
-		InvokeScanProfileDialog(cboScanProfiles, vOldScanProfile, ReportConstants.DispositionMode.spDispositionCreateNew, vNewProfile, 1)
+		InvokeScanProfileDialog(cboScanProfiles, vOldScanProfile, NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionCreateNew, vNewProfile, 1)
 	End Sub
 
 	Private Sub ArrangeForLayout(ByVal boolShowScanProfileControls As Boolean, ByVal boolIsReport As Boolean)

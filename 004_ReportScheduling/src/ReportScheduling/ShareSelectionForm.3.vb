@@ -49,9 +49,9 @@ Partial Friend Class ShareSelectionForm
     ''handles Apply To button Click Event
     Private Sub OnOpenApplyToDialog(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdApplyTo.Click
         ' Both trees are set before ShowDialog so the dialog reads them when it opens.
-        App.AppServices.Forms.frmApplyTo.gApplyToReportsTree = tvwApplyToReports
-        App.AppServices.Forms.frmApplyTo.gSourceTree = gobjReportInfo.ReportsTreeview
-        App.AppServices.Forms.frmApplyTo.ShowDialog()
+        My.Forms.SelectReportsForm.gApplyToReportsTree = tvwApplyToReports
+        My.Forms.SelectReportsForm.gSourceTree = gobjReportInfo.ReportsTreeview
+        My.Forms.SelectReportsForm.ShowDialog()
     End Sub
 
     ''handles Cancel Button Click Event.

@@ -15,10 +15,10 @@ Namespace ReportScheduling
         Private Sub OnOkClicked(ByVal eventSender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
             Try
                 Dim lstrProfileName As String
-                Dim lobjProfileType As ReportConstants.ComputerListType
+                Dim lobjProfileType As NTFSManagerCommon.ScanProfileTypeEnum
 
                 '--
-                If _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromNetwork Then
+                If _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                     ' This check runs before a default report node is added. Cancelling here
                     ' leaves tvwApplyToReports untouched.
                     If Not HasCheckedServer() Then
@@ -36,8 +36,8 @@ Namespace ReportScheduling
                 '--
                 If Not (mGlob.GB_FullVersion) Then
                     If Not gobjReportInfo.IsPermissionsReport Then
-                        If _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromNetwork Then
-                        ElseIf _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromScanProfile Then
+                        If _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
+                        ElseIf _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                             If cboScanProfiles.Items.Count > 0 Then
                                 If cboScanProfiles.SelectedIndex > -1 Then
                                     If GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
@@ -48,14 +48,14 @@ Namespace ReportScheduling
                         End If
                     Else
                         '--
-                        If _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromNetwork Then
+                        If _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                             '--
                             If Not gobjReportInfo.AllowDomainSelection Then
                                 If Not tvwEnterprise.SelectedNode Is Nothing Then
                                 End If
                             Else
                             End If
-                        ElseIf _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromScanProfile Then
+                        ElseIf _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                             If cboScanProfiles.Items.Count > 0 Then
                                 If cboScanProfiles.SelectedIndex > -1 Then
                                     If GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
@@ -84,7 +84,7 @@ Namespace ReportScheduling
                     End If
                 End If
 
-                If _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromNetwork Then
+                If _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                     If Not HasCheckedServer() Then
                         If gobjReportInfo.AllowDomainSelection Then
                             MsgBox("Select a domain/server", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "NTFS Security Manager")
@@ -99,14 +99,14 @@ Namespace ReportScheduling
 
                 If gobjReportInfo.IsDomainReport Then
 
-                    If _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromNetwork Then
+                    If _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                         ' A False result leaves the dialog open with nothing saved.
                         If Not (CheckDomainTrustNodes(tvwApplyToReports, gobjReportInfo.IsDomainReport)) Then
                             Exit Sub
                         End If
                         '--
-                        Call SaveReportHostInputs(tvwApplyToReports, tvwSelected, gobjReportInfo.IsStandardReport, _hostInputOption, "", ReportConstants.ComputerListType.spTypeUnknown)
-                    ElseIf _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromScanProfile Then
+                        Call SaveReportHostInputs(tvwApplyToReports, tvwSelected, gobjReportInfo.IsStandardReport, _hostInputOption, "", NTFSManagerCommon.ScanProfileTypeEnum.spTypeUnknown)
+                    ElseIf _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                         ' If the profile cannot apply to the target reports, the dialog stays open
                         ' and nothing is saved.
                         If Not (CanApplyScanProfileToNodes(tvwApplyToReports, gobjReportInfo.IsDomainReport)) Then
@@ -137,11 +137,11 @@ Namespace ReportScheduling
                     End If
                 Else
                     If Not (gobjReportInfo.IsPermissionsReport) Then
-                        If _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromNetwork Then
+                        If _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                             ' Non-domain reports get no domain-trust check. Their hosts are taken
                             ' from the selected tree.
-                            Call SaveReportHostInputsFromTree(tvwApplyToReports, tvwSelected, gobjReportInfo.IsStandardReport, _hostInputOption, "", ReportConstants.ComputerListType.spTypeUnknown)
-                        ElseIf _hostInputOption = ReportConstants.HostInputOption2.HostInputOptionFromScanProfile Then
+                            Call SaveReportHostInputsFromTree(tvwApplyToReports, tvwSelected, gobjReportInfo.IsStandardReport, _hostInputOption, "", NTFSManagerCommon.ScanProfileTypeEnum.spTypeUnknown)
+                        ElseIf _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                             If cboScanProfiles.Items.Count > 0 Then
                                 If cboScanProfiles.SelectedIndex > -1 Then
                                     If GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
@@ -164,7 +164,7 @@ Namespace ReportScheduling
                     Else
                         If Not gobjReportInfo.OperationMode Then
                             '--
-                            If _hostInputOption <> ReportConstants.HostInputOption2.HostInputOptionFromScanProfile Then
+                            If _hostInputOption <> NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                                 '--
                                 Call SaveHostObjectEnum(tvwApplyToReports, tvwSelected, gobjReportInfo.EnumObjectType)
                             Else
@@ -232,7 +232,7 @@ Namespace ReportScheduling
                                 End If
                             End If
                         Else
-                            If _hostInputOption <> ReportConstants.HostInputOption2.HostInputOptionFromScanProfile Then
+                            If _hostInputOption <> NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                                 If cboScanProfiles.Items.Count > 0 Then
                                     If cboScanProfiles.SelectedIndex > -1 Then
                                         If GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then

@@ -267,7 +267,7 @@ Partial Class ShareSelectionForm
             End If
             ' Runs once, after the loop, with the name of the last report node. If reportTree has
             ' no nodes, the name is String.Empty.
-            Call DomainTreeHelpers.SaveReportHostInputOption(reportName, CType(Nothing, String), True, ReportConstants.HostInputOption2.HostInputOptionFromNetwork, Nothing, CType(CType(Nothing, String), ReportConstants.ComputerListType))
+            Call DomainTreeHelpers.SaveReportHostInputOption(reportName, CType(Nothing, String), True, NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, CType(CType(Nothing, String), NTFSManagerCommon.ScanProfileTypeEnum))
         End If
     End Sub
 End Class

@@ -213,7 +213,7 @@ ErrHandler:
             End If
             ' Runs only when the connection opened, after it is closed. It marks the report's
             ' hosts as coming from the network even when no rows were written.
-            Call DomainTreeHelpers.SavePermissionReportHostInputOption(strReportName, ReportConstants.HostInputOption2.HostInputOptionFromNetwork, Nothing, Nothing, _
+            Call DomainTreeHelpers.SavePermissionReportHostInputOption(strReportName, NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, Nothing, _
                                                      0, gobjReportInfo.IsSearchReport, gobjReportInfo.TempReportName)
         End If
     End Sub
@@ -301,9 +301,9 @@ ErrHandler:
     ''' replaces the schedule row and sets the host input option.
     ''' </summary>
     Private Sub ApplyScanProfileToSelectedReportsSql(ByRef pobjnode As Object, _
-                                            ByRef penmHostInputOption As ReportConstants.HostInputOption2, _
+                                            ByRef penmHostInputOption As NTFSManagerCommon.ReportHostInputOptionEnum, _
                                             ByRef pstrSrcName As String, _
-                                            ByRef penmComputerListType As ReportConstants.ComputerListType)
+                                            ByRef penmComputerListType As NTFSManagerCommon.ScanProfileTypeEnum)
         ' After logging, errors resume at ReturnResult, so both objects are closed on every path.
         ' No transaction wraps the loop, so tabs processed before an error keep their changes.
         On Error GoTo ErrHandler

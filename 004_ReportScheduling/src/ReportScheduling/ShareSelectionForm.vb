@@ -50,9 +50,9 @@ Partial Friend Class ShareSelectionForm
     Public gobjReportInfo As NTFSMANAGER.SearchInfo
     Private _allowDomainSelection As Boolean
     Private _checkAllShares As Boolean
-    Private _hostInputOption As ReportConstants.HostInputOption2
+    Private _hostInputOption As NTFSManagerCommon.ReportHostInputOptionEnum
     Private _profileName As String
-    Private _scanOptions As ReportConstants.ComputerListType
+    Private _scanOptions As NTFSManagerCommon.ScanProfileTypeEnum
     ''' <summary>
     ''' A VB Collection is indexed from 1, not 0. It is not created here and stays Nothing until
     ''' assigned.

@@ -34,9 +34,9 @@ Module StartupHelpers
     Private Const SW_SHOWDEFAULT As Short = 10
 
     Public Function AskForRegister() As Boolean
-        frmAbout.ShowDialog()
+        AboutForm.ShowDialog()
         ' Discarding the default instance makes the next use of frmAbout create a fresh form.
-        frmAbout = Nothing
+        AboutForm = Nothing
         ' Read after the dialog closes, so it reflects any registration done in it. Returns True
         ' for any non-zero evaluation type.
         Return (NTFSManagerCommon.mGlob.gVssEvalType <> 0)
@@ -445,7 +445,7 @@ Cleanup:
             MkDir(mGlob.CurrentPath("Settings", True))
         End If
 
-        ReportConstants.gobjConnectionMGR = New NTFSManagerCommon.ConnectionManager
+        NTFSManagerCommon.gobjConnectionMGR = New NTFSManagerCommon.ConnectionManager
 
         'Create the scan profile from favorites
         DomainTreeHelpers.CreateScanProfileFromFavorites()
@@ -986,7 +986,7 @@ Cleanup:
 
         If mGlob.gVssEvalType = 1 Then 'if it is 30 day eval then only
             ' The evaluation computer count is fetched only for evaluation type 1.
-            DomainTreeHelpers.GetAppEvalComputerListCount(ReportConstants.giAppEvaluationComputerCount)
+            DomainTreeHelpers.GetAppEvalComputerListCount(NTFSManagerCommon.giAppEvaluationComputerCount)
         End If
 
         'Check for the Printers 
