@@ -481,9 +481,9 @@ EH:
             ' Each search result opens its own connection and recordset, and both are closed
             ' before the next result.
             If ADConnectionManager.BackEndDatabase = 0 Then
-                mblnIsOpen = OpenConnection(cmd, strDataBaseName)
+                mblnIsOpen = DataAccessHelpers.OpenConnection(cmd, strDataBaseName)
             Else
-                mblnIsOpen = OpenDBConnectionEx(cmd, strDataBaseName)
+                mblnIsOpen = DataAccessHelpers.OpenDBConnectionEx(cmd, strDataBaseName)
             End If
             If mblnIsOpen Then
                 If ADConnectionManager.BackEndDatabase = 0 Then
@@ -491,11 +491,11 @@ EH:
                     ' AddNew has the table's columns to append to.
                     typeSID = "SELECT * FROM [tblDCAllAccounts] " & _
                        "WHERE 1=2"
-                    mblnRecSetOpen = OpenRecordSet(ADOrs, typeSID, cmd, AppDefinitions.CursorType.adOpenForwardOnly, AppDefinitions.RecordLockType.adLockOptimistic, AppDefinitions.CursorLocation.adUseServer)
+                    mblnRecSetOpen = DataAccessHelpers.OpenRecordSet(ADOrs, typeSID, cmd, AppDefinitions.CursorType.adOpenForwardOnly, AppDefinitions.RecordLockType.adLockOptimistic, AppDefinitions.CursorLocation.adUseServer)
                 Else
                     typeSID = "SELECT * FROM [EnumerationtblDCAllAccounts] " & _
                        "WHERE 1=2"
-                    mblnRecSetOpen = OpenRecordsetEx(cmd, ADOrs, typeSID)
+                    mblnRecSetOpen = DataAccessHelpers.OpenRecordsetEx(cmd, ADOrs, typeSID)
                 End If
                 If mblnRecSetOpen Then
                     For Each mypath In sr.Properties.PropertyNames
@@ -536,9 +536,9 @@ EH:
                     objProcessingDlg.SetReportDescription("Collecting data for group:" & Space(1) & groupName)
                     If mblnCanceled Then Exit For
                 End If
-                CloseRecordset(ADOrs)
+                DataAccessHelpers.CloseRecordset(ADOrs)
             End If
-            CloseConnection(cmd)
+            DataAccessHelpers.CloseConnection(cmd)
         Next
         If cmd IsNot Nothing Then
             cmd = Nothing
@@ -606,19 +606,19 @@ EH:
             If mblnCanceled Then Exit For
 
             If ADConnectionManager.BackEndDatabase = 0 Then
-                mblnIsOpen = OpenConnection(cmd, strDataBaseName)
+                mblnIsOpen = DataAccessHelpers.OpenConnection(cmd, strDataBaseName)
             Else
-                mblnIsOpen = OpenDBConnectionEx(cmd, strDataBaseName)
+                mblnIsOpen = DataAccessHelpers.OpenDBConnectionEx(cmd, strDataBaseName)
             End If
             If mblnIsOpen Then
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     typeSID = "SELECT * FROM [tblDCAllAccounts] " & _
                        "WHERE 1=2"
-                    mblnRecSetOpen = OpenRecordSet(ADOrs, typeSID, cmd, AppDefinitions.CursorType.adOpenForwardOnly, AppDefinitions.RecordLockType.adLockOptimistic, AppDefinitions.CursorLocation.adUseServer)
+                    mblnRecSetOpen = DataAccessHelpers.OpenRecordSet(ADOrs, typeSID, cmd, AppDefinitions.CursorType.adOpenForwardOnly, AppDefinitions.RecordLockType.adLockOptimistic, AppDefinitions.CursorLocation.adUseServer)
                 Else
                     typeSID = "SELECT * FROM [EnumerationtblDCAllAccounts] " & _
                        "WHERE 1=2"
-                    mblnRecSetOpen = OpenRecordsetEx(cmd, ADOrs, typeSID)
+                    mblnRecSetOpen = DataAccessHelpers.OpenRecordsetEx(cmd, ADOrs, typeSID)
                 End If
                 If mblnRecSetOpen Then
                     For Each mypath In sr.Properties.PropertyNames
@@ -655,9 +655,9 @@ EH:
                     objProcessingDlg.SetReportDescription("Collecting data for user:" & Space(1) & groupName)
                     If mblnCanceled Then Exit For
                 End If
-                CloseRecordset(ADOrs)
+                DataAccessHelpers.CloseRecordset(ADOrs)
             End If
-            CloseConnection(cmd)
+            DataAccessHelpers.CloseConnection(cmd)
         Next
         If cmd IsNot Nothing Then
             cmd = Nothing

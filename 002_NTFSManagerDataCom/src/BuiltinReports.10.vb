@@ -579,7 +579,7 @@ Partial Public Class BuiltinReports
             ' The Access backend reads a different file for Report255. The SQL Server backend uses
             ' the same database for every report and prefixes the table name with TimeStampName
             ' instead.
-            If (ADConnectionManager.BackEndDatabase = BackEnd.Access) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 If (ReportId = "Report255") Then
                     strFile = CurrentPath("PowerSearch.dat")
                 Else
@@ -605,7 +605,7 @@ Partial Public Class BuiltinReports
 
                 End If
                 Call DataAccessHelpers.CloseConnection(oConnection)
-            ElseIf (ADConnectionManager.BackEndDatabase = BackEnd.SqlServer) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 If (ReportId = "Report255") Then
                     strFile = "NTFSSecurityManager-" & My.Computer.Name
                 Else

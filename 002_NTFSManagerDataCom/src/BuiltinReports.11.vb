@@ -107,9 +107,9 @@ Partial Public Class BuiltinReports
             NonInheritanceNotAllowedPermission = RemoveRepeatedPermissionsFromString(NonInheritanceNotAllowedPermission)
             ' First pass combines the inherited allow and deny. Its result, in AdditionalInfo, is
             ' appended to the $AllowNI text so the second pass against $DenyNI covers both sets.
-            CalculateEffectivePermission(AllowedPermission, NonInheritanceAllowedPermission, AdditionalInfo)
+            InterSectGrouprights(AllowedPermission, NonInheritanceAllowedPermission, AdditionalInfo)
             NotAllowedPermission = NotAllowedPermission + AdditionalInfo
-            CalculateEffectivePermission(NotAllowedPermission, NonInheritanceNotAllowedPermission, ReadPermission)
+            InterSectGrouprights(NotAllowedPermission, NonInheritanceNotAllowedPermission, ReadPermission)
             ReadPermission = RemoveRepeatedPermissionsFromString(ReadPermission)
             AdditionalInfo = ""
             AdditionalInfo = AdditionalInfo & ReadPermission
@@ -191,9 +191,9 @@ Partial Public Class BuiltinReports
                     NonInheritanceNotAllowedPermission = RemoveRepeatedPermissionsFromString(NonInheritanceNotAllowedPermission)
                     ' Same two-pass scheme as the user case. Here AdditionalInfo holds $Deny, the
                     ' first result lands in ReadPermission and the second in NotAllowedPermission.
-                    CalculateEffectivePermission(AllowedPermission, AdditionalInfo, ReadPermission)
+                    InterSectGrouprights(AllowedPermission, AdditionalInfo, ReadPermission)
                     NonInheritanceAllowedPermission = NonInheritanceAllowedPermission + ReadPermission
-                    CalculateEffectivePermission(NonInheritanceAllowedPermission, NonInheritanceNotAllowedPermission, NotAllowedPermission)
+                    InterSectGrouprights(NonInheritanceAllowedPermission, NonInheritanceNotAllowedPermission, NotAllowedPermission)
                     NotAllowedPermission = RemoveRepeatedPermissionsFromString(NotAllowedPermission)
                     ReadPermission = ""
                     ReadPermission = ReadPermission & NotAllowedPermission
@@ -373,9 +373,9 @@ Partial Public Class BuiltinReports
             NonInheritanceAllowedPermission = RemoveRepeatedPermissionsFromString(NonInheritanceAllowedPermission)
             NotAllowedPermission = RemoveRepeatedPermissionsFromString(NotAllowedPermission)
             NonInheritanceNotAllowedPermission = RemoveRepeatedPermissionsFromString(NonInheritanceNotAllowedPermission)
-            CalculateEffectivePermission(AllowedPermission, NonInheritanceAllowedPermission, AdditionalInfo)
+            InterSectGrouprights(AllowedPermission, NonInheritanceAllowedPermission, AdditionalInfo)
             NotAllowedPermission = NotAllowedPermission + AdditionalInfo
-            CalculateEffectivePermission(NotAllowedPermission, NonInheritanceNotAllowedPermission, ReadPermission)
+            InterSectGrouprights(NotAllowedPermission, NonInheritanceNotAllowedPermission, ReadPermission)
             ReadPermission = RemoveRepeatedPermissionsFromString(ReadPermission)
             AdditionalInfo = ""
             AdditionalInfo = AdditionalInfo & ReadPermission
@@ -442,9 +442,9 @@ Partial Public Class BuiltinReports
                 AdditionalInfo = RemoveRepeatedPermissionsFromString(AdditionalInfo)
                 NonInheritanceAllowedPermission = RemoveRepeatedPermissionsFromString(NonInheritanceAllowedPermission)
                 NonInheritanceNotAllowedPermission = RemoveRepeatedPermissionsFromString(NonInheritanceNotAllowedPermission)
-                CalculateEffectivePermission(AllowedPermission, AdditionalInfo, ReadPermission)
+                InterSectGrouprights(AllowedPermission, AdditionalInfo, ReadPermission)
                 NonInheritanceAllowedPermission = NonInheritanceAllowedPermission + ReadPermission
-                CalculateEffectivePermission(NonInheritanceAllowedPermission, NonInheritanceNotAllowedPermission, NotAllowedPermission)
+                InterSectGrouprights(NonInheritanceAllowedPermission, NonInheritanceNotAllowedPermission, NotAllowedPermission)
                 NotAllowedPermission = RemoveRepeatedPermissionsFromString(NotAllowedPermission)
                 ReadPermission = ""
                 ReadPermission = ReadPermission & NotAllowedPermission

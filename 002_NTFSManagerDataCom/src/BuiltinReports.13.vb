@@ -885,7 +885,7 @@ Partial Public Class BuiltinReports
                                                             WellKnownSidDictList, WellKnownExplicitDictList, WellKnownInheritedDictList, _
                                                             MainFolderName, objectname, strfolderpath, ServerName, objectowner, TYPE_FOLDER)
             Else
-                SearchAllItemsPermissionFromDictionary3(UserDictList, UserExplicitDictList, UserInheritedDictList, _
+                SearchAllItemsPermissionFromDictionary(UserDictList, UserExplicitDictList, UserInheritedDictList, _
                                                         AliasDictList, AliasExplicitDictList, AliasInheritedDictList, _
                                                         WellKnownSidDictList, WellKnownExplicitDictList, WellKnownInheritedDictList, _
                                                         MainFolderName, objectname, strfolderpath, ServerName, objectowner, TYPE_FOLDER)

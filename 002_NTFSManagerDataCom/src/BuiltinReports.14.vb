@@ -435,7 +435,7 @@ Partial Public Class BuiltinReports
                 'Get the permission from dictionary
                 SearchSpecificUserPermissionsFromDictionary(paramoclnUser, paramoColNI, paramoColSpecialNI, paramoclnAlias, strCollectionBasic, strCollectionSpecial, paramoclnOthers, paramoBasicPermOthers, paramoSpePermOthers, strMainHeader, strSubHeader, strFolderName, strFolderOwner, strFolderCreationTime, TYPE_FOLDER)
             Else
-                SearchAllItemsPermissionFromDictionary3(paramoclnUser, paramoColNI, paramoColSpecialNI, paramoclnAlias, strCollectionBasic, strCollectionSpecial, paramoclnOthers, paramoBasicPermOthers, paramoSpePermOthers, strMainHeader, strSubHeader, strFolderName, strFolderOwner, strFolderCreationTime, TYPE_FOLDER)
+                SearchAllItemsPermissionFromDictionary(paramoclnUser, paramoColNI, paramoColSpecialNI, paramoclnAlias, strCollectionBasic, strCollectionSpecial, paramoclnOthers, paramoBasicPermOthers, paramoSpePermOthers, strMainHeader, strSubHeader, strFolderName, strFolderOwner, strFolderCreationTime, TYPE_FOLDER)
             End If
         Catch ex As Exception
             ' Err.Number and Err.Description reflect the caught exception; the error is not

@@ -452,7 +452,7 @@ Partial Public Class BuiltinReports
             If _permissionGroups.Count > 0 Then
                 SearchSpecificUserPermissionsFromDictionary(Dic_TrustUntrustUserPermBasicAllow, Dic_PermissionUserListAllowTrust, Dic_TrustUntrustUserPermSpecialAllow, Dic_TrustUntrustPermBasicAllow, Dic_PermissionListAllowTrust, Dic_TrustUntrustPermSpecialAllow, Dic_TrustUntrustWellKnownBasicAllow, Dic_PermissionWellKnownListAllowTrust, Dic_TrustUntrustWellKnownSpecialAllow, user_Alllow, group_Allow, Path, user_Deny, group_Deny, TYPE_FILE)
             Else
-                SearchAllItemsPermissionFromDictionary3(Dic_TrustUntrustUserPermBasicAllow, Dic_PermissionUserListAllowTrust, Dic_TrustUntrustUserPermSpecialAllow, Dic_TrustUntrustPermBasicAllow, Dic_PermissionListAllowTrust, Dic_TrustUntrustPermSpecialAllow, Dic_TrustUntrustWellKnownBasicAllow, Dic_PermissionWellKnownListAllowTrust, Dic_TrustUntrustWellKnownSpecialAllow, user_Alllow, group_Allow, Path, user_Deny, group_Deny, TYPE_FILE)
+                SearchAllItemsPermissionFromDictionary(Dic_TrustUntrustUserPermBasicAllow, Dic_PermissionUserListAllowTrust, Dic_TrustUntrustUserPermSpecialAllow, Dic_TrustUntrustPermBasicAllow, Dic_PermissionListAllowTrust, Dic_TrustUntrustPermSpecialAllow, Dic_TrustUntrustWellKnownBasicAllow, Dic_PermissionWellKnownListAllowTrust, Dic_TrustUntrustWellKnownSpecialAllow, user_Alllow, group_Allow, Path, user_Deny, group_Deny, TYPE_FILE)
             End If
         Catch ex As Exception
             ' Every exception from reading, translating or searching ends up here. It is logged

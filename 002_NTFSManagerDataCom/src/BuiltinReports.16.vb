@@ -302,7 +302,7 @@ Partial Public Class BuiltinReports
                     enumGroupTempDenyPermissionType,
                     TYPE_FOLDER)
             Else
-                SearchAllItemsPermissionFromDictionary3(allowNIenumUserLocalTemp,
+                SearchAllItemsPermissionFromDictionary(allowNIenumUserLocalTemp,
                     DenyNIenumUserLocalTemp,
                     userInheritMerge,
                     allowNIenumGroupLocalTemp,

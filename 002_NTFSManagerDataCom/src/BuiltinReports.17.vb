@@ -578,7 +578,7 @@ Partial Public Class BuiltinReports
                                     ' value is ignored and neither list gets entries.
                                     IsBasicpermItemsAllow = GetSeperatedBasicPermissions(tempACEvalue)
 
-                                    If IsBasicPermission(IsBasicpermItemsAllow) Then
+                                    If IsBasicPermission1(IsBasicpermItemsAllow) Then
 
                                         For Each ExistingBasicPermValue As String In IsBasicpermItemsAllow
 
@@ -631,7 +631,7 @@ Partial Public Class BuiltinReports
 
                                     IsBasicpermItemsAllowNI = GetSeperatedBasicPermissions(tempACEvalue)
 
-                                    If IsBasicPermission(IsBasicpermItemsAllowNI) Then
+                                    If IsBasicPermission1(IsBasicpermItemsAllowNI) Then
 
                                         For Each ExistingBasicPermValue As String In IsBasicpermItemsAllowNI
 
@@ -682,7 +682,7 @@ Partial Public Class BuiltinReports
 
                                     IsBasicpermItemsDeny = GetSeperatedBasicPermissions(tempACEvalue)
 
-                                    If IsBasicPermission(IsBasicpermItemsDeny) Then
+                                    If IsBasicPermission1(IsBasicpermItemsDeny) Then
 
                                         For Each ExistingBasicPermValue As String In IsBasicpermItemsDeny
 
@@ -729,7 +729,7 @@ Partial Public Class BuiltinReports
 
                                     IsBasicpermItemsDenyNI = GetSeperatedBasicPermissions(tempACEvalue)
 
-                                    If IsBasicPermission(IsBasicpermItemsDenyNI) Then
+                                    If IsBasicPermission1(IsBasicpermItemsDenyNI) Then
 
                                         For Each ExistingBasicPermValue As String In IsBasicpermItemsDenyNI
 

@@ -64,7 +64,7 @@ Partial Public Class BuiltinReports
                                         ' Only a list accepted by IsBasicPermission is sorted
                                         ' into selected and extra names. Otherwise this key
                                         ' adds nothing.
-                                        If Me.IsBasicPermission(PermissionsList) Then
+                                        If Me.IsBasicPermission1(PermissionsList) Then
 
                                             For Each permission As String In PermissionsList
 
@@ -114,7 +114,7 @@ Partial Public Class BuiltinReports
 
                                         PermissionsList = Me.GetSeperatedBasicPermissions(Currentpermissiontype)
 
-                                        If Me.IsBasicPermission(PermissionsList) Then
+                                        If Me.IsBasicPermission1(PermissionsList) Then
 
                                             For Each permission As String In PermissionsList
 
@@ -167,7 +167,7 @@ Partial Public Class BuiltinReports
 
                                         PermissionsList = Me.GetSeperatedBasicPermissions(Currentpermissiontype)
 
-                                        If Me.IsBasicPermission(PermissionsList) Then
+                                        If Me.IsBasicPermission1(PermissionsList) Then
 
                                             For Each permission As String In PermissionsList
 
@@ -213,7 +213,7 @@ Partial Public Class BuiltinReports
 
                                         PermissionsList = Me.GetSeperatedBasicPermissions(Currentpermissiontype)
 
-                                        If Me.IsBasicPermission(PermissionsList) Then
+                                        If Me.IsBasicPermission1(PermissionsList) Then
 
                                             For Each permission As String In PermissionsList
 
@@ -545,7 +545,7 @@ Partial Public Class BuiltinReports
         Dim sSql As String = String.Empty
         Dim strFolderPath As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = BackEnd.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 Call GetSharePathForStoring(FolderPath, strFolderPath)
 

@@ -165,7 +165,7 @@ Partial Public Class BuiltinReports
                                     ' A stored entry contributes only when IsBasicPermission
                                     ' accepts the whole parsed list. Otherwise none of its
                                     ' permissions are recorded, neither matched nor extra.
-                                    If IsBasicPermission(lstPresentAllowedPermissions) Then
+                                    If IsBasicPermission1(lstPresentAllowedPermissions) Then
                                         For Each singlePermission In lstPresentAllowedPermissions
 
                                             ' Each basic permission found is sorted into the
@@ -196,7 +196,7 @@ Partial Public Class BuiltinReports
                                     lstPresentAllowedPermissions = New List(Of String)
                                     lstPresentAllowedPermissions = (GetSeperatedBasicPermissions(HoldingPermissions_Allowed))
 
-                                    If IsBasicPermission(lstPresentAllowedPermissions) Then
+                                    If IsBasicPermission1(lstPresentAllowedPermissions) Then
                                         For Each singlePermission In lstPresentAllowedPermissions
 
                                             If BasicPermissions.Contains(singlePermission) Then
@@ -244,7 +244,7 @@ Partial Public Class BuiltinReports
                                 lstPresentNotAllowedPermissions = New List(Of String)
                                 lstPresentNotAllowedPermissions = (GetSeperatedBasicPermissions(HoldingPermissions_Allowed))
 
-                                If IsBasicPermission(lstPresentNotAllowedPermissions) Then
+                                If IsBasicPermission1(lstPresentNotAllowedPermissions) Then
 
                                     For Each singlePermission In lstPresentNotAllowedPermissions
                                         If BasicPermissions.Contains(singlePermission) Then
@@ -271,7 +271,7 @@ Partial Public Class BuiltinReports
                                     lstPresentNotAllowedPermissions = New List(Of String)
                                     lstPresentNotAllowedPermissions = (GetSeperatedBasicPermissions(HoldingPermissions_Allowed))
 
-                                    If IsBasicPermission(lstPresentNotAllowedPermissions) Then
+                                    If IsBasicPermission1(lstPresentNotAllowedPermissions) Then
                                         For Each singlePermission In lstPresentNotAllowedPermissions
                                             If BasicPermissions.Contains(singlePermission) Then
                                                 If Not lstPresentDenyOnlyNotInheritedBasicPerms.Contains(singlePermission) Then

@@ -16,11 +16,11 @@ Partial Public Class BuiltinReports
         Dim strSql As String
         Dim lstAccountBasic As List(Of String)
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDatabases.Access_Db Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 dbPath = CurrentPath("PowerSearch.dat")
-                If OpenConnection(objConn, dbPath) Then
-                    strSql = "SELECT * FROM  [tblAccountsList] Where [TaskName]=" & Quotes(TaskName)
-                    If OpenRecordSet(objRs, strSql, objConn, AppDefinitions.CursorType.adOpenForwardOnly, AppDefinitions.RecordLockType.adLockReadOnly, AppDefinitions.CursorLocation.adUseServer) Then
+                If DataAccessHelpers.OpenConnection(objConn, dbPath) Then
+                    strSql = "SELECT * FROM  [tblAccountsList] Where [TaskName]=" & DataAccessHelpers.Quotes(TaskName)
+                    If DataAccessHelpers.OpenRecordSet(objRs, strSql, objConn, AppDefinitions.CursorType.adOpenForwardOnly, AppDefinitions.RecordLockType.adLockReadOnly, AppDefinitions.CursorLocation.adUseServer) Then
                         Do While Not objRs.Eof
                             If Not arrAccounts.ContainsKey(objRs("Account Name").value) Then
                                 lstAccountBasic = New List(Of String)
@@ -31,14 +31,14 @@ Partial Public Class BuiltinReports
                             objRs.movenext()
                         Loop
                     End If
-                    CloseRecordset(objRs, True)
+                    DataAccessHelpers.CloseRecordset(objRs, True)
                 End If
-                CloseConnection(objConn)
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabases.SQlServerDb Then
+                DataAccessHelpers.CloseConnection(objConn)
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 dbPath = "NTFSSecurityManager-" & My.Computer.Name
-                If OpenDBConnectionEx(objConn, dbPath) Then
-                    strSql = "SELECT * FROM  [" & TimeStampName & "tblAccountsList] Where [TaskName]=" & Quotes(TaskName)
-                    If OpenRecordsetEx(objConn, objRs, strSql) Then
+                If DataAccessHelpers.OpenDBConnectionEx(objConn, dbPath) Then
+                    strSql = "SELECT * FROM  [" & TimeStampName & "tblAccountsList] Where [TaskName]=" & DataAccessHelpers.Quotes(TaskName)
+                    If DataAccessHelpers.OpenRecordsetEx(objConn, objRs, strSql) Then
                         Do While Not objRs.Eof
                             If Not arrAccounts.ContainsKey(objRs("Account Name").value) Then
                                 Dim lstAccount As New List(Of String)
@@ -49,9 +49,9 @@ Partial Public Class BuiltinReports
                             objRs.movenext()
                         Loop
                     End If
-                    CloseRecordsetEx(objRs)
+                    DataAccessHelpers.CloseRecordsetEx(objRs)
                 End If
-                CloseDBConnectionEx(objConn)
+                DataAccessHelpers.CloseDBConnectionEx(objConn)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetAccountsToSearch")
@@ -95,12 +95,12 @@ Partial Public Class BuiltinReports
             Next
             If lstExtraAdvancedPermissions.Count > 0 Or lstSpecialAdvancedPermissions.Count > 0 Then
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.Access_Db Then
-                    blnOpen = OpenConnection(objconn, CurrentPath("PowerSearch.dat"))
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    blnOpen = DataAccessHelpers.OpenConnection(objconn, CurrentPath("PowerSearch.dat"))
                     GetSharePathForStoring(FilePath, pathDatalLen)
                     If blnOpen Then
                         sqlRst = "SELECT * FROM  [tblFolders-PowerSearch-Security] Where 1=2"
-                        blnadd = OpenRecordSet(objRst, sqlRst, objconn, AppDefinitions.CursorType.adOpenForwardOnly, AppDefinitions.RecordLockType.adLockOptimistic, AppDefinitions.CursorLocation.adUseServer)
+                        blnadd = DataAccessHelpers.OpenRecordSet(objRst, sqlRst, objconn, AppDefinitions.CursorType.adOpenForwardOnly, AppDefinitions.RecordLockType.adLockOptimistic, AppDefinitions.CursorLocation.adUseServer)
 
                         If blnadd Then
                             objRst.AddNew()
@@ -124,10 +124,10 @@ Partial Public Class BuiltinReports
                             objRst.Update()
                             blnSuccess = True
                         End If
-                        CloseRecordset(objRst, True)
+                        DataAccessHelpers.CloseRecordset(objRst, True)
                     End If
-                    CloseConnection(objconn)
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabases.SQlServerDb Then
+                    DataAccessHelpers.CloseConnection(objconn)
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                     Dim arrsbuffer As New List(Of String)
                     Dim cmdTextForDB As String = String.Empty
@@ -153,35 +153,35 @@ Partial Public Class BuiltinReports
             sqlRst = "SELECT * FROM [NTFSSecurityManager-" & My.Computer.Name & "].dbo." & CustomTableName & " Where 1=2"
             If Not blnExtraPermissions Then
                 cmdtxt = "Insert into [NTFSSecurityManager-" & My.Computer.Name & "].dbo." & CustomTableName & "([TaskName],[Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Permissions],[Extra Permissions],[Special Permissions],[Special Extra Permissions],[SID],[Access Control Type],[Inherited],[Object Type]) values (" & _
-                          Quotes(ReportName) & "," & _
-                          Quotes(HostName) & "," & _
-                          Quotes(ShareName) & "," & _
-                          Quotes(FolderName) & "," & _
-                          Quotes(pathDatalLen) & "," & _
-                          Quotes(AccountsearchType) & "," & _
-                          Quotes(BasicPermissions) & "," & _
-                          Quotes(ExtraPermissions) & "," & _
-                          Quotes(Permissions) & "," & _
-                          Quotes(AdditionalPermissions) & "," & _
-                          Quotes(Sid) & "," & _
-                          Quotes(Acessrights) & "," & _
-                          Quotes(Inherited) & "," & _
-                          Quotes(ObjectType) & _
+                          DataAccessHelpers.Quotes(ReportName) & "," & _
+                          DataAccessHelpers.Quotes(HostName) & "," & _
+                          DataAccessHelpers.Quotes(ShareName) & "," & _
+                          DataAccessHelpers.Quotes(FolderName) & "," & _
+                          DataAccessHelpers.Quotes(pathDatalLen) & "," & _
+                          DataAccessHelpers.Quotes(AccountsearchType) & "," & _
+                          DataAccessHelpers.Quotes(BasicPermissions) & "," & _
+                          DataAccessHelpers.Quotes(ExtraPermissions) & "," & _
+                          DataAccessHelpers.Quotes(Permissions) & "," & _
+                          DataAccessHelpers.Quotes(AdditionalPermissions) & "," & _
+                          DataAccessHelpers.Quotes(Sid) & "," & _
+                          DataAccessHelpers.Quotes(Acessrights) & "," & _
+                          DataAccessHelpers.Quotes(Inherited) & "," & _
+                          DataAccessHelpers.Quotes(ObjectType) & _
                           " )"
             Else
                 cmdtxt = "Insert into [NTFSSecurityManager-" & My.Computer.Name & "].dbo." & CustomTableName & "([TaskName],[Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Permissions],[Additional Permissions],[SID],[Access Control Type],[Inherited],[Object Type]) values (" & _
-                          Quotes(ReportName) & "," & _
-                          Quotes(HostName) & "," & _
-                          Quotes(ShareName) & "," & _
-                          Quotes(FolderName) & "," & _
-                          Quotes(pathDatalLen) & "," & _
-                          Quotes(AccountsearchType) & "," & _
-                          Quotes(Permissions) & "," & _
-                          Quotes(AdditionalPermissions) & "," & _
-                          Quotes(Sid) & "," & _
-                          Quotes(Acessrights) & "," & _
-                          Quotes(Inherited) & "," & _
-                          Quotes(ObjectType) & _
+                          DataAccessHelpers.Quotes(ReportName) & "," & _
+                          DataAccessHelpers.Quotes(HostName) & "," & _
+                          DataAccessHelpers.Quotes(ShareName) & "," & _
+                          DataAccessHelpers.Quotes(FolderName) & "," & _
+                          DataAccessHelpers.Quotes(pathDatalLen) & "," & _
+                          DataAccessHelpers.Quotes(AccountsearchType) & "," & _
+                          DataAccessHelpers.Quotes(Permissions) & "," & _
+                          DataAccessHelpers.Quotes(AdditionalPermissions) & "," & _
+                          DataAccessHelpers.Quotes(Sid) & "," & _
+                          DataAccessHelpers.Quotes(Acessrights) & "," & _
+                          DataAccessHelpers.Quotes(Inherited) & "," & _
+                          DataAccessHelpers.Quotes(ObjectType) & _
                           " )"
 
             End If
@@ -206,7 +206,7 @@ Partial Public Class BuiltinReports
         sqlrst = String.Empty
         Try
             sqlQry = "SELECT * FROM [NTFSSecurityManager-" & My.Computer.Name & "].dbo." & CustomTableName & " Where 1=2"
-            If OpenSQLConnection(ObjConnsql, "NTFSSecurityManager-" & My.Computer.Name) Then
+            If DataAccessHelpers.OpenSQLConnection(ObjConnsql, "NTFSSecurityManager-" & My.Computer.Name) Then
                 sqlCmd = New SqlClient.SqlCommand(CmdText, ObjConnsql)
                 sqlCmd.ExecuteNonQuery()
                 If Err.Number <> 0 Then
@@ -216,7 +216,7 @@ Partial Public Class BuiltinReports
                 End If
                 blnSuccess = True
             End If
-            CloseSQLConnection(ObjConnsql, True)
+            DataAccessHelpers.CloseSQLConnection(ObjConnsql, True)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "InsertSearchBulkFolderSecuritySQL")
         Finally

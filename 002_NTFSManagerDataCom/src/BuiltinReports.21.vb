@@ -459,7 +459,7 @@ Partial Public Class BuiltinReports
             If _permissionGroups.Count > 0 Then
                 SearchSpecificUserPermissionsFromDictionary(userList, userBasicPermissions, userAdvancedPermissions, groupList, groupBasicPermissions, groupAdvancedPermissions, wellKnownList, wellKnownBasicPermissions, wellKnownAdvancedPermissions, strShareName, strShareFolderName, strFilePath, strUsername, strUserSID, TYPE_FILE)
             Else
-                SearchAllItemsPermissionFromDictionary3(userList, userBasicPermissions, userAdvancedPermissions, groupList, groupBasicPermissions, groupAdvancedPermissions, wellKnownList, wellKnownBasicPermissions, wellKnownAdvancedPermissions, strShareName, strShareFolderName, strFilePath, strUsername, strUserSID, TYPE_FILE)
+                SearchAllItemsPermissionFromDictionary(userList, userBasicPermissions, userAdvancedPermissions, groupList, groupBasicPermissions, groupAdvancedPermissions, wellKnownList, wellKnownBasicPermissions, wellKnownAdvancedPermissions, strShareName, strShareFolderName, strFilePath, strUsername, strUserSID, TYPE_FILE)
             End If
         Catch ex As Exception
             ' VB sets Err from the caught exception, so Err.Number and Err.Description describe

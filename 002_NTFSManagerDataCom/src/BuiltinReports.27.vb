@@ -52,7 +52,7 @@ Partial Public Class BuiltinReports
                                     seperatedAllowPerms = GetSeperatedBasicPermissions(Allow_Basic_PermString)
                                     ' If the split parts fail this check, nothing from this entry
                                     ' is added.
-                                    If IsBasicPermission(seperatedAllowPerms) Then
+                                    If IsBasicPermission1(seperatedAllowPerms) Then
 
                                         For Each BasicPermAllow As [String] In seperatedAllowPerms
 
@@ -150,7 +150,7 @@ Partial Public Class BuiltinReports
 
                                     Dim seperatedAllowPerms As List(Of [String]) = New List(Of [String])()
                                     seperatedAllowPerms = GetSeperatedBasicPermissions(Allow_Basic_PermString)
-                                    If IsBasicPermission(seperatedAllowPerms) Then
+                                    If IsBasicPermission1(seperatedAllowPerms) Then
 
                                         For Each BasicPermAllow As [String] In seperatedAllowPerms
 
@@ -250,7 +250,7 @@ Partial Public Class BuiltinReports
                                 seperatedDenyPerms = GetSeperatedBasicPermissions(Deny_Basic_PermString)
 
 
-                                If IsBasicPermission(seperatedDenyPerms) Then
+                                If IsBasicPermission1(seperatedDenyPerms) Then
                                     For Each denyPerm As [String] In seperatedDenyPerms
 
                                         If Deny_Basic_PermString <> READ_AND_WRITE Then
@@ -329,7 +329,7 @@ Partial Public Class BuiltinReports
                                     seperatedDenyPerms = GetSeperatedBasicPermissions(Deny_Basic_PermString)
 
 
-                                    If IsBasicPermission(seperatedDenyPerms) Then
+                                    If IsBasicPermission1(seperatedDenyPerms) Then
                                         For Each denyPerm As [String] In seperatedDenyPerms
 
                                             If Deny_Basic_PermString <> READ_AND_WRITE Then

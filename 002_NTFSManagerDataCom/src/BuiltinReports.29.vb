@@ -164,7 +164,7 @@ Partial Public Class BuiltinReports
                             ' IsBasicPermission judges the split list as a whole. If it
                             ' returns False, nothing from this entry is added, not even to the
                             ' Extra list.
-                            If IsBasicPermission(lstSeperatedPerms) Then
+                            If IsBasicPermission1(lstSeperatedPerms) Then
                                 For Each strPerm As String In lstSeperatedPerms
                                     If BasicPermissions.Contains(strPerm) Then
                                         If Not SuccessInheritedPerms.Contains(strPerm) Then
@@ -188,7 +188,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(strBasicPerm) Then
                             Dim lstSeperatedPerms As List(Of String) = New List(Of String)
                             lstSeperatedPerms = GetSeperatedBasicPermissions(strBasicPerm)
-                            If IsBasicPermission(lstSeperatedPerms) Then
+                            If IsBasicPermission1(lstSeperatedPerms) Then
                                 For Each strPerm As String In lstSeperatedPerms
                                     If BasicPermissions.Contains(strPerm) Then
                                         If Not SuccessNotInheritedPerms.Contains(strPerm) Then
@@ -214,7 +214,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(strBasicPerm) Then
                             Dim lstSeperatedPerms As List(Of String) = New List(Of String)
                             lstSeperatedPerms = GetSeperatedBasicPermissions(strBasicPerm)
-                            If IsBasicPermission(lstSeperatedPerms) Then
+                            If IsBasicPermission1(lstSeperatedPerms) Then
                                 For Each strPerm As String In lstSeperatedPerms
                                     If BasicPermissions.Contains(strPerm) Then
                                         If Not FailureInheritedPerms.Contains(strPerm) Then
@@ -233,7 +233,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(strBasicPerm) Then
                             Dim lstSeperatedPerms As List(Of String) = New List(Of String)
                             lstSeperatedPerms = GetSeperatedBasicPermissions(strBasicPerm)
-                            If IsBasicPermission(lstSeperatedPerms) Then
+                            If IsBasicPermission1(lstSeperatedPerms) Then
                                 For Each strPerm As String In lstSeperatedPerms
                                     If BasicPermissions.Contains(strPerm) Then
                                         If Not FailureNotInheritedPerms.Contains(strPerm) Then
@@ -257,7 +257,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(strBasicPerm) Then
                             Dim lstSeperatedPerms As List(Of String) = New List(Of String)
                             lstSeperatedPerms = GetSeperatedBasicPermissions(strBasicPerm)
-                            If IsBasicPermission(lstSeperatedPerms) Then
+                            If IsBasicPermission1(lstSeperatedPerms) Then
                                 For Each strPerm As String In lstSeperatedPerms
                                     If BasicPermissions.Contains(strPerm) Then
                                         If Not FailureInheritedPerms.Contains(strPerm) Then
@@ -277,7 +277,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(strBasicPerm) Then
                             Dim lstSeperatedPerms As List(Of String) = New List(Of String)
                             lstSeperatedPerms = GetSeperatedBasicPermissions(strBasicPerm)
-                            If IsBasicPermission(lstSeperatedPerms) Then
+                            If IsBasicPermission1(lstSeperatedPerms) Then
                                 For Each strPerm As String In lstSeperatedPerms
                                     If BasicPermissions.Contains(strPerm) Then
                                         If Not FailureNotInheritedPerms.Contains(strPerm) Then

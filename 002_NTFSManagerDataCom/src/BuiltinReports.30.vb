@@ -146,7 +146,7 @@ Partial Public Class BuiltinReports
 
                             ' If IsBasicPermission rejects the split list, none of its entries is
                             ' kept. The advanced search below still runs for this SID.
-                            If IsBasicPermission(ExistingBasicPermList) Then
+                            If IsBasicPermission1(ExistingBasicPermList) Then
 
                                 For Each available In ExistingBasicPermList
                                     ' Entries chosen for the report go to the existing list and
@@ -178,7 +178,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(strSearchExistingBasicPermLine) Then
                             Dim objExistingInheritedBasicPermList As New List(Of String)
                             objExistingInheritedBasicPermList = GetSeperatedBasicPermissions(strSearchExistingBasicPermLine)
-                            If IsBasicPermission(objExistingInheritedBasicPermList) Then
+                            If IsBasicPermission1(objExistingInheritedBasicPermList) Then
 
                                 For Each available In objExistingInheritedBasicPermList
                                     If BasicPermissions.Contains(available) Then
@@ -210,7 +210,7 @@ Partial Public Class BuiltinReports
                         ExistingBasicPermDict.TryGetValue(SearchObjectSID & FAILURE, strSearchExistingBasicPermLine)
                         Dim objExistingAccessDenBasicPermList As New List(Of String)
                         objExistingAccessDenBasicPermList = GetSeperatedBasicPermissions(strSearchExistingBasicPermLine)
-                        If IsBasicPermission(objExistingAccessDenBasicPermList) Then
+                        If IsBasicPermission1(objExistingAccessDenBasicPermList) Then
                             For Each Denavailable In objExistingAccessDenBasicPermList
                                 If BasicPermissions.Contains(Denavailable) Then
                                     If Not objExistingAuditList.Contains(Denavailable) Then
@@ -230,7 +230,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(strSearchExistingBasicPermLine) Then
                             Dim objExistingBasiDenyList As New List(Of String)
                             objExistingBasiDenyList = GetSeperatedBasicPermissions(strSearchExistingBasicPermLine)
-                            If IsBasicPermission(objExistingBasiDenyList) Then
+                            If IsBasicPermission1(objExistingBasiDenyList) Then
                                 For Each Denavailable In objExistingBasiDenyList
                                     If BasicPermissions.Contains(Denavailable) Then
                                         If Not objExistingAuditInheritList.Contains(Denavailable) Then
@@ -260,7 +260,7 @@ Partial Public Class BuiltinReports
                         ExistingBasicPermDict.TryGetValue(SearchObjectSID & ALL, strSearchExistingBasicPermLine)
                         Dim objExistingAccessBaseAllPermList As New List(Of String)
                         objExistingAccessBaseAllPermList = GetSeperatedBasicPermissions(strSearchExistingBasicPermLine)
-                        If IsBasicPermission(objExistingAccessBaseAllPermList) Then
+                        If IsBasicPermission1(objExistingAccessBaseAllPermList) Then
                             For Each allAvailable In objExistingAccessBaseAllPermList
                                 If BasicPermissions.Contains(allAvailable) Then
                                     If Not objExistingAuditList.Contains(allAvailable) Then
@@ -283,7 +283,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(strSearchExistingBasicPermLine) Then
                             Dim objExistingBasicAllBasicPermList As New List(Of String)
                             objExistingBasicAllBasicPermList = GetSeperatedBasicPermissions(strSearchExistingBasicPermLine)
-                            If IsBasicPermission(objExistingBasicAllBasicPermList) Then
+                            If IsBasicPermission1(objExistingBasicAllBasicPermList) Then
                                 For Each allAvailable In objExistingBasicAllBasicPermList
                                     If BasicPermissions.Contains(allAvailable) Then
                                         If Not objExistingAuditInheritList.Contains(allAvailable) Then
@@ -586,7 +586,7 @@ Partial Public Class BuiltinReports
                             Dim ExistingBasicPermList As New List(Of String)
                             ExistingBasicPermList = GetSeperatedBasicPermissions(strSearchExistingBasicPermLine)
 
-                            If IsBasicPermission(ExistingBasicPermList) Then
+                            If IsBasicPermission1(ExistingBasicPermList) Then
 
                                 For Each available In ExistingBasicPermList
                                     If Not objExistingAccessList.Contains(available) Then
@@ -608,7 +608,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(strSearchExistingBasicPermLine) Then
                             Dim objExistingInheritedBasicPermList As New List(Of String)
                             objExistingInheritedBasicPermList = GetSeperatedBasicPermissions(strSearchExistingBasicPermLine)
-                            If IsBasicPermission(objExistingInheritedBasicPermList) Then
+                            If IsBasicPermission1(objExistingInheritedBasicPermList) Then
 
                                 For Each available In objExistingInheritedBasicPermList
                                     If Not objNonExistingAccessList.Contains(available) Then
@@ -637,7 +637,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(strSearchExistingBasicPermLine) Then
                             Dim objExistingDeyBasicPermList As New List(Of String)
                             objExistingDeyBasicPermList = GetSeperatedBasicPermissions(strSearchExistingBasicPermLine)
-                            If IsBasicPermission(objExistingDeyBasicPermList) Then
+                            If IsBasicPermission1(objExistingDeyBasicPermList) Then
                                 For Each available In objExistingDeyBasicPermList
                                     If Not objExitingDenyList.Contains(available) Then
                                         objExitingDenyList.Add(available)
@@ -657,7 +657,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(strSearchExistingBasicPermLine) Then
                             Dim objExistingInheritedBasicPermList As New List(Of String)
                             objExistingInheritedBasicPermList = GetSeperatedBasicPermissions(strSearchExistingBasicPermLine)
-                            If IsBasicPermission(objExistingInheritedBasicPermList) Then
+                            If IsBasicPermission1(objExistingInheritedBasicPermList) Then
 
                                 For Each available In objExistingInheritedBasicPermList
                                     If Not objExitingInheritDenyList.Contains(available) Then

@@ -39,11 +39,11 @@ Partial Public Class BuiltinReports
         Try
 
             'Seperating if the inheritance mode selected by the user
-            If AuditReportInfoSelection.InheritanceMode = NTFSManagerCommon.InheritanceMode.SHOWALLPERMISSIONS Then
+            If AuditReportInfoSelection.InheritanceMode = 0 Then
                 ShowAllMode = True
-            ElseIf AuditReportInfoSelection.InheritanceMode = NTFSManagerCommon.InheritanceMode.SHOWINHERITEDPERMISSIONSONLY Then
+            ElseIf AuditReportInfoSelection.InheritanceMode = 1 Then
                 inheritedMode = True
-            ElseIf AuditReportInfoSelection.InheritanceMode = NTFSManagerCommon.InheritanceMode.SHOWNONINHERITEDPERMSSIONSONLY Then
+            ElseIf AuditReportInfoSelection.InheritanceMode = 2 Then
                 NotinheritedMode = True
             End If
 
@@ -58,7 +58,7 @@ Partial Public Class BuiltinReports
                         ' and only the fallback below can write.
                         If Not String.IsNullOrEmpty(AdvancedPermission) Then ' If permission is there 
                             ' First traversing the Base permissions to get the extra permissions for the advanced permissions
-                            Call SearchForAllEqualityPermissions(Me.AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
+                            Call SearchForAllEqualityPermissions1(Me.AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
                             If ShowAllMode Or inheritedMode Then ' If showallmode or inherithed mode then first we write the inherited permissions
                                 ' One row covers both sources. It is written if either the base
                                 ' inherited list or the expanded list has entries.
@@ -102,7 +102,7 @@ Partial Public Class BuiltinReports
                         HoldingAdvancePerms.TryGetValue(strCurrentSID & BuiltinReports.SUCCESS & BuiltinReports.NOTINHERITED, AdvancedPermission)
                         If Not String.IsNullOrEmpty(AdvancedPermission) Then
                             ' First traversing the Base permissions to get the extra permissions for the advanced permissions
-                            Call SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
+                            Call SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
                             If ShowAllMode Or NotinheritedMode Then ' If showallmode or not inherited mode then we write the not inherited permissions
                                 If PresentBaseNotInheritedPermissions.Count > 0 OrElse addtionalInherited.Count > 0 Then 'If presentbase not inherited permissions present then write the report
                                     StoreCompactedPermissions(Username, strShareName, strShareFolderName,
@@ -138,7 +138,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(AdvancedPermission) Then
 
                             'expand the advanced permissions      
-                            Call SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
+                            Call SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
                             If ShowAllMode Or inheritedMode Then
                                 If PresentBaseInheritedPermissions.Count > 0 OrElse addtionalInherited.Count > 0 Then
                                     StoreCompactedPermissions(Username, strShareName, strShareFolderName,
@@ -172,7 +172,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(AdvancedPermission) Then
 
                             'expand the advanced permissions    
-                            Call SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
+                            Call SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
 
                             If ShowAllMode Or NotinheritedMode Then
                                 If PresentBaseNotInheritedPermissions.Count > 0 OrElse addtionalInherited.Count > 0 Then
@@ -263,7 +263,7 @@ Partial Public Class BuiltinReports
                             ' Entries are copied only when IsBasicPermission accepts the split
                             ' list as a whole. Otherwise this key contributes nothing and the
                             ' target list stays empty.
-                            If IsBasicPermission(InitialBasicPermisions) Then
+                            If IsBasicPermission1(InitialBasicPermisions) Then
                                 For Each per As String In InitialBasicPermisions
                                     ' Contains keeps each permission once, even if the split
                                     ' returns it more than once.
@@ -288,7 +288,7 @@ Partial Public Class BuiltinReports
                             InitialNotInheritedPermisions = _
                                GetSeperatedBasicPermissions(ExistingPermissions)
 
-                            If IsBasicPermission(InitialNotInheritedPermisions) Then
+                            If IsBasicPermission1(InitialNotInheritedPermisions) Then
                                 For Each per As String In InitialNotInheritedPermisions
                                     If Not SuccessNotInheritedBasic.Contains(per) Then
                                         SuccessNotInheritedBasic.Add(per)
@@ -323,7 +323,7 @@ Partial Public Class BuiltinReports
                         FailureBasicPermisions = _
                            GetSeperatedBasicPermissions(ExistingPermissions)
 
-                        If IsBasicPermission(FailureBasicPermisions) Then
+                        If IsBasicPermission1(FailureBasicPermisions) Then
                             For Each per As String In FailureBasicPermisions
                                 If Not FailureBasic.Contains(per) Then
                                     FailureBasic.Add(per)
@@ -348,7 +348,7 @@ Partial Public Class BuiltinReports
                             FailureNotInheritedPermisions = _
                                GetSeperatedBasicPermissions(ExistingPermissions)
 
-                            If IsBasicPermission(FailureNotInheritedPermisions) Then
+                            If IsBasicPermission1(FailureNotInheritedPermisions) Then
                                 For Each per As String In FailureNotInheritedPermisions
                                     If Not FailureNotInheritedBasic.Contains(per) Then
                                         FailureNotInheritedBasic.Add(per)
@@ -382,7 +382,7 @@ Partial Public Class BuiltinReports
                         AllBasicPermisions = _
                            GetSeperatedBasicPermissions(ExistingPermissions)
 
-                        If IsBasicPermission(AllBasicPermisions) Then
+                        If IsBasicPermission1(AllBasicPermisions) Then
                             For Each per As String In AllBasicPermisions
                                 If Not FailureBasic.Contains(per) Then
                                     FailureBasic.Add(per)
@@ -405,7 +405,7 @@ Partial Public Class BuiltinReports
                             AllNotInheritedPermisions = _
                                GetSeperatedBasicPermissions(ExistingPermissions)
 
-                            If IsBasicPermission(AllNotInheritedPermisions) Then
+                            If IsBasicPermission1(AllNotInheritedPermisions) Then
                                 For Each per As String In AllNotInheritedPermisions
                                     If Not FailureNotInheritedBasic.Contains(per) Then
                                         FailureNotInheritedBasic.Add(per)
@@ -474,11 +474,11 @@ Partial Public Class BuiltinReports
 
             ' The three mode flags are mutually exclusive. An InheritanceMode matching none of
             ' them leaves all three False, and no row is written.
-            If AuditReportInfoSelection.InheritanceMode = NTFSManagerCommon.InheritanceMode.SHOWALLPERMISSIONS Then
+            If AuditReportInfoSelection.InheritanceMode = 0 Then
                 ShowAllMode = True
-            ElseIf AuditReportInfoSelection.InheritanceMode = NTFSManagerCommon.InheritanceMode.SHOWINHERITEDPERMISSIONSONLY Then
+            ElseIf AuditReportInfoSelection.InheritanceMode = 1 Then
                 inheritedMode = True
-            ElseIf AuditReportInfoSelection.InheritanceMode = NTFSManagerCommon.InheritanceMode.SHOWNONINHERITEDPERMSSIONSONLY Then
+            ElseIf AuditReportInfoSelection.InheritanceMode = 2 Then
                 NotinheritedMode = True
             End If
 
@@ -495,7 +495,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(AdvancedPermission) Then
 
                             'expand the advanced permissions            
-                            Call SearchForAllEqualityPermissions(Me.AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
+                            Call SearchForAllEqualityPermissions1(Me.AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
                             If ShowAllMode Or inheritedMode Then
                                 ' The row is written if either the base inherited list or the
                                 ' expanded list has entries.
@@ -540,7 +540,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(AdvancedPermission) Then
 
                             'expand the advanced permissions
-                            Call SearchForAllEqualityPermissions(Me.AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
+                            Call SearchForAllEqualityPermissions1(Me.AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
                             If ShowAllMode Or NotinheritedMode Then
                                 If PresentBaseNotInheritedPermissions.Count > 0 OrElse addtionalInherited.Count > 0 Then
 
@@ -585,7 +585,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(AdvancedPermission) Then
 
                             'expand the advanced permissions            
-                            Call SearchForAllEqualityPermissions(Me.AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
+                            Call SearchForAllEqualityPermissions1(Me.AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
                             If ShowAllMode Or inheritedMode Then
                                 If PresentBaseInheritedPermissions.Count > 0 OrElse addtionalInherited.Count > 0 Then
                                     StoreCompactedPermissions(Username, strShareName, strShareFolderName,
@@ -624,7 +624,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(AdvancedPermission) Then
 
                             'expand the advanced permissions     
-                            Call SearchForAllEqualityPermissions(Me.AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
+                            Call SearchForAllEqualityPermissions1(Me.AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
                             If ShowAllMode Or NotinheritedMode Then
                                 If PresentBaseNotInheritedPermissions.Count > 0 OrElse addtionalInherited.Count > 0 Then
 
@@ -669,7 +669,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(AdvancedPermission) Then
 
                             'expand the advanced permissions            
-                            Call SearchForAllEqualityPermissions(Me.AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
+                            Call SearchForAllEqualityPermissions1(Me.AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
                             If ShowAllMode Or inheritedMode Then
                                 If PresentBaseInheritedPermissions.Count > 0 OrElse addtionalInherited.Count > 0 Then
                                     ' Inherited All rows use YES with "I". Not-inherited All rows
@@ -711,7 +711,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(AdvancedPermission) Then
 
                             'expand the advanced permissions
-                            Call SearchForAllEqualityPermissions(Me.AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
+                            Call SearchForAllEqualityPermissions1(Me.AdvancedPermissions, strCurrentSID, AdvancedPermission, addtionalInherited, addtionalNotInherited)
                             If ShowAllMode Or NotinheritedMode Then
                                 If PresentBaseNotInheritedPermissions.Count > 0 OrElse addtionalInherited.Count > 0 Then
                                     StoreCompactedPermissions(Username, strShareName, strShareFolderName,

@@ -47,7 +47,7 @@ Partial Public Class BuiltinReports
                                     ' Rights are copied only when the split set passes
                                     ' IsBasicPermission. Otherwise the inherited list keeps only
                                     ' what earlier passes added.
-                                    If IsBasicPermission(ExistingBasicBaseAllowInheritedPerms) Then
+                                    If IsBasicPermission1(ExistingBasicBaseAllowInheritedPerms) Then
                                         For Each EacBasicPermission As String In ExistingBasicBaseAllowInheritedPerms
                                             If Not ExistingBasicBasePermList.Contains(EacBasicPermission) Then
                                                 ExistingBasicBasePermList.Add(EacBasicPermission)
@@ -65,7 +65,7 @@ Partial Public Class BuiltinReports
                                 If String.IsNullOrEmpty(ExistingBasicPermsList) = False Then
                                     ExistingBasicBaseAllowNotInheritedPerms = New List(Of String)
                                     ExistingBasicBaseAllowNotInheritedPerms = GetSeperatedBasicPermissions(ExistingBasicPermsList)
-                                    If IsBasicPermission(ExistingBasicBaseAllowNotInheritedPerms) Then
+                                    If IsBasicPermission1(ExistingBasicBaseAllowNotInheritedPerms) Then
                                         For Each EacBasicPermission As String In ExistingBasicBaseAllowNotInheritedPerms
                                             If Not ExistingBasicPermBasealloweddeniedNotInheritPerms.Contains(EacBasicPermission) Then
                                                 ExistingBasicPermBasealloweddeniedNotInheritPerms.Add(EacBasicPermission)
@@ -83,7 +83,7 @@ Partial Public Class BuiltinReports
                             ' Full-control checks run after the advanced search for the same ace
                             ' type and receive both whole dictionaries, not the lists gathered
                             ' above.
-                            SearchAllItemsForAllFullControlPermissions(ExistingBasicPermDict, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, ALLOW_ONLY,
+                            SearchAllItemsForAllFullControlPermissions1(ExistingBasicPermDict, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, ALLOW_ONLY,
                                                                       strFoldername, strShareFolderName, strServerName, ItemObjectType, IsBasic)
                         Case DENY_ONLY
                             If ExistingBasicPermDict.ContainsKey(SearchObjectSID & DENY) Then
@@ -91,7 +91,7 @@ Partial Public Class BuiltinReports
                                 If String.IsNullOrEmpty(ExistingBasicPermsList) = False Then
                                     PresentBasedeniedInheritedPerms = New List(Of String)
                                     PresentBasedeniedInheritedPerms = GetSeperatedBasicPermissions(ExistingBasicPermsList)
-                                    If IsBasicPermission(PresentBasedeniedInheritedPerms) Then
+                                    If IsBasicPermission1(PresentBasedeniedInheritedPerms) Then
                                         For Each EacBasicPermission As String In PresentBasedeniedInheritedPerms
                                             If Not ExistingBasicBaseDeniedPermList.Contains(EacBasicPermission) Then
                                                 ExistingBasicBaseDeniedPermList.Add(EacBasicPermission)
@@ -106,7 +106,7 @@ Partial Public Class BuiltinReports
                                 If String.IsNullOrEmpty(ExistingBasicPermsList) = False Then
                                     PresentBasedeniedNotInheritedPerms = New List(Of String)
                                     PresentBasedeniedNotInheritedPerms = GetSeperatedBasicPermissions(ExistingBasicPermsList)
-                                    If IsBasicPermission(PresentBasedeniedNotInheritedPerms) Then
+                                    If IsBasicPermission1(PresentBasedeniedNotInheritedPerms) Then
                                         For Each EacBasicPermission As String In PresentBasedeniedNotInheritedPerms
                                             If Not ExistingBasicPermBaseDeniedNotInherit.Contains(EacBasicPermission) Then
                                                 ExistingBasicPermBaseDeniedNotInherit.Add(EacBasicPermission)
@@ -119,7 +119,7 @@ Partial Public Class BuiltinReports
                             ' full-control checks, each with the deny sets.
                             SearchForAllAdvancedPermissions(ExistingBasicBaseDeniedPermList, ExistingBasicPermBaseDeniedNotInherit, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, DENY_ONLY, strFoldername, strShareFolderName, strServerName, ItemObjectType, ExistingBasicPermbasedAlloweDeniedInheritPerms,
                                                                 ExistingBasicPermBasedAlloweDeniedNotInheritPerms, IsBasic)
-                            SearchAllItemsForAllFullControlPermissions(ExistingBasicPermDict, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, DENY_ONLY,
+                            SearchAllItemsForAllFullControlPermissions1(ExistingBasicPermDict, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, DENY_ONLY,
                                                                       strFoldername, strShareFolderName, strServerName, ItemObjectType, IsBasic)
                     End Select
                 Else
@@ -181,7 +181,7 @@ Partial Public Class BuiltinReports
                             ' equality search in that case.
                             If String.IsNullOrEmpty(strExistingAdvancedPerms) = False Then
 
-                                SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, strExistingAdvancedPerms, TempListOfAdvancedPermission, TempListOfSpecialPermission)
+                                SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, strExistingAdvancedPerms, TempListOfAdvancedPermission, TempListOfSpecialPermission)
                                 ' The equality search has already run, so the temp lists are
                                 ' filled even when the mode filters the row out. With mode 2, the
                                 ' "$Allow" data is searched but never stored.
@@ -227,7 +227,7 @@ Partial Public Class BuiltinReports
                             If String.IsNullOrEmpty(strExistingAdvancedPerms) = False Then
                                 'check whether holding advanced permissions are have basic permissions
 
-                                SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, strExistingAdvancedPerms, TempListOfAdvancedPermission, TempListOfSpecialPermission)
+                                SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, strExistingAdvancedPerms, TempListOfAdvancedPermission, TempListOfSpecialPermission)
                                 If ResolvedNoheader = True Or AllSelected = True Then
                                     If PresentBaseNotInheritedPermissions.Count > 0 OrElse TempListOfAdvancedPermission.Count > 0 Then
                                         StoreCompactedPermissions(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName,
@@ -256,7 +256,7 @@ Partial Public Class BuiltinReports
                             HoldingAdvancePerms.TryGetValue(strCurrentSID & DENY, strExistingAdvancedPerms)
                             If String.IsNullOrEmpty(strExistingAdvancedPerms) = False Then
 
-                                SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, strExistingAdvancedPerms, TempListOfAdvancedPermission, TempListOfSpecialPermission)
+                                SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, strExistingAdvancedPerms, TempListOfAdvancedPermission, TempListOfSpecialPermission)
                                 If ResolvedHeedr = True Or AllSelected = True Then
                                     If PresentBaseInheritedPermissions.Count > 0 OrElse TempListOfAdvancedPermission.Count > 0 Then
                                         StoreCompactedPermissions(strUsername, strShareName, strShareFolderName, strFolderPath, strServerName,
@@ -290,7 +290,7 @@ Partial Public Class BuiltinReports
                             HoldingAdvancePerms.TryGetValue(strCurrentSID & "$DenyNI", strExistingAdvancedPerms)
                             If String.IsNullOrEmpty(strExistingAdvancedPerms) = False Then
 
-                                SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, strExistingAdvancedPerms, TempListOfAdvancedPermission, TempListOfSpecialPermission)
+                                SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, strExistingAdvancedPerms, TempListOfAdvancedPermission, TempListOfSpecialPermission)
                                 If ResolvedNoheader = True Or AllSelected = True Then
                                     If PresentBaseNotInheritedPermissions.Count > 0 OrElse TempListOfAdvancedPermission.Count > 0 Then
 
@@ -360,7 +360,7 @@ Partial Public Class BuiltinReports
                                 If String.IsNullOrEmpty(ExistingBasicPermsList) = False Then
                                     ExistingBasicBaseAllowInheritedPerms = New List(Of String)
                                     ExistingBasicBaseAllowInheritedPerms = GetSeperatedBasicPermissions(ExistingBasicPermsList)
-                                    If IsBasicPermission(ExistingBasicBaseAllowInheritedPerms) Then
+                                    If IsBasicPermission1(ExistingBasicBaseAllowInheritedPerms) Then
                                         For Each EacBasicPermission As String In ExistingBasicBaseAllowInheritedPerms
                                             If Not ExistingBasicBasePermList.Contains(EacBasicPermission) Then
                                                 ExistingBasicBasePermList.Add(EacBasicPermission)
@@ -375,7 +375,7 @@ Partial Public Class BuiltinReports
                                 If String.IsNullOrEmpty(ExistingBasicPermsList) = False Then
                                     ExistingBasicBaseAllowNotInheritedPerms = New List(Of String)
                                     ExistingBasicBaseAllowNotInheritedPerms = GetSeperatedBasicPermissions(ExistingBasicPermsList)
-                                    If IsBasicPermission(ExistingBasicBaseAllowNotInheritedPerms) Then
+                                    If IsBasicPermission1(ExistingBasicBaseAllowNotInheritedPerms) Then
                                         For Each EacBasicPermission As String In ExistingBasicBaseAllowNotInheritedPerms
                                             If Not ExistingBasicPermBasealloweddeniedNotInheritPerms.Contains(EacBasicPermission) Then
                                                 ExistingBasicPermBasealloweddeniedNotInheritPerms.Add(EacBasicPermission)
@@ -389,13 +389,13 @@ Partial Public Class BuiltinReports
                             SearchAllItemsForAllAdvancedPermissions(ExistingBasicBasePermList, ExistingBasicPermBasealloweddeniedNotInheritPerms, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, ALLOW_ONLY, strShareName, strShareFolderName, strServerName, objectType, ExistingBasicbaseallowdeniedInheritPerms, ExistingBasicbaseallowdeniedNotInheritPerms, IsBasic)
                             ' Full-control checks follow the advanced search for each ace type,
                             ' using the whole dictionaries.
-                            SearchAllItemsForAllFullControlPermissions(ExistingBasicPermDict, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, ALLOW_ONLY, strShareName, strShareFolderName, strServerName, objectType, IsBasic)
+                            SearchAllItemsForAllFullControlPermissions1(ExistingBasicPermDict, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, ALLOW_ONLY, strShareName, strShareFolderName, strServerName, objectType, IsBasic)
                         Case DENY_ONLY
                             If ExistingBasicPermDict.ContainsKey(SearchObjectSID & DENY) Then
                                 ExistingBasicPermDict.TryGetValue(SearchObjectSID & DENY, ExistingBasicPermsList)
                                 PresentBasedeniedInheritedPerms = New List(Of String)
                                 PresentBasedeniedInheritedPerms = GetSeperatedBasicPermissions(ExistingBasicPermsList)
-                                If IsBasicPermission(PresentBasedeniedInheritedPerms) Then
+                                If IsBasicPermission1(PresentBasedeniedInheritedPerms) Then
                                     For Each EacBasicPermission As String In PresentBasedeniedInheritedPerms
                                         If Not ExistingBasicBaseDeniedPermList.Contains(EacBasicPermission) Then
                                             ExistingBasicBaseDeniedPermList.Add(EacBasicPermission)
@@ -411,7 +411,7 @@ Partial Public Class BuiltinReports
                                 If String.IsNullOrEmpty(ExistingBasicPermsList) = False Then
                                     PresentBasedeniedNotInheritedPerms = New List(Of String)
                                     PresentBasedeniedNotInheritedPerms = GetSeperatedBasicPermissions(ExistingBasicPermsList)
-                                    If IsBasicPermission(PresentBasedeniedNotInheritedPerms) Then
+                                    If IsBasicPermission1(PresentBasedeniedNotInheritedPerms) Then
                                         For Each EacBasicPermission As String In PresentBasedeniedNotInheritedPerms
                                             If Not ExistingBasicPermBaseDeniedNotInherit.Contains(EacBasicPermission) Then
                                                 ExistingBasicPermBaseDeniedNotInherit.Add(EacBasicPermission)
@@ -423,7 +423,7 @@ Partial Public Class BuiltinReports
                             ' Advanced matching for deny uses the deny-only sets, so allow rights
                             ' gathered in an earlier pass are not mixed into deny rows.
                             SearchAllItemsForAllAdvancedPermissions(ExistingBasicBaseDeniedPermList, ExistingBasicPermBaseDeniedNotInherit, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, DENY_ONLY, strShareName, strShareFolderName, strServerName, objectType, ExistingBasicPermbasedAlloweDeniedInheritPerms, ExistingBasicPermBasedAlloweDeniedNotInheritPerms, IsBasic)
-                            SearchAllItemsForAllFullControlPermissions(ExistingBasicPermDict, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, DENY_ONLY, strShareName, strShareFolderName, strServerName, objectType, IsBasic)
+                            SearchAllItemsForAllFullControlPermissions1(ExistingBasicPermDict, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, DENY_ONLY, strShareName, strShareFolderName, strServerName, objectType, IsBasic)
                     End Select
                 End If
             Next
@@ -478,7 +478,7 @@ Partial Public Class BuiltinReports
 
                                 ' The equality search runs before the mode check, so the temp
                                 ' lists are filled even when this pass stores nothing.
-                                SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, strExistingAdvancedPerms, TempListOfAdvancedPermission, TempListOfSpecialPermission)
+                                SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, strExistingAdvancedPerms, TempListOfAdvancedPermission, TempListOfSpecialPermission)
                                 If ResolvedHeedr = True Or ResolvedAll = True Then
                                     ' A row is stored when there are basic rights or advanced
                                     ' matches. Advanced matches alone are enough.
@@ -516,7 +516,7 @@ Partial Public Class BuiltinReports
                             If String.IsNullOrEmpty(strExistingAdvancedPerms) = False Then
 
 
-                                SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, strExistingAdvancedPerms, TempListOfAdvancedPermission, TempListOfSpecialPermission)
+                                SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, strExistingAdvancedPerms, TempListOfAdvancedPermission, TempListOfSpecialPermission)
                                 If ResolvedNoheader = True Or ResolvedAll = True Then
                                     If PresentBaseNotInheritedPermissions.Count > 0 OrElse TempListOfAdvancedPermission.Count > 0 Then
                                         StoreCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, TempListOfAdvancedPermission, TempListOfSpecialPermission, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, ALLOW_ONLY, NO,
@@ -547,7 +547,7 @@ Partial Public Class BuiltinReports
                             HoldingAdvancePerms.TryGetValue(strCurrentSID & DENY, strExistingAdvancedPerms)
                             If String.IsNullOrEmpty(strExistingAdvancedPerms) = False Then
 
-                                SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, strExistingAdvancedPerms, TempListOfAdvancedPermission, TempListOfSpecialPermission)
+                                SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, strExistingAdvancedPerms, TempListOfAdvancedPermission, TempListOfSpecialPermission)
                                 If ResolvedHeedr = True Or ResolvedAll = True Then
                                     If PresentBaseInheritedPermissions.Count > 0 OrElse TempListOfAdvancedPermission.Count > 0 Then
                                         StoreCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, TempListOfAdvancedPermission, TempListOfSpecialPermission, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, YES,
@@ -581,7 +581,7 @@ Partial Public Class BuiltinReports
                             HoldingAdvancePerms.TryGetValue(strCurrentSID & "$DenyNI", strExistingAdvancedPerms)
                             If String.IsNullOrEmpty(strExistingAdvancedPerms) = False Then
 
-                                SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, strExistingAdvancedPerms, TempListOfAdvancedPermission, TempListOfSpecialPermission)
+                                SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, strExistingAdvancedPerms, TempListOfAdvancedPermission, TempListOfSpecialPermission)
                                 If ResolvedNoheader = True Or ResolvedAll = True Then
                                     If PresentBaseNotInheritedPermissions.Count > 0 OrElse TempListOfAdvancedPermission.Count > 0 Then
                                         StoreCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, TempListOfAdvancedPermission, TempListOfSpecialPermission, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, DENY_ONLY, NO,

@@ -33,7 +33,7 @@ Partial Public Class BuiltinReports
                             listExistingpermssions = GetSeperatedBasicPermissions(StrExistingPermStrings)
                             ' The entry is sorted only if IsBasicPermission accepts the whole
                             ' split list. Otherwise this key adds nothing to either list.
-                            If IsBasicPermission(listExistingpermssions) Then
+                            If IsBasicPermission1(listExistingpermssions) Then
                                 For Each strExistingPerm As String In listExistingpermssions
                                     If Me.BasicPermissions.Contains(strExistingPerm) Then
                                         ' Contains keeps each permission once even when the stored
@@ -63,7 +63,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(StrExistingPermStrings) Then
                             Dim listExistingpermssions As New List(Of String)
                             listExistingpermssions = GetSeperatedBasicPermissions(StrExistingPermStrings)
-                            If IsBasicPermission(listExistingpermssions) Then
+                            If IsBasicPermission1(listExistingpermssions) Then
                                 For Each strExistingPerm As String In listExistingpermssions
                                     If Me.BasicPermissions.Contains(strExistingPerm) Then
                                         If Not listSuccessMatchedPermissionsNI.Contains(strExistingPerm) Then
@@ -90,7 +90,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(StrExistingPermStrings) Then
                             Dim listExistingpermssions As New List(Of String)
                             listExistingpermssions = GetSeperatedBasicPermissions(StrExistingPermStrings)
-                            If IsBasicPermission(listExistingpermssions) Then
+                            If IsBasicPermission1(listExistingpermssions) Then
                                 For Each strExistingPerm As String In listExistingpermssions
                                     If Me.BasicPermissions.Contains(strExistingPerm) Then
                                         If Not listFailureMatchedPermissions.Contains(strExistingPerm) Then
@@ -116,7 +116,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(StrExistingPermStrings) Then
                             Dim listExistingpermssions As New List(Of String)
                             listExistingpermssions = GetSeperatedBasicPermissions(StrExistingPermStrings)
-                            If IsBasicPermission(listExistingpermssions) Then
+                            If IsBasicPermission1(listExistingpermssions) Then
                                 For Each strExistingPerm As String In listExistingpermssions
                                     If Me.BasicPermissions.Contains(strExistingPerm) Then
                                         If Not listFailureMatchedPermissionsNI.Contains(strExistingPerm) Then
@@ -142,7 +142,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(StrExistingPermStrings) Then
                             Dim listExistingpermssions As New List(Of String)
                             listExistingpermssions = GetSeperatedBasicPermissions(StrExistingPermStrings)
-                            If IsBasicPermission(listExistingpermssions) Then
+                            If IsBasicPermission1(listExistingpermssions) Then
                                 For Each strExistingPerm As String In listExistingpermssions
                                     If Me.BasicPermissions.Contains(strExistingPerm) Then
                                         If Not listFailureMatchedPermissions.Contains(strExistingPerm) Then
@@ -166,7 +166,7 @@ Partial Public Class BuiltinReports
                         If Not String.IsNullOrEmpty(StrExistingPermStrings) Then
                             Dim listExistingpermssions As New List(Of String)
                             listExistingpermssions = GetSeperatedBasicPermissions(StrExistingPermStrings)
-                            If IsBasicPermission(listExistingpermssions) Then
+                            If IsBasicPermission1(listExistingpermssions) Then
                                 For Each strExistingPerm As String In listExistingpermssions
                                     If Me.BasicPermissions.Contains(strExistingPerm) Then
                                         If Not listFailureMatchedPermissionsNI.Contains(strExistingPerm) Then
@@ -209,11 +209,11 @@ Partial Public Class BuiltinReports
         Try
             ' If InheritanceMode matches none of the three values, every flag stays False and
             ' nothing is stored.
-            If AuditReportInfoSelection.InheritanceMode = AuditInfoSelection.enInheritanceMode.All Then
+            If AuditReportInfoSelection.InheritanceMode = 0 Then
                 isAllMode = True
-            ElseIf AuditReportInfoSelection.InheritanceMode = AuditInfoSelection.enInheritanceMode.Inherited Then
+            ElseIf AuditReportInfoSelection.InheritanceMode = 1 Then
                 isInheritedMode = True
-            ElseIf AuditReportInfoSelection.InheritanceMode = AuditInfoSelection.enInheritanceMode.NotInherited Then
+            ElseIf AuditReportInfoSelection.InheritanceMode = 2 Then
                 isNotInheritedMode = True
             End If
             ' InheritanceType must be SUCCESS, FAILURE or ALL. Any other value matches no case and
@@ -223,7 +223,7 @@ Partial Public Class BuiltinReports
                     If HoldingAdvancePerms.ContainsKey(strCurrentSID & BuiltinReports.SUCCESS) Then
                         HoldingAdvancePerms.TryGetValue(strCurrentSID & BuiltinReports.SUCCESS, StrHoldingPerms)
                         If Not String.IsNullOrEmpty(StrHoldingPerms) Then
-                            SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, StrHoldingPerms, listMatchedAdvancedPerms, listExtraAdvancedPerms)
+                            SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, StrHoldingPerms, listMatchedAdvancedPerms, listExtraAdvancedPerms)
                             ' A row is stored when basic inherited permissions exist or an
                             ' advanced permission matched. Extra permissions alone never create a
                             ' row.
@@ -250,7 +250,7 @@ Partial Public Class BuiltinReports
                     If HoldingAdvancePerms.ContainsKey(strCurrentSID & BuiltinReports.SUCCESS & BuiltinReports.NOTINHERITED) Then
                         HoldingAdvancePerms.TryGetValue(strCurrentSID & BuiltinReports.SUCCESS & BuiltinReports.NOTINHERITED, StrHoldingPerms)
                         If Not String.IsNullOrEmpty(StrHoldingPerms) Then
-                            SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, StrHoldingPerms, listMatchedAdvancedPerms, listExtraAdvancedPerms)
+                            SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, StrHoldingPerms, listMatchedAdvancedPerms, listExtraAdvancedPerms)
                             If isAllMode Or isNotInheritedMode Then
                                 If PresentBaseNotInheritedPermissions.Count > 0 OrElse listMatchedAdvancedPerms.Count > 0 Then
                                     ' Not-inherited rows pass NO and NOTINHERITED where inherited
@@ -272,7 +272,7 @@ Partial Public Class BuiltinReports
                     If HoldingAdvancePerms.ContainsKey(strCurrentSID & BuiltinReports.FAILURE) Then
                         HoldingAdvancePerms.TryGetValue(strCurrentSID & BuiltinReports.FAILURE, StrHoldingPerms)
                         If Not String.IsNullOrEmpty(StrHoldingPerms) Then
-                            SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, StrHoldingPerms, listMatchedAdvancedPerms, listExtraAdvancedPerms)
+                            SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, StrHoldingPerms, listMatchedAdvancedPerms, listExtraAdvancedPerms)
                             If isAllMode Or isInheritedMode Then
                                 If PresentBaseInheritedPermissions.Count > 0 OrElse listMatchedAdvancedPerms.Count > 0 Then
                                     StoreCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, listMatchedAdvancedPerms, listExtraAdvancedPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
@@ -292,7 +292,7 @@ Partial Public Class BuiltinReports
                     If HoldingAdvancePerms.ContainsKey(strCurrentSID & BuiltinReports.FAILURE & BuiltinReports.NOTINHERITED) Then
                         HoldingAdvancePerms.TryGetValue(strCurrentSID & BuiltinReports.FAILURE & BuiltinReports.NOTINHERITED, StrHoldingPerms)
                         If Not String.IsNullOrEmpty(StrHoldingPerms) Then
-                            SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, StrHoldingPerms, listMatchedAdvancedPerms, listExtraAdvancedPerms)
+                            SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, StrHoldingPerms, listMatchedAdvancedPerms, listExtraAdvancedPerms)
                             If isAllMode Or isNotInheritedMode Then
                                 If PresentBaseNotInheritedPermissions.Count > 0 OrElse listMatchedAdvancedPerms.Count > 0 Then
                                     StoreCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, listMatchedAdvancedPerms, listExtraAdvancedPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.NO, ItemObejectType, BuiltinReports.NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
@@ -310,7 +310,7 @@ Partial Public Class BuiltinReports
                     If HoldingAdvancePerms.ContainsKey(strCurrentSID & BuiltinReports.ALL) Then
                         HoldingAdvancePerms.TryGetValue(strCurrentSID & BuiltinReports.ALL, StrHoldingPerms)
                         If Not String.IsNullOrEmpty(StrHoldingPerms) Then
-                            SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, StrHoldingPerms, listMatchedAdvancedPerms, listExtraAdvancedPerms)
+                            SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, StrHoldingPerms, listMatchedAdvancedPerms, listExtraAdvancedPerms)
                             If isAllMode Or isInheritedMode Then
                                 If PresentBaseInheritedPermissions.Count > 0 OrElse listMatchedAdvancedPerms.Count > 0 Then
                                     StoreCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, listMatchedAdvancedPerms, listExtraAdvancedPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.ALL_ONLY, BuiltinReports.YES, ItemObejectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
@@ -330,7 +330,7 @@ Partial Public Class BuiltinReports
                     If HoldingAdvancePerms.ContainsKey(strCurrentSID & BuiltinReports.ALL & BuiltinReports.NOTINHERITED) Then
                         HoldingAdvancePerms.TryGetValue(strCurrentSID & BuiltinReports.ALL & BuiltinReports.NOTINHERITED, StrHoldingPerms)
                         If Not String.IsNullOrEmpty(StrHoldingPerms) Then
-                            SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, StrHoldingPerms, listMatchedAdvancedPerms, listExtraAdvancedPerms)
+                            SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, StrHoldingPerms, listMatchedAdvancedPerms, listExtraAdvancedPerms)
                             If isAllMode Or isNotInheritedMode Then
                                 If PresentBaseNotInheritedPermissions.Count > 0 OrElse listMatchedAdvancedPerms.Count > 0 Then
                                     StoreCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, listMatchedAdvancedPerms, listExtraAdvancedPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.ALL_ONLY, BuiltinReports.NO, ItemObejectType, BuiltinReports.NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)

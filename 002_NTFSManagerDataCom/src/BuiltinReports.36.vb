@@ -65,7 +65,7 @@ Partial Public Class BuiltinReports
                                     DirectPresentAllowInheritedBasicPermissions = GetSeperatedBasicPermissions(strSearchItemPermValue)
 
                                     'Gather all the basic permissions into a list
-                                    If IsBasicPermission(DirectPresentAllowInheritedBasicPermissions) = True Then
+                                    If IsBasicPermission1(DirectPresentAllowInheritedBasicPermissions) = True Then
                                         For Each strAllowAceValue As String In DirectPresentAllowInheritedBasicPermissions
                                             If PresentPrincipalAllowInheritedDirectBasicPerms.Contains(strAllowAceValue) = False Then
                                                 PresentPrincipalAllowInheritedDirectBasicPerms.Add(strAllowAceValue)
@@ -92,7 +92,7 @@ Partial Public Class BuiltinReports
                                     PresentAllowNotInheritedBasicPermissions = GetSeperatedBasicPermissions(strSearchItemPermValue)
 
                                     'Gather all the basic permissions into a list
-                                    If IsBasicPermission(PresentAllowNotInheritedBasicPermissions) = True Then
+                                    If IsBasicPermission1(PresentAllowNotInheritedBasicPermissions) = True Then
                                         For Each strAllowAceValue As String In PresentAllowNotInheritedBasicPermissions
                                             If PresentPrincipalAllowNotInheritedDirectBasicPerms.Contains(strAllowAceValue) = False Then
                                                 PresentPrincipalAllowNotInheritedDirectBasicPerms.Add(strAllowAceValue)
@@ -110,7 +110,7 @@ Partial Public Class BuiltinReports
                             'items having the same principal (SID) and has the same "Full control" permission
                             'This is required because to identify whether that object is inherited from the parent or not.
                             If IsBasic Then
-                                SearchAllItemsForAllFullControlPermissions(ExistingBasicPermDict, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, ALLOW_ONLY, strFoldername, strShareFolderName, strServerName, ItemObjectType, IsBasic)
+                                SearchAllItemsForAllFullControlPermissions1(ExistingBasicPermDict, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, ALLOW_ONLY, strFoldername, strShareFolderName, strServerName, ItemObjectType, IsBasic)
                             End If
                         Case DENY_ONLY
 
@@ -125,7 +125,7 @@ Partial Public Class BuiltinReports
                                     DirectPresentDenyInheritedBasicPermissions = GetSeperatedBasicPermissions(strSearchItemPermValue)
 
                                     'Gather all the basic permissions into a list
-                                    If IsBasicPermission(DirectPresentDenyInheritedBasicPermissions) = True Then
+                                    If IsBasicPermission1(DirectPresentDenyInheritedBasicPermissions) = True Then
                                         For Each strDenyAceValue As String In DirectPresentDenyInheritedBasicPermissions
                                             If PresentPrincipalDenyInheritedDirectBasicPerms.Contains(strDenyAceValue) = False Then
                                                 PresentPrincipalDenyInheritedDirectBasicPerms.Add(strDenyAceValue)
@@ -149,7 +149,7 @@ Partial Public Class BuiltinReports
                                     PresentDenyNotInheritedBasicPermissions = GetSeperatedBasicPermissions(strSearchItemPermValue)
 
                                     'Gather all the basic permissions into a list
-                                    If IsBasicPermission(PresentDenyNotInheritedBasicPermissions) = True Then
+                                    If IsBasicPermission1(PresentDenyNotInheritedBasicPermissions) = True Then
                                         For Each strDenyAceValue As String In PresentDenyNotInheritedBasicPermissions
                                             If PresentPrincipalDenyNotInheritedDirectBasicPerms.Contains(strDenyAceValue) = False Then
                                                 PresentPrincipalDenyNotInheritedDirectBasicPerms.Add(strDenyAceValue)
@@ -167,7 +167,7 @@ Partial Public Class BuiltinReports
                             'items having the same principal (SID) and has the same "Full control" permission
                             'This is required because to identify whether that object is inherited from the parent or not.
                             If IsBasic Then
-                                SearchAllItemsForAllFullControlPermissions(ExistingBasicPermDict, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, DENY_ONLY, strFoldername, strShareFolderName, strServerName, ItemObjectType, IsBasic)
+                                SearchAllItemsForAllFullControlPermissions1(ExistingBasicPermDict, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, DENY_ONLY, strFoldername, strShareFolderName, strServerName, ItemObjectType, IsBasic)
                             End If
                     End Select
 
@@ -242,7 +242,7 @@ Partial Public Class BuiltinReports
                             HoldingAdvancePerms.TryGetValue(strCurrentSID + ALLOW, strAdvancedPermValue)
 
                             If Not String.IsNullOrEmpty(strAdvancedPermValue) Then
-                                Me.SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, strAdvancedPermValue, PresentAdvanceInheritedPermissions, PresentAdvanceNotinheritedPermissions)
+                                Me.SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, strAdvancedPermValue, PresentAdvanceInheritedPermissions, PresentAdvanceNotinheritedPermissions)
 
                                 ' Inherited advanced entries are stored only in modes 0 and 1. The
                                 ' row is stored when either the basic or the advanced inherited
@@ -290,7 +290,7 @@ Partial Public Class BuiltinReports
                             HoldingAdvancePerms.TryGetValue(strCurrentSID + "$AllowNI", strAdvancedPermValue)
 
                             If Not String.IsNullOrEmpty(strAdvancedPermValue) Then
-                                Me.SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, strAdvancedPermValue, PresentAdvanceInheritedPermissions, PresentAdvanceNotinheritedPermissions)
+                                Me.SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, strAdvancedPermValue, PresentAdvanceInheritedPermissions, PresentAdvanceNotinheritedPermissions)
 
                                 ' Not-inherited entries are stored only in modes 0 and 2, tagged
                                 ' NO and NOTINHERITED.
@@ -331,7 +331,7 @@ Partial Public Class BuiltinReports
                             HoldingAdvancePerms.TryGetValue(strCurrentSID + DENY, strAdvancedPermValue)
 
                             If Not String.IsNullOrEmpty(strAdvancedPermValue) Then
-                                Me.SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, strAdvancedPermValue, PresentAdvanceInheritedPermissions, PresentAdvanceNotinheritedPermissions)
+                                Me.SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, strAdvancedPermValue, PresentAdvanceInheritedPermissions, PresentAdvanceNotinheritedPermissions)
 
                                 If InheritParent = True Or InheritChildOnly = True Then
                                     'If inheritance is set to 'this folder only' or 'this folder subfolders and files'
@@ -372,7 +372,7 @@ Partial Public Class BuiltinReports
                             HoldingAdvancePerms.TryGetValue(strCurrentSID + "$DenyNI", strAdvancedPermValue)
 
                             If Not String.IsNullOrEmpty(strAdvancedPermValue) Then
-                                Me.SearchForAllEqualityPermissions(AdvancedPermissions, strCurrentSID, strAdvancedPermValue, PresentAdvanceInheritedPermissions, PresentAdvanceNotinheritedPermissions)
+                                Me.SearchForAllEqualityPermissions1(AdvancedPermissions, strCurrentSID, strAdvancedPermValue, PresentAdvanceInheritedPermissions, PresentAdvanceNotinheritedPermissions)
 
                                 If InheritParent = True Or NoPropagateInherit = True Then
                                     'If inheritance is set to 'this folder only' or 'this folder subfolders and files'
@@ -457,7 +457,7 @@ Partial Public Class BuiltinReports
                                     DirectPresentAllowInheritedBasicPermissions = GetSeperatedBasicPermissions(strSearchItemPermValue)
 
                                     'Gather all the basic permissions into a list
-                                    If IsBasicPermission(DirectPresentAllowInheritedBasicPermissions) = True Then
+                                    If IsBasicPermission1(DirectPresentAllowInheritedBasicPermissions) = True Then
                                         For Each strAllowAceValue As String In DirectPresentAllowInheritedBasicPermissions
                                             If PresentPrincipalAllowInheritedDirectBasicPerms.Contains(strAllowAceValue) = False Then
                                                 PresentPrincipalAllowInheritedDirectBasicPerms.Add(strAllowAceValue)
@@ -482,7 +482,7 @@ Partial Public Class BuiltinReports
                                     PresentAllowNotInheritedBasicPermissions = GetSeperatedBasicPermissions(strSearchItemPermValue)
 
                                     'Gather all the basic permissions into a list
-                                    If IsBasicPermission(PresentAllowNotInheritedBasicPermissions) = True Then
+                                    If IsBasicPermission1(PresentAllowNotInheritedBasicPermissions) = True Then
                                         For Each strAllowAceValue As String In PresentAllowNotInheritedBasicPermissions
                                             If PresentPrincipalAllowNotInheritedDirectBasicPerms.Contains(strAllowAceValue) = False Then
                                                 PresentPrincipalAllowNotInheritedDirectBasicPerms.Add(strAllowAceValue)
@@ -497,7 +497,7 @@ Partial Public Class BuiltinReports
                             SearchAllItemsForAllAdvancedPermissions(PresentPrincipalAllowInheritedDirectBasicPerms, PresentPrincipalAllowNotInheritedDirectBasicPerms, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, ALLOW_ONLY, strShareName, strShareFolderName, strServerName, objectType, PresentPrincipalAllowInheritedDirectBasicExtraPerms, PresentPrincipalAllowNotInheritedDirectBasicExtraPerms, IsBasic)
 
                             If IsBasic Then
-                                SearchAllItemsForAllFullControlPermissions(ExistingBasicPermDict, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, ALLOW_ONLY, strShareName, strShareFolderName, strServerName, objectType, IsBasic)
+                                SearchAllItemsForAllFullControlPermissions1(ExistingBasicPermDict, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, ALLOW_ONLY, strShareName, strShareFolderName, strServerName, objectType, IsBasic)
                             End If
 
                         Case DENY_ONLY
@@ -512,7 +512,7 @@ Partial Public Class BuiltinReports
                                 DirectPresentDenyInheritedBasicPermissions = GetSeperatedBasicPermissions(strSearchItemPermValue)
 
                                 'Gather all the basic permissions into a list
-                                If IsBasicPermission(DirectPresentDenyInheritedBasicPermissions) = True Then
+                                If IsBasicPermission1(DirectPresentDenyInheritedBasicPermissions) = True Then
                                     For Each strDenyAceValue As String In DirectPresentDenyInheritedBasicPermissions
                                         If PresentPrincipalDenyInheritedDirectBasicPerms.Contains(strDenyAceValue) = False Then
                                             PresentPrincipalDenyInheritedDirectBasicPerms.Add(strDenyAceValue)
@@ -534,7 +534,7 @@ Partial Public Class BuiltinReports
                                     PresentDenyNotInheritedBasicPermissions = GetSeperatedBasicPermissions(strSearchItemPermValue)
 
                                     'Gather all the basic permissions into a list
-                                    If IsBasicPermission(PresentDenyNotInheritedBasicPermissions) = True Then
+                                    If IsBasicPermission1(PresentDenyNotInheritedBasicPermissions) = True Then
                                         For Each strDenyAceValue As String In PresentDenyNotInheritedBasicPermissions
                                             If PresentPrincipalDenyNotInheritedDirectBasicPerms.Contains(strDenyAceValue) = False Then
                                                 PresentPrincipalDenyNotInheritedDirectBasicPerms.Add(strDenyAceValue)
@@ -549,7 +549,7 @@ Partial Public Class BuiltinReports
                             SearchAllItemsForAllAdvancedPermissions(PresentPrincipalDenyInheritedDirectBasicPerms, PresentPrincipalDenyNotInheritedDirectBasicPerms, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, DENY_ONLY, strShareName, strShareFolderName, strServerName, objectType, PresentPrincipalDenyInheritedDirectBasicExtraPerms, PresentPrincipalDenyNotInheritedDirectBasicExtraPerms, IsBasic)
 
                             If IsBasic Then
-                                SearchAllItemsForAllFullControlPermissions(ExistingBasicPermDict, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, DENY_ONLY, strShareName, strShareFolderName, strServerName, objectType, IsBasic)
+                                SearchAllItemsForAllFullControlPermissions1(ExistingBasicPermDict, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, DENY_ONLY, strShareName, strShareFolderName, strServerName, objectType, IsBasic)
                             End If
 
                     End Select
@@ -631,12 +631,12 @@ Partial Public Class BuiltinReports
                     strAllowNIPerms = RemoveRepeatedPermissionsFromString(strAllowNIPerms)
                     strDenyNIPerms = RemoveRepeatedPermissionsFromString(strDenyNIPerms)
 
-                    CombineAllowAndDenyPermissions(strAllowPerms, strDenyPerms, strPermissions)
+                    InterSectGrouprights(strAllowPerms, strDenyPerms, strPermissions)
                     ' The inherited result of the first combine is appended to the not-inherited
                     ' allows. The second combine, with the not-inherited denies, therefore works
                     ' on both sets, and only its output is written.
                     strAllowNIPerms += strPermissions
-                    CombineAllowAndDenyPermissions(strAllowNIPerms, strDenyNIPerms, strNIPermissions)
+                    InterSectGrouprights(strAllowNIPerms, strDenyNIPerms, strNIPermissions)
                     strNIPermissions = RemoveRepeatedPermissionsFromString(strNIPermissions)
 
                     ' The final list is only the deduplicated result of the second combine;

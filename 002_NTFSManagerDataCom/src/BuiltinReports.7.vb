@@ -510,7 +510,7 @@ Partial Public Class BuiltinReports
         Dim strSQL As String = String.Empty
         Dim FilePath As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = DatabaseType.MSAccess2003 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' The path column gets the value GetSharePathForStoring derives from
                 ' strunsharefolderpath, not the raw argument.
                 GetSharePathForStoring(strunsharefolderpath, FilePath)
@@ -578,7 +578,7 @@ Partial Public Class BuiltinReports
         Dim strSQL As String = String.Empty
         Dim FilePath As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = DatabaseType.MSAccess2003 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 GetSharePathForStoring(folderpath, FilePath)
 

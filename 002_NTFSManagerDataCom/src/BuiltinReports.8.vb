@@ -61,7 +61,7 @@ Partial Public Class BuiltinReports
             strAllowACEAllControl = RemoveRepeatedPermissionsFromString(strAllowACEAllControl)
             strDenyACEAllControl = RemoveRepeatedPermissionsFromString(strDenyACEAllControl)
             'Effective Permissions based on Allow & Deny ACE
-            StoreEffectivePermission(strAllowACE, _
+            InterSectGrouprights(strAllowACE, _
                                      strDenyACE, _
                                      strEffAccPermissions)
             ' Second stage: the inherited allow-versus-deny result is added to the explicit allow
@@ -71,7 +71,7 @@ Partial Public Class BuiltinReports
             strAllowACEAllControl = strAllowACEAllControl + strEffAccPermissions
 
 
-            StoreEffectivePermission(strAllowACEAllControl, _
+            InterSectGrouprights(strAllowACEAllControl, _
                                      strDenyACEAllControl, _
                                      strEffAccPermissionsAllControl)
             strEffAccPermissionsAllControl = RemoveRepeatedPermissionsFromString(strEffAccPermissionsAllControl)
@@ -101,7 +101,7 @@ Partial Public Class BuiltinReports
             value1 = Split(strEffAccPermissions, "#")
             ' Only the Access and SQL Server back ends are handled. For any other BackEndDatabase
             ' value nothing is written for this account.
-            If BackEndDatabase = NTFSManagerCommon.ADConnectionManager.Database.MDBDataBase Then 'MS-Access
+            If BackEndDatabase = DatabaseOption.MDB Then 'MS-Access
                 'If Particular Permission have blank value then insert blank value in database
                 If IsEmptyList(value1) Then
                     StoreFileSecurity2(_secondTableName, AssignedServerName, strTraDo, strTraNa, strParUnc, userDomain, "", "", "", strUserNa)
@@ -116,7 +116,7 @@ Partial Public Class BuiltinReports
                         End If
                     Next
                 End If
-            ElseIf BackEndDatabase = NTFSManagerCommon.ADConnectionManager.Database.SQLDatabase Then 'SQL Server
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then 'SQL Server
                 'If Particular Permission have blank value then insert blank value in database
                 If IsEmptyList(value1) Then
                     ' Each row is passed together with sidCreatedObjectssT, which is joined and
@@ -135,7 +135,7 @@ Partial Public Class BuiltinReports
                 End If
             End If
             'For SQL Server, insert Trustee File Link into Create_Objects table
-            If BackEndDatabase = NTFSManagerCommon.ADConnectionManager.Database.SQLDatabase Then 'SQL Server
+            If BackEndDatabase = DatabaseOption.SQL Then 'SQL Server
                 Dim strCreateObjcetsT As String = String.Empty
                 If sidCreatedObjectssT.Count > 0 Then
                     ' The collected entries are joined with ";" into one command string; three
@@ -211,7 +211,7 @@ Partial Public Class BuiltinReports
                 strDenyACEAllControl = RemoveRepeatedPermissionsFromString(strDenyACEAllControl)
 
                 'Effective Permissions based on Allow & Deny ACE
-                StoreEffectivePermission(strAllowACE, _
+                InterSectGrouprights(strAllowACE, _
                                          strDenyACE, _
                                          strEffAccPermissions)
                 ' Same two-stage order as for a single user: explicit deny is applied last, and
@@ -219,7 +219,7 @@ Partial Public Class BuiltinReports
                 strAllowACEAllControl = strAllowACEAllControl + strEffAccPermissions
 
 
-                StoreEffectivePermission(strAllowACEAllControl, _
+                InterSectGrouprights(strAllowACEAllControl, _
                                          strDenyACEAllControl, _
                                          strEffAccPermissionsAllControl)
                 strEffAccPermissionsAllControl = RemoveRepeatedPermissionsFromString(strEffAccPermissionsAllControl)
@@ -237,7 +237,7 @@ Partial Public Class BuiltinReports
 
                 Dim value1() As String  'To inseart multiple objects
                 value1 = Split(strEffAccPermissions, "#")
-                If BackEndDatabase = NTFSManagerCommon.ADConnectionManager.Database.MDBDataBase Then 'MS-Access
+                If BackEndDatabase = DatabaseOption.MDB Then 'MS-Access
 
                     'If Particular Permission have blank value then insert blank value in database
                     If IsEmptyList(value1) Then
@@ -255,7 +255,7 @@ Partial Public Class BuiltinReports
                         Next
                     End If
 
-                ElseIf BackEndDatabase = NTFSManagerCommon.ADConnectionManager.Database.SQLDatabase Then 'SQL Server
+                ElseIf BackEndDatabase = DatabaseOption.SQL Then 'SQL Server
 
                     'If Particular Permission have blank value then insert blank value in database
                     If IsEmptyList(value1) Then
@@ -277,7 +277,7 @@ Partial Public Class BuiltinReports
 
 
             'For SQL Server, insert Trustee Folder or File Link into Create_Objects table
-            If BackEndDatabase = NTFSManagerCommon.ADConnectionManager.Database.SQLDatabase Then 'SQL Server
+            If BackEndDatabase = DatabaseOption.SQL Then 'SQL Server
                 Dim strCreateObjcetsT As String = String.Empty
                 ' The command runs only when at least one row was collected across all trustees.
                 If sidCreatedObjectssT.Count > 0 Then

@@ -522,13 +522,13 @@ Partial Public Class BuiltinReports
             explicitDeniedAce = RemoveRepeatedPermissionsFromString(explicitDeniedAce)
 
             'calculte  user alloow Ace Inherted 
-            FindEffectiveAce(userAllowAce, userDeniedAce, effectiveAce)
+            InterSectGrouprights(userAllowAce, userDeniedAce, effectiveAce)
 
             'calculate user allowAce Explicit
             explicitAllowAce = explicitAllowAce + effectiveAce
 
             'calculate user allow net ace
-            FindEffectiveAce(explicitAllowAce, explicitDeniedAce, netAce)
+            InterSectGrouprights(explicitAllowAce, explicitDeniedAce, netAce)
             netAce = RemoveRepeatedPermissionsFromString(netAce)
             'Assigining the allow Ace value to effective Ace
             effectiveAce = ""
@@ -558,7 +558,7 @@ Partial Public Class BuiltinReports
             permission = Split(effectiveAce, "#")
             ' For Access, each right is written at once. For SQL Server, rows are collected in
             ' List1 and sent as one ";"-joined bulk insert after the branch.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnectionManagerBase.BackEndDatabaseEnum.MSAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' An account with no remaining rights still gets one row with a blank permission,
                 ' so it is not missing from the report.
                 If IsEmptyList(permission) Then
@@ -576,7 +576,7 @@ Partial Public Class BuiltinReports
                     Next count
                 End If
 
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnectionManagerBase.BackEndDatabaseEnum.SQLServer Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If IsEmptyList(permission) Then
                     CreateFolderBulkInsertQuery(_secondTableName, AssignedServerName, serverName, Domain, directory, myAccount, "", "", "", inheritedFrom, List1)
                 End If
@@ -590,7 +590,7 @@ Partial Public Class BuiltinReports
                     Next Countl
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnectionManagerBase.BackEndDatabaseEnum.SQLServer Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 Dim AppndAccnt As String = String.Empty
                 If List1.Count > 0 Then
                     AppndAccnt = String.Join(";", List1.ToArray())
@@ -639,13 +639,13 @@ Partial Public Class BuiltinReports
                 explicitDeniedAce = RemoveRepeatedPermissionsFromString(explicitDeniedAce)
 
                 'calculte  user alloow Ace Inherted 
-                FindEffectiveAce(userAllowAce, userDeniedAce, effectiveAce)
+                InterSectGrouprights(userAllowAce, userDeniedAce, effectiveAce)
 
                 'calculate user allowAce Explicit
                 explicitAllowAce = explicitAllowAce + effectiveAce
 
                 'calculate user allow net ace
-                FindEffectiveAce(explicitAllowAce, explicitDeniedAce, netAce)
+                InterSectGrouprights(explicitAllowAce, explicitDeniedAce, netAce)
                 netAce = RemoveRepeatedPermissionsFromString(netAce)
                 'Assigining the allow Ace value to effective Ace
                 effectiveAce = ""
@@ -666,7 +666,7 @@ Partial Public Class BuiltinReports
 
                 effectiveAce = RemoveRepeatedPermissionsFromString(effectiveAce)
                 permission = Split(effectiveAce, "#")
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnectionManagerBase.BackEndDatabaseEnum.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     If IsEmptyList(permission) Then
                         ' Every row for a group or well-known SID is labelled "Explicitly assigned
                         ' group", whether its rights came from explicit or inherited rules.
@@ -682,7 +682,7 @@ Partial Public Class BuiltinReports
                         Next count
                     End If
 
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnectionManagerBase.BackEndDatabaseEnum.SQLServer Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     If IsEmptyList(permission) Then
                         CreateFolderBulkInsertQuery(_secondTableName, AssignedServerName, serverName, Domain, directory, myAccount, "", "", "", "Explicitly assigned group", List1)
                     End If
@@ -697,7 +697,7 @@ Partial Public Class BuiltinReports
                     End If
                 End If
             Next groupSid
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnectionManagerBase.BackEndDatabaseEnum.SQLServer Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 Dim AppndAccnt As String = String.Empty
                 If List1.Count > 0 Then
                     AppndAccnt = String.Join(";", List1.ToArray())

@@ -24,7 +24,7 @@ Partial Public Class PermissionManager
             ' The backend setting picks the connection. The Access branch opens a local data file,
             ' and the other branch uses a named connection whose key includes the local computer
             ' name.
-            If (ADConnectionManager.BackEndDatabase = enumBackEndDatabase.MSAccess) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 Dim strDBName As String = "PermissionManager.dat"
                 bRetVal = AppConstants.DataAccessHelpers.OpenConnection(oDBconnection, CurrentPath(strDBName, True))
                 oDBconnection.Execute(sQuery)

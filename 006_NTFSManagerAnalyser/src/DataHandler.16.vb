@@ -40,12 +40,12 @@ Partial Public Class DataHandler
 
             ' Option 0 summary rows are copied without a TaskName and without checking the
             ' schedule table.
-            sSQL = "Select [TaskName], [Domain Name], [Option Number] from " & sTableNameSource & " Where [TaskName] = " & Quotes("summary") & " And [Option Number] = " & iTopCounter
+            sSQL = "Select [TaskName], [Domain Name], [Option Number] from " & sTableNameSource & " Where [TaskName] = " & DatabaseModule.Quotes("summary") & " And [Option Number] = " & iTopCounter
 
             OpenRecordsetExWithLocation(rsTemp, rs, sSQL, mGlob.CursorLocationEnum.adUseClient)
 
             While rs.EOF = False
-                sSQL = sInsert & ") Values(" & Quotes(rs("Domain Name").Value) & ", " & iTopCounter & ", " & Quotes("Domains-Summary") & ")"
+                sSQL = sInsert & ") Values(" & DatabaseModule.Quotes(rs("Domain Name").Value) & ", " & iTopCounter & ", " & DatabaseModule.Quotes("Domains-Summary") & ")"
                 ' 128 is the ADO no-records option, so the insert returns no recordset.
                 rsTemp.execute(sSQL, , 128S)
                 rs.MoveNext()
@@ -55,25 +55,25 @@ Partial Public Class DataHandler
 
             ' Checked once for all option 1 rows: a summary row keeps its TaskName only if a
             ' Standard summary task is scheduled.
-            bTaskExists = HasData("Select [TaskName] from [" & DBName & "tblScheduleMain] where [TaskName] = " & Quotes("summary") & " And [TaskType] = " & Quotes("Standard"), sDBPath)
+            bTaskExists = DatabaseModule.HasData("Select [TaskName] from [" & DBName & "tblScheduleMain] where [TaskName] = " & DatabaseModule.Quotes("summary") & " And [TaskType] = " & DatabaseModule.Quotes("Standard"), sDBPath)
 
             iTopCounter = 1
-            sSQL = "Select [TaskName], [Domain Name], [Option Number] from " & sTableNameSource & " Where [TaskName] = " & Quotes("summary") & " And [Option Number] = " & iTopCounter
+            sSQL = "Select [TaskName], [Domain Name], [Option Number] from " & sTableNameSource & " Where [TaskName] = " & DatabaseModule.Quotes("summary") & " And [Option Number] = " & iTopCounter
             OpenRecordsetEx(rsTemp, rs, sSQL)
             While rs.EOF = False
                 'First check is for TopList=0 which is for summary report. Check first if anything exists for Summary
                 'If Errors occur during summary and assignment then we do not create any new TopLists
-                sSQL = "Select [TaskName] from [" & DBName & "tblDomSummaryHostsList] " & " where [TaskName] = " & Quotes("summary") & " and [Domain Name] = " & Quotes(rs("Domain Name").Value)
-                bTaskName = HasData(sSQL, sDBPath)
+                sSQL = "Select [TaskName] from [" & DBName & "tblDomSummaryHostsList] " & " where [TaskName] = " & DatabaseModule.Quotes("summary") & " and [Domain Name] = " & DatabaseModule.Quotes(rs("Domain Name").Value)
+                bTaskName = DatabaseModule.HasData(sSQL, sDBPath)
 
                 ' Cleared so that no insert runs when hosts are listed but the summary task is not
                 ' scheduled; Len of Nothing is 0.
                 sSQL = Nothing
                 If bTaskName = True Then
-                    If bTaskExists = True Then sSQL = sInsert & ", [TaskName]) Values(" & Quotes(rs("Domain Name").Value) & ", " & iTopCounter & ", " & Quotes("Domains-Summary") & ", " & Quotes(rs("TaskName").Value) & ")"
+                    If bTaskExists = True Then sSQL = sInsert & ", [TaskName]) Values(" & DatabaseModule.Quotes(rs("Domain Name").Value) & ", " & iTopCounter & ", " & DatabaseModule.Quotes("Domains-Summary") & ", " & DatabaseModule.Quotes(rs("TaskName").Value) & ")"
                 Else
                     ' Domains with no summary hosts listed are still copied, but with no TaskName.
-                    sSQL = sInsert & ") Values(" & Quotes(rs("Domain Name").Value) & ", " & iTopCounter & ", " & Quotes("Domains-Summary") & ")"
+                    sSQL = sInsert & ") Values(" & DatabaseModule.Quotes(rs("Domain Name").Value) & ", " & iTopCounter & ", " & DatabaseModule.Quotes("Domains-Summary") & ")"
                 End If
                 If Len(sSQL) > 0 Then rsTemp.execute(sSQL, , 128S)
                 rs.MoveNext()
@@ -82,13 +82,13 @@ Partial Public Class DataHandler
             rs.Close()
 
             'Final list for other
-            OpenRecordsetEx(rsTemp, rs, "Select [TaskName], [Domain Name], [Option Number] from " & sTableNameSource & " Where [TaskName] <> " & Quotes("summary") & "")
+            OpenRecordsetEx(rsTemp, rs, "Select [TaskName], [Domain Name], [Option Number] from " & sTableNameSource & " Where [TaskName] <> " & DatabaseModule.Quotes("summary") & "")
 
             While rs.EOF = False
                 ' Rows of other tasks are kept only if their task is still in tblScheduleMain; the
                 ' rest are dropped.
-                If HasData("Select [TaskName] from [" & DBName & "tblScheduleMain] where [TaskName] = " & Quotes(rs("TaskName").Value), sDBPath) = True Then
-                    sSQL = sInsert & ", [TaskName]) Values(" & Quotes(rs("Domain Name").Value) & ", " & Quotes(rs("Option Number").Value) & ", " & Quotes("Domains-Summary") & ", " & Quotes(rs("TaskName").Value) & ")"
+                If DatabaseModule.HasData("Select [TaskName] from [" & DBName & "tblScheduleMain] where [TaskName] = " & DatabaseModule.Quotes(rs("TaskName").Value), sDBPath) = True Then
+                    sSQL = sInsert & ", [TaskName]) Values(" & DatabaseModule.Quotes(rs("Domain Name").Value) & ", " & DatabaseModule.Quotes(rs("Option Number").Value) & ", " & DatabaseModule.Quotes("Domains-Summary") & ", " & DatabaseModule.Quotes(rs("TaskName").Value) & ")"
                     rsTemp.execute(sSQL, , 128S)
                 End If
                 rs.MoveNext()
@@ -129,7 +129,7 @@ ErrRoutine:
                 If rs.State Then
 
                     While rs.EOF = False
-                        sSQL = sInsert & ") Values(" & Quotes(rs("Domain Name").Value) & ", " & Quotes(rs("Host Name").Value) & ", " & Quotes("Domains-Summary") & ")"
+                        sSQL = sInsert & ") Values(" & DatabaseModule.Quotes(rs("Domain Name").Value) & ", " & DatabaseModule.Quotes(rs("Host Name").Value) & ", " & DatabaseModule.Quotes("Domains-Summary") & ")"
                         rsTemp.execute(sSQL, , 128S)
                         rs.MoveNext()
                     End While
@@ -145,8 +145,8 @@ ErrRoutine:
                     ' four values given in the inserts below.
                     sInsert = sInsert & ", [TaskName]" ' Begin appending toplist names here
                     While rs.EOF = False
-                        If HasData("Select [TaskName] from [" & DBName & "tblScheduleMain] where [TaskName] = " & Quotes(rs("TaskName").Value), sDBPath) = True Then
-                            sSQL = sInsert & ") Values(" & Quotes(rs("Domain Name").Value) & ", " & Quotes(rs("Host Name").Value) & ", " & Quotes("Domains-Summary") & ", " & Quotes(rs("TaskName").Value) & ")"
+                        If DatabaseModule.HasData("Select [TaskName] from [" & DBName & "tblScheduleMain] where [TaskName] = " & DatabaseModule.Quotes(rs("TaskName").Value), sDBPath) = True Then
+                            sSQL = sInsert & ") Values(" & DatabaseModule.Quotes(rs("Domain Name").Value) & ", " & DatabaseModule.Quotes(rs("Host Name").Value) & ", " & DatabaseModule.Quotes("Domains-Summary") & ", " & DatabaseModule.Quotes(rs("TaskName").Value) & ")"
                             rsTemp.execute(sSQL, , 128S)
                         End If
                         rs.MoveNext()

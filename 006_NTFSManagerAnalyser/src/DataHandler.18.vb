@@ -34,20 +34,20 @@ Partial Public Class DataHandler
             End If
 
             'Clear the server and domain tables
-            Call ZapSQLTable("[" & DomainName & "tblServers]", SingleSQLDbName("ServerList"), "")
-            Call ZapSQLTable("[" & DomainName & "tblDomains]", SingleSQLDbName("ServerList"), "")
+            Call DatabaseModule.ZapSQLTable("[" & DomainName & "tblServers]", SingleSQLDbName("ServerList"), "")
+            Call DatabaseModule.ZapSQLTable("[" & DomainName & "tblDomains]", SingleSQLDbName("ServerList"), "")
 
             If objConnection.State Then
 
                 'Remove the single schedules
-                objConnection.Execute("Delete from [" & DomainName & "tblSchedules] where [Option] = " & Quotes("Single"))
+                objConnection.Execute("Delete from [" & DomainName & "tblSchedules] where [Option] = " & DatabaseModule.Quotes("Single"))
 
                 ' CursorLocation 3 is adUseClient. The loop below inserts into and deletes from
                 ' the same schedules table while it walks these recordsets, so the rows fetched
                 ' are read from the client-side copy.
                 objRecordsetView = CreateObject("ADODB.Recordset")
                 objRecordsetView.CursorLocation = 3
-                OpenRecordsetExWithLocation(objConnection, objRecordsetViews, "Select * from [" & DomainName & "tblSchedules] where [Option] = " & Quotes("All"), CType(3, CursorLocationEnum))
+                OpenRecordsetExWithLocation(objConnection, objRecordsetViews, "Select * from [" & DomainName & "tblSchedules] where [Option] = " & DatabaseModule.Quotes("All"), CType(3, CursorLocationEnum))
 
                 If objRecordsetViews.State Then
 
@@ -56,7 +56,7 @@ Partial Public Class DataHandler
                     ' would add no rows.
                     If Not objRecordsetViews.EOF Then
                         'Check if data exists in the Domains table
-                        If Not HasData("Select * from [" & DomainName & "tblDomains]", IIf(ADConnectionManager.BackEndDatabase = 0, DbName("DomainList"), SingleSQLDbName("DomainList"))) Then
+                        If Not DatabaseModule.HasData("Select * from [" & DomainName & "tblDomains]", IIf(ADConnectionManager.BackEndDatabase = 0, DbName("DomainList"), SingleSQLDbName("DomainList"))) Then
                             Call RefreshDomainList(True)
                         End If
                     End If
@@ -77,7 +77,7 @@ Partial Public Class DataHandler
                                 ' with the domain name in RLevel. For example, task T on source V
                                 ' with domains A and B gives (T,V,A) and (T,V,B). The second loop
                                 ' then picks these rows up.
-                                objConnection.Execute("Insert into [" & DomainName & "tblSchedules] ([TaskName],[Src Name],[RLevel],[Option]) Values (" & Quotes(strViewDisplayName) & "," & Quotes(strViewName) & "," & Quotes(objRecordsetView("Domain Name").Value) & "," & Quotes("Selected") & ")")
+                                objConnection.Execute("Insert into [" & DomainName & "tblSchedules] ([TaskName],[Src Name],[RLevel],[Option]) Values (" & DatabaseModule.Quotes(strViewDisplayName) & "," & DatabaseModule.Quotes(strViewName) & "," & DatabaseModule.Quotes(objRecordsetView("Domain Name").Value) & "," & DatabaseModule.Quotes("Selected") & ")")
                                 objRecordsetView.MoveNext()
                             End While
                             objRecordsetView.Close()
@@ -85,7 +85,7 @@ Partial Public Class DataHandler
 
                         ' The original all-domain row is removed even when no domain rows were
                         ' found, so such a schedule ends up with no replacement.
-                        objConnection.Execute("Delete from [" & DomainName & "tblSchedules] where [TaskName] = " & Quotes(strViewDisplayName) & " And [Src Name] = " & Quotes(strViewName) & " And [Option] = " & Quotes("All"))
+                        objConnection.Execute("Delete from [" & DomainName & "tblSchedules] where [TaskName] = " & DatabaseModule.Quotes(strViewDisplayName) & " And [Src Name] = " & DatabaseModule.Quotes(strViewName) & " And [Option] = " & DatabaseModule.Quotes("All"))
 
                         objRecordsetViews.MoveNext()
                     End While
@@ -95,7 +95,7 @@ Partial Public Class DataHandler
                 End If
 
                 'Open the schedules that are not meant for all domains
-                OpenRecordsetExWithLocation(objConnection, objRecordsetViews, "Select * from [" & DomainName & "tblSchedules] where [Option] <> " & Quotes("All"), CType(3, CursorLocationEnum))
+                OpenRecordsetExWithLocation(objConnection, objRecordsetViews, "Select * from [" & DomainName & "tblSchedules] where [Option] <> " & DatabaseModule.Quotes("All"), CType(3, CursorLocationEnum))
 
                 If objRecordsetViews.State Then
 
@@ -111,15 +111,15 @@ Partial Public Class DataHandler
                         'Read the schema tab
                         strTab = ReplaceNull(CStr(objRecordsetViews("STab").Value), "")
 
-                        If ISEmpty(strTab) Then
+                        If DatabaseModule.ISEmpty(strTab) Then
                             'If there is no schema tab given, the level holds the domain name
                             strName = objRecordsetViews("RLevel").Value
                         End If
 
                         'If the schema tab is given, swap the source name and the tab
-                        If ISEmpty(strTab) = False Then
+                        If DatabaseModule.ISEmpty(strTab) = False Then
                             'Update the table with the old View Name and the Tab Name
-                            objConnection.Execute("Update [" & DomainName & "tblSchedules] Set [Src Name] = " & Quotes(strTab) & ", [STab] = " & Quotes(strViewName) & " Where [TaskName] = " & Quotes(strViewDisplayName) & " And [Src Name] = " & Quotes(strViewName) & "And [STab] = " & Quotes(strTab), , 128S)
+                            objConnection.Execute("Update [" & DomainName & "tblSchedules] Set [Src Name] = " & DatabaseModule.Quotes(strTab) & ", [STab] = " & DatabaseModule.Quotes(strViewName) & " Where [TaskName] = " & DatabaseModule.Quotes(strViewDisplayName) & " And [Src Name] = " & DatabaseModule.Quotes(strViewName) & "And [STab] = " & DatabaseModule.Quotes(strTab), , 128S)
                         Else
                             'Check if the report given is only for the domain, then don't prefix the domain name of the host
                             bln = False
@@ -129,12 +129,12 @@ Partial Public Class DataHandler
                             If bln Then
                                 ' A domain-only report keeps a single row. The domain name becomes
                                 ' the source and the report name moves into STab.
-                                objConnection.Execute("Update [" & DomainName & "tblSchedules] Set [Src Name] = " & Quotes(strName) & ", [STab] = " & Quotes(strViewName) & " Where [TaskName] = " & Quotes(strViewDisplayName) & " And [Src Name] = " & Quotes(strViewName) & " And [RLevel] = " & Quotes(strName), , 128S)
+                                objConnection.Execute("Update [" & DomainName & "tblSchedules] Set [Src Name] = " & DatabaseModule.Quotes(strName) & ", [STab] = " & DatabaseModule.Quotes(strViewName) & " Where [TaskName] = " & DatabaseModule.Quotes(strViewDisplayName) & " And [Src Name] = " & DatabaseModule.Quotes(strViewName) & " And [RLevel] = " & DatabaseModule.Quotes(strName), , 128S)
                             Else
                                 'If there is no schema tab given then get the servers of the domain
                                 'Check if the domain name exists in the database or not
                                 'If the domain name does not exist in the database then load its servers
-                                If Not HasData("Select * from [" & DomainName & "tblServers] where [Domain name]=" & Quotes(strName), IIf(ADConnectionManager.BackEndDatabase = 0, DbName("ServerList"), SQLDbName("ServerList"))) Then
+                                If Not DatabaseModule.HasData("Select * from [" & DomainName & "tblServers] where [Domain name]=" & DatabaseModule.Quotes(strName), IIf(ADConnectionManager.BackEndDatabase = 0, DbName("ServerList"), SQLDbName("ServerList"))) Then
                                     Call LoadServersForDomain(strName)
                                 End If
 
@@ -144,7 +144,7 @@ Partial Public Class DataHandler
                                 End If
 
                                 If objConnectionHost.State Then
-                                    OpenRecordsetEx(objConnectionHost, objRecordset, "Select * from [" & DomainName & "tblServers] where [Domain Name]= " & Quotes(strName))
+                                    OpenRecordsetEx(objConnectionHost, objRecordset, "Select * from [" & DomainName & "tblServers] where [Domain Name]= " & DatabaseModule.Quotes(strName))
 
                                     If objRecordset.State Then
 
@@ -154,7 +154,7 @@ Partial Public Class DataHandler
                                             ' "D", then the domain, a backslash and the host, so
                                             ' domain CORP and host FS01 give "DCORP\FS01". The
                                             ' report name moves into STab.
-                                            objConnection.Execute("Insert into [" & DomainName & "tblSchedules] ([TaskName],[Src Name],[RLevel],[STab],[Option]) Values (" & Quotes(strViewDisplayName) & "," & Quotes("D" & objRecordset("Domain Name").Value & "\" & objRecordset("Host Name").Value) & "," & Quotes("Reports") & "," & Quotes(strViewName) & "," & Quotes("Selected") & ")")
+                                            objConnection.Execute("Insert into [" & DomainName & "tblSchedules] ([TaskName],[Src Name],[RLevel],[STab],[Option]) Values (" & DatabaseModule.Quotes(strViewDisplayName) & "," & DatabaseModule.Quotes("D" & objRecordset("Domain Name").Value & "\" & objRecordset("Host Name").Value) & "," & DatabaseModule.Quotes("Reports") & "," & DatabaseModule.Quotes(strViewName) & "," & DatabaseModule.Quotes("Selected") & ")")
                                             objRecordset.MoveNext()
                                         End While
 
@@ -164,7 +164,7 @@ Partial Public Class DataHandler
 
                                     ' The domain-level row is removed once its server rows are
                                     ' written, even if the domain had no servers.
-                                    objConnection.Execute("Delete from [" & DomainName & "tblSchedules] where [TaskName] = " & Quotes(strViewDisplayName) & " And [Src Name] = " & Quotes(strViewName) & " And [RLevel] = " & Quotes(strName))
+                                    objConnection.Execute("Delete from [" & DomainName & "tblSchedules] where [TaskName] = " & DatabaseModule.Quotes(strViewDisplayName) & " And [Src Name] = " & DatabaseModule.Quotes(strViewName) & " And [RLevel] = " & DatabaseModule.Quotes(strName))
 
                                     objConnectionHost.Close()
 
@@ -183,10 +183,10 @@ Partial Public Class DataHandler
                 End If
 
                 'Update all the schedule records to Selected
-                objConnection.Execute("Update [" & DomainName & "tblSchedules] set [Option] = " & Quotes("Selected") & " where [Option] is not null", , 128S)
+                objConnection.Execute("Update [" & DomainName & "tblSchedules] set [Option] = " & DatabaseModule.Quotes("Selected") & " where [Option] is not null", , 128S)
 
                 'Update all the schedule records to Reports
-                objConnection.Execute("Update [" & DomainName & "tblSchedules] Set [Rlevel] = " & Quotes("Reports") & " Where [Option] is not null", , 128S)
+                objConnection.Execute("Update [" & DomainName & "tblSchedules] Set [Rlevel] = " & DatabaseModule.Quotes("Reports") & " Where [Option] is not null", , 128S)
 
                 'Prefix the source name of the remaining records with D
                 objConnection.Execute("Update [" & DomainName & "tblSchedules] Set [Src Name] = 'D' & [Src Name] Where [Option] is null and [RLevel] <> 'Domains'", , 128S)

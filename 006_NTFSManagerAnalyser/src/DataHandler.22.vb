@@ -63,7 +63,7 @@ Partial Public Class DataHandler
         Dim RS As Object = Nothing
 
         ' Access opens the recordset directly, while SQL Server goes through OpenRecordsetEx.
-        If ADConnectionManager.BackEndDatabase = BEType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             RS = CreateObject("ADODB.Recordset")
             RS.Open("Select * from [" & ByStrResName & "tblTipSetting]", ConC, Data.DatabaseModule.CursorKind.adOpenForwardOnly, Data.DatabaseModule.LockKind.adLockOptimistic)
         Else
@@ -79,7 +79,7 @@ Partial Public Class DataHandler
         RS.Close()
 
         'ClsCustomProperty
-        If ADConnectionManager.BackEndDatabase = BEType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             RS.Open("Select * from [" & ByStrResName & "tblCustomPropertySettings]", ConC, Data.DatabaseModule.CursorKind.adOpenForwardOnly, Data.DatabaseModule.LockKind.adLockOptimistic)
         Else
             Call mGlob.OpenRecordsetEx(ConC, RS, "Select * from [" & ByStrResName & "tblCustomPropertySettings]")

@@ -29,7 +29,7 @@ Partial Public Class DataHandler
         DeleteTableRows("tblDomains", DbName("ServerList"), "")
 
         If Dbconnect.State Then
-            Call Dbconnect.execute("Delete from [tblSchedules] where [Option] = " & Quotes("Single"))
+            Call Dbconnect.execute("Delete from [tblSchedules] where [Option] = " & DatabaseModule.Quotes("Single"))
 
             SchedulesRS = VB.CreateObject("ADODB.Recordset")
             SchedulesRS.CursorLocation = 3 ' ADO.adUseClient
@@ -37,7 +37,7 @@ Partial Public Class DataHandler
             DomainsRS = VB.CreateObject("ADODB.Recordset")
             DomainsRS.CursorLocation = 3 ' ADO.adUseClient
 
-            SchedulesRS.Open("Select * from tblSchedules where [Option] = " & Quotes("All"), Dbconnect, 0, 1)
+            SchedulesRS.Open("Select * from tblSchedules where [Option] = " & DatabaseModule.Quotes("All"), Dbconnect, 0, 1)
             Dim SrcPath As String
             Dim SrcName As String
             Dim STab As String
@@ -46,7 +46,7 @@ Partial Public Class DataHandler
                 If Not SchedulesRS.EOF Then
                     ' The domain list is loaded only when at least one "All" schedule exists and
                     ' the table is empty.
-                    If Not HasData("Select * from tblDomains", DbName("DomainList")) Then
+                    If Not DatabaseModule.HasData("Select * from tblDomains", DbName("DomainList")) Then
                         Me.RefreshDomainList(True)
                     End If
                 End If
@@ -60,15 +60,15 @@ Partial Public Class DataHandler
                     If DomainsRS.State Then
                         While Not DomainsRS.EOF
                             Call Dbconnect.execute("Insert into tblSchedules ([TaskName],[Src Name],[RLevel],[Option]) Values (" & _
-                                        Quotes(TaskName) & "," & Quotes(SrcName) & "," & Quotes(DomainsRS("Domain Name").Value) & _
-                                        "," & Quotes("Selected") & ")")
+                                        DatabaseModule.Quotes(TaskName) & "," & DatabaseModule.Quotes(SrcName) & "," & DatabaseModule.Quotes(DomainsRS("Domain Name").Value) & _
+                                        "," & DatabaseModule.Quotes("Selected") & ")")
                             DomainsRS.MoveNext()
                         End While
                         DomainsRS.Close()
                     End If
                     ' The "All" row is deleted even when the domain recordset failed to open.
-                    Call Dbconnect.execute("Delete from tblSchedules where [TaskName] = " & Quotes(TaskName) & " And [Src Name] = " & Quotes(SrcName) & _
-                    " And [Option] = " & Quotes("All"))
+                    Call Dbconnect.execute("Delete from tblSchedules where [TaskName] = " & DatabaseModule.Quotes(TaskName) & " And [Src Name] = " & DatabaseModule.Quotes(SrcName) & _
+                    " And [Option] = " & DatabaseModule.Quotes("All"))
                     Call SchedulesRS.MoveNext()
                 End While
 
@@ -78,7 +78,7 @@ Partial Public Class DataHandler
             ' The client cursor reads its rows when it opens, so rows inserted during this loop
             ' are not visited again. This pass also picks up the per-domain rows made from "All"
             ' schedules above.
-            Call SchedulesRS.Open("Select * from tblSchedules where [Option] <> " & Quotes("All"), Dbconnect, 0, 1)
+            Call SchedulesRS.Open("Select * from tblSchedules where [Option] <> " & DatabaseModule.Quotes("All"), Dbconnect, 0, 1)
             If SchedulesRS.State Then
                 While Not SchedulesRS.EOF
                     SrcPath = Nothing
@@ -88,15 +88,15 @@ Partial Public Class DataHandler
                     STab = ReplaceNull(SchedulesRS("STab").Value, "")
                     ' An empty STab marks a row not yet converted, whose RLevel holds the domain
                     ' name.
-                    If ISEmpty(STab) Then
+                    If DatabaseModule.ISEmpty(STab) Then
                         SrcPath = SchedulesRS("RLevel").Value
                     End If
-                    If Not ISEmpty(STab) Then
+                    If Not DatabaseModule.ISEmpty(STab) Then
                         ' Rows that already have an STab get their Src Name and STab values
                         ' swapped.
-                        Call Dbconnect.execute("Update tblSchedules Set [Src Name] = " & Quotes(STab) & _
-                        ", [STab] = " & Quotes(SrcName) & " Where [TaskName] = " & Quotes(TaskName) & " And [Src Name] = " & Quotes(SrcName) & _
-                        "And [STab] = " & Quotes(STab), , 128S)
+                        Call Dbconnect.execute("Update tblSchedules Set [Src Name] = " & DatabaseModule.Quotes(STab) & _
+                        ", [STab] = " & DatabaseModule.Quotes(SrcName) & " Where [TaskName] = " & DatabaseModule.Quotes(TaskName) & " And [Src Name] = " & DatabaseModule.Quotes(SrcName) & _
+                        "And [STab] = " & DatabaseModule.Quotes(STab), , 128S)
                     Else
                         Dim IsOnlyDomainReportFlag As Boolean = False
                         Dim ReportsDomainFrm As New Reports
@@ -104,12 +104,12 @@ Partial Public Class DataHandler
                         If IsOnlyDomainReportFlag = True Then
                             ' A domain-only report keeps one row. The domain becomes its source
                             ' name and the report name moves to STab.
-                            Call Dbconnect.execute("Update tblSchedules Set [Src Name] = " & Quotes(SrcPath) & _
-                        ", [STab] = " & Quotes(SrcName) & " Where [TaskName] = " & Quotes(TaskName) & " And [Src Name] = " & Quotes(SrcName) & _
-                        " And [RLevel] = " & Quotes(SrcPath), , 128S)
+                            Call Dbconnect.execute("Update tblSchedules Set [Src Name] = " & DatabaseModule.Quotes(SrcPath) & _
+                        ", [STab] = " & DatabaseModule.Quotes(SrcName) & " Where [TaskName] = " & DatabaseModule.Quotes(TaskName) & " And [Src Name] = " & DatabaseModule.Quotes(SrcName) & _
+                        " And [RLevel] = " & DatabaseModule.Quotes(SrcPath), , 128S)
 
                         Else
-                            If Not HasData("Select * from tblServers where [Domain name]" & "=" & Quotes(SrcPath), DbName("ServerList")) Then
+                            If Not DatabaseModule.HasData("Select * from tblServers where [Domain name]" & "=" & DatabaseModule.Quotes(SrcPath), DbName("ServerList")) Then
                                 Call LoadServersForDomain(SrcPath)
                             End If
 
@@ -117,20 +117,20 @@ Partial Public Class DataHandler
                             DbServconnect.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source = " & DbName("ServerList"))
                             If DbServconnect.State Then
                                 RsComputers = VB.CreateObject("ADODB.Recordset")
-                                RsComputers.Open("Select * from tblServers where [Domain Name]= " & Quotes(SrcPath), DbServconnect, 0, 1)
+                                RsComputers.Open("Select * from tblServers where [Domain Name]= " & DatabaseModule.Quotes(SrcPath), DbServconnect, 0, 1)
                                 If RsComputers.State Then
                                     While Not RsComputers.EOF
                                         Call Dbconnect.execute("Insert into tblSchedules ([TaskName],[Src Name],[RLevel],[STab],[Option]) Values (" & _
-                                                    Quotes(TaskName) & "," & Quotes("D" & RsComputers("Domain Name").Value & "\" & RsComputers("Host Name").Value) & "," & Quotes("Reports") & _
-                                                    "," & Quotes(SrcName) & "," & Quotes("Selected") & ")")
+                                                    DatabaseModule.Quotes(TaskName) & "," & DatabaseModule.Quotes("D" & RsComputers("Domain Name").Value & "\" & RsComputers("Host Name").Value) & "," & DatabaseModule.Quotes("Reports") & _
+                                                    "," & DatabaseModule.Quotes(SrcName) & "," & DatabaseModule.Quotes("Selected") & ")")
                                         RsComputers.MoveNext()
                                     End While
                                     RsComputers.Close()
                                 End If
                                 ' The domain row is removed even when the domain has no servers,
                                 ' so that schedule then has no entries.
-                                Call Dbconnect.execute("Delete from tblSchedules where [TaskName] = " & Quotes(TaskName) & " And [Src Name] = " & Quotes(SrcName) & _
-                                " And [RLevel] = " & Quotes(SrcPath))
+                                Call Dbconnect.execute("Delete from tblSchedules where [TaskName] = " & DatabaseModule.Quotes(TaskName) & " And [Src Name] = " & DatabaseModule.Quotes(SrcName) & _
+                                " And [RLevel] = " & DatabaseModule.Quotes(SrcPath))
                                 DbServconnect.Close()
                             End If
                         End If
@@ -141,8 +141,8 @@ Partial Public Class DataHandler
             End If
             ' Every row with an Option is normalised to "Selected" at the "Reports" level. Rows
             ' without one get a "D" prefix unless their level is 'Domains'.
-            Call Dbconnect.execute("Update tblSchedules set [Option] = " & Quotes("Selected") & " where [Option] is not null", , 128S)
-            Call Dbconnect.execute("Update tblSchedules Set [Rlevel] = " & Quotes("Reports") & " Where [Option] is not null", , 128S)
+            Call Dbconnect.execute("Update tblSchedules set [Option] = " & DatabaseModule.Quotes("Selected") & " where [Option] is not null", , 128S)
+            Call Dbconnect.execute("Update tblSchedules Set [Rlevel] = " & DatabaseModule.Quotes("Reports") & " Where [Option] is not null", , 128S)
             Call Dbconnect.execute("Update tblSchedules Set [Src Name] = 'D' & [Src Name] Where [Option] is null and [RLevel] <> 'Domains'", , 128S)
             Call Dbconnect.Close()
         End If

@@ -21,9 +21,9 @@ Partial Public Class DataHandler
         Dim oBool_dbOpen As Boolean = False
         Dim objARKInfo As Object
         Dim LStr_APPDB As String = String.Empty
-        If AbDoInitializeADConnections Then Call EstablishConnectionPreReq()
+        If AbDoInitializeADConnections Then Call ADConnectionManager.ConnectUsingInVisibleMode()
         If AbDoInitializeADConnections = True Then
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Data.DatabaseModule.DeleteTableRows("tblDomains", DbName("DomainList"), "")
                 Data.DatabaseModule.DeleteTableRows("tblServers", DbName("DomainList"), "")
             Else
@@ -36,11 +36,11 @@ Partial Public Class DataHandler
         End If
         ' The list is rebuilt only when the domain table has no rows, so existing entries are kept
         ' unless they were cleared above.
-        If Not Data.DatabaseModule.HasData(String.Concat("Select * from [", LStr_APPDB, "tblDomains]"), CStr(IIf(ADConnectionManager.BackEndDatabase = BackEndDatabase.MSAccess, DbName("DomainList"), SQLDbName("DomainList")))) Then
+        If Not Data.DatabaseModule.HasData(String.Concat("Select * from [", LStr_APPDB, "tblDomains]"), CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, DbName("DomainList"), SQLDbName("DomainList")))) Then
             objARKInfo = CreateObject("NTFSManagerSupport.ARKInfo")
             With objARKInfo
                 .ErrorLogFileName = NTFSManagerCommon.mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-                If ADConnectionManager.BackEndDatabase = BackEndDatabase.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     .IsMDB = True
                 Else
                     .IsMDB = False
@@ -54,7 +54,7 @@ Partial Public Class DataHandler
                 End If
                 ' The Access list file path is passed even when the SQL backend is used.
                 .GetDomainList(DbName("DomainList"))
-                If ADConnectionManager.BackEndDatabase = BackEndDatabase.MSSQL Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ' Close the recordset before its connection.
                     NTFSManagerCommon.mGlob.CloseRecordsetEx(objrs)
                     NTFSManagerCommon.mGlob.CloseDBConnectionEx(objConnect)

@@ -195,11 +195,11 @@ ErrorHandler:
             VrdoRecordSet_.CursorLocation = 3
             'Upgrade default scan option settings
             VlngOptionNumber = 0
-            VrdoRecordSet_.Open("Select [TaskName], [Domain Name], [Option Number] from " & strTableName & " Where [TaskName] = " & Quotes("summary") & " And [Option Number] = " & VlngOptionNumber, VObjConn, 0, 1)
+            VrdoRecordSet_.Open("Select [TaskName], [Domain Name], [Option Number] from " & strTableName & " Where [TaskName] = " & DatabaseModule.Quotes("summary") & " And [Option Number] = " & VlngOptionNumber, VObjConn, 0, 1)
             While Not VrdoRecordSet_.EOF
                 ' Default options (Option Number 0) are always copied with Report Name
                 ' "Domains-Summary" and no TaskName.
-                VStrCmd = VSrtSQL & ") Values(" & Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & VlngOptionNumber & ", " & Quotes("Domains-Summary") & ")"
+                VStrCmd = VSrtSQL & ") Values(" & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & VlngOptionNumber & ", " & DatabaseModule.Quotes("Domains-Summary") & ")"
                 ' 128 is adExecuteNoRecords, since the insert returns no rows.
                 VObjConn.execute(VStrCmd, , CShort(128))
                 VrdoRecordSet_.MoveNext()
@@ -208,21 +208,21 @@ ErrorHandler:
             ' HasDefault is read once, before the custom pass. A domain that has a hosts list
             ' keeps its custom option only when a Standard "summary" schedule exists. Otherwise
             ' the row is skipped.
-            HasDefault = HasData("Select [TaskName] from tblScheduleMain where [TaskName] = " & Quotes("summary") & " And [TaskType] = " & Quotes("Standard"), GStrDataPath)
+            HasDefault = DatabaseModule.HasData("Select [TaskName] from tblScheduleMain where [TaskName] = " & DatabaseModule.Quotes("summary") & " And [TaskType] = " & DatabaseModule.Quotes("Standard"), GStrDataPath)
             'Upgrade custom scan option settings 
             VlngOptionNumber = 1
-            VrdoRecordSet_.Open("Select [TaskName], [Domain Name], [Option Number] from " & strTableName & " Where [TaskName] = " & Quotes("summary") & " And [Option Number] = " & VlngOptionNumber, VObjConn, 0, 1)
+            VrdoRecordSet_.Open("Select [TaskName], [Domain Name], [Option Number] from " & strTableName & " Where [TaskName] = " & DatabaseModule.Quotes("summary") & " And [Option Number] = " & VlngOptionNumber, VObjConn, 0, 1)
             While Not VrdoRecordSet_.EOF
-                VBlnHasData = HasData("Select [TaskName] from tblDomSummaryHostsList  where [TaskName] = " & Quotes("summary") & " and [Domain Name] = " & Quotes(VrdoRecordSet_.Fields("Domain Name").Value), GStrDataPath)
+                VBlnHasData = DatabaseModule.HasData("Select [TaskName] from tblDomSummaryHostsList  where [TaskName] = " & DatabaseModule.Quotes("summary") & " and [Domain Name] = " & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value), GStrDataPath)
                 VStrCmd = vbNullString
                 ' A domain with no hosts list is inserted without TaskName. A domain with a hosts
                 ' list is inserted with TaskName only when HasDefault holds.
                 If VBlnHasData = True Then
                     If HasDefault Then
-                        VStrCmd = VSrtSQL & ", [TaskName]) Values(" & Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & VlngOptionNumber & ", " & Quotes("Domains-Summary") & ", " & Quotes(VrdoRecordSet_("TaskName").Value) & ")"
+                        VStrCmd = VSrtSQL & ", [TaskName]) Values(" & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & VlngOptionNumber & ", " & DatabaseModule.Quotes("Domains-Summary") & ", " & DatabaseModule.Quotes(VrdoRecordSet_("TaskName").Value) & ")"
                     End If
                 Else
-                    VStrCmd = VSrtSQL & ") Values(" & Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & VlngOptionNumber & ", " & Quotes("Domains-Summary") & ")"
+                    VStrCmd = VSrtSQL & ") Values(" & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & VlngOptionNumber & ", " & DatabaseModule.Quotes("Domains-Summary") & ")"
                 End If
                 If Len(VStrCmd) > 0 Then VObjConn.execute(VStrCmd, , CShort(128))
                 VrdoRecordSet_.MoveNext()
@@ -231,13 +231,13 @@ ErrorHandler:
 
             'Export plus domain settings upgrade
             'store the current settings and new table data for ----tbldomSummary----
-            VrdoRecordSet_.Open("Select [TaskName], [Domain Name], [Option Number] from " & strTableName & " Where [TaskName] <> " & Quotes("summary"), VObjConn, 0, 1)
+            VrdoRecordSet_.Open("Select [TaskName], [Domain Name], [Option Number] from " & strTableName & " Where [TaskName] <> " & DatabaseModule.Quotes("summary"), VObjConn, 0, 1)
             ' Rows for named tasks are copied with their own Option Number, but only when the task
             ' still exists in tblScheduleMain.
             While Not VrdoRecordSet_.EOF
-                VBlnHasData = HasData("Select [TaskName] from tblScheduleMain where [TaskName] = " & Quotes(VrdoRecordSet_("TaskName").Value), GStrDataPath)
+                VBlnHasData = DatabaseModule.HasData("Select [TaskName] from tblScheduleMain where [TaskName] = " & DatabaseModule.Quotes(VrdoRecordSet_("TaskName").Value), GStrDataPath)
                 If VBlnHasData Then
-                    VStrCmd = VSrtSQL & ", [TaskName]) Values(" & Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & Quotes(VrdoRecordSet_.Fields("Option Number").Value) & ", " & Quotes("Domains-Summary") & ", " & Quotes(VrdoRecordSet_("TaskName").Value) & ")"
+                    VStrCmd = VSrtSQL & ", [TaskName]) Values(" & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Option Number").Value) & ", " & DatabaseModule.Quotes("Domains-Summary") & ", " & DatabaseModule.Quotes(VrdoRecordSet_("TaskName").Value) & ")"
                     VObjConn.execute(VStrCmd, , CShort(128))
                 End If
                 VrdoRecordSet_.MoveNext()
@@ -277,7 +277,7 @@ ErrorHandler:
             If VrdoRecordSet_.State Then
                 While Not VrdoRecordSet_.EOF
 
-                    VStrCmd = VSrtSQL & ") Values(" & Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & Quotes(VrdoRecordSet_.Fields("Host Name").Value) & ", " & Quotes("Domains-Summary") & ")"
+                    VStrCmd = VSrtSQL & ") Values(" & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Host Name").Value) & ", " & DatabaseModule.Quotes("Domains-Summary") & ")"
                     VObjConn.execute(VStrCmd, , CShort(128))
                     VrdoRecordSet_.MoveNext()
                 End While
@@ -294,9 +294,9 @@ ErrorHandler:
                 While Not VrdoRecordSet_.EOF
                     ' Only rows whose task still exists in tblScheduleMain are carried over. Rows
                     ' for other tasks are not copied.
-                    VBlnHasData = HasData("Select [TaskName] from tblScheduleMain where [TaskName] = " & Quotes(VrdoRecordSet_("TaskName").Value), GStrDataPath)
+                    VBlnHasData = DatabaseModule.HasData("Select [TaskName] from tblScheduleMain where [TaskName] = " & DatabaseModule.Quotes(VrdoRecordSet_("TaskName").Value), GStrDataPath)
                     If VBlnHasData Then
-                        VStrCmd = VSrtSQL & ") Values(" & Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & Quotes(VrdoRecordSet_.Fields("Host Name").Value) & ", " & Quotes("Domains-Summary") & ", " & Quotes(VrdoRecordSet_("TaskName").Value) & ")"
+                        VStrCmd = VSrtSQL & ") Values(" & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Host Name").Value) & ", " & DatabaseModule.Quotes("Domains-Summary") & ", " & DatabaseModule.Quotes(VrdoRecordSet_("TaskName").Value) & ")"
                         VObjConn.execute(VStrCmd, , CShort(128))
                     End If
                     VrdoRecordSet_.MoveNext()

@@ -27,11 +27,11 @@ Partial Public Class DataHandler
             DeleteTableRows("tblPrimaryKeyList", CurrentPath("Archive.src", True), "")
             objConn = CreateObject("ADODB.Connection")
             objRs = CreateObject("ADODB.Recordset")
-            If OpenConnection(objConn, CurrentPath("Archive.src", True)) = True Then
+            If Data.DatabaseModule.OpenConnection(objConn, CurrentPath("Archive.src", True)) = True Then
                 ' AndAlso means EOF and BOF are only read once OpenRecordSet has succeeded. In
                 ' ADO, EOF and BOF are both true only for an empty recordset. The recordset is
                 ' used only for this check, so a forward-only server cursor is enough.
-                If OpenRecordSet(objRs, "Select * from tblPrimaryKeyList", objConn, CursorKind.adOpenForwardOnly, LockKind.adLockOptimistic, CursorLocationKind.adUseServer) = True AndAlso (objRs.EOF And objRs.bof) Then
+                If Data.DatabaseModule.OpenRecordSet(objRs, "Select * from tblPrimaryKeyList", objConn, CursorKind.adOpenForwardOnly, LockKind.adLockOptimistic, CursorLocationKind.adUseServer) = True AndAlso (objRs.EOF And objRs.bof) Then
                     ' Each insert supplies exactly 12 positional values with no column list:
                     ' report name, category, then ten key-column slots padded with empty
                     ' strings. For example, 'Domains-Shares' uses 2 + 5 named keys + 5 blanks.
@@ -142,11 +142,11 @@ Partial Public Class DataHandler
                 End If
                 ' Only reached when the connection opened. It runs whether or not
                 ' OpenRecordSet succeeded or the inserts were made.
-                CloseRecordset(objRs, True)
+                Data.DatabaseModule.CloseRecordset(objRs, True)
             End If
             ' Called even when OpenConnection returned False. An exception skips both close
             ' calls, because the Finally block only drops the references.
-            CloseConnection(objConn)
+            Data.DatabaseModule.CloseConnection(objConn)
         Catch ex As Exception
             ' Err.Number and Err.Description come from the caught exception. The inserts are
             ' not wrapped in a transaction, so an error part way through leaves the rows

@@ -167,9 +167,9 @@ Imports Data
             ' any user filter with " And ".
             Select Case GObj_Handler.GStr_Tab
                 Case "Domains-Summary"
-                    StrFROM = " From tblDomainSummary" & " Where [Domain Name]=" & Quotes(GObj_Handler.GStr_Domain)
+                    StrFROM = " From tblDomainSummary" & " Where [Domain Name]=" & DatabaseModule.Quotes(GObj_Handler.GStr_Domain)
                 Case "Domains-Trust"
-                    StrFROM = " From tblTrust" & " Where [Domain Name]=" & Quotes(GObj_Handler.GStr_Domain)
+                    StrFROM = " From tblTrust" & " Where [Domain Name]=" & DatabaseModule.Quotes(GObj_Handler.GStr_Domain)
                 Case "Domains-Shares"
                     ' With Access, the two tables are joined on domain, host against server name,
                     ' and share against SecShareName. The unqualified column names must be
@@ -177,7 +177,7 @@ Imports Data
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         StrFROM = " From tblDisk," & _
                         " tblDiskSecurity Where" & _
-                        " tblDisk.[Domain Name]=" & Quotes(GObj_Handler.GStr_Domain) & _
+                        " tblDisk.[Domain Name]=" & DatabaseModule.Quotes(GObj_Handler.GStr_Domain) & _
                         " And tblDisk.[Domain Name] = tblDiskSecurity.[Domain Name]" & _
                         " And [Host Name] = [Server Name]" & _
                         " And [Share Name]= [SecShareName]"
@@ -186,14 +186,14 @@ Imports Data
                         ' database and the table prefix. For example, computer PC1 with prefix X_
                         ' gives [NTFSSecurityManager-PC1].dbo.[X_tblDisk].
                         StrFROM = " From " & "[" & "NTFSSecurityManager-" & My.Computer.Name & "]" & ".dbo.[" & GObj_Handler.Gstr_TableTimeStamp & "tblDisk]," & "[" & "NTFSSecurityManager-" & My.Computer.Name & "]" & ".dbo.[" & GObj_Handler.Gstr_TableTimeStamp & "tblDiskSecurity]" & _
-                        " Where [" & "NTFSSecurityManager-" & My.Computer.Name & "]" & ".dbo.[" & GObj_Handler.Gstr_TableTimeStamp & "tblDisk].[Domain Name]=" & Quotes(GObj_Handler.GStr_Domain) & _
+                        " Where [" & "NTFSSecurityManager-" & My.Computer.Name & "]" & ".dbo.[" & GObj_Handler.Gstr_TableTimeStamp & "tblDisk].[Domain Name]=" & DatabaseModule.Quotes(GObj_Handler.GStr_Domain) & _
                      " And [" & "NTFSSecurityManager-" & My.Computer.Name & "]" & ".dbo.[" & GObj_Handler.Gstr_TableTimeStamp & "tblDisk].[Domain Name] =" & _
                      "[" & "NTFSSecurityManager-" & My.Computer.Name & "]" & ".dbo.[" & GObj_Handler.Gstr_TableTimeStamp & "tblDiskSecurity].[Domain Name]" & _
                      " And [Host Name] = [Server Name]" & _
                       " And [Share Name]= [SecShareName]"
                     End If
                 Case "Domains-Applications"
-                    StrFROM = " From tblApplicationSummary" & " where [Domain Name]=" & Quotes(GObj_Handler.GStr_Domain)
+                    StrFROM = " From tblApplicationSummary" & " where [Domain Name]=" & DatabaseModule.Quotes(GObj_Handler.GStr_Domain)
                 Case Else
                     StrFROM = ""
             End Select
@@ -451,17 +451,17 @@ Imports Data
         For iCtr = 0 To UBound(Tables)
             'Empty Tables
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DeleteTableRows(Tables(iCtr), GObj_Handler.DbName("."), "[Domain Name]=" & Quotes(GObj_Handler.GStr_Domain))
+                DeleteTableRows(Tables(iCtr), GObj_Handler.DbName("."), "[Domain Name]=" & DatabaseModule.Quotes(GObj_Handler.GStr_Domain))
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                ZapSQLTable(Tables(iCtr), "NTFSSecurityManager-" & My.Computer.Name, "[Domain Name]=" & Quotes(GObj_Handler.GStr_Domain))
+                DatabaseModule.ZapSQLTable(Tables(iCtr), "NTFSSecurityManager-" & My.Computer.Name, "[Domain Name]=" & DatabaseModule.Quotes(GObj_Handler.GStr_Domain))
             End If
         Next iCtr
         ' The status row is keyed by domain and collection key. Clearing it first means the status
         ' read after collection reflects only this run.
         If ADConnectionManager.BackEndDatabase = 0 Then
-            DeleteTableRows("tblStatus", GObj_Handler.DbName("."), "Src=" & Quotes(GObj_Handler.GStr_Domain) & " And ReportName=" & Quotes(GObj_Handler.CollectionKey))
+            DeleteTableRows("tblStatus", GObj_Handler.DbName("."), "Src=" & DatabaseModule.Quotes(GObj_Handler.GStr_Domain) & " And ReportName=" & DatabaseModule.Quotes(GObj_Handler.CollectionKey))
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            ZapSQLTable("[" & GObj_Handler.Gstr_TableTimeStamp & "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "Src=" & Quotes(GObj_Handler.GStr_Domain) & " And ReportName=" & Quotes(GObj_Handler.CollectionKey))
+            DatabaseModule.ZapSQLTable("[" & GObj_Handler.Gstr_TableTimeStamp & "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "Src=" & DatabaseModule.Quotes(GObj_Handler.GStr_Domain) & " And ReportName=" & DatabaseModule.Quotes(GObj_Handler.CollectionKey))
         End If
 
 
@@ -501,9 +501,9 @@ Imports Data
             ' for strScanProfileName.
             If AScanOption > 0 Then
                 If AScanOption = 1 Then
-                    strEnumerationQuery = "Select * from [" & GObj_Handler.Gstr_TableTimeStamp & "tblDomainSummaryHostsList] where [Domain Name]=" & Quotes(GObj_Handler.GStr_Domain)
+                    strEnumerationQuery = "Select * from [" & GObj_Handler.Gstr_TableTimeStamp & "tblDomainSummaryHostsList] where [Domain Name]=" & DatabaseModule.Quotes(GObj_Handler.GStr_Domain)
                 ElseIf AScanOption = 2 Then
-                    strEnumerationQuery = "Select * from [" & GObj_Handler.Gstr_TableTimeStamp & "tblProfileComputerList] where [Domain Name]=" & Quotes(GObj_Handler.GStr_Domain) & " AND [Profile Name]=" & Quotes(strScanProfileName)
+                    strEnumerationQuery = "Select * from [" & GObj_Handler.Gstr_TableTimeStamp & "tblProfileComputerList] where [Domain Name]=" & DatabaseModule.Quotes(GObj_Handler.GStr_Domain) & " AND [Profile Name]=" & DatabaseModule.Quotes(strScanProfileName)
                 End If
                 'CHECKERROR
                 If GetSQLRecordSet(Cnn_SQLCon, rsEnumeration, "NTFSSecurityManager-" & My.Computer.Name, strEnumerationQuery) = False Then

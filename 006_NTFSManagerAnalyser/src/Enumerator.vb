@@ -57,14 +57,14 @@ Imports Data
             Select Case Replace(N_Data_Handler.GStr_Tab, "Reports-", "")
                 Case MSysAccountsTables
                     ReDim varTempArray(0)
-                    If ADConnectionManager.BackEndDatabase = AccessMode.SQLServer Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         varTempArray(0) = "[EnumerationtblAllAccounts]"
                     Else
                         varTempArray(0) = "[tblAllAccounts]"
                     End If
                 Case MSysComputersTables
                     ReDim varTempArray(0)
-                    If ADConnectionManager.BackEndDatabase = AccessMode.SQLServer Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         varTempArray(0) = "[EnumerationtblShares]"
                     Else
                         varTempArray(0) = "[tblShares]"
@@ -114,33 +114,33 @@ Imports Data
             If ABForced = True Then
                 For iCount = 0 To UBound(varServers)
                     For sCount = 0 To UBound(GStr_TableNames)
-                        If ADConnectionManager.BackEndDatabase = AccessMode.MSAccess Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             ' Server names are stored with a leading "\\", so every filter on
                             ' ServerName or Src must add the same prefix to match.
-                            DeleteTableRows(GStr_TableNames(sCount), .DbName(Me_Name), "[ServerName]=" & Quotes("\\" & varServers(iCount)))
+                            DeleteTableRows(GStr_TableNames(sCount), .DbName(Me_Name), "[ServerName]=" & DatabaseModule.Quotes("\\" & varServers(iCount)))
                         Else
-                            ZapSQLTable(GStr_TableNames(sCount), .SingleSQLDbName(Me_Name), "[ServerName]=" & Quotes("\\" & varServers(iCount)))
+                            DatabaseModule.ZapSQLTable(GStr_TableNames(sCount), .SingleSQLDbName(Me_Name), "[ServerName]=" & DatabaseModule.Quotes("\\" & varServers(iCount)))
                         End If
                     Next
-                    If ADConnectionManager.BackEndDatabase = AccessMode.MSAccess Then
-                        DeleteTableRows("tblStatus", .DbName(Me_Name), "Src=" & Quotes("\\" & varServers(iCount)) & " And ReportName=" & Quotes(.CollectionKey))
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                        DeleteTableRows("tblStatus", .DbName(Me_Name), "Src=" & DatabaseModule.Quotes("\\" & varServers(iCount)) & " And ReportName=" & DatabaseModule.Quotes(.CollectionKey))
                     Else
-                        ZapSQLTable("[EnumerationtblStatus]", .SingleSQLDbName(Me_Name), "Src=" & Quotes("\\" & varServers(iCount)) & " And ReportName=" & Quotes(.CollectionKey))
+                        DatabaseModule.ZapSQLTable("[EnumerationtblStatus]", .SingleSQLDbName(Me_Name), "Src=" & DatabaseModule.Quotes("\\" & varServers(iCount)) & " And ReportName=" & DatabaseModule.Quotes(.CollectionKey))
                     End If
                 Next
             End If
             For iCount = 0 To UBound(varServers)
-                If ADConnectionManager.BackEndDatabase = AccessMode.MSAccess Then
-                    Prev_CountQuery = "Select [ReportStatus] from tblstatus where [Src] = " & Quotes("\\" & varServers(iCount)) & " And [ReportName] = " & Quotes(.CollectionKey)
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    Prev_CountQuery = "Select [ReportStatus] from tblstatus where [Src] = " & DatabaseModule.Quotes("\\" & varServers(iCount)) & " And [ReportName] = " & DatabaseModule.Quotes(.CollectionKey)
                     Prev_DBName = .DbName(Me_Name)
-                ElseIf ADConnectionManager.BackEndDatabase = AccessMode.SQLServer Then
-                    Prev_CountQuery = "Select [ReportStatus] from [Enumerationtblstatus] where [Src] = " & Quotes("\\" & varServers(iCount)) & " And [ReportName] = " & Quotes(.CollectionKey)
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+                    Prev_CountQuery = "Select [ReportStatus] from [Enumerationtblstatus] where [Src] = " & DatabaseModule.Quotes("\\" & varServers(iCount)) & " And [ReportName] = " & DatabaseModule.Quotes(.CollectionKey)
                     Prev_DBName = .SingleSQLDbName(Me_Name)
                 End If
                 ' A server that already has a status row for this collection key is skipped. Only
                 ' servers with no row are copied into the three parallel arrays, so index n in
                 ' each array still refers to the same server.
-                If HasData(Prev_CountQuery, Prev_DBName) = False Then
+                If DatabaseModule.HasData(Prev_CountQuery, Prev_DBName) = False Then
                     ItemCount = ItemCount + 1
                     ReDim Preserve StrServers(ItemCount)
                     ReDim Preserve Arr_ServerUserAccounts(ItemCount)
@@ -162,7 +162,7 @@ Imports Data
             With varDBLocation
                 .bstrInteractive = N_Data_Handler.GStr_Interactive
                 .ErrorLogFileName = N_Data_Handler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                If ADConnectionManager.BackEndDatabase = AccessMode.SQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ' "where 1=2" matches no rows, so each recordset opens empty but still carries
                     ' the table's columns. ARKInfo receives them through rsSQLConnct, rsStatus and
                     ' rsErrorInfo. If any open fails the function exits early, and Collect is
@@ -177,7 +177,7 @@ Imports Data
                     .rsSQLConnct = Impl_RecordsetEnumeration
                     .rsStatus = Impl_StatusRecordsetEnumeration
                     .rsErrorInfo = Impl_ErrorRecordsetEnumeration
-                ElseIf ADConnectionManager.BackEndDatabase = AccessMode.MSAccess Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     .IsMDB = True
                 End If
             End With
@@ -194,7 +194,7 @@ Imports Data
 
             ' These recordsets and the connection are opened only in SQL Server mode, so they are
             ' closed only in that mode.
-            If ADConnectionManager.BackEndDatabase = AccessMode.SQLServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseRecordsetEx(Impl_RecordsetEnumeration)
                 CloseRecordsetEx(Impl_StatusRecordsetEnumeration)
                 CloseRecordsetEx(Impl_ErrorRecordsetEnumeration)
@@ -252,34 +252,34 @@ Imports Data
                         ServerName = String.Empty
                         ServerName = varServer.ServerName
                         For sCount = 0 To UBound(GStr_TableNames)
-                            If ADConnectionManager.BackEndDatabase = AccessMode.MSAccess Then
-                                DeleteTableRows(GStr_TableNames(sCount), .DbName(Me_Name), "[ServerName]=" & Quotes("\\" & ServerName))
+                            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                                DeleteTableRows(GStr_TableNames(sCount), .DbName(Me_Name), "[ServerName]=" & DatabaseModule.Quotes("\\" & ServerName))
                             Else
-                                ZapSQLTable(GStr_TableNames(sCount), .SingleSQLDbName(Me_Name), "[ServerName]=" & Quotes("\\" & ServerName))
+                                DatabaseModule.ZapSQLTable(GStr_TableNames(sCount), .SingleSQLDbName(Me_Name), "[ServerName]=" & DatabaseModule.Quotes("\\" & ServerName))
                             End If
                         Next
 
-                        If ADConnectionManager.BackEndDatabase = AccessMode.MSAccess Then
-                            DeleteTableRows("tblStatus", .DbName(Me_Name), "Src=" & Quotes("\\" & ServerName) & " And ReportName=" & Quotes(.CollectionKey))
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                            DeleteTableRows("tblStatus", .DbName(Me_Name), "Src=" & DatabaseModule.Quotes("\\" & ServerName) & " And ReportName=" & DatabaseModule.Quotes(.CollectionKey))
                         Else
-                            ZapSQLTable("[EnumerationtblStatus]", .SingleSQLDbName(Me_Name), "Src=" & Quotes("\\" & ServerName) & " And ReportName=" & Quotes(.CollectionKey))
+                            DatabaseModule.ZapSQLTable("[EnumerationtblStatus]", .SingleSQLDbName(Me_Name), "Src=" & DatabaseModule.Quotes("\\" & ServerName) & " And ReportName=" & DatabaseModule.Quotes(.CollectionKey))
                         End If
                     Next
                 End If
                 For Each varServer As DomainUserNameandPasswordInfo In varServers
                     ServerName = String.Empty
                     ServerName = varServer.ServerName
-                    If ADConnectionManager.BackEndDatabase = AccessMode.MSAccess Then
-                        Prev_CountQuery = "Select [ReportStatus] from tblstatus where [Src] = " & Quotes("\\" & ServerName) & " And [ReportName] = " & Quotes(.CollectionKey)
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                        Prev_CountQuery = "Select [ReportStatus] from tblstatus where [Src] = " & DatabaseModule.Quotes("\\" & ServerName) & " And [ReportName] = " & DatabaseModule.Quotes(.CollectionKey)
                         Prev_DBName = .DbName(Me_Name)
-                    ElseIf ADConnectionManager.BackEndDatabase = AccessMode.SQLServer Then
-                        Prev_CountQuery = "Select [ReportStatus] from [Enumerationtblstatus] where [Src] = " & Quotes("\\" & ServerName) & " And [ReportName] = " & Quotes(.CollectionKey)
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+                        Prev_CountQuery = "Select [ReportStatus] from [Enumerationtblstatus] where [Src] = " & DatabaseModule.Quotes("\\" & ServerName) & " And [ReportName] = " & DatabaseModule.Quotes(.CollectionKey)
                         Prev_DBName = .SingleSQLDbName(Me_Name)
                     End If
                     ' StrServers is filled only with servers that have no status row. It decides
                     ' whether any work is done at all and which server's status is reported at the
                     ' end.
-                    If HasData(Prev_CountQuery, Prev_DBName) = False Then
+                    If DatabaseModule.HasData(Prev_CountQuery, Prev_DBName) = False Then
                         ItemCount = ItemCount + 1
                         ReDim Preserve StrServers(ItemCount)
                         StrServers(ItemCount) = ServerName
@@ -296,7 +296,7 @@ Imports Data
                 With varDBLocation
                     .bstrInteractive = N_Data_Handler.GStr_Interactive
                     .ErrorLogFileName = N_Data_Handler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                    If ADConnectionManager.BackEndDatabase = AccessMode.SQLServer Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         If GetSQLRecordSet(Impl_DBConnection, Impl_RecordsetPermissions, "NTFSSecurityManager-" & System.Environment.MachineName, "Select * from [EnumerationtblShares] where 1=2") = False Then Exit Function
                         If GetSQLRecordSet(Impl_DBConnection, Impl_StatusRecordsetPermissions, "NTFSSecurityManager-" & System.Environment.MachineName, "Select * from [EnumerationtblStatus] where 1=2") = False Then Exit Function
                         If GetSQLRecordSet(Impl_DBConnection, Impl_ErrorRecordsetPermissions, "NTFSSecurityManager-" & System.Environment.MachineName, "Select * from  [EnumerationtblError] where 1=2") = False Then Exit Function
@@ -304,7 +304,7 @@ Imports Data
                         .rsSQLConnct = Impl_RecordsetPermissions
                         .rsStatus = Impl_StatusRecordsetPermissions
                         .rsErrorInfo = Impl_ErrorRecordsetPermissions
-                    ElseIf ADConnectionManager.BackEndDatabase = AccessMode.MSAccess Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         .IsMDB = True
                     End If
                 End With
@@ -318,7 +318,7 @@ Imports Data
                     ' This runs after EnumerateObjectsEx so the share rows for this server already
                     ' exist when the domain name is written. IIf evaluates both branches, so
                     ' DbName and SingleSQLDbName are both called whatever the back end is.
-                    DatabaseModule.UpdateSharesWithDomainInfo(ServerName, .CollectionKey, IIf(ADConnectionManager.BackEndDatabase = AccessMode.MSAccess, .DbName(Me_Name), .SingleSQLDbName(Me_Name)), varServer.DomainName, "Enumeration")
+                    DatabaseModule.UpdateSharesWithDomainInfo(ServerName, .CollectionKey, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, .DbName(Me_Name), .SingleSQLDbName(Me_Name)), varServer.DomainName, "Enumeration")
 
                 Next
 
@@ -356,27 +356,27 @@ Imports Data
             CollectUsersAndGroups = True
 
             If ABForced = True Then
-                If ADConnectionManager.BackEndDatabase = AccessMode.MSAccess Then
-                    DeleteTableRows("tblDcAllAccounts", .DbName(Me_Name), "[ServerName]=" & Quotes("\\" & strServerName))
-                    DeleteTableRows("tblStatus", .DbName(Me_Name), "Src=" & Quotes("\\" & strServerName) & " And ReportName=" & Quotes(MSysDCAccountsTables))
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    DeleteTableRows("tblDcAllAccounts", .DbName(Me_Name), "[ServerName]=" & DatabaseModule.Quotes("\\" & strServerName))
+                    DeleteTableRows("tblStatus", .DbName(Me_Name), "Src=" & DatabaseModule.Quotes("\\" & strServerName) & " And ReportName=" & DatabaseModule.Quotes(MSysDCAccountsTables))
                 Else
-                    ZapSQLTable("[EnumerationtblDcAllAccounts]", .SingleSQLDbName(Me_Name), "[ServerName]=" & Quotes("\\" & strServerName))
-                    ZapSQLTable("[EnumerationtblStatus]", .SingleSQLDbName(Me_Name), "Src=" & Quotes("\\" & strServerName) & " And ReportName=" & Quotes(MSysDCAccountsTables))
+                    DatabaseModule.ZapSQLTable("[EnumerationtblDcAllAccounts]", .SingleSQLDbName(Me_Name), "[ServerName]=" & DatabaseModule.Quotes("\\" & strServerName))
+                    DatabaseModule.ZapSQLTable("[EnumerationtblStatus]", .SingleSQLDbName(Me_Name), "Src=" & DatabaseModule.Quotes("\\" & strServerName) & " And ReportName=" & DatabaseModule.Quotes(MSysDCAccountsTables))
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = AccessMode.MSAccess Then
-                Prev_CountQuery = "Select [ReportStatus] from tblstatus where [Src] = " & Quotes("\\" & strServerName) & " And [ReportName] = " & Quotes(MSysDCAccountsTables)
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                Prev_CountQuery = "Select [ReportStatus] from tblstatus where [Src] = " & DatabaseModule.Quotes("\\" & strServerName) & " And [ReportName] = " & DatabaseModule.Quotes(MSysDCAccountsTables)
                 DB_Name = .DbName(Me_Name)
-            ElseIf ADConnectionManager.BackEndDatabase = AccessMode.SQLServer Then
-                Prev_CountQuery = "Select [ReportStatus] from [Enumerationtblstatus] where [Src] = " & Quotes("\\" & strServerName) & " And [ReportName] = " & Quotes(MSysDCAccountsTables)
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+                Prev_CountQuery = "Select [ReportStatus] from [Enumerationtblstatus] where [Src] = " & DatabaseModule.Quotes("\\" & strServerName) & " And [ReportName] = " & DatabaseModule.Quotes(MSysDCAccountsTables)
                 DB_Name = .SingleSQLDbName(Me_Name)
             End If
 
             ' ADObjectEnumeration runs only when this domain controller has no status row yet. It
             ' receives the connection manager and the window handle set on this class before the
             ' call.
-            If HasData(Prev_CountQuery, DB_Name) = False Then
+            If DatabaseModule.HasData(Prev_CountQuery, DB_Name) = False Then
                 Collection_DCObjects = New ADObjectEnumeration
                 Collection_DCObjects.IsInteractive = N_Data_Handler.GStr_Interactive
                 Collection_DCObjects.ErrorLogFileName = N_Data_Handler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"

@@ -482,7 +482,7 @@ Partial Public Class Reports
             Select Case Replace(_dataHandler.GStr_Tab, "Reports-", "")
 
                 Case "Report16" 'Report16 - All Domain Shares
-                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndType.Access) Then
+                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                         ' Access SQL has no CASE expression, so iif makes the domain-or-server
                         ' choice and & joins the strings.
                         strReturn = "iif([DomainName] =' ', [ServerName] , [DomainName] & '\' & [ServerName]), [ShareName],[Path], [MaximumUses], [Comment]"
@@ -497,7 +497,7 @@ Partial Public Class Reports
 
 
                 Case "Report17" 'Report17 - All Domain Shares with Permissions
-                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndType.Access) Then
+                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                         ' The Access form of the Report17 list ties DomainName and ServerName
                         ' to tblShare, as the SQL Server form does, and leaves the other
                         ' columns bare. Its iif expression has no alias, while the SQL Server

@@ -45,9 +45,9 @@ Partial Public Class Reports
                                         ' Server rows are stored with a blank DomainName and the
                                         ' server name without backslashes, while the tblStatus row
                                         ' at the next line keeps the raw server name.
-                                        condition = "DomainName = ' ' And GroupName = " & Quotes(Mid(groups(groupIndex), 3)) & " And ServerName = " & Quotes(Replace(servers(sourceIndex), "\", "")) & BuildReportIdCondition(reportId)
+                                        condition = "DomainName = ' ' And GroupName = " & DatabaseModule.Quotes(Mid(groups(groupIndex), 3)) & " And ServerName = " & DatabaseModule.Quotes(Replace(servers(sourceIndex), "\", "")) & BuildReportIdCondition(reportId)
                                         DeleteTableRows(Tables(tableIndex), .DbName("."), condition)
-                                        DeleteTableRows("tblStatus", .DbName("."), "Src=" & Quotes(servers(sourceIndex)) & " And ReportName = " & Quotes(reportId & "-" & groups(groupIndex)))
+                                        DeleteTableRows("tblStatus", .DbName("."), "Src=" & DatabaseModule.Quotes(servers(sourceIndex)) & " And ReportName = " & DatabaseModule.Quotes(reportId & "-" & groups(groupIndex)))
                                     Next
                                 End If
                             Next
@@ -60,9 +60,9 @@ Partial Public Class Reports
                             For sourceIndex = 0 To UBound(domains)
                                 If Trim(domains(sourceIndex)) <> "" Then
                                     For tableIndex = 0 To UBound(Tables)
-                                        condition = "DomainName = " & Quotes(domains(sourceIndex)) & " And GroupName = " & Quotes(Mid(groups(groupIndex), 3)) & BuildReportIdCondition(reportId)
+                                        condition = "DomainName = " & DatabaseModule.Quotes(domains(sourceIndex)) & " And GroupName = " & DatabaseModule.Quotes(Mid(groups(groupIndex), 3)) & BuildReportIdCondition(reportId)
                                         DeleteTableRows(Tables(tableIndex), .DbName("."), condition)
-                                        DeleteTableRows("tblStatus", .DbName("."), "Src=" & Quotes(domains(sourceIndex)) & " And ReportName = " & Quotes(reportId & "-" & groups(groupIndex)))
+                                        DeleteTableRows("tblStatus", .DbName("."), "Src=" & DatabaseModule.Quotes(domains(sourceIndex)) & " And ReportName = " & DatabaseModule.Quotes(reportId & "-" & groups(groupIndex)))
                                     Next
                                 End If
                             Next
@@ -96,7 +96,7 @@ Partial Public Class Reports
                                 ' Any status row for this source whose ReportName contains the
                                 ' report id and then the group skips the source, so only sources
                                 ' with no report yet are collected.
-                                If HasData("Select ReportStatus from tblStatus Where Src=" & Quotes(servers(sourceIndex)) & "And ReportName Like " & Quotes(reportId & "%" & groups(groupIndex) & "%"), .DbName(".")) <> True Then
+                                If DatabaseModule.HasData("Select ReportStatus from tblStatus Where Src=" & DatabaseModule.Quotes(servers(sourceIndex)) & "And ReportName Like " & DatabaseModule.Quotes(reportId & "%" & groups(groupIndex) & "%"), .DbName(".")) <> True Then
                                     serverCount = serverCount + 1
                                     ' The array ends one slot past the last filled entry; for two
                                     ' pending servers it spans indices 0 to 2 with index 2 empty,
@@ -121,7 +121,7 @@ Partial Public Class Reports
                             For memberIndex = 0 To UBound(serverList)
                                 ' Access keeps status in the main database file; other back ends
                                 ' use the single SQL database name.
-                                If Trim(serverList(memberIndex)) <> "" Then SetStatus(serverList(memberIndex), statusName, IIf(ADConnectionManager.BackEndDatabase = DBMode.MSAccess, .DbName("."), .SingleSQLDbName(".")), Nothing, Nothing)
+                                If Trim(serverList(memberIndex)) <> "" Then SetStatus(serverList(memberIndex), statusName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")), Nothing, Nothing)
                             Next
                         End If
                     End If
@@ -139,7 +139,7 @@ Partial Public Class Reports
                         domainCount = 0
                         For sourceIndex = 0 To UBound(domains)
                             If Trim(domains(sourceIndex)) <> "" Then
-                                If HasData("Select ReportStatus from tblStatus Where Src=" & Quotes(domains(sourceIndex)) & "And ReportName Like " & Quotes(reportId & "%" & groups(groupIndex) & "%"), .DbName(".")) <> True Then
+                                If DatabaseModule.HasData("Select ReportStatus from tblStatus Where Src=" & DatabaseModule.Quotes(domains(sourceIndex)) & "And ReportName Like " & DatabaseModule.Quotes(reportId & "%" & groups(groupIndex) & "%"), .DbName(".")) <> True Then
                                     domainCount = domainCount + 1
                                     ReDim Preserve domainList(domainCount)
                                     domainList(domainCount - 1) = domains(sourceIndex)
@@ -155,7 +155,7 @@ Partial Public Class Reports
 
                             statusName = reportId & "-" & groups(groupIndex)
                             For memberIndex = 0 To UBound(domainList)
-                                If Trim(domainList(memberIndex)) <> "" Then SetStatus(domainList(memberIndex), statusName, IIf(ADConnectionManager.BackEndDatabase = DBMode.MSAccess, .DbName("."), .SingleSQLDbName(".")), Nothing, Nothing)
+                                If Trim(domainList(memberIndex)) <> "" Then SetStatus(domainList(memberIndex), statusName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")), Nothing, Nothing)
                             Next
                         End If
                     End If

@@ -33,7 +33,7 @@ Partial Public Class Reports
         Dim strName As String = String.Empty
         strSql = String.Empty
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BACKENDDBTYPE.ACCESS Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 objConn = CreateObject("ADODB.Connection")
                 objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & varDatabase)
 
@@ -44,7 +44,7 @@ Partial Public Class Reports
                 objConn.Execute("insert into tblstatus ([Src], [ReportName], [ReportStatus],[ReportDate]) values('" & Replace(varSource & "", "'", "''") & "','" & Replace(strName, "'", "''") & "','" & "D" & "','" & Replace(strReportDate, "'", "''") & "')", , 128S)
                 objConn.Close()
                 objConn = Nothing
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BACKENDDBTYPE.SQL Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 If NTFSManagerCommon.mGlob.OpenDBConnectionEx(objConn, varDatabase) Then
 
 
@@ -64,11 +64,11 @@ Partial Public Class Reports
 
         Finally
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BACKENDDBTYPE.ACCESS Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 objConn = Nothing
 
 
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BACKENDDBTYPE.SQL Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 ' Closes the SQL connection here too, so it is released even when Execute throws.
                 NTFSManagerCommon.mGlob.CloseDBConnectionEx(objConn)
 
@@ -293,7 +293,7 @@ Partial Public Class Reports
     Public Sub DeleteShareCollection(ByVal varServers() As Object, ByVal strReportID As String)
 
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BACKENDDBTYPE.SQL Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 If Not IsNothing(varServers) And IsArray(varServers) Then
 
                     Dim lngLoop As Long, lngTable As Long
@@ -337,7 +337,7 @@ Partial Public Class Reports
 
     Public Sub DeleteDomainShareCollection(ByVal varServers() As Object, ByVal strReportID As String)
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BACKENDDBTYPE.SQL Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 If Not IsNothing(varServers) And IsArray(varServers) Then
 
                     Dim lngLoop As Long, lngTable As Long
@@ -375,7 +375,7 @@ Partial Public Class Reports
     Public Sub DeleteShareSecurityData(ByVal varServers() As Object, ByVal strReportID As String)
 
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BACKENDDBTYPE.SQL Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 If Not IsNothing(varServers) And IsArray(varServers) Then
 
                     Dim lngLoop As Long
@@ -408,7 +408,7 @@ Partial Public Class Reports
     Public Sub DeleteDomainShareSecurityData(ByVal varServers() As Object, ByVal strReportID As String)
 
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BACKENDDBTYPE.SQL Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 If Not IsNothing(varServers) And IsArray(varServers) Then
 
                     Dim lngLoop As Long

@@ -75,7 +75,7 @@ Partial Public Class Reports
                             If Trim(vTVObject(lInt_tableIndex)) <> "" Then
                                 For lindex = 0 To UBound(Tables)
                                     DeleteTableRows((Tables(lindex)), .DbName("."), "")
-                                    DeleteTableRows("tblStatus", .DbName("."), "ReportName = " & Quotes(pstr_ReportName))
+                                    DeleteTableRows("tblStatus", .DbName("."), "ReportName = " & DatabaseModule.Quotes(pstr_ReportName))
                                 Next
                             End If
                         Next
@@ -88,8 +88,8 @@ Partial Public Class Reports
                                 For lindex = 0 To UBound(Tables)
                                     ' The SQL Server database name carries the machine name, so
                                     ' each machine clears its own tables.
-                                    ZapSQLTable((Tables(lindex)), "NTFSSecurityManager-" & System.Environment.MachineName, "")
-                                    ZapSQLTable("[PowerSearchtblStatus]", "NTFSSecurityManager-" & System.Environment.MachineName, "ReportName = " & Quotes(pstr_ReportName))
+                                    DatabaseModule.ZapSQLTable((Tables(lindex)), "NTFSSecurityManager-" & System.Environment.MachineName, "")
+                                    DatabaseModule.ZapSQLTable("[PowerSearchtblStatus]", "NTFSSecurityManager-" & System.Environment.MachineName, "ReportName = " & DatabaseModule.Quotes(pstr_ReportName))
                                 Next
                             End If
                         Next
@@ -105,13 +105,13 @@ Partial Public Class Reports
 
                 ' The include-child-permission flag is read once for the report, before the loop.
                 ' That one value is then used for every selected folder.
-                Call CheckBuiltinReportCollectionStatus(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), pstr_ReportName, lbln_includechildpermission, lbln_Cancel, False, False)
+                Call GetReportLevelOptionsForFolderPermissions(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), pstr_ReportName, lbln_includechildpermission, lbln_Cancel, False, False)
 
                 For lInt_tableIndex = 0 To UBound(vTVObject)
 
                     If Trim(vTVObject(lInt_tableIndex)) <> "" Then
 
-                        Call GetBuiltinReportInheritanceMode(vTVObject(lInt_tableIndex), IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), pstr_ReportName, lbln_IncludeChild, lInt_InheritMode, lstr_CollectionDate)
+                        Call GetFolderOptionsForSharedFolder(vTVObject(lInt_tableIndex), IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), pstr_ReportName, lbln_IncludeChild, lInt_InheritMode, lstr_CollectionDate)
 
                         ' The key has the form
                         ' path|includeChild|inheritMode|includeChildPermission, for example
@@ -345,7 +345,7 @@ Partial Public Class Reports
                             ' the marker follow the current culture.
                             lstr_ScheduleDateString = ldate_ScheduleDate.ToString("dd MMM, yyyy hh:mm:ss tt")
 
-                            Call PostCollectionStatusDetails(lstr_CollectionParameter, pstr_ReportName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), _cancelTextBox.Text, CurrentWindowHandle, lstr_ScheduleDateString)
+                            Call SetFolderPermissionReportStatus(lstr_CollectionParameter, pstr_ReportName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), _cancelTextBox.Text, CurrentWindowHandle, lstr_ScheduleDateString)
 
                             Exit For
 
@@ -354,7 +354,7 @@ Partial Public Class Reports
                             ldate_ScheduleDateFile = Date.Now
                             lstr_ScheduleDateStringFile = ldate_ScheduleDateFile.ToString("dd MMM, yyyy hh:mm:ss tt")
 
-                            Call PostCollectionStatusDetails(lstr_CollectionParameter, pstr_ReportName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, lstr_ScheduleDateStringFile)
+                            Call SetFolderPermissionReportStatus(lstr_CollectionParameter, pstr_ReportName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, lstr_ScheduleDateStringFile)
 
                         End If
 

@@ -97,12 +97,12 @@ Partial Public Class Reports
         If (Not IsNothing(AuditReportInfoSelection)) Then
             If AuditReportInfoSelection.ShareWrapper.Count > 0 Then
                 ' Set status tables.
-                Call CollectSharedFolderPermissions_SetTables(IIf(ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), strReportID,
+                Call GetReportLevelOptionsForFolderPermissions(IIf(ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), strReportID,
                     bOwnerUsingLongName, bSetTablesFlag, False, False)
 
                 For Each share In AuditReportInfoSelection.ShareWrapper
                     If Trim(share.ShareName) <> "" Then
-                        Call GetLongFolderPath(share.ShareName, IIf(ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), strReportID, bOwnerUsingLongPath, iPathType, share.DomainName)
+                        Call GetFolderOptionsForSharedFolder(share.ShareName, IIf(ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), strReportID, bOwnerUsingLongPath, iPathType, share.DomainName)
                         ' This status key has the form ShareName|True|1|False, and Booleans
                         ' concatenate as True or False. The same format is rebuilt after the
                         ' search, so a change to either place must be made to both.
@@ -209,7 +209,7 @@ Partial Public Class Reports
                         ' The timestamp uses a day, an abbreviated month name, a four-digit year
                         ' and a 12-hour clock with an AM/PM suffix.
                         Dim timeStamp As String = time.ToString("dd MMM, yyyy hh:mm:ss tt")
-                        Call UpdateBuiltinReportStatus(strParam, strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), _cancelTextBox.Text,
+                        Call SetFolderPermissionReportStatus(strParam, strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), _cancelTextBox.Text,
                            CurrentWindowHandle, timeStamp)
                         Exit For
                     Else
@@ -217,7 +217,7 @@ Partial Public Class Reports
                         Dim timeStamp As String = time1.ToString("dd MMM, yyyy hh:mm:ss tt")
                         ' Shares handled when no cancel text is present are recorded with status
                         ' "D".
-                        Call UpdateBuiltinReportStatus(strParam, strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), "D",
+                        Call SetFolderPermissionReportStatus(strParam, strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), "D",
                             CurrentWindowHandle, timeStamp)
                     End If
                 End If
@@ -264,12 +264,12 @@ ErrorHandler:
         ' And evaluates both operands, so IsArray is checked even when varSharedFolders is
         ' Nothing.
         If (Not IsNothing(varSharedFolders)) And IsArray(varSharedFolders) Then
-            Call CollectSharedFolderPermissions_SetTables(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")),
+            Call GetReportLevelOptionsForFolderPermissions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")),
                 strReportID, bCurFileOwnerUsingLongName, False, IncludeMembership, IncludeSID)
             'Build Params for each selected share from Reports Main Dialog
             For lArrayElement = 0 To UBound(varSharedFolders)
                 If Trim(varSharedFolders(lArrayElement)) <> "" Then
-                    Call GetLongFolderPath(varSharedFolders(lArrayElement), IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")),
+                    Call GetFolderOptionsForSharedFolder(varSharedFolders(lArrayElement), IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")),
                         strReportID, bCurFileOwnerUsingLongPath, iPathType, strFinalTest)
 
                     strSQLDefaultCondition = varSharedFolders(lArrayElement) & "|" & bCurFileOwnerUsingLongPath & "|" & iPathType & "|" & bCurFileOwnerUsingLongName

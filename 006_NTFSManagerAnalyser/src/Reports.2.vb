@@ -129,7 +129,7 @@ Partial Public Class Reports
                 ' Error rows bypass both the type and the Privilege filters here.
                 BuildReportQuery = " From tbluser where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ') And (type in (Select name from tblReportConfig where name <> null) And Privilege in (Select detail from tblReportConfig where detail <> null) or UserName like 'Error%') And ReportID = 'Report15'"
             Case "Report16"
-                If ADConnectionManager.BackEndDatabase = DBTYPES.SQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                     ' On SQL Server every table is fully qualified as
                     ' [NTFSSecurityManager-<computer name>].dbo.[<Gstr_TableTimeStamp><table>].
@@ -145,7 +145,7 @@ Partial Public Class Reports
 
                 End If
             Case "Report17"
-                If ADConnectionManager.BackEndDatabase = DBTYPES.SQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                     BuildReportQuery = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare],[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShareSecurity] where ([ShareType] in (Select [name] from [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblReportConfig] where [name] is not null) or [ShareName] like 'Error%') And ([NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].DomainName in (Select detail1 from [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblReportConfig] where detail1 is not null) or [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].[ServerName] in (Select detail1 from [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblReportConfig] where [detail1] is not null) and [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].[DomainName ]= ' ') And [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].DomainName =[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShareSecurity].[DomainName] And [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].ServerName =[" & _dataHandler.Gstr_TableTimeStamp & "tblShareSecurity].ServerName And [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].[ShareName] =[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShareSecurity].[SecShareName]"
                 Else
@@ -159,7 +159,7 @@ Partial Public Class Reports
                 RepID = Replace(.GStr_Tab, "Reports-", "")
                 strwhere1 = BuildFolderPathFilter(ReportPath, "[Folder Path]")
 
-                If ADConnectionManager.BackEndDatabase = DBTYPES.SQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ' Property rows are paired with their security rows on host, folder name,
                     ' folder path and share name. The user list then restricts the result to
                     ' accounts saved in tblAccountsList for this ReportID.
@@ -180,7 +180,7 @@ Partial Public Class Reports
                 ' [Folder/File Path].
                 strwhere1 = BuildFolderPathFilter(ReportPath, "[Folder Path]")
 
-                If ADConnectionManager.BackEndDatabase = DBTYPES.SQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ' Unlike Report222, this report has no tblAccountsList restriction, so every
                     ' account on the matching folders is included.
                     BuildReportQuery = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups], [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity] Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups].[Host Name] = [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
@@ -196,7 +196,7 @@ Partial Public Class Reports
             Case "Report213"
                 RepID = Replace(.GStr_Tab, "Reports-", "")
                 strwhere1 = BuildFolderPathFilter(ReportPath, "[Folder Path]")
-                If ADConnectionManager.BackEndDatabase = DBTYPES.SQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     BuildReportQuery = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions], [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity] Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions].[Host Name] = [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
                 Else
                     BuildReportQuery = " From [tblFolders-Users-FolderPermissions], [tblFolders-User-FolderPermissionsSecurity] Where [tblFolders-Users-FolderPermissions].[Host Name] = [tblFolders-User-FolderPermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
@@ -211,7 +211,7 @@ Partial Public Class Reports
                 ' File reports join on [Folder/File Name] and [Folder/File Path] instead of the
                 ' folder columns [Sub-Folders] and [Folder Path].
                 strwhere1 = BuildFolderPathFilter(ReportPath, "[Folder/File Path]")
-                If ADConnectionManager.BackEndDatabase = DBTYPES.SQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ' The user filter works as in Report222: only accounts listed in
                     ' tblAccountsList for this ReportID.
                     BuildReportQuery = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblUserGroups-Files], [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblUserGroups-FileSecurity] Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblUserGroups-Files].[Host Name] = [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblUserGroups-FileSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path] = [SecFolder/FilePath] And [Share Name]=[SecShareName]  And [User Name] in (Select [Account name] from [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblAccountsList] where [ReportID] = " & DatabaseModule.Quotes(RepID) & ")"
@@ -228,7 +228,7 @@ Partial Public Class Reports
                 RepID = Replace(.GStr_Tab, "Reports-", "")
                 strwhere1 = BuildFolderPathFilter(ReportPath, "[Folder/File Path]")
 
-                If ADConnectionManager.BackEndDatabase = DBTYPES.SQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ' There is no account-list restriction here, so all users and groups on the
                     ' matched files are returned.
                     BuildReportQuery = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups], [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity] Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups].[Host Name] = [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
@@ -246,7 +246,7 @@ Partial Public Class Reports
                 RepID = Replace(.GStr_Tab, "Reports-", "")
                 strwhere1 = BuildFolderPathFilter(ReportPath, "[Folder Path]")
 
-                If ADConnectionManager.BackEndDatabase = DBTYPES.SQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ' The effective-permission rows are paired with their security rows on the
                     ' same four keys used by the folder reports above.
                     BuildReportQuery = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions],[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity] Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions].[Host Name] =[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
@@ -262,7 +262,7 @@ Partial Public Class Reports
 
                 RepID = Replace(.GStr_Tab, "Reports-", "")
                 strwhere1 = BuildFolderPathFilter(ReportPath, "[Folder Path]")
-                If ADConnectionManager.BackEndDatabase = DBTYPES.SQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ' This uses the same joins and path filter as Report214, applied to the
                     ' specific effective-permission tables.
                     BuildReportQuery = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions],[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity] Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions].[Host Name] = [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
@@ -277,7 +277,7 @@ Partial Public Class Reports
 
                 RepID = Replace(.GStr_Tab, "Reports-", "")
                 strwhere1 = BuildFolderPathFilter(ReportPath, "[Folder/File Path]")
-                If ADConnectionManager.BackEndDatabase = DBTYPES.SQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ' This is the file counterpart of Report214, joined on the file name and path
                     ' columns.
                     BuildReportQuery = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions], [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity] Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions].[Host Name] = [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
@@ -298,7 +298,7 @@ Partial Public Class Reports
                 RepID = Replace(.GStr_Tab, "Reports-", "")
                 strwhere1 = BuildFolderPathFilter(ReportPath, "[Folder/File Path]")
 
-                If ADConnectionManager.BackEndDatabase = DBTYPES.SQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ' This is the file counterpart of Report224, joined on the file name and path
                     ' columns.
                     BuildReportQuery = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions], [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity] Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions].[Host Name] = [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
@@ -332,7 +332,7 @@ Partial Public Class Reports
                     ' Audit searches read the AuditPowerSearch tables. All other searches read the
                     ' PowerSearch tables, which share the same column layout.
                     If IsAuditReport = False Then
-                        If ADConnectionManager.BackEndDatabase = DBTYPES.SQLServer Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                             ' The TaskName condition limits rows to the search task named by
                             ' ReportName. The property and security rows are matched on TaskName
                             ' and host as well as on name, path and share.
@@ -341,7 +341,7 @@ Partial Public Class Reports
                             BuildReportQuery = " From [tblFolders-PowerSearch-Property],[tblFolders-PowerSearch-Security] Where [tblFolders-PowerSearch-Security].[TaskName]=" & DatabaseModule.Quotes(ReportName) & " And [tblFolders-PowerSearch-Property].[TaskName] = [tblFolders-PowerSearch-Security].[TaskName] And [tblFolders-PowerSearch-Property].[Host Name] = [tblFolders-PowerSearch-Security].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=SecShareName "
                         End If
                     Else
-                        If ADConnectionManager.BackEndDatabase = DBTYPES.SQLServer Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                             BuildReportQuery = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property],[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security] Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security].[TaskName]=" & DatabaseModule.Quotes(ReportName) & " And [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property].[TaskName] = [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security].[TaskName] And [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property].[Host Name] = [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=SecShareName "
                         Else
                             BuildReportQuery = " From [tblFolders-AuditPowerSearch-Property],[tblFolders-AuditPowerSearch-Security] Where [tblFolders-AuditPowerSearch-Security].[TaskName]=" & DatabaseModule.Quotes(ReportName) & " And [tblFolders-AuditPowerSearch-Property].[TaskName] = [tblFolders-AuditPowerSearch-Security].[TaskName] And [tblFolders-AuditPowerSearch-Property].[Host Name] = [tblFolders-AuditPowerSearch-Security].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=SecShareName "
@@ -369,7 +369,7 @@ Partial Public Class Reports
         End Select
         End With
         'Get AD query for AD Features
-        If EnumMode = EnumMode.ADFeatures Then _
+        If EnumMode = mGlob.ServerEnumeration.ActiveDirectory Then _
             GetADFromQuery(BuildReportQuery)
 
     End Function

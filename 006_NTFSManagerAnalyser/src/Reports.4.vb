@@ -27,7 +27,7 @@ Partial Public Class Reports
             If strReportID = "Report114" Then
             Else
                 If ABForced = True Then
-                    If ADConnectionManager.BackEndDatabase = SQLServer_Express Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         'Deleting Domain and Local Share Information
                         If Not (IsNothing(varServers)) And IsArray(varServers) Then
 
@@ -39,14 +39,14 @@ Partial Public Class Reports
                                         If varDBOServer.StartsWith("\\") Then
                                             varDBOServer = varDBOServer.Replace("\\", "").Trim
                                         End If
-                                        vSql = "DomainName = ' ' And ServerName = " & Quotes(Replace(varDBOServer, "\", "")) & BuildReportIdCondition(strReportID)
+                                        vSql = "DomainName = ' ' And ServerName = " & DatabaseModule.Quotes(Replace(varDBOServer, "\", "")) & BuildReportIdCondition(strReportID)
                                         DeleteTableRows(Tables(cnt2), .DbName("."), vSql)
-                                        DeleteTableRows("tblStatus", .DbName("."), "Src=" & Quotes(varServers(cnt)) & " And ReportName Like " & Quotes(strReportID & "%"))
+                                        DeleteTableRows("tblStatus", .DbName("."), "Src=" & DatabaseModule.Quotes(varServers(cnt)) & " And ReportName Like " & DatabaseModule.Quotes(strReportID & "%"))
                                     Next
                                 End If
                             Next
                         End If
-                    ElseIf ADConnectionManager.BackEndDatabase = MSSQLSever Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         'Deleting Domain and Local Share Information
                         If Not (IsNothing(varServers)) And IsArray(varServers) Then
                             For cnt = 0 To UBound(varServers)
@@ -57,9 +57,9 @@ Partial Public Class Reports
                                         If varSUServer.StartsWith("\\") Then
                                             varSUServer = varSUServer.Replace("\\", "").Trim
                                         End If
-                                        vSql = "DomainName = ' ' And ServerName = " & Quotes(Replace(varSUServer, "\", "")) & BuildReportIdCondition(strReportID)
-                                        ZapSQLTable(Tables(cnt2), "NTFSSecurityManager-" & My.Computer.Name, vSql)
-                                        ZapSQLTable("[BRtblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "Src=" & Quotes(varServers(cnt)) & " And ReportName Like " & Quotes(strReportID & "%"))
+                                        vSql = "DomainName = ' ' And ServerName = " & DatabaseModule.Quotes(Replace(varSUServer, "\", "")) & BuildReportIdCondition(strReportID)
+                                        DatabaseModule.ZapSQLTable(Tables(cnt2), "NTFSSecurityManager-" & My.Computer.Name, vSql)
+                                        DatabaseModule.ZapSQLTable("[BRtblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "Src=" & DatabaseModule.Quotes(varServers(cnt)) & " And ReportName Like " & DatabaseModule.Quotes(strReportID & "%"))
                                     Next
                                 End If
                             Next
@@ -80,7 +80,7 @@ Partial Public Class Reports
                 If Not (IsNothing(varServers)) And IsArray(varServers) Then
                     For cnt = 0 To UBound(varServers)
                         If Trim(varServers(cnt)) <> "" Then
-                            If Not HasData("Select ReportStatus from tblStatus Where Src=" & Quotes(varServers(cnt)) & "And ReportName=" & Quotes(strReportID), .DbName(".")) Then
+                            If Not DatabaseModule.HasData("Select ReportStatus from tblStatus Where Src=" & DatabaseModule.Quotes(varServers(cnt)) & "And ReportName=" & DatabaseModule.Quotes(strReportID), .DbName(".")) Then
                                 NoPath = NoPath + 1
                                 ReDim Preserve varTempDBO(NoPath)
                                 varTempDBO(NoPath - 1) = varServers(cnt)

@@ -83,11 +83,11 @@ Partial Public Class Reports
                                         strServerName = strServerName.Replace("\\", "").Trim()
                                     End If
 
-                                    strcond = "DomainName = ' ' And ServerName = " & Quotes(Replace(strServerName, "\", "")) & BuildReportIdCondition(strReportID)
+                                    strcond = "DomainName = ' ' And ServerName = " & DatabaseModule.Quotes(Replace(strServerName, "\", "")) & BuildReportIdCondition(strReportID)
 
                                     DeleteTableRows(Tables(newSharedPathIndex), _dataHandler.DbName("."), strcond)
 
-                                    DeleteTableRows("tblStatus", _dataHandler.DbName("."), "Src=" & Quotes(varServers(serverscount)) & " And ReportName Like " & Quotes(strReportID & "%"))
+                                    DeleteTableRows("tblStatus", _dataHandler.DbName("."), "Src=" & DatabaseModule.Quotes(varServers(serverscount)) & " And ReportName Like " & DatabaseModule.Quotes(strReportID & "%"))
 
                                 Next 'newSharedPath
 
@@ -116,11 +116,11 @@ Partial Public Class Reports
                                         strServerName = strServerName.Replace("\\", "").Trim()
                                     End If
 
-                                    strcond = "DomainName = ' ' And ServerName = " & Quotes(Replace(strServerName, "\", "")) & BuildReportIdCondition(strReportID)
+                                    strcond = "DomainName = ' ' And ServerName = " & DatabaseModule.Quotes(Replace(strServerName, "\", "")) & BuildReportIdCondition(strReportID)
 
-                                    ZapSQLTable(Tables(newSharedPathIndex), "NTFSSecurityManager" & CStr("-") & System.Environment.MachineName, strcond)
+                                    DatabaseModule.ZapSQLTable(Tables(newSharedPathIndex), "NTFSSecurityManager" & CStr("-") & System.Environment.MachineName, strcond)
 
-                                    ZapSQLTable(CStr("[BRtblStatus]"), "NTFSSecurityManager" & CStr("-") & System.Environment.MachineName, "Src=" & Quotes(varServers(serverscount)) & " And ReportName Like " & Quotes(strReportID & "%"))
+                                    DatabaseModule.ZapSQLTable(CStr("[BRtblStatus]"), "NTFSSecurityManager" & CStr("-") & System.Environment.MachineName, "Src=" & DatabaseModule.Quotes(varServers(serverscount)) & " And ReportName Like " & DatabaseModule.Quotes(strReportID & "%"))
 
                                 Next 'newSharedPathIndex
 
@@ -158,9 +158,9 @@ Partial Public Class Reports
 
                     If Not Trim(varServers(serverscount)) = "" Then
 
-                        strcond = "Select ReportStatus from tblStatus Where Src=" & Quotes(varServers(serverscount)) & "And ReportName=" & Quotes(strReportID)
+                        strcond = "Select ReportStatus from tblStatus Where Src=" & DatabaseModule.Quotes(varServers(serverscount)) & "And ReportName=" & DatabaseModule.Quotes(strReportID)
 
-                        If Not HasData(strcond, _dataHandler.DbName(".")) Then
+                        If Not DatabaseModule.HasData(strcond, _dataHandler.DbName(".")) Then
                             ix = ix + 1
                             ReDim Preserve varServerVariant(ix)
                             varServerVariant(ix - 1) = varServers(serverscount)
@@ -201,9 +201,9 @@ Partial Public Class Reports
 
                         End If
 
-                        strcond = "Select ReportStatus from tblStatus Where Src=" & Quotes(servername) & "And ReportName=" & Quotes(strReportID)
+                        strcond = "Select ReportStatus from tblStatus Where Src=" & DatabaseModule.Quotes(servername) & "And ReportName=" & DatabaseModule.Quotes(strReportID)
 
-                        If Not HasData(strcond, _dataHandler.DbName(".")) Then
+                        If Not DatabaseModule.HasData(strcond, _dataHandler.DbName(".")) Then
 
                             lngcount = lngcount + 1
                             ReDim Preserve varComputer(lngcount)
@@ -226,9 +226,9 @@ Partial Public Class Reports
 
                 If Not Trim(varDomains(domaincount)) = "" Then
 
-                    strcond = "Select ReportStatus from tblStatus Where Src=" & Quotes(varDomains(domaincount)) & "And ReportName=" & Quotes(strReportID)
+                    strcond = "Select ReportStatus from tblStatus Where Src=" & DatabaseModule.Quotes(varDomains(domaincount)) & "And ReportName=" & DatabaseModule.Quotes(strReportID)
 
-                    If Not HasData(strcond, _dataHandler.DbName(".")) Then
+                    If Not DatabaseModule.HasData(strcond, _dataHandler.DbName(".")) Then
                         switch = switch + 1
                         ReDim Preserve varDomainVariant(switch)
                         varDomainVariant(switch - 1) = varDomains(domaincount)

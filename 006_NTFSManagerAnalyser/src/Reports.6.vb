@@ -101,12 +101,12 @@ Partial Public Class Reports
             If Not IsNothing(tableList) And IsArray(tableList) Then
 
                 ' delete previous report records
-                DeletePreviousReportRecords(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), sReportID, bSkip, False, IncludeMembership, IncludeSID)
+                GetReportLevelOptionsForFolderPermissions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), sReportID, bSkip, False, IncludeMembership, IncludeSID)
 
                 For lcVar = 0 To UBound(tableList)
                     If Trim(tableList(lcVar)) <> "" Then
 
-                        GetShareSettings(tableList(lcVar), IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), sReportID, bShareGroup, iShareAccess, sAuditing)
+                        GetFolderOptionsForSharedFolder(tableList(lcVar), IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), sReportID, bShareGroup, iShareAccess, sAuditing)
 
                         ' Key layout is name|shareGroup|shareAccess|skip, with Booleans written as
                         ' True or False, for example "Shares|True|3|False". It must match the key
@@ -332,19 +332,19 @@ Partial Public Class Reports
                                 ' follows the current culture.
                                 Dim sTime As String = cancelTime.ToString("dd MMM, yyyy hh:mm:ss tt")
 
-                                ProcessLastLogTime(sTableInfo, sReportID, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), _cancelTextBox.Text, CurrentWindowHandle, sTime)
+                                SetFolderPermissionReportStatus(sTableInfo, sReportID, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), _cancelTextBox.Text, CurrentWindowHandle, sTime)
 
                                 Exit For
                             Else
                                 logTime = DateTime.Now
                                 Dim sTime As String = logTime.ToString("dd MMM, yyyy hh:mm:ss tt")
 
-                                ProcessLastLogTime(sTableInfo, sReportID, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, sTime)
+                                SetFolderPermissionReportStatus(sTableInfo, sReportID, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, sTime)
                             End If
                         Else
                             logTime = DateTime.Now
                             Dim sTime As String = logTime.ToString("dd MMM, yyyy hh:mm:ss tt")
-                            ProcessLastLogTime(sTableInfo, sReportID, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, sTime)
+                            SetFolderPermissionReportStatus(sTableInfo, sReportID, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, sTime)
 
                         End If
                     End If

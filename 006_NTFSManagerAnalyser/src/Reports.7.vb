@@ -17,11 +17,11 @@ Partial Public Class Reports
         Dim m_RecReports As Object = Nothing
         Try
             Dim f As String = "NTFSManagerMain.lst"
-            If OpenConnection(m_ConReports, CurrentPath(f, True)) = True Then
+            If DatabaseModule.OpenConnection(m_ConReports, CurrentPath(f, True)) = True Then
                 ' The domain name is wrapped in single quotes with each embedded quote doubled, so
                 ' a name like O'Neil becomes 'O''Neil' and cannot end the string literal early.
                 strDomainName = "'" & Replace(strDomainName, "'", "''") & "'"
-                If OpenRecordSet(m_RecReports, "Select * from tblservers where [Domain Name]=" & strDomainName & "and [Server Type]='DC'", m_ConReports, DatabaseModule.CursorKind.adOpenForwardOnly, DatabaseModule.LockKind.adLockReadOnly, DatabaseModule.CursorLocationKind.adUseServer) = True Then
+                If DatabaseModule.OpenRecordSet(m_RecReports, "Select * from tblservers where [Domain Name]=" & strDomainName & "and [Server Type]='DC'", m_ConReports, DatabaseModule.CursorKind.adOpenForwardOnly, DatabaseModule.LockKind.adLockReadOnly, DatabaseModule.CursorLocationKind.adUseServer) = True Then
                     ' Only the first matching row is read, so if several DC rows exist for the
                     ' domain, the host name of whichever row the query returns first is used.
                     strHostName = m_RecReports("Host Name").value
@@ -44,7 +44,7 @@ Partial Public Class Reports
         Dim mGlobADODBConnection As Object = Nothing
         sfl = 0
         Try
-            If ADConnectionManager.BackEndDatabase = NTFSBackend.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 conn = CreateObject("ADODB.Connection")
                 conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strDbName)
                 ' The connection only confirms that the Access file can be opened; the deletions
@@ -64,41 +64,41 @@ Partial Public Class Reports
                             ' table and only those tblStatus rows whose ReportName equals this ID,
                             ' so other reports' status on the same folders stays.
                             If StrReportID = "Report222" Then
-                                DeleteTableRows("[tblUserGroups-Folders]", strDbName, "[Folder Path] like " & Quotes(strRHS))
-                                DeleteTableRows("[tblUserGroups-FolderSecurity]", strDbName, "[SecFolderPath] like " & Quotes(strRHS))
-                                DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                DeleteTableRows("[tblUserGroups-Folders]", strDbName, "[Folder Path] like " & DatabaseModule.Quotes(strRHS))
+                                DeleteTableRows("[tblUserGroups-FolderSecurity]", strDbName, "[SecFolderPath] like " & DatabaseModule.Quotes(strRHS))
+                                DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                             ElseIf StrReportID = "Report211" Then
-                                DeleteTableRows("[tblFolders-UserGroups]", strDbName, "[Folder Path] like " & Quotes(strRHS))
-                                DeleteTableRows("[tblFolders-UserGroups-FolderSecurity]", strDbName, "[SecFolderPath] like " & Quotes(strRHS))
-                                DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                DeleteTableRows("[tblFolders-UserGroups]", strDbName, "[Folder Path] like " & DatabaseModule.Quotes(strRHS))
+                                DeleteTableRows("[tblFolders-UserGroups-FolderSecurity]", strDbName, "[SecFolderPath] like " & DatabaseModule.Quotes(strRHS))
+                                DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                             ElseIf StrReportID = "Report223" Then
-                                DeleteTableRows("[tblUserGroups-Files]", strDbName, "[Folder/File Path] like " & Quotes(strRHS))
-                                DeleteTableRows("[tblUserGroups-FileSecurity]", strDbName, "[SecFolder/FilePath] like " & Quotes(strRHS))
-                                DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                DeleteTableRows("[tblUserGroups-Files]", strDbName, "[Folder/File Path] like " & DatabaseModule.Quotes(strRHS))
+                                DeleteTableRows("[tblUserGroups-FileSecurity]", strDbName, "[SecFolder/FilePath] like " & DatabaseModule.Quotes(strRHS))
+                                DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                             ElseIf StrReportID = "Report212" Then
-                                DeleteTableRows("[tblFiles-UserGroups]", strDbName, "[Folder/File Path] like " & Quotes(strRHS))
-                                DeleteTableRows("[tblFiles-UserGroups-FileSecurity]", strDbName, "[SecFolder/FilePath] like " & Quotes(strRHS))
-                                DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                DeleteTableRows("[tblFiles-UserGroups]", strDbName, "[Folder/File Path] like " & DatabaseModule.Quotes(strRHS))
+                                DeleteTableRows("[tblFiles-UserGroups-FileSecurity]", strDbName, "[SecFolder/FilePath] like " & DatabaseModule.Quotes(strRHS))
+                                DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                             ElseIf StrReportID = "Report213" Then
-                                DeleteTableRows("[tblFolders-Users-FolderPermissions]", strDbName, "[Folder Path] like " & Quotes(strRHS))
-                                DeleteTableRows("[tblFolders-User-FolderPermissionsSecurity]", strDbName, "[SecFolderPath] like " & Quotes(strRHS))
-                                DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                DeleteTableRows("[tblFolders-Users-FolderPermissions]", strDbName, "[Folder Path] like " & DatabaseModule.Quotes(strRHS))
+                                DeleteTableRows("[tblFolders-User-FolderPermissionsSecurity]", strDbName, "[SecFolderPath] like " & DatabaseModule.Quotes(strRHS))
+                                DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                             ElseIf StrReportID = "Report214" Then
-                                DeleteTableRows("[tblFolders-Users-EffectivePermissions]", strDbName, "[Folder Path] like " & Quotes(strRHS))
-                                DeleteTableRows("[tblFolders-User-EffectivePermissionsSecurity]", strDbName, "[SecFolderPath] like " & Quotes(strRHS))
-                                DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                DeleteTableRows("[tblFolders-Users-EffectivePermissions]", strDbName, "[Folder Path] like " & DatabaseModule.Quotes(strRHS))
+                                DeleteTableRows("[tblFolders-User-EffectivePermissionsSecurity]", strDbName, "[SecFolderPath] like " & DatabaseModule.Quotes(strRHS))
+                                DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                             ElseIf StrReportID = "Report224" Then
-                                DeleteTableRows("[tblFolders-Specific-EffectivePermissions]", strDbName, "[Folder Path] like " & Quotes(strRHS))
-                                DeleteTableRows("[tblFolders-Specific-EffectivePermissionsSecurity]", strDbName, "[SecFolderPath] like " & Quotes(strRHS))
-                                DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                DeleteTableRows("[tblFolders-Specific-EffectivePermissions]", strDbName, "[Folder Path] like " & DatabaseModule.Quotes(strRHS))
+                                DeleteTableRows("[tblFolders-Specific-EffectivePermissionsSecurity]", strDbName, "[SecFolderPath] like " & DatabaseModule.Quotes(strRHS))
+                                DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                             ElseIf StrReportID = "Report215" Then
-                                DeleteTableRows("[tblFiles-Users-EffectivePermissions]", strDbName, "[Folder/File Path] like " & Quotes(strRHS))
-                                DeleteTableRows("[tblFiles-User-EffectivePermissionsSecurity]", strDbName, "[SecFolder/FilePath] like " & Quotes(strRHS))
-                                DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                DeleteTableRows("[tblFiles-Users-EffectivePermissions]", strDbName, "[Folder/File Path] like " & DatabaseModule.Quotes(strRHS))
+                                DeleteTableRows("[tblFiles-User-EffectivePermissionsSecurity]", strDbName, "[SecFolder/FilePath] like " & DatabaseModule.Quotes(strRHS))
+                                DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                             ElseIf StrReportID = "Report225" Then
-                                DeleteTableRows("[tblFiles-Specific-EffectivePermissions]", strDbName, "[Folder/File Path] like " & Quotes(strRHS))
-                                DeleteTableRows("[tblFiles-Specific-EffectivePermissionsSecurity]", strDbName, "[SecFolder/FilePath] like " & Quotes(strRHS))
-                                DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                DeleteTableRows("[tblFiles-Specific-EffectivePermissions]", strDbName, "[Folder/File Path] like " & DatabaseModule.Quotes(strRHS))
+                                DeleteTableRows("[tblFiles-Specific-EffectivePermissionsSecurity]", strDbName, "[SecFolder/FilePath] like " & DatabaseModule.Quotes(strRHS))
+                                DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                             Else
                                 ' Search reports delete by TaskName rather than by folder, so the
                                 ' first non-blank folder already removes all rows for the task and
@@ -106,13 +106,13 @@ Partial Public Class Reports
                                 ' not a search report deletes nothing.
                                 If IsSearchReport = True Then
                                     If IsAuditReport = False Then
-                                        DeleteTableRows("[tblFolders-PowerSearch-Property]", strDbName, "[TaskName]=" & Quotes(ReportName))
-                                        DeleteTableRows("[tblFolders-PowerSearch-Security]", strDbName, "[TaskName]=" & Quotes(ReportName))
-                                        DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                        DeleteTableRows("[tblFolders-PowerSearch-Property]", strDbName, "[TaskName]=" & DatabaseModule.Quotes(ReportName))
+                                        DeleteTableRows("[tblFolders-PowerSearch-Security]", strDbName, "[TaskName]=" & DatabaseModule.Quotes(ReportName))
+                                        DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                                     Else
-                                        DeleteTableRows("[tblFolders-AuditPowerSearch-Property]", strDbName, "[TaskName]=" & Quotes(ReportName))
-                                        DeleteTableRows("[tblFolders-AuditPowerSearch-Security]", strDbName, "[TaskName]=" & Quotes(ReportName))
-                                        DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                        DeleteTableRows("[tblFolders-AuditPowerSearch-Property]", strDbName, "[TaskName]=" & DatabaseModule.Quotes(ReportName))
+                                        DeleteTableRows("[tblFolders-AuditPowerSearch-Security]", strDbName, "[TaskName]=" & DatabaseModule.Quotes(ReportName))
+                                        DeleteTableRows("tblStatus", strDbName, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                                     End If
 
                                 End If
@@ -123,7 +123,7 @@ Partial Public Class Reports
                     Next
                 End If
 
-            ElseIf ADConnectionManager.BackEndDatabase = NTFSBackend.MSSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If OpenDBConnectionEx(mGlobADODBConnection, strDbName) = True Then
                     For xp = 0 To UBound(astrFolders)
                         If Trim(astrFolders(xp)) <> "" Then
@@ -133,51 +133,51 @@ Partial Public Class Reports
                                 ' prefix inside the brackets, so a prefix of "T1_" gives
                                 ' "[T1_tblUserGroups-Folders]"; _dataHandler must be set before
                                 ' this branch runs.
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblUserGroups-Folders]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & Quotes(strRHS))
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblUserGroups-FolderSecurity]", "NTFSSecurityManager-" & My.Computer.Name, "[SecFolderPath] like " & Quotes(strRHS))
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblUserGroups-Folders]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & DatabaseModule.Quotes(strRHS))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblUserGroups-FolderSecurity]", "NTFSSecurityManager-" & My.Computer.Name, "[SecFolderPath] like " & DatabaseModule.Quotes(strRHS))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                             ElseIf StrReportID = "Report211" Then
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-UserGroups]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & Quotes(strRHS))
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-UserGroups-FolderSecurity]", "NTFSSecurityManager-" & My.Computer.Name, "[SecFolderPath] like " & Quotes(strRHS))
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-UserGroups]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & DatabaseModule.Quotes(strRHS))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-UserGroups-FolderSecurity]", "NTFSSecurityManager-" & My.Computer.Name, "[SecFolderPath] like " & DatabaseModule.Quotes(strRHS))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                             ElseIf StrReportID = "Report223" Then
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblUserGroups-Files]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder/File Path] like " & Quotes(strRHS))
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblUserGroups-FileSecurity]", "NTFSSecurityManager-" & My.Computer.Name, "[SecFolder/FilePath] like " & Quotes(strRHS))
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblUserGroups-Files]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder/File Path] like " & DatabaseModule.Quotes(strRHS))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblUserGroups-FileSecurity]", "NTFSSecurityManager-" & My.Computer.Name, "[SecFolder/FilePath] like " & DatabaseModule.Quotes(strRHS))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                             ElseIf StrReportID = "Report212" Then
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFiles-UserGroups]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder/File Path] like " & Quotes(strRHS))
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFiles-UserGroups-FileSecurity]", "NTFSSecurityManager-" & My.Computer.Name, "[SecFolder/FilePath] like " & Quotes(strRHS))
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFiles-UserGroups]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder/File Path] like " & DatabaseModule.Quotes(strRHS))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFiles-UserGroups-FileSecurity]", "NTFSSecurityManager-" & My.Computer.Name, "[SecFolder/FilePath] like " & DatabaseModule.Quotes(strRHS))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                             ElseIf StrReportID = "Report213" Then
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-Users-FolderPermissions]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & Quotes(strRHS))
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-User-FolderPermissionsSecurity]", "NTFSSecurityManager-" & My.Computer.Name, "[SecFolderPath] like " & Quotes(strRHS))
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-Users-FolderPermissions]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & DatabaseModule.Quotes(strRHS))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-User-FolderPermissionsSecurity]", "NTFSSecurityManager-" & My.Computer.Name, "[SecFolderPath] like " & DatabaseModule.Quotes(strRHS))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                             ElseIf StrReportID = "Report214" Then
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-Users-EffectivePermissions]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & Quotes(strRHS))
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-User-EffectivePermissionsSecurity]", "NTFSSecurityManager-" & My.Computer.Name, "[SecFolderPath] like " & Quotes(strRHS))
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-Users-EffectivePermissions]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & DatabaseModule.Quotes(strRHS))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-User-EffectivePermissionsSecurity]", "NTFSSecurityManager-" & My.Computer.Name, "[SecFolderPath] like " & DatabaseModule.Quotes(strRHS))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                             ElseIf StrReportID = "Report224" Then
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-Specific-EffectivePermissions]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & Quotes(strRHS))
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-Specific-EffectivePermissionsSecurity]", "NTFSSecurityManager-" & My.Computer.Name, "[SecFolderPath] like " & Quotes(strRHS))
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-Specific-EffectivePermissions]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & DatabaseModule.Quotes(strRHS))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-Specific-EffectivePermissionsSecurity]", "NTFSSecurityManager-" & My.Computer.Name, "[SecFolderPath] like " & DatabaseModule.Quotes(strRHS))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                             ElseIf StrReportID = "Report215" Then
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFiles-Users-EffectivePermissions]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder/File Path] like " & Quotes(strRHS))
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFiles-User-EffectivePermissionsSecurity]", "NTFSSecurityManager-" & My.Computer.Name, "[SecFolder/FilePath] like " & Quotes(strRHS))
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFiles-Users-EffectivePermissions]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder/File Path] like " & DatabaseModule.Quotes(strRHS))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFiles-User-EffectivePermissionsSecurity]", "NTFSSecurityManager-" & My.Computer.Name, "[SecFolder/FilePath] like " & DatabaseModule.Quotes(strRHS))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                             ElseIf StrReportID = "Report225" Then
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFiles-Specific-EffectivePermissions]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder/File Path] like " & Quotes(strRHS))
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFiles-Specific-EffectivePermissionsSecurity]", "NTFSSecurityManager-" & My.Computer.Name, "[SecFolder/FilePath] like " & Quotes(strRHS))
-                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFiles-Specific-EffectivePermissions]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder/File Path] like " & DatabaseModule.Quotes(strRHS))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFiles-Specific-EffectivePermissionsSecurity]", "NTFSSecurityManager-" & My.Computer.Name, "[SecFolder/FilePath] like " & DatabaseModule.Quotes(strRHS))
+                                ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                             Else
                                 If IsSearchReport = True Then
                                     If IsAuditReport = False Then
-                                        ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-PowerSearch-Property]", "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & Quotes(ReportName))
-                                        ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-PowerSearch-Security]", "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & Quotes(ReportName))
-                                        ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                        ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-PowerSearch-Property]", "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & DatabaseModule.Quotes(ReportName))
+                                        ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-PowerSearch-Security]", "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & DatabaseModule.Quotes(ReportName))
+                                        ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                                     Else
-                                        ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-AuditPowerSearch-Property]", "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & Quotes(ReportName))
-                                        ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-AuditPowerSearch-Security]", "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & Quotes(ReportName))
-                                        ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & Quotes(strRHS) & " And ReportName = " & Quotes(StrReportID))
+                                        ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-AuditPowerSearch-Property]", "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & DatabaseModule.Quotes(ReportName))
+                                        ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblFolders-AuditPowerSearch-Security]", "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & DatabaseModule.Quotes(ReportName))
+                                        ZapSQLTableWithConnection(mGlobADODBConnection, "[" + _dataHandler.Gstr_TableTimeStamp + "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "[Folder Path] like " & DatabaseModule.Quotes(strRHS) & " And ReportName = " & DatabaseModule.Quotes(StrReportID))
                                     End If
 
                                 End If
@@ -193,14 +193,14 @@ Partial Public Class Reports
         Catch ex As Exception
             ' Exceptions are not logged here; the handler only closes whichever connection the
             ' active backend opened and then returns as if the clearing had finished.
-            If ADConnectionManager.BackEndDatabase = NTFSBackend.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 If conn IsNot Nothing Then
                     If conn.State Then
                         conn.Close()
                     End If
                 End If
                 conn = Nothing
-            ElseIf ADConnectionManager.BackEndDatabase = NTFSBackend.MSSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseDBConnectionEx(mGlobADODBConnection)
             End If
         End Try
@@ -235,14 +235,14 @@ Partial Public Class Reports
         ' The shared folder list is always read from the Access Reports database through Jet,
         ' whatever the back end selected for report data.
         Con.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _dataHandler.DbName("Reports"))
-        RS.Open("Select [Folder Path] from tblSharedFoldersList where [ReportID] = " & Quotes(strReportID), Con, DatabaseModule.CursorKind.adOpenForwardOnly, DatabaseModule.LockKind.adLockReadOnly)
+        RS.Open("Select [Folder Path] from tblSharedFoldersList where [ReportID] = " & DatabaseModule.Quotes(strReportID), Con, DatabaseModule.CursorKind.adOpenForwardOnly, DatabaseModule.LockKind.adLockReadOnly)
 
         While Not RS.EOF
 
             ' Each folder is wrapped in % on both sides, so it matches anywhere in the field, not
             ' only as a prefix; two rows give the shape (F like <A>) or (F like <B>), where each
             ' <...> is Quotes applied to %folder%.
-            strValue = strValue & IIf(strValue = "", "", " or ") & "(" & strFieldName & " like " & Quotes("%" & RS("folder path").Value & "%") & ")"
+            strValue = strValue & IIf(strValue = "", "", " or ") & "(" & strFieldName & " like " & DatabaseModule.Quotes("%" & RS("folder path").Value & "%") & ")"
             RS.MoveNext()
 
         End While
@@ -260,10 +260,10 @@ Partial Public Class Reports
 CleanUp:
         BuildSharedFolderFilter = strSharedFolders
         If RS IsNot Nothing Then
-            CloseRecordset(RS, True)
+            DatabaseModule.CloseRecordset(RS, True)
         End If
         If Con IsNot Nothing Then
-            CloseConnection(Con)
+            DatabaseModule.CloseConnection(Con)
         End If
         Exit Function
 

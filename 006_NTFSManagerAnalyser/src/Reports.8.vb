@@ -17,7 +17,7 @@ Partial Public Class Reports
             ' 0. pstrDomainName is not reset, so it keeps the caller's value when no row matches.
             pbIncludeSubFolder = False
             pintFolderLevel = 0
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.ms_access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 lCn = CreateObject("ADODB.Connection")
                 ' The Access output database is opened directly from its file path, and its table
                 ' names carry no prefix.
@@ -43,7 +43,7 @@ Partial Public Class Reports
                     End If
                     lCn.Close()
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabase.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 mGlob.OpenDBConnectionEx(lCn, pstrOutputDBName)
                 If lCn.State Then
                     lstrSQL = String.Empty
@@ -94,7 +94,7 @@ Partial Public Class Reports
         ' row sets them.
         pbHideIdenticalPermissions = False
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabase.ms_access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If DatabaseModule.OpenConnection(lCn, pstrOutputDBName) Then
                 lstrSQL = String.Empty
                 If IsSearchReport Then
@@ -117,7 +117,7 @@ Partial Public Class Reports
                 End If
                 DatabaseModule.CloseConnection(lCn)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabase.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If mGlob.OpenDBConnectionEx(lCn, pstrOutputDBName) Then
                 Dim strSQL As String
                 strSQL = String.Empty
@@ -144,7 +144,7 @@ Partial Public Class Reports
 
 ' Both the normal path and any error reach this block. Errors are not logged here.
 Cleanup:
-        If ADConnectionManager.BackEndDatabase = BackEndDatabase.ms_access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If Not lrstTemp Is Nothing AndAlso lrstTemp.State Then
                 lrstTemp.Close()
             End If
@@ -154,7 +154,7 @@ Cleanup:
             End If
             lCn = Nothing
             lrstTemp = Nothing
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabase.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             mGlob.CloseRecordsetEx(lrstTemp)
             mGlob.CloseDBConnectionEx(lCn)
         End If
@@ -174,14 +174,14 @@ Cleanup:
         Dim RepName As String
         ldbSharedReportsOutputData = CreateObject("ADODB.Connection")
         RepName = strReportID
-        If ADConnectionManager.BackEndDatabase = BackEndDatabase.ms_access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If DatabaseModule.OpenConnection(ldbSharedReportsOutputData, strOutputDBConn) Then
                 ' Single quotes are doubled so that values such as O'Brien stay inside their
                 ' string literals.
                 ldbSharedReportsOutputData.Execute("insert into tblstatus ([Folder Path], [ReportName], [ReportStatus],[CurrentWindowHandle],[ReportDate])  values('" & Replace(strOutputDBName, "'", "''") & "','" & Replace(strReportID, "'", "''") & "','" & Replace(ReportStatus, "'", "''") & "','" & Replace(CHandle, "'", "''") & "'," & DatabaseModule.Quotes(strReportDate) & ")", , adExecuteNoRecords)
                 DatabaseModule.CloseConnection(ldbSharedReportsOutputData)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabase.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If mGlob.OpenDBConnectionEx(ldbSharedReportsOutputData, strOutputDBConn) Then
                 ' The SQL Server status table uses the same Gstr_TableTimeStamp prefix as the
                 ' other output tables.
@@ -194,7 +194,7 @@ CleanUp:
             DatabaseModule.CloseConnection(ldbSharedReportsOutputData)
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabase.SQLServer Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             cmd1 = Nothing
             mGlob.CloseDBConnectionEx(sqlConn)
         End If

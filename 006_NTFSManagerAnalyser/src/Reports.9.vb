@@ -57,7 +57,7 @@ Partial Public Class Reports
 
 
             resources.DBFileName = .DbName(".")
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADDataStorageBackend.SingleSQL Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 resources.IsMDB = False
 
                 ' The "Where 1=2" filter returns an empty recordset that carries only the table
@@ -71,7 +71,7 @@ Partial Public Class Reports
                     resources.rsShareSecurity = shareSecurityRecordset
                 End If
 
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADDataStorageBackend.MDB Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 resources.IsMDB = True
             End If
 
@@ -90,19 +90,19 @@ Partial Public Class Reports
                                 query = String.Empty
                                 databaseName = String.Empty
 
-                                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADDataStorageBackend.MDB Then
-                                    query = "Select ReportStatus from tblStatus Where Src=" & Quotes(computers(i)) & "And ReportName =" & Quotes(reportNames(reportIndex))
+                                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                                    query = "Select ReportStatus from tblStatus Where Src=" & DatabaseModule.Quotes(computers(i)) & "And ReportName =" & DatabaseModule.Quotes(reportNames(reportIndex))
                                     databaseName = .DbName(".")
 
-                                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADDataStorageBackend.SingleSQL Then
+                                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
-                                    query = "Select ReportStatus from [" & Me._dataHandler.Gstr_TableTimeStamp & "tblStatus] Where [Src]=" & Quotes(computers(i)) & "And [ReportName] =" & Quotes(reportNames(reportIndex))
+                                    query = "Select ReportStatus from [" & Me._dataHandler.Gstr_TableTimeStamp & "tblStatus] Where [Src]=" & DatabaseModule.Quotes(computers(i)) & "And [ReportName] =" & DatabaseModule.Quotes(reportNames(reportIndex))
                                     databaseName = "NTFSSecurityManager-" & My.Computer.Name
 
                                 End If
                                 ' Computers that already have a status row for this report are
                                 ' skipped, so a rerun gathers only the remaining ones.
-                                If Not HasData(query, databaseName) Then
+                                If Not DatabaseModule.HasData(query, databaseName) Then
                                     computerCount = computerCount + 1
                                     ' ReDim Preserve to computerCount leaves one extra empty slot.
                                     ' For example, two hits give indices 0 to 2, and index 2 stays
@@ -133,7 +133,7 @@ Partial Public Class Reports
                                 If Trim(pendingComputers(j)) <> "" Then
                                     ' IIf evaluates both branches, so DbName and SingleSQLDbName
                                     ' are both called whatever the backend.
-                                    Call SetStatus(pendingComputers(j), reportNames(reportIndex), IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADDataStorageBackend.MDB, .DbName("."), .SingleSQLDbName(".")), Nothing, statusMessage)
+                                    Call SetStatus(pendingComputers(j), reportNames(reportIndex), IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")), Nothing, statusMessage)
                                 End If
                             Next
                         End If
@@ -159,18 +159,18 @@ Partial Public Class Reports
                                 query = String.Empty
                                 databaseName = String.Empty
 
-                                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADDataStorageBackend.MDB Then
-                                    query = "Select ReportStatus from tblStatus Where Src=" & Quotes(domainComputers(i)) & "And ReportName =" & Quotes(reportNames(reportIndex))
+                                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                                    query = "Select ReportStatus from tblStatus Where Src=" & DatabaseModule.Quotes(domainComputers(i)) & "And ReportName =" & DatabaseModule.Quotes(reportNames(reportIndex))
                                     databaseName = .DbName(".")
 
-                                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADDataStorageBackend.SingleSQL Then
+                                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
-                                    query = "Select ReportStatus from [" & Me._dataHandler.Gstr_TableTimeStamp & "tblStatus] Where Src=" & Quotes(domainComputers(i)) & "And ReportName =" & Quotes(reportNames(reportIndex))
+                                    query = "Select ReportStatus from [" & Me._dataHandler.Gstr_TableTimeStamp & "tblStatus] Where Src=" & DatabaseModule.Quotes(domainComputers(i)) & "And ReportName =" & DatabaseModule.Quotes(reportNames(reportIndex))
                                     databaseName = "NTFSSecurityManager-" & My.Computer.Name
 
                                 End If
 
-                                If Not HasData(query, databaseName) Then
+                                If Not DatabaseModule.HasData(query, databaseName) Then
                                     domainCount = domainCount + 1
                                     ReDim Preserve pendingDomainComputers(domainCount)
                                     pendingDomainComputers(domainCount - 1) = domainComputers(i)
@@ -189,7 +189,7 @@ Partial Public Class Reports
                             currentReport = reportNames(reportIndex)
                             For j = 0 To UBound(pendingDomainComputers)
                                 If Trim(pendingDomainComputers(j)) <> "" Then
-                                    Call SetStatus(pendingDomainComputers(j), reportNames(reportIndex), IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADDataStorageBackend.MDB, .DbName("."), .SingleSQLDbName(".")), Nothing, statusMessage)
+                                    Call SetStatus(pendingDomainComputers(j), reportNames(reportIndex), IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")), Nothing, statusMessage)
                                 End If
                             Next
                         End If
@@ -205,7 +205,7 @@ Partial Public Class Reports
 
         ' Only the SingleSQL backend opened these objects. shareSecurityRecordset stays Nothing
         ' unless the report is Report17.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADDataStorageBackend.SingleSQL Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             CloseRecordsetEx(shareRecordset)
             CloseRecordsetEx(shareSecurityRecordset)
             CloseDBConnectionEx(connection)

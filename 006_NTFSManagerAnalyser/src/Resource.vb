@@ -174,75 +174,75 @@ Public Class Resource
                 ALStr_Replcae = Replace(.GStr_Tab, "Resources-", "")
                 Select Case ALStr_Replcae
                     Case "Shares"
-                        If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             ' The Access join links disk rows to their security rows through the
                             ' host and the share name.
-                            ALStr_From = " From tblDisk, tblDiskSecurity Where tblDisk.[Host Name]=" & Quotes(("\\" & .GStr_Host)) & " And tblDisk.[Host Name] = tblDiskSecurity.[Host Name] And [Share Name]=SecShareName"
+                            ALStr_From = " From tblDisk, tblDiskSecurity Where tblDisk.[Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host)) & " And tblDisk.[Host Name] = tblDiskSecurity.[Host Name] And [Share Name]=SecShareName"
                         Else
                             ' The SQL Server report database is named after the computer running
                             ' this code, not the target host. Each table name carries the
                             ' Gstr_TableTimeStamp prefix inside brackets, so prefix and table name
                             ' form one identifier.
-                            ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDisk],[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDiskSecurity] Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDisk].[Host Name]=" & Quotes(("\\" & .GStr_Host)) & " And [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDisk].[Host Name] =[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDiskSecurity].[Host Name] And [Share Name]=SecShareName"
+                            ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDisk],[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDiskSecurity] Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDisk].[Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host)) & " And [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDisk].[Host Name] =[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDiskSecurity].[Host Name] And [Share Name]=SecShareName"
                         End If
 
                     Case "Folders"
-                        If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             ' The Contents option lists folders only, so no security table is
                             ' joined and Fields returns just the name and path.
                             If ListOption = "Contents" Then
-                                ALStr_From = " From tblFolders Where tblFolders.[Host Name]=" & Quotes(("\\" & .GStr_Host))
+                                ALStr_From = " From tblFolders Where tblFolders.[Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host))
                             Else
-                                ALStr_From = " From tblFolders, tblFolderSecurity Where tblFolders.[Host Name]=" & Quotes(("\\" & .GStr_Host)) & " And tblFolders.[Host Name] = tblFolderSecurity.[Host Name] And [Sub-Folders]= [SecFolderName] And [Folder Path]=[SecFolderPath] And [Share Name]=[SecShareName]"
+                                ALStr_From = " From tblFolders, tblFolderSecurity Where tblFolders.[Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host)) & " And tblFolders.[Host Name] = tblFolderSecurity.[Host Name] And [Sub-Folders]= [SecFolderName] And [Folder Path]=[SecFolderPath] And [Share Name]=[SecShareName]"
                             End If
                         Else
                             If ListOption = "Contents" Then
-                                ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.tblFolders Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.tblFolders.[Host Name]=" & Quotes(("\\" & .GStr_Host))
+                                ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.tblFolders Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.tblFolders.[Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host))
                             Else
-                                ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolders],[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolderSecurity] Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolders].[Host Name]=" & Quotes(("\\" & .GStr_Host)) & " And [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolders].[Host Name] =[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolderSecurity].[Host Name] And [Sub-Folders]= [SecFolderName] And [Folder Path]=[SecFolderPath] And [Share Name]=[SecShareName]"
+                                ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolders],[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolderSecurity] Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolders].[Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host)) & " And [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolders].[Host Name] =[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFolderSecurity].[Host Name] And [Sub-Folders]= [SecFolderName] And [Folder Path]=[SecFolderPath] And [Share Name]=[SecShareName]"
                             End If
                         End If
                     Case "Files"
-                        If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
-                            ALStr_From = " From tblFiles, tblFileSecurity Where tblFiles.[Host Name]=" & Quotes(("\\" & .GStr_Host)) & " And tblFiles.[Host Name] = tblFileSecurity.[Host Name] And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]= [SecFolder/FilePath] And [Share Name]=[SecShareName]"
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                            ALStr_From = " From tblFiles, tblFileSecurity Where tblFiles.[Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host)) & " And tblFiles.[Host Name] = tblFileSecurity.[Host Name] And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]= [SecFolder/FilePath] And [Share Name]=[SecShareName]"
                         Else
-                            ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFiles],[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFileSecurity] Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFiles].[Host Name]=" & Quotes(("\\" & .GStr_Host)) & " And [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFiles].[Host Name] =[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFileSecurity].[Host Name] And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]= [SecFolder/FilePath] And [Share Name]=[SecShareName]"
+                            ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFiles],[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFileSecurity] Where [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFiles].[Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host)) & " And [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFiles].[Host Name] =[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFileSecurity].[Host Name] And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]= [SecFolder/FilePath] And [Share Name]=[SecShareName]"
                         End If
 
                     ' Disks, Replication, Data Sources and Scheduled Tasks use the bare table name
                     ' for both back ends.
                     Case "Disks"
-                        ALStr_From = " From tblDrive Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
+                        ALStr_From = " From tblDrive Where [Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host))
                     Case "Printers"
-                        If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
-                            ALStr_From = " From tblPrinter Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                            ALStr_From = " From tblPrinter Where [Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host))
                         Else
-                            ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblPrinter] Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
+                            ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblPrinter] Where [Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host))
                         End If
                     Case "Current Sessions"
-                        If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
-                            ALStr_From = " From tblCurrent Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                            ALStr_From = " From tblCurrent Where [Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host))
                         Else
-                            ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblCurrent] Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
+                            ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblCurrent] Where [Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host))
                         End If
                     Case "Replication"
-                        ALStr_From = " From tblReplications Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
+                        ALStr_From = " From tblReplications Where [Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host))
 
                     Case "Open Files"
-                        If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
-                            ALStr_From = " From tblOpenFiles Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                            ALStr_From = " From tblOpenFiles Where [Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host))
                         Else
-                            ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblOpenFiles] Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
+                            ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblOpenFiles] Where [Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host))
                         End If
                     Case "Data Sources"
-                        ALStr_From = " From tblDSN Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
+                        ALStr_From = " From tblDSN Where [Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host))
                     Case "Scheduled Tasks"
-                        ALStr_From = " From tblScheduledTasks Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
+                        ALStr_From = " From tblScheduledTasks Where [Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host))
                     Case "Others"
-                        If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
-                            ALStr_From = " From tblOther Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                            ALStr_From = " From tblOther Where [Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host))
                         Else
-                            ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblOther] Where [Host Name]=" & Quotes(("\\" & .GStr_Host))
+                            ALStr_From = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblOther] Where [Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host))
                         End If
                     Case Else
                         ALStr_From = ""
@@ -270,7 +270,7 @@ Public Class Resource
 
                         ' Only SQL Server table names carry the timestamp prefix. Access uses the
                         ' bare table names.
-                        If ADConnectionManager.BackEndDatabase = eBackEnd.enSQLServer Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                             ASts_Table(0) = "[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDisk]"
                             ASts_Table(1) = "[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDiskSecurity]"
                             ASts_Table(2) = "[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblOther]"
@@ -283,7 +283,7 @@ Public Class Resource
                     Case "Printers"
                         ReDim ASts_Table(0)
 
-                        If ADConnectionManager.BackEndDatabase = eBackEnd.enSQLServer Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                             ASts_Table(0) = "[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblPrinter]"
                         Else
                             ASts_Table(0) = "[tblPrinter]"
@@ -499,15 +499,15 @@ Public Class Resource
             Else
                 ALB_OK = True
 
-                If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ALStr_DB = .DbName(".")
-                ElseIf ADConnectionManager.BackEndDatabase = eBackEnd.enSQLServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ALStr_DB = .SingleSQLDbName(".")
                 End If
                 If ABForced = False Then
 
 
-                    If (ADConnectionManager.BackEndDatabase = eBackEnd.enAccess) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                         ' Access reads status through a table name from the data handler. SQL
                         ' Server names its error and status tables with the timestamp prefix.
                         AStr_Status = GetReportStatus("\\" & .GStr_Host, .CollectionKey(), ALStr_DB, .GStr_Interactive = "Y", .GetTableResName("."), ReportGeneratedDate)
@@ -529,19 +529,19 @@ Public Class Resource
                                 ' Others it clears all three disk tables. Rows of other hosts are
                                 ' kept.
                                 For ALInt_Count = 0 To UBound(Tables)
-                                    If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
-                                        DeleteTableRows(Tables(ALInt_Count), .DbName("."), "[Host Name]=" & Quotes(("\\" & .GStr_Host)))
+                                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                                        DeleteTableRows(Tables(ALInt_Count), .DbName("."), "[Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host)))
                                     Else
-                                        ZapSQLTable(Tables(ALInt_Count), .SingleSQLDbName("."), "[Host Name]=" & Quotes(("\\" & .GStr_Host)))
+                                        DatabaseModule.ZapSQLTable(Tables(ALInt_Count), .SingleSQLDbName("."), "[Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host)))
                                     End If
                                 Next
-                                If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                     ' The status row is keyed by source host and CollectionKey. It
                                     ' is removed after the data so the next status check does not
                                     ' report the old run as done.
-                                    DeleteTableRows("tblStatus", .DbName("."), "Src=" & Quotes(("\\" & .GStr_Host)) & " And ReportName=" & Quotes(.CollectionKey))
+                                    DeleteTableRows("tblStatus", .DbName("."), "Src=" & DatabaseModule.Quotes(("\\" & .GStr_Host)) & " And ReportName=" & DatabaseModule.Quotes(.CollectionKey))
                                 Else
-                                    ZapSQLTable(.Gstr_TableTimeStamp & "tblStatus", .SingleSQLDbName("."), "Src=" & Quotes(("\\" & .GStr_Host)) & " And ReportName=" & Quotes(.CollectionKey))
+                                    DatabaseModule.ZapSQLTable(.Gstr_TableTimeStamp & "tblStatus", .SingleSQLDbName("."), "Src=" & DatabaseModule.Quotes(("\\" & .GStr_Host)) & " And ReportName=" & DatabaseModule.Quotes(.CollectionKey))
                                 End If
                             Else
                                 GoTo Es
@@ -572,17 +572,17 @@ Public Class Resource
 ' collection.
 DeleteData:
                 For ALInt_Count = 0 To UBound(Tables)
-                    If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
-                        DeleteTableRows(Tables(ALInt_Count), .DbName("."), "[Host Name]=" & Quotes(("\\" & .GStr_Host)))
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                        DeleteTableRows(Tables(ALInt_Count), .DbName("."), "[Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host)))
                     Else
-                        ZapSQLTable(Tables(ALInt_Count), .SingleSQLDbName("."), "[Host Name]=" & Quotes(("\\" & .GStr_Host)))
+                        DatabaseModule.ZapSQLTable(Tables(ALInt_Count), .SingleSQLDbName("."), "[Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host)))
                     End If
                 Next
 
-                If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
-                    DeleteTableRows("tblStatus", .DbName("."), "Src=" & Quotes(("\\" & .GStr_Host)) & " And ReportName=" & Quotes(.CollectionKey))
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    DeleteTableRows("tblStatus", .DbName("."), "Src=" & DatabaseModule.Quotes(("\\" & .GStr_Host)) & " And ReportName=" & DatabaseModule.Quotes(.CollectionKey))
                 Else
-                    ZapSQLTable(.Gstr_TableTimeStamp & "tblStatus", .SingleSQLDbName("."), "Src=" & Quotes(("\\" & .GStr_Host)) & " And ReportName=" & Quotes(.CollectionKey))
+                    DatabaseModule.ZapSQLTable(.Gstr_TableTimeStamp & "tblStatus", .SingleSQLDbName("."), "Src=" & DatabaseModule.Quotes(("\\" & .GStr_Host)) & " And ReportName=" & DatabaseModule.Quotes(.CollectionKey))
                 End If
 
 CreateInfo:
@@ -593,7 +593,7 @@ CreateInfo:
                 ALObj_Out.ErrorLogFileName = .GStr_Path & "NTFSSecurityManagerErrorLog.Log"
 
 
-                If ADConnectionManager.BackEndDatabase = eBackEnd.enSQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     Select Case Replace(.GStr_Tab, "Resources-", "")
                         Case "Shares", "Disks", "Others"
                             ' "where 1=2" matches no row. It only opens a recordset with the
@@ -622,7 +622,7 @@ CreateInfo:
 
                     ALObj_Out.rsStatus = ARstStatusSQL
                     ALObj_Out.rsErrorInfo = ARstErrorSQL
-                ElseIf ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ALObj_Out.IsMDB = True
                 End If
                 '
@@ -637,7 +637,7 @@ CreateInfo:
 
                 ALObj_Out.GetResourceDetails(.GStr_Host, ALStr_Domain, ALStr_Password, .CollectionKey(), .DbName("."))
                 ' Recordsets are closed before the connection they were opened on.
-                If ADConnectionManager.BackEndDatabase = eBackEnd.enSQLServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     mGlob.CloseRecordsetEx(ARstSQLConnect)
                     mGlob.CloseRecordsetEx(ARstSQLconSec)
                     mGlob.CloseRecordsetEx(ARstBlankSQL)
@@ -649,7 +649,7 @@ CreateInfo:
 
                 ' The status is read again so the caller sees the outcome of this run, not the one
                 ' checked before collecting.
-                If (ADConnectionManager.BackEndDatabase = eBackEnd.enAccess) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     AStr_Status = GetReportStatus("\\" & .GStr_Host, .CollectionKey(), ALStr_DB, bInteractive, .GetTableResName("."), ReportGeneratedDate)
                 Else
                     AStr_Status = GetReportStatusWithTableName("\\" & .GStr_Host, .CollectionKey(), ALStr_DB, bInteractive, .Gstr_TableTimeStamp & "tblError", .Gstr_TableTimeStamp & "tblStatus", ReportGeneratedDate)
@@ -682,9 +682,9 @@ Es:
             If Not (.GGrid Is Nothing) Then .GGrid.ColumnCount = 0
             If .GStr_Interactive = "Y" Then bInteractive = True Else bInteractive = False
 
-            If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ALStr_DB = .DbName(".")
-            ElseIf ADConnectionManager.BackEndDatabase = eBackEnd.enSQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ALStr_DB = .SingleSQLDbName(".")
             End If
 
@@ -721,26 +721,26 @@ DeleteData:
             ' The folder tables always carry the timestamp prefix here, whichever back end is in
             ' use.
             For ALInt_Count = 0 To UBound(ALSts_FoldTableNames)
-                If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
-                    DeleteTableRows(ALSts_FoldTableNames(ALInt_Count), ALStr_DB, "[Host Name]=" & Quotes(("\\" & .GStr_Host)))
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    DeleteTableRows(ALSts_FoldTableNames(ALInt_Count), ALStr_DB, "[Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host)))
                 Else
-                    ZapSQLTable(ALSts_FoldTableNames(ALInt_Count), ALStr_DB, "[Host Name]=" & Quotes(("\\" & .GStr_Host)))
+                    DatabaseModule.ZapSQLTable(ALSts_FoldTableNames(ALInt_Count), ALStr_DB, "[Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host)))
                 End If
             Next
 
-            If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
-                DeleteTableRows("tblStatus", .DbName("."), "Src=" & Quotes(("\\" & .GStr_Host)) & " And ReportName=" & Quotes(.CollectionKey))
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                DeleteTableRows("tblStatus", .DbName("."), "Src=" & DatabaseModule.Quotes(("\\" & .GStr_Host)) & " And ReportName=" & DatabaseModule.Quotes(.CollectionKey))
             Else
                 ' For SQL Server the status table is cleared in the same database as the folder
                 ' tables.
-                ZapSQLTable("[" & .Gstr_TableTimeStamp & "tblStatus]", ALStr_DB, "Src=" & Quotes(("\\" & .GStr_Host)) & " And ReportName=" & Quotes(.CollectionKey))
+                DatabaseModule.ZapSQLTable("[" & .Gstr_TableTimeStamp & "tblStatus]", ALStr_DB, "Src=" & DatabaseModule.Quotes(("\\" & .GStr_Host)) & " And ReportName=" & DatabaseModule.Quotes(.CollectionKey))
             End If
 
 CreateInfo:
             ALObj_Object = CreateObject("NTFSManagerSupport.ARKInfo")
             ALObj_Object.bstrInteractive = .GStr_Interactive
             ALObj_Object.ErrorLogFileName = .GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-            If ADConnectionManager.BackEndDatabase = eBackEnd.enSQLServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If mGlob.GetSQLRecordSet(ALObj_Connection, ARstSQLConnect, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblFolders] where 1=2") = False Then GoTo Es
                 If mGlob.GetSQLRecordSet(ALObj_Connection, ARstSQLconSec, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblFolderSecurity] where 1=2") = False Then GoTo Es
                 If mGlob.GetSQLRecordSet(ALObj_Connection, ARstStatusSQL, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & .Gstr_TableTimeStamp & "tblStatus] where 1=2") = False Then GoTo Es
@@ -750,7 +750,7 @@ CreateInfo:
                 ALObj_Object.rsSQLConSec = ARstSQLconSec
                 ALObj_Object.rsStatus = ARstStatusSQL
                 ALObj_Object.rsErrorInfo = ARstErrorSQL
-            ElseIf ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ALObj_Object.IsMDB = True
             End If
 
@@ -788,9 +788,9 @@ Es:
             ALB_OK = True
             If .GStr_Interactive = "Y" Then bInteractive = True Else bInteractive = False
 
-            If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ALStr_DB = .DbName(".")
-            ElseIf ADConnectionManager.BackEndDatabase = eBackEnd.enSQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ALStr_DB = .SingleSQLDbName(".")
             End If
             If ABForced = False Then
@@ -823,17 +823,17 @@ Es:
 
 DeleteData:
             For ALInt_Count = 0 To UBound(ALSts_FileTableNames)
-                If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
-                    DeleteTableRows(ALSts_FileTableNames(ALInt_Count), .DbName("."), "[Host Name]=" & Quotes(("\\" & .GStr_Host)))
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    DeleteTableRows(ALSts_FileTableNames(ALInt_Count), .DbName("."), "[Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host)))
                 Else
-                    ZapSQLTable(ALSts_FileTableNames(ALInt_Count), ALStr_DB, "[Host Name]=" & Quotes(("\\" & .GStr_Host)))
+                    DatabaseModule.ZapSQLTable(ALSts_FileTableNames(ALInt_Count), ALStr_DB, "[Host Name]=" & DatabaseModule.Quotes(("\\" & .GStr_Host)))
                 End If
             Next
 
-            If ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
-                DeleteTableRows("tblStatus", .DbName("."), "Src=" & Quotes(("\\" & .GStr_Host)) & " And ReportName=" & Quotes(.CollectionKey))
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                DeleteTableRows("tblStatus", .DbName("."), "Src=" & DatabaseModule.Quotes(("\\" & .GStr_Host)) & " And ReportName=" & DatabaseModule.Quotes(.CollectionKey))
             Else
-                ZapSQLTable("[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblStatus]", ALStr_DB, "Src=" & Quotes(("\\" & .GStr_Host)) & " And ReportName=" & Quotes(.CollectionKey))
+                DatabaseModule.ZapSQLTable("[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblStatus]", ALStr_DB, "Src=" & DatabaseModule.Quotes(("\\" & .GStr_Host)) & " And ReportName=" & DatabaseModule.Quotes(.CollectionKey))
             End If
 
 CreateInfo:
@@ -841,7 +841,7 @@ CreateInfo:
             ALObj_Object.bstrInteractive = .GStr_Interactive
             ALObj_Object.ErrorLogFileName = .GStr_Path & "NTFSSecurityManagerErrorLog.Log"
 
-            If ADConnectionManager.BackEndDatabase = eBackEnd.enSQLServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If mGlob.GetSQLRecordSet(ALObj_Connection, ARstSQLConnect, "NTFSSecurityManager-" & My.Computer.Name, "Select * from  [" & .Gstr_TableTimeStamp & "tblFiles] where 1=2") = False Then GoTo Es
                 If mGlob.GetSQLRecordSet(ALObj_Connection, ARstSQLconSec, "NTFSSecurityManager-" & My.Computer.Name, "Select * from  [" & .Gstr_TableTimeStamp & "tblFileSecurity] where 1=2") = False Then GoTo Es
                 If mGlob.GetSQLRecordSet(ALObj_Connection, ARstStatusSQL, "NTFSSecurityManager-" & My.Computer.Name, "Select * from  [" & .Gstr_TableTimeStamp & "tblStatus] where 1=2") = False Then GoTo Es
@@ -852,7 +852,7 @@ CreateInfo:
                 ALObj_Object.rsSQLConSec = ARstSQLconSec
                 ALObj_Object.rsStatus = ARstStatusSQL
                 ALObj_Object.rsErrorInfo = ARstErrorSQL
-            ElseIf ADConnectionManager.BackEndDatabase = eBackEnd.enAccess Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ALObj_Object.IsMDB = True
             End If
 

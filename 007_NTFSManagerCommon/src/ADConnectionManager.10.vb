@@ -299,7 +299,7 @@ Partial Public Class ADConnectionManager
                     strExistingDomainControllerName = strDomainControllerName
                     If (Not String.IsNullOrEmpty(strExistingDomainControllerName)) Then
                         Dim userDC As String = "\\" + strExistingDomainControllerName
-                        blnResult = (InSQMZ(userDC, 0, True) <> 0)
+                        blnResult = (WNetCancelConnection2(userDC, 0, True) <> 0)
                     End If
                 End If
             Else
@@ -514,7 +514,7 @@ L1:
                         Dim strDomain As String
                         ' The status update runs once per key, including keys skipped below for
                         ' being empty.
-                        Call OnProcessStatusUpdate("Loading computers...")
+                        Call processupdater.OnProcessStatusUpdate("Loading computers...")
                         strDomain = String.Empty
                         ' Each row takes its domain from strDomainName; the value found for the
                         ' server key is not written.

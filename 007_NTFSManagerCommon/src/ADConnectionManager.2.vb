@@ -185,8 +185,8 @@ L1:
             LRetVal = True
 
 
-            OnProcessStatusUpdate("Enumerating servers....")
-            OnProcessStatusUpdate("Enumerating servers in domain" & Space(1) & LDomainName)
+            processupdater.OnProcessStatusUpdate("Enumerating servers....")
+            processupdater.OnProcessStatusUpdate("Enumerating servers in domain" & Space(1) & LDomainName)
             Dim DBName As Object = String.Empty
             If BackEndDatabase = 1 Then
                 DBName = "MainDB"
@@ -206,7 +206,7 @@ L1:
 
             End If 'Caching/Writing computers into tblADservers
 
-            OnProcessStatusUpdate("Loading computers...")
+            processupdater.OnProcessStatusUpdate("Loading computers...")
 
         Catch
 
@@ -246,7 +246,7 @@ L1:
 
 
         Try
-            OnProcessStatusUpdate("Binding to domain:" & Space(1) & strDomainName) 'Status
+            processupdater.OnProcessStatusUpdate("Binding to domain:" & Space(1) & strDomainName) 'Status
             pdc1 = GetPDCName(strDomainName, False)
 
             If Not IsLocalBinding Then
@@ -406,7 +406,7 @@ L1:
                 End If
                 If flag Then
 
-                    OnProcessStatusUpdate("Loading computers...")
+                    processupdater.OnProcessStatusUpdate("Loading computers...")
                     ' Fill the Recordset with the Data
 
                     For Each strCompName In dcComputerItems.Keys
@@ -481,8 +481,8 @@ L1:
         GetADComputersInDomainsEx = True
 
 
-        OnProcessStatusUpdate("Enumerating servers....")
-        OnProcessStatusUpdate("Enumerating servers in" & Space(1) & LDomainName)
+        processupdater.OnProcessStatusUpdate("Enumerating servers....")
+        processupdater.OnProcessStatusUpdate("Enumerating servers in" & Space(1) & LDomainName)
         Dim DBName As Object = String.Empty
         If BackEndDatabase = 1 Then
             DBName = "MainDB"

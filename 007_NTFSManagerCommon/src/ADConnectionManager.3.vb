@@ -204,7 +204,7 @@ Partial Public Class ADConnectionManager
 			If blnNeedLogonCredentials = True Then
 				Call FindLogonContextFromConnectionTable(strDomainName, blnSucess)
 				If blnSucess Then
-					If MakeBindingInvisibleMode(strDomainName, ServerEnumUserName, ServerEnumPassword, True, UpdaterUI) Then
+					If MakeBindingInvisibleMode(strDomainName, ServerEnumUserName, ServerEnumPassword, True, processupdater.UpdaterUI) Then
 						blnNeedLogonCredentials = False
 					End If
 				Else
@@ -212,7 +212,7 @@ Partial Public Class ADConnectionManager
 					blnIsProfileAvailable = ProfileManagment.IsProfileExists(ServerEnumUserName)
 					If blnIsProfileAvailable Then
 						ServerEnumPassword = ProfileManagment.GetPasswordForProfile(ServerEnumUserName)
-						If MakeBindingInvisibleMode(strDomainName, ServerEnumUserName, ServerEnumPassword, False, UpdaterUI) Then
+						If MakeBindingInvisibleMode(strDomainName, ServerEnumUserName, ServerEnumPassword, False, processupdater.UpdaterUI) Then
 							Call UpdateConnectionTable(strDomainName, "Connected")
 							blnNeedLogonCredentials = False
 						End If
@@ -389,8 +389,8 @@ Partial Public Class ADConnectionManager
 		Dim blnSucess As Boolean = False
 		Dim blnNeedPrompt As Boolean = False
 		Try
-			OnProcessStatusUpdate("Connecting...")
-			OnProcessStatusUpdate("Initializing connection....")
+			processupdater.OnProcessStatusUpdate("Connecting...")
+			processupdater.OnProcessStatusUpdate("Initializing connection....")
 			' Clears the shared credentials so a failed attempt leaves them empty.
 			ServerEnumUserName = String.Empty
 			ServerEnumPassword = String.Empty
@@ -401,13 +401,13 @@ Partial Public Class ADConnectionManager
 				Dim strPassword As String = String.Empty
 				If ProfileManagment.IsProfileExists(strUserName) Then
 					strPassword = ProfileManagment.GetPasswordForProfile(strUserName)
-					If ADConnectionManager.MakeBinding(strDomainList, strUserName, strPassword, False, UpdaterUI) Then
-						OnProcessStatusUpdate("Binding to domain:" & Space(1) & strDomainList)
+					If ADConnectionManager.MakeBinding(strDomainList, strUserName, strPassword, False, processupdater.UpdaterUI) Then
+						processupdater.OnProcessStatusUpdate("Binding to domain:" & Space(1) & strDomainList)
 						dgConnectEntries.SelectedRows(0).Cells("ConnectionStatus").Value = "Connected"
 						dgConnectEntries.SelectedRows(0).Cells("ConnectionStatus").Style.BackColor = Color.Green
 						ServerEnumUserName = strUserName
 						ServerEnumPassword = strPassword
-						OnProcessStatusUpdate("Updating connection information....")
+						processupdater.OnProcessStatusUpdate("Updating connection information....")
 						Call ADConnectionManager.UpdateConnectionTable(strDomainList, "Connected")
 						blnSucess = True
 					Else
@@ -441,7 +441,7 @@ Partial Public Class ADConnectionManager
 					If blnNeedPrompt = False Then
 						If String.IsNullOrEmpty(ServerEnumPassword) Then
 							Dim frmPwdConnect As New frmPasswordConnect(strDomainList, strUserName)
-							If frmPwdConnect.ShowDialog(UpdaterUI) = System.Windows.Forms.DialogResult.OK Then
+							If frmPwdConnect.ShowDialog(processupdater.UpdaterUI) = System.Windows.Forms.DialogResult.OK Then
 								ServerEnumUserName = CStr(strUserName)
 								ServerEnumPassword = frmPwdConnect.txtPassword.Text.Trim()
 							End If
@@ -451,10 +451,10 @@ Partial Public Class ADConnectionManager
 					' password are present. With the flag set, it always runs.
 					If blnNeedPrompt = False Then
 						If Not String.IsNullOrEmpty(ServerEnumUserName) AndAlso Not String.IsNullOrEmpty(ServerEnumPassword) Then
-							Call ConnectToServer(strDomainList, blnNeedPrompt, UpdaterUI, dgConnectEntries)
+							Call ConnectToServer(strDomainList, blnNeedPrompt, processupdater.UpdaterUI, dgConnectEntries)
 						End If
 					Else
-						Call ConnectToServer(strDomainList, blnNeedPrompt, UpdaterUI, dgConnectEntries)
+						Call ConnectToServer(strDomainList, blnNeedPrompt, processupdater.UpdaterUI, dgConnectEntries)
 					End If
 					
 				End If

@@ -187,13 +187,13 @@ L1:
             If ConnectionTable.Rows.Count <= 0 Then
                 Exit Try
             End If
-            StatusNotifier.OnProcessStatusUpdate("Collecting existing connection information...")
+            processupdater.OnProcessStatusUpdate("Collecting existing connection information...")
             CollectedRows = ConnectionTable.Select("[Domain Name]=" & mGlob.Quotes(strDomainName))
 
             For Each CurrRow In CollectedRows
-                StatusNotifier.OnProcessStatusUpdate("Loading connection information...")
+                processupdater.OnProcessStatusUpdate("Loading connection information...")
 
-                ConnInfo.OperationMode = ConnectionSelInfo.EnumOpMode.NTReportGeneration ' Report generation
+                ConnInfo.OperationMode = Global.NTFSManagerCommon.frmEnumeration.Mode.Edit
 
                 If String.Equals(CurrRow(2).ToString, "1", StringComparison.InvariantCultureIgnoreCase) Then
                     ConnInfo.SelectDomain = True

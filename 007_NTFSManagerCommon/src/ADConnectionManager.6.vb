@@ -7,31 +7,6 @@ Imports System.DirectoryServices
 Imports NTFSManagerCommon.mGlob
 
 Partial Public Class ADConnectionManager
-    ''' <summary>
-    ''' 0 uses the local file NTFSManagerMain.lst through ADODB. 1 uses the SQL database
-    ''' "NTFSSecurityManager-" plus the computer name, whose tables carry the prefix MainDB, e.g.
-    ''' MainDBtblADServers. Any other value opens no connection.
-    ''' </summary>
-    Public Shared BackEndDatabase As Integer
-    ''' <summary>
-    ''' Must be assigned before LoadExistingForestConnection is called; if it is Nothing, the error
-    ''' is only logged and the grid is left unchanged.
-    ''' </summary>
-    Public Shared ForestConnectionTable As DataTable
-    ''' <summary>
-    ''' Must be assigned before LoadADDomainList reaches it; if it is Nothing, the second pass is
-    ''' skipped and the error is logged.
-    ''' </summary>
-    Public Shared ConnectionTable As DataTable
-    Public Shared isCancelled As Boolean
-    Public Shared UserName As String
-    Public Shared Password As String
-    Public Shared LocalBinding As Boolean
-    Public Shared ANodeDomain As TreeNode
-    Public Shared ABWithSelectedPicture As Boolean
-    Public Shared AStr_SelPict As String
-    Public Shared AStr_DomainName As String
-    Public Shared ABWithRoot As Boolean
 
     ''' <summary>
     ''' The domain comes from ANodeDomain when ABWithRoot is True and ANodeDomain is set, otherwise
@@ -53,15 +28,15 @@ Partial Public Class ADConnectionManager
                 strTemp = AStr_DomainName
             End If
             ABInTree = True
-            Call OnProcessStatusUpdate("Enumerating servers....")
-            Call OnProcessStatusUpdate("Enumerating servers in domain" + Space(1) + strTemp)
+            Call processupdater.OnProcessStatusUpdate("Enumerating servers....")
+            Call processupdater.OnProcessStatusUpdate("Enumerating servers in domain" + Space(1) + strTemp)
             Dim AStr_Database As String = String.Empty
             If (BackEndDatabase = 1) Then
                 AStr_Database = "MainDB"
             End If
             ' Single quotes are doubled so the name stays one SQL literal, e.g. a'b becomes
             ' 'a''b'.
-            If HasData("Select * from [" & AStr_Database & "tblADServers] where [Domain Name]='" & Replace(strTemp, "'", "''") & "'", IIf(BackEndDatabase = 0, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & d.Computer.Name)) = False Then
+            If HasData("Select * from [" & AStr_Database & "tblADServers] where [Domain Name]='" & Replace(strTemp, "'", "''") & "'", IIf(BackEndDatabase = 0, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
                 colComputerList = EnumerateComputersTreeNode(strTemp, UserName, Password, LocalBinding)
                 ' A cancelled enumeration is not saved. Once rows exist for a domain, the HasData
                 ' check above skips enumeration on later calls, so a partial list would stay
@@ -70,7 +45,7 @@ Partial Public Class ADConnectionManager
                     Call SaveADComputerListToDB(strTemp, colComputerList)
                 End If
             End If
-            Call OnProcessStatusUpdate("Loading computers...")
+            Call processupdater.OnProcessStatusUpdate("Loading computers...")
         Catch ex As Exception
             Call WriteToLog(Err().Number, Err().Description, "mGlob", "GetADComputersInDomainForCombo")
         End Try
@@ -97,7 +72,7 @@ Partial Public Class ADConnectionManager
                 RS = CreateObject("ADODB.Recordset")
                 lngState = OpenConnection(Conn, CurrentPath("NTFSManagerMain.lst", True))
             ElseIf BackEndDatabase = 1 Then
-                lngState = OpenDBConnectionEx(Conn, "NTFSSecurityManager-" & d.Computer.Name)
+                lngState = OpenDBConnectionEx(Conn, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If lngState = True Then
                 If BackEndDatabase = 0 Then
@@ -118,7 +93,7 @@ Partial Public Class ADConnectionManager
                         Else
                             strQuery = "Select * from [MainDBtblADDomains] where [Domain Name]=" & Quotes(strDomName.ToUpper)
                         End If
-                        AStr_DataFilePath = IIf(BackEndDatabase = 0, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & d.Computer.Name)
+                        AStr_DataFilePath = IIf(BackEndDatabase = 0, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)
                         If HasData(strQuery, AStr_DataFilePath) = False Then
                             ' An empty name means the NetBIOS lookup failed, so no row is written
                             ' for that domain.
@@ -147,7 +122,7 @@ Partial Public Class ADConnectionManager
                             Else
                                 strQuery = "Select * from [MainDBtblADDomains] where [Domain Name]=" & Quotes(strDomainName.ToUpper)
                             End If
-                            AStr_DataFilePath = IIf(BackEndDatabase = 0, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & d.Computer.Name)
+                            AStr_DataFilePath = IIf(BackEndDatabase = 0, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)
                             If HasData(strQuery, AStr_DataFilePath) = False Then
                                 If String.IsNullOrEmpty(strDomainName) = False Then
                                     RS.Addnew()
@@ -201,7 +176,7 @@ Partial Public Class ADConnectionManager
                 RS = CreateObject("ADODB.Recordset")
                 lngState = OpenConnection(Conn, CurrentPath("NTFSManagerMain.lst", True))
             ElseIf BackEndDatabase = 1 Then
-                lngState = OpenDBConnectionEx(Conn, "NTFSSecurityManager-" & d.Computer.Name)
+                lngState = OpenDBConnectionEx(Conn, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If lngState = True Then
                 If BackEndDatabase = 0 Then
@@ -220,7 +195,7 @@ Partial Public Class ADConnectionManager
                         Else
                             strQuery = "Select * from [MainDBtblADDomains] where [Domain Name]=" & Quotes(strDomName)
                         End If
-                        If HasData(strQuery, IIf(BackEndDatabase = 0, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & d.Computer.Name)) = False Then
+                        If HasData(strQuery, IIf(BackEndDatabase = 0, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
                             If String.IsNullOrEmpty(strDomName) = False Then
                                 RS.Addnew()
                                 RS("Domain Name") = strDomName
@@ -275,7 +250,7 @@ Partial Public Class ADConnectionManager
                 If BackEndDatabase = 0 Then
                     Zap("tblADDomains", CurrentPath("NTFSManagerMain.lst", True), "")
                 Else
-                    ZapSQLTable("[MainDBtblADDomains]", "NTFSSecurityManager-" & d.Computer.Name, "")
+                    ZapSQLTable("[MainDBtblADDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 End If
             End If
             If BackEndDatabase = 0 Then
@@ -283,7 +258,7 @@ Partial Public Class ADConnectionManager
                 RS = CreateObject("ADODB.Recordset")
                 lngState = OpenConnection(Conn, CurrentPath("NTFSManagerMain.lst", True))
             ElseIf BackEndDatabase = 1 Then
-                lngState = OpenDBConnectionEx(Conn, "NTFSSecurityManager-" & d.Computer.Name)
+                lngState = OpenDBConnectionEx(Conn, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If lngState = True Then
                 If BackEndDatabase = 0 Then
@@ -423,7 +398,7 @@ Partial Public Class ADConnectionManager
         Dim frmObj As frmForestEnumeration
         Try
             frmObj = New frmForestEnumeration()
-            frmObj.OperationMode = EnumMode.NewMode
+            frmObj.OperationMode = frmForestEnumeration.Mode.Create
             ' The grid is reloaded only when the dialog closes with OK.
             If frmObj.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 Call LoadExistingForestConnection(dgGrid)

@@ -286,13 +286,13 @@ Partial Public Class ADConnectionManager
         rc = False
 
         Try
-            If BackEndDatabase = DatabaseEnum.Access Then
+            If BackEndDatabase = DatabaseOption.MDB Then
 
                 ADOCon = CreateObject("ADODB.Connection")
                 ADORs = CreateObject("ADODB.Recordset")
                 rc = OpenConnection(ADOCon, CurrentPath("NTFSManagerMain.lst", True))
 
-            ElseIf BackEndDatabase = DatabaseEnum.SQLServer Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
 
                 rc = OpenDBConnectionEx(ADOCon, "NTFSSecurityManager-" & My.Computer.Name)
 
@@ -300,11 +300,11 @@ Partial Public Class ADConnectionManager
 
             If rc Then
                 Dim Rd As Boolean = False
-                If BackEndDatabase = DatabaseEnum.Access Then
+                If BackEndDatabase = DatabaseOption.MDB Then
                     ' The condition 1=2 returns no rows. The recordset serves only to take the
                     ' table's columns and receive new rows through AddNew.
                     Rd = OpenRecordSet(ADORs, "select * from [tblADDomains] where 1=2", ADOCon, cursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic)
-                ElseIf BackEndDatabase = DatabaseEnum.SQLServer Then
+                ElseIf BackEndDatabase = DatabaseOption.SQL Then
                     Rd = OpenRecordsetEx(ADOCon, ADORs, "select * from [MainDBtblADDomains] where 1=2")
                 End If
                 If Rd Then
@@ -318,14 +318,14 @@ Partial Public Class ADConnectionManager
                         strDomainName = GetNetBiosDomainName(objdomain.Name.ToString, String.Empty, String.Empty, String.Empty, Nothing)
 
                         Dim strQuery As String
-                        If BackEndDatabase = DatabaseEnum.Access Then
+                        If BackEndDatabase = DatabaseOption.MDB Then
                             strQuery = "Select * from [tblADDomains] where [Domain Name]=" & Quotes(strDomainName)
                         Else
                             strQuery = "Select * from [MainDBtblADDomains] where [Domain Name]=" & Quotes(strDomainName)
                         End If
                         ' IIf evaluates both the Access path and the SQL Server name before
                         ' choosing one. Only domains not already in the table are added.
-                        If Not HasData(strQuery, IIf(BackEndDatabase = DatabaseEnum.Access, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) Then
+                        If Not HasData(strQuery, IIf(BackEndDatabase = DatabaseOption.MDB, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) Then
                             ' Domains whose NetBIOS name comes back empty are skipped.
                             If Not String.IsNullOrEmpty(strDomainName) Then
                                 ADORs.Addnew()
@@ -340,7 +340,7 @@ Partial Public Class ADConnectionManager
                     Next
 
                 End If
-                If BackEndDatabase = DatabaseEnum.Access Then
+                If BackEndDatabase = DatabaseOption.MDB Then
 
                     CloseRecordset(ADORs, True)
 
@@ -350,7 +350,7 @@ Partial Public Class ADConnectionManager
 
                 End If
             End If
-            If BackEndDatabase = DatabaseEnum.Access Then
+            If BackEndDatabase = DatabaseOption.MDB Then
 
                 CloseConnection(ADOCon)
 
@@ -441,14 +441,14 @@ Partial Public Class ADConnectionManager
             ' The clean-up empties the whole domains table, including rows from other forests,
             ' before the new domains are added.
             If blnCleanUp Then
-                If BackEndDatabase = DatabaseEnum.Access Then
+                If BackEndDatabase = DatabaseOption.MDB Then
                     Zap("tblADDomains", CurrentPath("NTFSManagerMain.lst", True), "")
                 Else
 
                     ZapSQLTable("[MainDBtblADDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 End If
             End If
-            If BackEndDatabase = DatabaseEnum.Access Then
+            If BackEndDatabase = DatabaseOption.MDB Then
 
                 ADOCon = CreateObject("ADODB.Connection")
 
@@ -456,7 +456,7 @@ Partial Public Class ADConnectionManager
 
                 rc = OpenConnection(ADOCon, CurrentPath("NTFSManagerMain.lst", True))
 
-            ElseIf BackEndDatabase = DatabaseEnum.SQLServer Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
 
                 rc = OpenDBConnectionEx(ADOCon, "NTFSSecurityManager-" & My.Computer.Name)
 
@@ -464,11 +464,11 @@ Partial Public Class ADConnectionManager
 
             If rc Then
                 Dim Rd As Boolean = False
-                If BackEndDatabase = DatabaseEnum.Access Then
+                If BackEndDatabase = DatabaseOption.MDB Then
                     ' The condition 1=2 returns no rows. The recordset serves only to take the
                     ' table's columns and receive new rows through AddNew.
                     Rd = OpenRecordSet(ADORs, "Select * from [tblADDomains] where 1=2", ADOCon, cursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic)
-                ElseIf BackEndDatabase = DatabaseEnum.SQLServer Then
+                ElseIf BackEndDatabase = DatabaseOption.SQL Then
                     Rd = OpenRecordsetEx(ADOCon, ADORs, "Select * from [MainDBtblADDomains] where 1=2")
                 End If
                 If Rd Then
@@ -500,7 +500,7 @@ Partial Public Class ADConnectionManager
                         strTableName = String.Empty
                         strCondition = String.Empty
                         strDomainName = GetNetBiosDomainName(objdomain.Name.ToString, strDcName, UserName, Password, Nothing)
-                        If BackEndDatabase = DatabaseEnum.Access Then
+                        If BackEndDatabase = DatabaseOption.MDB Then
                             strTableName = "[tblADDomains]"
                             ' The existence check compares the upper-cased name, but the
                             ' inserted row stores strDomainName with the case it was returned
@@ -515,7 +515,7 @@ Partial Public Class ADConnectionManager
 
                         ' IIf evaluates both the Access path and the SQL Server name before
                         ' choosing one. Only domains not already in the table are added.
-                        If Not HasData(strSearchQuery, IIf(BackEndDatabase = DatabaseEnum.Access, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) Then
+                        If Not HasData(strSearchQuery, IIf(BackEndDatabase = DatabaseOption.MDB, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) Then
 
                             If Not String.IsNullOrEmpty(strDomainName) Then
                                 ADORs.Addnew()
@@ -531,7 +531,7 @@ Partial Public Class ADConnectionManager
                 End If
                 ' The recordset is closed whenever the connection opened, even if the
                 ' recordset did not.
-                If BackEndDatabase = DatabaseEnum.Access Then
+                If BackEndDatabase = DatabaseOption.MDB Then
 
                     CloseRecordset(ADORs, True)
 
@@ -541,7 +541,7 @@ Partial Public Class ADConnectionManager
 
                 End If
             End If
-            If BackEndDatabase = DatabaseEnum.Access Then
+            If BackEndDatabase = DatabaseOption.MDB Then
 
                 CloseConnection(ADOCon)
 

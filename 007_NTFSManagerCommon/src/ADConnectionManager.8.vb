@@ -9,8 +9,8 @@ Partial Public Class ADConnectionManager
         Dim blnHasSavedCreds As Boolean = False
         Dim strDCName As String = String.Empty
         Try
-            OnProcessStatusUpdate("Connecting...")
-            OnProcessStatusUpdate("Initializing connection....")
+            processupdater.OnProcessStatusUpdate("Connecting...")
+            processupdater.OnProcessStatusUpdate("Initializing connection....")
 
             'This one is used for forest enum purposes
             'set the global username and password variables to empty strings
@@ -32,8 +32,8 @@ Partial Public Class ADConnectionManager
                     If ProfileManagment.IsProfileExists(strUserName) Then
                         strPassword = ProfileManagment.GetPasswordForProfile(strUserName)
 
-                        If MakeForestBinding(strDCName, strUserName, strPassword, False, UpdaterUI) Then
-                            OnProcessStatusUpdate("Binding to domain controller:" & Space(1) & strDCName)
+                        If MakeForestBinding(strDCName, strUserName, strPassword, False, processupdater.UpdaterUI) Then
+                            processupdater.OnProcessStatusUpdate("Binding to domain controller:" & Space(1) & strDCName)
 
                             dgConnectEntries.SelectedRows(0).Cells("forestConnectionStatus").Value = "Connected"
                             dgConnectEntries.SelectedRows(0).Cells("forestConnectionStatus").Style.BackColor = System.Drawing.Color.Green
@@ -45,7 +45,7 @@ Partial Public Class ADConnectionManager
                             ' The shared credentials are set only after a successful bind.
                             ForestEnumPassword = strPassword
 
-                            OnProcessStatusUpdate("Updating connection information....")
+                            processupdater.OnProcessStatusUpdate("Updating connection information....")
                             'Mark this connection in the main connection table
                             UpdateForestConnectionTable(strDCName, "Connected")
                             fd = True
@@ -86,7 +86,7 @@ Partial Public Class ADConnectionManager
                         If blnHasSavedCreds = False AndAlso String.IsNullOrEmpty(ForestEnumPassword) Then
                             Dim frm As New frmPasswordConnect(strDCName, strUserName)
                             frm.IsForestEnum = True
-                            If (frm.ShowDialog(UpdaterUI) = DialogResult.OK) Then
+                            If (frm.ShowDialog(processupdater.UpdaterUI) = DialogResult.OK) Then
                                 ForestEnumUserName = strUserName
                                 ForestEnumPassword = frm.txtPassword.Text.Trim()
                             End If
@@ -99,12 +99,12 @@ Partial Public Class ADConnectionManager
                                 AndAlso Not String.IsNullOrEmpty(ForestEnumPassword) Then
                                 ' Without saved credentials, a connection is tried only when both
                                 ' the user name and the password are non-empty.
-                                ConnectToForest(strDCName, blnHasSavedCreds, UpdaterUI, dgConnectEntries)
+                                ConnectToForest(strDCName, blnHasSavedCreds, processupdater.UpdaterUI, dgConnectEntries)
                             End If
                         Else
                             'Because for each domain only one binding is saved. We make the binding for each and every 
                             'domain in the list with the saved profile
-                            ConnectToForest(strDCName, blnHasSavedCreds, UpdaterUI, dgConnectEntries)
+                            ConnectToForest(strDCName, blnHasSavedCreds, processupdater.UpdaterUI, dgConnectEntries)
 
                         End If
                     End If
@@ -156,10 +156,10 @@ Partial Public Class ADConnectionManager
         Try
             If ForestConnectionTable.Rows.Count > 0 Then
 
-                OnProcessStatusUpdate("Collecting existing connection information...")
+                processupdater.OnProcessStatusUpdate("Collecting existing connection information...")
                 dr = ForestConnectionTable.Select("[DC Name]=" & Quotes(strDCName))
                 For Each row As DataRow In dr
-                    OnProcessStatusUpdate("Loading connection information...")
+                    processupdater.OnProcessStatusUpdate("Loading connection information...")
                     connectInfo.OperationMode = 1
 
                     If Not String.Equals(row(1).ToString(), "1", StringComparison.InvariantCultureIgnoreCase) Then
@@ -230,7 +230,7 @@ Partial Public Class ADConnectionManager
                             'This means that the record connected in connection window has to be maintained
                             'so all the info are going to be fetched from the datagrid
                             'do the binding in Invisible mode with saved profile & password
-                            MakeBindingInvisibleMode(strUserName, strProfileName, q, True, UpdaterUI)
+                            MakeBindingInvisibleMode(strUserName, strProfileName, q, True, processupdater.UpdaterUI)
                         Else
                             'This means that this connection not connected from the connection window and has
                             'stored creds credentials, so try to use them & get it done without prompt user again
@@ -240,7 +240,7 @@ Partial Public Class ADConnectionManager
                                 If ProfileManagment.IsProfileExists(strProfileName) Then
                                     encPass = ProfileManagment.GetPasswordForProfile(strProfileName)
 
-                                    If MakeBindingInvisibleMode(strUserName, strProfileName, encPass, False, UpdaterUI) Then
+                                    If MakeBindingInvisibleMode(strUserName, strProfileName, encPass, False, processupdater.UpdaterUI) Then
                                         UpdateConnectionTable(strUserName, "Connected")
                                     End If
                                 End If
@@ -314,7 +314,7 @@ Partial Public Class ADConnectionManager
 
                         If ConnStatus = True Then
                             'do the binding in Invisible mode with saved profile & password
-                            MakeForestBindingInvisibleMode(strUserName, strProfileName, q, True, UpdaterUI)
+                            MakeForestBindingInvisibleMode(strUserName, strProfileName, q, True, processupdater.UpdaterUI)
                         Else
                             'This means that this connection not connected from the connection window and has
                             'stored creds credentials, so try to use them & get it done without prompt user again
@@ -323,7 +323,7 @@ Partial Public Class ADConnectionManager
                                 If ProfileManagment.IsProfileExists(strProfileName) Then
                                     encPass = ProfileManagment.GetPasswordForProfile(strProfileName)
 
-                                    If MakeForestBindingInvisibleMode(strUserName, strProfileName, encPass, False, UpdaterUI) Then
+                                    If MakeForestBindingInvisibleMode(strUserName, strProfileName, encPass, False, processupdater.UpdaterUI) Then
                                         UpdateForestConnectionTable(strUserName, "Connected")
                                     End If
                                 End If
@@ -553,7 +553,7 @@ L1:
 
                         If Not String.IsNullOrEmpty(DomainController) Then
 
-                            blnStatus = InSQMZ("\\" & DomainController, 0, True) <> 0
+                            blnStatus = WNetCancelConnection2("\\" & DomainController, 0, True) <> 0
                         End If
                     End If
                 End If
@@ -624,7 +624,7 @@ L1:
     Public Shared Sub ShowStatusForExistingBindings()
         Try
 
-            StartProcess(Nothing, "IVMODE", Nothing)
+            processupdater.StartProcess(Nothing, "IVMODE", Nothing)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "ShowStatusForExistingBindings")
         End Try
@@ -632,7 +632,7 @@ L1:
     End Sub
     Public Shared Sub ShowStatusForDomainEnumeration()
         Try
-            StartProcess(Nothing, "DOMENUM", Nothing)
+            processupdater.StartProcess(Nothing, "DOMENUM", Nothing)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "ShowStatusForDomainEnumeration")
         End Try
@@ -640,9 +640,9 @@ L1:
     End Sub
     Public Shared Sub MakeDomainEnumeration()
         Try
-            OnProcessStatusUpdate("Initializing domain enumeration....")
+            processupdater.OnProcessStatusUpdate("Initializing domain enumeration....")
             LoadADDomainList()
-            OnProcessStatusUpdate("Finishing domain enumeration....")
+            processupdater.OnProcessStatusUpdate("Finishing domain enumeration....")
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "MakeDomainEnumeration")
         End Try

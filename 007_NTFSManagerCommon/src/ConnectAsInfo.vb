@@ -111,31 +111,31 @@ Public Class ConnectAsInfo
         retValue = Nothing
         '-----------------------------------------------------------
         Select Case PropertyName
-            Case ConMGRPropertyEnum.ConMgrPropertyDomainName
+            Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyDomainName
                 retValue = Domain
 
-            Case ConMGRPropertyEnum.ConMgrPropertyHostName
+            Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyHostName
                 retValue = HostName
 
-            Case ConMGRPropertyEnum.ConMgrPropertyUserName
+            Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyUserName
                 retValue = UserName
 
-            Case ConMGRPropertyEnum.ConMgrPropertyPassword
+            Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyPassword
                 retValue = Password
 
-            Case ConMGRPropertyEnum.ConMgrPropertyConnectionStatus
+            Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyConnectionStatus
                 retValue = ConnectionStatus
 
-            Case ConMGRPropertyEnum.ConMgrPropertyLoginCanceled
+            Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyLoginCanceled
                 retValue = LoginCanceled
 
-            Case ConMGRPropertyEnum.ConMgrPropertyConnectionID
+            Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyConnectionID
                 retValue = ConnectionID
 
-            Case ConMGRPropertyEnum.ConMgrPropertyLastConnectionError
+            Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyLastConnectionError
                 retValue = LastConnectionError
 
-            Case ConMGRPropertyEnum.ConMgrPropertyLastConnectionErrorDesc
+            Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyLastConnectionErrorDesc
                 retValue = ConnectionErrorDescription
         End Select
         '-----------------------------------------------------------
@@ -150,31 +150,31 @@ Public Class ConnectAsInfo
     Public Sub SetInfo(ByRef PropertyName As ConnectionManager.ConMGRPropertyEnum, ByRef varPropValue As Object)
 
         Select Case PropertyName
-            Case ConMGRPropertyEnum.ConMgrPropertyDomainName
+            Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyDomainName
                 Domain = varPropValue
 
-            Case ConMGRPropertyEnum.ConMgrPropertyHostName
+            Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyHostName
                 HostName = varPropValue
 
-            Case ConMGRPropertyEnum.ConMgrPropertyUserName
+            Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyUserName
                 UserName = varPropValue
 
-            Case ConMGRPropertyEnum.ConMgrPropertyPassword
+            Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyPassword
                 Password = varPropValue
 
-            Case ConMGRPropertyEnum.ConMgrPropertyConnectionStatus
+            Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyConnectionStatus
                 ConnectionStatus = varPropValue
 
-            Case ConMGRPropertyEnum.ConMgrPropertyLoginCanceled
+            Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyLoginCanceled
                 LoginCanceled = varPropValue
 
-            Case ConMGRPropertyEnum.ConMgrPropertyConnectionID
+            Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyConnectionID
                 ConnectionID = varPropValue
 
-            Case ConMGRPropertyEnum.ConMgrPropertyLastConnectionError
+            Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyLastConnectionError
                 LastConnectionError = varPropValue
 
-            Case ConMGRPropertyEnum.ConMgrPropertyLastConnectionErrorDesc
+            Case ConnectionManager.ConMGRPropertyEnum.ConMgrPropertyLastConnectionErrorDesc
                 ConnectionErrorDescription = varPropValue
         End Select
     End Sub

@@ -402,8 +402,8 @@ ErrHandler:
         If blnRefreshList Then
             ' Each backend and enumeration mode has its own pair of domain and server tables, and
             ' both are emptied together.
-            If ADConnectionManager.BackEndDatabase() = BackEnd.MDBFile Then
-                If ADConnectionManager.EnumerationMode = EnumMode.Local Then
+            If ADConnectionManager.BackEndDatabase() = DatabaseOption.MDB Then
+                If ADConnectionManager.EnumerationMode = ServerEnumeration.BrowserService Then
                     Zap("tblDomains", strDatabasePathName, "")
                     Zap("tblServers", strDatabasePathName, "")
                 Else
@@ -411,7 +411,7 @@ ErrHandler:
                     Zap("tblADServers", strDatabasePathName, "")
                 End If
             Else
-                If ADConnectionManager.EnumerationMode = EnumMode.Local Then
+                If ADConnectionManager.EnumerationMode = ServerEnumeration.BrowserService Then
                     ZapSQLTable("[MainDBtblDomains]", strDatabasePathName, "")
                     ZapSQLTable("[MainDBtblServers]", strDatabasePathName, "")
                 Else
@@ -421,14 +421,14 @@ ErrHandler:
             End If
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackEnd.MDBFile Then
-            If ADConnectionManager.EnumerationMode = EnumMode.Local Then
+        If ADConnectionManager.BackEndDatabase = DatabaseOption.MDB Then
+            If ADConnectionManager.EnumerationMode = ServerEnumeration.BrowserService Then
                 strSQL = NTFS_MDB_DOMAIN_QUERY
             Else
                 strSQL = "Select * from [tblADDomains]"
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = BackEnd.SQLDatabase Then
-            If ADConnectionManager.EnumerationMode = EnumMode.Local Then
+        ElseIf ADConnectionManager.BackEndDatabase = DatabaseOption.SQL Then
+            If ADConnectionManager.EnumerationMode = ServerEnumeration.BrowserService Then
                 strSQL = "Select * from [MainDBtblDomains]"
             Else
                 strSQL = "Select * from [MainDBtblADDomains]"
@@ -447,11 +447,11 @@ ErrHandler:
         'Set the path and name of the log file in which error messages will be stored
         objSupportDLL.ErrorLogFileName = CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
 
-        If ADConnectionManager.BackEndDatabase() = BackEnd.MDBFile Then
+        If ADConnectionManager.BackEndDatabase() = DatabaseOption.MDB Then
             objSupportDLL.IsMDB = True
-        ElseIf ADConnectionManager.BackEndDatabase() = BackEnd.SQLDatabase Then
+        ElseIf ADConnectionManager.BackEndDatabase() = DatabaseOption.SQL Then
             objSupportDLL.IsMDB = False
-            If ADConnectionManager.EnumerationMode = EnumMode.Local Then
+            If ADConnectionManager.EnumerationMode = ServerEnumeration.BrowserService Then
                 ' The WHERE 1=2 query gives an empty recordset on the SQL connection, which is
                 ' handed to ARKInfo so it can write domains into SQL.
                 If Not GetSQLRecordSet(objConn, objRs, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [MainDBtblDomains] where 1=2") Then
@@ -460,7 +460,7 @@ ErrHandler:
                 objSupportDLL.rsSQLConnct = objRs
             End If
         End If
-        If ADConnectionManager.EnumerationMode = EnumMode.Local Then
+        If ADConnectionManager.EnumerationMode = ServerEnumeration.BrowserService Then
             'Call the GetDomainList method of ARKInfo
             objSupportDLL.GetDomainList(strDatabasePathName)
         Else
@@ -468,8 +468,8 @@ ErrHandler:
             ' enumeration status is shown.
             ADConnectionManager.ShowStatusForDomainEnumeration()
         End If
-        If (ADConnectionManager.BackEndDatabase = BackEnd.SQLDatabase) Then
-            If (ADConnectionManager.EnumerationMode = EnumMode.Local) Then
+        If (ADConnectionManager.BackEndDatabase = DatabaseOption.SQL) Then
+            If (ADConnectionManager.EnumerationMode = ServerEnumeration.BrowserService) Then
                 CloseRecordsetEx(objRs)
                 CloseDBConnectionEx(objConn)
             End If

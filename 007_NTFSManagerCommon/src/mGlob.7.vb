@@ -9,7 +9,6 @@ Partial Public Module mGlob
 
 #Region " Global Enums "
 
-    Public Const DefaultCaption As String = "NTFS Security Manager v2.2"
 
     'Common User Data stuff
 
@@ -276,7 +275,7 @@ L1:
 
     End Sub
 
-    Private Sub OnLicenseActivated(ByVal EvalMode As __nd4735e3a265e16eee03f5971.__n6b86b273ff34fce19d6b804e.__n4e07408562bedb8b60ce05c1)
+    Private Sub OnLicenseActivated(ByVal EvalMode As Licensing2.LicenseManager.LicenseLevel)
 
         Try
 
@@ -417,26 +416,26 @@ L1:
     Public Sub ShowAboutDialog(ByVal parent As Form, ByVal productLogo As Bitmap, Optional ByVal loadAtStartup As Boolean = False)
 
         Dim iEvalType As EvalTypeEnum
-        Dim objP As __nd4735e3a265e16eee03f5971.__n6b86b273ff34fce19d6b804e = Nothing
+        Dim objP As Licensing2.LicenseManager = Nothing
 
         Try
 
-            objP = New __nd4735e3a265e16eee03f5971.__n6b86b273ff34fce19d6b804e()
+            objP = New Licensing2.LicenseManager()
 
             If objP Is Nothing = False Then
 
-                objP.__n5feceb66ffc86f38d952786c(CommonApplicationPath)
-                objP.__nef2d127de37b942baad06145(CObj("NTFS Security Manager"))
-                objP.__ne7f6c011776e8db7cd330b54(CObj("NTFSSecurityManager"))
-                objP.__n7902699be42c8a8e46fbbb45(CObj(VersionNumber))
-                objP.__n6b86b273ff34fce19d6b804e(CopyRight)
+                objP.SetDataPath(CommonApplicationPath)
+                objP.Product = CObj("NTFS Security Manager")
+                objP.Owner = CObj("NTFSSecurityManager")
+                objP.Subtitle = CObj(VersionNumber)
+                objP.Comment = CopyRight
 
-                objP.__n5feceb66ffc86f38d952786c(DefaultCaption, False)
+                objP.Title = DefaultCaption
 
                 iEvalType = CType(gVssEvalType, EvalTypeEnum)
 
                 ' onappdatafolderchange and OnLicenseActivated are handed over here as callbacks.
-                objP.__n5feceb66ffc86f38d952786c((parent), loadAtStartup, (productLogo), ProgramFilePath(""), CommonAppDataPath, CommonUserDataPath, "NTFSSecurityManager", loadAtStartup, AddressOf onappdatafolderchange, AddressOf OnLicenseActivated)
+                objP.ShowConfiguredRegistrationForm((parent), loadAtStartup, (productLogo), ProgramFilePath(""), CommonAppDataPath, CommonUserDataPath, "NTFSSecurityManager", loadAtStartup, AddressOf onappdatafolderchange, AddressOf OnLicenseActivated)
 
                 CheckEval(False)
 
@@ -551,7 +550,7 @@ L1:
 
             If Not String.IsNullOrEmpty(strInputtedDomainName) Then
 
-                returncode = DsGetDcName("", strInputtedDomainName, 0, "", DS_FLAGS.DS_FLAGS_NONE, pDomainControllerInfo)
+                returncode = DsGetDcName("", strInputtedDomainName, 0, "", DsGetDcFlagsEnum.DS_FLAGS_NONE, pDomainControllerInfo)
 
                 ' A return code of 0 from DsGetDcName means success; any other code leaves the
                 ' structure empty.
@@ -562,7 +561,7 @@ L1:
 
                     ' blnIsDNS becomes True only when the controller address is an internet
                     ' address.
-                    If DomainControllerInfo.DomainControllerAddressType = DOMAIN_CONTROLLER_ADDRESS_TYPE.DS_INET_ADDRESS Then
+                    If DomainControllerInfo.DomainControllerAddressType = DsAddressTypeEnum.DS_INET_ADDRESS Then
 
                         blnIsDNS = True
                     Else

@@ -38,7 +38,7 @@ Public Module mGlob
         ' Print adds no line break, so the date and the time below share one line, e.g. "Date and
         ' Time:MM-DD-YYYY HH:MM:SS" with two-digit fields.
         Print(lFileNumber, "Date and Time:")
-        Print(lFileNumber, Format(Month(Now()), "0#") & "-" & Format(Day(Now()), "0#") & "-" & Format(Year(Now()), "####"))
+        Print(lFileNumber, Format(Month(Now()), "0#") & "-" & Format(DateAndTime.Day(Now()), "0#") & "-" & Format(Year(Now()), "####"))
         PrintLine(lFileNumber, " " & Format(Hour(Now()), "0#") & ":" & Format(Minute(Now()), "0#") & ":" & Format(Second(Now()), "0#"))
 
         PrintLine(lFileNumber, "Selected options:")

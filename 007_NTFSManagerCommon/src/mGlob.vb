@@ -193,7 +193,7 @@ Partial Public Module mGlob
 	''' with NetApiBufferFree.
 	''' </summary>
 	<DllImport("Netapi32.dll", EntryPoint:="DsGetDcName", CharSet:=CharSet.Unicode)> _
-	Private Function DsGetDcName(ByVal ComputerName As String, ByVal DomainName As String, ByVal DomainGuid As Integer, ByVal SiteName As String, ByVal Flags As DSGETDCNAME_FLAGS, ByRef pDomainControllerInfo As IntPtr) As Integer
+	Private Function DsGetDcName(ByVal ComputerName As String, ByVal DomainName As String, ByVal DomainGuid As Integer, ByVal SiteName As String, ByVal Flags As DsGetDcFlagsEnum, ByRef pDomainControllerInfo As IntPtr) As Integer
 	End Function
 
 	<DllImport("Netapi32.dll", EntryPoint:="NetApiBufferFree")> _
@@ -430,7 +430,7 @@ Partial Public Module mGlob
 
 		' The backend decides which open and close helpers are used. Each close must come from the
 		' same family as its open.
-		If ADConnectionManager.BackEndDatabase = ADConnectionManager.ConnectionType.ConnectionTypeAccess Then
+		If ADConnectionManager.BackEndDatabase = DatabaseOption.MDB Then
 			objConnection = CreateObject("ADODB.Connection")
 			objRs = CreateObject("ADODB.Recordset")
 
@@ -455,7 +455,7 @@ Partial Public Module mGlob
 
 L0:
 		If objRs IsNot Nothing Then
-			If ADConnectionManager.BackEndDatabase = ADConnectionManager.ConnectionType.ConnectionTypeAccess Then
+			If ADConnectionManager.BackEndDatabase = DatabaseOption.MDB Then
 				CloseRecordset(objRs, True)
 			Else
 				CloseRecordsetEx(objRs)
@@ -463,7 +463,7 @@ L0:
 		End If
 
 		If objConnection IsNot Nothing Then
-			If ADConnectionManager.BackEndDatabase = ADConnectionManager.ConnectionType.ConnectionTypeAccess Then
+			If ADConnectionManager.BackEndDatabase = DatabaseOption.MDB Then
 				CloseConnection(objConnection)
 			Else
 				CloseDBConnectionEx(objConnection)

@@ -52,11 +52,6 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
             Return CShort(m_Controls.Count)
         End Function
 
-        Public Function LBound() As Short
-            If m_Controls.Count = 0 Then Return 0
-            Return m_Controls.Keys.First()
-        End Function
-
         Public Function UBound() As Short
             If m_Controls.Count = 0 Then Return -1
             Return m_Controls.Keys.Last()
@@ -109,7 +104,6 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
         Inherits BaseControlArray(Of RadioButton)
 
         Public Event CheckedChanged As EventHandler
-        Public Event Click As EventHandler
 
         Public Sub New()
         End Sub
@@ -120,7 +114,6 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
 
         Protected Overrides Sub HookUpControlEvents(ByVal o As RadioButton)
             AddHandler o.CheckedChanged, Sub(sender, e) RaiseEvent CheckedChanged(sender, e)
-            AddHandler o.Click, Sub(sender, e) RaiseEvent Click(sender, e)
         End Sub
 
     End Class

@@ -12,11 +12,6 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
             m_Value = New String(ChrW(0), MaxChars)
         End Sub
 
-        Public Sub New(ByVal MaxChars As Integer, ByVal InitialValue As String)
-            m_Length = MaxChars
-            Value = InitialValue
-        End Sub
-
         Public Property Value() As String
             Get
                 Return m_Value

@@ -31,12 +31,12 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
             If m_DpiY <= 0 Then m_DpiY = 96
         End Sub
 
-        Public Function TwipsPerPixelX() As Single
+        Private Function TwipsPerPixelX() As Single
             ReadDpi()
             Return 1440.0F / m_DpiX
         End Function
 
-        Public Function TwipsPerPixelY() As Single
+        Private Function TwipsPerPixelY() As Single
             ReadDpi()
             Return 1440.0F / m_DpiY
         End Function
@@ -63,7 +63,7 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
                                Optional ByVal DayOfWeek As FirstDayOfWeek = FirstDayOfWeek.Sunday,
                                Optional ByVal WeekOfYear As FirstWeekOfYear = FirstWeekOfYear.Jan1) As String
             If Expression Is Nothing OrElse TypeOf Expression Is DBNull Then Return ""
-            If Style Is Nothing OrElse Style.Length = 0 Then Return Strings.Format(Expression, Style)
+            If Style Is Nothing OrElse Style.Length = 0 OrElse Array.IndexOf(NamedStyles, Style.ToLowerInvariant()) >= 0 Then Return Strings.Format(Expression, Style)
             If TypeOf Expression Is String AndAlso IsDateStyle(Style) AndAlso Information.IsDate(Expression) Then
                 Expression = CDate(Expression)
             ElseIf TypeOf Expression Is String AndAlso Information.IsNumeric(Expression) Then
@@ -72,6 +72,9 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
             If TypeOf Expression Is Date Then Style = DateStyleToNet(Style)
             Return Strings.Format(Expression, Style)
         End Function
+
+        Private ReadOnly NamedStyles As String() = {"general date", "long date", "medium date", "short date", "long time", "medium time", "short time",
+                                                     "general number", "currency", "fixed", "standard", "percent", "scientific", "yes/no", "true/false", "on/off"}
 
         Private Function IsDateStyle(ByVal Style As String) As Boolean
             Return Style.IndexOfAny("dDmMyYhHnNsS".ToCharArray()) >= 0
@@ -163,8 +166,7 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
             Dim items As IList = ItemsOf(List)
             Dim item As Object = items(Index)
             If TypeOf item Is ListBoxItem Then
-                DirectCast(item, ListBoxItem).ItemString = ItemString
-                items(Index) = item
+                items(Index) = New ListBoxItem(ItemString, DirectCast(item, ListBoxItem).ItemData)
             Else
                 items(Index) = ItemString
             End If

@@ -52,11 +52,16 @@ Public Class ContentForm
         Dim nr As String = ""
         Dim am As String = ""
 
-        LicenseInfo.id(sCompany, sRegNumber, sFilePath, sSecondFilePath, key, version, sProduct, nr, am)
+        LicenseInfo.RetrieveAppTitleStrings(sCompany, sRegNumber, sFilePath, sSecondFilePath, key, version, sProduct, nr, am)
 
         Me.Text = sProduct & StringTable.GetString750Len4() & LicenseInfo.b & StringTable.GetString7966Len14()
         ' The path resolves against the application's start folder, not the current directory.
         strTextFilePath = System.IO.Path.Combine(Application.StartupPath, StringTable.GetString7792Len20())
+    End Sub
+
+    Private Sub LoadText(ByVal sPath As String)
+        ContentTextBox.Text = System.IO.File.ReadAllText(sPath)
+        ContentTextBox.SelectionStart = 0
     End Sub
 End Class
 End Namespace

@@ -29,6 +29,28 @@ Partial Public Class LicenseForm
     Private baseProgramDataPath As String = ""
     Private lMakeVisible As Boolean = False
     Private strAppDataFolderName As String = ""
+    Public Sub New(ByVal manager As LicenseManager, ByVal loadAtStartup As Boolean, ByVal productLogo As Object, ByVal programFilesPath As String, ByVal programDataPath As String, ByVal userDataPath As String, ByVal appDataFolderName As String, ByVal showFolderTip As Boolean, ByVal migrateHandler As LicenseManager.AppDataMigrateHandler, ByVal activatedHandler As LicenseManager.LicenseActivatedHandler)
+        InitializeComponent()
+        licManager = manager
+        installPath = programFilesPath
+        baseProgramDataPath = programDataPath
+        strAppDataFolderName = appDataFolderName
+        lMakeVisible = showFolderTip
+        ChangeFolderName = migrateHandler
+        PictureBox1.Image = productLogo
+        LoadLicenseInfo()
+    End Sub
+    ' Drops the licence values held for the display, so the next read starts from nothing.
+    Private Sub CleanUp()
+        licenseAgreementTextFull = ""
+        customerName = ""
+        customerCode = ""
+        licenseCount = 0
+        licenseType = ""
+        licenseStartDate = ""
+        licenseMaintenanceDate = ""
+        entitlementID = ""
+    End Sub
     Public Sub LoadLicenseInfo()
         Try
             Dim tmpLicenseType As String
@@ -56,7 +78,7 @@ Partial Public Class LicenseForm
     End Sub
     Private Sub cmdLicenseAgreement_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdLicenseAgreement.Click
         Dim LicenseAgreementScreen As New ContentForm
-        LicenseAgreementScreen.PrepareLicenseAgreement()
+        LicenseAgreementScreen.SetTitleAndPath()
         LicenseAgreementScreen.ShowDialog(Me)
     End Sub
     Private Sub cmdRegister_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdRegister.Click

@@ -27,7 +27,7 @@ Public Class DataHandler
         softwarePassword = ""
 
 
-        LicenseInfo.id(StringTable.Π(), StringTable.Ο(), LicenseInfo.ho, customerName, licenseCode, "", licenseLevel, licensedCustomer, "", softwarePassword, _
+        AppConfig.ProcessLicense(StringTable.Π(), StringTable.Ο(), LicenseInfo.ho, customerName, licenseCode, "", licenseLevel, licensedCustomer, "", softwarePassword, _
                        "", licenseStatus, "", "", 0, "", "", "", "", "", _
                        "", "", "", "", "", "", "", "")
 
@@ -97,12 +97,12 @@ cf_Error:
 
 
         ' The environment value goes into the same argument position that ReadValue reads back.
-        LicenseInfo.id(StringTable.Π(), StringTable.τ(), LicenseInfo.ho, customerName, licenseCode, "", "", "", "", "", _
+        AppConfig.ProcessLicense(StringTable.Π(), StringTable.τ(), LicenseInfo.ho, customerName, licenseCode, "", "", "", "", "", _
                        "", "", "", "", 0, "", "", "", "", "", _
                        "", prvUserName, "", "", "", "", "", "")
 
 
-        LicenseInfo.id(StringTable.Π(), StringTable.χ(), LicenseInfo.ho, customerName, licenseCode, StringTable.ψ(), StringTable.ύ(), "", "", "", _
+        AppConfig.ProcessLicense(StringTable.Π(), StringTable.χ(), LicenseInfo.ho, customerName, licenseCode, StringTable.ψ(), StringTable.ύ(), "", "", "", _
                        "", "", "", "", 0, "", "", "", "", "", _
                        "", "", "", "", "", "", "", "")
 
@@ -225,7 +225,7 @@ cf_Error:
         Dim value As String
         value = ""
 
-        LicenseInfo.id(StringTable.Π(), StringTable.Ο(), LicenseInfo.ho, customerName, licenseCode, "", "", "", "", "", _
+        AppConfig.ProcessLicense(StringTable.Π(), StringTable.Ο(), LicenseInfo.ho, customerName, licenseCode, "", "", "", "", "", _
                        "", "", "", "", 0, "", "", "", "", "", _
                        "", value, "", "", "", "", "", "")
 

@@ -9,7 +9,7 @@ Friend Class RegisterForm
     Public Sub New()
         MyBase.New()
         InitializeComponent()
-        AddHandler Me.Load, AddressOf RegisterForm_Load
+        AddHandler Me.Load, AddressOf Form_Load_1
         AddHandler OkButton.Click, AddressOf cmdOk_Click
         AddHandler BrowseFilePathButton.Click, AddressOf cmdBrowseFilePath_Click
     End Sub
@@ -35,6 +35,24 @@ Friend Class RegisterForm
         szPath = ""
 
         LicenseInfo.id(lWindow, szKey, szAck, LicenseInfo.hr, szPath, 3)
+    End Sub
+
+    ' The name and key go to the licence check; only a key it accepts (levels 0 to 2) ends the
+    ' form with OK.
+    Private Sub cmdOk_Click(sender As Object, e As EventArgs)
+        If New DataHandler().CheckCode(FirstTextBox.Text, SecondTextBox.Text) <= 2 Then
+            LicenseInfo.hp = True
+            DialogResult = System.Windows.Forms.DialogResult.OK
+        End If
+    End Sub
+
+    Private Sub cmdBrowseFilePath_Click(sender As Object, e As EventArgs)
+        Using dlg As New OpenFileDialog
+            dlg.FileName = FilePathTextBox.Text
+            If dlg.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
+                FilePathTextBox.Text = dlg.FileName
+            End If
+        End Using
     End Sub
 
     Private Sub lblSampleLicenseKey_Click_1(sender As Object, e As EventArgs) Handles SampleLicenseKeyLabel.Click

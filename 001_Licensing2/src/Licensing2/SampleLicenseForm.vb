@@ -13,6 +13,10 @@ Friend Class SampleLicenseForm
         AddHandler Me.Load, AddressOf SampleLicenseForm_Load
     End Sub
 
+    Private Sub SampleLicenseForm_Load(sender As Object, e As EventArgs)
+        LicenseTextBox.Text = SampleLicenseKey
+    End Sub
+
     Private Sub cmdClose_Click(sender As Object, e As EventArgs) Handles CloseButton.Click
         Close()
     End Sub

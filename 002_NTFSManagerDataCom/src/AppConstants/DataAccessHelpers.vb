@@ -347,7 +347,7 @@ ErrHandle:
         intTab = 90 - Len(strModuleName & "-" & strFunctionName & Space(8) & strHostName)
         ' Print adds no line end. The month-day-year date and the time written here share one line
         ' with the tab-separated fields PrintLine adds below.
-        Print(intFileRef, VB6.Format(Month(Now()), "0#") & "-" & VB6.Format(Day(Now()), "0#") & "-" & VB6.Format(Year(Now()), "####"))
+        Print(intFileRef, VB6.Format(Month(Now()), "0#") & "-" & VB6.Format(DateAndTime.Day(Now()), "0#") & "-" & VB6.Format(Year(Now()), "####"))
         Print(intFileRef, " " & VB6.Format(Hour(Now()), "0#") & ":" & VB6.Format(Minute(Now()), "0#") & ":" & VB6.Format(Second(Now()), "0#"))
 
         PrintLine(intFileRef, Space(3) & strModuleName & "-" & strFunctionName & vbTab & strHostName & vbTab & lngErrorNumber & vbTab & strErrorMessage & vbTab & strErrorItemDesc)
@@ -1401,12 +1401,12 @@ ErrHandle:
 
         Try
 
-            If NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = AuthenticationMode.Standard Then
+            If NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = AuthenticationMode.SQLAuthentication Then
                 str = "Data Source=" & (NTFSManagerCommon.ADConnectionManager.SQLServerName) & ";" & _
                       "Initial Catalog=" & strDatabaseName & ";" & _
                       "User ID=" & NTFSManagerCommon.ADConnectionManager.SQLServerUserName & ";" & _
                       "Password=" & NTFSManagerCommon.ADConnectionManager.SQLServerUserPassword
-            ElseIf NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = AuthenticationMode.LoggedInUserCredentials Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = AuthenticationMode.WindowsAuthentication Then
                 str = "Data Source=" & (NTFSManagerCommon.ADConnectionManager.SQLServerName) & ";" & _
                         "Initial Catalog=" & strDatabaseName & ";" & _
                         "Integrated Security=SSPI"
@@ -1498,10 +1498,10 @@ ErrHandle:
         ' back end is SQL Server.
         objCnSrc = Nothing
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseTypeEnum.SQLServer Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
             objCnSrc = CreateObject("ADODB.Connection")
-            If NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = AuthenticationMode.Standard Then
+            If NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = AuthenticationMode.SQLAuthentication Then
                 ' Uses the sqloledb provider with either a SQL login or integrated security, the
                 ' same choice as OpenSQLConnection.
                 objCnSrc.ConnectionString = "Provider=sqloledb;Data Source=" & NTFSManagerCommon.ADConnectionManager.SQLServerName & ";" & _
@@ -1509,7 +1509,7 @@ ErrHandle:
                                             "User ID=" & NTFSManagerCommon.ADConnectionManager.SQLServerUserName & ";" & _
                                             "Password=" & NTFSManagerCommon.ADConnectionManager.SQLServerUserPassword
 
-            ElseIf NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = AuthenticationMode.LoggedInUserCredentials Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = AuthenticationMode.WindowsAuthentication Then
                 objCnSrc.ConnectionString = "Provider=sqloledb;Data Source=" & NTFSManagerCommon.ADConnectionManager.SQLServerName & ";" & _
                                             "Initial Catalog=" & strDestDBId & ";" & _
                                             "Integrated Security=SSPI"
@@ -1536,7 +1536,7 @@ ErrHandle:
 
         ' Acts only for the SQL Server back end. With Access the reference is left as is, and the
         ' Jet path closes through CloseConnection.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseTypeEnum.SQLServer Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
             Err.Clear()
             If objCnSrc Is Nothing = False Then
@@ -1566,7 +1566,7 @@ ErrHandle:
         On Error GoTo ErrHandle
 
         ' Same rules as CloseDBConnectionEx, applied to a recordset.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseTypeEnum.SQLServer Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
             Err.Clear()
             If objRsSrc Is Nothing = False Then
@@ -1598,7 +1598,7 @@ ErrHandle:
 
         Dim blnRes As Boolean = False
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseTypeEnum.SQLServer Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
             If objRsSrc Is Nothing Then
                 objRsSrc = CreateObject("ADODB.Recordset")

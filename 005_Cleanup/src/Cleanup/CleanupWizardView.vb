@@ -611,15 +611,15 @@ Partial Class CleanupWizardView
                 ' Any value other than "MDB" selects the SQL back end, including the empty string
                 ' returned when no row was read.
                 If DatabaseType = "MDB" Then
-                    NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.te_DatabaseConnection.current_MDB
+                    NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB
                 Else
-                    NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.te_DatabaseConnection.current_SQL
+                    NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL
                 End If
                 IsSuccess = True
                 If IsWindows = True Then
-                    NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = NTFSManagerCommon.t_DatabaseAuthentication.windows
+                    NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = NTFSManagerCommon.mGlob.AuthenticationMode.WindowsAuthentication
                 Else
-                    NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = NTFSManagerCommon.t_DatabaseAuthentication.SQlServer
+                    NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = NTFSManagerCommon.mGlob.AuthenticationMode.SQLAuthentication
                     ' The password is looked up only for SQL authentication, using the stored
                     ' profile named after the SQL user.
                     NTFSManagerCommon.ADConnectionManager.SQLServerUserPassword = NTFSManagerCommon.ProfileManagment.GetPasswordForProfile(NTFSManagerCommon.ADConnectionManager.SQLServerUserName)

@@ -32,7 +32,7 @@ Namespace UninstallWizard
                 System.Windows.Forms.Application.SetCompatibleTextRenderingDefault(UseCompatibleTextRendering)
             Finally
             End Try
-            My.Application.Run(Args)
+            AppServices.Application.Run(Args)
         End Sub
 
         ''' <summary>

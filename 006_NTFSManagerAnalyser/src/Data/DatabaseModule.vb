@@ -86,14 +86,14 @@ Module DatabaseModule
 
             strFilter = ""
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DATABASE_TYPE.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 conn = CreateObject("ADODB.Connection")
                 rds = CreateObject("ADODB.Recordset")
                 ' GStr_Path is joined directly to the file name, so it must end with a path
                 ' separator.
                 conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & .GStr_Path & "NTFSManagerInfo.src")
             Else
-                NTFSManagerCommon.OpenDBConnectionEx(conn, "NTFSSecurityManager-" & My.Computer.Name)
+                NTFSManagerCommon.OpenDBConnectionEx(conn, "NTFSSecurityManager-" & NTFSManagerAnalyser.My.Computer.Name)
                 ' SQL Server keeps these tables under an "Info" prefix, for example InfotblFilter.
                 ' Access uses the bare names in NTFSManagerInfo.src.
                 strTablePrefix = "Info"
@@ -108,7 +108,7 @@ Module DatabaseModule
                 strQuery = strQuery & IIf(Len(.GStr_Host) = 0, "", " And [Host Name]=" & Quotes(.GStr_Host)) & _
                     " Order By Sno"
                 ''Open Recordset
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DATABASE_TYPE.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     rds.Open(strQuery, conn, CursorKind.adOpenForwardOnly, LockKind.adLockReadOnly)
                 Else
                     NTFSManagerCommon.OpenRecordsetEx(conn, rds, strQuery)
@@ -140,7 +140,7 @@ EH:
         If Len(strFilter) Then strFilter = "(" & strFilter & ")"
         GetFilter = strFilter
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DATABASE_TYPE.Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(rds)
             CloseConnection(conn)
         Else
@@ -174,13 +174,13 @@ eeOpen:
 
             strFilter = ""
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DATABASE_TYPE.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 conn = CreateObject("ADODB.Connection")
                 rds = CreateObject("ADODB.Recordset")
 
                 conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & .GStr_Path & "NTFSManagerInfo.src")
             Else
-                NTFSManagerCommon.OpenDBConnectionEx(conn, "NTFSSecurityManager-" & My.Computer.Name)
+                NTFSManagerCommon.OpenDBConnectionEx(conn, "NTFSSecurityManager-" & NTFSManagerAnalyser.My.Computer.Name)
                 strTablePrefix = "Info"
             End If
 
@@ -191,7 +191,7 @@ eeOpen:
                 strQuery = strQuery & IIf(Len(.GStr_Domain) = 0, "", " And [Domain Name]=" & Quotes(.GStr_Domain))
                 strQuery = strQuery & IIf(Len(.GStr_Host) = 0, "", " And [Host Name]=" & Quotes(.GStr_Host))
                 ''Open Recordset
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DATABASE_TYPE.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     rds.Open(strQuery, conn, CursorKind.adOpenForwardOnly, LockKind.adLockReadOnly)
                 Else
                     NTFSManagerCommon.OpenRecordsetEx(conn, rds, strQuery)
@@ -213,7 +213,7 @@ eeOpen:
 eeEx:
         GetCustom = strFilter
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DATABASE_TYPE.Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(rds)
             CloseConnection(conn)
         Else
@@ -253,7 +253,7 @@ eeOpen:
         Dim strErrDescription As String
         Dim strQuery As String
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DATABASE_TYPE.Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             conn = CreateObject("ADODB.Connection")
             rds = CreateObject("ADODB.Recordset")
 
@@ -268,10 +268,10 @@ eeOpen:
         If conn.state Then
 
             strQuery = String.Empty
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQL_Server Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 strQuery = "Select * from [" & strResname & "tblerror] order by src"
 
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DATABASE_TYPE.Access Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 strQuery = "Select * from tblerror order by src"
             End If
 
@@ -287,7 +287,7 @@ eeOpen:
                         ' closes it.
                         .ShowDialog()
 
-                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DATABASE_TYPE.Access Then
+                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             ' With the dialog shown, Access rows are deleted through this open
                             ' connection; otherwise DeleteTableRows opens its own.
                             conn.Execute("Delete from tblError")
@@ -301,9 +301,9 @@ eeOpen:
                         Loop While conn.State <> 1
                     End With
                 Else
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DATABASE_TYPE.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         DeleteTableRows("tblError", Astr_DbName)
-                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DATABASE_TYPE.SQL_Server Then
+                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         ZapSQLTable("[" & strResname & "tblError]", Astr_DbName)
                     End If
 
@@ -314,13 +314,13 @@ eeOpen:
                 GetReportStatus = "Error"
             End If
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DATABASE_TYPE.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' An empty StatusOf drops the ReportName filter, and only the first matching row
                 ' is read.
                 rds.Open("Select ReportStatus,ReportDate from tblStatus" & _
                              " Where Src=" & Quotes(AStr_Key) & _
                                     IIf(StatusOf = "", "", " And ReportName=" & Quotes(StatusOf)), conn, CursorKind.adOpenForwardOnly, LockKind.adLockReadOnly)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DATABASE_TYPE.SQL_Server Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 NTFSManagerCommon.OpenRecordsetEx(conn, rds, "Select ReportStatus,ReportDate from [" & strResname & "tblStatus]" & _
                              " Where Src=" & Quotes(AStr_Key) & _
                                     IIf(StatusOf = "", "", " And ReportName=" & Quotes(StatusOf)))
@@ -405,7 +405,7 @@ EH:
         GetReportStatusWithTableName = String.Empty
 
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DATABASE_TYPE.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 'Creating Connection
                 conn = CreateObject("ADODB.Connection")
                 'Creating rds
@@ -419,11 +419,11 @@ EH:
             If conn.State Then
                 'Checking for Errors
                 strQuery = String.Empty
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQL_Server Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ' Under Access the table name arguments are not used; the fixed tblerror and
                     ' tblStatus tables are read.
                     strQuery = "Select * from [" & strErrorTableName & "] order by src"
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DATABASE_TYPE.Access Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     strQuery = "Select * from tblerror order by src"
                 End If
 
@@ -434,7 +434,7 @@ EH:
                             .mstr_DbName = Astr_DbName
                             .mstr_ErrorTableName = strErrorTableName
                             .ShowDialog()
-                            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DATABASE_TYPE.Access Then
+                            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                 conn.Execute("Delete from tblError")
                             Else
                                 ZapSQLTable("[" & strErrorTableName & "]", Astr_DbName)
@@ -443,9 +443,9 @@ EH:
                             Loop While conn.State <> 1
                         End With
                     Else
-                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DATABASE_TYPE.Access Then
+                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             DeleteTableRows("tblError", Astr_DbName)
-                        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQL_Server Then
+                        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                             ZapSQLTable("[" & strErrorTableName & "]", Astr_DbName)
                         End If
                     End If
@@ -455,11 +455,11 @@ EH:
                     GetReportStatusWithTableName = "Error"
                 End If
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DATABASE_TYPE.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     rds.Open("Select ReportStatus,ReportDate from tblStatus" & _
                         " Where Src=" & Quotes(AStr_Key) & _
                         IIf(StatusOf = "", "", " And ReportName=" & Quotes(StatusOf)), conn, CursorKind.adOpenForwardOnly, LockKind.adLockReadOnly)
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQL_Server Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     NTFSManagerCommon.OpenRecordsetEx(conn, rds, "Select ReportStatus,ReportDate from [" & strStatusTableName & "]" & _
                         " Where Src=" & Quotes(AStr_Key) & _
                         IIf(StatusOf = "", "", " And ReportName=" & Quotes(StatusOf)))
@@ -526,7 +526,7 @@ EH:
         Try
             ' Cleared first so that no match or any error leaves it empty.
             strStatus = ""
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DATABASE_TYPE.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 strQuery = "Select [ReportStatus] from tblStatus where [ReportName]=" & Quotes(strReportID) & " and [Folder Path]=" & Quotes(strFolderPath)
 
                 objConnection = CreateObject("ADODB.Connection")
@@ -544,7 +544,7 @@ EH:
                     CloseRecordset(objRecordSet)
                 End If
                 CloseConnection(objConnection)
-            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQL_Server) Then
+            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
 
                 ' SQL Server status tables are named with the TimeStampName prefix.
                 strQuery = "Select [ReportStatus] from [" & TimeStampName & "tblStatus] where [ReportName]=" & Quotes(strReportID) & " and [Folder Path]=" & Quotes(strFolderPath)
@@ -564,7 +564,7 @@ EH:
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "modglob", "GetBuiltinReportStatus")
         Finally
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DATABASE_TYPE.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 If (Not objRecordSet Is Nothing) Then
                     CloseRecordset(objRecordSet)
                 End If
@@ -685,7 +685,7 @@ EH:
         Dim rds As Object = Nothing
         Try
             ''Connection For Datbase Updating
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DATABASE_TYPE.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 conn = CreateObject("ADODB.Connection")
                 rds = CreateObject("ADODB.Recordset")
 
@@ -703,7 +703,7 @@ EH:
                 End If
                 CloseRecordset(rds)
                 CloseConnection(conn)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DATABASE_TYPE.SQL_Server Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If NTFSManagerCommon.OpenDBConnectionEx(conn, AStr_DbFullName) Then
                     If NTFSManagerCommon.OpenRecordsetEx(conn, rds, AStr_Query) Then
                         If rds.State Then
@@ -721,10 +721,10 @@ EH:
             ''Writing Error To Log
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "HasData")
         Finally
-            If (ADConnectionManager.BackEndDatabase = DATABASE_TYPE.Access) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 conn = Nothing
                 rds = Nothing
-            ElseIf (ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQL_Server) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 NTFSManagerCommon.CloseRecordsetEx(rds)
                 NTFSManagerCommon.CloseDBConnectionEx(conn)
             End If
@@ -972,7 +972,7 @@ eeClose:
             Dim strsharestab As String
             Dim strupdatequery As String
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DATABASE_TYPE.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 conn = CreateObject("ADODB.Connection")
                 rds = CreateObject("ADODB.Recordset")
 
@@ -993,7 +993,7 @@ eeClose:
                 End If
                 CloseConnection(conn)
 
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQL_Server Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 ' Any failure to open, read or update lands in the Catch below and is only logged.
                 NTFSManagerCommon.OpenDBConnectionEx(conn, dbname)
@@ -1034,7 +1034,7 @@ eeClose:
         Dim errmsg As String = String.Empty
 
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQL_Server Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' The name is bound as a parameter, so quotes in SQLDBName need no escaping.
                 ' Nothing is sent as an empty string.
                 strquery = "Select count(*) from sys.databases where name= @name"
@@ -1081,7 +1081,7 @@ eeClose:
         Dim retvalue As Boolean = False
 
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DATABASE_TYPE.SQL_Server Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 If (NTFSManagerCommon.OpenDBConnectionEx(sqlconObj, "Master")) Then
 

@@ -136,17 +136,17 @@ ErrHandler1:
         ' Activated can call this more than once, so the old rows are removed first.
         GrdErr.Rows.Clear()
         'Create the connection object
-        If ADConnectionManager.BackEndDatabase = BackEndDatabase.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objADO = CreateObject("ADODB.Connection")
             objRS = CreateObject("ADODB.Recordset")
             objADO.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mstr_DbName)
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabase.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             OpenDBConnectionEx(objADO, mstr_DbName)
         End If
 
         If objADO.State Then
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' Sorting by src keeps equal values adjacent, which the merged painting relies on.
                 ' The Access back end always reads tblerror, opened forward-only and read-only.
                 objRS.Open("Select * from tblerror order by src", objADO, 0, 1)

@@ -120,7 +120,7 @@ Public Class AccountSelection
                     ' In LoadProfile mode the profile name is read-only and belongs to the loaded
                     ' profile. Finding it in the saved-profiles table must not block the page, so
                     ' the duplicate check is skipped.
-                    If UserProfInfoObject.OperationMode = Operation.LoadProfile Then
+                    If UserProfInfoObject.OperationMode = UserProfileInfo.Modes.Edit Then
                         Return True
                     End If
                     ' IsSavedProfileExists treats any nonzero count as True. That includes the -1
@@ -199,7 +199,7 @@ Public Class AccountSelection
 
             ' Each backend keeps the same status data under a differently named table, so the name
             ' is chosen once here and reused in the query below.
-            If ADConnectionManager.BackEndDatabase = DatabaseType.SQLServer Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 strStatusTable = "[Enumerationtblstatus]"
             Else
                 strStatusTable = "[tblstatus]"
@@ -218,7 +218,7 @@ Public Class AccountSelection
                 ' lookup targets AppPath\Enumeration.ark. For SQL Server it targets the database
                 ' named "NTFSSecurityManager-" followed by the computer name, for example
                 ' "NTFSSecurityManager-PC1".
-                data = HasData("Select [ReportStatus] from " & strStatusTable & " where [Src] = " & Quotes("\\" & value) & " And [ReportName] = " & Quotes("Enumeration-UserGroups"), IIf(ADConnectionManager.BackEndDatabase = DatabaseType.AccessDB, System.IO.Path.Combine(UserProfInfoObject.AppPath, ENUMERATION), "NTFSSecurityManager-" & My.Computer.Name))
+                data = HasData("Select [ReportStatus] from " & strStatusTable & " where [Src] = " & Quotes("\\" & value) & " And [ReportName] = " & Quotes("Enumeration-UserGroups"), IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, System.IO.Path.Combine(UserProfInfoObject.AppPath, ENUMERATION), "NTFSSecurityManager-" & My.Computer.Name))
                 ' A server that already has a status row was enumerated before and is skipped.
                 If data = False Then
                     lonCount = lonCount + 1
@@ -269,7 +269,7 @@ Public Class AccountSelection
             enumref.ErrorLogFileName = UserProfInfoObject.ErrorLogFileName
             enumref.IsMDB = True
 
-            If ADConnectionManager.BackEndDatabase = DatabaseType.SQLServer Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 ' The "where 1=2" filter returns no rows, only the table's column layout. The
                 ' resulting empty recordsets are handed to the enumerator as its targets for
                 ' accounts, status and errors.
@@ -292,7 +292,7 @@ Public Class AccountSelection
                 enumref.rsSQLConnct = xRecordset
                 enumref.rsStatus = zRecordset
                 enumref.rsErrorInfo = recRecordset
-            ElseIf (ADConnectionManager.BackEndDatabase = DatabaseType.AccessDB) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 enumref.IsMDB = True
             End If
 
@@ -387,7 +387,7 @@ Err1:
         ' exception, leaves the result False.
         Try
 
-            If (ADConnectionManager.BackEndDatabase = DatabaseType.AccessDB) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
 
                 xConnection = CreateObject("ADODB.Connection")
                 xRecordset = CreateObject("ADODB.Recordset")
@@ -411,7 +411,7 @@ Err1:
                 mGlob.CloseRecordset(xRecordset, True)
                 mGlob.CloseConnection(xConnection)
 
-            ElseIf (ADConnectionManager.BackEndDatabase = DatabaseType.SQLServer) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL) Then
 
                 'Open a database connection
                 If mGlob.OpenDBConnectionEx(xConnection, AStr_DbFullName) Then
@@ -440,7 +440,7 @@ Err1:
 
         Finally
 
-            If (ADConnectionManager.BackEndDatabase = DatabaseType.AccessDB) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
 
                 'close connection and recordset
                 xConnection = Nothing
@@ -450,7 +450,7 @@ Err1:
 
             ' The SQL Server close helpers run here as well, so they fire even when an exception
             ' skipped the closes above. On a normal path they are therefore called a second time.
-            If (ADConnectionManager.BackEndDatabase = DatabaseType.SQLServer) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL) Then
 
                 'close connections/recordsets
                 mGlob.CloseRecordsetEx(xRecordset)
@@ -478,7 +478,7 @@ Err1:
         Dim tmpDS As DataSet
         strSel = String.Empty
 
-        If (ADConnectionManager.BackEndDatabase = DatabaseType.AccessDB) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             If ISEmpty(strFilter) Then
                 strSel = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & Quotes("\\" & strServerName)
             Else
@@ -487,7 +487,7 @@ Err1:
                 ' ('User','Group')". Rows are ordered by name only when a filter is given.
                 strSel = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & Quotes("\\" & strServerName) & " And [Account Type] in " & "(" & strFilter & ")" & " order by [Account Name]"
             End If
-        ElseIf (ADConnectionManager.BackEndDatabase = DatabaseType.SQLServer) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL) Then
             If ISEmpty(strFilter) Then
                 ' On SQL Server, strDBName is used as the database qualifier and the connection is
                 ' opened with an empty string. On Access, strDBName is the file passed to
@@ -506,7 +506,7 @@ Err1:
         'Dereference the DataGridView
         objgrdview.DataSource = Nothing
 
-        If (ADConnectionManager.BackEndDatabase = DatabaseType.AccessDB) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             'Open SelectedDomains Database
             If OpenOLEDBConnection(cnDB, strDBName) Then
 
@@ -521,7 +521,7 @@ Err1:
             'close oledb connections
             CloseOLEDBConnection(cnDB)
 
-        ElseIf (ADConnectionManager.BackEndDatabase = DatabaseType.SQLServer) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL) Then
             'Open SQL Connection
             If OpenSQLConnection(cnDBSQL, String.Empty) Then
 
@@ -948,7 +948,7 @@ Err1:
         'Initialize variables
         intRecordCount = 0
 
-        If ADConnectionManager.BackEndDatabase = DatabaseType.AccessDB Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
             blncn = NTFSManagerCommon.mGlob.OpenConnection(cnDB, strDatabase)
         Else
@@ -966,7 +966,7 @@ Err1:
                         intRecordCount = rsCount.Fields("Field1").Value
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = DatabaseType.AccessDB Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         Call NTFSManagerCommon.mGlob.CloseRecordset(rsCount, blnDontCloseRs)
                     Else
                         Call NTFSManagerCommon.mGlob.CloseRecordsetEx(rsCount)
@@ -974,7 +974,7 @@ Err1:
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = DatabaseType.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 Call NTFSManagerCommon.mGlob.CloseConnection(cnDB)
             Else
                 Call NTFSManagerCommon.mGlob.CloseDBConnectionEx(cnDB)
@@ -984,7 +984,7 @@ exit1:
         GetRecordCount = intRecordCount
 
         If Not cnDB Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = DatabaseType.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 Call NTFSManagerCommon.mGlob.CloseConnection(cnDB)
             Else
                 Call NTFSManagerCommon.mGlob.CloseDBConnectionEx(cnDB)
@@ -993,7 +993,7 @@ exit1:
         End If
         If Not rsCount Is Nothing Then
 
-            If ADConnectionManager.BackEndDatabase = DatabaseType.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 Call NTFSManagerCommon.mGlob.CloseRecordset(rsCount, blnDontCloseRs)
             Else
                 Call NTFSManagerCommon.mGlob.CloseRecordsetEx(rsCount)
@@ -1022,7 +1022,7 @@ Err1:
         Dim intRecordCount As Integer = 0
 
         Try
-            If ADConnectionManager.BackEndDatabase = DatabaseType.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 blncn = NTFSManagerCommon.mGlob.OpenConnection(cnDB, strDatabase)
             Else
                 blncn = NTFSManagerCommon.mGlob.OpenDBConnectionEx(cnDB, strDatabase)
@@ -1052,7 +1052,7 @@ Err1:
             intRecordCount = -1
         Finally
             If Not rsCount Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = DatabaseType.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     Call NTFSManagerCommon.mGlob.CloseRecordset(rsCount, False)
                 Else
                     Call NTFSManagerCommon.mGlob.CloseRecordsetEx(rsCount)
@@ -1060,7 +1060,7 @@ Err1:
             End If
             cmdCount = Nothing
             If Not cnDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = DatabaseType.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     Call NTFSManagerCommon.mGlob.CloseConnection(cnDB)
                 Else
                     Call NTFSManagerCommon.mGlob.CloseDBConnectionEx(cnDB)
@@ -1083,7 +1083,7 @@ Err1:
         strTable = String.Empty
 
         Try
-            If ADConnectionManager.BackEndDatabase = DatabaseType.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 strTable = "[tblUserSavedProfiles]"
             Else
                 strTable = "[SCPRUSERtblUserSavedProfiles]"
@@ -1119,7 +1119,7 @@ Err1:
             Dim strAccountType As List(Of String)
 
             'If operation is load profile, add all the selected accounts of the profile into listview.
-            If UserProfInfoObject.OperationMode = Operation.LoadProfile Then
+            If UserProfInfoObject.OperationMode = UserProfileInfo.Modes.Edit Then
 
                 InitializeItems()
                 'Clear the listview

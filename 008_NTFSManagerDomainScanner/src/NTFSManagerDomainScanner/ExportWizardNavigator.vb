@@ -42,7 +42,7 @@ Public Class ExportWizardNavigator
         MyBase.Initialize()
         ' Appended after whatever the base initialization placed in the sequence, and the name
         ' must match the Case in CreateFormView exactly.
-        MyBase.GenericViewSequenceCollection.AddLast("AccountSelection")
+        MyBase.Views.AddLast("AccountSelection")
 
     End Sub
 

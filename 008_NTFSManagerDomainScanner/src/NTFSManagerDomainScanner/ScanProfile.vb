@@ -143,7 +143,7 @@ Namespace NTFSManagerDomainScanner
                 Return ProfilesDatabaseName
             End Get
             Set(ByVal value As String)
-                If Not ScanUtilities.ISEmpty(Trim(value)) Then
+                If Not NTFSManagerCommon.mGlob.ISEmpty(Trim(value)) Then
                     ProfilesDatabaseName = value
                 Else
                     Err.Raise(ScanProfileErrorConstants.spErrorInvalidArgument, CLASS_NAME, ERR_MSG_INVALIDAPPNAME)
@@ -156,7 +156,7 @@ Namespace NTFSManagerDomainScanner
                 Return pErrorLogFileName
             End Get
             Set(ByVal value As String)
-                If Not ScanUtilities.ISEmpty(Trim(value)) Then
+                If Not NTFSManagerCommon.mGlob.ISEmpty(Trim(value)) Then
                     pErrorLogFileName = value
                 Else
                     Err.Raise(ScanProfileErrorConstants.spErrorInvalidArgument, CLASS_NAME, ERR_MSG_INVALIDLOGFILE)
@@ -169,7 +169,7 @@ Namespace NTFSManagerDomainScanner
                 Return HostDatabaseName
             End Get
             Set(ByVal value As String)
-                If Not ScanUtilities.ISEmpty(Trim(value)) Then
+                If Not NTFSManagerCommon.mGlob.ISEmpty(Trim(value)) Then
                     HostDatabaseName = value
                 End If
             End Set
@@ -255,7 +255,7 @@ Namespace NTFSManagerDomainScanner
             sampFrmProfileMgr.Flags = Flags
             sampFrmProfileMgr.ShowDialog()
             If (pResultCode = ScanProfileDialogResultEnum.spDialogResultApply) Then
-                If Not ScanUtilities.ISEmpty(Trim(pSelectedProfile)) And Not (pProfileType = ScanProfileTypeEnum.spTypeUnknown) Then
+                If Not NTFSManagerCommon.mGlob.ISEmpty(Trim(pSelectedProfile)) And Not (pProfileType = ScanProfileTypeEnum.spTypeUnknown) Then
                     varProfileInfo = New ProfileInfo
                     varProfileInfo.ProfileName = pSelectedProfile
                     varProfileInfo.profileType = pProfileType
@@ -268,7 +268,7 @@ ReturnBack:
             pInvokeInProgress = False
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "ShowProfileMgrDialog", Nothing)
 
             End If
@@ -293,14 +293,14 @@ ErrorHandler:
             End If
 
             If (creationDisposition = ScanProfileCreationDispositionEnum.spDispositionEditExisting) Then
-                If ScanUtilities.ISEmpty(Trim(strProfileName)) Then
+                If NTFSManagerCommon.mGlob.ISEmpty(Trim(strProfileName)) Then
                     strErrDescription = ERR_MSG_INVALIDPROFILENAME
                     Err.Raise(ScanProfileErrorConstants.spErrorInvalidArgument, CLASS_NAME, strErrDescription)
                 End If
 
                 retVal = ScanProfileExists(strProfileName)
                 If (retVal = False) Then
-                    strErrDescription = "The profile " & ScanUtilities.Quotes(strProfileName) & " was not found."
+                    strErrDescription = "The profile " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " was not found."
                     Err.Raise(ScanProfileErrorConstants.spErrorProfileNotFound, CLASS_NAME, strErrDescription)
                 End If
             End If
@@ -337,7 +337,7 @@ ReturnBack:
             pInvokeInProgress = False
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "InvokeDialog", Nothing)
             End If
             Resume ReturnBack
@@ -446,7 +446,7 @@ ErrorHandler:
             If bSaveResult Then
                 If (creationDisposition = ScanProfileCreationDispositionEnum.spDispositionCreateNew) Then
                     If ScanProfileExists(strProfileName) Then
-                        strErrDescription = "A Profile called " & ScanUtilities.Quotes(strProfileName) & " already exists."
+                        strErrDescription = "A Profile called " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " already exists."
                         Err.Raise(ScanProfileErrorConstants.spErrorProfileAlreadyExists, CLASS_NAME, strErrDescription)
                     End If
                 End If
@@ -502,7 +502,7 @@ ErrorHandler:
             If bSaveResult Then
                 If (creationDisposition = ScanProfileCreationDispositionEnum.spDispositionCreateNew) Then
                     If ScanProfileExists(strProfileName) Then
-                        strErrDescription = "A Profile called " & ScanUtilities.Quotes(strProfileName) & " already exists."
+                        strErrDescription = "A Profile called " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " already exists."
                         Err.Raise(ScanProfileErrorConstants.spErrorProfileAlreadyExists, CLASS_NAME, strErrDescription)
                     End If
                 End If
@@ -562,7 +562,7 @@ ErrorHandler:
                 Err.Raise(ScanProfileErrorConstants.spErrorInvalidArgument, CLASS_NAME, strErrDescription)
             Else
                 If Not ScanProfileExists(strProfileName) Then
-                    strErrDescription = "The profile " & ScanUtilities.Quotes(strProfileName) & " was not found."
+                    strErrDescription = "The profile " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " was not found."
                     Err.Raise(ScanProfileErrorConstants.spErrorProfileNotFound, CLASS_NAME, strErrDescription)
                 End If
             End If
@@ -574,15 +574,15 @@ ErrorHandler:
                         varEntriesRead = UBound(varComputerList) + 1
                     Else
                         If IsNothing(Trim(strDomainName)) Then
-                            strErrDescription = "Unable to retrieve computer list for" & ScanUtilities.Quotes(strProfileName) & " profile."
+                            strErrDescription = "Unable to retrieve computer list for" & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " profile."
                         Else
 
-                            strErrDescription = "Unable to retrieve computer list for " & ScanUtilities.Quotes(strDomainName) & " domain in " & ScanUtilities.Quotes(strProfileName) & " profile."
+                            strErrDescription = "Unable to retrieve computer list for " & NTFSManagerCommon.mGlob.Quotes(strDomainName) & " domain in " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " profile."
                         End If
                         Err.Raise(ScanProfileErrorConstants.spErrorProfileComputerListReadFailed, CLASS_NAME, strErrDescription)
                     End If
                 ElseIf (profileType = ScanProfileTypeEnum.spTypeGenericOSFilterWithDomains) Then
-                    If Not ScanUtilities.ISEmpty(strDomainName) Then
+                    If Not NTFSManagerCommon.mGlob.ISEmpty(strDomainName) Then
                         If IsDomainExistsInProfile(strProfileName, profileType, strDomainName) Then
                             If GetOSVersionMaskFromProfile(strProfileName, OSVersion) Then
                                 If (OSVersion >= 0) Then
@@ -592,14 +592,14 @@ ErrorHandler:
                                     Err.Raise(ScanProfileErrorConstants.spErrorInvalidArgument, CLASS_NAME, strErrDescription)
                                 End If
                             Else
-                                strErrDescription = "Unable to retrieve OS version mask for " & ScanUtilities.Quotes(strProfileName) & " profile."
+                                strErrDescription = "Unable to retrieve OS version mask for " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " profile."
                                 Err.Raise(ScanProfileErrorConstants.spErrorProfileOSVersionMaskReadFailed, CLASS_NAME, strErrDescription)
                             End If
                         Else
                             If IsNothing(Trim(strDomainName)) Then
-                                strErrDescription = "Unable to retrieve computer list for" & ScanUtilities.Quotes(strProfileName) & " profile."
+                                strErrDescription = "Unable to retrieve computer list for" & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " profile."
                             Else
-                                strErrDescription = "Unable to retrieve computer list for " & ScanUtilities.Quotes(strDomainName) & " domain in " & ScanUtilities.Quotes(strProfileName) & " profile."
+                                strErrDescription = "Unable to retrieve computer list for " & NTFSManagerCommon.mGlob.Quotes(strDomainName) & " domain in " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " profile."
                             End If
                             Err.Raise(ScanProfileErrorConstants.spErrorProfileComputerListReadFailed, CLASS_NAME, strErrDescription)
                         End If
@@ -608,7 +608,7 @@ ErrorHandler:
                         Err.Raise(ScanProfileErrorConstants.spErrorInvalidArgument, CLASS_NAME, strErrDescription)
                     End If
                 ElseIf (profileType = ScanProfileTypeEnum.spTypeGenericOSFilterWithoutDomains) Then
-                    If Not ScanUtilities.ISEmpty(strDomainName) Then
+                    If Not NTFSManagerCommon.mGlob.ISEmpty(strDomainName) Then
                         If GetOSVersionMaskFromProfile(strProfileName, OSVersion) Then
                             If (OSVersion >= 0) Then
                                 bGetProfileCompList = EnumerateDomain(strDomainName, varComputerList, varEntriesRead, OSVersion)
@@ -617,7 +617,7 @@ ErrorHandler:
                                 Err.Raise(ScanProfileErrorConstants.spErrorInvalidArgument, CLASS_NAME, strErrDescription)
                             End If
                         Else
-                            strErrDescription = "Unable to retrieve OS version mask for " & ScanUtilities.Quotes(strProfileName) & " profile."
+                            strErrDescription = "Unable to retrieve OS version mask for " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " profile."
                             Err.Raise(ScanProfileErrorConstants.spErrorProfileOSVersionMaskReadFailed, CLASS_NAME, strErrDescription)
                         End If
                     Else
@@ -690,7 +690,7 @@ ReturnBack:
             GetProfileSettings = bGetProfileSettings
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "GetProfileSettings", Nothing)
             End If
             Resume ReturnBack
@@ -704,7 +704,7 @@ ErrorHandler:
                 varComputerList = Nothing
             End If
             Dim objCoreObj As Object = CreateObject("NTFSManagerDomainScannerHelper.ScanProfileHelper")
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 objCoreObj.ErrorLogFileName = pErrorLogFileName
             End If
             objCoreObj.GetComputerList(strDomainName, varEntriesRead, varComputerList, enumLevel)
@@ -714,7 +714,7 @@ ReturnBack:
             EnumerateDomain = bEnumSuccess
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "EnumerateDomain", Nothing)
             End If
             bEnumSuccess = False
@@ -754,7 +754,7 @@ ErrorHandler:
                             Dim domainname As String = String.Empty
                             domainname = ADConnectionManager.GetNetBiosDomainName(subDomain.Name.ToString, String.Empty, String.Empty, String.Empty, Nothing)
                             If CInt(ADConnectionManager.BackEndDatabase) = 0 Then
-                                hostsDatabaseName = "Select * from [tblDomains] where [Domain Name]=" & ScanUtilities.Quotes(domainname.ToUpper)
+                                hostsDatabaseName = "Select * from [tblDomains] where [Domain Name]=" & NTFSManagerCommon.mGlob.Quotes(domainname.ToUpper)
                             End If
                             If Not mGlob.HasData(hostsDatabaseName, mGlob.CurrentPath("Hosts.lst", True)) Then
                                 If Not String.IsNullOrEmpty(domainname) Then
@@ -775,7 +775,7 @@ ErrorHandler:
                             For Each objDr In drCon
                                 strDomainName = CStr(objDr.Item("Domain Name"))
                                 If CInt(ADConnectionManager.BackEndDatabase) = 0 Then
-                                    hostsDatabaseName = "Select * from [tblDomains] where [Domain Name]=" & ScanUtilities.Quotes(strDomainName.ToUpper)
+                                    hostsDatabaseName = "Select * from [tblDomains] where [Domain Name]=" & NTFSManagerCommon.mGlob.Quotes(strDomainName.ToUpper)
                                 End If
                                 If Not mGlob.HasData(hostsDatabaseName, mGlob.CurrentPath("Hosts.lst", True)) Then
                                     If Not String.IsNullOrEmpty(strDomainName) Then
@@ -817,7 +817,7 @@ ErrorHandler:
             Dim bGetDomains As Boolean = False
             Dim objCoreObj As Object = CreateObject("NTFSManagerDomainScannerHelper.ScanProfileHelper")
 
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 objCoreObj.ErrorLogFileName = pErrorLogFileName
             End If
             bGetDomains = objCoreObj.GetDomainList(varDomainList, varEntriesRead)
@@ -827,7 +827,7 @@ ReturnBack:
             objCoreObj = Nothing
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "GetDomains", Nothing)
 
             End If
@@ -847,7 +847,7 @@ ErrorHandler:
                 If ScanProfileExists(varProfileName) Then
                     bGetProfileOSVersion = GetOSVersionMaskFromProfile(varProfileName, varOSVersion)
                 Else
-                    strErrDescription = "The " & ScanUtilities.Quotes(varProfileName) & " was not found."
+                    strErrDescription = "The " & NTFSManagerCommon.mGlob.Quotes(varProfileName) & " was not found."
                     Err.Raise(ScanProfileErrorConstants.spErrorProfileNotFound, CLASS_NAME, strErrDescription)
                 End If
             Else
@@ -882,9 +882,9 @@ ErrorHandler:
 
             If bDBConnectionOpened Then
                 If CInt(ADConnectionManager.BackEndDatabase) = 0 Then
-                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT DISTINCT([OS Type Mask]) FROM [tblSavedProfileDetails] WHERE [Profile Name]=" & ScanUtilities.Quotes(strProfileName), objDBConnection, 0, 1)
+                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT DISTINCT([OS Type Mask]) FROM [tblSavedProfileDetails] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), objDBConnection, 0, 1)
                 Else
-                    bRecordsetOpened = mGlob.OpenRecordsetEx(objDBConnection, objRecordset, "SELECT DISTINCT([OS Type Mask]) FROM [SCPRCOMPtblSavedProfileDetails] WHERE [Profile Name]=" & ScanUtilities.Quotes(strProfileName))
+                    bRecordsetOpened = mGlob.OpenRecordsetEx(objDBConnection, objRecordset, "SELECT DISTINCT([OS Type Mask]) FROM [SCPRCOMPtblSavedProfileDetails] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName))
                 End If
                 If bRecordsetOpened Then
                     If Not objRecordset.EOF Then
@@ -929,7 +929,7 @@ ReturnBack:
             End If
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "GetProfileOSVersionMask", Nothing)
 
             End If
@@ -960,9 +960,9 @@ ErrorHandler:
 
             If bDBConnectionOpened Then
                 If CInt(ADConnectionManager.BackEndDatabase) = 0 Then
-                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT [Data Source] FROM [tblSavedProfileDetails] WHERE [Profile Name]=" & ScanUtilities.Quotes(strProfileName), objDBConnection, 0, 1)
+                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT [Data Source] FROM [tblSavedProfileDetails] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), objDBConnection, 0, 1)
                 Else
-                    bRecordsetOpened = mGlob.OpenRecordsetEx(objDBConnection, objRecordset, "SELECT [Data Source] FROM [SCPRCOMPtblSavedProfileDetails] WHERE [Profile Name]=" & ScanUtilities.Quotes(strProfileName))
+                    bRecordsetOpened = mGlob.OpenRecordsetEx(objDBConnection, objRecordset, "SELECT [Data Source] FROM [SCPRCOMPtblSavedProfileDetails] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName))
                 End If
                 If bRecordsetOpened Then
                     If Not objRecordset.EOF Then
@@ -1007,7 +1007,7 @@ ReturnBack:
 
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "GetProfileDataSourceName", Nothing)
 
             End If
@@ -1048,9 +1048,9 @@ ErrorHandler:
                 strDatabaseName = "NTFSSecurityManager-" & My.Computer.Name
                 strHostTable = "[SCPRCOMPtblSavedProfileDetails]"
             End If
-            strCriteria = "SELECT [Domain Name], [Host Name], [IP Address] FROM " & strHostTable & " WHERE [Profile Name]=" & ScanUtilities.Quotes(strProfileName)
+            strCriteria = "SELECT [Domain Name], [Host Name], [IP Address] FROM " & strHostTable & " WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName)
             If Not IsNothing(strDomainName) Then
-                strCriteria = strCriteria & " AND [Domain Name] = " & ScanUtilities.Quotes(strDomainName)
+                strCriteria = strCriteria & " AND [Domain Name] = " & NTFSManagerCommon.mGlob.Quotes(strDomainName)
                 bts = False
             Else
                 bts = True
@@ -1137,7 +1137,7 @@ ReturnBack:
 
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "GetProfileSelectedComputerList", Nothing)
 
             End If
@@ -1185,10 +1185,10 @@ ErrorHandler:
                         If Me.IsValidHostName(strDomainName) Then
                             If Me.IsValidHostName(strHostName) Then
                                 If objCoreObj.GetComputerDomainName(strHostName, False, "", "", strTempDomain, varExtendedErrList) Then
-                                    If Not ScanUtilities.ISEmpty(Trim(strTempDomain)) Then
+                                    If Not NTFSManagerCommon.mGlob.ISEmpty(Trim(strTempDomain)) Then
                                         If Not (LCase(strTempDomain) = LCase(strDomainName)) Then
                                             intRetCode = -1
-                                            strMsg = "The computer " & ScanUtilities.Quotes(UCase(strHostName)) & " does not belong to " & ScanUtilities.Quotes(UCase(strDomainName)) & " domain."
+                                            strMsg = "The computer " & NTFSManagerCommon.mGlob.Quotes(UCase(strHostName)) & " does not belong to " & NTFSManagerCommon.mGlob.Quotes(UCase(strDomainName)) & " domain."
                                         End If
                                     Else
                                         intRetCode = -1
@@ -1222,7 +1222,7 @@ ReturnBack:
             Exit Function
 
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "ImportComputerListFromFile", Nothing)
             End If
             'If the file contains invalid entries then return failure.
@@ -1284,7 +1284,7 @@ ErrorHandler:
 
             If (creationDisposition = ScanProfileCreationDispositionEnum.spDispositionCreateNew) Then
                 If ScanProfileExists(strProfileName) Then
-                    strErrDescription = "A Profile called " & ScanUtilities.Quotes(strProfileName) & " already exists."
+                    strErrDescription = "A Profile called " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " already exists."
                     Err.Raise(ScanProfileErrorConstants.spErrorProfileAlreadyExists, CLASS_NAME, strErrDescription)
                 End If
             End If
@@ -1376,7 +1376,7 @@ ErrorHandler:
                 Err.Raise(ScanProfileErrorConstants.spErrorInvalidArgument, CLASS_NAME, strErrDescription)
             Else
                 If Not ScanProfileExists(strProfileName) Then
-                    strErrDescription = "The profile " & ScanUtilities.Quotes(strProfileName) & " was not found."
+                    strErrDescription = "The profile " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " was not found."
                     Err.Raise(ScanProfileErrorConstants.spErrorProfileNotFound, CLASS_NAME, strErrDescription)
                 End If
             End If
@@ -1405,9 +1405,9 @@ ErrorHandler:
             End If
             If bDBConnectionOpened Then
                 If CInt(ADConnectionManager.BackEndDatabase) = 0 Then
-                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT [Profile Type] FROM [tblSavedProfiles] WHERE [Profile Name]=" & ScanUtilities.Quotes(strProfileName), objDBConnection, 0, 1)
+                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT [Profile Type] FROM [tblSavedProfiles] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), objDBConnection, 0, 1)
                 Else
-                    bRecordsetOpened = mGlob.OpenRecordsetEx(objDBConnection, objRecordset, "SELECT [Profile Type] FROM [SCPRCOMPtblSavedProfiles] WHERE [Profile Name]=" & ScanUtilities.Quotes(strProfileName))
+                    bRecordsetOpened = mGlob.OpenRecordsetEx(objDBConnection, objRecordset, "SELECT [Profile Type] FROM [SCPRCOMPtblSavedProfiles] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName))
                 End If
                 If bRecordsetOpened Then
                     If Not objRecordset.EOF Then
@@ -1450,7 +1450,7 @@ ReturnBack:
             End If
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "GetProfileTypeFromDB", Nothing)
 
             End If
@@ -1469,7 +1469,7 @@ ErrorHandler:
                     If ScanProfileExists(strProfileName) Then
                         DeleteProfile = DeleteProfileFromDB(CStr(IIf(CInt(ADConnectionManager.BackEndDatabase) = 0, mGlob.CurrentPath(dBProfilesFileName, True), "NTFSSecurityManager-" & My.Computer.Name)), strProfileName)
                     Else
-                        strErrDescription = "The profile " & ScanUtilities.Quotes(strProfileName) & " was not found."
+                        strErrDescription = "The profile " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " was not found."
                         Err.Raise(ScanProfileErrorConstants.spErrorProfileNotFound, CLASS_NAME, strErrDescription)
                     End If
                 Else
@@ -1505,8 +1505,8 @@ ErrorHandler:
             End If
 
             If bDBConnectionOpened Then
-                objDBConnection.Execute("DELETE FROM " & strDBProfileTable & " WHERE [Profile Name]=" & ScanUtilities.Quotes(strProfileName), , 128)
-                objDBConnection.Execute("DELETE FROM " & strDBSelProfileDetailTable & " WHERE [Profile Name]=" & ScanUtilities.Quotes(strProfileName), , 128)
+                objDBConnection.Execute("DELETE FROM " & strDBProfileTable & " WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), , 128)
+                objDBConnection.Execute("DELETE FROM " & strDBSelProfileDetailTable & " WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), , 128)
                 bProfileDeleted = True
 
                 If CInt(ADConnectionManager.BackEndDatabase) = 0 Then
@@ -1529,7 +1529,7 @@ ReturnBack:
             End If
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "DeleteProfileFromDB", Nothing)
 
             End If
@@ -1567,7 +1567,7 @@ ErrorHandler:
                     objRecordset("Profile Name") = strProfileName
                     objRecordset("Profile Type") = profileType
                     objRecordset("Obsolete") = bObsolete
-                    If Not ScanUtilities.ISEmpty(strVersion) Then
+                    If Not NTFSManagerCommon.mGlob.ISEmpty(strVersion) Then
                         objRecordset("Version") = strVersion
                     End If
                     objRecordset.Update()
@@ -1613,7 +1613,7 @@ ReturnBack:
             End If
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "SaveProfileInDB", Nothing)
 
             End If
@@ -1632,12 +1632,12 @@ ErrorHandler:
             If Not profileType = ScanProfileTypeEnum.spTypeImportedComputerList And Not profileType = ScanProfileTypeEnum.spTypeImportedIPAddressList Then
                 If CInt(ADConnectionManager.BackEndDatabase) = 0 Then
                     If mGlob.OpenConnection(objDBConnection, strDBPathName) Then
-                        objDBConnection.Execute("DELETE * FROM [tblSavedProfileDetails] WHERE [Profile Name]=" & ScanUtilities.Quotes(strProfileName))
+                        objDBConnection.Execute("DELETE * FROM [tblSavedProfileDetails] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName))
                         mGlob.CloseConnection(objDBConnection)
                     End If
                 Else
                     If mGlob.OpenDBConnectionEx(objDBConnection, strDBPathName) Then
-                        objDBConnection.Execute("DELETE FROM [SCPRCOMPtblSavedProfileDetails] WHERE [Profile Name]=" & ScanUtilities.Quotes(strProfileName))
+                        objDBConnection.Execute("DELETE FROM [SCPRCOMPtblSavedProfileDetails] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName))
                         mGlob.CloseDBConnectionEx(objDBConnection)
                     End If
                 End If
@@ -1670,7 +1670,7 @@ ReturnBack:
             Exit Function
 
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "SaveProfileDetailsInDB", Nothing)
 
             End If
@@ -1754,7 +1754,7 @@ ReturnBack:
             End If
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "SaveOSTypeProfile", Nothing)
             End If
             bSaveProfile = False
@@ -1844,7 +1844,7 @@ ReturnBack:
             End If
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "SaveSelectedComputerList", Nothing)
             End If
             bSaveProfile = False
@@ -1859,7 +1859,7 @@ ErrorHandler:
             objKnownDomainInfo.ErrorLogFileName = ErrorLogFileName
             objKnownDomainInfo.ProfileObject = Me
 
-            strSelectCriteria = "[Profile Name]=" & ScanUtilities.Quotes(DomainName)
+            strSelectCriteria = "[Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(DomainName)
             If CInt(ADConnectionManager.BackEndDatabase) = 0 Then
                 strDBKnownDomainTable = "[tblSavedProfiles]"
             Else
@@ -1905,7 +1905,7 @@ ErrorHandler:
             Else
                 strDBProfileTable = "[SCPRCOMPtblSavedProfileDetails]"
             End If
-            RecordCount = objCriteriaInfo.GetRecordCount(strDBProfileTable, CStr(IIf(CInt(ADConnectionManager.BackEndDatabase) = 0, mGlob.CurrentPath(dBProfilesFileName, True), "NTFSSecurityManager-" & My.Computer.Name)), "[Profile Name] = " & ScanUtilities.Quotes(strProfileName) & " AND [Profile Type] = " & profileType & " AND [Domain Name] = " & ScanUtilities.Quotes(strDomainName))
+            RecordCount = objCriteriaInfo.GetRecordCount(strDBProfileTable, CStr(IIf(CInt(ADConnectionManager.BackEndDatabase) = 0, mGlob.CurrentPath(dBProfilesFileName, True), "NTFSSecurityManager-" & My.Computer.Name)), "[Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " AND [Profile Type] = " & profileType & " AND [Domain Name] = " & NTFSManagerCommon.mGlob.Quotes(strDomainName))
             If (RecordCount > 0) Then
                 bDomainExists = True
             Else
@@ -1916,7 +1916,7 @@ ReturnBack:
             IsDomainExistsInProfile = bDomainExists
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "IsDomainExistsInProfile", Nothing)
 
             End If
@@ -2041,7 +2041,7 @@ ReturnBack:
             End If
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "GetSavedProfileListFromDB", Nothing)
             End If
             bGetProfiles = False
@@ -2069,9 +2069,9 @@ ErrorHandler:
             End If
 
             If CInt(ADConnectionManager.BackEndDatabase) = 0 Then
-                strCriteria = "SELECT DISTINCT([Domain Name]) FROM [tblSavedProfileDetails] WHERE [Profile Name] = " & ScanUtilities.Quotes(strProfileName)
+                strCriteria = "SELECT DISTINCT([Domain Name]) FROM [tblSavedProfileDetails] WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName)
             Else
-                strCriteria = "SELECT DISTINCT([Domain Name]) FROM [SCPRCOMPtblSavedProfileDetails] WHERE [Profile Name] = " & ScanUtilities.Quotes(strProfileName)
+                strCriteria = "SELECT DISTINCT([Domain Name]) FROM [SCPRCOMPtblSavedProfileDetails] WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName)
             End If
 
             If CInt(ADConnectionManager.BackEndDatabase) = 0 Then
@@ -2093,7 +2093,7 @@ ErrorHandler:
                     If Not objRecordset.EOF Then
                         ReDim varDomainList(objRecordset.RecordCount - 1)
                         While Not objRecordset.EOF
-                            strDomainName = ScanUtilities.Nvl(UCase(objRecordset("Domain Name").Value), Nothing)
+                            strDomainName = NTFSManagerCommon.mGlob.Nvl(UCase(objRecordset("Domain Name").Value), Nothing)
                             varDomainList(intCount) = strDomainName
                             intCount = intCount + 1
                             objRecordset.MoveNext()
@@ -2133,7 +2133,7 @@ ReturnBack:
             End If
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "GetProfileSelectedDomainList", Nothing)
             End If
             Resume ReturnBack
@@ -2157,7 +2157,7 @@ ErrorHandler:
                 Err.Raise(ScanProfileErrorConstants.spErrorInvalidArgument, CLASS_NAME, strErrDescription)
             End If
             If Not ScanProfileExists(strProfileName) Then
-                strErrDescription = "The profile " & ScanUtilities.Quotes(strProfileName) & " was not found."
+                strErrDescription = "The profile " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " was not found."
                 Err.Raise(ScanProfileErrorConstants.spErrorProfileNotFound, CLASS_NAME, strErrDescription)
             End If
 
@@ -2171,7 +2171,7 @@ ErrorHandler:
                                 bGetDomainList = True
                             End If
                         Else
-                            strErrDescription = "Unable to retrieve domain list for " & ScanUtilities.Quotes(strProfileName) & " profile."
+                            strErrDescription = "Unable to retrieve domain list for " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " profile."
                             Err.Raise(ScanProfileErrorConstants.spErrorProfileDomainListReadFailed, CLASS_NAME, strErrDescription)
                         End If
                     Case ScanProfileTypeEnum.spTypeGenericOSFilterWithoutDomains
@@ -2191,7 +2191,7 @@ ErrorHandler:
                 strErrDescription = ERR_MSG_NOINIT
                 Err.Raise(ScanProfileErrorConstants.spErrorObjectNotInitialized, CLASS_NAME, ERR_MSG_NOINIT)
             End If
-            If ScanUtilities.ISEmpty(Trim(strProfileName)) Then
+            If NTFSManagerCommon.mGlob.ISEmpty(Trim(strProfileName)) Then
                 strErrDescription = ERR_MSG_INVALIDPROFILENAME
                 Err.Raise(ScanProfileErrorConstants.spErrorInvalidArgument, CLASS_NAME, strErrDescription)
             End If
@@ -2206,7 +2206,7 @@ ErrorHandler:
                 frmPreview.ShowDialog()
                 bShowPreview = True
             Else
-                strErrDescription = "The profile " & ScanUtilities.Quotes(strProfileName) & " was not found."
+                strErrDescription = "The profile " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " was not found."
                 Err.Raise(ScanProfileErrorConstants.spErrorProfileNotFound, CLASS_NAME, strErrDescription)
             End If
             ShowPreview = bShowPreview
@@ -2234,7 +2234,7 @@ ErrorHandler:
                 Dim strDomainName As String
                 Dim strHostName As String
                 Dim strIPAddress As String
-                Dim strCriteria As String = "SELECT * FROM " & strTableName & " WHERE [Profile Name] = " & ScanUtilities.Quotes(strProfileName)
+                Dim strCriteria As String = "SELECT * FROM " & strTableName & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName)
                 objHostInfo.RemoveAll()
                 If CInt(ADConnectionManager.BackEndDatabase) = 0 Then
                     bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, strCriteria, objDBConnection, 0, 1)
@@ -2271,7 +2271,7 @@ ReturnBack:
             LoadImportedListFromDB = bLoaded
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "LoadImportedListFromDB", Nothing)
             End If
             bLoaded = False
@@ -2297,7 +2297,7 @@ ErrorHandler:
             If bDBConnectionOpened Then
                 Dim strDomainName As String
                 Dim strHostName As String
-                Dim strCriteria As String = "SELECT * FROM " & strTableName & " WHERE [Profile Name] = " & ScanUtilities.Quotes(strProfileName)
+                Dim strCriteria As String = "SELECT * FROM " & strTableName & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName)
                 objHostInfo.RemoveAll()
                 If CInt(ADConnectionManager.BackEndDatabase) = 0 Then
                     bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, strCriteria, objDBConnection, 0, 1)
@@ -2329,7 +2329,7 @@ ReturnBack:
             LoadComputerListFromDB = bLoaded
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "LoadComputerListFromDB", Nothing)
             End If
             bLoaded = False
@@ -2386,7 +2386,7 @@ ReturnBack:
             Exit Function
 
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "ImportIPAddressListFromFile", Nothing)
             End If
             bImportSuccess = False
@@ -2427,7 +2427,7 @@ ReturnBack:
             ImportData = bImportSuccess
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "ImportData", Nothing)
             End If
             bImportSuccess = False
@@ -2449,9 +2449,9 @@ ErrorHandler:
                 Else
                     Dim strErrDescription As String
                     If IsNothing(Trim(strDomainName)) Then
-                        strErrDescription = "Unable to retrieve computer list for" & ScanUtilities.Quotes(strProfileName) & " profile."
+                        strErrDescription = "Unable to retrieve computer list for" & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " profile."
                     Else
-                        strErrDescription = "Unable to retrieve computer list for " & ScanUtilities.Quotes(strDomainName) & " domain in " & ScanUtilities.Quotes(strProfileName) & " profile."
+                        strErrDescription = "Unable to retrieve computer list for " & NTFSManagerCommon.mGlob.Quotes(strDomainName) & " domain in " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " profile."
                     End If
                     Err.Raise(ScanProfileErrorConstants.spErrorProfileComputerListReadFailed, CLASS_NAME, strErrDescription)
                 End If
@@ -2499,7 +2499,7 @@ ReturnBack:
             Exit Function
 
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "IsValidDomainList", Nothing)
 
             End If
@@ -2529,7 +2529,7 @@ ReturnBack:
             Exit Function
 
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "IsValidComputerList", Nothing)
 
             End If
@@ -2595,7 +2595,7 @@ ErrorHandler:
                 End If
 
                 If bDBConnectionOpened Then
-                    objDBConnection.Execute("DELETE FROM " & strTableName & "  WHERE [Profile Name] = " & ScanUtilities.Quotes(strProfileName), , 128S)
+                    objDBConnection.Execute("DELETE FROM " & strTableName & "  WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , 128S)
                     If CInt(ADConnectionManager.BackEndDatabase) = 0 Then
                         bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT * FROM " & strTableName & " WHERE 1=2", objDBConnection, 0, 3)
                     Else
@@ -2641,7 +2641,7 @@ ReturnBack:
             SaveProfileFromHostInfoMgrObject = bProfileSaved
             Exit Function
 ErrorHandler:
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, Err.Number, Err.Description, "ScanProfile", "SaveProfileFromHostInfoMgrObject", Nothing)
             End If
             bProfileSaved = False
@@ -2703,7 +2703,7 @@ ErrorHandler:
             intErrNumber = Err.Number
             strErrDescription = Err.Description
 
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, intErrNumber, strErrDescription, "ScanProfile", "CreateSavedProfilesDatabase", Nothing)
 
             End If
@@ -2764,7 +2764,7 @@ ErrorHandler:
             intErrNumber = Err.Number
             strErrDescription = Err.Description
 
-            If Not ScanUtilities.ISEmpty(pErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(pErrorLogFileName) Then
                 ScanUtilities.WriteToLogFile(pErrorLogFileName, intErrNumber, strErrDescription, "ScanProfile", "CreateHostListDatabase", Nothing)
 
             End If

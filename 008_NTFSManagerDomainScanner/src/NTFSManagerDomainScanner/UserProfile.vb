@@ -78,7 +78,7 @@ Public Class UserProfile
         Set(ByVal Value As String)
             ' A blank or whitespace-only value is ignored and the previous path is kept, so this
             ' property cannot be cleared once set.
-            If Not ScanUtilities.ISEmpty(Trim(Value)) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(Trim(Value)) Then
                 mAppPath = Value
             End If
         End Set
@@ -90,7 +90,7 @@ Public Class UserProfile
         End Get
         Set(ByVal Value As String)
             ' Same rule as AppPath: blank values leave the previous log file name in place.
-            If Not ScanUtilities.ISEmpty(Trim(Value)) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(Trim(Value)) Then
                 mErrorLogFileName = Value
             End If
         End Set
@@ -102,7 +102,7 @@ Public Class UserProfile
         End Get
         Set(ByVal Value As String)
             ' Same rule as AppPath: blank values leave the previous folder in place.
-            If Not ScanUtilities.ISEmpty(Trim(Value)) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(Trim(Value)) Then
                 mProfileFolder = Value
             End If
         End Set
@@ -535,7 +535,7 @@ Public Class UserProfile
         With CreateObject("NTFSManagerDomainScannerHelper.ScanProfileHelper")
             ' Without a log file name the helper keeps its own setting. Errors here are then not
             ' logged at all.
-            If Not ScanUtilities.ISEmpty(mErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(mErrorLogFileName) Then
                 .ErrorLogFileName = mErrorLogFileName
             End If
             blnResult = .GetDomainList(varDomains, varEntriesRead)
@@ -548,7 +548,7 @@ exitsub:
         Exit Function
 
 ErrLabel:
-        If Not ScanUtilities.ISEmpty(mErrorLogFileName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(mErrorLogFileName) Then
             ScanUtilities.WriteToLogFile(mErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "GetDomains", Nothing)
         End If
         blnResult = False
@@ -580,7 +580,7 @@ ErrLabel:
 
         ' A new helper instance is created on every call, and nothing is cached between calls.
         With CreateObject("NTFSManagerDomainScannerHelper.ScanProfileHelper")
-            If Not ScanUtilities.ISEmpty(mErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(mErrorLogFileName) Then
                 .ErrorLogFileName = mErrorLogFileName
             End If
             blnResult = .GetComputerList(strDomain, varEntriesRead, varHosts, intMode)
@@ -591,7 +591,7 @@ exitsub:
         EnumerateDomain = blnResult
         Exit Function
 ErrLabel:
-        If Not ScanUtilities.ISEmpty(mErrorLogFileName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(mErrorLogFileName) Then
             ScanUtilities.WriteToLogFile(mErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "EnumerateDomain", Nothing)
         End If
         blnResult = False

@@ -90,7 +90,7 @@ Partial Public Class frmAccLoadDlg
                             ' backend is not Access. The target is the Enumeration.ark path for
                             ' Access. Otherwise it is a name such as "NTFSSecurityManager-PC01" on
                             ' a machine named PC01.
-                            AddAllWksAccountsListToListView(objNodes, strServerName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionStringType.ACCESS_DB, NTFSManagerCommon.mGlob.CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), False)
+                            AddAllWksAccountsListToListView(objNodes, strServerName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), False)
 
                         Else
                             Dim strDomain As String = String.Empty
@@ -102,7 +102,7 @@ Partial Public Class frmAccLoadDlg
                             ServerName = strServerName
                             ReferenceTreeNode = objNodes
                             ISScanProfile = False
-                            AddAllWksAccountsListToListView(objNodes, strServerName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionStringType.ACCESS_DB, NTFSManagerCommon.mGlob.CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), False)
+                            AddAllWksAccountsListToListView(objNodes, strServerName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), False)
 
                         End If
 
@@ -117,7 +117,7 @@ Partial Public Class frmAccLoadDlg
                         ServerName = strServerName
                         ReferenceTreeNode = objNodes
                         ISScanProfile = False
-                        AddAllWksAccountsListToListView(objNodes, strServerName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionStringType.ACCESS_DB, NTFSManagerCommon.mGlob.CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), False)
+                        AddAllWksAccountsListToListView(objNodes, strServerName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), False)
 
                     End If
 
@@ -161,7 +161,7 @@ Partial Public Class frmAccLoadDlg
 
                             ReferenceTreeNode = objNodes
                             ISScanProfile = True
-                            AddDCAllAccountsListToListView(objNodes, strServerName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionStringType.ACCESS_DB, NTFSManagerCommon.mGlob.CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
+                            AddDCAllAccountsListToListView(objNodes, strServerName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
 
                         Else
                             Dim strDomain As String = String.Empty
@@ -173,7 +173,7 @@ Partial Public Class frmAccLoadDlg
                             ServerName = strServerName
                             ReferenceTreeNode = objNodes
                             ISScanProfile = True
-                            AddAllWksAccountsListToListView(objNodes, strServerName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionStringType.ACCESS_DB, NTFSManagerCommon.mGlob.CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
+                            AddAllWksAccountsListToListView(objNodes, strServerName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
 
                         End If
 
@@ -189,7 +189,7 @@ Partial Public Class frmAccLoadDlg
                         ServerName = strServerName
                         ReferenceTreeNode = objNodes
                         ISScanProfile = True
-                        AddAllWksAccountsListToListView(objNodes, strServerName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionStringType.ACCESS_DB, NTFSManagerCommon.mGlob.CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
+                        AddAllWksAccountsListToListView(objNodes, strServerName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
 
                     Else
 
@@ -202,7 +202,7 @@ Partial Public Class frmAccLoadDlg
                         ServerName = strServerName
                         ReferenceTreeNode = objNodes
                         ISScanProfile = True
-                        AddAllWksAccountsListToListView(objNodes, strServerName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionStringType.ACCESS_DB, NTFSManagerCommon.mGlob.CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
+                        AddAllWksAccountsListToListView(objNodes, strServerName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
 
                     End If
 
@@ -394,9 +394,9 @@ Partial Public Class frmAccLoadDlg
                 Case "AddItems"
                     AddAllItems()
                 Case "AddAllDCAccounts"
-                    AddDCAllAccountsListToListView(ReferenceTreeNode, ServerName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionStringType.ACCESS_DB, NTFSManagerCommon.mGlob.CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), ISScanProfile)
+                    AddDCAllAccountsListToListView(ReferenceTreeNode, ServerName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), ISScanProfile)
                 Case "AddAllWKAccounts"
-                    AddAllWksAccountsListToListView(ReferenceTreeNode, ServerName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionStringType.ACCESS_DB, NTFSManagerCommon.mGlob.CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), ISScanProfile)
+                    AddAllWksAccountsListToListView(ReferenceTreeNode, ServerName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), ISScanProfile)
             End Select
 
 

@@ -34,17 +34,17 @@ Partial Public Class frmAccLoadDlg
         Dim objConn = Nothing
         Dim objRs = Nothing
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypes.MicrosoftJetOLEDB Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & ScanUtilities.Quotes("\\" & strServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & NTFSManagerCommon.mGlob.Quotes("\\" & strServerName)
 
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseTypes.MicrosoftSQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
 
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & ScanUtilities.Quotes("\\" & strServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & NTFSManagerCommon.mGlob.Quotes("\\" & strServerName)
 
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypes.MicrosoftJetOLEDB Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
             objConn = CreateObject("ADODB.Connection")
             objRs = CreateObject("ADODB.Recordset")
@@ -72,7 +72,7 @@ Partial Public Class frmAccLoadDlg
 
             CloseConnection(objConn)
 
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseTypes.MicrosoftSQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
 
             If OpenDBConnectionEx(objConn, strDBName) = True Then
 
@@ -129,17 +129,17 @@ Partial Public Class frmAccLoadDlg
         Dim objConn = Nothing
         Dim objRs = Nothing
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypes.MicrosoftJetOLEDB Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & ScanUtilities.Quotes("\\" & ServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & NTFSManagerCommon.mGlob.Quotes("\\" & ServerName)
 
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseTypes.MicrosoftSQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
 
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName]= " & ScanUtilities.Quotes("\\" & ServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName]= " & NTFSManagerCommon.mGlob.Quotes("\\" & ServerName)
 
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypes.MicrosoftJetOLEDB Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
             objConn = CreateObject("ADODB.Connection")
             objRs = CreateObject("ADODB.Recordset")
@@ -167,7 +167,7 @@ Partial Public Class frmAccLoadDlg
 
             CloseConnection(objConn)
 
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseTypes.MicrosoftSQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
 
             If OpenDBConnectionEx(objConn, strDBName) = True Then
 
@@ -208,12 +208,12 @@ Partial Public Class frmAccLoadDlg
         Dim objDataSet As DataSet
         Dim objDataAdapter As SqlDataAdapter
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypes.MicrosoftJetOLEDB Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
             strQuery = "Select [Account Name],[Account Type],[ServerName] as [Server Name] from [tblDCAllAccounts] where [ServerName] in " & _
                     " (" & strServerName & ")"
 
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseTypes.MicrosoftSQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
 
             strQuery = "Select [Account Name],[Account Type],[ServerName] as [Server Name] " & _
                     " from [" & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] in " & _
@@ -235,7 +235,7 @@ Partial Public Class frmAccLoadDlg
             objgrdview.DataSource() = Nothing
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseTypes.MicrosoftJetOLEDB Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
             If ScanUtilities.OpenOLEDBConnection(objConn, strDBName) Then
 
@@ -253,7 +253,7 @@ Partial Public Class frmAccLoadDlg
 
             ScanUtilities.CloseOLEDBConnection(objConn)
 
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseTypes.MicrosoftSQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
 
             If ScanUtilities.OpenSQLConnection(objSqlConn, "", Nothing) Then
 
@@ -288,7 +288,7 @@ Partial Public Class frmAccLoadDlg
 
     Private Sub InitializeBindingOptions(ByVal o As Object, ByVal e As EventArgs)
 
-        If ADConnectionManager.EnumerationMode = EnumerationModeTypes.ActiveDirectory Then
+        If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
 
             Dim strBindOption As String = ""
             Dim blnIsADBoundToOfflineDomain As Boolean = False
@@ -407,7 +407,7 @@ Partial Public Class frmAccLoadDlg
 
             Me.tvwUserListServers.Nodes.Clear()
 
-            If ADConnectionManager.EnumerationMode = EnumerationModeTypes.ActiveDirectory Then
+            If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
                 AddDomainsButton.Visible = True
             Else
                 AddDomainsButton.Visible = False
@@ -423,7 +423,7 @@ Partial Public Class frmAccLoadDlg
 
     Private Sub FillTreeFromDomains(ByVal o As Object, ByVal e As EventArgs) Handles AddDomainsButton.Click
 
-        If ADConnectionManager.EnumerationMode = EnumerationModeTypes.ActiveDirectory Then
+        If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
 
             Dim strBindOption As String = ""
             Dim blnIsADBoundToOfflineDomain As Boolean = False

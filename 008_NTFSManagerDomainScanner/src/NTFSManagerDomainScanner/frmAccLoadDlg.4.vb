@@ -42,7 +42,7 @@ Partial Public Class frmAccLoadDlg
                                     ' Server back end. The SQL target is a name built from the
                                     ' machine name: on machine SRV01 it is
                                     ' "NTFSSecurityManager-SRV01".
-                                    AddDCAllAccountsListToListView(ALSubNode, ALSubNode.Text, IIf(ADConnectionManager.BackEndDatabase = TypeOfDatabase.Access_Database, CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
+                                    AddDCAllAccountsListToListView(ALSubNode, ALSubNode.Text, IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
                                 Else
                                     Dim StrPrevDom As String = String.Empty
                                     If Not ALSubNode.Parent Is Nothing Then
@@ -51,7 +51,7 @@ Partial Public Class frmAccLoadDlg
                                     Collect(ALSubNode.Text, StrPrevDom, RetrieveDataFromConfiguration(), CurrentPath("NTFSSecurityManagerErrorLog.Log", True))
                                     ServerName = ALSubNode.Text
                                     ReferenceTreeNode = ALSubNode
-                                    AddAllWksAccountsListToListView(ALSubNode, ALSubNode.Text, IIf(ADConnectionManager.BackEndDatabase = TypeOfDatabase.Access_Database, CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
+                                    AddAllWksAccountsListToListView(ALSubNode, ALSubNode.Text, IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
                                 End If
                             ElseIf ALSubNode.Parent.Tag = WK_KEY Then
                                 Dim StrPrevDom As String = String.Empty
@@ -61,7 +61,7 @@ Partial Public Class frmAccLoadDlg
                                 Collect(ALSubNode.Text, StrPrevDom, RetrieveDataFromConfiguration(), CurrentPath("NTFSSecurityManagerErrorLog.Log", True))
                                 ServerName = ALSubNode.Text
                                 ReferenceTreeNode = ALSubNode
-                                AddAllWksAccountsListToListView(ALSubNode, ALSubNode.Text, IIf(ADConnectionManager.BackEndDatabase = TypeOfDatabase.Access_Database, CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
+                                AddAllWksAccountsListToListView(ALSubNode, ALSubNode.Text, IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
                             Else
                                 Dim StrPrevDom As String = String.Empty
                                 If Not ALSubNode.Parent Is Nothing Then
@@ -71,7 +71,7 @@ Partial Public Class frmAccLoadDlg
                                 ServerName = ALSubNode.Text
                                 ReferenceTreeNode = ALSubNode
 
-                                AddAllWksAccountsListToListView(ALSubNode, ALSubNode.Text, IIf(ADConnectionManager.BackEndDatabase = TypeOfDatabase.Access_Database, CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
+                                AddAllWksAccountsListToListView(ALSubNode, ALSubNode.Text, IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
                             End If
 
                         End If
@@ -105,7 +105,7 @@ Partial Public Class frmAccLoadDlg
                         ServerName = SubNode.Text
                         Collect(SubNode.Text, StrDomName, RetrieveDataFromConfiguration(), CurrentPath("NTFSSecurityManagerErrorLog.Log", True))
                         ReferenceTreeNode = SubNode
-                        AddDCAllAccountsListToListView(SubNode, SubNode.Text, IIf(ADConnectionManager.BackEndDatabase = TypeOfDatabase.Access_Database, CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
+                        AddDCAllAccountsListToListView(SubNode, SubNode.Text, IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
                     Else
                         Dim StrPrevDom As String = String.Empty
                         If Not SubNode.Parent Is Nothing Then
@@ -114,7 +114,7 @@ Partial Public Class frmAccLoadDlg
                         Collect(SubNode.Text, StrPrevDom, RetrieveDataFromConfiguration(), CurrentPath("NTFSSecurityManagerErrorLog.Log", True))
                         ServerName = SubNode.Text
                         ReferenceTreeNode = SubNode
-                        AddAllWksAccountsListToListView(SubNode, SubNode.Text, IIf(ADConnectionManager.BackEndDatabase = TypeOfDatabase.Access_Database, CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
+                        AddAllWksAccountsListToListView(SubNode, SubNode.Text, IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
                     End If
                 ElseIf SubNode.Parent.Tag = WK_KEY Then
                     Dim StrPrevDom As String = String.Empty
@@ -124,7 +124,7 @@ Partial Public Class frmAccLoadDlg
                     Collect(SubNode.Text, StrPrevDom, RetrieveDataFromConfiguration(), CurrentPath("NTFSSecurityManagerErrorLog.Log", True))
                     ServerName = SubNode.Text
                     ReferenceTreeNode = SubNode
-                    AddAllWksAccountsListToListView(SubNode, SubNode.Text, IIf(ADConnectionManager.BackEndDatabase = TypeOfDatabase.Access_Database, CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
+                    AddAllWksAccountsListToListView(SubNode, SubNode.Text, IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
                 Else
 
                     Dim StrPrevDom As String = String.Empty
@@ -134,7 +134,7 @@ Partial Public Class frmAccLoadDlg
                     Collect(SubNode.Text, StrPrevDom, RetrieveDataFromConfiguration(), CurrentPath("NTFSSecurityManagerErrorLog.Log", True))
                     ServerName = SubNode.Text
                     ReferenceTreeNode = SubNode
-                    AddAllWksAccountsListToListView(SubNode, SubNode.Text, IIf(ADConnectionManager.BackEndDatabase = TypeOfDatabase.Access_Database, CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
+                    AddAllWksAccountsListToListView(SubNode, SubNode.Text, IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name), True)
                 End If
 
             End If
@@ -157,7 +157,7 @@ Partial Public Class frmAccLoadDlg
         ATTreeView.Refresh()
         ' There is no handler in this method. Every way out, including any early exit added later,
         ' must still reach LockWindowUpdate(0) and set Processing back to False.
-        ScanUtilities.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
 
         Processing = True ' no roots - avoid double click during loading
         ' AB_Forced also makes LoadDomainsIntoTree empty the stored domain and server tables
@@ -170,11 +170,11 @@ Partial Public Class frmAccLoadDlg
         End If
         ' Only these two enumeration modes fill the tree. Any other mode leaves it as it is after
         ' the optional clear.
-        If ADConnectionManager.EnumerationMode = EnumMode.ENUMERATION_MODE_SCAN_FULL_NETWORK Then
+        If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService Then
 
             LoadDomainsIntoTree(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
 
-        ElseIf ADConnectionManager.EnumerationMode = EnumMode.ENUMERATION_MODE_SPECIFESS_SERVER_PATHS Then
+        ElseIf ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
 
             ADConnectionManager.GetADDomainsEXWithSeperator(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
 
@@ -189,7 +189,7 @@ Partial Public Class frmAccLoadDlg
         Processing = False ' no roots - avoid double click during loading
 
 
-        ScanUtilities.LockWindowUpdate(0)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(0)
 
         Cursor.Current = System.Windows.Forms.Cursors.Default
 
@@ -216,26 +216,26 @@ Partial Public Class frmAccLoadDlg
         ' A forced load first empties both the domains table and the servers table. HasData below
         ' then finds no rows, and the list is gathered again.
         If AB_Forced = True Then
-            If ADConnectionManager.BackEndDatabase = TypeOfDatabase.Access_Database Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 Call Zap("tblDomains", CurrentPath("NTFSManagerMain.lst", True), "")
                 Call Zap("tblServers", CurrentPath("NTFSManagerMain.lst", True), "")
                 ALstrQuery = "Select * from [tblDomains]"
-            ElseIf ADConnectionManager.BackEndDatabase = TypeOfDatabase.Sql_Database Then
+            ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 ZapSQLTable("[MainDBtblDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 ZapSQLTable("[MainDBtblServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 ALstrQuery = "Select * from [MainDBtblDomains]"
             End If
         Else
-            If ADConnectionManager.BackEndDatabase = TypeOfDatabase.Access_Database Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 ALstrQuery = "Select * from [tblDomains]"
-            ElseIf ADConnectionManager.BackEndDatabase = TypeOfDatabase.Sql_Database Then
+            ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 ALstrQuery = "Select * from [MainDBtblDomains]"
             End If
         End If
 
         ' ARKInfo is asked for the domain list only when the domains table is empty. Otherwise the
         ' stored rows are reused, so only a forced load picks up new domains.
-        If Not HasData(ALstrQuery, IIf(ADConnectionManager.BackEndDatabase = TypeOfDatabase.Sql_Database, "NTFSSecurityManager-" & My.Computer.Name, CurrentPath("NTFSManagerMain.lst", True))) Then
+        If Not HasData(ALstrQuery, IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL, "NTFSSecurityManager-" & My.Computer.Name, CurrentPath("NTFSManagerMain.lst", True))) Then
 
             If AStr_SelPict = "greencomputer" Then
                 TreeLastRefreshed = Now()
@@ -244,7 +244,7 @@ Partial Public Class frmAccLoadDlg
             Dim ALObjecInstance As Object = CreateObject("NTFSManagerSupport.ARKInfo")
             With ALObjecInstance
                 .ErrorLogFileName = CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-                If ADConnectionManager.BackEndDatabase = TypeOfDatabase.Access_Database Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     .IsMDB = True
                 Else
                     .IsMDB = False
@@ -259,7 +259,7 @@ Partial Public Class frmAccLoadDlg
 
                 .GetDomainList(CurrentPath("NTFSManagerMain.lst", True))
 
-                If ADConnectionManager.BackEndDatabase <> TypeOfDatabase.Access_Database Then
+                If ADConnectionManager.BackEndDatabase <> NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseRecordsetEx(ALrsSQLServers)
                     CloseDBConnectionEx(AlSQLServers)
                 End If
@@ -271,7 +271,7 @@ Partial Public Class frmAccLoadDlg
         Dim alSupportsConn As Object = CreateObject("ADODB.Connection")
         Dim ALSuppotsRecSet As Object = CreateObject("ADODB.Recordset")
 
-        If ADConnectionManager.BackEndDatabase = TypeOfDatabase.Access_Database Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             alSupportsConn = CreateObject("ADODB.Connection")
             ALSuppotsRecSet = CreateObject("ADODB.Recordset")
 
@@ -279,7 +279,7 @@ Partial Public Class frmAccLoadDlg
             If ISOpenCon = True Then
                 AIis_Open = OpenRecordSet(ALSuppotsRecSet, "Select * from [tblDomains]", alSupportsConn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = TypeOfDatabase.Sql_Database Then
+        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
             ISOpenCon = OpenDBConnectionEx(alSupportsConn, "NTFSSecurityManager-" & My.Computer.Name)
             If ISOpenCon = True Then
                 AIis_Open = OpenRecordsetEx(alSupportsConn, ALSuppotsRecSet, "Select * from [MainDBtblDomains]")
@@ -371,7 +371,7 @@ Partial Public Class frmAccLoadDlg
 ' recordset and connection are closed on either path.
 [CATCH]:
 
-        If ADConnectionManager.BackEndDatabase = TypeOfDatabase.Access_Database Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             Call CloseRecordset(ALSuppotsRecSet, True)
             Call CloseConnection(alSupportsConn)
         Else

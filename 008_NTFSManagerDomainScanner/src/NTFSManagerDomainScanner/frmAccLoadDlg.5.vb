@@ -30,7 +30,7 @@ Partial Public Class frmAccLoadDlg
         ATTreeView.Refresh()
         ' Redraw is suspended on the owning form during the bulk add. It is released with
         ' LockWindowUpdate(0) at the end, on every path that returns normally.
-        ScanUtilities.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
         ' arrProfile starts as Nothing so that, after GetSavedProfiles, Nothing means no profile
         ' came back. Either result then shows the same "No Profile found" child.
         arrProfile = Nothing
@@ -141,7 +141,7 @@ Partial Public Class frmAccLoadDlg
         End If
 
         Processing = False
-        ScanUtilities.LockWindowUpdate(0)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         Cursor.Current = Cursors.Default
     End Sub
 
@@ -192,14 +192,14 @@ Partial Public Class frmAccLoadDlg
 
         Cursor.Current = Cursors.WaitCursor
         ATTreeView.Refresh()
-        ScanUtilities.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
         Processing = True
         ' Enumeration mode decides the source. WinNT mode delegates entirely to
         ' FillDomainComputers, while the EX and Windows 2000/2003 modes use AddNodesForShares.
-        If ADConnectionManager.EnumerationMode = EnumModes.enumeratewinnt Then
+        If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService Then
             FillDomainComputers(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
 
-        ElseIf ADConnectionManager.EnumerationMode = EnumModes.enumerateEX Then
+        ElseIf ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
 
             ' The domain name comes from the node text only when there is a root and a domain
             ' node. Otherwise AStr_DomainName is used, which defaults to "".
@@ -219,11 +219,11 @@ Partial Public Class frmAccLoadDlg
                 ' The flag returned by GetBindingCredentials becomes IsLocalBinding before the
                 ' status call reads it.
                 ADConnectionManager.IsLocalBinding = BlnUsingProfile
-                ADConnectionManager.ShowStatusEnumeration(EnumerationModesWinNT(ADConnectionManager.EnumerationMode), ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, ADConnectionManager.IsLocalBinding, ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-                AddNodesForShares(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                ADConnectionManager.ShowStatusEnumeration("enumerateex", ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, ADConnectionManager.IsLocalBinding, ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                ShareSelection.ComputerTreeForm.AddNodesForShares(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
             Else
-                mGlob.Zap("tblADServers", CurrentPath("NTFSManagerMain.lst"), "[Domain Name]=" & ScanUtilities.Quotes(StrDomainName))
-                AddNodesForShares(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                mGlob.Zap("tblADServers", CurrentPath("NTFSManagerMain.lst"), "[Domain Name]=" & NTFSManagerCommon.mGlob.Quotes(StrDomainName))
+                ShareSelection.ComputerTreeForm.AddNodesForShares(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
                 ' On "domainerror" the first child is relabelled, so ANodeDomain must already have
                 ' a child by this point.
                 If ANodeDomain.ImageKey = "domainerror" Then
@@ -234,8 +234,8 @@ Partial Public Class frmAccLoadDlg
                 End If
             End If
 
-        ElseIf ADConnectionManager.EnumerationMode = EnumModes.enumerateWindows2000 Or ADConnectionManager.EnumerationMode = EnumModes.enumerateWindows2003 Then
-            AddNodesForShares(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+        ElseIf ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Or ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
+            ShareSelection.ComputerTreeForm.AddNodesForShares(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
             If ANodeDomain.ImageKey = "domainerror" Then
                 ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                 ANodeDomain.ImageKey = "domainerror"
@@ -247,7 +247,7 @@ Partial Public Class frmAccLoadDlg
         ' The owning form is left enabled whichever mode ran.
         ATTreeView.FindForm.Enabled = True
         Processing = False
-        ScanUtilities.LockWindowUpdate(0)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         Cursor.Current = Cursors.Default
     End Sub
 

@@ -40,9 +40,9 @@ Partial Public Class frmAccLoadDlg
 
         blnResult = False
         blnNoDisplay = False
-        If ADConnectionManager.BackEndDatabase = mGlob.eBackendDatabaseType.MDB Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             strSQL = "Select * from [tblServers]"
-        ElseIf ADConnectionManager.BackEndDatabase = mGlob.eBackendDatabaseType.MSSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
             strSQL = "Select * from [MainDBtblServers]"
         End If
         FillDomainComputers = True
@@ -53,7 +53,7 @@ Partial Public Class frmAccLoadDlg
 
         ' MDB connects through a file path; MSSQL uses a connection name built from this
         ' computer's name.
-        strDomainConnectString = IIf(ADConnectionManager.BackEndDatabase = mGlob.eBackendDatabaseType.MDB, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & AppEnvironment.HostEnvironment.Computer.Name)
+        strDomainConnectString = IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)
         ' The directory is loaded only when the inventory has no rows for this domain, so the
         ' query below reads freshly stored rows.
         If Not mGlob.HasData(strSQL, strDomainConnectString) Then
@@ -61,17 +61,17 @@ Partial Public Class frmAccLoadDlg
             appInfoClass.ErrorLogFileName = mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
 
 
-            If ADConnectionManager.BackEndDatabase = mGlob.eBackendDatabaseType.MDB Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 appInfoClass.IsMDB = True
 
-            ElseIf ADConnectionManager.BackEndDatabase = mGlob.eBackendDatabaseType.MSSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 ' Connection and Recordset objects for SQLServer database
 
                 appInfoClass.IsMDB = False
                 ' The "where 1=2" query returns no rows, but the recordset still carries the
                 ' table's columns. If it cannot be opened, the function exits before Finish and
                 ' the tree is left as it was.
-                If Not mGlob.GetSQLRecordSet(cnSQLConnection, rsSQLRecordset, "NTFSSecurityManager-" & AppEnvironment.HostEnvironment.Computer.Name, "Select * from [MainDBtblServers] where 1=2") Then
+                If Not mGlob.GetSQLRecordSet(cnSQLConnection, rsSQLRecordset, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [MainDBtblServers] where 1=2") Then
 
                     Exit Function
                 End If
@@ -81,7 +81,7 @@ Partial Public Class frmAccLoadDlg
             appInfoClass.GetComputersInDomain(strServerDomain, mGlob.CurrentPath("NTFSManagerMain.lst", True), 0)
 
 
-            If ADConnectionManager.BackEndDatabase = mGlob.eBackendDatabaseType.MSSQL Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 ' This recordset only served the directory load, so it is closed before the
                 ' display query opens.
                 mGlob.CloseRecordsetEx(rsSQLRecordset)
@@ -92,15 +92,15 @@ Partial Public Class frmAccLoadDlg
         End If
 
 
-        If ADConnectionManager.BackEndDatabase = mGlob.eBackendDatabaseType.MDB Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             cnConnection = CreateObject("ADODB.Connection")
             rsRecordset = CreateObject("ADODB.Recordset")
 
             mGlob.OpenConnection(cnConnection, mGlob.CurrentPath("NTFSManagerMain.lst", True))
 
             mGlob.OpenRecordSet(rsRecordset, "Select * from tblServers where [Domain Name]='" & Replace(strServerDomain, "'", "''") & "'", cnConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
-        ElseIf ADConnectionManager.BackEndDatabase = mGlob.eBackendDatabaseType.MSSQL Then
-            If mGlob.OpenDBConnectionEx(cnConnection, "NTFSSecurityManager-" & AppEnvironment.HostEnvironment.Computer.Name) Then
+        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
+            If mGlob.OpenDBConnectionEx(cnConnection, "NTFSSecurityManager-" & My.Computer.Name) Then
                 mGlob.OpenRecordsetEx(cnConnection, rsRecordset, "Select * from [MainDBtblServers] where [Domain Name]='" & Replace(strServerDomain, "'", "''") & "'")
             End If
         End If
@@ -248,7 +248,7 @@ Partial Public Class frmAccLoadDlg
         End If
 
 Finish:
-        If ADConnectionManager.BackEndDatabase = mGlob.eBackendDatabaseType.MDB Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             mGlob.CloseRecordset(rsRecordset, True)
             mGlob.CloseConnection(cnConnection)
         Else
@@ -273,7 +273,7 @@ ErrHand:
         On Error Resume Next
         Dim Its As ListViewItem
 
-        If Not ShareSelection.ScanUtilities.ISEmpty(strAccountName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(strAccountName) Then
             ' Clearing first keeps an earlier error from making a present item read as missing.
             Err.Clear()
             Its = objListView.Items(LCase(strAccountName))

@@ -20,7 +20,7 @@ Partial Public Class frmAccLoadDlg
         AddRootTreeNode = False
         ' A missing tree or a blank name adds nothing, returns False and leaves RootNodeReference
         ' as Nothing.
-        If Not objTreeview Is Nothing And Not ScanUtilities.ISEmpty(Trim(strInternalResourceName)) Then
+        If Not objTreeview Is Nothing And Not NTFSManagerCommon.mGlob.ISEmpty(Trim(strInternalResourceName)) Then
 
             ' Names are compared without regard to case. The four plural names get fixed labels,
             ' and any other name is shown in upper case.
@@ -64,7 +64,7 @@ ERROR_HANDLER:
             Collect = True
             mvarCntr = -1
 
-            If ADConnectionManager.BackEndDatabase = eBackEndDatabaseType.SQLDATABASE Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 TblCollectionStatus = "[Enumerationtblstatus]"
             Else
                 TblCollectionStatus = "[tblstatus]"
@@ -74,7 +74,7 @@ ERROR_HANDLER:
             ' server name and whose ReportName is "Enumeration-UserGroups". With the ADOX provider
             ' the lookup goes to the local Enumeration.ark file; otherwise it goes to the
             ' per-computer SQL connection.
-            If HasData("Select [ReportStatus] from " & TblCollectionStatus & " where [Src] = " & ScanUtilities.Quotes("\\" & varServers) & " And [ReportName] = " & ScanUtilities.Quotes("Enumeration-UserGroups"), IIf(ADConnectionManager.BackEndDatabase = eBackEndDatabaseType.ADOXPROVIDER, CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
+            If HasData("Select [ReportStatus] from " & TblCollectionStatus & " where [Src] = " & NTFSManagerCommon.mGlob.Quotes("\\" & varServers) & " And [ReportName] = " & NTFSManagerCommon.mGlob.Quotes("Enumeration-UserGroups"), IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, CurrentPath(ENUMERATION, True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
 
                 ' The arrays only ever hold one server, at index 0, so the loop below runs once.
                 mvarCntr = mvarCntr + 1
@@ -98,7 +98,7 @@ ERROR_HANDLER:
             objARKReg.ErrorLogFileName = CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
             objARKReg.IsMDB = True
 
-            If ADConnectionManager.BackEndDatabase = eBackEndDatabaseType.SQLDATABASE Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 'Creating Recordset
                 If Not GetSQLRecordSet(objConnection, rsSQLConnct, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [EnumerationtblAllAccounts] where 1=2") Then GoTo SUB_EXIT
 
@@ -114,7 +114,7 @@ ERROR_HANDLER:
                 objARKReg.rsStatus = rsStatus
                 objARKReg.rsErrorInfo = rsErrorInfo
 
-            ElseIf ADConnectionManager.BackEndDatabase = eBackEndDatabaseType.ADOXPROVIDER Then
+            ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 objARKReg.IsMDB = True
             End If
 

@@ -376,7 +376,7 @@ Partial Public Class frmAccLoadDlg
         Try
 
             ' Add Domains is offered only in Enumeration mode and hidden in every other mode.
-            If ADConnectionManager.EnumerationMode = EnumerationType.Enumeration Then
+            If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
                 Me.AddDomainsButton.Visible = True
             Else
                 Me.AddDomainsButton.Visible = False

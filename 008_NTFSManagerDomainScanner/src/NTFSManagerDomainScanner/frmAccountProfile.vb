@@ -211,11 +211,11 @@ Namespace NTFSManagerDomainScanner
                     ' name already in use replaces that profile instead of adding to it. Detail
                     ' rows go before profile rows, and this must run before any insert in
                     ' cmdFinish_Click or it would remove the rows just written.
-                    objConnection.Execute("DELETE FROM [tblUserSavedProfileDetails] WHERE [Profile Name] = " + ShareSelection.ScanUtilities.Quotes(strProfileName), , CShort(128))
-                    objConnection.execute("DELETE FROM [tblUserSavedProfiles] WHERE [Profile Name] = " + ShareSelection.ScanUtilities.Quotes(Me.UserProfInfoObject.ProfileName), , CShort(128))
+                    objConnection.Execute("DELETE FROM [tblUserSavedProfileDetails] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(strProfileName), , CShort(128))
+                    objConnection.execute("DELETE FROM [tblUserSavedProfiles] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(Me.UserProfInfoObject.ProfileName), , CShort(128))
                 Else
-                    objConnection.Execute("DELETE FROM [SCPRUSERtblUserSavedProfileDetails] WHERE [Profile Name] = " + ShareSelection.ScanUtilities.Quotes(strProfileName), , CShort(128))
-                    objConnection.execute("DELETE FROM [SCPRUSERtblUserSavedProfiles] WHERE [Profile Name] = " + ShareSelection.ScanUtilities.Quotes(Me.UserProfInfoObject.ProfileName), , CShort(128))
+                    objConnection.Execute("DELETE FROM [SCPRUSERtblUserSavedProfileDetails] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(strProfileName), , CShort(128))
+                    objConnection.execute("DELETE FROM [SCPRUSERtblUserSavedProfiles] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(Me.UserProfInfoObject.ProfileName), , CShort(128))
                 End If
 
             End If
@@ -336,7 +336,7 @@ ExitFunction:
 ' and the function returns False instead of raising.
 ErrorHandler:
             'Error Handler
-            If Not ShareSelection.ScanUtilities.ISEmpty(objUserProfileInfo.ErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(objUserProfileInfo.ErrorLogFileName) Then
                 ShareSelection.ScanUtilities.WriteToLogFile(objUserProfileInfo.ErrorLogFileName, Err.Number, _
                 Err.Description, "mfunctions-DomainScanner", "SaveProfileInDB")
             End If
@@ -455,7 +455,7 @@ ExitFunction:
             Exit Function
 ErrorHandler:
             'Error Handler
-            If Not ShareSelection.ScanUtilities.ISEmpty(Me.objUserProfInfoObject.ErrorLogFileName) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(Me.objUserProfInfoObject.ErrorLogFileName) Then
                 ShareSelection.ScanUtilities.WriteToLogFile(Me.objUserProfInfoObject.ErrorLogFileName, Err.Number, _
                 Err.Description, "mfunctions-DomainScanner", "SaveUserProfileDetails")
             End If

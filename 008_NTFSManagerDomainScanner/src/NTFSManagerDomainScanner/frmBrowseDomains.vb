@@ -83,7 +83,7 @@ Public Class frmBrowseDomains
         If AdsiRadioButton.Checked Then
 
             Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-            ScanUtilities.LockWindowUpdate(Me.Handle.ToInt32())
+            NTFSManagerCommon.mGlob.LockWindowUpdate(Me.Handle.ToInt32())
 
             ' Clearing first makes the Enterprise node Nodes(0), which the lines below rely on.
             trvDomains.Nodes.Clear()
@@ -105,11 +105,11 @@ Public Class frmBrowseDomains
 ' Reached on success, when the radio is unchecked and after an error, so the update lock and wait
 ' cursor are always released.
 ExitHandler:
-        ScanUtilities.LockWindowUpdate(0)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         Cursor.Current = Cursors.Default
         Exit Sub
 ErrorHandler:
-        If Not ScanUtilities.ISEmpty(LogFilePath) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(LogFilePath) Then
             ScanUtilities.WriteToLogFile(LogFilePath, Err().Number, Err.Description, strFormID, "LoadDomainsToTreeForAD", Nothing)
         End If
         Resume ExitHandler
@@ -135,7 +135,7 @@ ErrorHandler:
         If BrowserServiceRadioButton.Checked Then
 
             Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-            ScanUtilities.LockWindowUpdate(Me.Handle.ToInt32())
+            NTFSManagerCommon.mGlob.LockWindowUpdate(Me.Handle.ToInt32())
 
             trvDomains.Nodes.Clear()
             trvDomains.ImageList = img16by16
@@ -155,14 +155,14 @@ ErrorHandler:
             End If
         End If
 ExitHandler:
-        ScanUtilities.LockWindowUpdate(0)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         Cursor.Current = Cursors.Default
         If Not IsNothing(domains) Then
             domains = Nothing
         End If
         Exit Sub
 ErrorHandler:
-        If Not ScanUtilities.ISEmpty(LogFilePath) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(LogFilePath) Then
             ScanUtilities.WriteToLogFile(LogFilePath, Err().Number, Err.Description, strFormID, "LoadDomainsToTree", Nothing)
         End If
         Resume ExitHandler
@@ -239,7 +239,7 @@ ErrorHandler:
         bKeyHandled = False
         If Not DomainsTreeView.SelectedNode Is Nothing Then
             If DomainsTreeView.SelectedNode.ImageKey <> "Report" Then
-                bKeyHandled = ScanUtilities.IgnoreKeyboardInputForNodeSelection(intKeyCode)
+                bKeyHandled = NTFSManagerCommon.mGlob.IgnoreKeyboardInputForNodeSelection(intKeyCode)
                 If Not bKeyHandled Then
                     intKeyCode = 0
                     trvNode = DomainsTreeView.SelectedNode

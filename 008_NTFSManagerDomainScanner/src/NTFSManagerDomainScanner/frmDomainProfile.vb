@@ -410,7 +410,7 @@ ReturnLine:
                             If DomainProfileMode = DomainProfile.DomainProfileCreationDispositionEnum.spDispositionCreateNew Then
                                 varMessage = "Profile created successfully."
                             ElseIf DomainProfileMode = DomainProfile.DomainProfileCreationDispositionEnum.spDispositionEditExisting Then
-                                varMessage = ScanUtilities.Quotes(strProfileName) + " has been updated."
+                                varMessage = NTFSManagerCommon.mGlob.Quotes(strProfileName) + " has been updated."
                             End If
                             ' DialogResult is set before Close so the caller sees OK. The message
                             ' below is still shown after Close is called.
@@ -439,7 +439,7 @@ ReturnLine:
                             If DomainProfileMode = DomainProfile.DomainProfileCreationDispositionEnum.spDispositionCreateNew Then
                                 varMessage = "Profile created successfully."
                             ElseIf DomainProfileMode = DomainProfile.DomainProfileCreationDispositionEnum.spDispositionEditExisting Then
-                                varMessage = ScanUtilities.Quotes(strProfileName) + " has been updated."
+                                varMessage = NTFSManagerCommon.mGlob.Quotes(strProfileName) + " has been updated."
                             End If
                             Me.DialogResult = Windows.Forms.DialogResult.OK
 

@@ -69,7 +69,7 @@ Public Class frmDomainProfileManager
         If ProfilesListBox.Items.Count > 0 Then
             If ProfilesListBox.SelectedIndex <> -1 Then
                 Dim strDelItem As String = ProfilesListBox.SelectedItems(0).ToString
-                If MsgBox("Do you want to delete profile " & ScanUtilities.Quotes(strDelItem) & "?", MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, "Domain Profile") = MsgBoxResult.Yes Then
+                If MsgBox("Do you want to delete profile " & NTFSManagerCommon.mGlob.Quotes(strDelItem) & "?", MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, "Domain Profile") = MsgBoxResult.Yes Then
                     ' The shared DomainProfile object is initialized with this form's paths again
                     ' before each delete.
                     m_objDomainProfile.Initialize(AppPath, ErrorLogFileName, "")
@@ -102,7 +102,7 @@ Public Class frmDomainProfileManager
 ErrHandler:
         ' Errors are only logged, never shown to the user; with no log file name set they are
         ' dropped and the click simply ends.
-        If ScanUtilities.ISEmpty(ErrorLogFileName) = False Then
+        If NTFSManagerCommon.mGlob.ISEmpty(ErrorLogFileName) = False Then
             ScanUtilities.WriteToLogFile(ErrorLogFileName, Err.Number, Err.Description, m_ModuleName, "cmdDelete_Click", Nothing)
         End If
     End Sub
@@ -189,7 +189,7 @@ ErrHandler:
 ExitFunction:
         Exit Function
 ErrHandler:
-        If ScanUtilities.ISEmpty(ErrorLogFileName) = False Then
+        If NTFSManagerCommon.mGlob.ISEmpty(ErrorLogFileName) = False Then
             ScanUtilities.WriteToLogFile(ErrorLogFileName, Err.Number, Err.Description, m_ModuleName, "LoadDomainProfiles", Nothing)
         End If
         LoadDomainProfiles = False
@@ -237,7 +237,7 @@ ErrHandler:
         End If
         Exit Sub
 ErrHandler:
-        If ScanUtilities.ISEmpty(m_ErrorLogFileName) = False Then
+        If NTFSManagerCommon.mGlob.ISEmpty(m_ErrorLogFileName) = False Then
             ScanUtilities.WriteToLogFile(m_ErrorLogFileName, Err.Number, Err.Description, m_ModuleName, "cmdEdit_Click", Nothing)
         End If
     End Sub
@@ -257,7 +257,7 @@ ErrHandler:
                 End If
             End If
         Catch ex As Exception
-            If ScanUtilities.ISEmpty(ErrorLogFileName) = False Then
+            If NTFSManagerCommon.mGlob.ISEmpty(ErrorLogFileName) = False Then
                 ScanUtilities.WriteToLogFile(ErrorLogFileName, Err.Number, Err.Description, m_ModuleName, "cmdApply_Click", Nothing)
             End If
         End Try

@@ -69,7 +69,7 @@ Public Class frmShareProfile
         If Not NTFSManagerCommon.mGlob.GB_FullVersion Then
             If GetComputerNameFromUncPath(strTemp, strComputerName) Then
                 If GetComputerDomainName(strComputerName, Nothing, Nothing, True, Handle.ToInt32, strNetBiosDnsDomainName, strNetbiosDnsHostName, varErrorInfo) Then
-                    If Not ScanUtilities.ISEmpty(strNetBiosDnsDomainName) Then
+                    If Not NTFSManagerCommon.mGlob.ISEmpty(strNetBiosDnsDomainName) Then
                     Else
                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                         Exit Sub
@@ -95,7 +95,7 @@ Public Class frmShareProfile
         GetComputerDomainName(strComputerName, Nothing, Nothing, True, Handle.ToInt32, strNetBiosDnsDomainName, strNetbiosDnsHostName, varErrorInfo)
         ' The domain is stored only when both the domain and host names are non-empty; otherwise
         ' the Tag is "".
-        If Not ScanUtilities.ISEmpty(strNetBiosDnsDomainName) And Not ScanUtilities.ISEmpty(strNetbiosDnsHostName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(strNetBiosDnsDomainName) And Not NTFSManagerCommon.mGlob.ISEmpty(strNetbiosDnsHostName) Then
             'This is a domain member. Also add its domain name.
             Dim strItem As String = String.Empty
             strItem = "D" & strNetBiosDnsDomainName & "\" & strNetbiosDnsHostName
@@ -132,7 +132,7 @@ ErrHandler:
 
         IsValidUNCPath = False
 
-        If ScanUtilities.ISEmpty(strUncpath) Then
+        If NTFSManagerCommon.mGlob.ISEmpty(strUncpath) Then
             Exit Function
         End If
 
@@ -221,7 +221,7 @@ ErrHandler:
 
         Dim objListViewItem As ListViewItem
 
-        If ScanUtilities.ISEmpty(strAccountName) Then Exit Function
+        If NTFSManagerCommon.mGlob.ISEmpty(strAccountName) Then Exit Function
 
         Err.Clear()
         objListViewItem = objListView.Items(LCase(strAccountName))
@@ -290,7 +290,7 @@ ErrHandler:
 
             varErrorInfo = New Object(1) {}
             varErrorInfo(0) = lngErrCode
-            If ScanUtilities.ISEmpty(strErrDescription) Then
+            If NTFSManagerCommon.mGlob.ISEmpty(strErrDescription) Then
                 strErrDescription = "An unknown error occurred."
             End If
             varErrorInfo(1) = strErrDescription
@@ -400,14 +400,14 @@ ErrHandler:
 
     Private Sub AddServer_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles AddServer.Click
         Try
-            Dim objSearchInfo As SearchInfo = New SearchInfo
+            Dim objSearchInfo As NTFSMANAGER.SearchInfo = New NTFSMANAGER.SearchInfo
             mGlob.IsInputAlreadyGiven = True
             objSearchInfo.IsPermissionsReport = True
             objSearchInfo.ReportID = "Report277"
             objSearchInfo.EnableApplyToOption = False
             objSearchInfo.OperationMode = True
             objSearchInfo.ReportName = "Report277"
-            objSearchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.ExportShare
+            objSearchInfo.HostSelectionDescriptionType = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
             objSearchInfo.IsSearchReport = True
             objSearchInfo.EnumObjectType = CStr(NTFSManagerCommon.mGlob.EnumerationObjectType.DirectoryType)
             Dim objSelectADObjects As ComputerTreeForm = New ComputerTreeForm
@@ -695,7 +695,7 @@ ErrHandler:
             strUNCSourcePath = FileDialog.FileName
         End If
         If blnRetVal = True Then
-            If Not ScanUtilities.ISEmpty(strUNCSourcePath) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(strUNCSourcePath) Then
                 mobjProcessingDialog = New ProcessingDialog()
                 mobjProcessingDialog.DialogCaption = "Importing..."
                 mobjProcessingDialog.DataCollectorObject = Me
@@ -747,7 +747,7 @@ ErrHandler:
         On Error GoTo ErrHandler
         Dim strTemp As String
         strTemp = ""
-        If Not ScanUtilities.ISEmpty(strFilePathName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(strFilePathName) Then
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
             Int1 = CShort(FreeFile())
@@ -776,7 +776,7 @@ ErrHandler:
                     GetComputerNameFromUncPath(strTemp, strComputerName)
                     GetComputerDomainName(strComputerName, Nothing, Nothing, True, Handle.ToInt32, strNetBiosDnsDomainName, strNetbiosFloorDnsHostName, varErrorInfo)
 
-                    If Not ScanUtilities.ISEmpty(strNetBiosDnsDomainName) And Not ScanUtilities.ISEmpty(strNetbiosFloorDnsHostName) Then
+                    If Not NTFSManagerCommon.mGlob.ISEmpty(strNetBiosDnsDomainName) And Not NTFSManagerCommon.mGlob.ISEmpty(strNetbiosFloorDnsHostName) Then
                         'This is a domain member. Also add its domain name.
                         Dim strItem As String = String.Empty
                         strItem = "D" & strNetBiosDnsDomainName & "\" & strNetbiosFloorDnsHostName
@@ -1013,7 +1013,7 @@ ExitHere:
         Exit Function
 ErrHandler:
         ' Errors go to the profile's own error log, and only when one is set.
-        If Not ScanUtilities.ISEmpty(objShareProfile.ErrorLogFile) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(objShareProfile.ErrorLogFile) Then
             ScanUtilities.WriteToLogFile(objShareProfile.ErrorLogFile, Err.Number, Err.Description, MODULE_NAME, "SaveProfileInDB", Nothing)
         End If
         blnRetVal = False
@@ -1066,9 +1066,9 @@ ErrHandler:
         If blnIsDBOpen Then
 
             If ADConnectionManager.BackEndDatabase() = 0 Then
-                objConn.Execute("DELETE FROM [tblShareSavedProfileDetails] WHERE [Profile Name] = " & ScanUtilities.Quotes(strProfileName), , CShort(128))
+                objConn.Execute("DELETE FROM [tblShareSavedProfileDetails] WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , CShort(128))
             Else
-                objConn.Execute("DELETE FROM [SCPRSHAREtblShareSavedProfileDetails] WHERE [Profile Name] = " & ScanUtilities.Quotes(strProfileName), , CShort(128))
+                objConn.Execute("DELETE FROM [SCPRSHAREtblShareSavedProfileDetails] WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , CShort(128))
             End If
         End If
 
@@ -1093,7 +1093,7 @@ ErrHandler:
         Dim strTableWithPath As String = String.Empty
 
         Try
-            strCriteria = "[Profile Name]=" & ScanUtilities.Quotes(strProfileName)
+            strCriteria = "[Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName)
 
             If ADConnectionManager.BackEndDatabase() = 0 Then
                 strTableWithPath = "[tblShareSavedProfileDetails]"

@@ -255,7 +255,7 @@ Public Class frmShareProfileManager
         Dim QueryParam As String = String.Empty
         Dim sQueryString As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEndType.MDBS Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             bOpen = OpenConnection(cn, databasePath)
             QueryParam = "[tblShareSavedProfileDetails]"
         Else
@@ -264,8 +264,8 @@ Public Class frmShareProfileManager
         End If
 
         If bOpen Then
-            cn.Execute("DELETE FROM " & QueryParam & " WHERE [Profile Name] = " & ScanUtilities.Quotes(ProfileName), , 128)
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEndType.MDBS Then
+            cn.Execute("DELETE FROM " & QueryParam & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(ProfileName), , 128)
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(cn)
             Else
                 CloseDBConnectionEx(cn)
@@ -274,14 +274,14 @@ Public Class frmShareProfileManager
 Exit_:
         DeleteShareProfileInDB = blResult
         If Not rs Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEndType.MDBS Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseRecordset(rs)
             Else
                 CloseRecordsetEx(rs)
             End If
         End If
         If Not cn Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEndType.MDBS Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(cn)
             Else
                 CloseDBConnectionEx(cn)
@@ -292,7 +292,7 @@ Exit_:
 Err_:
         ' Any runtime error jumps here. It is logged only when a log file is given, then Resume
         ' Exit_ runs the cleanup.
-        If Not ScanUtilities.ISEmpty(ErrorLogFile) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(ErrorLogFile) Then
             ScanUtilities.WriteToLogFile(ErrorLogFile, Err.Number, Err.Description, MODULE_NAME, "DeleteShareProfileInDB", Nothing)
         End If
         blResult = False : Resume Exit_

@@ -26,7 +26,7 @@ Public Class frmUserProfileNew
                     Me.lvwSelectedAccounts.Items.Add(LCase(strAcctName), strAcctName, "")
                     Me.AccountNameTextBox.Text = String.Empty
                 Else
-                    Call ShowToolKit(ScanUtilities.Quotes(strAcctName) & " already exists in the list.", Me.AccountNameTextBox, "NTFS Security Manager", ToolTipIcon.Info)
+                    Call ShowToolKit(NTFSManagerCommon.mGlob.Quotes(strAcctName) & " already exists in the list.", Me.AccountNameTextBox, "NTFS Security Manager", ToolTipIcon.Info)
                 End If
             Else
                 Call ShowToolKit("Enter a valid account name in Domain Name\Account Name format.", Me.AccountNameTextBox, "NTFS Security Manager", ToolTipIcon.Info)
@@ -115,7 +115,7 @@ Public Class frmUserProfileNew
 
         Dim objListViewItem As New System.Windows.Forms.ListViewItem
 
-        If Not ScanUtilities.ISEmpty(strAccountName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(strAccountName) Then
             Call Err.Clear()
 
             If objListView.Items.ContainsKey(strAccountName) Then

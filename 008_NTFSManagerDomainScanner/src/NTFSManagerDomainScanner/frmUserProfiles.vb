@@ -169,7 +169,7 @@ Public Class frmUserProfiles
                                             objuserAccountColl, UserProfileInfoObject.ErrorLogFileName)
                 ' The loaded dictionary replaces the one just cleared by ResetPreviousItems.
                 UserProfileInfoObject.SelectedUserAccounts = objuserAccountColl
-                UserProfileInfoObject.OperationMode = UserProfileInfo.eOperationMode.EditMode
+                UserProfileInfoObject.OperationMode = UserProfileInfo.Modes.Edit
                 UserProfileInfoObject.ProfileName = profileName
                 ScanUtilities.GetSavedUserProfilesDetails(profileName, UserProfileInfoObject.DatabasePath, UserProfileInfoObject, _
                                             UserProfileInfoObject.ErrorLogFileName)
@@ -203,9 +203,9 @@ Public Class frmUserProfiles
             objUserProfileInfoObject.IsGlobalGroup = True
             objUserProfileInfoObject.IsLocalGroup = True
             objUserProfileInfoObject.IsUserAccount = True
-            objUserProfileInfoObject.OperationMode = UserProfileInfo.eOperationMode.NewMode
+            objUserProfileInfoObject.OperationMode = UserProfileInfo.Modes.Create
             objUserProfileInfoObject.ProfileName = String.Empty
-            objUserProfileInfoObject.ScanProfileMode = UserProfileInfo.eScanProfileMode.None
+            objUserProfileInfoObject.ScanProfileMode = UserProfileInfo.ProfileType.Server
             objUserProfileInfoObject.SelectedScanProfileName = String.Empty
             objUserProfileInfoObject.SelectedServers.Clear()
             objUserProfileInfoObject.SelectedUserAccounts.Clear()
@@ -324,8 +324,8 @@ Public Class frmUserProfiles
         If bConnected Then
             ' Detail rows are deleted before the profile row. If the second statement fails, a
             ' profile row is left without details, never details without their profile row.
-            objConnection.Execute("DELETE FROM " & strDetailsTable & " WHERE [Profile Name] = " & ScanUtilities.Quotes(strProfileName), , 128S)
-            objConnection.Execute("DELETE FROM " & strProfilesTable & " WHERE [Profile Name] = " & ScanUtilities.Quotes(strProfileName), , 128S)
+            objConnection.Execute("DELETE FROM " & strDetailsTable & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , 128S)
+            objConnection.Execute("DELETE FROM " & strProfilesTable & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , 128S)
             If ADConnectionManager.BackEndDatabase = 0 Then
                 mGlob.CloseConnection(objConnection)
             Else
@@ -356,7 +356,7 @@ CleanUp:
 ErrorHandler:
         ' Logging is skipped when no log file name was passed; the error is still swallowed and
         ' cleanup still runs.
-        If Not ScanUtilities.ISEmpty(strErrorLogFile) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(strErrorLogFile) Then
             ScanUtilities.WriteToLogFile(strErrorLogFile, Err.Number, Err.Description, MODULE_NAME, "SaveProfileInDB", Nothing)
         End If
         bResult = False
@@ -419,7 +419,7 @@ ErrorHandler:
                                                     objuserAccountColl, UserProfileInfoObject.ErrorLogFileName)
 
                         UserProfileInfoObject.SelectedUserAccounts = objuserAccountColl
-                        UserProfileInfoObject.OperationMode = UserProfileInfo.eOperationMode.EditMode
+                        UserProfileInfoObject.OperationMode = UserProfileInfo.Modes.Edit
                         UserProfileInfoObject.ProfileName = lstProfiles.SelectedItem.ToString()
                         ScanUtilities.GetSavedUserProfilesDetails(lstProfiles.SelectedItem.ToString(), UserProfileInfoObject.DatabasePath, UserProfileInfoObject, _
                                                     UserProfileInfoObject.ErrorLogFileName)

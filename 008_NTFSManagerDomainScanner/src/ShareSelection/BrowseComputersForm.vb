@@ -78,9 +78,9 @@ Partial Friend Class BrowseComputersForm
 					' tree yet. They are loaded first so SelectChildNodes can tick them.
 					If (pIterator.GetNodeCount(False) > 0) AndAlso (pIterator.FirstNode.ImageKey = "torch") Then
 
-                        If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.eEnumerationMode.NetAPI) Then
-                            LoadComputersToTree(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.eMSAccessDBType.Jet, NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" & System.Environment.MachineName)), pIterator, UserFinderObject, tvwEnterprise, mErrorLogFileName, "SCPRCOMP")
-                        ElseIf (NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.eEnumerationMode.ADS) Then
+                        If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService) Then
+                            LoadComputersToTree(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" & System.Environment.MachineName)), pIterator, UserFinderObject, tvwEnterprise, mErrorLogFileName, "SCPRCOMP")
+                        ElseIf (NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory) Then
                             LoadComputersToTreeForAD(pIterator, tvwEnterprise, mErrorLogFileName, "SCPRCOMP")
                         End If
 
@@ -191,7 +191,7 @@ Partial Friend Class BrowseComputersForm
 		If NewlyLoaded = False Then
 			NewlyLoaded = True
 
-            If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.eEnumerationMode.ADS) Then
+            If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory) Then
                 LoadDomainsToTreeForAD(tvwEnterprise)
             Else
                 LoadDomainsToTree(tvwEnterprise)
@@ -223,13 +223,13 @@ Partial Friend Class BrowseComputersForm
         UserFinderObject.ProfileObject = vObj
 
         ' Adding domains is offered only when enumerating through ADS.
-        If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.eEnumerationMode.ADS) Then
+        If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory) Then
             Me.AddDomainsButton.Visible = True
         Else
             Me.AddDomainsButton.Visible = False
         End If
 
-        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.eMSAccessDBType.Jet) Then
+        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
 			pKey = "[tblServers]"
 		Else
 			pKey = "[SCPRCOMPtblServers]"
@@ -237,7 +237,7 @@ Partial Friend Class BrowseComputersForm
 
         ' The table key and data source use the same Jet test as every computer load in this form;
         ' change them together.
-        UserFinderObject.DeleteRecords(pKey, CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.eMSAccessDBType.Jet, NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" & System.Environment.MachineName)), "")
+        UserFinderObject.DeleteRecords(pKey, CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" & System.Environment.MachineName)), "")
 
 	End Sub
 	Private Sub frmBrowseComputers_FormClosed(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
@@ -262,8 +262,8 @@ Partial Friend Class BrowseComputersForm
             ' be followed by LockWindowUpdate(0).
             LockWindowUpdate(Me.Handle.ToInt32)
 
-            If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.eEnumerationMode.NetAPI) Then
-                LoadComputersToTree(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.eMSAccessDBType.Jet, NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" & System.Environment.MachineName)), pNode, UserFinderObject, tvwEnterprise, mErrorLogFileName, "SCPRCOMP")
+            If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService) Then
+                LoadComputersToTree(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" & System.Environment.MachineName)), pNode, UserFinderObject, tvwEnterprise, mErrorLogFileName, "SCPRCOMP")
             Else
                 LoadComputersToTreeForAD(pNode, tvwEnterprise, mErrorLogFileName, "SCPRCOMP")
             End If
@@ -456,8 +456,8 @@ ErrOut:
             While pChildIterator IsNot Nothing
                 GetTreeNode(pChildIterator.Name, tvwEnterprise, pObjectTree)
                 If pObjectTree IsNot Nothing Then
-                    If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.eEnumerationMode.NetAPI) Then
-                        LoadComputersToTree(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.eMSAccessDBType.Jet, NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" & System.Environment.MachineName)), pObjectTree, UserFinderObject, tvwEnterprise, mErrorLogFileName, "SCPRCOMP")
+                    If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService) Then
+                        LoadComputersToTree(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" & System.Environment.MachineName)), pObjectTree, UserFinderObject, tvwEnterprise, mErrorLogFileName, "SCPRCOMP")
                     Else
                         LoadComputersToTreeForAD(pObjectTree, tvwEnterprise, mErrorLogFileName, "SCPRCOMP")
                     End If
@@ -471,7 +471,7 @@ ErrOut:
     Private Sub AddDomainsButton_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles AddDomainsButton.Click
         Dim mErrorMessage As System.Exception
         Try
-            If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.eEnumerationMode.ADS) Then
+            If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory) Then
                 Dim pUserName As String
                 Dim pIsAlternateCredentials As Boolean
                 pUserName = ""

@@ -26,14 +26,14 @@ Partial Friend Class ComputerTreeForm
                             pDomainName = Mid(pDomainName, InStr(pDomainName, "\") + 1)
                         End If
 
-                        strServerList = strServerList & ScanUtilities.Quotes("\\" & pDomainName) & ","
+                        strServerList = strServerList & NTFSManagerCommon.mGlob.Quotes("\\" & pDomainName) & ","
                     Next
                 End If
             End If
             If Len(strServerList) = 0 Then Exit Try
             If strServerList.EndsWith(",") Then strServerList = strServerList.Remove(Len(strServerList) - 1, 1)
             colSharedFoldersInfo = New Microsoft.VisualBasic.Collection()
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.BackendType.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 objConnection = CreateObject("ADODB.Connection")
                 blnRet = mGlob.OpenConnection(objConnection, ObjConnStringMain)
                 If blnRet = True Then
@@ -48,7 +48,7 @@ Partial Friend Class ComputerTreeForm
                     End If
                     mGlob.CloseConnection(objConnection)
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.BackendType.MSSQLSERVER Then
+            ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 If mGlob.OpenDBConnectionEx(objConnection, ObjConnStringMain) = True Then
                     If mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from " & "[" & strQueryPrefix & "tblShares] where [ServerName] in (" & strServerList & ")") = True Then
                         While objRecordSet.EOF = False
@@ -117,14 +117,14 @@ Partial Friend Class ComputerTreeForm
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         ATTreeView.Refresh()
-        ScanUtilities.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
         mGlob.Processing = True
 
-        If ADConnectionManager.EnumerationMode = NTFSManagerCommon.ADEnumerationMode.ADInterface Then
+        If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService Then
 
             PopulateDomainServers(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
 
-        ElseIf ADConnectionManager.EnumerationMode = NTFSManagerCommon.ADEnumerationMode.NetServerEx Then
+        ElseIf ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
 
             Dim strDomainName As String = String.Empty
             If ABWithRoot And ANodeDomain IsNot Nothing Then
@@ -145,7 +145,7 @@ Partial Friend Class ComputerTreeForm
                                                                          AStr_SelPict, AStr_DomainName, ABWithRoot)
                 mGlob.AddNodes(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
             Else
-                mGlob.Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & ScanUtilities.Quotes(strDomainName))
+                mGlob.Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & NTFSManagerCommon.mGlob.Quotes(strDomainName))
 
                 mGlob.AddNodes(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
 
@@ -171,7 +171,7 @@ Partial Friend Class ComputerTreeForm
 
         ATTreeView.FindForm.Enabled = True
         mGlob.Processing = False
-        ScanUtilities.LockWindowUpdate(0)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = Cursors.Default
     End Sub
 
@@ -240,7 +240,7 @@ Partial Friend Class ComputerTreeForm
         Dim strScanProfile, strToConnect As String
         Dim strTable As String = String.Empty
         Dim strQueryPrefix As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.BackendType.MSACCESS Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             If blnFromSchedule = True Then
                 strTable = "tblDomainScanOption"
                 strToConnect = _dataHandler.DbName("TempScheduleInfo")
@@ -259,11 +259,11 @@ Partial Friend Class ComputerTreeForm
                 strToConnect = _dataHandler.SingleSQLDbName("Schedule")
             End If
         End If
-        strScanProfile = "Delete from " & strTable & " where [Domain Name] = " & ScanUtilities.Quotes(strDomainName)
-        If ScanUtilities.ISEmpty(strReport) = False Then strScanProfile = strScanProfile & " And [Report Name] = " & ScanUtilities.Quotes(strReport)
-        If ScanUtilities.ISEmpty(strTaskName) = False Then strScanProfile = strScanProfile & " And [TaskName] = " & ScanUtilities.Quotes(strTaskName)
+        strScanProfile = "Delete from " & strTable & " where [Domain Name] = " & NTFSManagerCommon.mGlob.Quotes(strDomainName)
+        If NTFSManagerCommon.mGlob.ISEmpty(strReport) = False Then strScanProfile = strScanProfile & " And [Report Name] = " & NTFSManagerCommon.mGlob.Quotes(strReport)
+        If NTFSManagerCommon.mGlob.ISEmpty(strTaskName) = False Then strScanProfile = strScanProfile & " And [TaskName] = " & NTFSManagerCommon.mGlob.Quotes(strTaskName)
 
-        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.BackendType.MSACCESS Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
             blnRet = mGlob.OpenConnection(objConnection, strToConnect)
             If blnRet = True Then
@@ -282,16 +282,16 @@ Partial Friend Class ComputerTreeForm
                 objRecordSet.AddNew()
                 objRecordSet("Domain Name") = strDomainName
                 objRecordSet("Scan Option") = iScanOption
-                If ScanUtilities.ISEmpty(strReport) = False Then objRecordSet("Report Name") = strReport
-                If ScanUtilities.ISEmpty(strTaskName) = False Then objRecordSet("TaskName") = strTaskName
+                If NTFSManagerCommon.mGlob.ISEmpty(strReport) = False Then objRecordSet("Report Name") = strReport
+                If NTFSManagerCommon.mGlob.ISEmpty(strTaskName) = False Then objRecordSet("TaskName") = strTaskName
                 objRecordSet.Update()
-                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.BackendType.MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(objRecordSet, True)
                 Else
                     mGlob.CloseRecordsetEx(objRecordSet)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.BackendType.MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(objConnection)
             Else
                 mGlob.CloseDBConnectionEx(objConnection)
@@ -307,7 +307,7 @@ L1:
     End Sub
     Public Function GetScanProfileType(ByVal strProfileName As String, ByRef ProfileType As mVariables.ScanProfileTypeEnum) As Boolean
         On Error GoTo L1
-        ProfileType = mVariables.ScanProfileTypeEnum.Scanprofile_None
+        ProfileType = mVariables.ScanProfileTypeEnum.spTypeUnknown
         Dim blnRet As Boolean = False
         Dim objScanProfile As New NTFSManagerDomainScanner.ScanProfile
         With objScanProfile
@@ -334,15 +334,15 @@ L1:
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         ATTreeView.Refresh()
-        ScanUtilities.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
         mGlob.Processing = True
         If AB_Forced Then ATTreeView.Nodes.Clear()
 
         ATTreeView.ImageList = img16by16
 
-        If ADConnectionManager.EnumerationMode = NTFSManagerCommon.ADEnumerationMode.ADInterface Then
+        If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService Then
             LoadDomains(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
-        ElseIf ADConnectionManager.EnumerationMode = NTFSManagerCommon.ADEnumerationMode.NetServerEx Then
+        ElseIf ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
             ADConnectionManager.GetADDomainsEX(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
         End If
 
@@ -354,7 +354,7 @@ L1:
         End If
 
         mGlob.Processing = False
-        ScanUtilities.LockWindowUpdate(0)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = Cursors.Default
     End Sub
 End Class

@@ -23,7 +23,7 @@ Partial Friend Class ComputerTreeForm
         ATTreeView.Refresh()
 
         ''lock the window
-        ScanUtilities.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
 
         ''Enabling the ##processing## variable to avoid further process during enumeration
         mGlob.Processing() = True
@@ -75,7 +75,7 @@ Partial Friend Class ComputerTreeForm
                      AStr_DomainName, ABWithRoot)
             Else
                 mGlob.Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), _
-                    "[Domain Name]=" & ScanUtilities.Quotes(strDomainName))
+                    "[Domain Name]=" & NTFSManagerCommon.mGlob.Quotes(strDomainName))
                 AddNodesForShares(ATTreeView, ANodeDomain, _
                  ABWithSelectedPicture, AStr_SelPict, _
                   AStr_DomainName, ABWithRoot)
@@ -109,7 +109,7 @@ Partial Friend Class ComputerTreeForm
         mGlob.Processing = False
 
         ''unlock the screen
-        ScanUtilities.LockWindowUpdate(0)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(0)
 
         Cursor.Current = Cursors.Default
 
@@ -126,7 +126,7 @@ Partial Friend Class ComputerTreeForm
     ''' FS1 give "DCORP\FS1". Existing keys are skipped, so duplicate host rows add only one node.
     ''' Any exception is swallowed, and the tree keeps whatever was added before the failure.
     ''' </summary>
-    Public Sub AddNodesForShares(ByRef ATree As TreeView, ByRef ANodeDomain As TreeNode, _
+    Public Shared Sub AddNodesForShares(ByRef ATree As TreeView, ByRef ANodeDomain As TreeNode, _
         ByRef ABWithSelectedPicture As Boolean, ByRef AStr_SelPict As String, _
         Optional ByRef AStr_DomainName As String = "", _
         Optional ByRef ABWithRoot As Boolean = True)

@@ -28,10 +28,10 @@ Partial Friend Class ComputerTreeForm
         Dim strconn As String = String.Empty
         Dim AdoSqlConn As Object = Nothing
         Dim rsSQLConnct As Object = Nothing
-        If ADConnectionManager.BackEndDatabase = BackendDatabases.Access Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             strconn = "Select * from [tblServers]"
         Else
-            If ADConnectionManager.BackEndDatabase = BackendDatabases.SQL Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 strconn = "Select * from [MainDBtblServers]"
             End If
         End If
@@ -42,12 +42,12 @@ Partial Friend Class ComputerTreeForm
         ' the name are doubled for the SQL literal, so ab'c becomes ab''c. The second argument is
         ' the Access file path or, for SQL Server, a connection name built from this computer's
         ' name.
-        If Not mGlob.HasData(strconn & " where [Domain Name]='" & Replace(domainName, "'", "''") & "'", IIf(ADConnectionManager.BackEndDatabase = BackendDatabases.Access, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) Then
+        If Not mGlob.HasData(strconn & " where [Domain Name]='" & Replace(domainName, "'", "''") & "'", IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) Then
             res = CreateObject("NTFSManagerSupport.ARKInfo")
             res.ErrorLogFileName = mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-            If ADConnectionManager.BackEndDatabase = BackendDatabases.Access Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 res.IsMDB = True
-            ElseIf ADConnectionManager.BackEndDatabase = BackendDatabases.SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 res.IsMDB = False
                 ' "where 1=2" matches no rows, so this opens the table's columns without reading
                 ' data. The open recordset is handed to the scanner below.
@@ -62,18 +62,18 @@ Partial Friend Class ComputerTreeForm
             res.GetComputersInDomain(domainName, mGlob.CurrentPath("NTFSManagerMain.lst", True), 0)
             ' The scan's SQL recordset and connection are closed here, before the read below opens
             ' its own.
-            If ADConnectionManager.BackEndDatabase = BackendDatabases.SQL Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 mGlob.CloseRecordsetEx(rsSQLConnct)
                 mGlob.CloseDBConnectionEx(AdoSqlConn)
             End If
             res = Nothing
         End If
-        If ADConnectionManager.BackEndDatabase = BackendDatabases.Access Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             conn = CreateObject("ADODB.Connection")
             rs = CreateObject("ADODB.Recordset")
             mGlob.OpenConnection(conn, mGlob.CurrentPath("NTFSManagerMain.lst", True))
             mGlob.OpenRecordSet(rs, "Select * from tblServers where [Domain Name]='" & Replace(domainName, "'", "''") & "'", conn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
-        ElseIf ADConnectionManager.BackEndDatabase = BackendDatabases.SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
             If mGlob.OpenDBConnectionEx(conn, "NTFSSecurityManager-" & My.Computer.Name) Then
                 mGlob.OpenRecordsetEx(conn, rs, "Select * from [MainDBtblServers] where [Domain Name]='" & Replace(domainName, "'", "''") & "'")
             End If
@@ -211,7 +211,7 @@ Partial Friend Class ComputerTreeForm
 ' CleanUp runs on both the normal path and after an error, so the recordset and connection are
 ' closed either way.
 CleanUp:
-        If ADConnectionManager.BackEndDatabase = BackendDatabases.Access Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             mGlob.CloseRecordset(rs, True)
             mGlob.CloseConnection(conn)
         Else

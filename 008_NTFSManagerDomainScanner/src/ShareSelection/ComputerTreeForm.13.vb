@@ -19,7 +19,7 @@ Partial Friend Class ComputerTreeForm
         ATTreeView.Refresh()
         ' This locks redraw of the whole form. It must stay paired with the LockWindowUpdate(0)
         ' call at the end.
-        ScanUtilities.LockWindowUpdate((ATTreeView.FindForm.Handle.ToInt32))
+        NTFSManagerCommon.mGlob.LockWindowUpdate((ATTreeView.FindForm.Handle.ToInt32))
         'get now the scan profiles
         ScanProfilesName = Nothing
         mGlob.Processing = True
@@ -93,7 +93,7 @@ Partial Friend Class ComputerTreeForm
             End If
         End If
         mGlob.Processing = False
-        ScanUtilities.LockWindowUpdate(0)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
 
@@ -277,12 +277,12 @@ PROC_ERR:
         strReportHostInputSettingsTable = "[" & strResName & "tblReportHostInputSettings]"
 
         'Criterias
-        strSqlCriteria = "[Report Name] = " & (ScanUtilities.Quotes(strReportName))
+        strSqlCriteria = "[Report Name] = " & (NTFSManagerCommon.mGlob.Quotes(strReportName))
         ' From a schedule with an empty task name, only the report name is matched, so that
         ' report's rows for every task are deleted.
         If (blnFromSchedule = True) Then
-            If (ScanUtilities.ISEmpty(strTaskName) = False) Then
-                strSqlCriteria = strSqlCriteria & " And [TaskName] = " & ScanUtilities.Quotes(strTaskName)
+            If (NTFSManagerCommon.mGlob.ISEmpty(strTaskName) = False) Then
+                strSqlCriteria = strSqlCriteria & " And [TaskName] = " & NTFSManagerCommon.mGlob.Quotes(strTaskName)
             End If
         Else
             ' Outside a schedule, only the report's rows with no task are deleted. Rows saved for
@@ -303,7 +303,7 @@ PROC_ERR:
 
         ' Only SelectScanProfile writes new settings. Any other option leaves the report with none
         ' stored.
-        If (ReportHostInputOption = mVariables.ReportHostInputOptionEnum.SelectScanProfile) Then
+        If (ReportHostInputOption = mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile) Then
             SetReportHostInputOption(strReportName, strTaskName, blnFromSchedule, ReportHostInputOption, strProfileName, ScanProfileType)
         End If
     End Sub

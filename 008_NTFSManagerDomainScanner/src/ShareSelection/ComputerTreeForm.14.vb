@@ -45,9 +45,9 @@ Partial Friend Class ComputerTreeForm
         ' SQL it prefixes the table with the resource name of the chosen database.
         strTableName = "[" & strDBResName & "tblReportHostInputSettings]"
 
-        strSQL = "Delete from " & strTableName & " WHERE [Report Name] = " & ScanUtilities.Quotes(strReportName)
-        If ScanUtilities.ISEmpty(strTaskName) = False Then
-            strSQL = strSQL & " And [TaskName] = " & ScanUtilities.Quotes(strTaskName)
+        strSQL = "Delete from " & strTableName & " WHERE [Report Name] = " & NTFSManagerCommon.mGlob.Quotes(strReportName)
+        If NTFSManagerCommon.mGlob.ISEmpty(strTaskName) = False Then
+            strSQL = strSQL & " And [TaskName] = " & NTFSManagerCommon.mGlob.Quotes(strTaskName)
         End If
 
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
@@ -79,7 +79,7 @@ Partial Friend Class ComputerTreeForm
                 RecordSetObject("Report Name") = strReportName
                 RecordSetObject("Host Input Option") = HostInputOption
                 ' The TaskName column is left unset when no task name is given.
-                If ScanUtilities.ISEmpty(strTaskName) = False Then
+                If NTFSManagerCommon.mGlob.ISEmpty(strTaskName) = False Then
                     RecordSetObject("TaskName") = strTaskName
                 End If
                 RecordSetObject("Profile Name") = strProfileName
@@ -144,9 +144,9 @@ GTRERR:
         ' A search report is keyed by task name through strSearchReportName, and any other report
         ' by report name.
         If IsSearchReport = False Then
-            strCriteria = "[Report Name] = " & ScanUtilities.Quotes(strReportName)
+            strCriteria = "[Report Name] = " & NTFSManagerCommon.mGlob.Quotes(strReportName)
         Else
-            strCriteria = "[TaskName] = " & ScanUtilities.Quotes(strSearchReportName)
+            strCriteria = "[TaskName] = " & NTFSManagerCommon.mGlob.Quotes(strSearchReportName)
         End If
         strCriteria = strCriteria
 
@@ -158,7 +158,7 @@ GTRERR:
             NTFSManagerCommon.mGlob.ZapSQLTable(strTableName, strDBName, strCriteria)
         End If
 
-        If ReportHostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.SelectedHostList Then
+        If ReportHostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
             SetPermissionReportHostInputOption(strReportName, ReportHostInputOption, strProfileName, ScanProfileType, strSearchReportName)
         End If
     End Sub
@@ -190,7 +190,7 @@ GTRERR:
 
         strTableName = "[" & strDBResName & "tblReportHostInputSettings]"
 
-        strSQL = "Delete from " & strTableName & " WHERE [Report Name] = " & ScanUtilities.Quotes(strReportName)
+        strSQL = "Delete from " & strTableName & " WHERE [Report Name] = " & NTFSManagerCommon.mGlob.Quotes(strReportName)
 
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
             'Start a ADO connection in access
@@ -374,7 +374,7 @@ GTRERR:
         Dim j As Integer
         Dim blnisparentselected As Boolean
         ' A blank or whitespace-only name does nothing and shows no message.
-        If Not ScanUtilities.ISEmpty(Trim(strProfileName)) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(Trim(strProfileName)) Then
             ' shtItemIndex receives the position found in the list.
             blnIsItemPresentInList = (ScanUtilities.IsItemPresentInList(ScanProfilesComboBox, strProfileName, shtItemIndex))
             If (blnIsItemPresentInList = True) Then
@@ -383,7 +383,7 @@ GTRERR:
                     ScanProfilesComboBox.Text = strProfileName
                 End If
             Else
-                Call MsgBox("The Profile " & ScanUtilities.Quotes(strProfileName) & " was not found.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
+                Call MsgBox("The Profile " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " was not found.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
             End If
         End If
 LABEL:
@@ -458,10 +458,10 @@ GTRERR:
 
         strTableName = "[" & strDBResName & "tblReportHostInputSettings]"
 
-        strCriteria = " WHERE [Report Name] = " & ScanUtilities.Quotes(strReportName)
+        strCriteria = " WHERE [Report Name] = " & NTFSManagerCommon.mGlob.Quotes(strReportName)
 
-        If ScanUtilities.ISEmpty(strTaskName) = False Then
-            strCriteria = strCriteria & " And [TaskName] = " & ScanUtilities.Quotes(strTaskName)
+        If NTFSManagerCommon.mGlob.ISEmpty(strTaskName) = False Then
+            strCriteria = strCriteria & " And [TaskName] = " & NTFSManagerCommon.mGlob.Quotes(strTaskName)
         End If
 
         If ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then

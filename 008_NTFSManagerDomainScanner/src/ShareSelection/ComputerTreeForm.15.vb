@@ -26,7 +26,7 @@ Partial Friend Class ComputerTreeForm
         ' and the profile type at its zero value.
         bSuccess = False : bRsSuccess = False : strProfileName = Nothing : ProfileType = Nothing
         Dim strResourcePath As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = eBackEndDatabaseType.Access Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             strDBName = _dataHandler.DbName("Reports")
         Else
             strDBName = _dataHandler.SingleSQLDbName("Reports")
@@ -35,8 +35,8 @@ Partial Friend Class ComputerTreeForm
         ' On Access the resource path stays empty, giving "[tblReportHostInputSettings]". On SQL
         ' Server the path is prefixed inside the brackets.
         Dim strTableName As String = "[" & strResourcePath & "tblReportHostInputSettings]"
-        Dim strCondition As String = " WHERE [Report Name] = " & ScanUtilities.Quotes(strReportName)
-        If ADConnectionManager.BackEndDatabase = eBackEndDatabaseType.Access Then
+        Dim strCondition As String = " WHERE [Report Name] = " & NTFSManagerCommon.mGlob.Quotes(strReportName)
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             objDBCon = CreateObject("ADODB.Connection")
             bSuccess = OpenConnection(objDBCon, strDBName)
         Else
@@ -45,7 +45,7 @@ Partial Friend Class ComputerTreeForm
         ' Default result when nothing is read below.
         GetPermissionReportHostInputOption = 0
         If bSuccess Then
-            If ADConnectionManager.BackEndDatabase = eBackEndDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 rsDBHostInputOption = CreateObject("ADODB.Recordset")
                 bRsSuccess = OpenRecordSet(rsDBHostInputOption, "SELECT [Host Input Option], [Profile Name], [Profile Type] FROM " & strTableName & strCondition, objDBCon, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
             Else
@@ -58,13 +58,13 @@ Partial Friend Class ComputerTreeForm
                     strProfileName = rsDBHostInputOption.Fields("Profile Name").Value
                     ProfileType = rsDBHostInputOption.Fields("Profile Type").Value
                 End If
-                If ADConnectionManager.BackEndDatabase = eBackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseRecordset(rsDBHostInputOption, True)
                 Else
                     CloseRecordsetEx(rsDBHostInputOption)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = eBackEndDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(objDBCon)
             Else
                 CloseDBConnectionEx(objDBCon)
@@ -73,12 +73,12 @@ Partial Friend Class ComputerTreeForm
 ' Reached both after the closes above and from the error handler, so the recordset and connection
 ' are closed again here in either case.
 GetPermissionReportHostInputOptionExit:
-        If ADConnectionManager.BackEndDatabase = eBackEndDatabaseType.Access Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             CloseRecordset(rsDBHostInputOption, True)
         Else
             CloseRecordsetEx(rsDBHostInputOption)
         End If
-        If ADConnectionManager.BackEndDatabase = eBackEndDatabaseType.Access Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             CloseConnection(objDBCon)
         Else
             CloseDBConnectionEx(objDBCon)
@@ -105,7 +105,7 @@ GetPermissionReportHostInputOptionErrHandler:
         bSuccess = False : bRsSuccess = False
         Dim strResourcePath As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = eBackEndDatabaseType.Access Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             If blnFromSchedule Then
                 ' Access uses the bare table name with no resource path or brackets.
                 strTableName = "tblDomainScanOption"
@@ -125,12 +125,12 @@ GetPermissionReportHostInputOptionErrHandler:
                 strDBName = _dataHandler.SingleSQLDbName("Schedule")
             End If
         End If
-        Dim strCondition As String = " where [Domain Name] = " & ScanUtilities.Quotes(strDomainName)
+        Dim strCondition As String = " where [Domain Name] = " & NTFSManagerCommon.mGlob.Quotes(strDomainName)
         ' An empty task or report name adds no filter, so any row for the domain can match.
-        If Not ScanUtilities.ISEmpty(strTaskName) Then strCondition = strCondition & " And [TaskName] = " & ScanUtilities.Quotes(strTaskName)
-        If Not ScanUtilities.ISEmpty(strReport) Then strCondition = strCondition & " And [Report Name] = " & ScanUtilities.Quotes(strReport)
+        If Not NTFSManagerCommon.mGlob.ISEmpty(strTaskName) Then strCondition = strCondition & " And [TaskName] = " & NTFSManagerCommon.mGlob.Quotes(strTaskName)
+        If Not NTFSManagerCommon.mGlob.ISEmpty(strReport) Then strCondition = strCondition & " And [Report Name] = " & NTFSManagerCommon.mGlob.Quotes(strReport)
 
-        If ADConnectionManager.BackEndDatabase = eBackEndDatabaseType.Access Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             objDBCon = CreateObject("ADODB.Connection")
             bSuccess = OpenConnection(objDBCon, strDBName)
             If bSuccess Then
@@ -148,13 +148,13 @@ GetPermissionReportHostInputOptionErrHandler:
             If bRsSuccess Then
                 ' With several matching rows, the first one returned decides the option.
                 If Not rsDBDomainScanOption.EOF Then GetDomainScanOption = rsDBDomainScanOption.Fields("Scan Option").Value
-                If ADConnectionManager.BackEndDatabase = eBackEndDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseRecordset(rsDBDomainScanOption, True)
                 Else
                     CloseRecordsetEx(rsDBDomainScanOption)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = eBackEndDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(objDBCon)
             Else
                 CloseDBConnectionEx(objDBCon)
@@ -162,12 +162,12 @@ GetPermissionReportHostInputOptionErrHandler:
         End If
 GetDomainScanOptionExit:
         ' Reached after the normal closes and also after an error, so cleanup runs on both paths.
-        If ADConnectionManager.BackEndDatabase = eBackEndDatabaseType.Access Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             CloseRecordset(rsDBDomainScanOption, True)
         Else
             CloseRecordsetEx(rsDBDomainScanOption)
         End If
-        If ADConnectionManager.BackEndDatabase = eBackEndDatabaseType.Access Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             CloseConnection(objDBCon)
         Else
             CloseDBConnectionEx(objDBCon)

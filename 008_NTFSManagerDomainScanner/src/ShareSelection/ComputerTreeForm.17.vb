@@ -26,7 +26,7 @@ Partial Friend Class ComputerTreeForm
         ATTreeView.Refresh()
         ' Stops the form from repainting while nodes are added. The LockWindowUpdate(0) call at
         ' the end must always run to allow painting again.
-        ScanUtilities.LockWindowUpdate(ATTreeView.FindForm().Handle.ToInt32)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(ATTreeView.FindForm().Handle.ToInt32)
         LRS_Profiles = Nothing
         ' Stays True until the end of the fill, so other code can tell that the tree is being
         ' built.
@@ -133,7 +133,7 @@ Partial Friend Class ComputerTreeForm
             End If
         End If
         NTFSManagerCommon.mGlob.Processing = False
-        ScanUtilities.LockWindowUpdate(0)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
     End Sub
@@ -149,7 +149,7 @@ Partial Friend Class ComputerTreeForm
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         ATTreeView.Refresh()
-        ScanUtilities.LockWindowUpdate(ATTreeView.FindForm().Handle.ToInt32)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(ATTreeView.FindForm().Handle.ToInt32)
 
         NTFSManagerCommon.mGlob.Processing = True
         If AB_Forced Then
@@ -170,7 +170,7 @@ Partial Friend Class ComputerTreeForm
         End If
 
         NTFSManagerCommon.mGlob.Processing = False
-        ScanUtilities.LockWindowUpdate(0)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
     End Sub

@@ -17,7 +17,7 @@ Partial Friend Class ComputerTreeForm
             ' Every node is checked and a message is shown for each match; one match makes the
             ' result False.
             If treeObject.Nodes(index).Text = "Domains-Trust" Then
-                MsgBox(("A Scan Profile cannot be applied to " & ScanUtilities.Quotes(treeObject.Nodes(index).Text) & " report."), MsgBoxStyle.Information, "NTFS Security Manager")
+                MsgBox(("A Scan Profile cannot be applied to " & NTFSManagerCommon.mGlob.Quotes(treeObject.Nodes(index).Text) & " report."), MsgBoxStyle.Information, "NTFS Security Manager")
                 isValid = False
             End If
         Next index
@@ -50,7 +50,7 @@ Partial Friend Class ComputerTreeForm
         ' Editing needs a selected entry whose item data is not -1.
         If cboScanProfiles.Items.Count > 0 AndAlso cboScanProfiles.SelectedIndex >= 0 AndAlso VB6.GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
             profileName = VB6.GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
-            ScanUtilities.InvokeScanProfileDialog(cboScanProfiles, profileName, NTFSManagerDomainScanner.ScanProfile.ScanProfileCreationDispositionEnum.OPEN_EXISTING, profilePath, mGlob.CurrentPathNew("", True), mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True), 1)
+            ScanUtilities.InvokeScanProfileDialog(cboScanProfiles, profileName, NTFSManagerDomainScanner.ScanProfile.ScanProfileCreationDispositionEnum.spDispositionEditExisting, profilePath, mGlob.CurrentPathNew("", True), mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True), 1)
         End If
         ' Focus is returned only when the button can take it.
         If (cmdEditProfile.Enabled And cmdEditProfile.Visible) Then
@@ -67,7 +67,7 @@ Partial Friend Class ComputerTreeForm
         End If
         ' A new profile can start from the selected profile's name, or from an empty name if none
         ' is usable.
-        ScanUtilities.InvokeScanProfileDialog(cboScanProfiles, profileName, NTFSManagerDomainScanner.ScanProfile.ScanProfileCreationDispositionEnum.CREATE_NEW, profilePath, mGlob.CurrentPathNew("", True), mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True), 1)
+        ScanUtilities.InvokeScanProfileDialog(cboScanProfiles, profileName, NTFSManagerDomainScanner.ScanProfile.ScanProfileCreationDispositionEnum.spDispositionCreateNew, profilePath, mGlob.CurrentPathNew("", True), mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True), 1)
     End Sub
 
 
@@ -251,7 +251,7 @@ Partial Friend Class ComputerTreeForm
         isConnected = False
         Dim isRecordsetOpen As Boolean = False
         Dim tablePrefix As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = BackendDatabase.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             connection = CreateObject("ADODB.Connection")
             isConnected = mGlob.OpenConnection(connection, Me._dataHandler.DbName("TempScheduleInfo"))
             If isConnected Then
@@ -259,7 +259,7 @@ Partial Friend Class ComputerTreeForm
                 ' The condition 1=2 opens an empty recordset that is used only to append rows.
                 isRecordsetOpen = mGlob.OpenRecordSet(recordset, "Select * from tblDomainSummaryHostsList where 1=2", connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = BackendDatabase.MSSQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
             isConnected = mGlob.OpenDBConnectionEx(connection, Me._dataHandler.SingleSQLDbName("TempScheduleInfo"))
             tablePrefix = _dataHandler.GetTableResName("TempScheduleInfo")
 
@@ -290,13 +290,13 @@ Partial Friend Class ComputerTreeForm
                     recordset.Update()
                     hostNames.Remove(1)
                 End While
-                If ADConnectionManager.BackEndDatabase = BackendDatabase.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(recordset, True)
                 Else
                     mGlob.CloseRecordsetEx(recordset)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackendDatabase.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(connection)
             Else
                 mGlob.CloseDBConnectionEx(connection)

@@ -13,7 +13,7 @@ Partial Friend Class ComputerTreeForm
             'Check whether a domain/server has been selected
             Dim SelectedProfileType As NTFSManagerCommon.mVariables.ScanProfileTypeEnum
             Dim SelectedProfileName As String
-            If _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.ByOrganization Then
+            If _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                 ' Returning here leaves the dialog open without a DialogResult, so the caller does
                 ' not treat it as confirmed.
                 If HasCheckedServer() = False Then
@@ -28,8 +28,8 @@ Partial Friend Class ComputerTreeForm
 
             If NTFSManagerCommon.mGlob.GB_FullVersion = False Then
                 If gobjReportInfo.IsPermissionsReport = False Then
-                    If _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.ByOrganization Then
-                    ElseIf _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.ByScanProfile Then
+                    If _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
+                    ElseIf _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                         ' An entry whose item data is -1 counts as no profile. In that case
                         ' nothing is applied, and the dialog still closes with OK.
                         If (cboScanProfiles.Items.Count > 0) AndAlso (cboScanProfiles.SelectedIndex > -1) AndAlso (Compatibility.VB6.GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1) Then
@@ -37,14 +37,14 @@ Partial Friend Class ComputerTreeForm
                         End If
                     End If
                 Else
-                    If _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.ByOrganization Then
+                    If _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                         If gobjReportInfo.AllowDomainSelection Then
                         Else
                             If tvwEnterprise.SelectedNode IsNot Nothing Then
                             End If
                         End If
 
-                    ElseIf _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.ByScanProfile Then
+                    ElseIf _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                         If (cboScanProfiles.Items.Count > 0) AndAlso (cboScanProfiles.SelectedIndex > -1) AndAlso (Compatibility.VB6.GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1) Then
                             SelectedProfileName = Compatibility.VB6.GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
                         End If
@@ -68,7 +68,7 @@ Partial Friend Class ComputerTreeForm
                 End If
             End If
 
-            If _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.ByOrganization Then
+            If _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                 If HasCheckedServer() = False Then
                     If gobjReportInfo.AllowDomainSelection = True Then
                         MsgBox("Select a domain/server", MsgBoxStyle.Exclamation, "NTFS Security Manager")
@@ -85,14 +85,14 @@ Partial Friend Class ComputerTreeForm
 
 
             If gobjReportInfo.IsDomainReport = True Then
-                If _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.ByOrganization Then
+                If _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
 
                     ' The trust check only applies to organization input. Profile input is checked
                     ' with ValidateCheckedNodes instead.
                     If ValidateTrustNodes(tvwApplyToReports, gobjReportInfo.IsDomainReport) = False Then Exit Sub
                     Call RebuildApplyToSchedules(tvwApplyToReports, tvwSelected, gobjReportInfo.IsStandardReport, _hostInputOption, "", Nothing)
 
-                ElseIf _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.ByScanProfile Then
+                ElseIf _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
 
                     If ValidateCheckedNodes(tvwApplyToReports, gobjReportInfo.IsDomainReport) = False Then Exit Sub
 
@@ -104,7 +104,7 @@ Partial Friend Class ComputerTreeForm
                         ' If the profile type cannot be read, nothing is applied and the dialog
                         ' stays open so another profile can be chosen.
                         If GetScanProfileType(SelectedProfileName, SelectedProfileType) = False Then
-                            MsgBox("Unable to retrive profile type for " & ScanUtilities.Quotes(SelectedProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
+                            MsgBox("Unable to retrive profile type for " & NTFSManagerCommon.mGlob.Quotes(SelectedProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                             Exit Sub
                         End If
                         ' The back end decides which apply routine runs. Any back-end value other
@@ -118,17 +118,17 @@ Partial Friend Class ComputerTreeForm
                 End If
             Else 'NORMAL REPORTS
                 If gobjReportInfo.IsPermissionsReport = False Then
-                    If _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.ByOrganization Then
+                    If _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
 
                         Call RebuildEnterpriseSchedules(tvwApplyToReports, tvwSelected, gobjReportInfo.IsStandardReport, _hostInputOption, "", Nothing)
 
-                    ElseIf _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.ByScanProfile Then
+                    ElseIf _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
 
                         If cboScanProfiles.Items.Count > 0 AndAlso cboScanProfiles.SelectedIndex > -1 AndAlso Compatibility.VB6.GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
 
                             SelectedProfileName = Compatibility.VB6.GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
                             If GetScanProfileType(SelectedProfileName, SelectedProfileType) = False Then
-                                MsgBox("Unable to retrive profile type for " & ScanUtilities.Quotes(SelectedProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
+                                MsgBox("Unable to retrive profile type for " & NTFSManagerCommon.mGlob.Quotes(SelectedProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                 Exit Sub
                             End If
                             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.BackEndDatabaseEnum.ActiveDirectory Then
@@ -146,7 +146,7 @@ Partial Friend Class ComputerTreeForm
                         ' Any input option other than ByScanProfile is treated here as a host
                         ' selection. In the normal-report branch, an option other than
                         ' ByOrganization or ByScanProfile saves nothing.
-                        If _hostInputOption <> NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.ByScanProfile Then
+                        If _hostInputOption <> NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
 
                             Call SaveHostSelections(tvwApplyToReports, tvwSelected, gobjReportInfo.EnumObjectType)
 
@@ -154,7 +154,7 @@ Partial Friend Class ComputerTreeForm
 
                             SelectedProfileName = Compatibility.VB6.GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
                             If GetScanProfileType(SelectedProfileName, SelectedProfileType) = False Then
-                                MsgBox("Unable to retrive profile type for " & ScanUtilities.Quotes(SelectedProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
+                                MsgBox("Unable to retrive profile type for " & NTFSManagerCommon.mGlob.Quotes(SelectedProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                 Exit Sub
                             End If
                             Dim SelectedList As New List(Of String)
@@ -202,7 +202,7 @@ Partial Friend Class ComputerTreeForm
                             End If
                         End If
                     Else
-                        If _hostInputOption <> NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.ByScanProfile Then
+                        If _hostInputOption <> NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
 
                             ' Search reports are stored under TempReportName and other reports
                             ' under ReportName. Both the host path and the profile path must use
@@ -217,7 +217,7 @@ Partial Friend Class ComputerTreeForm
 
                             SelectedProfileName = Compatibility.VB6.GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
                             If GetScanProfileType(SelectedProfileName, SelectedProfileType) = False Then
-                                MsgBox("Unable to retrive profile type for " & ScanUtilities.Quotes(SelectedProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
+                                MsgBox("Unable to retrive profile type for " & NTFSManagerCommon.mGlob.Quotes(SelectedProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                 Exit Sub
                             End If
                             Dim SelectedList As New List(Of String)

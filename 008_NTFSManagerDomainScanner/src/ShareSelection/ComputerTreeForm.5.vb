@@ -47,17 +47,17 @@ Partial Friend Class ComputerTreeForm
 			' LoadSelectedScanProfile picks its entry from cboScanProfiles.
 			LoadSavedProfiles(Me.cboScanProfiles, CurrentPath("NTFSSecurityManagerErrorLog.Log", True), CurrentPathNew("", True))
 			
-			If _hostInputOption = ReportHostInputOptionEnum.ReportHostInputOptionDefault Then
+			If _hostInputOption = ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
 				If gobjReportInfo.IsDomainReport Then
 					LoadScheduleChecks(tvwEnterprise, strReportName, gobjReportInfo.IsStandardReport)
 				ElseIf gobjReportInfo.IsSearchReport Then
 					SelectServersInTree(tvwEnterprise, gobjReportInfo.ReportName)
 				Else
 					If Not gobjReportInfo.IsPermissionsReport Then
-						HighLightServer(tvwEnterprise, strReportName, gobjReportInfo.IsStandardReport)
+						RestoreScheduleNodeChecks(tvwEnterprise, strReportName, gobjReportInfo.IsStandardReport)
 					End If
 				End If
-			ElseIf _hostInputOption = ReportHostInputOptionEnum.ReportHostInputOptionGroup Then
+			ElseIf _hostInputOption = ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
 				LoadSelectedScanProfile(_scanProfileName, Me.cboScanProfiles)
 			End If
 			
@@ -78,7 +78,7 @@ ErrorHandler:
 		Resume ExitHandler
 	End Sub
 	
-	Private Sub RebuildApplyToSchedules(ByRef tvwReports As Object, ByRef tvwReportsResult As Object, ByRef bApplySameEachDomain As Boolean, ByRef HostInputOption As ReportHostInputOptionEnum, Optional ByVal m_ReportName As String = "", Optional ByVal m_ScanProfileType As NTFSManagerCommon.mVariables.ScanProfileTypeEnum = NTFSManagerCommon.mVariables.ScanProfileTypeEnum.GroupReports)
+	Private Sub RebuildApplyToSchedules(ByRef tvwReports As Object, ByRef tvwReportsResult As Object, ByRef bApplySameEachDomain As Boolean, ByRef HostInputOption As ReportHostInputOptionEnum, Optional ByVal m_ReportName As String = "", Optional ByVal m_ScanProfileType As NTFSManagerCommon.mVariables.ScanProfileTypeEnum = NTFSManagerCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
 		Dim bAllowed, bAllowedByUser, bOpen As Boolean
 		Dim lpCnt As Short
 		Dim lpCntRes As Short
@@ -182,7 +182,7 @@ ErrorHandler:
 	''' Same as RebuildApplyToSchedules, but without the trust check, and it stores each node's Name
 	''' as it is.
 	''' </summary>
-	Private Sub RebuildEnterpriseSchedules(ByRef tvwReports As Object, ByRef tvwReportsResult As Object, ByRef bApplySameEachDomain As Boolean, ByRef HostInputOption As ReportHostInputOptionEnum, Optional ByVal m_ReportName As String = "", Optional ByVal m_ScanProfileType As NTFSManagerCommon.mVariables.ScanProfileTypeEnum = NTFSManagerCommon.mVariables.ScanProfileTypeEnum.GroupReports)
+	Private Sub RebuildEnterpriseSchedules(ByRef tvwReports As Object, ByRef tvwReportsResult As Object, ByRef bApplySameEachDomain As Boolean, ByRef HostInputOption As ReportHostInputOptionEnum, Optional ByVal m_ReportName As String = "", Optional ByVal m_ScanProfileType As NTFSManagerCommon.mVariables.ScanProfileTypeEnum = NTFSManagerCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown)
 		Dim bOpen As Boolean
 		Dim lpCnt As Short
 		Dim lpCntRes As Short

@@ -10,17 +10,17 @@ Partial Friend Class ComputerTreeForm
         _hasSelectedHost = False
         optScanOption0.Checked = True
 
-        If gobjReportInfo.HostSelectionDescriptionType = NTFSManagerCommon.SearchInfo.PowerExportActionEnum.DomainExport Then
+        If gobjReportInfo.HostSelectionDescriptionType = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExportActionDefaultHostSelection Then
             lblDescription.Text = "Select one or more domains. Click on the Apply To button in order to apply the same list of domains for all the selected Reports."
             tvwEnterprise.ImageList = Nothing
 
 
-        ElseIf gobjReportInfo.HostSelectionDescriptionType = NTFSManagerCommon.SearchInfo.PowerExportActionEnum.ServerExport Then
+        ElseIf gobjReportInfo.HostSelectionDescriptionType = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExportActionUserAndGroupSelection Then
             lblDescription.Text = "Select a server to view available users and groups."
             tvwEnterprise.CheckBoxes = False
             tvwEnterprise.ImageList = img16by16
 
-        ElseIf gobjReportInfo.HostSelectionDescriptionType = NTFSManagerCommon.SearchInfo.PowerExportActionEnum.ShareExport Then
+        ElseIf gobjReportInfo.HostSelectionDescriptionType = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection Then
             lblDescription.Text = ShareSelectionHelpText
             tvwEnterprise.ImageList = Nothing
         End If
@@ -58,9 +58,9 @@ Partial Friend Class ComputerTreeForm
             _hostInputOption = GetPermissionReportHostInputOption(lstrReportName, _scanProfileName, _scanProfileType)
         End If
 
-        ' Only rhioSelectedOptions selects the host tree. Every other value selects the
+        ' Only HostInputOptionFromNetwork selects the host tree. Every other value selects the
         ' scan-profile option.
-        If _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.rhioSelectedOptions Then 'SELECT HOSTS OPTION
+        If _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then 'SELECT HOSTS OPTION
             optScanOption0.Checked = True
         Else
             optScanOption1.Checked = True
@@ -92,7 +92,7 @@ Partial Friend Class ComputerTreeForm
             cmdEditProfile.Enabled = (lintIndex = 2)
 
             If lintIndex = 2 Then
-                _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.rhioApplyMainAndAdditionOptions
+                _hostInputOption = NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile
             Else
                 ' This cast depends on the enum value matching the tab index of the hosts option.
                 _hostInputOption = CType(lintIndex, NTFSManagerCommon.mVariables.ReportHostInputOptionEnum)
@@ -200,7 +200,7 @@ Partial Friend Class ComputerTreeForm
         Dim Shift As Short = eventArgs.KeyData \ &H10000
         ' _isLoading here means "ignore this key". When False, Checked is flipped so the handler
         ' sees the new state, then flipped back, leaving Checked as it was.
-        _isLoading = ScanUtilities.IgnoreKeyboardInputForNodeSelection(KeyCode)
+        _isLoading = NTFSManagerCommon.mGlob.IgnoreKeyboardInputForNodeSelection(KeyCode)
 
         If _isLoading = False Then
             KeyCode = 0

@@ -264,7 +264,7 @@ Partial Friend Class ComputerTreeForm
 
             ' This is called once, with the name of the last report node, or with an empty name
             ' when reportTree has no nodes.
-            SaveReportHostInputOption(reportName, , True)
+            SaveReportHostInputOption(reportName, Nothing, True, Nothing, Nothing, Nothing)
         End If
 
     End Sub

@@ -21,10 +21,10 @@ Namespace ShareSelection
             Dim strReportName As String
             Dim strTableResName As String = String.Empty
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.DBType.MSAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 rdP = CreateObject("ADODB.Connection")
                 blnConnOpen = NTFSManagerCommon.mGlob.OpenConnection(rdP, _dataHandler.DbName("TempScheduleInfo"))
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.DBType.SingleSQLDB Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 blnConnOpen = NTFSManagerCommon.mGlob.OpenDBConnectionEx(rdP, _dataHandler.SingleSQLDbName("TempScheduleInfo"))
                 strTableResName = _dataHandler.GetTableResName("TempScheduleInfo")
             End If
@@ -39,16 +39,16 @@ Namespace ShareSelection
                     ' Deleting first makes this a replace: each report keeps only the hosts
                     ' written below for this object type, and an empty lstHosts leaves it with
                     ' none. Option 128 is adExecuteNoRecords, so the delete builds no recordset.
-                    rdP.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & ScanUtilities.Quotes(strReportName) & " and " & "[Enum Object Type] = " & ScanUtilities.Quotes(strEnumObjectType), , 128)
+                    rdP.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSManagerCommon.mGlob.Quotes(strReportName) & " and " & "[Enum Object Type] = " & NTFSManagerCommon.mGlob.Quotes(strEnumObjectType), , 128)
 
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.DBType.MSAccess Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         rs = CreateObject("ADODB.Recordset")
                         ' The 1=2 filter returns no rows but carries the table's columns, so the
                         ' recordset serves only as a target for AddNew. If the open fails, the
                         ' delete above has already run and this report is left without hosts for
                         ' the type.
                         intRecOpen = (NTFSManagerCommon.mGlob.OpenRecordSet(rs, "Select * from tblHostsListForObjectEnum where 1=2", rdP, NTFSManagerCommon.mGlob.CursorTypeEnum.adOpenForwardOnly, NTFSManagerCommon.mGlob.LockTypeEnum.adLockOptimistic))
-                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.DBType.SingleSQLDB Then
+                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                         ' SQL Server names are prefixed with the value from GetTableResName; under
                         ' Access the prefix stays empty.
                         intRecOpen = NTFSManagerCommon.mGlob.OpenRecordsetEx(rdP, rs, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2")
@@ -68,7 +68,7 @@ Namespace ShareSelection
                             rs.Update()
                         Next
 
-                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.DBType.MSAccess Then
+                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                             NTFSManagerCommon.mGlob.CloseRecordset(rs, True)
                         Else
                             NTFSManagerCommon.mGlob.CloseRecordsetEx(rs)
@@ -76,7 +76,7 @@ Namespace ShareSelection
                     End If
                 Next lngIndex
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.DBType.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     NTFSManagerCommon.mGlob.CloseConnection(rdP)
                 Else
                     NTFSManagerCommon.mGlob.CloseDBConnectionEx(rdP)
@@ -96,7 +96,7 @@ Namespace ShareSelection
             Dim objEnt As New NTFSManagerDomainScanner.ScanProfile
 
 
-            If objEnt.Initialize(NTFSManagerCommon.mGlob.CurrentPath(), NTFSManagerCommon.mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log"), NTFSManagerCommon.mVariables.AppPassword) = True Then
+            If objEnt.Initialize(NTFSManagerCommon.mGlob.CurrentPath("", True), NTFSManagerCommon.mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log"), PRODUCT_VERSION_NUMBER) = True Then
                 blnOpen = objEnt.GetProfileComputerList(strProfileName, strDomainName, varComputerList, varEntriesRead)
 
             End If
@@ -124,7 +124,7 @@ ErrFill:
             Dim objEnt As New NTFSManagerDomainScanner.ScanProfile
 
 
-            If objEnt.Initialize(NTFSManagerCommon.mGlob.CurrentPath(), NTFSManagerCommon.mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log"), NTFSManagerCommon.mVariables.AppPassword) = True Then
+            If objEnt.Initialize(NTFSManagerCommon.mGlob.CurrentPath("", True), NTFSManagerCommon.mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log"), PRODUCT_VERSION_NUMBER) = True Then
                 blnOpen = objEnt.GetProfileDomainList(strProfileName, varDomainList, varEntriesRead)
 
             End If
@@ -162,14 +162,14 @@ ErrFill:
 
                 blnConnOpen = False
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.DBType.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     rdP = CreateObject("ADODB.Connection")
                     If gobjReportInfo.IsSearchReport = False Then
                         blnConnOpen = NTFSManagerCommon.mGlob.OpenConnection(rdP, _dataHandler.DbName("Reports"))
                     Else
                         blnConnOpen = NTFSManagerCommon.mGlob.OpenConnection(rdP, _dataHandler.DbName("TempScheduleInfo"))
                     End If
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.DBType.SingleSQLDB Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                     If gobjReportInfo.IsSearchReport = False Then
                         blnConnOpen = NTFSManagerCommon.mGlob.OpenDBConnectionEx(rdP, _dataHandler.SingleSQLDbName("Reports"))
                         strTableResName = _dataHandler.GetTableResName("Reports")
@@ -183,18 +183,18 @@ ErrFill:
                     strReportName = strHostName
 
                     If gobjReportInfo.IsSearchReport = False Then
-                        rdP.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & ScanUtilities.Quotes(strReportName) & " and " & "[Enum Object Type] = " & ScanUtilities.Quotes(strEnumObjectType), , 128)
+                        rdP.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSManagerCommon.mGlob.Quotes(strReportName) & " and " & "[Enum Object Type] = " & NTFSManagerCommon.mGlob.Quotes(strEnumObjectType), , 128)
                     Else
                         ' Search reports are keyed by TaskName (the temporary report name) rather
                         ' than Report Name, so a search never clears rows of a saved report with
                         ' the same name.
-                        rdP.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & ScanUtilities.Quotes(gobjReportInfo.TempReportName) & " and " & "[Enum Object Type] = " & ScanUtilities.Quotes(strEnumObjectType), , 128)
+                        rdP.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSManagerCommon.mGlob.Quotes(gobjReportInfo.TempReportName) & " and " & "[Enum Object Type] = " & NTFSManagerCommon.mGlob.Quotes(strEnumObjectType), , 128)
                     End If
 
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.DBType.MSAccess Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         rs = CreateObject("ADODB.Recordset")
                         intRecOpen = (NTFSManagerCommon.mGlob.OpenRecordSet(rs, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2", rdP, NTFSManagerCommon.mGlob.CursorTypeEnum.adOpenForwardOnly, NTFSManagerCommon.mGlob.LockTypeEnum.adLockOptimistic))
-                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.DBType.SingleSQLDB Then
+                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                         intRecOpen = NTFSManagerCommon.mGlob.OpenRecordsetEx(rdP, rs, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2")
                     End If
 
@@ -221,7 +221,7 @@ ErrFill:
 
                         Next lngIndex
 
-                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.DBType.MSAccess Then
+                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                             NTFSManagerCommon.mGlob.CloseRecordset(rs, True)
                         Else
                             NTFSManagerCommon.mGlob.CloseRecordsetEx(rs)
@@ -229,7 +229,7 @@ ErrFill:
 
                     End If
 
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.DBType.MSAccess Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         NTFSManagerCommon.mGlob.CloseConnection(rdP)
                     Else
                         NTFSManagerCommon.mGlob.CloseDBConnectionEx(rdP)
@@ -237,7 +237,7 @@ ErrFill:
 
                     ' Runs only after a successful connection and after the connection is closed,
                     ' and records HostAll as the host input option for the report.
-                    SavePermissionReportHostInputOption(strReportName, NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.HostAll, , , , gobjReportInfo.IsSearchReport, gobjReportInfo.TempReportName)
+                    SavePermissionReportHostInputOption(strReportName, NTFSManagerCommon.mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, Nothing, 0, gobjReportInfo.IsSearchReport, gobjReportInfo.TempReportName)
 
                 End If
 
@@ -267,14 +267,14 @@ ErrFill:
             Dim strReportName As String
             Dim strTableResName As String = String.Empty
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.DBType.MSAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 rdP = CreateObject("ADODB.Connection")
                 If gobjReportInfo.IsSearchReport = False Then
                     blnConnOpen = NTFSManagerCommon.mGlob.OpenConnection(rdP, _dataHandler.DbName("Reports"))
                 Else
                     blnConnOpen = NTFSManagerCommon.mGlob.OpenConnection(rdP, _dataHandler.DbName("TempScheduleInfo"))
                 End If
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.DBType.SingleSQLDB Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 If gobjReportInfo.IsSearchReport = False Then
                     blnConnOpen = NTFSManagerCommon.mGlob.OpenDBConnectionEx(rdP, _dataHandler.SingleSQLDbName("Reports"))
                     strTableResName = _dataHandler.GetTableResName("Reports")
@@ -288,17 +288,17 @@ ErrFill:
                 strReportName = strHostName
 
                 If gobjReportInfo.IsSearchReport = False Then
-                    rdP.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & ScanUtilities.Quotes(strReportName) & " and " & "[Enum Object Type] = " & ScanUtilities.Quotes(strEnumObjectType), , 128)
+                    rdP.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSManagerCommon.mGlob.Quotes(strReportName) & " and " & "[Enum Object Type] = " & NTFSManagerCommon.mGlob.Quotes(strEnumObjectType), , 128)
                 Else
                     ' For search reports the rows are matched on TaskName, the same key the
                     ' inserts below set.
-                    rdP.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & ScanUtilities.Quotes(gobjReportInfo.TempReportName) & " and " & "[Enum Object Type] = " & ScanUtilities.Quotes(strEnumObjectType), , 128)
+                    rdP.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSManagerCommon.mGlob.Quotes(gobjReportInfo.TempReportName) & " and " & "[Enum Object Type] = " & NTFSManagerCommon.mGlob.Quotes(strEnumObjectType), , 128)
                 End If
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.DBType.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     rs = CreateObject("ADODB.Recordset")
                     intRecOpen = (NTFSManagerCommon.mGlob.OpenRecordSet(rs, "Select * from tblHostsListForObjectEnum where 1=2", rdP, NTFSManagerCommon.mGlob.CursorTypeEnum.adOpenForwardOnly, NTFSManagerCommon.mGlob.LockTypeEnum.adLockOptimistic))
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.DBType.SingleSQLDB Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                     intRecOpen = NTFSManagerCommon.mGlob.OpenRecordsetEx(rdP, rs, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2")
                 End If
 
@@ -320,14 +320,14 @@ ErrFill:
                         rs.Update()
                     Next
 
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.DBType.MSAccess Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         NTFSManagerCommon.mGlob.CloseRecordset(rs, True)
                     Else
                         NTFSManagerCommon.mGlob.CloseRecordsetEx(rs)
                     End If
                 End If
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mVariables.DBType.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     NTFSManagerCommon.mGlob.CloseConnection(rdP)
                 Else
                     NTFSManagerCommon.mGlob.CloseDBConnectionEx(rdP)
@@ -362,9 +362,9 @@ ErrFill:
                     strSTab = objReportsNodes.Nodes(intCount).Name
                     ' All rows for this STab are removed, so each tab ends up with exactly one
                     ' schedule row from this loop.
-                    rdP.Execute("Delete from [" & strTableResName & "tblSchedules] where [STab] = " & ScanUtilities.Quotes(strSTab), , 128)
+                    rdP.Execute("Delete from [" & strTableResName & "tblSchedules] where [STab] = " & NTFSManagerCommon.mGlob.Quotes(strSTab), , 128)
 
-                    SetReportHostInputOption(strSTab, , True, p_eProfileType, p_strNameOfTheProfile, p_eRprofileType)
+                    SetReportHostInputOption(strSTab, Nothing, True, p_eProfileType, p_strNameOfTheProfile, p_eRprofileType)
 
                     If NTFSManagerCommon.mGlob.OpenRecordsetEx(rdP, rs, "SELECT * FROM [" & strTableResName & "tblSchedules] WHERE 1=2") Then
 

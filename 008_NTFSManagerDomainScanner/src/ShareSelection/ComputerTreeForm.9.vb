@@ -192,7 +192,7 @@ Partial Friend Class ComputerTreeForm
         End If
     End Sub
 
-    Private Sub ReloadScanProfileTree(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbmnuAddShare.Click
+    Private Sub ReloadScanProfileTree(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddDomainsItem.Click
         Dim strLoginName As String = ""
 
         ADConnectionManager.GetBindingOptions(strLoginName, False, Nothing)

@@ -48,7 +48,7 @@ Partial Friend Class ComputerTreeForm
     Private _hasSelectedDomain As Boolean
     Private _hasSelectedHost As Boolean
 
-    Public gobjReportInfo As SearchInfo
+    Public gobjReportInfo As NTFSMANAGER.SearchInfo
 
     Private _domainSelectionAllowed As Boolean
     Private _isScanRunning As Boolean
@@ -64,7 +64,7 @@ Partial Friend Class ComputerTreeForm
     ''' <summary>
     ''' Created with the form, so the current search is never Nothing when the form is first shown.
     ''' </summary>
-    Private _currentSearch As SearchInfo = New SearchInfo()
+    Private _currentSearch As NTFSMANAGER.SearchInfo = New NTFSMANAGER.SearchInfo()
 
     ''' <summary>
     ''' Starts as String.Empty rather than Nothing, so string comparisons and Length work before any

@@ -364,7 +364,7 @@ Errout:
         ' rows already stored are never refreshed here. A failed count (-1) also skips the fetch
         ' and leaves the result True.
         If intResult = 0 Then
-            blnResult = mProfileObj.GetComputerList(strDomainName, varComputerList, inComputersFound, 0)
+            blnResult = mProfileObj.EnumerateDomain(strDomainName, varComputerList, inComputersFound, 0)
             If blnResult Then
                 If inComputersFound > 0 Then
                     blnResult = SaveComputerList(strDatabaseName, strDomainName, varComputerList)
@@ -672,7 +672,7 @@ ErrOut:
         If intResult = 0 Then
             ' This works like GetComputerList, but reads the computers from the user profile
             ' instead of the scan profile.
-            blnResult = mUserProfileobj.GetComputerList(strDomainName, varComputerList, inComputersFound, 0)
+            blnResult = mUserProfileobj.EnumerateDomain(strDomainName, varComputerList, inComputersFound, 0)
             If blnResult Then
                 If inComputersFound > 0 Then
                     blnResult = SaveComputerList(strDatabaseName, strDomainName, varComputerList)

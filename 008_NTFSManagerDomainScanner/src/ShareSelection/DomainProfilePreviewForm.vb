@@ -35,7 +35,7 @@ Class DomainProfilePreviewForm
             Me.Refresh()
             m_bIsLoaded = True
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-            If Not m_eProfileType = DomainProfile.DomainProfileTypeEnum.dpTypeUnknown Then
+            If Not m_eProfileType = ScanProfile.ScanProfileTypeEnum.spTypeUnknown Then
                 m_DomainProfile.Initialize(AppPath, Me.ErrorLogFileName, "")
                 If m_DomainProfile.GetProfileDomainList(m_ProfileName, oDomainList) Then
                     ' Nodes(0) is the "Enterprise" root added in Load, so Load must have run

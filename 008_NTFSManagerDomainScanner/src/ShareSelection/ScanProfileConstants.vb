@@ -89,10 +89,6 @@ Module ScanProfileConstants
     Public Const OS_TYPE_WINDOWS_2012 As Short = 2048
 
     ''' <summary>
-    ''' &amp;H80 is 128.
-    ''' </summary>
-    Public Const adExecuteNoRecords As Short = &H80
-    ''' <summary>
     ''' &amp;H5A is 90.
     ''' </summary>
     Public Const REPORT_FIELD_LEN As Short = &H5A

@@ -56,7 +56,7 @@ Private m_objImportedComputerList As Object
     ''' </summary>
     Private Sub cmdOKCheckStatus()
         If _optProfileType_2.Checked Then
-            If ScanUtilities.ISEmpty(VB.Trim(txtComputerListFileName.Text)) = False Then
+            If NTFSManagerCommon.mGlob.ISEmpty(VB.Trim(txtComputerListFileName.Text)) = False Then
                 _cmdImportEntries_0.Enabled = True
             Else
                 _cmdImportEntries_0.Enabled = False
@@ -74,7 +74,7 @@ Private m_objImportedComputerList As Object
                 _cmdVerifyImportedList_0.Enabled = False
             End If
         ElseIf _optProfileType_3.Checked Then
-            If ScanUtilities.ISEmpty(VB.Trim(txtIPAddressListFileName.Text)) = False Then
+            If NTFSManagerCommon.mGlob.ISEmpty(VB.Trim(txtIPAddressListFileName.Text)) = False Then
                 _cmdImportEntries_1.Enabled = True
             Else
                 _cmdImportEntries_1.Enabled = False
@@ -149,7 +149,7 @@ CLEAR_VARIABLES:
         Exit Sub
 
 ERROR_HANDLER:
-        If ScanUtilities.ISEmpty(m_sErrFileName) = False Then
+        If NTFSManagerCommon.mGlob.ISEmpty(m_sErrFileName) = False Then
             Call ScanUtilities.WriteToLogFile(m_sErrFileName, Err.Number, Err.Description, MODULE_NAME, "cmdImportEntries_Click", Nothing)
         End If
         Resume CLEAR_VARIABLES
@@ -252,7 +252,7 @@ ERROR_HANDLER:
 		Call dlgOpenOpen.ShowDialog()
 		sFileName = VB.Trim(dlgOpenOpen.FileName)
 
-		If ScanUtilities.ISEmpty(sFileName) = False Then
+		If NTFSManagerCommon.mGlob.ISEmpty(sFileName) = False Then
 			If Index = IMPORT_TAB_COMPUTER Then
 				txtComputerListFileName.Text = sFileName
 			ElseIf Index = IMPORT_TAB_IPADDRESS Then
@@ -324,7 +324,7 @@ ERROR_HANDLER:
 			ProfileType = ScanProfile.ScanProfileTypeEnum.spTypeUnknown
 		End If
 
-		If ScanUtilities.ISEmpty(ProfileName) = True Then
+		If NTFSManagerCommon.mGlob.ISEmpty(ProfileName) = True Then
 			MsgBox("Profile name cannot be empty.", MsgBoxStyle.Exclamation, "Scan Profile (Computers)")
 			txtProfileName.Focus()
 			Exit Sub
@@ -333,7 +333,7 @@ ERROR_HANDLER:
 			' read-only and the existing profile is overwritten.
 			If m_CreationDisposition = ScanProfile.ScanProfileCreationDispositionEnum.spDispositionCreateNew Then
 				If m_ProfileObject.ScanProfileExists(ProfileName) = True Then
-					MsgBox("A Profile called " & ScanUtilities.Quotes(ProfileName) & " already exists.", MsgBoxStyle.Exclamation, "Scan Profile (Computers)")
+					MsgBox("A Profile called " & NTFSManagerCommon.mGlob.Quotes(ProfileName) & " already exists.", MsgBoxStyle.Exclamation, "Scan Profile (Computers)")
 					Exit Sub
 				End If
 			End If
@@ -342,7 +342,7 @@ ERROR_HANDLER:
 		' From here on every path, including the error handler, goes through CLEAR_VARIABLES,
 		' which releases this lock with LockWindowUpdate(0). The early exits above run before the
 		' lock is taken.
-		ScanUtilities.LockWindowUpdate(Me.Handle.ToInt32())
+		NTFSManagerCommon.mGlob.LockWindowUpdate(Me.Handle.ToInt32())
 
 		bSuccess = False
 		If IsProfileDetailsValid(ProfileName, ProfileType) = True Then
@@ -356,7 +356,7 @@ ERROR_HANDLER:
 					If m_CreationDisposition = ScanProfile.ScanProfileCreationDispositionEnum.spDispositionCreateNew Then
 						sMsgString = "Profile created successfully."
 					ElseIf m_CreationDisposition = ScanProfile.ScanProfileCreationDispositionEnum.spDispositionEditExisting Then
-						sMsgString = ScanUtilities.Quotes(ProfileName) & " has been updated."
+						sMsgString = NTFSManagerCommon.mGlob.Quotes(ProfileName) & " has been updated."
 					End If
 
 					If ProfileType = ScanProfile.ScanProfileTypeEnum.spTypeGenericOSFilterWithDomains Or ProfileType = ScanProfile.ScanProfileTypeEnum.spTypeGenericOSFilterWithoutDomains Then
@@ -402,7 +402,7 @@ CLEAR_VARIABLES:
 
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
-		ScanUtilities.LockWindowUpdate(0)
+		NTFSManagerCommon.mGlob.LockWindowUpdate(0)
 
 		' The dialog closes only on success. Any validation or save failure leaves the user's
 		' input in place.
@@ -415,7 +415,7 @@ ERROR_HANDLER:
 		iErrorNumber = Err.Number
 		sErrDescription = Err.Description
 
-		If ScanUtilities.ISEmpty(m_sErrFileName) = False Then
+		If NTFSManagerCommon.mGlob.ISEmpty(m_sErrFileName) = False Then
 			Call ScanUtilities.WriteToLogFile(m_sErrFileName, iErrorNumber, sErrDescription, MODULE_NAME, "cmdOK_Click", Nothing)
 		End If
 
@@ -500,7 +500,7 @@ CLEAR_VARIABLES:
 		Exit Function
 
 ERROR_HANDLER:
-        If ScanUtilities.ISEmpty(m_sErrFileName) = False Then
+        If NTFSManagerCommon.mGlob.ISEmpty(m_sErrFileName) = False Then
             Call ScanUtilities.WriteToLogFile(m_sErrFileName, Err.Number, Err.Description, MODULE_NAME, "LoadAllDomains", Nothing)
         End If
 		Resume CLEAR_VARIABLES
@@ -521,7 +521,7 @@ ERROR_HANDLER:
 
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-            Call ScanUtilities.LockWindowUpdate(Me.Handle.ToInt32())
+            Call NTFSManagerCommon.mGlob.LockWindowUpdate(Me.Handle.ToInt32())
             If m_CreationDisposition = ScanProfile.ScanProfileCreationDispositionEnum.spDispositionEditExisting Then
                 If m_ProfileObject.GetProfileSettings(m_sProfileName, sProfileType, vbArray, vbArray1) = True Then
                     If LoadProfileDetails(m_sProfileName, sProfileType, vbArray, vbArray1) = True Then
@@ -545,7 +545,7 @@ ERROR_HANDLER:
             End If
 
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-            Call ScanUtilities.LockWindowUpdate(0)
+            Call NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         End If
 
         If sProfileType = ScanProfile.ScanProfileTypeEnum.spTypeSelectedComputerList Then
@@ -790,7 +790,7 @@ CLEAR_VARIABLES:
 ERROR_HANDLER:
         bIsDataPrepared = False
 
-        If ScanUtilities.ISEmpty(m_sErrFileName) = False Then
+        If NTFSManagerCommon.mGlob.ISEmpty(m_sErrFileName) = False Then
             Call ScanUtilities.WriteToLogFile(m_sErrFileName, Err.Number, Err.Description, MODULE_NAME, "PrepareProfileData", Nothing)
         End If
 
@@ -997,7 +997,7 @@ CLEAR_VARIABLES:
 
 		Exit Function
 ERROR_HANDLER:
-		If ScanUtilities.ISEmpty(m_sErrFileName) = False Then
+		If NTFSManagerCommon.mGlob.ISEmpty(m_sErrFileName) = False Then
 			Call ScanUtilities.WriteToLogFile(m_sErrFileName, Err.Number, Err.Description, MODULE_NAME, "IsValidFile", Nothing)
 		End If
 		bIsValid = False
@@ -1025,7 +1025,7 @@ ERROR_HANDLER:
 		sFormattedComputerName = VB.UCase(VB.Trim(txtComputer.Text))
 
         ' Quote characters are rejected because the domain part is later built into a SQL filter
-        ' through ScanUtilities.Quotes.
+        ' through NTFSManagerCommon.mGlob.Quotes.
         If ScanUtilities.IsValidHostName(sFormattedComputerName) = False OrElse InStr(sFormattedComputerName, """") > 0 OrElse InStr(sFormattedComputerName, "'") > 0 Then
             sErrDescription = "Enter a valid computer name in Domain\Computer format."
             MsgBox(sErrDescription, MsgBoxStyle.Exclamation, "Scan Profile (Computers)")
@@ -1036,7 +1036,7 @@ ERROR_HANDLER:
         End If
 
 		If FindItem(lstComputers, sFormattedComputerName, Index) = True Then
-            sErrDescription = ScanUtilities.Quotes(sFormattedComputerName) & " already added to the computer list"
+            sErrDescription = NTFSManagerCommon.mGlob.Quotes(sFormattedComputerName) & " already added to the computer list"
             MsgBox(sErrDescription, MsgBoxStyle.Exclamation, "Scan Profile (Computers)")
             If txtComputer.Enabled = True Then
                 txtComputer.Focus()
@@ -1062,14 +1062,14 @@ ERROR_HANDLER:
 			' is accepted.
 			If bSuccess = False Then
                 If IsNothing(RS) = False Then
-                    If ScanUtilities.ISEmpty(m_sErrFileName) = False Then
+                    If NTFSManagerCommon.mGlob.ISEmpty(m_sErrFileName) = False Then
                         Call ScanUtilities.WriteToLogFile(m_sErrFileName, RS(0), RS(1), MODULE_NAME, "cmdAdd_Click", "Ping: " & sHostComputer)
                     End If
                 End If
             ElseIf iHostExists > 0 Then
                 'Ping Status = 0 -> Success, Failure -> Any other value
                 sErrDescription = "The specified host was not found."
-                If ScanUtilities.ISEmpty(m_sErrFileName) = False Then
+                If NTFSManagerCommon.mGlob.ISEmpty(m_sErrFileName) = False Then
                     ScanUtilities.WriteToLogFile(m_sErrFileName, -1, sErrDescription, MODULE_NAME, "cmdAdd_Click", Nothing)
                 End If
                 MsgBox(sErrDescription, MsgBoxStyle.Exclamation, "Scan Profile (Computers)")
@@ -1081,7 +1081,7 @@ ERROR_HANDLER:
                 Exit Sub
             End If
 
-            StrSQL = "[Domain Name]=" & ScanUtilities.Quotes(sDomainName)
+            StrSQL = "[Domain Name]=" & NTFSManagerCommon.mGlob.Quotes(sDomainName)
 
             If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDatabaseTypeEnum.DatabaseTypeAccess Then
                 sHostList = "[tbldomains]"
@@ -1103,7 +1103,7 @@ ERROR_HANDLER:
             lngDomainCount = m_objADSearch.GetRecordCount(sHostList, NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True), StrSQL)
 
             If lngDomainCount = 0 Then
-                sErrDescription = "The domain " & ScanUtilities.Quotes(sDomainName) & " was not found."
+                sErrDescription = "The domain " & NTFSManagerCommon.mGlob.Quotes(sDomainName) & " was not found."
                 MsgBox(sErrDescription, MsgBoxStyle.Exclamation, "Scan Profile (Computers)")
 
                 If txtComputer.Enabled = True Then
@@ -1134,7 +1134,7 @@ ERROR_HANDLER:
             Call lstComputers.Items.Add(sFormattedComputerName)
             txtComputer.Text = ""
         Else
-            MsgBox("The specified host was not found in the " & ScanUtilities.Quotes(sDomainName) & " domain.", MsgBoxStyle.Exclamation, "Scan Profile (Computers)")
+            MsgBox("The specified host was not found in the " & NTFSManagerCommon.mGlob.Quotes(sDomainName) & " domain.", MsgBoxStyle.Exclamation, "Scan Profile (Computers)")
         End If
 
         If txtComputer.Enabled = True Then
@@ -1159,7 +1159,7 @@ CLEAR_VARIABLES:
 		Exit Sub
 
 ERROR_HANDLER:
-        If ScanUtilities.ISEmpty(m_sErrFileName) = False Then
+        If NTFSManagerCommon.mGlob.ISEmpty(m_sErrFileName) = False Then
             Call ScanUtilities.WriteToLogFile(m_sErrFileName, Err.Number, Err.Description, MODULE_NAME, "cmdAdd_Click", Nothing)
         End If
         Resume CLEAR_VARIABLES
@@ -1301,7 +1301,7 @@ ERROR_HANDLER:
 
             ' Ping Status = 0 -> Success
             ' Failure -> Any other value
-            AllSvcs = NetSvc.ExecQuery("SELECT * FROM Win32_PingStatus WHERE Address = " & ScanUtilities.Quotes(sComputer))
+            AllSvcs = NetSvc.ExecQuery("SELECT * FROM Win32_PingStatus WHERE Address = " & NTFSManagerCommon.mGlob.Quotes(sComputer))
             For Each Svcs In AllSvcs
                 If IsDBNull(Svcs.StatusCode) = False Then
                     iPingStatus = Svcs.StatusCode
@@ -1327,7 +1327,7 @@ ERROR_HANDLER:
         iErrNum = Err.Number
         sErrDesc = Err.Description
 
-        If ScanUtilities.ISEmpty(m_sErrFileName) = False Then
+        If NTFSManagerCommon.mGlob.ISEmpty(m_sErrFileName) = False Then
             Call ScanUtilities.WriteToLogFile(m_sErrFileName, iErrNum, sErrDesc, MODULE_NAME, "IsHostAvailable", Nothing)
         End If
 
@@ -1407,7 +1407,7 @@ CLEAR_VARIABLES:
 		Exit Function
 
 ERROR_HANDLER:
-		If ScanUtilities.ISEmpty(m_sErrFileName) = False Then
+		If NTFSManagerCommon.mGlob.ISEmpty(m_sErrFileName) = False Then
 			Call ScanUtilities.WriteToLogFile(m_sErrFileName, Err.Number, Err.Description, MODULE_NAME, "LoadProfileDetails", Nothing)
 		End If
 		bSuccess = False
@@ -1432,7 +1432,7 @@ ERROR_HANDLER:
 		Exit Sub
 
 ERROR_HANDLER:
-		If ScanUtilities.ISEmpty(m_sErrFileName) = False Then
+		If NTFSManagerCommon.mGlob.ISEmpty(m_sErrFileName) = False Then
 			Call ScanUtilities.WriteToLogFile(m_sErrFileName, Err.Number, Err.Description, MODULE_NAME, "LoadDomainList", Nothing)
 		End If
 	End Sub
@@ -1523,7 +1523,7 @@ CLEAR_VARIABLES:
         Exit Function
 
 ERROR_HANDLER:
-        If ScanUtilities.ISEmpty(m_sErrFileName) = False Then
+        If NTFSManagerCommon.mGlob.ISEmpty(m_sErrFileName) = False Then
             Call ScanUtilities.WriteToLogFile(m_sErrFileName, Err.Number, Err.Description, MODULE_NAME, "LoadAllDomainsForAD", Nothing)
         End If
         Resume CLEAR_VARIABLES
@@ -1558,7 +1558,7 @@ ERROR_HANDLER:
         Call dlgOpenOpen.ShowDialog()
         sFileName = VB.Trim(dlgOpenOpen.FileName)
 
-        If ScanUtilities.ISEmpty(sFileName) = False Then
+        If NTFSManagerCommon.mGlob.ISEmpty(sFileName) = False Then
             txtIPAddressListFileName.Text = sFileName
             Call cmdOKCheckStatus()
         End If
@@ -1609,7 +1609,7 @@ CLEAR_VARIABLES:
         Exit Sub
 
 ERROR_HANDLER:
-        If ScanUtilities.ISEmpty(m_sErrFileName) = False Then
+        If NTFSManagerCommon.mGlob.ISEmpty(m_sErrFileName) = False Then
             Call ScanUtilities.WriteToLogFile(m_sErrFileName, Err.Number, Err.Description, MODULE_NAME, "cmdImportEntries_Click", Nothing)
         End If
         Resume CLEAR_VARIABLES
@@ -1648,7 +1648,7 @@ ERROR_HANDLER:
 		Call dlgOpenOpen.ShowDialog()
 		sFileName = VB.Trim(dlgOpenOpen.FileName)
 
-		If ScanUtilities.ISEmpty(sFileName) = False Then
+		If NTFSManagerCommon.mGlob.ISEmpty(sFileName) = False Then
 			txtComputerListFileName.Text = sFileName
 			Call cmdOKCheckStatus()
 		End If
@@ -1696,7 +1696,7 @@ CLEAR_VARIABLES:
         Exit Sub
 
 ERROR_HANDLER:
-        If ScanUtilities.ISEmpty(m_sErrFileName) = False Then
+        If NTFSManagerCommon.mGlob.ISEmpty(m_sErrFileName) = False Then
             Call ScanUtilities.WriteToLogFile(m_sErrFileName, Err.Number, Err.Description, MODULE_NAME, "cmdImportEntries_Click", Nothing)
         End If
         Resume CLEAR_VARIABLES

@@ -123,7 +123,7 @@ Friend Class ScanProfileManagerForm
 
             ' The placeholder is never applied, because Apply is disabled while mbNoProfiles is
             ' True.
-            If Not ScanUtilities.ISEmpty(sProfiles) Then
+            If Not NTFSManagerCommon.mGlob.ISEmpty(sProfiles) Then
                 ' The result is set before GetProfileType runs, so the dialog closes with Apply
                 ' even when the type lookup fails.
                 Me.oScanProfileObject.DialogResult = ScanProfile.ScanProfileDialogResultEnum.spDialogResultApply
@@ -146,7 +146,7 @@ CleanUp:
         Exit Sub
 ' proceedFlag is set last, so after any error the form stays open.
 ErrorHandler:
-        If Not ScanUtilities.ISEmpty(msErrorLogFileName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(msErrorLogFileName) Then
             ScanUtilities.WriteToLogFile(msErrorLogFileName, Err.Number, Err.Description, csFormName, "cmdApply_Click", Nothing)
         End If
         Resume CleanUp
@@ -177,7 +177,7 @@ ErrorHandler:
         End If
         Dim sProfiles As String
         sProfiles = VB6.Support.GetItemString(lstProfiles, lstProfiles.SelectedIndex)
-        If MsgBox("Do you want to delete profile " & ScanUtilities.Quotes(sProfiles) & "?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "Scan Profile (Computers)") = MsgBoxResult.Yes Then
+        If MsgBox("Do you want to delete profile " & NTFSManagerCommon.mGlob.Quotes(sProfiles) & "?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "Scan Profile (Computers)") = MsgBoxResult.Yes Then
             bReturn = Me.oScanProfileObject.DeleteProfile(sProfiles)
             If bReturn Then
                 ' The index is read before RemoveAt, since removing the selected item changes
@@ -207,7 +207,7 @@ CleanUp:
         End If
         Exit Sub
 ErrorHandler:
-        If Not ScanUtilities.ISEmpty(msErrorLogFileName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(msErrorLogFileName) Then
             ScanUtilities.WriteToLogFile(msErrorLogFileName, Err.Number, Err.Description, csFormName, "cmdDelete_Click", Nothing)
         End If
     End Sub
@@ -254,7 +254,7 @@ ErrorHandler:
 CleanUp:
         Exit Sub
 ErrorHandler:
-        If Not ScanUtilities.ISEmpty(msErrorLogFileName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(msErrorLogFileName) Then
             ScanUtilities.WriteToLogFile(msErrorLogFileName, Err.Number, Err.Description, csFormName, "cmdEdit_Click", Nothing)
         End If
     End Sub
@@ -432,7 +432,7 @@ CleanExit:
         Exit Function
 
 ErrorHandler:
-        If Not ScanUtilities.ISEmpty(msErrorLogFileName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(msErrorLogFileName) Then
             ScanUtilities.WriteToLogFile(msErrorLogFileName, Err.Number, Err.Description, csFormName, "LoadProfiles", Nothing)
         End If
 

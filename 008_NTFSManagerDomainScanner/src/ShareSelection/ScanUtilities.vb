@@ -6,8 +6,6 @@ Imports System.Data.SqlClient
 Namespace ShareSelection
 
 Module ScanUtilities
-    'API to LOCK the Tree Control
-    Public Declare Function LockWindowUpdate Lib "user32" (ByVal hwndLock As Integer) As Integer
 
     Private Const PROFILE_DB_CREATE_ERROR As String = "Unable to create profile database."
 
@@ -47,17 +45,9 @@ Module ScanUtilities
     'Product type string which specifies the edition of the operating system
     Private objProductType As Int32 = 0
 
-    Public Function Nvl(ByVal varData As Object, ByVal strDefaultValue As String) As Object
-        ' Only DBNull is replaced. Nothing and empty strings pass through unchanged.
-        If IsDBNull(varData) Then
-            Nvl = strDefaultValue
-        Else
-            Nvl = varData
-        End If
-    End Function
 
     'To write the error information to log file
-    Public Sub WriteToLogFile(ByVal strLogFilePathName As String, ByVal lngErrorNumber As Integer, ByVal strErrorMessage As String, ByVal strModuleName As String, ByVal strFunctionName As String, ByVal strHostName As String)
+    Public Sub WriteToLogFile(ByVal strLogFilePathName As String, ByVal lngErrorNumber As Integer, ByVal strErrorMessage As String, ByVal strModuleName As String, ByVal strFunctionName As String, Optional ByVal strHostName As String = "")
 
         Dim lngFileNumber As Int16
 
@@ -163,12 +153,6 @@ ErrorHandler:
     End Function
 
 
-    'Add single quotes to text while inserting into access databases
-    Public Function Quotes(ByVal varData As Object) As String
-        ' Embedded single quotes are doubled and the result is wrapped in quotes, so it's becomes
-        ' 'it''s'. A Nothing value gives ''.
-        Quotes = "'" & Replace(varData, "'", "''") & "'"
-    End Function
 
     'To check the correctness of host Name
     Public Function IsValidHostName(ByVal strHostName As String) As Boolean
@@ -231,29 +215,7 @@ ErrorHandler:
     End Sub
 
 
-    'Handle keyboard input for tree node selection
-    'Only Enter and Space select a node, all other keys are ignored
-    Public Function IgnoreKeyboardInputForNodeSelection(ByRef KeyCode As Short) As Boolean
 
-        ' True means the key is ignored. KeyCode is compared but never changed.
-        Select Case KeyCode
-            Case Keys.Enter, Keys.Space
-                IgnoreKeyboardInputForNodeSelection = False
-            Case Else
-                IgnoreKeyboardInputForNodeSelection = True
-        End Select
-    End Function
-
-    'To check the given string is empty
-    Public Function ISEmpty(ByVal strName As String) As Boolean
-        ' Trim treats Nothing as an empty string, so Nothing and whitespace-only text both count
-        ' as empty.
-        If Trim(strName) = "" Then
-            ISEmpty = True
-        Else
-            ISEmpty = False
-        End If
-    End Function
 
     'Creating MDB Access Database
     Public Function CreateMDB(ByRef strDatabasePath As String, ByVal ErrorLogFileName As String) As Boolean
@@ -394,7 +356,7 @@ ErrMsg:
         If Not (objComputerSet Is Nothing) Then
             If ADConnectionManager.BackEndDatabase = 0 Then
 
-                varCloseRecordsetSuccess = mobjUtil.CloseRecordset(objComputerSet, True)
+                mobjUtil.CloseRecordset(objComputerSet, True)
 
             Else
                 CloseRecordsetEx(objComputerSet)

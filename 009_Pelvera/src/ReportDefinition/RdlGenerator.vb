@@ -251,7 +251,7 @@ Namespace ReportDefinition
         Private Function CreateReportBodyReportItems() As Pelvera.ReportViewer.Manager.Rdl.ReportItemsType
             Dim objReportBodyReportItems As New Pelvera.ReportViewer.Manager.Rdl.ReportItemsType
 
-            Dim objReportBodyReportItemsTable As clsReportBodyReportItemsTable = New clsReportBodyReportItemsTable(Me)
+            Dim objReportBodyReportItemsTable As a.z = New a.z(Me)
             Dim intIsColumnHeaderStringEmpty As Integer
             Dim flagHeaderFields As Integer
 
@@ -259,7 +259,7 @@ Namespace ReportDefinition
                 ' List(Of T) is a reference type, so the table builder gets the same list object
                 ' as this generator, not a copy. Changes made through either reference are seen by
                 ' both.
-                objReportBodyReportItemsTable.lstTableProperties = lstTableProperties
+                objReportBodyReportItemsTable.SetTablePropertiesStructureSt = lstTableProperties
 
                 ' This shared value is reset to 0 at the start of every table build, so a previous
                 ' report cannot leave its offset behind.
@@ -279,13 +279,13 @@ Namespace ReportDefinition
                     Select Case (intIsColumnHeaderStringEmpty)
                         Case 0
                             'Body.ReportItems.Textbox Element of Report Definition
-                            objReportBodyReportItems.Items = New Object() {objReportBodyReportItemsTable.CreateReportBodyReportItemsTable()}
+                            objReportBodyReportItems.Items = New Object() {objReportBodyReportItemsTable.TableRdl()}
                             ' With no header rows the offset becomes 0.0 + 0.25 = 0.25 in.
                             Common.dblCurrentTextboxTop = TextboxTop + TextboxTopDifference
 
                         Case 1
                             'Body.ReportItems.Textbox(1) Element of Report Definition
-                            objReportBodyReportItems.Items = New Object() {Me.CreateReportTextBox_Header(lstReportHeaders(0).HeaderName & ":"), Me.CreateReportTextBox_HeaderValue(lstReportHeaders(0).HeaderValue), objReportBodyReportItemsTable.CreateReportBodyReportItemsTable()}
+                            objReportBodyReportItems.Items = New Object() {Me.CreateReportTextBox_Header(lstReportHeaders(0).HeaderName & ":"), Me.CreateReportTextBox_HeaderValue(lstReportHeaders(0).HeaderValue), objReportBodyReportItemsTable.TableRdl()}
                             ' The offset is the top of the next unused row, 0.01 + 0.25 = 0.26 in.
                             ' The same rule gives 0.51 for 2 rows, 0.76 for 3 rows and 2.51 for 10
                             ' rows.
@@ -297,7 +297,7 @@ Namespace ReportDefinition
                                     Me.CreateReportTextBox_HeaderValue(lstReportHeaders(0).HeaderValue), _
                                     Me.CreateReportTextBox_Header2(lstReportHeaders(1).HeaderName & ":"), _
                                     Me.CreateReportTextBox_HeaderValue2(lstReportHeaders(1).HeaderValue), _
-                                    objReportBodyReportItemsTable.CreateReportBodyReportItemsTable()}
+                                    objReportBodyReportItemsTable.TableRdl()}
                             ' 0.26 + 0.25 = 0.51 in.
                             Common.dblCurrentTextboxTop = TextboxTopH2 + TextboxTopDifference
 
@@ -309,7 +309,7 @@ Namespace ReportDefinition
                                     Me.CreateReportTextBox_HeaderValue2(lstReportHeaders(1).HeaderValue), _
                                     Me.CreateReportTextBox_Header3(lstReportHeaders(2).HeaderName & ":"), _
                                     Me.CreateReportTextBox_HeaderValue3(lstReportHeaders(2).HeaderValue), _
-                                    objReportBodyReportItemsTable.CreateReportBodyReportItemsTable()}
+                                    objReportBodyReportItemsTable.TableRdl()}
                             ' 0.51 + 0.25 = 0.76 in.
                             Common.dblCurrentTextboxTop = TextboxTopH3 + TextboxTopDifference
 
@@ -323,7 +323,7 @@ Namespace ReportDefinition
                                     Me.CreateReportTextBox_HeaderValue3(lstReportHeaders(2).HeaderValue), _
                                     Me.CreateReportTextBox_Header4(lstReportHeaders(3).HeaderName & ":"), _
                                     Me.CreateReportTextBox_HeaderValue4(lstReportHeaders(3).HeaderValue), _
-                                    objReportBodyReportItemsTable.CreateReportBodyReportItemsTable()}
+                                    objReportBodyReportItemsTable.TableRdl()}
                             ' 0.76 + 0.25 = 1.01 in.
                             Common.dblCurrentTextboxTop = TextboxTopH4 + TextboxTopDifference
 
@@ -339,7 +339,7 @@ Namespace ReportDefinition
                                     Me.CreateReportTextBox_HeaderValue4(lstReportHeaders(3).HeaderValue), _
                                     Me.CreateReportTextBox_Header5(lstReportHeaders(4).HeaderName & ":"), _
                                     Me.CreateReportTextBox_HeaderValue5(lstReportHeaders(4).HeaderValue), _
-                                    objReportBodyReportItemsTable.CreateReportBodyReportItemsTable()}
+                                    objReportBodyReportItemsTable.TableRdl()}
                             ' 1.01 + 0.25 = 1.26 in.
                             Common.dblCurrentTextboxTop = TextboxTopH5 + TextboxTopDifference
 
@@ -357,7 +357,7 @@ Namespace ReportDefinition
                                     Me.CreateReportTextBox_HeaderValue5(lstReportHeaders(4).HeaderValue), _
                                     Me.CreateReportTextBox_Header6(lstReportHeaders(5).HeaderName & ":"), _
                                     Me.CreateReportTextBox_HeaderValue6(lstReportHeaders(5).HeaderValue), _
-                                    objReportBodyReportItemsTable.CreateReportBodyReportItemsTable()}
+                                    objReportBodyReportItemsTable.TableRdl()}
                             ' 1.26 + 0.25 = 1.51 in.
                             Common.dblCurrentTextboxTop = TextboxTopH6 + TextboxTopDifference
 
@@ -377,7 +377,7 @@ Namespace ReportDefinition
                                     Me.CreateReportTextBox_HeaderValue6(lstReportHeaders(5).HeaderValue), _
                                     Me.CreateReportTextBox_Header7(lstReportHeaders(6).HeaderName & ":"), _
                                     Me.CreateReportTextBox_HeaderValue7(lstReportHeaders(6).HeaderValue), _
-                                    objReportBodyReportItemsTable.CreateReportBodyReportItemsTable()}
+                                    objReportBodyReportItemsTable.TableRdl()}
                             ' 1.51 + 0.25 = 1.76 in.
                             Common.dblCurrentTextboxTop = TextboxTopH7 + TextboxTopDifference
 
@@ -399,7 +399,7 @@ Namespace ReportDefinition
                                     Me.CreateReportTextBox_HeaderValue7(lstReportHeaders(6).HeaderValue), _
                                     Me.CreateReportTextBox_Header8(lstReportHeaders(7).HeaderName & ":"), _
                                     Me.CreateReportTextBox_HeaderValue8(lstReportHeaders(7).HeaderValue), _
-                                    objReportBodyReportItemsTable.CreateReportBodyReportItemsTable()}
+                                    objReportBodyReportItemsTable.TableRdl()}
                             ' 1.76 + 0.25 = 2.01 in.
                             Common.dblCurrentTextboxTop = TextboxTopH8 + TextboxTopDifference
 
@@ -423,7 +423,7 @@ Namespace ReportDefinition
                                     Me.CreateReportTextBox_HeaderValue8(lstReportHeaders(7).HeaderValue), _
                                     Me.CreateReportTextBox_Header9(lstReportHeaders(8).HeaderName & ":"), _
                                     Me.CreateReportTextBox_HeaderValue9(lstReportHeaders(8).HeaderValue), _
-                                    objReportBodyReportItemsTable.CreateReportBodyReportItemsTable()}
+                                    objReportBodyReportItemsTable.TableRdl()}
                             ' 2.01 + 0.25 = 2.26 in.
                             Common.dblCurrentTextboxTop = TextboxTopH9 + TextboxTopDifference
 
@@ -449,7 +449,7 @@ Namespace ReportDefinition
                                     Me.CreateReportTextBox_HeaderValue9(lstReportHeaders(8).HeaderValue), _
                                     Me.CreateReportTextBox_Header10(lstReportHeaders(9).HeaderName & ":"), _
                                     Me.CreateReportTextBox_HeaderValue10(lstReportHeaders(9).HeaderValue), _
-                                    objReportBodyReportItemsTable.CreateReportBodyReportItemsTable()}
+                                    objReportBodyReportItemsTable.TableRdl()}
 
                             ' 2.26 + 0.25 = 2.51 in, just below the tenth row, whose top is 2.26
                             ' in.
@@ -467,15 +467,13 @@ Namespace ReportDefinition
 
             Dim objReportBodyReportItems As New Pelvera.ReportViewer.Manager.Rdl.ReportItemsType
 
-            Dim objReportBodyReportItemsChart As clsReportBodyReportItemsChart = New clsReportBodyReportItemsChart(Me)
+            Dim objReportBodyReportItemsChart As Pelvera.ReportViewer.Manager.Designer.ChartRdlGenerator = New Pelvera.ReportViewer.Manager.Designer.ChartRdlGenerator(Me)
             Try
-                ' The chart builder gets this generator through its constructor, and the general
-                ' chart properties are assigned to it here before it builds the chart. Because the
-                ' list is a reference type, both sides share the same list object.
-                objReportBodyReportItemsChart.lstChartGeneralProperties = Me.lstChartGeneralProperties
+                ' The chart builder gets this generator through its constructor and reads the
+                ' general chart properties from its lstChartGeneralProperties.
 
                 ' The body holds exactly one report item, the chart.
-                objReportBodyReportItems.Items = New Object() {objReportBodyReportItemsChart.CreateReportBodyReportItemsChart()}
+                objReportBodyReportItems.Items = New Object() {objReportBodyReportItemsChart.GetChart()}
 
             Catch ex As Exception
                 ReportManager.WriteToLog(MODULE_NAME, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString(), ex.Message)
@@ -950,11 +948,11 @@ Namespace ReportDefinition
         ' --------------------------------------------------------------------------------------
         Private Function CreateReportPageHeaderReportItems() As Pelvera.ReportViewer.Manager.Rdl.ReportItemsType
             Dim objReportPageHeaderReportItems As New Pelvera.ReportViewer.Manager.Rdl.ReportItemsType
-            Dim objReportPageHeaderReportItemsTextBox As clsReportPageHeaderReportItemsTextBox = New clsReportPageHeaderReportItemsTextBox(Me)
+            Dim objReportPageHeaderReportItemsTextBox As Pelvera.ReportViewer.Manager.PageHeaderRdlGenerator = New Pelvera.ReportViewer.Manager.PageHeaderRdlGenerator(Me)
 
             Try
                 '*****DESIGNING the PageHeader.ReportItems Element of the Report Definition*****
-                objReportPageHeaderReportItems.Items = New Object() {objReportPageHeaderReportItemsTextBox.CreateReportPageHeaderReportItemTextbox_ColumnHeader(), objReportPageHeaderReportItemsTextBox.CreateReportPageHeaderReportItemTextbox_ReportName()}
+                objReportPageHeaderReportItems.Items = New Object() {objReportPageHeaderReportItemsTextBox.CreatePageHeaderTextboxObject(), objReportPageHeaderReportItemsTextBox.CreateHeaderLineObject()}
 
             Catch ex As Exception
                 ReportManager.WriteToLog(MODULE_NAME, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString(), ex.Message)
@@ -986,11 +984,11 @@ Namespace ReportDefinition
         ' --------------------------------------------------------------------------------------
         Private Function CreateReportPageFooterReportItems() As Pelvera.ReportViewer.Manager.Rdl.ReportItemsType
             Dim objReportPageFooterReportItems As New Pelvera.ReportViewer.Manager.Rdl.ReportItemsType
-            Dim objReportPageFooterReportItemTextBox As clsReportPageFooterReportItemsTextBox = New clsReportPageFooterReportItemsTextBox(Me)
+            Dim objReportPageFooterReportItemTextBox As Pelvera.ReportViewer.Manager.PageFooterRdlGenerator = New Pelvera.ReportViewer.Manager.PageFooterRdlGenerator(Me)
 
             Try
                 '*****DESIGNING the PageFooter.ReportItems Element of the Report Definition*****
-                objReportPageFooterReportItems.Items = New Object() {objReportPageFooterReportItemTextBox.CreateReportPageFooterReportItemTextbox_TextBoxPageDetails(), objReportPageFooterReportItemTextBox.CreateReportPageFooterReportItemTextbox_UserName()}
+                objReportPageFooterReportItems.Items = New Object() {objReportPageFooterReportItemTextBox.CreateHeaderPanelObject(), objReportPageFooterReportItemTextBox.CreateFooterLineObject()}
 
             Catch ex As Exception
                 ReportManager.WriteToLog(MODULE_NAME, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString(), ex.Message)
@@ -1320,6 +1318,11 @@ Namespace ReportDefinition
 
         Friend Property DisplayedRecordCount As Integer
 
+        ''' <summary>
+        ''' Number of data columns of the report's table; the exporters compare their column counter with it.
+        ''' </summary>
+        Friend Property TotalCount As Integer
+
 #End Region
 
 #Region " Table Settings "
@@ -1328,11 +1331,11 @@ Namespace ReportDefinition
         ''' This property has no initializer, unlike the lists below it, so it starts as Nothing
         ''' until the caller assigns it.
         ''' </summary>
-        Public Property lstTableProperties As List(Of ReportSettings.clsTableProperties)
+        Public Property lstTableProperties As List(Of ReportStructures.TableProperties)
 
-        Public lstTableInitialProperties As New List(Of ReportSettings.clsTableProperties)
+        Public lstTableInitialProperties As New List(Of ReportStructures.TableProperties)
 
-        Public lstTableFinalProperties As New List(Of ReportSettings.clsTableProperties)
+        Public lstTableFinalProperties As New List(Of ReportStructures.TableProperties)
 
         Public lstAllColumnNames As New List(Of String)
 
@@ -1350,7 +1353,7 @@ Namespace ReportDefinition
 
         Public lstSortByAscendingOrder As New List(Of Boolean)
 
-        Public lstReportHeaders As New List(Of ReportSettings.clsReportHeader)
+        Public lstReportHeaders As New List(Of ReportStructures.ReportHeaders)
 
         Public Property IsRepeatTableHeaderRowsOnEachPage As Boolean = True
 
@@ -1392,23 +1395,23 @@ Namespace ReportDefinition
         ''' </summary>
         Public TextToDisplayToTheUser As String = ""
 
-        Public lstChartGeneralProperties As New List(Of ReportSettings.clsChartGeneralProperties)
+        Public lstChartGeneralProperties As New List(Of ReportStructures.ChartGeneralProperties)
 
-        Public lstChartDataParameters As New List(Of ReportSettings.clsChartDataParameter)
+        Public lstChartDataParameters As New List(Of ReportStructures.ChartDataParameters)
 
-        Public lstChartCategoryDataParameters As New List(Of ReportSettings.clsChartDataParameter)
+        Public lstChartCategoryDataParameters As New List(Of ReportStructures.ChartDataParameters)
 
-        Public lstChartDataValueProperties As New List(Of ReportSettings.clsChartDataValueProperties)
+        Public lstChartDataValueProperties As New List(Of ReportStructures.ChartDataValueProperties)
 
-        Public lstChartDataLabelProperties As New List(Of ReportSettings.clsChartDataLabelProperties)
+        Public lstChartDataLabelProperties As New List(Of ReportStructures.ChartDataLabelProperties)
 
-        Public lstChartCategoryProperties As New List(Of ReportSettings.clsChartCategoryProperties)
+        Public lstChartCategoryProperties As New List(Of ReportStructures.ChartCategoryProperties)
 
-        Public lstUserSpecificChartDataValueProperties As New List(Of ReportSettings.clsUserSpecificChartDataValueProperties)
+        Public lstUserSpecificChartDataValueProperties As New List(Of ReportStructures.UserSpecificChartDataValueProperties)
 
-        Public lstUserSpecificChartCategoryProperties As New List(Of ReportSettings.clsUserSpecificChartCategoryProperties)
+        Public lstUserSpecificChartCategoryProperties As New List(Of ReportStructures.UserSpecificChartCategoryProperties)
 
-        Public lstChartLegendProperties As New List(Of ReportSettings.clsChartLegendProperties)
+        Public lstChartLegendProperties As New List(Of ReportStructures.ChartLegendProperties)
 
 #End Region
 

@@ -21,37 +21,37 @@ Friend Class DataTableReader
     ''' <param name="objRvm">RVM object</param>
     ''' <remarks></remarks>
     Friend Shared Function PrepareDtSettings(ByVal pDt As DataTable, objRvm As Main) As Boolean
-        Dim lstTableInitialProperties As New List(Of clsColumn)
+        Dim lstTableInitialProperties As New List(Of ReportStructures.TableProperties)
 
         Try
             ' Starts as False so that any exit before the end reports failure.
             PrepareDtSettings = False
-            objRvm.CreateEvalDataTable(pDt)
-            If Not objRvm.dtEvalDt Is Nothing Then
-                objRvm.dsDsSource = New DataSet
+            objRvm.ApplyEvaluationLimit(pDt)
+            If Not objRvm.dataTable_ Is Nothing Then
+                objRvm.dataSet_ = New DataSet
                 ' Tables.Add throws if dtEvalDt still belongs to another DataSet. The Catch below
                 ' then returns False.
-                objRvm.dsDsSource.Tables.Add(objRvm.dtEvalDt)
+                objRvm.dataSet_.Tables.Add(objRvm.dataTable_)
 
                 ' The table from CreateEvalDataTable must be named "Properties". Under any other
                 ' name Tables returns Nothing, the loop throws, and the function returns False.
-                For intI = 0 To objRvm.dsDsSource.Tables("Properties").Columns.Count - 1
-                    lstTableInitialProperties.Add(New clsColumn(intI, objRvm.dsDsSource.Tables("Properties").Columns(intI).ToString, _dblDefaultColumnWidth, True, True, False, True))
+                For intI = 0 To objRvm.dataSet_.Tables("Properties").Columns.Count - 1
+                    lstTableInitialProperties.Add(New ReportStructures.TableProperties(intI, objRvm.dataSet_.Tables("Properties").Columns(intI).ToString, _dblDefaultColumnWidth, True, True, False, True))
                 Next
 
                 ' Only the first run stores these defaults in the settings, and later runs keep
                 ' the stored list. The data sources below are still built from the fresh defaults
                 ' on every run.
-                If objRvm.objSettings.IsFirstRun Then
-                    objRvm.objSettings.lstTableInitialProperties = lstTableInitialProperties
+                If objRvm.InstRdlGenerator.IsFirstRun Then
+                    objRvm.InstRdlGenerator.lstTableInitialProperties = lstTableInitialProperties
                 End If
 
                 ' The previous data sources are disposed before the field is replaced.
-                If Not objRvm.dsDataSources Is Nothing Then
-                    objRvm.dsDataSources.Dispose()
+                If Not objRvm.reportStream_ Is Nothing Then
+                    objRvm.reportStream_.Dispose()
                 End If
 
-                objRvm.dsDataSources = objRvm.CreateDataSources(lstTableInitialProperties)
+                objRvm.reportStream_ = objRvm.CreateReportDefinition(lstTableInitialProperties)
                 PrepareDtSettings = True
 
             Else

@@ -9,7 +9,7 @@ Namespace a
     Friend Class z
 
         ' Get the table properties from array list which stores the dataset rows.
-        Public TablePropertiesStructure As vJHqtZ.v
+        Public TablePropertiesStructure As ReportStructures.TableProperties
 
         ''' <summary>
         ''' Holds a color name taken from ReportBorderLineColorName, despite "Style" in its name;
@@ -19,7 +19,7 @@ Namespace a
         Public ReportLineBorderStyle As String = ""
 
         ' The class which used for log purposes.
-        Private clsReportGenerator As u
+        Private clsReportGenerator As ReportDefinition.RdlGenerator
         Private strThisClassName As String = "Pelvera RVM - TableRdlGenerator"
 
         ''' <summary>
@@ -27,15 +27,15 @@ Namespace a
         ''' SetHideRepeatedValueProperty change the caller's list in place. It must be set before
         ''' TableRdl, because every row and column builder reads Count from it.
         ''' </summary>
-        Friend Property SetTablePropertiesStructureSt() As List(Of vJHqtZ.v)
+        Friend Property SetTablePropertiesStructureSt() As List(Of ReportStructures.TableProperties)
             Get
                 Return SetTablePropertiesStructureStVar
             End Get
-            Set(ByVal value As List(Of vJHqtZ.v))
+            Set(ByVal value As List(Of ReportStructures.TableProperties))
                 SetTablePropertiesStructureStVar = value
             End Set
         End Property
-        Friend SetTablePropertiesStructureStVar As List(Of vJHqtZ.v)
+        Friend SetTablePropertiesStructureStVar As List(Of ReportStructures.TableProperties)
 
         ' Constants.
         Private Const strTableNameConstant As String = "Table1"
@@ -56,7 +56,7 @@ Namespace a
         ''' <summary>
         ''' reportGenerator must not be Nothing. The Catch block logs through the same field.
         ''' </summary>
-        Public Sub New(ByVal reportGenerator As u)
+        Public Sub New(ByVal reportGenerator As ReportDefinition.RdlGenerator)
 
             ' Assign the current report generator object.
             Try
@@ -76,9 +76,9 @@ Namespace a
             Dim stTable As New Pelvera.ReportViewer.Manager.Rdl.TableType
             Dim dblDefaultLeft As Double = 0
             Dim dblDefaultWidth As Double = 0.75
-            ' Places the table 0.02in below the current textbox top held in fmHdSZ. For a top of
+            ' Places the table 0.02in below the current textbox top held in Common. For a top of
             ' 1.5, the Top element gets "1.52in".
-            Dim dblDefaultTop As Double = fmHdSZ.dblCurrentTextboxTop + 0.02
+            Dim dblDefaultTop As Double = Common.dblCurrentTextboxTop + 0.02
 
             Try
                 ' SetColumnWidth has to run first. DetailsRdl and TableColumnsRdl are called while
@@ -264,11 +264,11 @@ Namespace a
             Dim stCells As New Pelvera.ReportViewer.Manager.Rdl.TableCellsType
             Try
                 ReDim stCells.TableCell(SetTablePropertiesStructureSt.Count)
-                ' The loop counter is fmHdSZ.miCellTextboxIndex rather than a local, so after the
+                ' The loop counter is Common.miCellTextboxIndex rather than a local, so after the
                 ' loop it holds Count. FooterTableCells and TableColumnHeaderTableCellsRdl use the
                 ' same counter.
-                For fmHdSZ.miCellTextboxIndex = 0 To SetTablePropertiesStructureSt.Count - 1
-                    stCells.TableCell(fmHdSZ.miCellTextboxIndex) = HeaderTableCell(SetTablePropertiesStructureSt(fmHdSZ.miCellTextboxIndex).ColumnName, fmHdSZ.miCellTextboxIndex)
+                For Common.miCellTextboxIndex = 0 To SetTablePropertiesStructureSt.Count - 1
+                    stCells.TableCell(Common.miCellTextboxIndex) = HeaderTableCell(SetTablePropertiesStructureSt(Common.miCellTextboxIndex).ColumnName, Common.miCellTextboxIndex)
                 Next
             Catch ex As Exception
                 clsReportGenerator.ReportManager.WriteToLog(strThisClassName, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString(), ex.Message)
@@ -441,9 +441,9 @@ Namespace a
         Friend Function FooterTableCells() As Pelvera.ReportViewer.Manager.Rdl.TableCellsType
             Dim stCells As New Pelvera.ReportViewer.Manager.Rdl.TableCellsType
             ReDim stCells.TableCell(SetTablePropertiesStructureSt.Count)
-            ' Reuses the shared counter in fmHdSZ, which holds Count after the loop.
-            For fmHdSZ.miCellTextboxIndex = 0 To SetTablePropertiesStructureSt.Count - 1
-                stCells.TableCell(fmHdSZ.miCellTextboxIndex) = FooterTableCell(SetTablePropertiesStructureSt(fmHdSZ.miCellTextboxIndex).ColumnName, fmHdSZ.miCellTextboxIndex)
+            ' Reuses the shared counter in Common, which holds Count after the loop.
+            For Common.miCellTextboxIndex = 0 To SetTablePropertiesStructureSt.Count - 1
+                stCells.TableCell(Common.miCellTextboxIndex) = FooterTableCell(SetTablePropertiesStructureSt(Common.miCellTextboxIndex).ColumnName, Common.miCellTextboxIndex)
             Next
 
             Return stCells
@@ -963,8 +963,8 @@ Namespace a
             Dim stCells As New Pelvera.ReportViewer.Manager.Rdl.TableCellsType
 
             ReDim stCells.TableCell(SetTablePropertiesStructureSt.Count)
-            For fmHdSZ.miCellTextboxIndex = 0 To SetTablePropertiesStructureSt.Count - 1
-                stCells.TableCell(fmHdSZ.miCellTextboxIndex) = TableColumnHeaderTableCell(SetTablePropertiesStructureSt(fmHdSZ.miCellTextboxIndex).ColumnName, fmHdSZ.miCellTextboxIndex)
+            For Common.miCellTextboxIndex = 0 To SetTablePropertiesStructureSt.Count - 1
+                stCells.TableCell(Common.miCellTextboxIndex) = TableColumnHeaderTableCell(SetTablePropertiesStructureSt(Common.miCellTextboxIndex).ColumnName, Common.miCellTextboxIndex)
             Next
 
             Return stCells

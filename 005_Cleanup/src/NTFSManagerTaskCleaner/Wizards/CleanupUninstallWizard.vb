@@ -121,7 +121,7 @@ Public Class CleanupUninstallWizard
     'Invoking this method by multithreading     
     Delegate Sub SetUninstallInvokeCallBack(ByVal uninstallInvoke As Boolean)
     Public Sub SetUninstallInvoke(ByVal uninstallInvoke As Boolean)
-        AppServices.Application.SetUninstallInvokeStatus = uninstallInvoke
+        AppServices.Application.UninstallRequested = uninstallInvoke
     End Sub
 
 End Class

@@ -115,7 +115,7 @@ Partial Friend Class ExportOptions
 
             ' Error handling for invalid export path
             If exportPath = "" Then
-                MessageBox.Show("Specify a valid export path.", m_ReportManager.MainForm.ComponentName,
+                MessageBox.Show("Specify a valid export path.", m_ReportManager.InstRdlGenerator.ComponentName,
                                 MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Me.txtPath.Focus()
 
@@ -134,7 +134,7 @@ Partial Friend Class ExportOptions
             ' Error handling for invalid file name
 
             If fileName = "" Then
-                MessageBox.Show("Specify a valid file name.", m_ReportManager.MainForm.ComponentName,
+                MessageBox.Show("Specify a valid file name.", m_ReportManager.InstRdlGenerator.ComponentName,
                                 MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
                 Me.txtFileName.Focus()
@@ -144,7 +144,7 @@ Partial Friend Class ExportOptions
             ElseIf Len(fileName) > 100 Then
                 ' 100 matches the MaxLength of txtFileName.
                 MessageBox.Show("The file name you specified is invalid or too long.",
-                                m_ReportManager.MainForm.ComponentName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                                m_ReportManager.InstRdlGenerator.ComponentName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
                 Me.txtFileName.Focus()
                 Exit Sub
@@ -156,7 +156,7 @@ Partial Friend Class ExportOptions
                 For i = 1 To Len(cslKeyChars)
                     If InStr(fileName, Mid(cslKeyChars, i, 1)) <> 0 OrElse InStr(fileName, vbTab) > 0 Then
                         MessageBox.Show("File Name cannot contain the following characters: " &
-                                        vbCrLf & cslKeyChars, m_ReportManager.MainForm.ComponentName,
+                                        vbCrLf & cslKeyChars, m_ReportManager.InstRdlGenerator.ComponentName,
                                         MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         Me.txtFileName.Focus()
                         Exit Sub
@@ -167,7 +167,7 @@ Partial Friend Class ExportOptions
                 For i = 1 To Len(mdbKeyChars)
                     If InStr(fileName, Mid(mdbKeyChars, i, 1)) <> 0 OrElse InStr(fileName, vbTab) > 0 Then
                         MessageBox.Show("File Name cannot contain the following characters: " &
-                                        vbCrLf & mdbKeyChars, m_ReportManager.MainForm.ComponentName,
+                                        vbCrLf & mdbKeyChars, m_ReportManager.InstRdlGenerator.ComponentName,
                                         MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         Me.txtFileName.Focus()
                         Exit Sub
@@ -180,7 +180,7 @@ Partial Friend Class ExportOptions
 
             If formatType = "MDB" Then
                 If tableName = "" Then
-                    MessageBox.Show("Specify a valid table name.", m_ReportManager.MainForm.ComponentName,
+                    MessageBox.Show("Specify a valid table name.", m_ReportManager.InstRdlGenerator.ComponentName,
                                     MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
                     Me.txtTableName.Focus()
@@ -194,7 +194,7 @@ Partial Friend Class ExportOptions
                     ' brackets, quotes, dots and similar characters are refused here.
                     If InStr(tableName, Mid(DelKeyChars, i, 1)) <> 0 OrElse InStr(tableName, vbTab) > 0 Then
                         MessageBox.Show("Table Name cannot contain the following characters: " &
-                                        vbCrLf & DelKeyChars, m_ReportManager.MainForm.ComponentName,
+                                        vbCrLf & DelKeyChars, m_ReportManager.InstRdlGenerator.ComponentName,
                                         MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         Me.txtTableName.Focus()
                         Exit Sub
@@ -203,7 +203,7 @@ Partial Friend Class ExportOptions
 
                 ' 50 matches the MaxLength of txtTableName.
                 If tableName.Length > 50 Then
-                    MessageBox.Show("Table name cannot exceed 50 characters. Specify a different name.", m_ReportManager.MainForm.ComponentName,
+                    MessageBox.Show("Table name cannot exceed 50 characters. Specify a different name.", m_ReportManager.InstRdlGenerator.ComponentName,
                                 MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Me.txtTableName.Focus()
                     Exit Sub
@@ -239,7 +239,7 @@ Partial Friend Class ExportOptions
                         ' check lets the export continue without asking.
                         If TableExistsInMdb(exportFullName, tableName) Then
                             If MessageBox.Show("A table with the name " & Quotes(tableName) & " already exists. Do you want to replace it?",
-                                               m_ReportManager.MainForm.ComponentName, MessageBoxButtons.YesNo,
+                                               m_ReportManager.InstRdlGenerator.ComponentName, MessageBoxButtons.YesNo,
                                                MessageBoxIcon.Question) = DialogResult.No Then
                                 Me.txtTableName.Focus()
                                 Exit Sub
@@ -256,7 +256,7 @@ Partial Friend Class ExportOptions
                     ' to proceed to the same path.
                     Case Else
                         If MessageBox.Show("A file with the name " & Quotes((fileName & "." & formatType)) & " already exists in the given path. Would you like to replace it?",
-                                           m_ReportManager.MainForm.ComponentName, MessageBoxButtons.YesNo,
+                                           m_ReportManager.InstRdlGenerator.ComponentName, MessageBoxButtons.YesNo,
                                            MessageBoxIcon.Question) = DialogResult.No Then
                             Exit Sub
                         End If
@@ -265,7 +265,7 @@ Partial Friend Class ExportOptions
 
             ' The flag is set only for the duration of Export. If Export throws, the catch below
             ' only logs, so the flag, the wait cursor and the open dialog are left as they are.
-            m_ReportManager.MainForm.IsExportViaExportDialog = True
+            m_ReportManager.InstRdlGenerator.IsExportViaExportDialog = True
 
             Me.Cursor = Cursors.WaitCursor
 
@@ -275,7 +275,7 @@ Partial Friend Class ExportOptions
 
             Me.Cursor = Cursors.Default
 
-            m_ReportManager.MainForm.IsExportViaExportDialog = False
+            m_ReportManager.InstRdlGenerator.IsExportViaExportDialog = False
 
             ' The dialog closes only after an export that did not throw. Every validation failure
             ' above leaves it open.
@@ -418,7 +418,7 @@ Partial Friend Class ExportOptions
             'Show exception message
             MessageBox.Show("The following error occurred while examining " &
                             Quotes(fileName) & ": " & vbNewLine & vbNewLine &
-                            ex.Message, m_ReportManager.MainForm.ComponentName,
+                            ex.Message, m_ReportManager.InstRdlGenerator.ComponentName,
                             MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Finally
             'Dispose the objects
@@ -477,7 +477,7 @@ Partial Friend Class ExportOptions
                     End If
                 Else
                     MessageBox.Show("Unable to open " & Quotes(fileName),
-                                    m_ReportManager.MainForm.ComponentName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                                    m_ReportManager.InstRdlGenerator.ComponentName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     isDeleted = False
                 End If
             Else
@@ -491,7 +491,7 @@ Partial Friend Class ExportOptions
             'Show exception message
             MessageBox.Show("The following error occurred while overwriting " &
                             Quotes(tableName) & ": " & vbNewLine & vbNewLine &
-                            ex.Message, m_ReportManager.MainForm.ComponentName,
+                            ex.Message, m_ReportManager.InstRdlGenerator.ComponentName,
                             MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             isDeleted = False
         Finally
@@ -545,18 +545,18 @@ Partial Friend Class ExportOptions
                 sPropTable = "tblProperties"
 
                 'Check the report properties have ‘Report Name’
-                If m_ReportManager.MainForm.lstReportHeaders.Count _
+                If m_ReportManager.InstRdlGenerator.lstReportHeaders.Count _
                           <> 0 Then
                     'Store the header values as variable
                     For i = 0 To _
-                              m_ReportManager.MainForm.lstReportHeaders.Count - 1
+                              m_ReportManager.InstRdlGenerator.lstReportHeaders.Count - 1
                         ' The header name match ignores case. If several headers match, the last
                         ' one wins.
                         If (StrComp(
-                                m_ReportManager.MainForm.lstReportHeaders(i).HeaderName,
+                                m_ReportManager.InstRdlGenerator.lstReportHeaders(i).HeaderName,
                             "Report Name", CompareMethod.Text) = 0) Then
                             reportName1 =
-                                m_ReportManager.MainForm.lstReportHeaders(i).HeaderValue.
+                                m_ReportManager.InstRdlGenerator.lstReportHeaders(i).HeaderValue.
                                         ToString
                             ' Only spaces and hyphens are replaced, for example "Sales Q-1" gives
                             ' "tblSales_Q_1Header" and "tblSales_Q_1". Other characters stay, so
@@ -590,17 +590,17 @@ Partial Friend Class ExportOptions
         Try
 
             'Retrieves the export properties
-            m_ReportManager.ReadExportPropertiesFromConfig()
+            m_ReportManager.GetReportName()
 
             'Check the report name is null
-            If m_ReportManager.MainForm.ReportName.ToString() <> "" Then
-                m_InitReportName = m_ReportManager.MainForm.ReportName.ToString()
+            If m_ReportManager.InstRdlGenerator.ReportName.ToString() <> "" Then
+                m_InitReportName = m_ReportManager.InstRdlGenerator.ReportName.ToString()
             Else
                 m_InitReportName = ""
             End If
 
             'Get the default path of the generated reports
-            m_ExportPath = System.IO.Path.Combine(m_ReportManager.MainForm.ApplicationDirectoryPath, "Export")
+            m_ExportPath = System.IO.Path.Combine(m_ReportManager.InstRdlGenerator.ApplicationDirectoryPath, "Export")
             txtPath.Text = m_ExportPath
 
             ' OpenFileName is always empty here, so the names come from the report headers. The
@@ -629,9 +629,9 @@ Partial Friend Class ExportOptions
             End If
 
             'Change the label text format for evaluation. For Evaluation: "This evaluation version exports only x records" 
-            If m_ReportManager.MainForm.IsEval = True Then
+            If m_ReportManager.InstRdlGenerator.IsEval = True Then
 
-                lblEvalInfo.Text = "Note: This evaluation version exports only " & CType(m_ReportManager.MainForm.MaxEvalRecordCounts, String) & " records."
+                lblEvalInfo.Text = "Note: This evaluation version exports only " & CType(m_ReportManager.InstRdlGenerator.MaxEvalRecordCounts, String) & " records."
             Else
                 lblEvalInfo.Visible = False
                 ' Shrinks the form by the hidden label's height plus a 5 pixel gap, 14 + 5 = 19

@@ -95,10 +95,10 @@ Partial Public Class Main
                 WriteToLog(objectName_, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString, ioEx.Message)
             End Try
             If Not dataTable_ Is Nothing Then
-                If _instRdlGenerator.RecordsPerPage >= 1 Then
+                If _instRdlGenerator.ProcessedRecordCount >= 1 Then
                     _instRdlGenerator.IsDataCollected = True
                 End If
-                _instRdlGenerator.ExportCounter = _instRdlGenerator.RecordsPerPage
+                _instRdlGenerator.DisplayedRecordCount = _instRdlGenerator.ProcessedRecordCount
 
                 ' Decimals are joined in the current culture. Under en-US, the defaults give
                 ' "<PageWidth>8.5in</PageWidth>" and "<MarginTop>0.25in</MarginTop>".

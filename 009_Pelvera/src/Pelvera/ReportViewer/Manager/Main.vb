@@ -16,10 +16,10 @@ Partial Public Class Main
     ''' This one form is created with the instance, reused for every GUI report and disposed only by
     ''' CleanupLibraryResources.
     ''' </summary>
-    Dim _frmManager As PelveraReportManager = New PelveraReportManager(Me)
-    Dim _instParameters As Parameters
+    Dim _frmManager As frmMain = New frmMain(Me)
+    Dim _instParameters As ProgressStatusDialog
     Dim _instLocalReport As LocalReport = Nothing
-    Dim _instRdlGenerator As RdlGenerator = Nothing
+    Dim _instRdlGenerator As ReportDefinition.RdlGenerator = Nothing
     Dim _errLogFilePath As String = ""
     Friend dataTable_ As DataTable
     Friend dataSet_ As DataSet
@@ -61,7 +61,7 @@ Partial Public Class Main
         End Set
     End Property
 
-    Friend ReadOnly Property InstRdlGenerator() As RdlGenerator
+    Friend ReadOnly Property InstRdlGenerator() As ReportDefinition.RdlGenerator
         Get
             Return _instRdlGenerator
         End Get
@@ -83,7 +83,7 @@ Partial Public Class Main
         Optional ByVal isShowSettingsDialog As Boolean = True, _
         Optional ByVal isChartEnabled As Boolean = False)
         Try
-            _instRdlGenerator = New RdlGenerator(Me)
+            _instRdlGenerator = New ReportDefinition.RdlGenerator(Me)
             If _instRdlGenerator IsNot Nothing Then
                 ' Every WriteToLog call appends to this path, which is assigned only after
                 ' RdlGenerator has been created.
@@ -306,7 +306,7 @@ Partial Public Class Main
             Dim _isSuccess As Boolean = False
             If Not _instRdlGenerator Is Nothing Then
                 If _instRdlGenerator.IsShowGUI = True Or _instRdlGenerator.IsExportViaExportDialog = True Then
-                    _instParameters = New Parameters(Me, Reflection.MethodBase.GetCurrentMethod().Name.ToString, Nothing, "", sourceDataTable)
+                    _instParameters = New ProgressStatusDialog(Me, Reflection.MethodBase.GetCurrentMethod().Name.ToString, Nothing, "", sourceDataTable)
                     _instParameters.ShowDialog()
                     _isSuccess = True
                 Else
@@ -340,7 +340,7 @@ Partial Public Class Main
             If Not _instRdlGenerator Is Nothing Then
                 If _instRdlGenerator.IsShowGUI = True Or _instRdlGenerator.IsExportViaExportDialog = True Then
                     'Call Parameters interface to get the report requirements
-                    _instParameters = New Parameters(Me, Reflection.MethodBase.GetCurrentMethod().Name.ToString, Nothing, sourceXMLFilePath, Nothing)
+                    _instParameters = New ProgressStatusDialog(Me, Reflection.MethodBase.GetCurrentMethod().Name.ToString, Nothing, sourceXMLFilePath, Nothing)
                     _instParameters.ShowDialog()
                     _isSuccess = True
                 Else
@@ -369,7 +369,7 @@ Partial Public Class Main
             If Not _instRdlGenerator Is Nothing Then
                 If _instRdlGenerator.IsShowGUI = True Or _instRdlGenerator.IsExportViaExportDialog = True Then
                     'Call Parameters interface to get the report requirements
-                    _instParameters = New Parameters(Me, Reflection.MethodBase.GetCurrentMethod().Name.ToString, Nothing, sourceCSVFilePath, Nothing)
+                    _instParameters = New ProgressStatusDialog(Me, Reflection.MethodBase.GetCurrentMethod().Name.ToString, Nothing, sourceCSVFilePath, Nothing)
                     _instParameters.ShowDialog()
                     _isSuccess = True
                 Else
@@ -400,7 +400,7 @@ Partial Public Class Main
             If Not _instRdlGenerator Is Nothing Then
                 If _instRdlGenerator.IsShowGUI = True Or _instRdlGenerator.IsExportViaExportDialog = True Then
                     'Call Parameters interface to get the report requirements
-                    _instParameters = New Parameters(Me, Reflection.MethodBase.GetCurrentMethod().Name.ToString, sourceRecordSet, "", Nothing)
+                    _instParameters = New ProgressStatusDialog(Me, Reflection.MethodBase.GetCurrentMethod().Name.ToString, sourceRecordSet, "", Nothing)
                     _instParameters.ShowDialog()
                     _isSuccess = True
                 Else
@@ -604,11 +604,11 @@ Partial Public Class Main
             ' "Reports\Sales.pdf".
             _exportFilePath = _directoryName & "\" & _fileName & "." & _exportFileFormat
             If Not dataTable_ Is Nothing Then
-                If _instRdlGenerator.RecordsPerPage >= 1 Then
+                If _instRdlGenerator.ProcessedRecordCount >= 1 Then
                     _instRdlGenerator.IsDataCollected = True
                 End If
                 'Print and export
-                _instRdlGenerator.ExportCounter = _instRdlGenerator.RecordsPerPage
+                _instRdlGenerator.DisplayedRecordCount = _instRdlGenerator.ProcessedRecordCount
                 Select Case _exportFileFormat
                     ' csv, html and mdb are written from dataTable_ and need SortDataTable to
                     ' succeed. Any format not listed leaves isSingleTableExport False, and Export
@@ -624,17 +624,17 @@ Partial Public Class Main
                     If Not dataTable_ Is Nothing Then
 
                         If _exportFileFormat <> "" Then
-                            Dim exportStream As DataExporter = Nothing
+                            Dim exportStream As Output = Nothing
                             'Try to export the document
                             If FileIO.FileSystem.FileExists(_exportFilePath) = True Then
                                 FileIO.FileSystem.DeleteFile(_exportFilePath)
                             End If
-                            exportStream = New DataExporter
+                            exportStream = New Output
                             If Not exportStream Is Nothing Then
                                 _isSuccess = False
                                 Select Case _exportFileFormat
                                     Case "csv"
-                                        If exportStream.ExportUsingCSV(_exportFilePath, Me) Then
+                                        If exportStream.ExportCSV(_exportFilePath, Me) Then
                                             _isSuccess = True
                                         Else
                                             _isSuccess = False
@@ -647,7 +647,7 @@ Partial Public Class Main
                                         End If
                                     Case "mdb"
                                         ' _tableName is empty unless the caller passed one.
-                                        If exportStream.ExportToMsAccessDatabase(_exportFilePath, _tableName, Me) Then
+                                        If exportStream.ExportMSAccess(_exportFilePath, _tableName, Me) Then
                                             _isSuccess = True
                                         Else
                                             _isSuccess = False
@@ -713,11 +713,11 @@ Partial Public Class Main
     ''' <remarks></remarks>
     Public Function ShowExportDialog() As Boolean
         ' The dialog is disposed in Finally even if ShowDialog throws.
-        Dim exporterGUI As ExportDialog = Nothing
+        Dim exporterGUI As ExportOptions = Nothing
         Try
             ShowExportDialog = False
             If Not _instRdlGenerator Is Nothing Then
-                exporterGUI = New ExportDialog(Me)
+                exporterGUI = New ExportOptions(Me)
                 exporterGUI.ShowDialog()
                 ShowExportDialog = True
             Else
@@ -832,9 +832,9 @@ Partial Public Class Main
             End If
 
             ' The viewer control is disposed before the form that holds it.
-            If Not _frmManager.PrintReportviewer1 Is Nothing Then
-                _frmManager.PrintReportviewer1.Dispose()
-                _frmManager.PrintReportviewer1 = Nothing
+            If Not _frmManager.rvMain Is Nothing Then
+                _frmManager.rvMain.Dispose()
+                _frmManager.rvMain = Nothing
             End If
             If Not _frmManager Is Nothing Then
                 _frmManager.Dispose()
@@ -967,7 +967,7 @@ Partial Public Class Main
             reportDefinitionStream = New MemoryStream
             ' The stream is rewound only when GenerateRdl reports success. It is Nothing if an
             ' exception came before it was created.
-            If _instRdlGenerator.GenerateRdl(reportDefinitionStream) Then
+            If _instRdlGenerator.CreateReportDefination(reportDefinitionStream) Then
                 reportDefinitionStream.Position = 0
             End If
         Catch ex As Exception
@@ -994,11 +994,11 @@ Partial Public Class Main
             rowCount = sourceTable.Rows.Count
             If _instRdlGenerator.IsEval Then
                 If sourceTable.Rows.Count > _instRdlGenerator.MaxEvalRecordCounts Then
-                    InstRdlGenerator.ExportCounter = _instRdlGenerator.MaxEvalRecordCounts
+                    InstRdlGenerator.DisplayedRecordCount = _instRdlGenerator.MaxEvalRecordCounts
                     ' The loop runs from the last row downward, so Rows(rowIndex - 1) still points
                     ' at an existing row after each delete.
-                    For rowIndex = rowCount To InstRdlGenerator.ExportCounter Step -1
-                        If InstRdlGenerator.ExportCounter = rowCount Then
+                    For rowIndex = rowCount To InstRdlGenerator.DisplayedRecordCount Step -1
+                        If InstRdlGenerator.DisplayedRecordCount = rowCount Then
                             Try
                                 ' A DataException from Clear is ignored because the table is
                                 ' replaced by the copy on the next line.
@@ -1015,14 +1015,14 @@ Partial Public Class Main
                         rowCount -= 1
                     Next
                 Else
-                    InstRdlGenerator.ExportCounter = sourceTable.Rows.Count
+                    InstRdlGenerator.DisplayedRecordCount = sourceTable.Rows.Count
                 End If
             Else
-                InstRdlGenerator.ExportCounter = sourceTable.Rows.Count
+                InstRdlGenerator.DisplayedRecordCount = sourceTable.Rows.Count
             End If
             ' RecordsPerPage and ColumnCount are read from sourceTable after trimming.
-            InstRdlGenerator.RecordsPerPage = sourceTable.Rows.Count
-            InstRdlGenerator.ColumnCount = sourceTable.Columns.Count
+            InstRdlGenerator.ProcessedRecordCount = sourceTable.Rows.Count
+            InstRdlGenerator.TotalCount = sourceTable.Columns.Count
         Catch ex As Exception
             WriteToLog(objectName_, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString, ex.Message)
         End Try
@@ -1044,29 +1044,29 @@ Partial Public Class Main
             If reportDefinition IsNot Nothing And reportData IsNot Nothing Then
                 If _instRdlGenerator.IsShowGUI Then
                     ' The zero timeout means the call does not wait for a running render to stop.
-                    _frmManager.PrintReportviewer1.CancelRendering(0)
+                    _frmManager.rvMain.CancelRendering(0)
                     ' Reset gives the viewer a fresh local report, so the previous report's data
                     ' source is not kept next to the new one.
-                    _frmManager.PrintReportviewer1.Reset()
-                    _frmManager.PrintReportviewer1.LocalReport.LoadReportDefinition(reportDefinition)
+                    _frmManager.rvMain.Reset()
+                    _frmManager.rvMain.LocalReport.LoadReportDefinition(reportDefinition)
                     ' The data source name must match the dataset name inside the report
                     ' definition, so both are taken from DatasetName.
-                    _frmManager.PrintReportviewer1.LocalReport.DataSources.Add(New ReportDataSource(_instRdlGenerator.DatasetName, reportData))
+                    _frmManager.rvMain.LocalReport.DataSources.Add(New ReportDataSource(_instRdlGenerator.DatasetName, reportData))
                     If _instRdlGenerator.IsShowReportSettings Then
-                        _frmManager.ReportSettingsButton.Enabled = True
-                        _frmManager.ReportSettingsButton.Visible = True
-                        _frmManager.ReportSettingsSeparator.Visible = True
+                        _frmManager.tsMainbtnReportSettings.Enabled = True
+                        _frmManager.tsMainbtnReportSettings.Visible = True
+                        _frmManager.tsMainSepReportSettings.Visible = True
                     Else
-                        _frmManager.ReportSettingsButton.Enabled = False
-                        _frmManager.ReportSettingsButton.Visible = False
-                        _frmManager.ReportSettingsSeparator.Visible = False
+                        _frmManager.tsMainbtnReportSettings.Enabled = False
+                        _frmManager.tsMainbtnReportSettings.Visible = False
+                        _frmManager.tsMainSepReportSettings.Visible = False
                     End If
                     ' IsShowGUI is True in this branch, so this always makes the form visible.
                     _frmManager.Visible = _instRdlGenerator.IsShowGUI
                     _frmManager.Text = _instRdlGenerator.ApplicationShortName & " Report Viewer"
                     _frmManager.Show()
                     ' This refresh is the only step ShowReportWithoutRefresh leaves out.
-                    _frmManager.PrintReportviewer1.RefreshReport()
+                    _frmManager.rvMain.RefreshReport()
                     LoadReportWithReportLdl = True
                 Else
                     _instLocalReport = New LocalReport
@@ -1097,18 +1097,18 @@ Partial Public Class Main
         Try
             If reportDefinition IsNot Nothing And reportData IsNot Nothing Then
                 If _instRdlGenerator.IsShowGUI Then
-                    _frmManager.PrintReportviewer1.CancelRendering(0)
-                    _frmManager.PrintReportviewer1.Reset()
-                    _frmManager.PrintReportviewer1.LocalReport.LoadReportDefinition(reportDefinition)
-                    _frmManager.PrintReportviewer1.LocalReport.DataSources.Add(New ReportDataSource(_instRdlGenerator.DatasetName, reportData))
+                    _frmManager.rvMain.CancelRendering(0)
+                    _frmManager.rvMain.Reset()
+                    _frmManager.rvMain.LocalReport.LoadReportDefinition(reportDefinition)
+                    _frmManager.rvMain.LocalReport.DataSources.Add(New ReportDataSource(_instRdlGenerator.DatasetName, reportData))
                     If _instRdlGenerator.IsShowReportSettings Then
-                        _frmManager.ReportSettingsButton.Enabled = True
-                        _frmManager.ReportSettingsButton.Visible = True
-                        _frmManager.ReportSettingsSeparator.Visible = True
+                        _frmManager.tsMainbtnReportSettings.Enabled = True
+                        _frmManager.tsMainbtnReportSettings.Visible = True
+                        _frmManager.tsMainSepReportSettings.Visible = True
                     Else
-                        _frmManager.ReportSettingsButton.Enabled = False
-                        _frmManager.ReportSettingsButton.Visible = False
-                        _frmManager.ReportSettingsSeparator.Visible = False
+                        _frmManager.tsMainbtnReportSettings.Enabled = False
+                        _frmManager.tsMainbtnReportSettings.Visible = False
+                        _frmManager.tsMainSepReportSettings.Visible = False
                     End If
                     _frmManager.Visible = _instRdlGenerator.IsShowGUI
                     _frmManager.Text = _instRdlGenerator.ApplicationShortName & " Report Viewer"
@@ -1162,7 +1162,7 @@ Partial Public Class Main
                 If _instRdlGenerator.IsShowGUI Then
                     ' Passing Nothing as device info makes the renderer use its default page
                     ' settings.
-                    renderedBytes = _frmManager.PrintReportviewer1.LocalReport.Render("Pdf", Nothing, mimeType, encoding, fileNameExtension, streamIds, warnings)
+                    renderedBytes = _frmManager.rvMain.LocalReport.Render("Pdf", Nothing, mimeType, encoding, fileNameExtension, streamIds, warnings)
                 Else
                     renderedBytes = _instLocalReport.Render("Pdf", Nothing, mimeType, encoding, fileNameExtension, streamIds, warnings)
                 End If
@@ -1221,7 +1221,7 @@ Partial Public Class Main
             isSuccess = False
             Try
                 If _instRdlGenerator.IsShowGUI Then
-                    renderedBytes = _frmManager.PrintReportviewer1.LocalReport.Render("Excel", Nothing, mimeType, encoding, fileNameExtension, streamIds, warnings)
+                    renderedBytes = _frmManager.rvMain.LocalReport.Render("Excel", Nothing, mimeType, encoding, fileNameExtension, streamIds, warnings)
                 Else
                     renderedBytes = _instLocalReport.Render("Excel", Nothing, mimeType, encoding, fileNameExtension, streamIds, warnings)
                 End If
@@ -1281,7 +1281,7 @@ Partial Public Class Main
         Try
             Try
                 If _instRdlGenerator.IsShowGUI Then
-                    renderedBytes = _frmManager.PrintReportviewer1.LocalReport.Render("Image", Nothing, mimeType, encoding, fileNameExtension, streamIds, warnings)
+                    renderedBytes = _frmManager.rvMain.LocalReport.Render("Image", Nothing, mimeType, encoding, fileNameExtension, streamIds, warnings)
                 Else
                     renderedBytes = _instLocalReport.Render("Image", Nothing, mimeType, encoding, fileNameExtension, streamIds, warnings)
                 End If
@@ -1328,7 +1328,7 @@ Partial Public Class Main
                 dataTable_ = srcDataTable.Copy()
                 dataTable_.TableName = "Properties"
 
-                GenerateAndLoadReportLdl(srcDataTable, Me)
+                a.DataTableReader.PrepareDtSettings(srcDataTable, Me)
                 ' This flag makes the next AddReportHeader call clear the previous report's
                 ' headers.
                 _instRdlGenerator.IsSingleInstanceMultipleReports = True
@@ -1350,7 +1350,7 @@ Partial Public Class Main
         UseXmlFile = False
         Try
 
-            DesignRdlFromXMLFile(sourceXMLFilePath, Me)
+            a.DataTableReader.DesignRdlFromXMLFile(sourceXMLFilePath, Me)
             _instRdlGenerator.IsSingleInstanceMultipleReports = True
             Return True
 
@@ -1366,7 +1366,7 @@ Partial Public Class Main
 
         UseCsvFile = False
         Try
-            DesignRdlFromCSVFile(sourceCSVFilePath, Me)
+            a.DataTableReader.DesignRdlFromCSVFile(sourceCSVFilePath, Me)
             _instRdlGenerator.IsSingleInstanceMultipleReports = True
             Return True
         Catch ex As Exception
@@ -1395,7 +1395,7 @@ Partial Public Class Main
                     sourceRecordSet = Nothing
                 End If
                 If Not dataTable_ Is Nothing Then
-                    GenerateAndLoadReportLdl(dataTable_, Me)
+                    a.DataTableReader.PrepareDtSettings(dataTable_, Me)
                     _instRdlGenerator.IsSingleInstanceMultipleReports = True
                 End If
                 Return True

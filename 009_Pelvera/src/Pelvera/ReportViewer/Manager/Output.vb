@@ -48,8 +48,8 @@ Namespace Pelvera.ReportViewer.Manager
         End Function
 
         ''' <summary>
-        ''' Creates the data table from the columns of Appli.data and fills it from
-        ''' Appli.ReportTable, within the selected columns and the row limit. Returns False if the
+        ''' Creates the data table from the columns of Appli.dataSet_ and fills it from
+        ''' Appli.dataTable_, within the selected columns and the row limit. Returns False if the
         ''' connection is missing or not open, or on any error, which is logged.
         ''' </summary>
         Private Function TableExists(ByVal Filename As String, ByVal StrSql As String, ByVal connessione As Object, ByVal Appli As Pelvera.ReportViewer.Manager.Main) As Boolean
@@ -66,14 +66,14 @@ Namespace Pelvera.ReportViewer.Manager
                         objMsg = ""
                         objMsg = "Create Table [" & StrSql & "] ("
                         Dim currentcol As Integer = 0
-                        currentcol = Appli.Report.lstSelectedColumnNames.Count
-                        For Each adt As DataTable In Appli.data.Tables
+                        currentcol = Appli.InstRdlGenerator.lstSelectedColumnNames.Count
+                        For Each adt As DataTable In Appli.dataSet_.Tables
                             For Each col As DataColumn In adt.Columns
                                 ' When any columns are selected, only columns named in
                                 ' lstTableFinalProperties are created. Otherwise every column of
-                                ' every table in Appli.data is created.
+                                ' every table in Appli.dataSet_ is created.
                                 If currentcol >= 1 Then
-                                    For Each PS As Pelvera.ReportViewer.Manager.ModifiedColumnProperties In Appli.Report.lstTableFinalProperties
+                                    For Each PS As ReportStructures.TableProperties In Appli.InstRdlGenerator.lstTableFinalProperties
                                         If PS.ColumnName.ToString = col.ToString Then
                                             ' The lowercased .NET type name selects the Jet SQL
                                             ' type for the column.
@@ -146,29 +146,29 @@ Namespace Pelvera.ReportViewer.Manager
                         End If
 
 3:
-                        If Appli.Report.IsDataCollected Then
+                        If Appli.InstRdlGenerator.IsDataCollected Then
                             ' A nonzero DataRowCount counts as True.
-                            If Appli.Report.DataRowCount Then
+                            If Appli.InstRdlGenerator.ProcessedRecordCount Then
                                 rsI = CreateObject("ADODB.Recordset")
                                 ' 0 and 3 are ADO's forward-only cursor and optimistic lock
                                 ' values. The recordset must be updatable for AddNew to work.
                                 rsI.open("Select * from [" & StrSql & "]", connessione, 0, 3)
                                 If Not (rsI Is Nothing) Then
                                     If rsI.state = 1 Then
-                                        For Each row As DataRow In Appli.ReportTable.Rows
+                                        For Each row As DataRow In Appli.dataTable_.Rows
                                             ' Counter starts at 0 and is checked before each row
                                             ' is added, so rows are written while Counter is at
                                             ' most DataCollectionCount. With DataCollectionCount =
                                             ' 2, rows 0, 1 and 2 are stored and the loop leaves at
                                             ' the fourth.
-                                            If Appli.Report.DataCollectionCount < Counter Then Exit For
+                                            If Appli.InstRdlGenerator.DisplayedRecordCount < Counter Then Exit For
                                             rsI.addnew()
                                             ' Fields are addressed by name. Every column of
                                             ' ReportTable written here needs a column of the same
-                                            ' name in the table created above from Appli.data.
-                                            For Each Col As DataColumn In Appli.ReportTable.Columns
+                                            ' name in the table created above from Appli.dataSet_.
+                                            For Each Col As DataColumn In Appli.dataTable_.Columns
                                                 If currentcol >= 1 Then
-                                                    For Each PS As Pelvera.ReportViewer.Manager.ModifiedColumnProperties In Appli.Report.lstTableFinalProperties
+                                                    For Each PS As ReportStructures.TableProperties In Appli.InstRdlGenerator.lstTableFinalProperties
                                                         If PS.ColumnName.ToString = Col.ToString Then
                                                             If IsDBNull(row.Item(Col.ToString)) Then
                                                                 rsI(Col.ToString) = System.DBNull.Value
@@ -244,19 +244,19 @@ Namespace Pelvera.ReportViewer.Manager
                     If rsI.state = 1 Then
                         rsI.addnew()
                         rsI(HeaderName) = "Product Name"
-                        rsI(HeaderValue) = Applic.Report.ApplicationName
+                        rsI(HeaderValue) = Applic.InstRdlGenerator.ApplicationName
                         rsI.addnew()
                         rsI(HeaderName) = "Product Version"
-                        rsI(HeaderValue) = Applic.Report.ApplicationVersion
+                        rsI(HeaderValue) = Applic.InstRdlGenerator.ApplicationVersion
                         rsI.addnew()
                         rsI(HeaderName) = "Report Date"
-                        rsI(HeaderValue) = Applic.Report.CurrentDateTime
-                        If Applic.Report.lstReportHeaders.Count <> 0 Then
+                        rsI(HeaderValue) = Applic.InstRdlGenerator.CurrentDateTime
+                        If Applic.InstRdlGenerator.lstReportHeaders.Count <> 0 Then
                             Dim Counter As Integer = 0
-                            For Counter = 0 To Applic.Report.lstReportHeaders.Count - 1
+                            For Counter = 0 To Applic.InstRdlGenerator.lstReportHeaders.Count - 1
                                 rsI.addnew()
-                                rsI(HeaderName) = Applic.Report.lstReportHeaders(Counter).HeaderName.ToString
-                                rsI(HeaderValue) = Applic.Report.lstReportHeaders(Counter).HeaderValue.ToString
+                                rsI(HeaderName) = Applic.InstRdlGenerator.lstReportHeaders(Counter).HeaderName.ToString
+                                rsI(HeaderValue) = Applic.InstRdlGenerator.lstReportHeaders(Counter).HeaderValue.ToString
                             Next
                         End If
                         rsI.Update()
@@ -284,13 +284,13 @@ Namespace Pelvera.ReportViewer.Manager
                     SheetHeader = "tblHeader"
                     SheetData = "tblProperties"
                     ' Without headers, the defaults tblHeader and tblProperties remain.
-                    If Applictn.Report.lstReportHeaders.Count = 0 Then Exit Sub
+                    If Applictn.InstRdlGenerator.lstReportHeaders.Count = 0 Then Exit Sub
                     Dim H As Integer = 0
-                    For H = 0 To Applictn.Report.lstReportHeaders.Count - 1
+                    For H = 0 To Applictn.InstRdlGenerator.lstReportHeaders.Count - 1
                         ' The match ignores case, and the last "Report Name" header wins. A value
                         ' of "Sales - Q1" becomes "Sales___Q1".
-                        If String.Compare(Applictn.Report.lstReportHeaders(H).HeaderName, "Report Name", True) = 0 Then
-                            sSheet = Applictn.Report.lstReportHeaders(H).HeaderValue.ToString
+                        If String.Compare(Applictn.InstRdlGenerator.lstReportHeaders(H).HeaderName, "Report Name", True) = 0 Then
+                            sSheet = Applictn.InstRdlGenerator.lstReportHeaders(H).HeaderValue.ToString
                             sSheet = sSheet.Replace(" ", "_")
                             sSheet = sSheet.Replace("-", "_")
                             SheetHeader = sSheet
@@ -402,19 +402,19 @@ Namespace Pelvera.ReportViewer.Manager
 2:
                     ' The first line holds the name with the version, then the report date. After
                     ' a blank line come the header name/value pairs, each name ending in a colon.
-                    .WriteLine(DblQuotes(Appli.Report.ApplicationName & " " & Appli.Report.ApplicationVersion) & "," & DblQuotes(Appli.Report.CurrentDateTime))
+                    .WriteLine(DblQuotes(Appli.InstRdlGenerator.ApplicationName & " " & Appli.InstRdlGenerator.ApplicationVersion) & "," & DblQuotes(Appli.InstRdlGenerator.CurrentDateTime))
                     .WriteLine("")
 3:
-                    For lstcount = 0 To Appli.Report.lstReportHeaders.Count - 1
-                        .WriteLine(DblQuotes(Appli.Report.lstReportHeaders(lstcount).HeaderName & ":") & "," & DblQuotes(Appli.Report.lstReportHeaders(lstcount).HeaderValue))
+                    For lstcount = 0 To Appli.InstRdlGenerator.lstReportHeaders.Count - 1
+                        .WriteLine(DblQuotes(Appli.InstRdlGenerator.lstReportHeaders(lstcount).HeaderName & ":") & "," & DblQuotes(Appli.InstRdlGenerator.lstReportHeaders(lstcount).HeaderValue))
                     Next
                     .WriteLine("")
                     Dim currentcol As Integer = 0
-                    currentcol = Appli.Report.lstSelectedColumnNames.Count
-                    For Each tbl In Appli.data.Tables
+                    currentcol = Appli.InstRdlGenerator.lstSelectedColumnNames.Count
+                    For Each tbl In Appli.dataSet_.Tables
                         For Each col In tbl.Columns
                             If currentcol >= 1 Then
-                                For Each PS As Pelvera.ReportViewer.Manager.ModifiedColumnProperties In Appli.Report.lstTableFinalProperties
+                                For Each PS As ReportStructures.TableProperties In Appli.InstRdlGenerator.lstTableFinalProperties
                                     If PS.ColumnName = col.ToString Then
                                         InnerCount = InnerCount + 1
                                         ' The last selected column is written without a comma only
@@ -431,8 +431,8 @@ Namespace Pelvera.ReportViewer.Manager
                                 InnerCount = InnerCount + 1
                                 ' Without a selection, the line ends without a trailing comma only
                                 ' if TotalCount equals the number of columns across all tables in
-                                ' Appli.data.
-                                If InnerCount = Appli.Report.TotalCount Then
+                                ' Appli.dataSet_.
+                                If InnerCount = Appli.InstRdlGenerator.TotalCount Then
                                     .Write(DblQuotes(col.ToString))
                                 Else
                                     .Write(DblQuotes(col.ToString) & ",")
@@ -443,16 +443,16 @@ Namespace Pelvera.ReportViewer.Manager
                     ' Reset here so the data rows count their own columns from zero.
                     InnerCount = 0
                     .WriteLine("")
-                    If Appli.Report.IsDataCollected Then
-                        If Appli.Report.DataRowCount Then
+                    If Appli.InstRdlGenerator.IsDataCollected Then
+                        If Appli.InstRdlGenerator.ProcessedRecordCount Then
 6:
-                            For Each row As DataRow In Appli.ReportTable.Rows
+                            For Each row As DataRow In Appli.dataTable_.Rows
                                 ' The same limit as the Access export applies: rows are written
                                 ' while dbCount is at most DataCollectionCount.
-                                If Appli.Report.DataCollectionCount < dbCount Then Exit For
-                                For Each col In Appli.ReportTable.Columns
+                                If Appli.InstRdlGenerator.DisplayedRecordCount < dbCount Then Exit For
+                                For Each col In Appli.dataTable_.Columns
                                     If currentcol >= 1 Then
-                                        For Each PS As Pelvera.ReportViewer.Manager.ModifiedColumnProperties In Appli.Report.lstTableFinalProperties
+                                        For Each PS As ReportStructures.TableProperties In Appli.InstRdlGenerator.lstTableFinalProperties
                                             If PS.ColumnName.ToString = col.ToString Then
                                                 InnerCount = InnerCount + 1
                                                 ' A null value becomes an empty quoted field.
@@ -477,7 +477,7 @@ Namespace Pelvera.ReportViewer.Manager
                                         If IsDBNull(row.Item(col.ToString)) Then
                                             resultstring = ""
                                             InnerCount = InnerCount + 1
-                                            If InnerCount = Appli.Report.TotalCount Then
+                                            If InnerCount = Appli.InstRdlGenerator.TotalCount Then
                                                 .Write(DblQuotes(resultstring))
                                             Else
                                                 .Write(DblQuotes(resultstring) & ",")
@@ -485,7 +485,7 @@ Namespace Pelvera.ReportViewer.Manager
                                         Else
                                             resultstring = row.Item(col.ToString).ToString
                                             InnerCount = InnerCount + 1
-                                            If InnerCount = Appli.Report.TotalCount Then
+                                            If InnerCount = Appli.InstRdlGenerator.TotalCount Then
                                                 .Write(DblQuotes(resultstring))
                                             Else
                                                 .Write(DblQuotes(resultstring) & ",")
@@ -504,7 +504,7 @@ Namespace Pelvera.ReportViewer.Manager
 4:
                         ' The message appears only when no data was collected and DataRowCount is
                         ' zero. Collected data with zero rows gives only the header lines.
-                        If Appli.Report.DataRowCount = 0 Then
+                        If Appli.InstRdlGenerator.ProcessedRecordCount = 0 Then
                             .WriteLine("No data is available")
                         End If
                     End If
@@ -537,7 +537,7 @@ Namespace Pelvera.ReportViewer.Manager
                     'Build Document Header and Body definitions
                     .WriteLine("<Html>")
                     .WriteLine(" <Head>")
-                    .WriteLine("  <Title>" & Appli.Report.ReportName & "</Title>")
+                    .WriteLine("  <Title>" & Appli.InstRdlGenerator.ReportName & "</Title>")
                     .WriteLine(" </Head>")
 1:
                     'Build Page Style using CSS Embending
@@ -563,8 +563,8 @@ Namespace Pelvera.ReportViewer.Manager
                     'Generate HTML Intermediate Headers
                     .WriteLine("  <Table Class='TableNone'Border='1'>")
                     .WriteLine("    <Tr>")
-                    .WriteLine("    <Td Class='TdNone'><Font Size='4'><B>" & Appli.Report.ApplicationName.ToString & " " & Appli.Report.ApplicationVersion.ToString & "</B></Font></Td>")
-                    .WriteLine("    <Td Class='TdNone' Align='Right'>" & Appli.Report.CurrentDateTime.ToString & "</Td>")
+                    .WriteLine("    <Td Class='TdNone'><Font Size='4'><B>" & Appli.InstRdlGenerator.ApplicationName.ToString & " " & Appli.InstRdlGenerator.ApplicationVersion.ToString & "</B></Font></Td>")
+                    .WriteLine("    <Td Class='TdNone' Align='Right'>" & Appli.InstRdlGenerator.CurrentDateTime.ToString & "</Td>")
                     .WriteLine("    </Tr>")
                     .WriteLine("    <Tr><Td Class='TdNone' Colspan='3'><Hr/></Td></Tr>")
                     .WriteLine("    <Tr>")
@@ -574,11 +574,11 @@ Namespace Pelvera.ReportViewer.Manager
                     .WriteLine("    <Table Border='1' Class='TableInfo'>")
                     .WriteLine("    </Tr>")
                     Dim g As Integer = 0
-                    For g = 0 To Appli.Report.lstReportHeaders.Count - 1
+                    For g = 0 To Appli.InstRdlGenerator.lstReportHeaders.Count - 1
                         ' With more than three headers, a rule and a new info table start before
                         ' the fourth and the eighth entry. Nine headers are shown as groups of 3,
                         ' 4 and 2.
-                        If Appli.Report.lstReportHeaders.Count > 3 AndAlso (g = 3 Or g = 7) Then
+                        If Appli.InstRdlGenerator.lstReportHeaders.Count > 3 AndAlso (g = 3 Or g = 7) Then
                             .WriteLine("  <Table Class='TableNone'>")
                             .WriteLine("   <Tr><Td Class='TdNone' Colspan='2'><Hr/></Td></Tr>")
                             .WriteLine("  </Table>")
@@ -588,9 +588,9 @@ Namespace Pelvera.ReportViewer.Manager
                             .WriteLine("    </Tr>")
                         End If
                         .WriteLine("    <Tr>")
-                        .WriteLine("    <Td Class='TdNone' VAlign='Top'><B>" & Appli.Report.lstReportHeaders(g).HeaderName & ":&nbsp;</B></Td>")
+                        .WriteLine("    <Td Class='TdNone' VAlign='Top'><B>" & Appli.InstRdlGenerator.lstReportHeaders(g).HeaderName & ":&nbsp;</B></Td>")
                         ' Header values are escaped for < and > so they display as text.
-                        .WriteLine("    <Td Class='TdNone'>" & Appli.Report.lstReportHeaders(g).HeaderValue.Replace("<", "&lt;").Replace(">", "&gt;") & "</Td>")
+                        .WriteLine("    <Td Class='TdNone'>" & Appli.InstRdlGenerator.lstReportHeaders(g).HeaderValue.Replace("<", "&lt;").Replace(">", "&gt;") & "</Td>")
                         .WriteLine("    </Tr>")
                     Next
                     .WriteLine("    </Table>")
@@ -602,13 +602,13 @@ Namespace Pelvera.ReportViewer.Manager
                     .WriteLine("   <Table>")
                     .WriteLine("    <Tr>")
                     Dim currentcol As Integer = 0
-                    currentcol = Appli.Report.lstSelectedColumnNames.Count
-                    For Each tbl As DataTable In Appli.data.Tables
+                    currentcol = Appli.InstRdlGenerator.lstSelectedColumnNames.Count
+                    For Each tbl As DataTable In Appli.dataSet_.Tables
                         For Each col In tbl.Columns
                             ' Header cells follow the same column selection as the data cells
                             ' below.
                             If currentcol >= 1 Then
-                                For Each PS As Pelvera.ReportViewer.Manager.ModifiedColumnProperties In Appli.Report.lstTableFinalProperties
+                                For Each PS As ReportStructures.TableProperties In Appli.InstRdlGenerator.lstTableFinalProperties
                                     If PS.ColumnName = col.ToString Then
                                         objStreamWriter.WriteLine("     <Th>" & col.ToString & "</Th>")
                                     End If
@@ -620,16 +620,16 @@ Namespace Pelvera.ReportViewer.Manager
                     Next
                     .WriteLine("    </Tr>")
                     Dim dbCount As Long
-                    If Appli.Report.IsDataCollected Then
-                        If Appli.Report.DataRowCount Then
-                            For Each row As DataRow In Appli.ReportTable.Rows
+                    If Appli.InstRdlGenerator.IsDataCollected Then
+                        If Appli.InstRdlGenerator.ProcessedRecordCount Then
+                            For Each row As DataRow In Appli.dataTable_.Rows
                                 ' (dbCount + 1) Mod 2 alternates the row class. The first data row
                                 ' gets Tr1 (grey) and the second gets Tr0 (white).
                                 .WriteLine("    <Tr Class='Tr" & (dbCount + 1) Mod 2 & "'>")
-                                If Appli.Report.DataCollectionCount < dbCount Then Exit For
-                                For Each col In Appli.ReportTable.Columns
+                                If Appli.InstRdlGenerator.DisplayedRecordCount < dbCount Then Exit For
+                                For Each col In Appli.dataTable_.Columns
                                     If currentcol >= 1 Then
-                                        For Each PS As Pelvera.ReportViewer.Manager.ModifiedColumnProperties In Appli.Report.lstTableFinalProperties
+                                        For Each PS As ReportStructures.TableProperties In Appli.InstRdlGenerator.lstTableFinalProperties
                                             If PS.ColumnName.ToString = col.ToString Then
                                                 If IsDBNull(row.Item(col.ToString)) Then
                                                     ' Replacing within an empty string yields an empty

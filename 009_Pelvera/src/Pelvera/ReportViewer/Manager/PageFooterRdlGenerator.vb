@@ -5,7 +5,7 @@ Class PageFooterRdlGenerator
 
 #Region " Private Variables "
 
-    Private g_reportGenerator As ReportGenerator
+    Private g_reportGenerator As ReportDefinition.RdlGenerator
     Private m_errorString As String
 #End Region
 
@@ -25,7 +25,7 @@ Class PageFooterRdlGenerator
     ''' <remarks>
     ''' This constructor initializes the current ReportGenerator object reference.
     ''' </remarks>
-    Public Sub New(ByVal reportGenerator As ReportGenerator)
+    Public Sub New(ByVal reportGenerator As ReportDefinition.RdlGenerator)
         g_reportGenerator = Nothing
         m_errorString = "Pelvera RVM - PageFooterRdlGenerator"
 

@@ -5,7 +5,7 @@ Class PageHeaderRdlGenerator
 
 #Region " Private Variables "
 
-    Private g_reportGenerator As ReportGenerator
+    Private g_reportGenerator As ReportDefinition.RdlGenerator
     Private m_errorString As String
 #End Region
 
@@ -25,7 +25,7 @@ Class PageHeaderRdlGenerator
     ''' <remarks>
     ''' This constructor initializes the current ReportGenerator object reference.
     ''' </remarks>
-    Public Sub New(ByVal reportGenerator As ReportGenerator)
+    Public Sub New(ByVal reportGenerator As ReportDefinition.RdlGenerator)
         m_errorString = "Pelvera RVM - PageHeaderRdlGenerator"
 
         Try

@@ -51,22 +51,22 @@ Class ProgressStatusDialog
             ' Name matching ignores case. If no name matches, or a call throws, Close is never
             ' reached and the dialog stays open. ControlBox is False, so the user cannot close it.
             If String.Compare(callingMethodName, "CreateReportUsingRecordSet", True) = 0 Then
-                g_reportManager.CreateReportUsingRecordSet(sourceRecordSet)
+                g_reportManager.UseRecordSet(sourceRecordSet)
                 Me.Close()
             End If
 
             If String.Compare(callingMethodName, "CreateReportUsingCsvFile", True) = 0 Then
-                g_reportManager.CreateReportUsingCsvFile(sourceFilePathName)
+                g_reportManager.UseCsvFile(sourceFilePathName)
                 Me.Close()
             End If
 
             If String.Compare(callingMethodName, "CreateReportUsingXmlFile", True) = 0 Then
-                g_reportManager.CreateReportUsingXmlFile(sourceFilePathName)
+                g_reportManager.UseXmlFile(sourceFilePathName)
                 Me.Close()
             End If
 
             If String.Compare(callingMethodName, "CreateReportUsingDataTable", True) = 0 Then
-                g_reportManager.CreateReportUsingDataTable(sourceDataTable)
+                g_reportManager.UseDataTable(sourceDataTable)
                 Me.Close()
             End If
         Catch ex As Exception

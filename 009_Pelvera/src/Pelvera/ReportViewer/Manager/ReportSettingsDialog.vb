@@ -2,7 +2,7 @@ Namespace Pelvera.ReportViewer.Manager
 Partial Friend Class ReportSettingsDialog
     Inherits System.Windows.Forms.Form
 
-    Private currentReportLayout As ReportLayout = Nothing
+    Private currentReportLayout As ReportDefinition.RdlGenerator = Nothing
     ''' <summary>
     ''' Used as the source name in every log entry written by this form.
     ''' </summary>
@@ -68,7 +68,7 @@ Partial Friend Class ReportSettingsDialog
             ' Settings are loaded before the table tab is removed. When a chart is enabled only
             ' the Headers tab is shown, but the table settings are still held and saved on OK.
             LoadCurrentReportSettings()
-            If ReportManager.CurrentSettings.IsChartEnabled = True Then
+            If ReportManager.InstRdlGenerator.IsChartEnabled = True Then
                 tbsReportSettings.TabPages.Remove(tabTable)
             End If
 
@@ -597,8 +597,8 @@ Partial Friend Class ReportSettingsDialog
             Else
                 IsTableHeaderVisibleWhenScrolling = chkTableHeaderVisibleWhenScrolling.Checked
             End If
-            ReportManager.CurrentSettings.IsRepeatTableHeaderRowsOnEachPage = IsRepeatTableHeaderRowsOnEachPage
-            ReportManager.CurrentSettings.IsTableHeaderVisibleWhenScrolling = IsTableHeaderVisibleWhenScrolling
+            ReportManager.InstRdlGenerator.IsRepeatTableHeaderRowsOnEachPage = IsRepeatTableHeaderRowsOnEachPage
+            ReportManager.InstRdlGenerator.IsTableHeaderVisibleWhenScrolling = IsTableHeaderVisibleWhenScrolling
         Catch exp As Exception
             ReportManager.WriteToLog(thisClassName, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString, exp.Message)
         End Try
@@ -1048,19 +1048,19 @@ Partial Friend Class ReportSettingsDialog
     Private Sub LoadCurrentReportSettings()
         ' Each array is sized Count - 1. An empty source list gives a zero-length array, so CopyTo
         ' and the List constructors below still work when there are no saved settings.
-        Dim initialProperties(ReportManager.CurrentSettings.lstTableInitialProperties.Count - 1) As ReportStructures.TableProperties
-        Dim finalProperties(ReportManager.CurrentSettings.lstTableFinalProperties.Count - 1) As ReportStructures.TableProperties
-        Dim reportHeaders(ReportManager.CurrentSettings.lstReportHeaders.Count - 1) As ReportStructures.ReportHeaders
-        Dim allColumnNames(ReportManager.CurrentSettings.lstAllColumnNames.Count - 1) As String
-        Dim selectedColumnNames(ReportManager.CurrentSettings.lstSelectedColumnNames.Count - 1) As String
+        Dim initialProperties(ReportManager.InstRdlGenerator.lstTableInitialProperties.Count - 1) As ReportStructures.TableProperties
+        Dim finalProperties(ReportManager.InstRdlGenerator.lstTableFinalProperties.Count - 1) As ReportStructures.TableProperties
+        Dim reportHeaders(ReportManager.InstRdlGenerator.lstReportHeaders.Count - 1) As ReportStructures.ReportHeaders
+        Dim allColumnNames(ReportManager.InstRdlGenerator.lstAllColumnNames.Count - 1) As String
+        Dim selectedColumnNames(ReportManager.InstRdlGenerator.lstSelectedColumnNames.Count - 1) As String
         Dim columnName As String = ""
         Dim tableProperty As ReportStructures.TableProperties
         Try
-            ReportManager.CurrentSettings.lstTableInitialProperties.CopyTo(initialProperties)
-            ReportManager.CurrentSettings.lstTableFinalProperties.CopyTo(finalProperties)
-            ReportManager.CurrentSettings.lstReportHeaders.CopyTo(reportHeaders)
-            ReportManager.CurrentSettings.lstAllColumnNames.CopyTo(allColumnNames)
-            ReportManager.CurrentSettings.lstSelectedColumnNames.CopyTo(selectedColumnNames)
+            ReportManager.InstRdlGenerator.lstTableInitialProperties.CopyTo(initialProperties)
+            ReportManager.InstRdlGenerator.lstTableFinalProperties.CopyTo(finalProperties)
+            ReportManager.InstRdlGenerator.lstReportHeaders.CopyTo(reportHeaders)
+            ReportManager.InstRdlGenerator.lstAllColumnNames.CopyTo(allColumnNames)
+            ReportManager.InstRdlGenerator.lstSelectedColumnNames.CopyTo(selectedColumnNames)
             ' These are new List objects filled from copied arrays. Adding, removing or clearing
             ' items while the dialog is open does not touch the manager's lists until
             ' SaveCacheValuesIntoManager runs.
@@ -1069,8 +1069,8 @@ Partial Friend Class ReportSettingsDialog
             lstCacheReportHeaders = New List(Of ReportStructures.ReportHeaders)(reportHeaders)
             lstCacheSelectedColumnNames = New List(Of String)(selectedColumnNames)
             lstCacheAllColumnNames = New List(Of String)(allColumnNames)
-            IsRepeatTableHeaderRowsOnEachPage = ReportManager.CurrentSettings.IsRepeatTableHeaderRowsOnEachPage
-            IsTableHeaderVisibleWhenScrolling = ReportManager.CurrentSettings.IsTableHeaderVisibleWhenScrolling
+            IsRepeatTableHeaderRowsOnEachPage = ReportManager.InstRdlGenerator.IsRepeatTableHeaderRowsOnEachPage
+            IsTableHeaderVisibleWhenScrolling = ReportManager.InstRdlGenerator.IsTableHeaderVisibleWhenScrolling
             SelectedColumnNamesCount = lstCacheSelectedColumnNames.Count
             ' "All columns shown" is stored as empty selected and final lists with
             ' SelectedColumnNamesCount 0. A saved selection that covers every column is turned
@@ -1102,8 +1102,8 @@ Partial Friend Class ReportSettingsDialog
             End If
             grpColumnSettings.Enabled = False
             grpSorting.Enabled = False
-            txtApplicationNameValue.Text = ReportManager.CurrentSettings.ApplicationName & " " & ReportManager.CurrentSettings.ApplicationVersion
-            txtCurrentDateTime.Text = ReportManager.CurrentSettings.CurrentDateTime.ToString
+            txtApplicationNameValue.Text = ReportManager.InstRdlGenerator.ApplicationName & " " & ReportManager.InstRdlGenerator.ApplicationVersion
+            txtCurrentDateTime.Text = ReportManager.InstRdlGenerator.CurrentDateTime.ToString
             chkRepeatTableHeaderRowsOnEachPage.Checked = IsRepeatTableHeaderRowsOnEachPage
             chkTableHeaderVisibleWhenScrolling.Checked = IsTableHeaderVisibleWhenScrolling
             ' The count is taken from the list itself, so LoadReportHeaders and
@@ -1127,10 +1127,10 @@ Partial Friend Class ReportSettingsDialog
             ' DialogResult is set before any other work, so the modal dialog closes with OK even
             ' if a later step throws. Such a failure is only written to the log.
             Me.DialogResult = Windows.Forms.DialogResult.OK
-            ReportManager.CurrentSettings.IsFirstRun = False
+            ReportManager.InstRdlGenerator.IsFirstRun = False
             UpdateTableHeaderSettings()
             SaveReportHeaderValues()
-            ReportManager.UpdateReportSettings()
+            ReportManager.GetReportName()
             ' Edits made in the final list are copied into the initial list before both are saved.
             ' That way the widths and flags survive if the selection is later reset to all
             ' columns.
@@ -1145,12 +1145,12 @@ Partial Friend Class ReportSettingsDialog
             End If
             ' A non-empty final list means a column subset is active, so the definition is built
             ' from it. Otherwise it is built from the full initial list.
-            If ReportManager.CurrentSettings.lstTableFinalProperties.Count >= 1 Then
-                reportDefinitionStream = ReportManager.CreateReportDefinition(ReportManager.CurrentSettings.lstTableFinalProperties)
+            If ReportManager.InstRdlGenerator.lstTableFinalProperties.Count >= 1 Then
+                reportDefinitionStream = ReportManager.CreateReportDefinition(ReportManager.InstRdlGenerator.lstTableFinalProperties)
             Else
-                reportDefinitionStream = ReportManager.CreateReportDefinition(ReportManager.CurrentSettings.lstTableInitialProperties)
+                reportDefinitionStream = ReportManager.CreateReportDefinition(ReportManager.InstRdlGenerator.lstTableInitialProperties)
             End If
-            ReportManager.LoadReportDefinition(reportDefinitionStream, ReportManager.ReportViewerControl)
+            ReportManager.LoadReportWithReportLdl(reportDefinitionStream, ReportManager.dataTable_)
             Me.Close()
         Catch exp As Exception
             ReportManager.WriteToLog(thisClassName, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString, exp.Message)
@@ -1230,11 +1230,11 @@ Partial Friend Class ReportSettingsDialog
             ' These are reference assignments, not copies. From here on the manager and this
             ' dialog share the same list objects, so later changes to the cache lists also change
             ' the saved settings.
-            ReportManager.CurrentSettings.lstReportHeaders = lstCacheReportHeaders
-            ReportManager.CurrentSettings.lstAllColumnNames = lstCacheAllColumnNames
-            ReportManager.CurrentSettings.lstSelectedColumnNames = lstCacheSelectedColumnNames
-            ReportManager.CurrentSettings.lstTableInitialProperties = lstCacheTableInitialProperties
-            ReportManager.CurrentSettings.lstTableFinalProperties = lstCacheTableFinalProperties
+            ReportManager.InstRdlGenerator.lstReportHeaders = lstCacheReportHeaders
+            ReportManager.InstRdlGenerator.lstAllColumnNames = lstCacheAllColumnNames
+            ReportManager.InstRdlGenerator.lstSelectedColumnNames = lstCacheSelectedColumnNames
+            ReportManager.InstRdlGenerator.lstTableInitialProperties = lstCacheTableInitialProperties
+            ReportManager.InstRdlGenerator.lstTableFinalProperties = lstCacheTableFinalProperties
         Catch exp As Exception
             ReportManager.WriteToLog(thisClassName, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString, exp.Message)
         End Try
@@ -1279,11 +1279,11 @@ Partial Friend Class ReportSettingsDialog
     ''' </summary>
     Private Sub ClearManagerValues()
         Try
-            ReportManager.CurrentSettings.lstReportHeaders.Clear()
-            ReportManager.CurrentSettings.lstAllColumnNames.Clear()
-            ReportManager.CurrentSettings.lstSelectedColumnNames.Clear()
-            ReportManager.CurrentSettings.lstTableInitialProperties.Clear()
-            ReportManager.CurrentSettings.lstTableFinalProperties.Clear()
+            ReportManager.InstRdlGenerator.lstReportHeaders.Clear()
+            ReportManager.InstRdlGenerator.lstAllColumnNames.Clear()
+            ReportManager.InstRdlGenerator.lstSelectedColumnNames.Clear()
+            ReportManager.InstRdlGenerator.lstTableInitialProperties.Clear()
+            ReportManager.InstRdlGenerator.lstTableFinalProperties.Clear()
         Catch exp As Exception
             ReportManager.WriteToLog(thisClassName, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString, exp.Message)
         End Try

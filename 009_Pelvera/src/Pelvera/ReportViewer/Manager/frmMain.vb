@@ -144,7 +144,7 @@ Namespace Pelvera.ReportViewer.Manager
                 'Set the Form Size
                 Me.SetFormSize(sender, e)
                 'To show the Form
-                Me.Visible = m_ReportManager.ReportProperties.IsShowGUI
+                Me.Visible = m_ReportManager.InstRdlGenerator.IsShowGUI
                 'To set the default of the report
                 rvMain.ShowToolBar = True
                 ' tsMain is undocked at x=500 and is added to Controls before rvMain, so it draws
@@ -154,7 +154,7 @@ Namespace Pelvera.ReportViewer.Manager
 
                 ' Enabling the chart button does not show it; it stays invisible until its Visible
                 ' property is set to True.
-                If m_ReportManager.ReportProperties.IsChartEnabled = True Then
+                If m_ReportManager.InstRdlGenerator.IsChartEnabled = True Then
                     tsMainBtnChart.Enabled = True
                 Else
                     tsMainBtnChart.Enabled = False
@@ -236,7 +236,7 @@ Namespace Pelvera.ReportViewer.Manager
                 ' Outside evaluation mode the event passes through and printing goes ahead. In
                 ' evaluation mode the print is cancelled and the warning is shown after the cursor
                 ' has been restored.
-                If m_ReportManager.ReportProperties.IsEval Then
+                If m_ReportManager.InstRdlGenerator.IsEval Then
                     'Change Cursor from Default to the WaitCursor.
                     Me.Cursor = Cursors.WaitCursor
                     'Cancel the Print Click.
@@ -244,7 +244,7 @@ Namespace Pelvera.ReportViewer.Manager
                     'Change Cursor from WaitCursor to the Default.
                     Me.Cursor = Cursors.Default
                     'Capture the Eval message.
-                    MessageBox.Show(m_ReportManager.ReportProperties.EvalMessage, m_ReportManager.ReportProperties.ComponentName.ToString, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    MessageBox.Show(m_ReportManager.InstRdlGenerator.EvalMessage, m_ReportManager.InstRdlGenerator.ComponentName.ToString, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 End If
             Catch ex As Exception
                 'Failed log details
@@ -369,10 +369,10 @@ Namespace Pelvera.ReportViewer.Manager
             Me.PrintLayout()
         End Sub
         Private Sub btnExport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsMainbtnExport.Click
-            Dim expSettings As frmExport = Nothing
+            Dim expSettings As ExportOptions = Nothing
             Try
                 Me.Cursor = Cursors.WaitCursor
-                expSettings = New frmExport(m_ReportManager)
+                expSettings = New ExportOptions(m_ReportManager)
                 Me.Cursor = Cursors.Default
                 ' The cursor is reset before ShowDialog so the modal dialog does not open with the
                 ' wait cursor. For a top-level form Parent is Nothing, and ShowDialog then picks
@@ -387,10 +387,10 @@ Namespace Pelvera.ReportViewer.Manager
             End Try
         End Sub
         Private Sub ReportSettingsButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsMainbtnReportSettings.Click
-            Dim reportSettings As frmReportSettings = Nothing
+            Dim reportSettings As ReportSettingsDialog = Nothing
             Try
                 Me.Cursor = Cursors.WaitCursor
-                reportSettings = New frmReportSettings(m_ReportManager)
+                reportSettings = New ReportSettingsDialog(m_ReportManager)
                 Me.Cursor = Cursors.Default
                 reportSettings.ShowDialog(Me.Parent)
             Catch ex As Exception
@@ -407,10 +407,10 @@ Namespace Pelvera.ReportViewer.Manager
         ''' </summary>
         Private Sub ReportChartsButton_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsMainBtnChart.CheckedChanged
             If tsMainBtnChart.Checked Then
-                m_ReportManager.ReportProperties.IsChartEnabled = True
+                m_ReportManager.InstRdlGenerator.IsChartEnabled = True
                 RefreshData()
             Else
-                m_ReportManager.ReportProperties.IsChartEnabled = False
+                m_ReportManager.InstRdlGenerator.IsChartEnabled = False
                 RefreshData()
             End If
 
@@ -563,10 +563,10 @@ Namespace Pelvera.ReportViewer.Manager
         End Sub
 
         Private Sub btnExport_Click2(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnExport.Click
-            Dim expSettings As frmExport = Nothing
+            Dim expSettings As ExportOptions = Nothing
             Try
                 Me.Cursor = Cursors.WaitCursor
-                expSettings = New frmExport(m_ReportManager)
+                expSettings = New ExportOptions(m_ReportManager)
                 Me.Cursor = Cursors.Default
                 ' Same sequence as the tsMain export button: restore the cursor, then show the
                 ' dialog modally.
@@ -582,10 +582,10 @@ Namespace Pelvera.ReportViewer.Manager
 
 
         Private Sub btnReportSettings_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnReportSettings.Click
-            Dim reportSettings As frmReportSettings = Nothing
+            Dim reportSettings As ReportSettingsDialog = Nothing
             Try
                 Me.Cursor = Cursors.WaitCursor
-                reportSettings = New frmReportSettings(m_ReportManager)
+                reportSettings = New ReportSettingsDialog(m_ReportManager)
                 Me.Cursor = Cursors.Default
                 ' Same sequence as the tsMain settings button.
                 reportSettings.ShowDialog(Me.Parent)
@@ -673,13 +673,13 @@ Namespace Pelvera.ReportViewer.Manager
                 ReportPageMargin = False
 
                 'To Get the Bottom Margin from Main Class
-                PageBottomMargin = m_ReportManager.ReportProperties.PageMarginBottom
+                PageBottomMargin = m_ReportManager.InstRdlGenerator.PageMarginBottom
                 'To Get the Top Margin from Main Class
-                PageTopMargin = m_ReportManager.ReportProperties.PageMarginTop
+                PageTopMargin = m_ReportManager.InstRdlGenerator.PageMarginTop
                 'To Get the Left Margin from Main Class
-                PageLeftMargin = m_ReportManager.ReportProperties.PageMarginLeft
+                PageLeftMargin = m_ReportManager.InstRdlGenerator.PageMarginLeft
                 'To Get the Right Margin from Main Class
-                PageRightMargin = m_ReportManager.ReportProperties.PageMarginRight
+                PageRightMargin = m_ReportManager.InstRdlGenerator.PageMarginRight
 
                 'To convert to the pixel value.
                 PageBottomMargin = PageBottomMargin * 100
@@ -688,18 +688,18 @@ Namespace Pelvera.ReportViewer.Manager
                 PageRightMargin = PageRightMargin * 100
 
                 'Assign the Height Size
-                PaperHeightSize = m_ReportManager.ReportProperties.PaperSizeHeight
+                PaperHeightSize = m_ReportManager.InstRdlGenerator.PaperSizeHeight
                 'Assign the Width Size
-                PaperWidthSize = m_ReportManager.ReportProperties.PaperSizeWidth
+                PaperWidthSize = m_ReportManager.InstRdlGenerator.PaperSizeWidth
                 'Assign the Paper Name
-                PaperName = m_ReportManager.ReportProperties.PaperName.ToString
+                PaperName = m_ReportManager.InstRdlGenerator.PaperName.ToString
 
                 'Convert to the pixel value
                 PaperHeightSize = PaperHeightSize * 100
                 PaperWidthSize = PaperWidthSize * 100
 
                 'Assign the Landscape mode
-                IsLandscapeMode = m_ReportManager.ReportProperties.IsLandscapeMode
+                IsLandscapeMode = m_ReportManager.InstRdlGenerator.IsLandscapeMode
 
                 ReportPageMargin = True
 
@@ -725,28 +725,28 @@ Namespace Pelvera.ReportViewer.Manager
                 ReportPageSetupMargin = False
 
                 'set the Main class value as Bottom margin
-                m_ReportManager.ReportProperties.PageMarginBottom = pBottomMargin / 100
+                m_ReportManager.InstRdlGenerator.PageMarginBottom = pBottomMargin / 100
 
                 'set the Main class value as Top margin
-                m_ReportManager.ReportProperties.PageMarginTop = pTopMargin / 100
+                m_ReportManager.InstRdlGenerator.PageMarginTop = pTopMargin / 100
 
                 'set the Main class value as Left margin
-                m_ReportManager.ReportProperties.PageMarginLeft = pLeftMargin / 100
+                m_ReportManager.InstRdlGenerator.PageMarginLeft = pLeftMargin / 100
 
                 'set the Main class value as Right margin
-                m_ReportManager.ReportProperties.PageMarginRight = pRightMargin / 100
+                m_ReportManager.InstRdlGenerator.PageMarginRight = pRightMargin / 100
 
                 'set the Main class value as Paper Height
-                m_ReportManager.ReportProperties.PaperSizeHeight = pPaperHeightSize / 100
+                m_ReportManager.InstRdlGenerator.PaperSizeHeight = pPaperHeightSize / 100
 
                 'set the Main class value as Paper Width
-                m_ReportManager.ReportProperties.PaperSizeWidth = pPaperWidthSize / 100
+                m_ReportManager.InstRdlGenerator.PaperSizeWidth = pPaperWidthSize / 100
 
                 'set the Main class value as Paper name
-                m_ReportManager.ReportProperties.PaperName = pPaperName
+                m_ReportManager.InstRdlGenerator.PaperName = pPaperName
 
                 'set the Main class value as landscape mode
-                m_ReportManager.ReportProperties.IsLandscapeMode = pIsLandscapeMode
+                m_ReportManager.InstRdlGenerator.IsLandscapeMode = pIsLandscapeMode
 
                 ReportPageSetupMargin = True
 
@@ -1021,15 +1021,15 @@ Namespace Pelvera.ReportViewer.Manager
             Dim p_LStream As MemoryStream = Nothing
             Try
                 'Check final properties has value
-                If m_ReportManager.ReportProperties.lstTableFinalProperties.Count >= 1 Then
+                If m_ReportManager.InstRdlGenerator.lstTableFinalProperties.Count >= 1 Then
                     'final properties has value assign to the stream
-                    p_LStream = m_ReportManager.GetReportStream(m_ReportManager.ReportProperties.lstTableFinalProperties)
+                    p_LStream = m_ReportManager.CreateReportDefinition(m_ReportManager.InstRdlGenerator.lstTableFinalProperties)
                 Else
                     'final properties doesn't has value assign to the stream
-                    p_LStream = m_ReportManager.GetReportStream(m_ReportManager.ReportProperties.lstTableInitialProperties)
+                    p_LStream = m_ReportManager.CreateReportDefinition(m_ReportManager.InstRdlGenerator.lstTableInitialProperties)
                 End If
                 ' Reload stream to report
-                m_ReportManager.LoadReport(p_LStream, m_ReportManager.ReportData)
+                m_ReportManager.LoadReportWithReportLdl(p_LStream, m_ReportManager.dataTable_)
             Catch ex As Exception
                 'Log the reported error
                 m_ReportManager.WriteToLog(m_ComponentName, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString(), ex.Message)
@@ -1075,15 +1075,15 @@ Namespace Pelvera.ReportViewer.Manager
                     'Call the Cancel Rendering event
                     rvMain.CancelRendering(0)
                     'Check final properties has value
-                    If m_ReportManager.ReportProperties.lstTableFinalProperties.Count >= 1 Then
+                    If m_ReportManager.InstRdlGenerator.lstTableFinalProperties.Count >= 1 Then
                         'final properties has value assign to the stream
-                        p_LMemoryStream = m_ReportManager.GetReportStream(m_ReportManager.ReportProperties.lstTableFinalProperties)
+                        p_LMemoryStream = m_ReportManager.CreateReportDefinition(m_ReportManager.InstRdlGenerator.lstTableFinalProperties)
                     Else
                         'final properties doesn't has value assign to the stream
-                        p_LMemoryStream = m_ReportManager.GetReportStream(m_ReportManager.ReportProperties.lstTableInitialProperties)
+                        p_LMemoryStream = m_ReportManager.CreateReportDefinition(m_ReportManager.InstRdlGenerator.lstTableInitialProperties)
                     End If
                     ' Reload stream to report
-                    m_ReportManager.LoadPrintLayoutReport(p_LMemoryStream, m_ReportManager.ReportData)
+                    m_ReportManager.ShowReportWithoutRefresh(p_LMemoryStream, m_ReportManager.dataTable_)
                     'Set the display mode to print layout.
                     rvMain.SetDisplayMode(DisplayMode.PrintLayout)
                     'Set the zoom mode to percent.
@@ -1228,7 +1228,7 @@ Namespace Pelvera.ReportViewer.Manager
         Private Sub CloseForm()
             Try
                 ' ReleaseReport runs before Close, so the report is released even if Close throws.
-                m_ReportManager.ReleaseReport()
+                m_ReportManager.CleanupLibraryResources()
                 Me.Close()
             Catch ex As Exception
                 'Log the reported error

@@ -13,7 +13,7 @@ Namespace Pelvera.ReportViewer.Manager.Designer
         ''' Every chart setting is read from this object, and so is the log. Every Catch block below
         ''' calls its ReportManager.WriteToLog.
         ''' </summary>
-        Private obj_RvmReportGen As Pelvera.ReportViewer.Manager.DDLC.ReportGenerator
+        Private obj_RvmReportGen As ReportDefinition.RdlGenerator
 
 #End Region
 
@@ -49,13 +49,13 @@ Namespace Pelvera.ReportViewer.Manager.Designer
         ''' </summary>
         ''' <remarks></remarks>
 #Region "private Data declaration"
-        Friend m_lstXYData As System.Collections.Generic.List(Of Pelvera.ReportViewer.Manager.DDLC.DataFields)
+        Friend m_lstXYData As System.Collections.Generic.List(Of ReportStructures.ChartDataParameters)
 
-        Friend Property lstXYData() As System.Collections.Generic.List(Of Pelvera.ReportViewer.Manager.DDLC.DataFields)
+        Friend Property lstXYData() As System.Collections.Generic.List(Of ReportStructures.ChartDataParameters)
             Get
                 Return m_lstXYData
             End Get
-            Set(ByVal value As System.Collections.Generic.List(Of Pelvera.ReportViewer.Manager.DDLC.DataFields))
+            Set(ByVal value As System.Collections.Generic.List(Of ReportStructures.ChartDataParameters))
                 m_lstXYData = value
             End Set
         End Property
@@ -65,7 +65,7 @@ Namespace Pelvera.ReportViewer.Manager.Designer
         ''' The generator must be non-Nothing before any Get method is called. Every failure handler
         ''' in the class logs through it.
         ''' </summary>
-        Public Sub New(ByVal reportGenerator As Pelvera.ReportViewer.Manager.DDLC.ReportGenerator)
+        Public Sub New(ByVal reportGenerator As ReportDefinition.RdlGenerator)
             Try
                 obj_RvmReportGen = reportGenerator
             Catch ex As Exception

@@ -1,6 +1,5 @@
 Imports NTFSManagerCommon
 
-Namespace NTFSMANAGER
 Public Class frmPasswordConnect
     Inherits System.Windows.Forms.Form
     Public Const MODULE_NAME As String = "NTFSMANAGER-Main-frmPasswordConnect"
@@ -66,8 +65,8 @@ Public Class frmPasswordConnect
                 Me.DialogResult = Windows.Forms.DialogResult.OK
                 Me.Close()
             Else
-                ReportScheduling.AccountProfileManager.ShowTip(Me.PasswordTip, "Password cannot be empty.", CType(Me.txtPassword, Control), "Set Password", Windows.Forms.ToolTipIcon.Info)
-                ReportScheduling.AccountProfileManager.ShowTip(Me.PasswordTip, "Password cannot be empty.", CType(Me.txtPassword, Control), "Set Password", Windows.Forms.ToolTipIcon.Info)
+                mGlob.ShowTip(Me.PasswordTip, "Password cannot be empty.", CType(Me.txtPassword, Control), "Set Password", Windows.Forms.ToolTipIcon.Info)
+                mGlob.ShowTip(Me.PasswordTip, "Password cannot be empty.", CType(Me.txtPassword, Control), "Set Password", Windows.Forms.ToolTipIcon.Info)
             End If
 
         Catch ex As Exception
@@ -84,4 +83,3 @@ Public Class frmPasswordConnect
     End Sub
 
 End Class
-End Namespace

@@ -1,4 +1,3 @@
-Namespace NTFSMANAGER
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmPasswordConnect
     Inherits System.Windows.Forms.Form
@@ -206,4 +205,3 @@ Partial Class frmPasswordConnect
     Friend WithEvents PasswordTip As System.Windows.Forms.ToolTip
 
 End Class
-End Namespace

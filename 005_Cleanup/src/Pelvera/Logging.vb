@@ -1,0 +1,109 @@
+' Pelvera.Windows.Application.Logging: the product's error log, a text file named
+' <ProductName>ErrorLog.txt in ErrorLogPath (the data folder), one line per entry:
+' date time, module-function, message. ErrorLog holds the writer the application created.
+Imports System.IO
+
+Namespace Pelvera.Windows.Application.Logging
+
+    Public Enum LogFileType
+        MakeDefaultErrorLogWriter = 0
+    End Enum
+
+    Public Interface IErrorLogWriter
+        Property ProductName() As String
+        Property ProductLongName() As String
+        Property ProductVersion() As String
+        Property ErrorLogPath() As String
+        Sub WriteToLog(ByVal moduleName As String, ByVal functionName As String, ByVal message As String)
+        Sub WriteToLog(ByVal moduleName As String, ByVal functionName As String, ByVal ex As Exception)
+        Sub WriteToLog(ByVal moduleName As String, ByVal functionName As String, ByVal details() As Object)
+    End Interface
+
+    Public NotInheritable Class ErrorLog
+
+        Private Shared _activeWriter As IErrorLogWriter
+
+        Public Shared ReadOnly Property ActiveErrorLogWriter() As IErrorLogWriter
+            Get
+                Return _activeWriter
+            End Get
+        End Property
+
+        Public Shared Function CreateErrorLogWriter(ByVal fileType As LogFileType) As IErrorLogWriter
+            _activeWriter = New TextErrorLogWriter()
+            Return _activeWriter
+        End Function
+
+        ' Each entry is written and closed at once, so closing only lets go of the writer.
+        Public Shared Sub CloseErrorLogWriter(ByVal writer As IErrorLogWriter)
+            If writer Is _activeWriter Then
+                _activeWriter = Nothing
+            End If
+        End Sub
+
+        Private Class TextErrorLogWriter
+            Implements IErrorLogWriter
+
+            Private _productName As String = String.Empty
+            Private _productLongName As String = String.Empty
+            Private _productVersion As String = String.Empty
+            Private _errorLogPath As String = String.Empty
+
+            Public Property ProductName() As String Implements IErrorLogWriter.ProductName
+                Get
+                    Return _productName
+                End Get
+                Set(ByVal value As String)
+                    _productName = value
+                End Set
+            End Property
+
+            Public Property ProductLongName() As String Implements IErrorLogWriter.ProductLongName
+                Get
+                    Return _productLongName
+                End Get
+                Set(ByVal value As String)
+                    _productLongName = value
+                End Set
+            End Property
+
+            Public Property ProductVersion() As String Implements IErrorLogWriter.ProductVersion
+                Get
+                    Return _productVersion
+                End Get
+                Set(ByVal value As String)
+                    _productVersion = value
+                End Set
+            End Property
+
+            Public Property ErrorLogPath() As String Implements IErrorLogWriter.ErrorLogPath
+                Get
+                    Return _errorLogPath
+                End Get
+                Set(ByVal value As String)
+                    _errorLogPath = value
+                End Set
+            End Property
+
+            Public Sub WriteToLog(ByVal moduleName As String, ByVal functionName As String, ByVal message As String) Implements IErrorLogWriter.WriteToLog
+                ' A log that cannot be written is skipped, so logging never raises an error.
+                Try
+                    Directory.CreateDirectory(_errorLogPath)
+                    File.AppendAllText(Path.Combine(_errorLogPath, _productName & "ErrorLog.txt"), _
+                                       Now.ToString("MM-dd-yyyy HH:mm:ss") & Space(3) & moduleName & "-" & functionName & vbTab & message & vbCrLf)
+                Catch ex As Exception
+                End Try
+            End Sub
+
+            Public Sub WriteToLog(ByVal moduleName As String, ByVal functionName As String, ByVal ex As Exception) Implements IErrorLogWriter.WriteToLog
+                WriteToLog(moduleName, functionName, ex.ToString())
+            End Sub
+
+            Public Sub WriteToLog(ByVal moduleName As String, ByVal functionName As String, ByVal details() As Object) Implements IErrorLogWriter.WriteToLog
+                WriteToLog(moduleName, functionName, String.Join(vbTab, details))
+            End Sub
+        End Class
+
+    End Class
+
+End Namespace

@@ -1,0 +1,141 @@
+' Stand-in for ADODB.Connection (COM ProgId "ADODB.Connection"). A Jet connection string's Data
+' Source names a file that is kept as a SQLite database (through Mono.Data.Sqlite); a SQL Server
+' provider has no server here, so Open fails as ADO does when the server cannot be reached.
+Imports System.Runtime.InteropServices
+Imports Mono.Data.Sqlite
+
+Namespace ADODB
+
+    <ComVisible(True), ProgId("ADODB.Connection")>
+    Public Class Connection
+
+        Private mConnectionString As String = ""
+        Private mProvider As String = "MSDASQL"
+        Private mDb As SqliteConnection
+
+        Public Property CursorLocation As Integer = 2
+
+        Public Property ConnectionString As String
+            Get
+                Return mConnectionString
+            End Get
+            Set(ByVal value As String)
+                If mDb IsNot Nothing Then Throw JetSql.Fail(JetSql.AD_E_ILLEGALOPERATION, "Operation is not allowed when the object is open.")
+                mConnectionString = If(value, "")
+                Dim keys = JetSql.ParseConnectionString(mConnectionString)
+                If keys.ContainsKey("Provider") Then mProvider = keys("Provider")
+            End Set
+        End Property
+
+        Public Property Provider As String
+            Get
+                Return mProvider
+            End Get
+            Set(ByVal value As String)
+                If mDb IsNot Nothing Then Throw JetSql.Fail(JetSql.AD_E_ILLEGALOPERATION, "Operation is not allowed when the object is open.")
+                mProvider = If(value, "")
+            End Set
+        End Property
+
+        ''' <summary>adStateClosed (0) or adStateOpen (1).</summary>
+        Public ReadOnly Property State As Integer
+            Get
+                Return If(mDb Is Nothing, 0, 1)
+            End Get
+        End Property
+
+        ''' <summary>The SQLite database file behind an open connection.</summary>
+        Friend ReadOnly Property Db As SqliteConnection
+            Get
+                If mDb Is Nothing Then Throw JetSql.Fail(JetSql.AD_E_OBJECTCLOSED, "Operation is not allowed when the object is closed.")
+                Return mDb
+            End Get
+        End Property
+
+        Public Sub Open(Optional ByVal ConnectionString As Object = Nothing, Optional ByVal UserID As Object = Nothing, Optional ByVal Password As Object = Nothing, Optional ByVal Options As Integer = -1)
+            If mDb IsNot Nothing Then Throw JetSql.Fail(JetSql.AD_E_ILLEGALOPERATION, "Operation is not allowed when the object is open.")
+            If ConnectionString IsNot Nothing AndAlso Not TypeOf ConnectionString Is Reflection.Missing AndAlso CStr(ConnectionString).Length > 0 Then
+                Me.ConnectionString = CStr(ConnectionString)
+            End If
+            Dim keys = JetSql.ParseConnectionString(mConnectionString)
+            If JetSql.IsSqlServerProvider(mProvider) Then
+                Throw JetSql.Fail(JetSql.E_FAIL, "[DBNETLIB][ConnectionOpen (Connect()).]SQL Server does not exist or access denied.")
+            End If
+            Dim path As String = Nothing
+            If Not keys.TryGetValue("Data Source", path) Then keys.TryGetValue("", path)
+            If String.IsNullOrEmpty(path) Then
+                Throw JetSql.Fail(JetSql.E_FAIL, "[Microsoft][ODBC Driver Manager] Data source name not found and no default driver specified")
+            End If
+            If Not IO.File.Exists(path) Then
+                Throw JetSql.Fail(JetSql.E_FAIL, "Could not find file '" & path & "'.")
+            End If
+            JetSql.EnsureFunctions()
+            Dim cn As SqliteConnection = Nothing
+            Try
+                cn = JetSql.OpenFile(path)
+                Using check As SqliteCommand = cn.CreateCommand()
+                    check.CommandText = "SELECT count(*) FROM sqlite_master"
+                    check.ExecuteScalar()
+                End Using
+            Catch ex As Exception
+                If cn IsNot Nothing Then cn.Dispose()
+                Throw JetSql.Fail(JetSql.E_FAIL, "Unrecognized database format '" & path & "'.")
+            End Try
+            mDb = cn
+        End Sub
+
+        Public Sub Close()
+            If mDb Is Nothing Then Throw JetSql.Fail(JetSql.AD_E_OBJECTCLOSED, "Operation is not allowed when the object is closed.")
+            mDb.Dispose()
+            mDb = Nothing
+        End Sub
+
+        ''' <summary>
+        ''' Runs a statement. Row-returning statements give an open, forward-only, read-only
+        ''' Recordset; others give a closed one. RecordsAffected receives the changed row count.
+        ''' Options adExecuteNoRecords (128) gives Nothing.
+        ''' </summary>
+        Public Function Execute(ByVal CommandText As String, Optional ByRef RecordsAffected As Object = Nothing, Optional ByVal Options As Integer = -1) As Recordset
+            Return Run(CommandText, Nothing, RecordsAffected, Options)
+        End Function
+
+        Friend Function Run(ByVal commandText As String, ByVal parameters As IList(Of Object), ByRef recordsAffected As Object, ByVal options As Integer) As Recordset
+            Dim sql As String = JetSql.Translate(commandText)
+            Dim rs As New Recordset()
+            rs.CursorLocation = CursorLocation
+            If sql Is Nothing Then
+                recordsAffected = 0
+            ElseIf Recordset.ReturnsRows(sql) Then
+                rs.Load(Me, commandText, 0, 1, parameters)
+                recordsAffected = -1
+            Else
+                recordsAffected = NonQuery(sql, parameters)
+            End If
+            If options <> -1 AndAlso (options And 128) <> 0 Then Return Nothing
+            Return rs
+        End Function
+
+        Friend Function NonQuery(ByVal sql As String, ByVal parameters As IList(Of Object)) As Integer
+            Try
+                Using cmd As SqliteCommand = NewCommand(sql, parameters)
+                    Return cmd.ExecuteNonQuery()
+                End Using
+            Catch ex As SqliteException
+                Throw JetSql.FromSqlite(ex)
+            End Try
+        End Function
+
+        Friend Function NewCommand(ByVal sql As String, ByVal parameters As IList(Of Object)) As SqliteCommand
+            Dim cmd As SqliteCommand = Db.CreateCommand()
+            cmd.CommandText = sql
+            If parameters IsNot Nothing Then
+                For Each p As Object In parameters
+                    cmd.Parameters.Add(New SqliteParameter() With {.Value = JetSql.Plain(p)})
+                Next
+            End If
+            Return cmd
+        End Function
+
+    End Class
+
+End Namespace

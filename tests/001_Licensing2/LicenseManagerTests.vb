@@ -1,0 +1,27 @@
+Imports System.IO
+Imports Xunit
+
+Namespace Licensing2Tests
+    Public Class LicenseManagerTests
+
+        ' The licence manager set up as the about/licence path sets it up, on a data folder holding
+        ' no licence: the product reads as unlicensed and not activated.
+        <Fact>
+        Public Sub UnlicensedDataFolderStaysUnlicensed()
+            Dim dataPath As String = Path.Combine(Path.GetTempPath(), "lic-" & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(dataPath)
+            Try
+                Dim manager As New Licensing2.LicenseManager()
+                manager.SetDataPath(dataPath)
+                manager.Product = "NTFS Security Manager"
+                manager.DataFolder = "NTFSSecurityManager"
+                Assert.False(manager.IsValid)
+                Assert.False(manager.IsActivated)
+                Assert.False(manager.IsValid)
+            Finally
+                Directory.Delete(dataPath, True)
+            End Try
+        End Sub
+
+    End Class
+End Namespace

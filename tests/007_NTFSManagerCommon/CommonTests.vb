@@ -1,0 +1,65 @@
+Imports System.IO
+Imports NTFSManagerCommon
+Imports Xunit
+
+Namespace NTFSManagerCommonTests
+    ' mGlob keeps its folders in module state, so these run one at a time on their own folder.
+    <Collection("mGlob state")>
+    Public Class CommonTests
+        Implements IDisposable
+
+        Private ReadOnly root As String = Path.Combine(Path.GetTempPath(), "n007-" & Guid.NewGuid().ToString("N"))
+
+        ' The data folder is the configured CommonAppPath (plus the product folder when missing).
+        Private Sub UseDataFolder(ByVal commonAppPath As String)
+            Directory.CreateDirectory(root)
+            mGlob.CommonAppDataPath = root
+            ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = commonAppPath
+            ProductConfiguration.ConfigurationManager.Serialize()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            If Directory.Exists(root) Then Directory.Delete(root, True)
+        End Sub
+
+        <Fact>
+        Public Sub CurrentPathAddsTheProductFolderOnceAndJoinsWithBackslash()
+            UseDataFolder("D:\Data")
+            Assert.Equal(Path.Combine("D:\Data", mGlob.APPDATA_FOLDER) & "\NTFSManagerMain.lst", mGlob.CurrentPath("NTFSManagerMain.lst", True))
+            UseDataFolder("D:\Data\" & mGlob.APPDATA_FOLDER.ToUpper())
+            Assert.Equal("D:\Data\" & mGlob.APPDATA_FOLDER.ToUpper() & "x", mGlob.CurrentPath("x", False))
+        End Sub
+
+        ' A profile saved to the connection table, written as ConnectionDetails.xml and read back,
+        ' keeps its row and its domain-name key; saving it again in edit mode replaces the row.
+        <Fact>
+        Public Sub ConnectionTableRoundTripsThroughConnectionDetailsXml()
+            Directory.CreateDirectory(root)
+            Dim file As String = Path.Combine(root, "ConnectionDetails.xml")
+            ADConnectionManager.ConnectionTable = New DataTable("Profile Details")
+            Assert.True(ADConnectionManager.SaveInConnectionTable(Nothing, "CORP", "corp.local", 1, False, "admin", True, "Not Connected", "", True))
+            Assert.True(ADConnectionManager.SaveInConnectionTable(Nothing, "CORP", "corp.local", 1, False, "operator", True, "Connected", "", True))
+            ADConnectionManager.ConnectionTable.WriteXml(file)
+
+            ADConnectionManager.ConnectionTable = New DataTable("Profile Details")
+            ADConnectionManager.ReadExistingDomainConnections(file)
+            Dim table As DataTable = ADConnectionManager.ConnectionTable
+            Assert.Equal(1, table.Rows.Count)
+            Assert.True(table.Rows.Contains("CORP"))
+            Assert.Equal("operator", table.Rows.Find("CORP")("User Name"))
+        End Sub
+
+        ' Stored profiles live beside ConnectionDetails.xml; names match without regard to case.
+        <Fact>
+        Public Sub StoredProfilesRoundTripInTheSettingsFolder()
+            UseDataFolder(Path.Combine(root, "data"))
+            ProfileManagment.AddProfile("CORP\admin", "first")
+            ProfileManagment.AddProfile("corp\ADMIN", "second")
+            Assert.Equal(New List(Of String) From {"CORP\admin"}, ProfileManagment.GetProfiles())
+            Assert.True(ProfileManagment.IsProfileExists("Corp\Admin"))
+            Assert.Equal("second", ProfileManagment.GetPasswordForProfile("CORP\admin"))
+            Assert.False(ProfileManagment.IsProfileExists("other"))
+        End Sub
+
+    End Class
+End Namespace
