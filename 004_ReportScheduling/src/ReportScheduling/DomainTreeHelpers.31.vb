@@ -175,7 +175,7 @@ Partial Module DomainTreeHelpers
             ' The sender and SMTP server are saved after both a successful send and an aborted
             ' one, and only when a From address was entered. They pre-fill the next dialog through
             ' GetPreviousSettings.
-            If intResp = Pelvera.DirectoryServices.Mailer.vyMailerActionStatus.Sent_Successfully Or intResp = Pelvera.DirectoryServices.Mailer.vyMailerActionStatus.Send_Aborted Then
+            If intResp = Pelvera.DirectoryServices.EMailStaus.Success Or intResp = Pelvera.DirectoryServices.EMailStaus.Cancel Then
                 If Not String.IsNullOrEmpty(Mailer.FromAddress) Then
                     Call StoreConfigSettings(Mailer.SMTPServerName, Mailer.FromAddress)
                 End If
@@ -273,7 +273,7 @@ Partial Module DomainTreeHelpers
 
             ' The caller's table is sent as given; no columns are renamed in this path.
             Dim intResp As Integer = mailer.ShowEmailDialog(DtResultTable)
-            If intResp = Pelvera.DirectoryServices.Mailer.vyMailerActionStatus.Sent_Successfully Or intResp = Pelvera.DirectoryServices.Mailer.vyMailerActionStatus.Send_Aborted Then
+            If intResp = Pelvera.DirectoryServices.EMailStaus.Success Or intResp = Pelvera.DirectoryServices.EMailStaus.Cancel Then
                 If Not String.IsNullOrEmpty(mailer.FromAddress) Then
                     Call StoreConfigSettings(mailer.SMTPServerName, mailer.FromAddress)
                 End If

@@ -1,0 +1,28 @@
+' Tests of 003 Contacts: the mail address check and the directory filter the address book searches with.
+Imports Xunit
+
+Public Class AddressTests
+
+    Private Shared Function Helper(ByVal name As String) As Reflection.MethodInfo
+        Return GetType(Pelvera.DirectoryServices.Mailer).Assembly.GetType("Contacts.DirectoryServiceHelper").GetMethod(name, Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+    End Function
+
+    Private Shared Function IsValid(ByVal address As String) As Boolean
+        Return CBool(Helper("IsValidMailAddress").Invoke(Nothing, {address}))
+    End Function
+
+    <Fact>
+    Public Sub MailAddressCheckAcceptsPlainAddressesAndRejectsMalformedOnes()
+        Assert.True(IsValid("john.smith@example.com"))
+        Assert.True(IsValid("admin@[192.168.1.10]"))
+        Assert.False(IsValid("john..smith@example.com"))
+        Assert.False(IsValid("john.smith.example.com"))
+        Assert.False(IsValid("john@example"))
+    End Sub
+
+    <Fact>
+    Public Sub ContactFilterSearchesContactObjects()
+        Assert.Equal("(&(objectCategory=person)(objectClass=contact))", CStr(Helper("GetLDAPFilterString").Invoke(Nothing, {"contact"})))
+    End Sub
+
+End Class

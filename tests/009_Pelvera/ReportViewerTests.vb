@@ -1,0 +1,87 @@
+' Tests of 009 Pelvera.ReportViewer: the RDL 2005 definition built for a DataTable, and the CSV and
+' HTML exports of the report's table, through Main as 004 and 003 drive it (no viewer window).
+Imports System.IO
+Imports System.Xml.Serialization
+Imports Xunit
+Imports Pelvera.ReportViewer.Manager
+
+Public Class ReportViewerTests
+
+    Private Shared Function Table() As DataTable
+        Dim dt As New DataTable("T")
+        dt.Columns.Add("Account") : dt.Columns.Add("Folder") : dt.Columns.Add("Rights")
+        dt.Rows.Add("alice", "C:\Data", "Read")
+        dt.Rows.Add("bob", "C:\Data\Sub", "Full Control")
+        dt.Rows.Add("carol", "D:\Share", "Modify")
+        Return dt
+    End Function
+
+    Private Shared Function NewManager(Optional ByVal isEval As Boolean = False, Optional ByVal evalRows As Integer = 0) As Main
+        Dim dir = Path.Combine(Path.GetTempPath(), "rvmtest")
+        Directory.CreateDirectory(dir)
+        Dim m As New Main("Test Product", "1.0", "TP", dir, Path.Combine(dir, "err.log"), isEval, "", evalRows, False, False, False)
+        m.AddReportHeader("Report Name", "Rights")
+        Return m
+    End Function
+
+    <Fact>
+    Public Sub DefinitionForATableIsRdl2005WithOneColumnPerField()
+        Dim m = NewManager()
+        Assert.True(m.CreateReportUsingDataTable(Table()))
+        Dim stream = DirectCast(GetType(Main).GetField("reportStream_", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(m), MemoryStream)
+        Dim xml = Text.Encoding.UTF8.GetString(stream.ToArray())
+        Assert.Contains("xmlns=""http://schemas.microsoft.com/sqlserver/reporting/2005/01/reportdefinition""", xml)
+
+        stream.Position = 0
+        Dim report = DirectCast(New XmlSerializer(GetType(Rdl.Report)).Deserialize(stream), Rdl.Report)
+        Dim dataSets = report.Items.OfType(Of Rdl.DataSetsType)().Single()
+        Dim fields = dataSets.DataSet(0).Items.OfType(Of Rdl.FieldsType)().Single().Field.Where(Function(f) f IsNot Nothing).ToList()
+        Assert.Equal({"Account", "Folder", "Rights"}, fields.Select(Function(f) CStr(f.Items(0))).ToArray())
+
+        Dim body = report.Items.OfType(Of Rdl.BodyType)().Single()
+        Dim items = body.Items.OfType(Of Rdl.ReportItemsType)().Single().Items
+        Dim tbl = items.OfType(Of Rdl.TableType)().Single()
+        Dim columns = tbl.Items.OfType(Of Rdl.TableColumnsType)().Single().TableColumn.Where(Function(c) c IsNot Nothing)
+        Assert.Equal(fields.Count, columns.Count())
+        ' The report name header is a name/value textbox pair above the table.
+        Assert.Equal(2, items.OfType(Of Rdl.TextboxType)().Count())
+    End Sub
+
+    Private Shared Function ExportText(ByVal m As Main, ByVal format As String) As String
+        Dim dir = Path.Combine(Path.GetTempPath(), "rvmtest", Guid.NewGuid().ToString("N"))
+        Assert.True(m.Export(dir, "rights", format))
+        Return File.ReadAllText(Directory.GetFiles(dir, "*." & format).Single())
+    End Function
+
+    <Fact>
+    Public Sub CsvExportHasTheReportHeadersThenTheColumnsAndEveryRow()
+        Dim m = NewManager()
+        m.CreateReportUsingDataTable(Table())
+        Dim lines = ExportText(m, "csv").Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.StartsWith("""Test Product v1.0""", lines(0))
+        Assert.Equal("""Report Name:"",""Rights""", lines(1))
+        Assert.Equal("""Account"",""Folder"",""Rights""", lines(2))
+        Assert.Equal("""bob"",""C:\Data\Sub"",""Full Control""", lines(4))
+        Assert.Equal(6, lines.Length)
+    End Sub
+
+    <Fact>
+    Public Sub HtmlExportShowsTheCellsInATable()
+        Dim m = NewManager()
+        m.CreateReportUsingDataTable(Table())
+        Dim html = ExportText(m, "html")
+        Assert.Contains("<table", html.ToLower())
+        Assert.Contains("carol", html)
+        Assert.Contains("D:\Share", html)
+    End Sub
+
+    <Fact>
+    Public Sub EvaluationCopyExportsOnlyTheAllowedRows()
+        Dim m = NewManager(True, 2)
+        m.CreateReportUsingDataTable(Table())
+        Dim csv = ExportText(m, "csv")
+        Assert.Contains("alice", csv)
+        Assert.DoesNotContain("carol", csv)
+    End Sub
+
+End Class
