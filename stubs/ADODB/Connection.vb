@@ -2,6 +2,7 @@
 ' Source names a file that is kept as a SQLite database (through Mono.Data.Sqlite); a SQL Server
 ' provider has no server here, so Open fails as ADO does when the server cannot be reached.
 Imports System.Runtime.InteropServices
+Imports System.Text.RegularExpressions
 Imports Mono.Data.Sqlite
 
 Namespace ADODB
@@ -103,8 +104,11 @@ Namespace ADODB
             Dim sql As String = JetSql.Translate(commandText)
             Dim rs As New Recordset()
             rs.CursorLocation = CursorLocation
+            Dim into As Match = SelectInto.Match(If(sql, ""))
             If sql Is Nothing Then
                 recordsAffected = 0
+            ElseIf into.Success Then
+                recordsAffected = RunSelectInto(into, parameters)
             ElseIf Recordset.ReturnsRows(sql) Then
                 rs.Load(Me, commandText, 0, 1, parameters)
                 recordsAffected = -1
@@ -112,6 +116,54 @@ Namespace ADODB
                 recordsAffected = NonQuery(sql, parameters)
             End If
             If options <> -1 AndAlso (options And 128) <> 0 Then Return Nothing
+            Return rs
+        End Function
+
+        ' Jet's SELECT ... INTO target [IN 'file'] FROM ...: makes the table (in the other file with IN) and fills it.
+        Private Shared ReadOnly SelectInto As New Regex( _
+            "^\s*SELECT\s+(?<cols>.+?)\s+INTO\s+(?<target>\[[^\]]+\]|[A-Za-z_]\w*)(?:\s+IN\s+'(?<file>(?:[^']|'')*)')?\s+(?<rest>FROM\b.*)$", _
+            RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+
+        Private Function RunSelectInto(ByVal m As Match, ByVal parameters As IList(Of Object)) As Integer
+            Dim source As String = "SELECT " & m.Groups("cols").Value & " " & m.Groups("rest").Value
+            Dim target As String = m.Groups("target").Value
+            Dim file As String = m.Groups("file").Value.Replace("''", "'")
+            If file.Length > 0 Then
+                If Not IO.File.Exists(file) Then Throw JetSql.Fail(JetSql.E_FAIL, "Could not find file '" & file & "'.")
+                NonQuery("ATTACH DATABASE ? AS jetin", New Object() {file})
+                target = "jetin." & target
+            End If
+            Try
+                Dim defs As New List(Of String)
+                Try
+                    Using cmd As SqliteCommand = NewCommand(source, parameters)
+                        Using r As SqliteDataReader = cmd.ExecuteReader()
+                            For i As Integer = 0 To r.FieldCount - 1
+                                Dim declared As String = r.GetDataTypeName(i)
+                                Dim baseType As String = JetSql.BaseType(declared)
+                                Dim collate As String = If(baseType = "TEXT" OrElse baseType = "LONGTEXT", " COLLATE NOCASE", "")
+                                defs.Add("[" & r.GetName(i) & "] " & declared & collate)
+                            Next
+                        End Using
+                    End Using
+                Catch ex As SqliteException
+                    Throw JetSql.FromSqlite(ex)
+                End Try
+                NonQuery("CREATE TABLE " & target & " (" & String.Join(", ", defs) & ")", Nothing)
+                Return NonQuery("INSERT INTO " & target & " " & source, parameters)
+            Finally
+                If file.Length > 0 Then NonQuery("DETACH DATABASE jetin", Nothing)
+            End Try
+        End Function
+
+        ''' <summary>adSchemaTables (20): TABLE_CATALOG, TABLE_SCHEMA, TABLE_NAME, TABLE_TYPE, DESCRIPTION.</summary>
+        Public Function OpenSchema(ByVal Schema As Integer, Optional ByVal Restrictions As Object = Nothing, Optional ByVal SchemaID As Object = Nothing) As Recordset
+            If Schema <> 20 Then Throw JetSql.Fail(-2146825037, "Object or provider is not capable of performing requested operation.")
+            Dim rs As New Recordset()
+            rs.CursorLocation = CursorLocation
+            rs.Load(Me, "SELECT NULL AS TABLE_CATALOG, NULL AS TABLE_SCHEMA, name AS TABLE_NAME, " & _
+                "CASE WHEN type = 'view' THEN 'VIEW' WHEN name LIKE 'sqlite!_%' ESCAPE '!' THEN 'SYSTEM TABLE' ELSE 'TABLE' END AS TABLE_TYPE, " & _
+                "NULL AS DESCRIPTION FROM sqlite_master WHERE type IN ('table', 'view') ORDER BY TABLE_TYPE, TABLE_NAME", 0, 1, Nothing)
             Return rs
         End Function
 

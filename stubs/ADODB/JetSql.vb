@@ -41,8 +41,8 @@ Namespace ADODB
                 Dim name As String = msg.Substring(p + 14).Trim()
                 Return Fail(DB_E_NOTABLE, "The Microsoft Jet database engine cannot find the input table or query '" & name & "'.  Make sure it exists and that its name is spelled correctly.")
             End If
-            If msg.IndexOf("syntax error", StringComparison.OrdinalIgnoreCase) >= 0 Then Return Fail(DB_E_ERRORSINCOMMAND, "Syntax error in SQL statement. (" & msg.Trim() & ")")
-            Return Fail(E_FAIL, msg.Trim())
+            If msg.IndexOf("syntax error", StringComparison.OrdinalIgnoreCase) >= 0 Then Return Fail(DB_E_ERRORSINCOMMAND, "Syntax error in SQL statement. (" & msg.Replace("SQLite error", "").Replace(vbLf, " ").Trim() & ")")
+            Return Fail(E_FAIL, msg.Replace("SQLite error", "").Replace(vbLf, " ").Trim())
         End Function
 
         ''' <summary>Reads "Key=Value;..." into a case-insensitive table; quoted values keep their ';'.</summary>
@@ -166,6 +166,9 @@ Namespace ADODB
                         sb.Append(c)
                         i += 1
                     End If
+                ElseIf c = "*"c AndAlso words.Count = 1 AndAlso words(0) = "DELETE" Then
+                    ' Jet's DELETE * FROM t is SQLite's DELETE FROM t.
+                    i += 1
                 ElseIf c = "&"c Then
                     sb.Append(" || ")
                     i += 1

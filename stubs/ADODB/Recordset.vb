@@ -17,6 +17,7 @@ Namespace ADODB
             "^\s*SELECT\s+(?!DISTINCT\b)(?<cols>.+?)\s+FROM\s+(?<table>\[[^\]]+\]|[A-Za-z_][\w]*)\s*(?:(?:WHERE|ORDER\s+BY)\b(?<rest>.*))?;?\s*$", _
             RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         Private Shared ReadOnly NotUpdatable As New Regex("\b(JOIN|UNION|GROUP\s+BY)\b", RegexOptions.IgnoreCase)
+        Private Shared ReadOnly Aggregate As New Regex("\b(COUNT|SUM|AVG|MIN|MAX|FIRST|LAST)\s*\(|\bSELECT\b", RegexOptions.IgnoreCase)
 
         Private mConnection As Connection
         Private mOpen As Boolean
@@ -176,7 +177,7 @@ Namespace ADODB
             End If
             mTable = Nothing
             Dim m As Match = SingleTable.Match(sql)
-            If m.Success AndAlso Not NotUpdatable.IsMatch(sql) AndAlso Not m.Groups("cols").Value.Contains(" FROM ") Then
+            If mLockType <> 1 AndAlso m.Success AndAlso Not NotUpdatable.IsMatch(sql) AndAlso Not Aggregate.IsMatch(m.Groups("cols").Value) Then
                 Dim withId As String = sql.Substring(0, m.Groups("cols").Index) & "_rowid_ AS " & RowIdColumn & ", " & sql.Substring(m.Groups("cols").Index)
                 Try
                     Read(withId)
@@ -218,7 +219,7 @@ Namespace ADODB
                         Dim k As Integer = 0
                         For i As Integer = 0 To r.FieldCount - 1
                             If i = idAt Then
-                                ids.Add(Convert.ToInt64(r.GetValue(i)))
+                                ids.Add(If(r.IsDBNull(i), -1L, Convert.ToInt64(r.GetValue(i))))
                             Else
                                 values(k) = JetSql.FromStore(types(k), RawValue(r, i))
                                 k += 1
