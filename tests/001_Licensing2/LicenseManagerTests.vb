@@ -2,6 +2,9 @@ Imports System.IO
 Imports Xunit
 
 Namespace Licensing2Tests
+    ' The licence manager builds a form; Mono's Windows Forms must not be started from two test
+    ' threads at once, so this runs in the collection of the other form-building tests.
+    <Collection("mGlob state")>
     Public Class LicenseManagerTests
 
         ' The licence manager set up as the about/licence path sets it up, on a data folder holding
@@ -14,10 +17,9 @@ Namespace Licensing2Tests
                 Dim manager As New Licensing2.LicenseManager()
                 manager.SetDataPath(dataPath)
                 manager.Product = "NTFS Security Manager"
-                manager.DataFolder = "NTFSSecurityManager"
+                manager.Owner = "NTFSSecurityManager"
                 Assert.False(manager.IsValid)
                 Assert.False(manager.IsActivated)
-                Assert.False(manager.IsValid)
             Finally
                 Directory.Delete(dataPath, True)
             End Try

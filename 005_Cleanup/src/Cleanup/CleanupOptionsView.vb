@@ -74,10 +74,9 @@ Friend Class CleanupOptionsView
 
 
     ''' <summary>
-    ''' Both options share one container, so switching between them always changes UninstallOption
-    ''' and raises this.
+    ''' Picking either option marks the view dirty, so the navigator saves the choice.
     ''' </summary>
-    Private Sub UninstallOption_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UninstallOption.CheckedChanged
+    Private Sub UninstallOption_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UninstallOption.CheckedChanged, CleanupOption.CheckedChanged
         IsDirty = True
     End Sub
 

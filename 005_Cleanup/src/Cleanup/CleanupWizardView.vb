@@ -385,7 +385,7 @@ Partial Class CleanupWizardView
             Finally
                 ' This runs whether or not the deletion succeeded, so the process's current
                 ' directory is never left pointing into a removed folder.
-                Environment.CurrentDirectory = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
+                If IO.Directory.Exists(Environment.GetFolderPath(Environment.SpecialFolder.Desktop)) Then Environment.CurrentDirectory = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
             End Try
         End If
 
@@ -453,7 +453,7 @@ Partial Class CleanupWizardView
             ErrorLog.ActiveErrorLogWriter.WriteToLog("TaskCleaner.Startup", "CleanScheduledTasks", ex.Message)
 
         Finally
-            If DBConnScheduleMain.State <> ConnectionState.Closed Then
+            If DBConnScheduleMain IsNot Nothing AndAlso DBConnScheduleMain.State <> ConnectionState.Closed Then
                 DBConnScheduleMain.Close()
                 DBConnScheduleMain = Nothing
             End If
@@ -582,7 +582,9 @@ Partial Class CleanupWizardView
         Dim OLEDBConStatus As Boolean = False
         Try
             ' The Jet 4.0 OLE DB provider is 32-bit only, so a 64-bit process cannot open the file
-            ' and gets False.
+            ' and gets False. Mono has no OleDb: the connection it half builds throws again when
+            ' finalized and would end the process, so there it is not built.
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then Throw New NotSupportedException("OleDb is not implemented.")
             dbConnection = New System.Data.OleDb.OleDbConnection("Provider = Microsoft.jet.oledb.4.0; data source = " + DataSource)
             dbConnection.Open()
             OLEDBConStatus = True

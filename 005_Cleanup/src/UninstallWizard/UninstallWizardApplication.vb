@@ -101,8 +101,8 @@ Namespace UninstallWizard
         ''' <param name="sender"></param>
         ''' <param name="e"></param>
         Private Sub MyApplication_Startup(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.ApplicationServices.StartupEventArgs) Handles Me.Startup
-            ' Make the initial environment folder as Desktop
-            Environment.CurrentDirectory = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
+            ' Make the initial environment folder as Desktop (where there is one)
+            If Directory.Exists(Environment.GetFolderPath(Environment.SpecialFolder.Desktop)) Then Environment.CurrentDirectory = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
 
             ' Handle Thread Exception event
             AddHandler System.Windows.Forms.Application.ThreadException, AddressOf OnThreadException
