@@ -76,6 +76,17 @@ Public Class PermissionManagerinfo
     Public Property SID As ListView
     Public Property Flaglist As ListView
     Public Property ReferenceListView As ListView
+    Public Property ApplyLeafNodes As Boolean
+    Public Property SearchStartString As String
+    Public Property SearchEndString As String
+    Public Property Subfolderlevel As Integer
+    Public Property IncludeLevels As Boolean
+    Public Property ApplyonNlevel As Boolean
+    Public Property ApplyUptoNlevel As Boolean
+    Public Property ApplyafterNlevel As Boolean
+    Public Property Count As New List(Of String)
+    Public Property SelectedACE As ListView
+    Public Property ApplyOnTo As ListView
 
     ''' <summary>One access rule found on a path.</summary>
     Public Structure ShareEnumType

@@ -353,7 +353,7 @@ Partial Public Module mGlob
 		End Set
 	End Property
 
-	Public Function CurrentPath(ByRef AStr_FileName As String, Optional ByVal IncludeBackSlash As Boolean = True) As String
+	Public Function CurrentPath(Optional ByRef AStr_FileName As String = "", Optional ByVal IncludeBackSlash As Boolean = True) As String
 		If IncludeBackSlash Then
 			' A backslash is added only when the configured folder lacks one: "C:\Data" and
 			' "x.mdb" give "C:\Data\x.mdb".

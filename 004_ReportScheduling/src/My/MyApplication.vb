@@ -48,7 +48,7 @@ Namespace My
 
 
 
-            Dim oEvaluation As New EvaluationComponent
+            Dim oEvaluation As New Licensing2.LicenseManager
 
             Try
 
@@ -111,9 +111,9 @@ Namespace My
                 'Set backend databse based on the value in databasedetails.xml
                 '*************************************************************
                 If lDefaultBackEndDatabase = "MDB" Then
-                    NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.MDB
+                    NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
                 Else
-                    NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.SQL
+                    NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL
                 End If
 
                 '*****************************************************************
@@ -127,7 +127,7 @@ Namespace My
                     NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = 0
                 End If
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.SQL Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                     If lblnMultiUserAccess = False Then
 

@@ -37,7 +37,7 @@ Partial Public Class FrmCopyPermissionsWizard
         If (Not ISEmpty(strReportID)) Or _
        (Not ISEmpty(strTaskName)) Then
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConnection = CreateObject("ADODB.Connection")
                 blnisopened = OpenConnection(objConnection, strDBFullPath)
                 ' In ADO mode the table prefix is cleared, so the query uses the plain table name.
@@ -69,7 +69,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
                 strSsql &= strwhere
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRecordset = CreateObject("ADODB.Recordset")
                     blnRecordsetStatus = OpenRecordSet(objRecordset, strSsql, objConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
                 Else
@@ -83,14 +83,14 @@ Partial Public Class FrmCopyPermissionsWizard
                         ' option on.
                         blnHideIdenticalPermissions = IIf(objRecordset.Fields("Hide Identical Permissions").Value = "Y", True, False)
                     End If
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objRecordset, True)
                     Else
                         CloseRecordsetEx(objRecordset)
                     End If
 
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)
@@ -101,14 +101,14 @@ Partial Public Class FrmCopyPermissionsWizard
 ' is still referenced gets closed on the error path too.
 Exit_GetFolderPermBuiltinReportLevelOptions:
         If Not (objRecordset Is Nothing) Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseRecordset(objRecordset, True)
             Else
                 CloseRecordsetEx(objRecordset)
             End If
         End If
         If Not (objConnection Is Nothing) Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)
@@ -242,14 +242,14 @@ Err_GetFolderPermBuiltinReportLevelOptions:
         ' Old rows for the task are deleted before the connection opens. If the open then fails,
         ' the task is left with no saved share checks. A back end that is neither mode does
         ' nothing.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Objconn = CreateObject("ADODB.Connection")
             'Delete the Existing Info
             Zap("tblCopyShareIndex", DB, "[TaskName] = " & Quotes(TaskName))
 
             'Open the connection
             blnisopened = OpenConnection(Objconn, DB)
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.SQL2Kor2005 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             'Delete the Existing Info
             ZapSQLTable("[" & strResName & "tblCopyShareIndex]", DB, "[TaskName] = " & Quotes(TaskName))
 
@@ -258,12 +258,12 @@ Err_GetFolderPermBuiltinReportLevelOptions:
         End If
 
         If blnisopened Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rsFolderCollection = CreateObject("ADODB.Recordset")
                 ' "where 1=2" returns no rows. The empty updatable recordset exists only to append
                 ' new rows.
                 visitedfolderstatus = OpenRecordSet(rsFolderCollection, "Select * from [tblCopyShareIndex] where 1=2", Objconn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.SQL2Kor2005 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 visitedfolderstatus = OpenRecordsetEx(Objconn, rsFolderCollection, "Select * from [" & strResName & "tblCopyShareIndex] where 1=2")
             End If
 
@@ -280,14 +280,14 @@ Err_GetFolderPermBuiltinReportLevelOptions:
                     rsFolderCollection.Fields("DomainName").Value = strDomainName
                     rsFolderCollection.Update()
                 Next key
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(rsFolderCollection, True)
                 Else
                     CloseRecordsetEx(rsFolderCollection)
                 End If
             End If
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(Objconn)
             Else
                 CloseDBConnectionEx(Objconn)
@@ -318,14 +318,14 @@ Err_GetFolderPermBuiltinReportLevelOptions:
             End If
         End If
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Objconn = CreateObject("ADODB.Connection")
             'Delete the Existing Info
             Zap("tblCopyAccountIndex", DB, "[TaskName] = " & Quotes(TaskName))
 
             'Open the connection
             blnisopened = OpenConnection(Objconn, DB)
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.SQL2Kor2005 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             'Delete the Existing Info
             ZapSQLTable("[" & strResName & "tblCopyAccountIndex]", DB, "[TaskName] = " & Quotes(TaskName))
 
@@ -334,10 +334,10 @@ Err_GetFolderPermBuiltinReportLevelOptions:
         End If
 
         If blnisopened Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rsFolderCollection = CreateObject("ADODB.Recordset")
                 visitedfolderstatus = OpenRecordSet(rsFolderCollection, "Select * from [tblCopyAccountIndex] where 1=2", Objconn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.SQL2Kor2005 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 visitedfolderstatus = OpenRecordsetEx(Objconn, rsFolderCollection, "Select * from [" & strResName & "tblCopyAccountIndex] where 1=2")
             End If
 
@@ -354,14 +354,14 @@ Err_GetFolderPermBuiltinReportLevelOptions:
                     rsFolderCollection.Fields("DomainName").Value = strDomainName
                     rsFolderCollection.Update()
                 Next key
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(rsFolderCollection, True)
                 Else
                     CloseRecordsetEx(rsFolderCollection)
                 End If
             End If
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(Objconn)
             Else
                 CloseDBConnectionEx(Objconn)
@@ -407,10 +407,10 @@ Err_GetFolderPermBuiltinReportLevelOptions:
         blnrecordStatus = False
         strResName = String.Empty
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
             blnisopened = OpenConnection(objConnection, GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.SQL2Kor2005 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             ' The SQL back end uses a single database with a table prefix. ADO uses a separate
             ' database file with unprefixed tables.
             blnisopened = OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
@@ -421,13 +421,13 @@ Err_GetFolderPermBuiltinReportLevelOptions:
 
         If blnisopened Then
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objRecordset = CreateObject("ADODB.Recordset")
                 ' 3 is adUseClient. A client cursor gives a real RecordCount, which the ReDim
                 ' below needs; a forward-only server cursor can report -1.
                 objRecordset.CursorLocation = 3
                 blnrecordStatus = OpenRecordSet(objRecordset, "Select * from [tblCopyHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " And [Enum Object Type] = " & Quotes("Reports-Enumeration-Shares"), objConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.SQL2Kor2005 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' The client cursor is requested here for the same RecordCount reason.
                 blnrecordStatus = NTFSManagerCommon.mGlob.OpenRecordsetExWithLocation(objConnection, objRecordset, "Select * from [" & strResName & "tblCopyHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " And [Enum Object Type] = " & Quotes("Reports-Enumeration-Shares"), NTFSManagerCommon.mGlob.CursorLocationEnum.adUseClient)
             End If
@@ -443,9 +443,9 @@ Err_GetFolderPermBuiltinReportLevelOptions:
                     GObj_DataHandler.GStr_Resource = "Reports"
                     GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
                     ReportEnumeratorObj.GObj_DataHandler = GObj_DataHandler
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         GObj_DataHandler.CheckDb("Enumerator")
-                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.SQL2Kor2005 Then
+                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         GObj_DataHandler.CheckSQLDBTables("Enumerator")
                     End If
                     ' The array gets one slot per host row. It is only set when at least one row
@@ -477,13 +477,13 @@ Err_GetFolderPermBuiltinReportLevelOptions:
                     lstNames.Add(structuser)
                     objRecordset.MoveNext()
                 End While
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(objRecordset, True)
                 Else
                     CloseRecordsetEx(objRecordset)
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseMode.ADOMODE Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)

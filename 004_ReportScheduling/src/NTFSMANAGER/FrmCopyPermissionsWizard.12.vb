@@ -34,11 +34,11 @@ Partial Public Class FrmCopyPermissionsWizard
         ' releases it.
         Call LockWindowUpdate(lvwListView.Handle.ToInt32())
         _isUpdating = False
-        If ADConnectionManager.BackEndDatabase = Databases.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
             oConnection = CreateObject("ADODB.Connection")
             blnIsOpened = OpenConnection(oConnection, GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf ADConnectionManager.BackEndDatabase = Databases.SQLDatabase Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnIsOpened = OpenDBConnectionEx(oConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             DatabasePath = GObj_DataHandler.GetTableResName("Permission Manager")
         End If
@@ -47,12 +47,12 @@ Partial Public Class FrmCopyPermissionsWizard
         ' but the lock and cursor are still reset.
         If blnIsOpened = True Then
 
-            If ADConnectionManager.BackEndDatabase = Databases.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 oRECordSet = CreateObject("ADODB.Recordset")
                 SQLstring = "Select * from [tblCopySourceFoldersList] where [TaskName] = " & Quotes(TaskName)
                 blnIsRecordetOpened = OpenRecordSet(oRECordSet, SQLstring, oConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
 
-            ElseIf ADConnectionManager.BackEndDatabase = Databases.SQLDatabase Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' On SQL Server the table name is prefixed with the resource name from
                 ' GetTableResName. On Access that prefix stays empty and is not used.
                 SQLstring = "Select * from [" & DatabasePath & "tblCopySourceFoldersList] where [TaskName] = " & Quotes(TaskName)
@@ -72,14 +72,14 @@ Partial Public Class FrmCopyPermissionsWizard
                 End While
                 ' The close routine must match the backend that opened the recordset. The
                 ' connection is closed the same way below.
-                If ADConnectionManager.BackEndDatabase = Databases.AccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call CloseRecordset(oRECordSet, True)
                 Else
                     Call CloseRecordsetEx(oRECordSet)
                 End If
 
             End If
-            If ADConnectionManager.BackEndDatabase = Databases.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Call CloseConnection(oConnection)
             Else
                 Call CloseDBConnectionEx(oConnection)
@@ -110,24 +110,24 @@ Partial Public Class FrmCopyPermissionsWizard
 
         Call LockWindowUpdate(lvwListView.Handle.ToInt32())
         _isUpdating = False
-        If ADConnectionManager.BackEndDatabase = Databases.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
             oConnection = CreateObject("ADODB.Connection")
             blnIsOpened = OpenConnection(oConnection, GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf ADConnectionManager.BackEndDatabase = Databases.SQLDatabase Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnIsOpened = OpenDBConnectionEx(oConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             DatabasePath = GObj_DataHandler.GetTableResName("Permission Manager")
         End If
 
         If blnIsOpened = True Then
 
-            If ADConnectionManager.BackEndDatabase = Databases.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 oRECordSet = CreateObject("ADODB.Recordset")
                 SQLstring = "Select * from [tblCopyTargetFoldersList] where [TaskName] = " & Quotes(TaskName)
                 blnIsRecordetOpened = OpenRecordSet(oRECordSet, SQLstring, oConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
 
-            ElseIf ADConnectionManager.BackEndDatabase = Databases.SQLDatabase Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 SQLstring = "Select * from [" & DatabasePath & "tblCopyTargetFoldersList] where [TaskName] = " & Quotes(TaskName)
                 blnIsRecordetOpened = OpenRecordsetEx(oConnection, oRECordSet, SQLstring)
             End If
@@ -144,14 +144,14 @@ Partial Public Class FrmCopyPermissionsWizard
                     oRECordSet.MoveNext()
                 End While
 
-                If ADConnectionManager.BackEndDatabase = Databases.AccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call CloseRecordset(oRECordSet, True)
                 Else
                     Call CloseRecordsetEx(oRECordSet)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = Databases.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Call CloseConnection(oConnection)
             Else
                 Call CloseDBConnectionEx(oConnection)
@@ -272,7 +272,7 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim cntcnt As Short
 
         blnIsOpened = False
-        If ADConnectionManager.BackEndDatabase = Databases.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' Existing rows for the task are deleted before the new ones are inserted, so saving
             ' replaces the task's account list instead of adding to it.
             Call Zap("tblCopySelectedAccounts", DatabasePath, "[TaskName] = " & Quotes(TaskName))
@@ -287,7 +287,7 @@ Partial Public Class FrmCopyPermissionsWizard
         End If
 
         If blnIsOpened = True Then
-            If ADConnectionManager.BackEndDatabase = Databases.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 oRECordSet = CreateObject("ADODB.Recordset")
                 ' The condition 1=2 returns no rows. The recordset is opened only for its columns,
                 ' so AddNew can append new records.
@@ -333,14 +333,14 @@ Partial Public Class FrmCopyPermissionsWizard
                     oRECordSet.Update()
                     gvnAcctCount = gvnAcctCount + 1
                 Next cntcnt
-                If ADConnectionManager.BackEndDatabase = Databases.AccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call CloseRecordset(oRECordSet, True)
                 Else
                     Call CloseRecordsetEx(oRECordSet)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = Databases.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Call CloseConnection(oConnection)
             Else
                 Call CloseDBConnectionEx(oConnection)
@@ -377,21 +377,21 @@ Partial Public Class FrmCopyPermissionsWizard
 
         Call LockWindowUpdate(lvwAccountListView.Handle.ToInt32())
         _isUpdating = False
-        If ADConnectionManager.BackEndDatabase = Databases.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             oConnection = CreateObject("ADODB.Connection")
             blnIsOpened = OpenConnection(oConnection, GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf ADConnectionManager.BackEndDatabase = Databases.SQLDatabase Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnIsOpened = OpenDBConnectionEx(oConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             DatabasePath = GObj_DataHandler.GetTableResName("Permission Manager")
         End If
 
         If blnIsOpened = True Then
-            If ADConnectionManager.BackEndDatabase = Databases.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 oRECordSet = CreateObject("ADODB.Recordset")
                 SQLstring = "Select * from [tblCopySelectedAccounts] where [TaskName] = " & Quotes(TaskName)
                 blnIsRecordetOpened = OpenRecordSet(oRECordSet, SQLstring, oConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
 
-            ElseIf ADConnectionManager.BackEndDatabase = Databases.SQLDatabase Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 SQLstring = "Select * from [" & DatabasePath & "tblCopySelectedAccounts] where [TaskName] = " & Quotes(TaskName)
                 blnIsRecordetOpened = OpenRecordsetEx(oConnection, oRECordSet, SQLstring)
             End If
@@ -462,14 +462,14 @@ Partial Public Class FrmCopyPermissionsWizard
                     oRECordSet.MoveNext()
                 End While
 
-                If ADConnectionManager.BackEndDatabase = Databases.AccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call CloseRecordset(oRECordSet, True)
                 Else
                     Call CloseRecordsetEx(oRECordSet)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = Databases.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Call CloseConnection(oConnection)
             Else
                 Call CloseDBConnectionEx(oConnection)

@@ -42,7 +42,7 @@ Partial Public Class FrmCopyPermissionsWizard
     Friend WithEvents AdvancedCheck As CheckBox
     Friend WithEvents SaveButton As Button
 
-    Private WithEvents mobjProcessingDialog As ReportScheduling.ProcessingDialog
+    Private WithEvents mobjProcessingDialog As ReportScheduling.ProgressDialogController
 
     Public Property DCOption As Integer
         Get
@@ -358,7 +358,7 @@ Partial Public Class FrmCopyPermissionsWizard
             strTempUNC = Mid$(strTempUNC, 1, Len(strTempUNC) - 1)
         End If
 
-        If Not ReportScheduling.AccountProfileManager.IsValidUNCPath(strTempUNC) Then
+        If Not ReportScheduling.DomainTreeHelpers.IsValidUNCPath(strTempUNC) Then
 
             MsgBox("The share/folder UNC path is incorrect.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
 
@@ -366,7 +366,7 @@ Partial Public Class FrmCopyPermissionsWizard
         End If
 
         ' Duplicates are checked only against the source list and use the trimmed path.
-        If ReportScheduling.AccountProfileManager.ListItemPresent(SourcePermissionsList, strTempUNC) Then
+        If ReportScheduling.DomainTreeHelpers.ListItemPresent(SourcePermissionsList, strTempUNC) Then
 
             MsgBox("The specified share/folder UNC path already exists in the list.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
             GoTo GetOut
@@ -375,11 +375,11 @@ Partial Public Class FrmCopyPermissionsWizard
 
             ' When not running the full version, an empty workgroup name or a failed domain lookup
             ' stops the add before the common check below.
-            If ReportScheduling.AccountProfileManager.GetComputerNameFromUncPath(strTempUNC, strComputerName) = True Then
+            If ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(strTempUNC, strComputerName) = True Then
 
-                If ReportScheduling.AccountProfileManager.GetComputerDomainName(strComputerName, , , True, Me.Handle.ToInt32, strComputerWorkgroupName, strComputerDomainName, arrError) = True Then
+                If ReportScheduling.DomainTreeHelpers.GetComputerDomainName(strComputerName, , , True, Me.Handle.ToInt32, strComputerWorkgroupName, strComputerDomainName, arrError) = True Then
 
-                    If ReportScheduling.AccountProfileManager.ISEmpty(strComputerWorkgroupName) = True Then
+                    If ReportScheduling.DomainTreeHelpers.ISEmpty(strComputerWorkgroupName) = True Then
                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                         GoTo GetOut
                     End If
@@ -402,11 +402,11 @@ Partial Public Class FrmCopyPermissionsWizard
         End If
         ' The workgroup and domain names filled in here decide which tag the list entry gets
         ' further down.
-        If ReportScheduling.AccountProfileManager.GetComputerNameFromUncPath(strTempUNC, strComputerName) = True Then
+        If ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(strTempUNC, strComputerName) = True Then
 
-            If ReportScheduling.AccountProfileManager.GetComputerDomainName(strComputerName, , , True, Me.Handle.ToInt32, strComputerWorkgroupName, strComputerDomainName, arrError) = True Then
+            If ReportScheduling.DomainTreeHelpers.GetComputerDomainName(strComputerName, , , True, Me.Handle.ToInt32, strComputerWorkgroupName, strComputerDomainName, arrError) = True Then
 
-                If ReportScheduling.AccountProfileManager.ISEmpty(strComputerWorkgroupName) = True Then
+                If ReportScheduling.DomainTreeHelpers.ISEmpty(strComputerWorkgroupName) = True Then
                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                     GoTo GetOut
                 End If
@@ -423,7 +423,7 @@ Partial Public Class FrmCopyPermissionsWizard
             End If
 
         End If
-        If ReportScheduling.AccountProfileManager.ISEmpty(strComputerWorkgroupName) = False And ReportScheduling.AccountProfileManager.ISEmpty(strComputerDomainName) = False Then
+        If ReportScheduling.DomainTreeHelpers.ISEmpty(strComputerWorkgroupName) = False And ReportScheduling.DomainTreeHelpers.ISEmpty(strComputerDomainName) = False Then
 
             Dim strMessage As String = String.Empty
             ' The tag is "D" followed by workgroup, a backslash and domain. For example, workgroup

@@ -41,14 +41,14 @@ Namespace NTFSMANAGER
 
             'Check for Valid share name
             'Do not add the record if the UNC Path is invalid
-            If Not b.AccountProfileManager.IsValidUNCPath(targetPath) Then
+            If Not ReportScheduling.DomainTreeHelpers.IsValidUNCPath(targetPath) Then
                 MsgBox("The share/folder UNC path is incorrect.", CType(MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, MsgBoxStyle), "NTFS Security Manager")
                 Exit Sub
             End If
 
             'Compares the existing items in the list view.
             'Ignores the duplicate addition to the List Item.
-            If b.AccountProfileManager.ListItemPresent(TargetPermissionsList, targetPath) Then
+            If ReportScheduling.DomainTreeHelpers.ListItemPresent(TargetPermissionsList, targetPath) Then
                 MsgBox("The specified share/folder UNC path already exists in the list.", CType(MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, MsgBoxStyle), "NTFS Security Manager")
                 Exit Sub
             End If
@@ -56,9 +56,9 @@ Namespace NTFSMANAGER
             If NTFSManagerCommon.mGlob.GB_FullVersion = False Then
                 ' GetComputerNameFromUncPath fills computerName by reference; when it returns
                 ' False the domain lookup is skipped and domainName stays empty.
-                If b.AccountProfileManager.GetComputerNameFromUncPath(targetPath, computerName) Then
-                    If b.AccountProfileManager.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32, domainName, memberName, errorInfo) Then
-                        If b.AccountProfileManager.ISEmpty(domainName) Then
+                If ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(targetPath, computerName) Then
+                    If ReportScheduling.DomainTreeHelpers.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32, domainName, memberName, errorInfo) Then
+                        If ReportScheduling.DomainTreeHelpers.ISEmpty(domainName) Then
                             MsgBox("Unable to determine the domain to which the computer belongs.", CType(MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, MsgBoxStyle), "NTFS Security Manager")
                             Exit Sub
                         End If
@@ -76,9 +76,9 @@ Namespace NTFSMANAGER
             End If
 
             'Retrieve the computer name, domain name and share name from UNC path
-            If b.AccountProfileManager.GetComputerNameFromUncPath(targetPath, computerName) Then
-                If b.AccountProfileManager.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32, domainName, memberName, errorInfo) Then
-                    If b.AccountProfileManager.ISEmpty(domainName) Then
+            If ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(targetPath, computerName) Then
+                If ReportScheduling.DomainTreeHelpers.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32, domainName, memberName, errorInfo) Then
+                    If ReportScheduling.DomainTreeHelpers.ISEmpty(domainName) Then
                         MsgBox("Unable to determine the domain to which the computer belongs.", CType(MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, MsgBoxStyle), "NTFS Security Manager")
                         Exit Sub
                     End If
@@ -95,7 +95,7 @@ Namespace NTFSMANAGER
 
             ' Both names are needed for the image key, e.g. domain "CORP" and member "SRV01" give
             ' "DCORP\SRV01"; otherwise the item gets an empty image key.
-            If Not b.AccountProfileManager.ISEmpty(domainName) And Not b.AccountProfileManager.ISEmpty(memberName) Then
+            If Not ReportScheduling.DomainTreeHelpers.ISEmpty(domainName) And Not ReportScheduling.DomainTreeHelpers.ISEmpty(memberName) Then
                 Dim ACEpath1 As String
                 ACEpath1 = String.Empty
                 ACEpath1 = "D" & domainName & "\" & memberName
@@ -433,7 +433,7 @@ ErrorHandler:
         Private Sub MarkInitialInputGiven(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
             ' Applies only to this report and only when no saved search is being loaded.
             If _permissionManagerInfo.ReportKey = REPORT_ID And Not IsSearchLoaded Then
-                If Not b.AccountProfileManager.IsInputAlreadyGiven Then
+                If Not ReportScheduling.DomainTreeHelpers.IsInputAlreadyGiven Then
                     If Me.Visible = True Then
                         ' Errors in the checks below are ignored, e.g. when no tab is selected.
                         On Error Resume Next
@@ -441,7 +441,7 @@ ErrorHandler:
                         If MainTabs.SelectedTab.Text = "1" Then
                             Dim Obj As New Object()
                             If SourcePermissionsList.Items.Count = 0 Then
-                                b.AccountProfileManager.IsInputAlreadyGiven = True
+                                ReportScheduling.DomainTreeHelpers.IsInputAlreadyGiven = True
                             End If
                         End If
                     End If
@@ -451,7 +451,7 @@ ErrorHandler:
 
         Private Sub ResetInputGiven(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
             ' Resets the flag so the next opening of the wizard starts with no input recorded.
-            b.AccountProfileManager.IsInputAlreadyGiven = False
+            ReportScheduling.DomainTreeHelpers.IsInputAlreadyGiven = False
         End Sub
 
         Private Sub ConfirmClose(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -562,7 +562,7 @@ ErrorHandler:
                 item = listView.Items.Add(LCase(path), path, imageKey)
                 Err.Clear()
 
-                Dim folderInfo As New b.FolderSelection
+                Dim folderInfo As New ReportScheduling.SharedFolderOptions
                 folderInfo.SharedFolderName = path
                 Dim includeSubFolders As Boolean
                 includeSubFolders = folderInfo.IncludeSubFolders
@@ -618,7 +618,7 @@ ErrorHandler:
                 item = listView.Items.Add(LCase(path), path, imageKey)
                 Err.Clear()
 
-                Dim folderInfo As New b.FolderSelection
+                Dim folderInfo As New ReportScheduling.SharedFolderOptions
                 folderInfo.SharedFolderName = path
                 Dim includeSubFolders As Boolean
                 includeSubFolders = folderInfo.IncludeSubFolders
@@ -703,23 +703,23 @@ ErrorHandler:
             Try
                 ' Back-end values other than 0 and 1 skip the table checks.
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    b.StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
+                    ReportScheduling.StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                    b.StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
+                    ReportScheduling.StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                 End If
 
                 ' Set here because the Activated handler compares it against REPORT_ID after Load.
                 _permissionManagerInfo.ReportKey = REPORT_ID
 
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    b.StartupHelpers.GObj_DataHandler.CheckDb("Permission Manager")
+                    ReportScheduling.StartupHelpers.GObj_DataHandler.CheckDb("Permission Manager")
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                    b.StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Permission Manager")
+                    ReportScheduling.StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Permission Manager")
                 End If
 
                 ' IIf is an ordinary function, so both DbName and SingleSQLDbName are always
                 ' called whichever back end is active; only the result is chosen by the condition.
-                GetFolderPermBuiltinReportLevelOptions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, b.StartupHelpers.GObj_DataHandler.DbName("Power Search"), b.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), levelOptions, levelOptionFlag, b.StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"), "")
+                GetFolderPermBuiltinReportLevelOptions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Power Search"), ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), levelOptions, levelOptionFlag, ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"), "")
 
                 ' Colons in the current-culture time text become dots, e.g. 14:05:09 becomes
                 ' "14.05.09".

@@ -137,7 +137,7 @@ Partial Public Class FrmCopyPermissionsWizard
             Cursor.Current = Cursors.WaitCursor
             ' IIf evaluates both arguments, so both database name lookups run whichever back end
             ' is active.
-            If NeedsReportRefresh(lstSharedFolders, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.enumBackendDatabase.DATABASE_MSACCESS, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupHelpers.GObj_DataHandler.GetTableResName("Enumerator")) Then
+            If NeedsReportRefresh(lstSharedFolders, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupHelpers.GObj_DataHandler.GetTableResName("Enumerator")) Then
                 EnumerateSharesFromPaths(lstSharedFolders)
             End If
             Cursor.Current = Cursors.Default
@@ -156,7 +156,7 @@ Partial Public Class FrmCopyPermissionsWizard
             Dim lstSharedFolders As New List(Of String)
             LoadHostsFromDatabase(REPORT_ID, lstSharedFolders)
             Cursor.Current = Cursors.WaitCursor
-            If NeedsReportRefresh(lstSharedFolders, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.enumBackendDatabase.DATABASE_MSACCESS, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupHelpers.GObj_DataHandler.GetTableResName("Enumerator")) Then
+            If NeedsReportRefresh(lstSharedFolders, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupHelpers.GObj_DataHandler.GetTableResName("Enumerator")) Then
                 EnumerateSharesFromPaths(lstSharedFolders)
             End If
             Cursor.Current = Cursors.Default
@@ -172,7 +172,7 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim blnIncludeSubfolder As Boolean
         Dim intSubFolderLevel As Short
         Try
-            If mGlob.gVssEvalType = mGlob.VSSEvalType.Evaluation Then
+            If mGlob.gVssEvalType = mGlob.VSSEvalType.VssEvalTypeEval Then
                 _isBusy = True
             Else
                 _isBusy = False
@@ -399,22 +399,22 @@ Partial Public Class FrmCopyPermissionsWizard
         blnOpenConnection = False
         Dim blnOpenRecordset As Boolean = False
         Dim strResName As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.enumBackendDatabase.DATABASE_MSACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objOLDB = CreateObject("ADODB.Connection")
             blnOpenConnection = DomainTreeHelpers.OpenConnection(objOLDB, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.enumBackendDatabase.DATABASE_MSSQl Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnOpenConnection = DomainTreeHelpers.OpenDBConnectionEx(objOLDB, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             ' SQL Server table names carry this resource prefix, while the Access query uses the
             ' bare table name.
             strResName = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
         End If
         If blnOpenConnection Then
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.enumBackendDatabase.DATABASE_MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objRSDB = CreateObject("ADODB.Recordset")
                 ' The recordset is forward-only and read-only, so the rows can be read in a single
                 ' pass only.
                 blnOpenRecordset = DomainTreeHelpers.OpenRecordSet(objRSDB, "Select * from tblHostsListForObjectEnum where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName), objOLDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.enumBackendDatabase.DATABASE_MSSQl Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnOpenRecordset = DomainTreeHelpers.OpenRecordsetEx(objOLDB, objRSDB, "Select * from [" & strResName & "tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
             End If
             If blnOpenRecordset Then
@@ -431,13 +431,13 @@ Partial Public Class FrmCopyPermissionsWizard
                 Loop
                 ' Each back end closes with its own helper, matching the one that opened the
                 ' recordset.
-                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.enumBackendDatabase.DATABASE_MSACCESS Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     DomainTreeHelpers.CloseRecordset(objRSDB, True)
                 Else
                     DomainTreeHelpers.CloseRecordsetEx(objRSDB)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.enumBackendDatabase.DATABASE_MSACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 DomainTreeHelpers.CloseConnection(objOLDB)
             Else
                 DomainTreeHelpers.CloseDBConnectionEx(objOLDB)

@@ -34,12 +34,12 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim strHost As String
         Dim strUserGroup As String
 
-        If ADConnectionManager.BackEndDatabase = DBTypeEnum.DatabaseType Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
             oConn = CreateObject("ADODB.Connection")
             blnStatus = DomainTreeHelpers.OpenConnection(oConn, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
 
-        ElseIf ADConnectionManager.BackEndDatabase = DBTypeEnum.SingleSQLDatabaseType Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
             blnStatus = DomainTreeHelpers.OpenDBConnectionEx(oConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
 
@@ -49,7 +49,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
             strActual = TaskName
 
-            If ADConnectionManager.BackEndDatabase = DBTypeEnum.DatabaseType Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 'Delete the existing list of hosts for this particular Task
                 oConn.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strActual) & " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(ObjectEnumtype), , CShort(128))
@@ -60,7 +60,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 ' columns, so it serves only as a target for AddNew.
                 blnRes = DomainTreeHelpers.OpenRecordSet(oRs, "Select * from tblGrantHostsListForObjectEnum where 1=2", oConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
-            ElseIf ADConnectionManager.BackEndDatabase = DBTypeEnum.SingleSQLDatabaseType Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 'Delete the existing list of hosts for this particular Task
                 oConn.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strActual) & " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(ObjectEnumtype), , CShort(128))
@@ -99,7 +99,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
                 ' The close helpers must match the backend that opened the recordset and the
                 ' connection.
-                If ADConnectionManager.BackEndDatabase = DBTypeEnum.DatabaseType Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     DomainTreeHelpers.CloseRecordset(oRs, True)
                 Else
                     DomainTreeHelpers.CloseRecordsetEx(oRs)
@@ -107,7 +107,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = DBTypeEnum.DatabaseType Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 DomainTreeHelpers.CloseConnection(oConn)
             Else
                 DomainTreeHelpers.CloseDBConnectionEx(oConn)

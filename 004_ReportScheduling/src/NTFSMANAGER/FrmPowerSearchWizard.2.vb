@@ -195,7 +195,7 @@ Partial Public Class frmPowerSearchWizard
         ' this block to the first activation with an empty folder list on step 1. FormClosed
         ' resets the flag.
         If _builtinReportSelection.ReportKey = REPORT_ID And IsSearchLoaded = False Then
-            If AccountProfileManager.IsInputAlreadyGiven = False Then
+            If DomainTreeHelpers.IsInputAlreadyGiven = False Then
 
 
                 If Me.Visible = True Then
@@ -205,7 +205,7 @@ Partial Public Class frmPowerSearchWizard
                     If _currentStep2 = 1 Then
                         Dim Msg As New Object
                         If lvwFolders.Items.Count = 0 Then
-                            AccountProfileManager.IsInputAlreadyGiven = True
+                            DomainTreeHelpers.IsInputAlreadyGiven = True
                         End If
                     End If
                 End If
@@ -216,7 +216,7 @@ Partial Public Class frmPowerSearchWizard
     Private Sub OnFormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' Resetting the flag lets the next opening of the wizard run the first-activation check
         ' again.
-        AccountProfileManager.IsInputAlreadyGiven = False
+        DomainTreeHelpers.IsInputAlreadyGiven = False
     End Sub
 
     Private Sub OnFormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -243,11 +243,11 @@ Partial Public Class frmPowerSearchWizard
             cmdAddFolder.Enabled = False
             'Create an enumerator table if it does not exist.
 
-            If ADConnectionManager.BackEndDatabase = BackEndType.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' Tables are checked only for the Access and SQL backends. Any other backend skips
                 ' both checks.
                 StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndType.SQLDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -255,16 +255,16 @@ Partial Public Class frmPowerSearchWizard
             ' key.
             _builtinReportSelection.ReportKey = REPORT_ID
 
-            If ADConnectionManager.BackEndDatabase = BackEndType.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 StartupHelpers.GObj_DataHandler.CheckDb("Power Search")
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndType.SQLDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Power Search")
             End If
 
             InitFolderListColumns(lvwFolders)
             InitAccountListColumns()
 
-            AccountProfileManager.LoadSavedAccountProfiles(_cboFilter)
+            DomainTreeHelpers.LoadSavedAccountProfiles(_cboFilter)
 
             Me.Text = "Power Search"
 
@@ -272,7 +272,7 @@ Partial Public Class frmPowerSearchWizard
 
             ' IIf is an ordinary function, so both DbName and SingleSQLDbName are evaluated
             ' whatever the backend. Only the chosen result is passed on.
-            GetFolderPermBuiltinReportLevelOptions(CStr(IIf(ADConnectionManager.BackEndDatabase = BackEndType.AccessDB, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))), DBName, bResult, StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"), "")
+            GetFolderPermBuiltinReportLevelOptions(CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))), DBName, bResult, StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"), "")
 
             ' Default name from the current date and time. Colons are replaced so a time rendered
             ' as 14:05:09 becomes 14.05.09.
@@ -755,7 +755,7 @@ EH:
         End If
 
 
-        If AccountProfileManager.IsValidUNCPath(uncfullName) = False Then
+        If DomainTreeHelpers.IsValidUNCPath(uncfullName) = False Then
 
             MsgBox("The share/folder UNC path is incorrect.", MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "NTFS Security Manager")
             Exit Sub
@@ -763,7 +763,7 @@ EH:
 
         ' The duplicate check runs before any network lookup, so a path already in the list costs
         ' no remote call.
-        If AccountProfileManager.ListItemPresent(Me.lvwFolders, uncfullName) Then
+        If DomainTreeHelpers.ListItemPresent(Me.lvwFolders, uncfullName) Then
             MsgBox("The specified share/folder UNC path already exists in the list.", MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "NTFS Security Manager")
             Exit Sub
         End If
@@ -772,13 +772,13 @@ EH:
         ' Any failure shows a message and adds nothing.
         If (GB_FullVersion = False) Then
 
-            bReSult = AccountProfileManager.GetComputerNameFromUncPath(uncfullName, computerName)
+            bReSult = DomainTreeHelpers.GetComputerNameFromUncPath(uncfullName, computerName)
             If bReSult = True Then
 
-                bReSult = AccountProfileManager.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32, DomainName, DNSDomainName, varErr)
+                bReSult = DomainTreeHelpers.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32, DomainName, DNSDomainName, varErr)
 
                 If bReSult = True Then
-                    If Not (AccountProfileManager.ISEmpty(DomainName)) Then
+                    If Not (DomainTreeHelpers.ISEmpty(DomainName)) Then
                     Else
                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "NTFS Security Manager")
                         Exit Sub
@@ -799,9 +799,9 @@ EH:
         End If
         ' Both editions run this lookup. If either name comes back empty, the path is added with
         ' an empty display name.
-        bReSult = AccountProfileManager.GetComputerNameFromUncPath(uncfullName, computerName)
-        bReSult = AccountProfileManager.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32, DomainName, DNSDomainName, varErr)
-        If AccountProfileManager.ISEmpty(DomainName) = False And AccountProfileManager.ISEmpty(DNSDomainName) = False Then
+        bReSult = DomainTreeHelpers.GetComputerNameFromUncPath(uncfullName, computerName)
+        bReSult = DomainTreeHelpers.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32, DomainName, DNSDomainName, varErr)
+        If DomainTreeHelpers.ISEmpty(DomainName) = False And DomainTreeHelpers.ISEmpty(DNSDomainName) = False Then
             DisPlAceName = String.Empty
             ' Display name is "D" + NetBIOS domain + "\" + DNS domain. For example, DOM and
             ' dom.local give "DDOM\dom.local".

@@ -69,14 +69,14 @@ Public Class frmAccountSelection
     Private WithEvents objStatusUpdater As ProcessStatusUpdater = New ProcessStatusUpdater(False)
     Private colChildrenNames As Microsoft.VisualBasic.Collection
     Private strMultiSelectedDomain As String
-    Private objReportType As ReportObjectType
+    Private objReportType As NTFSManagerCommon.ObjectTypeEnum
     ''' <summary>
     ''' Dialog Status
     ''' </summary>
     ''' <remarks>Process Running Status</remarks>
     Dim blnIsDialogOpened As Boolean
     Private strSearchName As String
-    Private WithEvents mobjProcessingDialog As ProcessingDialog
+    Private WithEvents mobjProcessingDialog As ReportScheduling.ProgressDialogController
     ''' <summary>
     ''' Share Folder tree View
     ''' </summary>
@@ -299,7 +299,7 @@ Public Class frmAccountSelection
         End Set
     End Property
 
-    Public WriteOnly Property ManagerSelectionInfoObject() As NTFSMANAGER.NTFSManagerCommon.PermissionManagerinfo
+    Public WriteOnly Property ManagerSelectionInfoObject() As NTFSManagerCommon.PermissionManagerinfo
         Set(ByVal Value As PermissionManagerinfo)
             objmanagerselectionInfo = Value
         End Set
@@ -363,10 +363,10 @@ Public Class frmAccountSelection
         Dim strErrMsg As String = String.Empty
         Try
             'check the Database whether it is Access or Sql 
-            If ADConnectionManager.BackEndDatabase = DatabaseType.Mdb Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 'Check the DB tables.
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.Sql Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -498,7 +498,7 @@ Public Class frmAccountSelection
     ''' <remarks></remarks>
     Private Sub cmdBrowse_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles BrowseButton.Click
         Dim objDlgresult As DialogResult
-        Dim objSelAcDlg As New frmAccLoadDlg
+        Dim objSelAcDlg As New NTFSManagerDomainScanner.frmAccLoadDlg
         objDlgresult = New DialogResult
 
         Try

@@ -46,10 +46,10 @@ Public Class frmAccountSelectionforReplace
     Private WithEvents objStatusUpdater As New Pelvera.Windows.Application.UI.ProcessStatusUpdater(False)
     Private colSelectedItems As Collection
     Private strSelectedServer As String
-    Private enmObjectType As ReportObjectType
+    Private enmObjectType As NTFSManagerCommon.ObjectTypeEnum
     Private blnIsCancelled As Boolean
     Private strReportName As String
-    Private WithEvents mobjProcessingDialog As ProcessingDialog
+    Private WithEvents mobjProcessingDialog As ReportScheduling.ProgressDialogController
     Private strSelectedDomain As String
     Private strSelectedUser As String
     Private strSelectedGroup As String
@@ -396,7 +396,7 @@ Public Class frmAccountSelectionforReplace
     Private Sub frmAccountSelection_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' This runs on every close path (Replace, Cancel or the title-bar button) and clears the
         ' shared flag in AccountProfileManager.
-        AccountProfileManager.IsInputAlreadyGiven = False
+        DomainTreeHelpers.IsInputAlreadyGiven = False
     End Sub
 
     Private Sub frmAccountSelection_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -410,7 +410,7 @@ Public Class frmAccountSelectionforReplace
                 StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             LoadListViewUserDetails()
-            AccountProfileManager.LoadSavedAccountProfiles(SavedProfilesComboBox)
+            DomainTreeHelpers.LoadSavedAccountProfiles(SavedProfilesComboBox)
             ' The value is the date plus the time of day, with the colons in the time replaced by
             ' dots so the name contains none.
             TempReportName = VB6.Format(Today, "yyyy-mm-dd") & " " & Replace(TimeOfDay, ":", ".")
@@ -450,20 +450,20 @@ Public Class frmAccountSelectionforReplace
             ' objUserDuplicate is True when the name may be added. An empty or blank entry leaves
             ' it False, which leads to the format warning.
             If Not String.Equals("Everyone", strSpecifyAcc, StringComparison.InvariantCultureIgnoreCase) Then
-                objUserDuplicate = AccountProfileManager.IsValidAccountName(strSpecifyAcc)
+                objUserDuplicate = DomainTreeHelpers.IsValidAccountName(strSpecifyAcc)
             Else
                 objUserDuplicate = True
             End If
         End If
 
         If objUserDuplicate Then
-            If Not AccountProfileManager.ListItemPresent(lvwSelectedAccounts, strSpecifyAcc) Then
+            If Not DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, strSpecifyAcc) Then
                 ' The item key is the lower-cased name, while the displayed text keeps the typed
                 ' case.
                 Me.lvwSelectedAccounts.Items.Add(LCase(strSpecifyAcc), strSpecifyAcc, "")
                 AccountNameTextBox.Text = String.Empty
             Else
-                MessageBox.Show(AccountProfileManager.Quotes(strSpecifyAcc) & " already exists in the list.", "NTFS Security Manager", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
+                MessageBox.Show(DomainTreeHelpers.Quotes(strSpecifyAcc) & " already exists in the list.", "NTFS Security Manager", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
             End If
         Else
             MessageBox.Show("Enter a valid account name in Domain Name\Account Name format.", "NTFS Security Manager", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
@@ -502,7 +502,7 @@ Public Class frmAccountSelectionforReplace
 
     Private Sub cmdBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BrowseButton.Click
 
-        Dim frmAccLoadDlg As New frmAccLoadDlg
+        Dim frmAccLoadDlg As New NTFSManagerDomainScanner.frmAccLoadDlg
         Dim result As DialogResult = Nothing
 
         Try
@@ -562,7 +562,7 @@ Public Class frmAccountSelectionforReplace
 
     Private Sub AddCollectedUsersToListview(ByRef strUserFolderName As String, ByRef strCombinedServerDomain As String, ByVal strDisplayAccountType As String)
         Try
-            If Not AccountProfileManager.ListItemPresent(lvwSelectedAccounts, strUserFolderName) Then
+            If Not DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, strUserFolderName) Then
                 AddSelectedRsToListView(lvwSelectedAccounts, strUserFolderName, strCombinedServerDomain, strDisplayAccountType)
                 lvwSelectedAccounts.Items(lvwSelectedAccounts.Items.Count - 1).Selected = True
             End If
@@ -762,7 +762,7 @@ Public Class frmAccountSelectionforReplace
             If SavedProfilesComboBox.Items.Count > 0 Then
                 ' Neither the placeholder entry nor an empty selection loads anything.
                 If SavedProfilesComboBox.Text.ToString <> "--Select a Profile--" And SavedProfilesComboBox.Text.ToString <> "" Then
-                    AccountProfileManager.GetSavedUserAccounts(SavedProfilesComboBox.Text, dctAcctUserDomServers)
+                    DomainTreeHelpers.GetSavedUserAccounts(SavedProfilesComboBox.Text, dctAcctUserDomServers)
                     AddAccountsFromProfile(lvwSelectedAccounts, dctAcctUserDomServers)
                 End If
             End If
@@ -787,7 +787,7 @@ Public Class frmAccountSelectionforReplace
                     dctUserAccounts.TryGetValue(strAccountName, objList)
                     ' Accounts already listed are skipped, so choosing a profile merges its
                     ' accounts into the current list instead of replacing it.
-                    If Not AccountProfileManager.ListItemPresent(objListView, strAccountName) Then
+                    If Not DomainTreeHelpers.ListItemPresent(objListView, strAccountName) Then
                         CurrentListViewItem = objListView.Items.Add(strAccountName, strAccountName, "")
                         If CurrentListViewItem.SubItems.Count > 1 Then
                             If objList.Count > 0 Then
@@ -815,7 +815,7 @@ Public Class frmAccountSelectionforReplace
     End Sub
 
     Private Sub ProfileTipButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ProfileTipButton.Click
-        AccountProfileManager.ShowTipForUserProfile(InfoToolTip, SavedProfilesComboBox, SavedProfilesComboBox)
+        DomainTreeHelpers.ShowTipForUserProfile(InfoToolTip, SavedProfilesComboBox, SavedProfilesComboBox)
     End Sub
 
     ''' <summary>

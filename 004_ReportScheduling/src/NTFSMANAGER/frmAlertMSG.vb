@@ -3,7 +3,7 @@ Public Class frmAlertMSG
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         ' The box means "do not show again", so True is passed only when it is left unchecked.
-        AccountProfileManager.SetActionPaneAlertSetting(chkShowAlert.CheckState = CheckState.Unchecked)
+        DomainTreeHelpers.SetActionPaneAlertSetting(chkShowAlert.CheckState = CheckState.Unchecked)
         Me.Close()
     End Sub
     Private Sub frmAlertMSG_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -11,7 +11,7 @@ Public Class frmAlertMSG
         Dim allowsetting As String = ""
         Dim preventsetting As String = ""
         Dim actionlogsetting As String = ""
-        If AccountProfileManager.GetActionPaneSetting(allowsetting, preventsetting, alertsetting, actionlogsetting) = True Then
+        If DomainTreeHelpers.GetActionPaneSetting(allowsetting, preventsetting, alertsetting, actionlogsetting) = True Then
             ' "Y" clears the box and any other value ticks it; a failed read leaves it unchecked.
             If CBool(IIf(alertsetting = "Y", True, False)) = True Then
                 chkShowAlert.Checked = False

@@ -25,7 +25,6 @@ Partial Public Class frmApplyCAP
     Private _importFilePath As String
     'Flag variable used to evaluation purpose
     Private _isEvaluationMode As Boolean
-    Private Property mobjProcessingDialog As ProcessingDialog
 
     'INPUT: It will take the TreeView and  Selected check value;
     'OUTPUT: If Selected value is true it will search the Selected checked items from the treeview
@@ -35,7 +34,7 @@ Partial Public Class frmApplyCAP
     Public Sub CollectSelectedShares(ByRef trvShareFolder As System.Windows.Forms.TreeView, ByVal blnIsCanelled As Boolean, ByVal blnCollect As Boolean)
         Dim IsIncludeSubFolder As Boolean = False
         Dim intSubFolderLevel As Integer = 0
-        Dim objCustomFolder As FolderSelection
+        Dim objCustomFolder As ReportScheduling.SharedFolderOptions
         Dim strNodeTag As String = String.Empty
         Dim strSharefolder As String = String.Empty
         Try
@@ -48,7 +47,7 @@ Partial Public Class frmApplyCAP
                     ' the list view and all nested nodes test for the "*$^&@" prefix. A node can
                     ' pass one test and not the other.
                     If blnCollect AndAlso Not String.IsNullOrEmpty(strSharefolder) AndAlso strSharefolder = "#SHARE#" Then
-                        objCustomFolder = New FolderSelection
+                        objCustomFolder = New ReportScheduling.SharedFolderOptions
                         'Call Add property values in Custom Objects  
                         objCustomFolder.SharedFolderName = node.Text
                         IsIncludeSubFolder = objCustomFolder.IncludeSubFolders
@@ -86,14 +85,14 @@ Partial Public Class frmApplyCAP
     Public Sub SearchSharesSubNodes(ByRef PresentNode As TreeNode, ByVal blnIsCancelled As Boolean, ByVal blnCollect As Boolean)
         Dim IsIncludeSubFolder As Boolean = False
         Dim intSubFolderLevel As Integer = 0
-        Dim objCustomFolder As FolderSelection
+        Dim objCustomFolder As ReportScheduling.SharedFolderOptions
         Dim strNodeTag As String = String.Empty
         Dim strSharefolder As String = String.Empty
         Try
             If Not PresentNode Is Nothing And PresentNode.ImageKey = "checked1" And (Not (PresentNode.Tag = "server" Or PresentNode.Tag = "scanserver")) Then
                 strSharefolder = PresentNode.Tag
                 If blnCollect AndAlso Not String.IsNullOrEmpty(strSharefolder) AndAlso strSharefolder.StartsWith("*$^&@") Then
-                    objCustomFolder = New FolderSelection
+                    objCustomFolder = New ReportScheduling.SharedFolderOptions
                     'Call Add property values in Custom Objects  
                     objCustomFolder.SharedFolderName = PresentNode.Text
                     IsIncludeSubFolder = objCustomFolder.IncludeSubFolders
@@ -121,7 +120,7 @@ Partial Public Class frmApplyCAP
                         strSharefolder = curNode.Tag
                         If blnCollect AndAlso Not String.IsNullOrEmpty(strSharefolder) AndAlso strSharefolder.StartsWith("*$^&@") Then
 
-                            objCustomFolder = New FolderSelection
+                            objCustomFolder = New ReportScheduling.SharedFolderOptions
                             'Call Add property values in Custom Objects  
                             objCustomFolder.SharedFolderName = curNode.Text
                             IsIncludeSubFolder = objCustomFolder.IncludeSubFolders
@@ -181,7 +180,7 @@ Partial Public Class frmApplyCAP
             Dim intSubFolderLevel As Short
 
             '***********************************Code Added for evaluation*************************************
-            If gVssEvalType = VSSEvalType.Eval Then
+            If gVssEvalType = VSSEvalType.VssEvalTypeEval Then
                 'gets assigned to varaible if 1 then set Eval as true 
                 _isEvaluationMode = True
             Else
@@ -204,7 +203,7 @@ Partial Public Class frmApplyCAP
 
                         Err.Clear()
 
-                        Dim objCustomFolder As FolderSelection = New FolderSelection
+                        Dim objCustomFolder As ReportScheduling.SharedFolderOptions = New ReportScheduling.SharedFolderOptions
 
                         ''Call Add property values in Custom Objects            
                         objCustomFolder.SharedFolderName = sFolder
@@ -235,7 +234,7 @@ Partial Public Class frmApplyCAP
 
                             Err.Clear()
 
-                            Dim objCustomFolder As FolderSelection = New FolderSelection
+                            Dim objCustomFolder As ReportScheduling.SharedFolderOptions = New ReportScheduling.SharedFolderOptions
 
                             ''Call Add property values in Custom Objects            
                             objCustomFolder.SharedFolderName = sFolder
@@ -510,7 +509,7 @@ Partial Public Class frmApplyCAP
         Return isMissing
     End Function
 
-    Private Sub ImportSharesFromFile(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnImport.Click
+    Private Sub ImportSharesFromFile(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles StepOneButton.Click
         On Error GoTo ErrorHandler
         ' The open-file dialog belongs to the main form and is reused, so FileName is cleared
         ' first to keep an earlier choice from being preselected.
@@ -520,7 +519,7 @@ Partial Public Class frmApplyCAP
             Me._importFilePath = My.Forms.MainForm.CdlgOpenFile_Renamed.FileName
             If Not ISEmpty(Me._importFilePath) Then
 
-                mobjProcessingDialog = New ProcessingDialog
+                mobjProcessingDialog = New ReportScheduling.ProgressDialogController
                 mobjProcessingDialog.DialogCaption = "Importing..."
                 mobjProcessingDialog.DataCollectorObject = Me
                 mobjProcessingDialog.ProgressDialog = frmProgressDialog

@@ -13,9 +13,6 @@ Partial Public Class frmApplyCAP
     Private _applicableCaps As List(Of String)
     Private _daclParser As Object
 
-    Public Property AssignedDomainController As String
-    Public Property IsSearchLoaded As Boolean
-    Public Property SearchReportName As String
 
 
     ''' <summary>
@@ -436,9 +433,9 @@ PROC_ERR:
             ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called. The Jet
             ' name is used only for the Jet back end.
             Call SaveSharedFolders(ItemListView, EnableCheckBox.CheckState = System.Windows.Forms.CheckState.Checked, OptionCheckBox.CheckState = System.Windows.Forms.CheckState.Checked, REPORT_ID, _
-               strSearchName, SharedFolders, IIf(ADConnectionManager.BackEndDatabase = SupportedDatabase.JetEngine, GObj_DataHandler.DbName("Permission Manager"), GObj_DataHandler.SingleSQLDbName("Permission Manager")), GObj_DataHandler.GetTableResName("Permission Manager"))
+               strSearchName, SharedFolders, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Permission Manager"), GObj_DataHandler.SingleSQLDbName("Permission Manager")), GObj_DataHandler.GetTableResName("Permission Manager"))
 
-            Call SavePolicyDetails(TypeComboBox, REPORT_ID, strSearchName, TypeComboBox.SelectedItem.ToString, IIf(ADConnectionManager.BackEndDatabase = SupportedDatabase.JetEngine, GObj_DataHandler.DbName("Permission Manager"), GObj_DataHandler.SingleSQLDbName("Permission Manager")), GObj_DataHandler.GetTableResName("Permission Manager"))
+            Call SavePolicyDetails(TypeComboBox, REPORT_ID, strSearchName, TypeComboBox.SelectedItem.ToString, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Permission Manager"), GObj_DataHandler.SingleSQLDbName("Permission Manager")), GObj_DataHandler.GetTableResName("Permission Manager"))
 
             ' The placeholder text is never saved as a profile name.
             If SelectionComboBox.Text <> "--Select a Profile--" Then strProfileName = SelectionComboBox.Text

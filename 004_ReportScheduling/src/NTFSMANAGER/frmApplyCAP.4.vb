@@ -296,7 +296,7 @@ Partial Public Class frmApplyCAP
 
         ' The edition is checked on every load, so the 5-folder limit follows the current licence
         ' state.
-        If NTFSManagerCommon.mGlob.gVssEvalType = NTFSManagerCommon.mGlob.VSSEvalType.Evaluation Then
+        If NTFSManagerCommon.mGlob.gVssEvalType = NTFSManagerCommon.mGlob.VSSEvalType.VssEvalTypeEval Then
             _isEvaluationMode = True
         Else
             _isEvaluationMode = False

@@ -70,7 +70,7 @@ Partial Public Class frmApplyCAP
         Dim x = e.Item
         ' Enabled whenever the list holds any row. Or does not short-circuit, so the helper still
         ' runs on every check change.
-        NextButton.Enabled = ItemListView.Items.Count > 0 Or AccountProfileManager.IsAnySharedFolderSelectedInListview(ItemListView)
+        NextButton.Enabled = ItemListView.Items.Count > 0 Or DomainTreeHelpers.IsAnySharedFolderSelectedInListview(ItemListView)
     End Sub
 
     ''' <summary>

@@ -5,6 +5,7 @@ Partial Class frmApplyCAP
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
+    Private components As System.ComponentModel.IContainer
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
@@ -576,5 +577,15 @@ Partial Class frmApplyCAP
         Me.PerformLayout()
 
     End Sub 'InitializeComponent
+    Friend WithEvents SummaryTabPage As System.Windows.Forms.TabPage
+    Friend WithEvents SaveTemplateTabPage As System.Windows.Forms.TabPage
+    Friend WithEvents AddSourceButton As System.Windows.Forms.Button
+    Friend WithEvents ProfileInfoButton As System.Windows.Forms.Button
+    Friend WithEvents ImportButton As System.Windows.Forms.Button
+    Friend WithEvents GenerateReportButton As System.Windows.Forms.Button
+    Friend WithEvents ApplyPolicyTabPage As System.Windows.Forms.TabPage
+    Friend WithEvents SelectSharesTabPage As System.Windows.Forms.TabPage
+    Friend WithEvents AddButton As System.Windows.Forms.Button
+    Friend WithEvents AddFromButton As System.Windows.Forms.Button
 End Class 'frmApplyCAP
 End Namespace

@@ -69,7 +69,7 @@ Partial Public Class frmApplyCAP
     Friend WithEvents RefreshButton As System.Windows.Forms.Button
     Friend WithEvents ReloadButton As System.Windows.Forms.Button
 
-    Private WithEvents mobjProcessingDialog As ProcessingDialog
+    Private WithEvents mobjProcessingDialog As ReportScheduling.ProgressDialogController
     Private WithEvents objStatusUpdater As ProcessStatusUpdater
 
     Dim _permissionInfo As NTFSManagerCommon.PermissionManagerinfo

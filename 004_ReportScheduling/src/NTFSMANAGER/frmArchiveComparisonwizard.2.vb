@@ -93,7 +93,7 @@ Partial Public Class frmArchiveComparisonwizard
         Try
             ' The wizard always opens in the by-date flow, so the caption uses _lastStep until the
             ' user picks "By reports".
-            AccountProfileManager.SelectedCategory = "By Date"
+            DomainTreeHelpers.SelectedCategory = "By Date"
             pnlbydate.BringToFront()
             pnlbyreports.SendToBack()
             ' The first step has nothing to go back to and nothing to finish yet.
@@ -122,7 +122,7 @@ Partial Public Class frmArchiveComparisonwizard
     ''' </summary>
     Private Sub SetStepDetails(ByVal intCurrentStep As Integer, ByVal blnReset As Boolean)
         Try
-            If AccountProfileManager.SelectedCategory = "By Date" Then
+            If DomainTreeHelpers.SelectedCategory = "By Date" Then
                 lblstep.Text = "Step" + Space(1) + CStr(intCurrentStep) + Space(1) + "of" + Space(1) + CStr(_lastStep)
             Else
                 lblstep.Text = "Step" + Space(1) + CStr(intCurrentStep) + Space(1) + "of" + Space(1) + CStr(_stepCount)

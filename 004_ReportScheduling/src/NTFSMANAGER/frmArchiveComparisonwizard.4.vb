@@ -4,10 +4,6 @@ Namespace NTFSMANAGER
   Partial Public Class frmArchiveComparisonwizard
         Inherits Form
 
-        ''' <summary>
-        ''' Passed to the log as the module name.
-        ''' </summary>
-        Public Const MODULE_NAME As String = "NTFSMANAGER-Main--" & NameOf(frmArchiveComparisonwizard)
 
         ''' <summary>
         ''' Works on two levels only: the children of the root node and their own children. Errors
@@ -200,9 +196,9 @@ Namespace NTFSMANAGER
             If optcategoryBydate.Checked = True Then
                 ' OnFinishClicked compares against these exact strings, so changing one here
                 ' without the other changes which branch runs there.
-                ReportScheduling.AccountProfileManager.SelectedCategory = "By Date"
+                ReportScheduling.DomainTreeHelpers.SelectedCategory = "By Date"
             Else
-                ReportScheduling.AccountProfileManager.SelectedCategory = "By reports"
+                ReportScheduling.DomainTreeHelpers.SelectedCategory = "By reports"
             End If
             ' Re-applies the current step so the wizard follows the new category.
             SetStepDetails(_currentStep, True)
@@ -402,29 +398,29 @@ Namespace NTFSMANAGER
             Try
                 ' Cleared first so that returning to the summary does not append a second copy.
                 rchSummary.Clear()
-                ReportScheduling.AccountProfileManager.MakeUnderline("Summary" & vbCrLf, rchSummary)
-                ReportScheduling.AccountProfileManager.MakeBold(vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeUnderline("Summary" & vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
 
-                ReportScheduling.AccountProfileManager.MakeBold("Selected category:" & Space(2) & ReportScheduling.AccountProfileManager.SelectedCategory & vbCrLf, rchSummary)
-                ReportScheduling.AccountProfileManager.MakeBold(vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold("Selected category:" & Space(2) & ReportScheduling.DomainTreeHelpers.SelectedCategory & vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
                 'Make a line between subsections
-                ReportScheduling.AccountProfileManager.MakeBold("Reference archive" & vbCrLf, rchSummary)
-                ReportScheduling.AccountProfileManager.MakeBold(vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold("Reference archive" & vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
                 'write reference archive name
-                ReportScheduling.AccountProfileManager.MakeNormal(ReportScheduling.AccountProfileManager.GetArchiveFormatDetails(_referenceArchive) & vbCrLf, rchSummary)
-                ReportScheduling.AccountProfileManager.MakeBold(vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeNormal(ReportScheduling.DomainTreeHelpers.GetArchiveFormatDetails(_referenceArchive) & vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
 
                 'Make a line between subsections
-                ReportScheduling.AccountProfileManager.MakeBold("Compared archive(s)" & vbCrLf, rchSummary)
-                ReportScheduling.AccountProfileManager.MakeBold(vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold("Compared archive(s)" & vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
 
 
                 For Each archivepath In _comparedArchives
                     ' Entries are numbered from 1 with a blank line after each, e.g. "1.
                     ' <details>", then "2. <details>".
-                    ReportScheduling.AccountProfileManager.MakeNormal(count & "." & Space(1) & ReportScheduling.AccountProfileManager.GetArchiveFormatDetails(archivepath) & vbCrLf, rchSummary)
+                    ReportScheduling.DomainTreeHelpers.MakeNormal(count & "." & Space(1) & ReportScheduling.DomainTreeHelpers.GetArchiveFormatDetails(archivepath) & vbCrLf, rchSummary)
                     'Make a line between subsections
-                    ReportScheduling.AccountProfileManager.MakeNormal(vbCrLf, rchSummary)
+                    ReportScheduling.DomainTreeHelpers.MakeNormal(vbCrLf, rchSummary)
                     count += 1
                 Next
 
@@ -437,27 +433,27 @@ Namespace NTFSMANAGER
             Dim count As Integer = 1
             Try
                 rchSummary.Clear()
-                ReportScheduling.AccountProfileManager.MakeUnderline("Summary" & vbCrLf, rchSummary)
-                ReportScheduling.AccountProfileManager.MakeBold(vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeUnderline("Summary" & vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
 
-                ReportScheduling.AccountProfileManager.MakeBold("Selected category:" & Space(2) & ReportScheduling.AccountProfileManager.SelectedCategory & vbCrLf, rchSummary)
-                ReportScheduling.AccountProfileManager.MakeBold(vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold("Selected category:" & Space(2) & ReportScheduling.DomainTreeHelpers.SelectedCategory & vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
                 'Make a line between subsections
-                ReportScheduling.AccountProfileManager.MakeBold("Reference archive" & vbCrLf, rchSummary)
-                ReportScheduling.AccountProfileManager.MakeBold(vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold("Reference archive" & vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
                 'write reference archive name
-                ReportScheduling.AccountProfileManager.MakeNormal(ReportScheduling.AccountProfileManager.GetArchiveFormatDetails(_exportFormat) & vbCrLf, rchSummary)
-                ReportScheduling.AccountProfileManager.MakeBold(vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeNormal(ReportScheduling.DomainTreeHelpers.GetArchiveFormatDetails(_exportFormat) & vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
 
                 'Make a line between subsections
-                ReportScheduling.AccountProfileManager.MakeBold("Compared archive(s)" & vbCrLf, rchSummary)
-                ReportScheduling.AccountProfileManager.MakeBold(vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold("Compared archive(s)" & vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
 
 
                 For Each archivepath In _comparedReports
-                    ReportScheduling.AccountProfileManager.MakeNormal(count & "." & Space(1) & ReportScheduling.AccountProfileManager.GetArchiveFormatDetails(archivepath) & vbCrLf, rchSummary)
+                    ReportScheduling.DomainTreeHelpers.MakeNormal(count & "." & Space(1) & ReportScheduling.DomainTreeHelpers.GetArchiveFormatDetails(archivepath) & vbCrLf, rchSummary)
                     'Make a line between subsections
-                    ReportScheduling.AccountProfileManager.MakeNormal(vbCrLf, rchSummary)
+                    ReportScheduling.DomainTreeHelpers.MakeNormal(vbCrLf, rchSummary)
                     count += 1
                 Next
 
@@ -474,13 +470,13 @@ Namespace NTFSMANAGER
             ' Only the by-reports branch fills this list; the by-date branch fills comparedata
             ' alone.
             Dim alldatainputs As New List(Of ComparisonInputs)
-            If ReportScheduling.AccountProfileManager.SelectedCategory = "By Date" Then
+            If ReportScheduling.DomainTreeHelpers.SelectedCategory = "By Date" Then
                 ' The wizard's own lists are handed over by reference, not copied.
                 comparedata.ReferenceArchive = _referenceArchive
                 comparedata.CompareArchive = _comparedArchives
                 comparedata.Absolutereports = _reportNames
                 comparedata.Exportpath = txtExportPath.Text
-            ElseIf ReportScheduling.AccountProfileManager.SelectedCategory = "By reports" Then
+            ElseIf ReportScheduling.DomainTreeHelpers.SelectedCategory = "By reports" Then
                 For i = 0 To 2 'At least 3 times will be executed.
                     Dim tempdata1 As New ComparisonInputs
                     _compReportNames.Clear()
@@ -494,7 +490,7 @@ Namespace NTFSMANAGER
             End If
             ' Any category other than "By Date", including one never set, goes down the by-reports
             ' branch.
-            If ReportScheduling.AccountProfileManager.SelectedCategory = "By Date" Then
+            If ReportScheduling.DomainTreeHelpers.SelectedCategory = "By Date" Then
                 'Start comparison
                 If optExportresult.Checked = True Then
                     'Export result
@@ -524,13 +520,13 @@ Namespace NTFSMANAGER
 
                 objresultwindow.Itemdictionary.Clear()
                 objresultwindow.ComparedArchiveComboBox.Items.Clear()
-                objresultwindow.ReferenceArchiveTextBox.Text = ReportScheduling.AccountProfileManager.GetArchiveFormatDetails(objresultwindow.CompareParmater.ReferenceArchive)
+                objresultwindow.ReferenceArchiveTextBox.Text = ReportScheduling.DomainTreeHelpers.GetArchiveFormatDetails(objresultwindow.CompareParmater.ReferenceArchive)
                 objresultwindow.ReferenceArchiveTextBox.Tag = objresultwindow.CompareParmater.ReferenceArchive
                 For Each comparearchiveitem In objresultwindow.CompareParmater.CompareArchive
 
 
                     Dim comparedarchivename As String = String.Empty
-                    comparedarchivename = ReportScheduling.AccountProfileManager.GetArchiveFormatDetails(comparearchiveitem)
+                    comparedarchivename = ReportScheduling.DomainTreeHelpers.GetArchiveFormatDetails(comparearchiveitem)
                     objresultwindow.ComparedArchiveComboBox.Items.Add(comparedarchivename)
                     ' The display text is the key and the archive path is the value, so the text
                     ' picked in the combo is what leads back to the path.
@@ -541,10 +537,10 @@ Namespace NTFSMANAGER
                 totalcount = objresultwindow.CompareParmater.CompareArchive.Count
                 'Check
                 If totalcount >= 1 And totalcount <> 1 Then
-                    ReportScheduling.AccountProfileManager.LoadTreeviewItemsResultWindow(objresultwindow.CompareParmater.Absolutereports, "Report list", objresultwindow.ReportsTree, True)
+                    ReportScheduling.DomainTreeHelpers.LoadTreeviewItemsResultWindow(objresultwindow.CompareParmater.Absolutereports, "Report list", objresultwindow.ReportsTree, True)
 
                 Else
-                    ReportScheduling.AccountProfileManager.LoadTreeviewItemsResultWindow(objresultwindow.CompareParmater.Absolutereports, "Report list", objresultwindow.ReportsTree, False)
+                    ReportScheduling.DomainTreeHelpers.LoadTreeviewItemsResultWindow(objresultwindow.CompareParmater.Absolutereports, "Report list", objresultwindow.ReportsTree, False)
                 End If
                 If totalcount >= 1 And totalcount <> 1 Then
                     objresultwindow.ComparedArchiveComboBox.Items.Add("Compare all")
@@ -575,13 +571,13 @@ Namespace NTFSMANAGER
 
                 objresultwindow.Itemdictionary.Clear()
                 objresultwindow.ComparedArchiveComboBox.Items.Clear()
-                objresultwindow.ReferenceArchiveTextBox.Text = ReportScheduling.AccountProfileManager.GetArchiveFormatDetails(objresultwindow.CompareParmater.ReferenceArchive)
+                objresultwindow.ReferenceArchiveTextBox.Text = ReportScheduling.DomainTreeHelpers.GetArchiveFormatDetails(objresultwindow.CompareParmater.ReferenceArchive)
                 objresultwindow.ReferenceArchiveTextBox.Tag = objresultwindow.CompareParmater.ReferenceArchive
                 For Each comparearchiveitem In objresultwindow.CompareParmater.CompareArchive
 
 
                     Dim comparedarchivename As String = String.Empty
-                    comparedarchivename = ReportScheduling.AccountProfileManager.GetArchiveFormatDetails(comparearchiveitem)
+                    comparedarchivename = ReportScheduling.DomainTreeHelpers.GetArchiveFormatDetails(comparearchiveitem)
                     objresultwindow.ComparedArchiveComboBox.Items.Add(comparedarchivename)
                     objresultwindow.Itemdictionary.Add(comparedarchivename, comparearchiveitem)
                 Next
@@ -590,10 +586,10 @@ Namespace NTFSMANAGER
                 totalcount = objresultwindow.CompareParmater.CompareArchive.Count
                 'Check
                 If totalcount >= 1 And totalcount <> 1 Then
-                    ReportScheduling.AccountProfileManager.LoadTreeviewItemsResultWindow(objresultwindow.CompareParmater.Absolutereports, "Report list", objresultwindow.ReportsTree, True)
+                    ReportScheduling.DomainTreeHelpers.LoadTreeviewItemsResultWindow(objresultwindow.CompareParmater.Absolutereports, "Report list", objresultwindow.ReportsTree, True)
 
                 Else
-                    ReportScheduling.AccountProfileManager.LoadTreeviewItemsResultWindow(objresultwindow.CompareParmater.Absolutereports, "Report list", objresultwindow.ReportsTree, False)
+                    ReportScheduling.DomainTreeHelpers.LoadTreeviewItemsResultWindow(objresultwindow.CompareParmater.Absolutereports, "Report list", objresultwindow.ReportsTree, False)
                 End If
                 If totalcount >= 1 And totalcount <> 1 Then
                     objresultwindow.ComparedArchiveComboBox.Items.Add("Compare all")

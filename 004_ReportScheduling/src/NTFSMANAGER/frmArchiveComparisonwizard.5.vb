@@ -206,7 +206,7 @@ Partial Public Class frmArchiveComparisonwizard
         ctlAnalysis.ProgressbarObj.Style = ProgressBarStyle.Marquee
         ctlAnalysis.AbortButtonObj.Visible = False
 
-        _progressWizard = New ReportProgress()
+        _progressWizard = New ReportScheduling.ProgressDialogController()
         _progressWizard.ProgressDialog = ctlAnalysis
         _progressWizard.DataCollectorObject = Me
 

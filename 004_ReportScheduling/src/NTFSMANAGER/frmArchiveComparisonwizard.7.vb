@@ -387,7 +387,6 @@ Partial Public Class frmArchiveComparisonwizard
 #End Region
 
 #Region "Show report group in list"
-    Public Property ShowInvalidreportgroup As Boolean
     Public Sub AddItemsAsGroup(ByVal reportname As String, ByVal serverlist As List(Of String), ByVal validationdlg As ValidationDialog)
         Dim ymylistgroup As New ListViewGroup(reportname, reportname)
         Try

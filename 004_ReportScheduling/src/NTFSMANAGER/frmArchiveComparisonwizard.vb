@@ -127,7 +127,7 @@ Partial Public Class frmArchiveComparisonwizard
     ''' This instance is created once per wizard, before the constructor body runs, whether or not
     ''' it is ever shown.
     ''' </summary>
-    Private _progressWizard As New ReportScheduling.ProcessingDialog
+    Private _progressWizard As New ReportScheduling.ProgressDialogController
     Private _statusText As String = String.Empty
     Private _refServerTimes As New List(Of String)
     ''' <summary>

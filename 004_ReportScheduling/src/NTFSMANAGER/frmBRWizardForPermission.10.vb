@@ -30,7 +30,7 @@ Partial Public Class frmBRWizardForPermission
                     Dim IncludeSubFolder As Boolean
                     Dim SubFolderLevel As Short
                     Err.Clear()
-                    Dim ObjSource As New FolderSelection
+                    Dim ObjSource As New ReportScheduling.SharedFolderOptions
                     ObjSource.SharedFolderName = UserName
                     IncludeSubFolder = ObjSource.IncludeSubFolders
                     SubFolderLevel = ObjSource.SubFolderLevel
@@ -70,7 +70,7 @@ Partial Public Class frmBRWizardForPermission
     Private Sub AddSelectedAccount(ByRef LView As ListView, ByRef UserName As String, ByRef UserDomain As String, ByVal ResultString As String)
         Try
             ' An account already in the list is not added again.
-            If AccountProfileManager.ListItemPresent(lvwSelectedAccounts, UserName) = False Then
+            If DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, UserName) = False Then
 
                 AddAccountItem(lvwSelectedAccounts, UserName, UserDomain, ResultString)
                 ' After adding, the last row of the list is selected.
@@ -167,7 +167,7 @@ Partial Public Class frmBRWizardForPermission
                 ' The placeholder text and an empty entry load nothing. This lets the reset
                 ' handler write the placeholder without pulling in accounts.
                 If Not AccountProfileComboBox.Text.ToString = "--Select a Profile--" And Not AccountProfileComboBox.Text.ToString = "" Then
-                    AccountProfileManager.GetSavedUserAccounts(AccountProfileComboBox.Text, UserNames)
+                    DomainTreeHelpers.GetSavedUserAccounts(AccountProfileComboBox.Text, UserNames)
                     AddAccountsFromProfile(lvwSelectedAccounts, UserNames)
                 End If
             End If
@@ -180,7 +180,7 @@ Partial Public Class frmBRWizardForPermission
 
 
     Private Sub OnCreateProfileClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
-        AccountProfileManager.CreateAccountProfile(AccountProfileComboBox)
+        DomainTreeHelpers.CreateAccountProfile(AccountProfileComboBox)
     End Sub
 
     Private Sub OnEditProfileClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
@@ -193,7 +193,7 @@ Partial Public Class frmBRWizardForPermission
                     ' receives the entry's display text, not its item data.
                     If Not VB6.GetItemData(AccountProfileComboBox, AccountProfileComboBox.SelectedIndex) = -1 Then
                         ProfileText = VB6.GetItemString(AccountProfileComboBox, AccountProfileComboBox.SelectedIndex)
-                        AccountProfileManager.EditAccountProfile(ProfileText)
+                        DomainTreeHelpers.EditAccountProfile(ProfileText)
                     End If
                 End If
             End If
@@ -202,7 +202,7 @@ Partial Public Class frmBRWizardForPermission
         End Try
     End Sub
 
-    Private Sub OnResetClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdReset.Click
+    Private Sub OnResetClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ViewPermissionsButton.Click
         Try
             If lvwSelectedAccounts.Items.Count > 0 Then
                 lvwSelectedAccounts.Items.Clear()
@@ -215,7 +215,7 @@ Partial Public Class frmBRWizardForPermission
     End Sub
 
     Private Sub OnProfileTipRequested(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdShowTips.Click
-        AccountProfileManager.ShowTipForUserProfile(StatusToolTip, AccountProfileComboBox, AccountProfileComboBox)
+        DomainTreeHelpers.ShowTipForUserProfile(StatusToolTip, AccountProfileComboBox, AccountProfileComboBox)
     End Sub
 
 End Class

@@ -25,7 +25,7 @@ Partial Public Class frmBRWizardForPermission
     Friend WithEvents ExportButton As System.Windows.Forms.Button
     Friend WithEvents StatusToolTip As System.Windows.Forms.ToolTip
 
-    Private WithEvents mobjProcessingDialog As ProcessingDialog
+    Private WithEvents mobjProcessingDialog As ReportScheduling.ProgressDialogController
 
     ''' <summary>
     ''' Backed by _pendingCount.
@@ -99,7 +99,7 @@ Partial Public Class frmBRWizardForPermission
         If Not _reportSelection.ReportKey = "Report222" And Not _reportSelection.ReportKey = "Report223" And Not _reportSelection.ReportKey = "Report224" And Not _reportSelection.ReportKey = "Report225" Then
             ' IsInputAlreadyGiven is shared state. Once it is set, this check is skipped on every
             ' later activation until the form closes.
-            If Not AccountProfileManager.IsInputAlreadyGiven Then
+            If Not DomainTreeHelpers.IsInputAlreadyGiven Then
                 If IsInputFromActionPane = True Then
                     If Me.Visible = True Then
                         ' Any error in the rest of this handler is ignored and the handler simply
@@ -108,7 +108,7 @@ Partial Public Class frmBRWizardForPermission
                         If m_Step = 2 Then
                             Dim dc As New Object
                             If lvwFolders.Items.Count = 0 Then
-                                AccountProfileManager.IsInputAlreadyGiven = True
+                                DomainTreeHelpers.IsInputAlreadyGiven = True
                             End If
                         End If
                     End If
@@ -119,7 +119,7 @@ Partial Public Class frmBRWizardForPermission
     Private Sub ResetInputFlagOnClose(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' Clearing the shared flag here lets the next opening of the wizard run the Activated
         ' check again.
-        AccountProfileManager.IsInputAlreadyGiven = False
+        DomainTreeHelpers.IsInputAlreadyGiven = False
     End Sub
 
     Private Sub HandleFormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -129,10 +129,10 @@ Partial Public Class frmBRWizardForPermission
     Private Sub InitializeWizard(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         tvwBuiltinReport.ImageList = MainForm.ImgListTvw
-        If ADConnectionManager.BackEndDatabase = DatabaseType.Database Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If ADConnectionManager.EnumerationMode = Environment.DomainEnumeration Then
-                AccountProfileManager.Zap("tblDomains", CurrentPath("NTFSManagerMain.lst", True), "")
-                AccountProfileManager.Zap("tblServers", CurrentPath("NTFSManagerMain.lst", True), "")
+                DomainTreeHelpers.Zap("tblDomains", CurrentPath("NTFSManagerMain.lst", True), "")
+                DomainTreeHelpers.Zap("tblServers", CurrentPath("NTFSManagerMain.lst", True), "")
             End If
         End If
         _isSearching = False
@@ -146,9 +146,9 @@ Partial Public Class frmBRWizardForPermission
         _totalSteps = 2
         _isBuildingReport = False
 
-        If ADConnectionManager.BackEndDatabase = DatabaseType.Database Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             StartupHelpers.GObj_DataHandler.CheckDb("Reports")
-        ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.SQLServerDatabase Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Reports")
         End If
 
@@ -190,9 +190,9 @@ Partial Public Class frmBRWizardForPermission
         cmdOK.Enabled = False
         cmdCancel.Enabled = False
 
-        If ADConnectionManager.BackEndDatabase = DatabaseType.Database Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-        ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.SQLServerDatabase Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
         End If
         tvwUserListServers.HideSelection = False
@@ -229,8 +229,8 @@ Partial Public Class frmBRWizardForPermission
             Me.Text = "Built-in Report Wizard (" & _reportSelection.ReportName & ")"
             ' Saved profiles are loaded before the automatic advance, so the combo boxes are
             ' filled when the next step shows.
-            AccountProfileManager.LoadSavedProfiles(ServerComboBox)
-            AccountProfileManager.LoadSavedAccountProfiles(AccountProfileComboBox)
+            DomainTreeHelpers.LoadSavedProfiles(ServerComboBox)
+            DomainTreeHelpers.LoadSavedAccountProfiles(AccountProfileComboBox)
             ' When the action pane supplies the report, step 1 is skipped. Errors while advancing
             ' are ignored and the load carries on.
             On Error Resume Next
@@ -247,9 +247,9 @@ Partial Public Class frmBRWizardForPermission
             ' Nodes(0) is the category root that LoadReportTree adds.
             tvwBuiltinReport.SelectedNode = tvwBuiltinReport.Nodes(0)
             UpdateBannerForStep()
-            AccountProfileManager.LoadSavedProfiles(ServerComboBox)
-            AccountProfileManager.LoadSavedAccountProfiles(ReportComboBox)
-            AccountProfileManager.LoadSavedAccountProfiles(AccountProfileComboBox)
+            DomainTreeHelpers.LoadSavedProfiles(ServerComboBox)
+            DomainTreeHelpers.LoadSavedAccountProfiles(ReportComboBox)
+            DomainTreeHelpers.LoadSavedAccountProfiles(AccountProfileComboBox)
         End If
 
         ' The Enumerate button is shown only in OU enumeration mode with the group option checked.
@@ -494,8 +494,8 @@ Partial Public Class frmBRWizardForPermission
             End If
         End If
         If _reportSelection.IspermissionReport Then
-            AccountProfileManager.ResetPermissionreportScanprofileSettings(_reportSelection.ReportKey)
-            AccountProfileManager.ResetPermissionreportServerSettings(_reportSelection.ReportKey)
+            DomainTreeHelpers.ResetPermissionreportScanprofileSettings(_reportSelection.ReportKey)
+            DomainTreeHelpers.ResetPermissionreportServerSettings(_reportSelection.ReportKey)
         End If
     End Sub
 

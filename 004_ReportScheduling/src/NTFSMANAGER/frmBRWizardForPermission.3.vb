@@ -43,7 +43,7 @@ Partial Public Class frmBRWizardForPermission
                 ' This prompt appears only for file reports when the user cleared the default hide
                 ' option.
                 If Me.cmdCancel.Text = "&Finish" Then
-                    If _reportObjectType = ReportScheduling.NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFiles Then
+                    If _reportObjectType = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFiles Then
 
                         If _hideIdenticalPending = True Then
 
@@ -72,22 +72,22 @@ Partial Public Class frmBRWizardForPermission
 
                 ' Redraw stays suspended while the buttons are disabled and the panels hidden.
                 ' Passing 0 releases the lock.
-                ReportScheduling.AccountProfileManager.LockWindowUpdate(Me.Handle.ToInt32)
+                ReportScheduling.DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32)
                 Me.cmdOK.Enabled = False
                 Me.cmdClose.Enabled = False
                 Me.cmdCancel.Enabled = False
                 frFolders.Visible = False
                 frSelectAccounts.Visible = False
-                ReportScheduling.AccountProfileManager.LockWindowUpdate(0)
+                ReportScheduling.DomainTreeHelpers.LockWindowUpdate(0)
                 lngObjectType = CShort(Replace(_reportSelection.ReportKey, "Report", ""))
                 If lngObjectType > 200 And lngObjectType < 300 Then
                     ' Accounts are saved only for keys above 220, the same reports that showed the
                     ' account panel in step 2.
                     If lngObjectType > 220 Then
                         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                            ReportScheduling.AccountProfileManager.SaveAccountsListForScanProfile(lvwSelectedAccounts, "", _reportSelection.ReportKey, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Reports"))
+                            ReportScheduling.DomainTreeHelpers.SaveAccountsListForScanProfile(lvwSelectedAccounts, "", _reportSelection.ReportKey, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Reports"))
                         ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                            ReportScheduling.AccountProfileManager.SaveAccountsListForScanProfileSQL(lvwSelectedAccounts, "", _reportSelection.ReportKey, "NTFSSecurityManager-" & My.Computer.Name)
+                            ReportScheduling.DomainTreeHelpers.SaveAccountsListForScanProfileSQL(lvwSelectedAccounts, "", _reportSelection.ReportKey, "NTFSSecurityManager-" & My.Computer.Name)
                         End If
                     End If
 
@@ -99,9 +99,9 @@ Partial Public Class frmBRWizardForPermission
                         SaveSharedFolders2(lvwFolders, _reportSelection.ReportKey, _sharedFolderCollection, "NTFSSecurityManager-" & My.Computer.Name)
                     End If
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                        ReportScheduling.AccountProfileManager.SaveFolderPermBuiltinReportLevelOptions(ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Reports"), _reportSelection.ReportKey, (chkHideIdenticalPermissions.CheckState = CheckState.Checked), ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Reports"), (chkIncludeMembership.CheckState = CheckState.Checked), (chkIncludeSID.CheckState = CheckState.Checked))
+                        ReportScheduling.DomainTreeHelpers.SaveFolderPermBuiltinReportLevelOptions(ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Reports"), _reportSelection.ReportKey, (chkHideIdenticalPermissions.CheckState = CheckState.Checked), ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Reports"), (chkIncludeMembership.CheckState = CheckState.Checked), (chkIncludeSID.CheckState = CheckState.Checked))
                     ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                        ReportScheduling.AccountProfileManager.SaveFolderPermBuiltinReportLevelOptionsSQL("NTFSSecurityManager-" & My.Computer.Name, _reportSelection.ReportKey, (chkHideIdenticalPermissions.CheckState = CheckState.Checked), ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Reports"), (chkIncludeMembership.CheckState = CheckState.Checked), (chkIncludeSID.CheckState = CheckState.Checked))
+                        ReportScheduling.DomainTreeHelpers.SaveFolderPermBuiltinReportLevelOptionsSQL("NTFSSecurityManager-" & My.Computer.Name, _reportSelection.ReportKey, (chkHideIdenticalPermissions.CheckState = CheckState.Checked), ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Reports"), (chkIncludeMembership.CheckState = CheckState.Checked), (chkIncludeSID.CheckState = CheckState.Checked))
                     End If
 
                     CollectSelectedFolders(_reportSelection.ReportKey, lvwFolders)
@@ -139,14 +139,14 @@ Partial Public Class frmBRWizardForPermission
                     ' Defaults are applied only on the first entry into step 2. Going back and
                     ' forward again keeps the user's choices and the folders already added.
                     If _isInitialLoad = True Then
-                        _reportObjectType = ReportScheduling.AccountProfileManager.GetPermReportObjectTypeForID(_reportSelection.ReportKey)
+                        _reportObjectType = ReportScheduling.DomainTreeHelpers.GetPermReportObjectTypeForID(_reportSelection.ReportKey)
                         chkHideIdenticalPermissions.CheckState = CheckState.Checked
                         ' The hide option starts checked, so the memory warning is only asked for
                         ' once the user unchecks it.
                         _hideIdenticalPending = True
-                        If _reportObjectType = ReportScheduling.NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFolders Then
+                        If _reportObjectType = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFolders Then
                             chkHideIdenticalPermissions.Text = "&Do not display folders that have the same permissions as the parent folder"
-                        ElseIf _reportObjectType = ReportScheduling.NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFiles Then
+                        ElseIf _reportObjectType = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFiles Then
                             chkHideIdenticalPermissions.Text = "&Do not display files that have the same permissions as the parent folder"
                         End If
 
@@ -301,14 +301,14 @@ Partial Public Class frmBRWizardForPermission
         ' Only one trailing backslash is removed, so "\\srv\share\" and "\\srv\share" count as the
         ' same entry.
         If Microsoft.VisualBasic.Right(strNewPath, 1) = "\" Then strNewPath = Mid(strNewPath, 1, Len(strNewPath) - 1)
-        blnResult = ReportScheduling.AccountProfileManager.IsValidUNCPath(strNewPath)
+        blnResult = ReportScheduling.DomainTreeHelpers.IsValidUNCPath(strNewPath)
         If blnResult = False Then
             MsgBox("The share/folder UNC path is incorrect.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
 
             Exit Sub
         End If
         ' Duplicates are rejected before any network lookup of the computer's domain.
-        blnResult = ReportScheduling.AccountProfileManager.ListItemPresent(lvwFolders, strNewPath)
+        blnResult = ReportScheduling.DomainTreeHelpers.ListItemPresent(lvwFolders, strNewPath)
         If blnResult = True Then
             MsgBox("The specified share/folder UNC path already exists in the list.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
             Exit Sub
@@ -318,10 +318,10 @@ Partial Public Class frmBRWizardForPermission
         ' found.
         If Not NTFSManagerCommon.mGlob.GB_FullVersion Then
 
-            If ReportScheduling.AccountProfileManager.GetComputerNameFromUncPath(strNewPath, strComputerName) = True Then
+            If ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(strNewPath, strComputerName) = True Then
 
-                If ReportScheduling.AccountProfileManager.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, domainname, domainDNS, test) Then
-                    If ReportScheduling.AccountProfileManager.ISEmpty(domainname) Then
+                If ReportScheduling.DomainTreeHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, domainname, domainDNS, test) Then
+                    If ReportScheduling.DomainTreeHelpers.ISEmpty(domainname) Then
                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
 
                         Exit Sub
@@ -340,12 +340,12 @@ Partial Public Class frmBRWizardForPermission
             End If
         End If
 
-        ReportScheduling.AccountProfileManager.GetComputerNameFromUncPath(strNewPath, strComputerName)
+        ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(strNewPath, strComputerName)
 
-        ReportScheduling.AccountProfileManager.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, domainname, domainDNS, test)
+        ReportScheduling.DomainTreeHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, domainname, domainDNS, test)
         ' The domain is stored only when both the NetBIOS and the DNS name were resolved.
         ' Otherwise it is stored empty.
-        If Not ReportScheduling.AccountProfileManager.ISEmpty(domainname) And Not ReportScheduling.AccountProfileManager.ISEmpty(domainDNS) Then
+        If Not ReportScheduling.DomainTreeHelpers.ISEmpty(domainname) And Not ReportScheduling.DomainTreeHelpers.ISEmpty(domainDNS) Then
             AddFolderItem(lvwFolders, strNewPath, _sharedFolderCollection, domainname)
         Else
             AddFolderItem(lvwFolders, strNewPath, _sharedFolderCollection, "")
@@ -383,7 +383,7 @@ L0:
 
             If frShareListServerSelection.Visible Then
                 If Not EnumerateAndValidateHostSelection(tvwSharedFolderListServers, False) Then
-                    ReportScheduling.AccountProfileManager.ShowAppEvalDomainRestrictionMessage()
+                    ReportScheduling.DomainTreeHelpers.ShowAppEvalDomainRestrictionMessage()
                     Exit Sub
                 End If
             End If

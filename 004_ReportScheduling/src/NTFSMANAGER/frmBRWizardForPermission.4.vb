@@ -26,7 +26,7 @@ Partial Public Class frmBRWizardForPermission
             reportNumber = CShort(Replace(_reportSelection.ReportKey, "Report", ""))
             If reportNumber > 200 And reportNumber < 300 Then
                 If cmdCancel.Text = "&Finish" Then
-                    If _reportObjectType = ReportObjectType.ObjectTypeFiles Then
+                    If _reportObjectType = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFiles Then
                         If _hideIdenticalPending Then
                             If chkHideIdenticalPermissions.CheckState = CheckState.Unchecked Then
                                 ' DefaultButton2 makes No the default. Answering No returns while
@@ -49,13 +49,13 @@ Partial Public Class frmBRWizardForPermission
                 reportNumber = CShort(Replace(_reportSelection.ReportKey, "Report", ""))
                 ' Window redraw is frozen while the panels are hidden and unlocked with 0 right
                 ' after, so the user does not see the panels flicker.
-                AccountProfileManager.LockWindowUpdate(Me.Handle.ToInt32())
+                DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32())
                 cmdOK.Enabled = False
                 cmdClose.Enabled = False
                 cmdCancel.Enabled = False
                 frFolders.Visible = False
                 frSelectAccounts.Visible = False
-                AccountProfileManager.LockWindowUpdate(0)
+                DomainTreeHelpers.LockWindowUpdate(0)
                 reportNumber = CShort(Replace(_reportSelection.ReportKey, "Report", ""))
                 If reportNumber > 200 And reportNumber < 300 Then
                     If reportNumber > 220 Then
@@ -64,11 +64,11 @@ Partial Public Class frmBRWizardForPermission
                         If Not tvwSelected.Nodes("dc").FirstNode Is Nothing Then
                             domainName = tvwSelected.Nodes("dc").FirstNode.Text
                             If InStr(domainName, "\") <> 0 Then domainName = Mid(domainName, InStr(domainName, "\") + 1)
-                            AccountProfileManager.SaveAccountsList(lvwSelectedAccounts, String.Empty, _reportSelection.ReportKey, domainName, StartupHelpers.GObj_DataHandler.DbName("Reports"), "")
+                            DomainTreeHelpers.SaveAccountsList(lvwSelectedAccounts, String.Empty, _reportSelection.ReportKey, domainName, StartupHelpers.GObj_DataHandler.DbName("Reports"), "")
                         End If
                     End If
                     SaveSharedFolders(lvwFolders, _reportSelection.ReportKey, _sharedFolderCollection, StartupHelpers.GObj_DataHandler.DbName("Reports"))
-                    AccountProfileManager.SaveFolderPermBuiltinReportLevelOptions(StartupHelpers.GObj_DataHandler.DbName("Reports"), _reportSelection.ReportKey, chkHideIdenticalPermissions.CheckState = CheckState.Checked, "", chkIncludeMembership.CheckState = CheckState.Checked, chkIncludeSID.CheckState = CheckState.Checked)
+                    DomainTreeHelpers.SaveFolderPermBuiltinReportLevelOptions(StartupHelpers.GObj_DataHandler.DbName("Reports"), _reportSelection.ReportKey, chkHideIdenticalPermissions.CheckState = CheckState.Checked, "", chkIncludeMembership.CheckState = CheckState.Checked, chkIncludeSID.CheckState = CheckState.Checked)
                     ' The form closes only if at least one folder is checked. Otherwise a message
                     ' is shown and the wizard stays open with the buttons enabled again.
                     CollectSelectedFolders(_reportSelection.ReportKey, lvwFolders)
@@ -95,22 +95,22 @@ Partial Public Class frmBRWizardForPermission
                         ' And binds tighter than Or, so the tree is refilled when it is empty, or
                         ' on the initial load even if it already has nodes.
                         If tvwUserListServers.Nodes.Count = 0 Or tvwUserListServers.Nodes.Count <> 0 And _isInitialLoad Then
-                            AccountProfileManager.FillTreeWithDomains(tvwUserListServers, False, False, "computers", False)
+                            DomainTreeHelpers.FillTreeWithDomains(tvwUserListServers, False, False, "computers", False)
                         End If
                     End If
                     If tvwSharedFolderListServers.Nodes.Count = 0 Or tvwSharedFolderListServers.Nodes.Count <> 0 And _isInitialLoad Then
-                        AccountProfileManager.FillTreeWithDomains(tvwSharedFolderListServers, False, False, "computers", False)
+                        DomainTreeHelpers.FillTreeWithDomains(tvwSharedFolderListServers, False, False, "computers", False)
                     End If
                     ' Defaults are set only on the first pass, so going back to this step keeps
                     ' what the user chose. Checking the hide option here and setting
                     ' _hideIdenticalPending makes a later uncheck prompt at Finish.
                     If _isInitialLoad Then
-                        _reportObjectType = AccountProfileManager.GetPermReportObjectTypeForID(_reportSelection.ReportKey)
+                        _reportObjectType = DomainTreeHelpers.GetPermReportObjectTypeForID(_reportSelection.ReportKey)
                         chkHideIdenticalPermissions.CheckState = CheckState.Checked
                         _hideIdenticalPending = True
-                        If _reportObjectType = ReportObjectType.ObjectTypeFolders Then
+                        If _reportObjectType = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFolders Then
                             chkHideIdenticalPermissions.Text = "&Do not display folders that have the same permissions as the parent folder"
-                        ElseIf _reportObjectType = ReportObjectType.ObjectTypeFiles Then
+                        ElseIf _reportObjectType = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFiles Then
                             chkHideIdenticalPermissions.Text = "&Do not display files that have the same permissions as the parent folder"
                         End If
                         If _sharedFolderCollection Is Nothing Then _sharedFolderCollection = New Collection()
@@ -187,7 +187,7 @@ Partial Public Class frmBRWizardForPermission
                         If NeedsEnumeration(tvwSelected.Nodes("shares"), "Reports-Enumeration-Shares", CStr(IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))) Then EnumerateShares()
                         PopulateFoldersFromDatabase(lvwFolders, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _sharedFolderCollection)
                         UpdateFolderButtons()
-                        cmdCancel.Enabled = AccountProfileManager.IsAnySharedFolderSelectedInListview(lvwFolders)
+                        cmdCancel.Enabled = DomainTreeHelpers.IsAnySharedFolderSelectedInListview(lvwFolders)
                         Cursor.Current = Cursors.Default
                     End If
                 End If
@@ -226,7 +226,7 @@ Partial Public Class frmBRWizardForPermission
                         If NeedsEnumeration(tvwSelected.Nodes("shares"), "Reports-Enumeration-Shares", CStr(IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))) Then EnumerateShares()
                         PopulateFoldersFromDatabase(lvwFolders, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _sharedFolderCollection)
                         UpdateFolderButtons()
-                        cmdCancel.Enabled = AccountProfileManager.IsAnySharedFolderSelectedInListview(lvwFolders)
+                        cmdCancel.Enabled = DomainTreeHelpers.IsAnySharedFolderSelectedInListview(lvwFolders)
                         Cursor.Current = Cursors.Default
                         frUserListServerSelection.Visible = False
                         frShareListServerSelection.Visible = False
@@ -249,25 +249,25 @@ Partial Public Class frmBRWizardForPermission
         On Error Resume Next
         Dim index As Short
         Dim connection As Object = Nothing
-        Dim options As FolderSelection
+        Dim options As ReportScheduling.SharedFolderOptions
         Dim recordset As Object = Nothing
         Dim serverName As String
         Dim domainName As String
         ' Deletes the report's earlier rows first, so saving again replaces the folder list
         ' instead of adding to it.
-        AccountProfileManager.Zap("tblSharedFoldersList", dbPath, "[ReportID] = " & AccountProfileManager.Quotes(reportId))
+        DomainTreeHelpers.Zap("tblSharedFoldersList", dbPath, "[ReportID] = " & DomainTreeHelpers.Quotes(reportId))
         connection = CreateObject("ADODB.Connection")
-        If AccountProfileManager.OpenConnection(connection, dbPath) Then
+        If DomainTreeHelpers.OpenConnection(connection, dbPath) Then
             recordset = CreateObject("ADODB.Recordset")
             ' The 1=2 filter opens an empty recordset with the table's columns, used only to
             ' append rows.
-            If AccountProfileManager.OpenRecordSet(recordset, "Select * from [tblSharedFoldersList] where 1=2", connection, AccountProfileManager.CursorType.adOpenForwardOnly, AccountProfileManager.LockType.adLockOptimistic) Then
+            If DomainTreeHelpers.OpenRecordSet(recordset, "Select * from [tblSharedFoldersList] where 1=2", connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic) Then
                 For index = 0 To lvw.Items.Count - 1
                     ' Err is cleared before each lookup so that Err.Number shows only whether the
                     ' path is a key in folderCollection. Listed folders with no entry there are
                     ' skipped, and checked state is not looked at.
                     Err.Clear()
-                    options = CType(folderCollection(lvw.Items(index).Text), FolderSelection)
+                    options = CType(folderCollection(lvw.Items(index).Text), ReportScheduling.SharedFolderOptions)
                     If Err.Number = 0 Then
                         recordset.AddNew()
                         ' Takes the server from a UNC path. For "\\SRV01\Data" the next backslash
@@ -286,9 +286,9 @@ Partial Public Class frmBRWizardForPermission
                         recordset.Update()
                     End If
                 Next
-                AccountProfileManager.CloseRecordset(recordset, True)
+                DomainTreeHelpers.CloseRecordset(recordset, True)
             End If
-            AccountProfileManager.CloseConnection(connection)
+            DomainTreeHelpers.CloseConnection(connection)
         End If
     End Sub
 
@@ -317,7 +317,7 @@ Partial Public Class frmBRWizardForPermission
             _reportSelection.GroupsRequired = False
             _reportSelection.SharedFolderList = folders
             _reportSelection.IsDialogCancelled = False
-            AccountProfileManager.LockWindowUpdate(0)
+            DomainTreeHelpers.LockWindowUpdate(0)
             Close()
         Else
             MessageBox.Show("Select at least one shared Folder", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
@@ -327,7 +327,7 @@ L0:
             folders = Nothing
         End If
         Cursor.Current = Cursors.Default
-        AccountProfileManager.LockWindowUpdate(0)
+        DomainTreeHelpers.LockWindowUpdate(0)
         Exit Sub
 L1:
         mGlob.WriteToLog(Err.Number, Err.Description, "frmARKBuiltinReport", "PrepareFolderPermissionsReport")
@@ -354,13 +354,13 @@ L1:
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     ' The status table depends on the backend: 0 uses tblStatus and 1 uses
                     ' BRtblStatus. Any other value leaves sql empty.
-                    sql = "Select * from tblStatus where [Src] = " & AccountProfileManager.Quotes("\\" & serverName) & "  And [ReportName] = " & AccountProfileManager.Quotes(reportName)
+                    sql = "Select * from tblStatus where [Src] = " & DomainTreeHelpers.Quotes("\\" & serverName) & "  And [ReportName] = " & DomainTreeHelpers.Quotes(reportName)
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                    sql = "Select * from [BRtblStatus] where [Src] = " & AccountProfileManager.Quotes("\\" & serverName) & "  And [ReportName] = " & AccountProfileManager.Quotes(reportName)
+                    sql = "Select * from [BRtblStatus] where [Src] = " & DomainTreeHelpers.Quotes("\\" & serverName) & "  And [ReportName] = " & DomainTreeHelpers.Quotes(reportName)
                 End If
                 ' Stops at the first server with no status row, because one missing server is
                 ' enough to require enumeration. An empty parent node returns False.
-                If Not AccountProfileManager.HasData(sql, dbPath) Then
+                If Not DomainTreeHelpers.HasData(sql, dbPath) Then
                     needed = True
                     Exit Do
                 End If
@@ -421,7 +421,7 @@ L1:
         End If
         ' Removes the trailing comma, so with all three boxes checked the filter reads
         ' 'User','<global text>','<local text>'. With none checked it stays empty.
-        If Not AccountProfileManager.ISEmpty(accountFilter) Then
+        If Not DomainTreeHelpers.ISEmpty(accountFilter) Then
             accountFilter = Strings.Left(accountFilter, Len(accountFilter) - 1)
         End If
         UpdateAccountButtons()
@@ -455,7 +455,7 @@ L1:
                 servers(index) = serverName
                 domainName = String.Empty
                 If InStr(fullName, "\") <> 0 Then domainName = Mid(fullName, 1, InStr(fullName, "\") - 1)
-                credentialInfo = AccountProfileManager.GetComputerDomainNameUserNamePasswordList(serverName, Me.Handle.ToInt32(), domainName)
+                credentialInfo = DomainTreeHelpers.GetComputerDomainNameUserNamePasswordList(serverName, Me.Handle.ToInt32(), domainName)
                 ' Credentials are added one per computer, in the same order as the computers list.
                 credentials.Add(credentialInfo)
             Next

@@ -69,9 +69,9 @@ Partial Public Class frmBRWizardForPermission
 
          ' Only the Access and SQL Server backends get a check of the Enumerator database before
          ' collection.
-         If (ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_Access) Then
+         If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             Call StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-         ElseIf (ADConnectionManager.BackEndDatabase = BackendDatabase.Microsoft_SQL_Server) Then
+         ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
             Call StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
          End If
 

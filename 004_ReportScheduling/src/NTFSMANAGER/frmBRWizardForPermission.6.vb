@@ -34,7 +34,7 @@ Partial Public Class frmBRWizardForPermission
         End With
         'This condition holds true only if user selects a file
         If Not (ISEmpty(_currentProfileName)) Then
-            mobjProcessingDialog = New ProcessingDialog
+            mobjProcessingDialog = New ReportScheduling.ProgressDialogController
             mobjProcessingDialog.DialogCaption = "Importing..."
             mobjProcessingDialog.DataCollectorObject = Me
             mobjProcessingDialog.ProgressDialog = frmProgressDialog
@@ -217,19 +217,19 @@ L1:
         Dim strServerName As String
         ' The SQL back end needs a table prefix from the resource file, so a prefix "P" gives
         ' "[PtblHostsListForObjectEnum]". Access uses the plain table name.
-        If BackEndDatabase = clsDataHandler.DBType.ACCESS Then
+        If BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
             blnIsOpen = OpenConnection(objConnection, GObj_DataHandler.DbName("Reports"))
-        ElseIf BackEndDatabase = clsDataHandler.DBType.SQL Then
+        ElseIf BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnIsOpen = OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Reports"))
             ''Return table name from resource file.
             tableResKey = GObj_DataHandler.GetTableResName("Reports")
         End If
         If blnIsOpen Then
-            If BackEndDatabase = clsDataHandler.DBType.ACCESS Then
+            If BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objrecordSet = CreateObject("ADODB.Recordset")
                 blnGotData = OpenRecordSet(objrecordSet, "Select * from tblHostsListForObjectEnum where [Report Name] = " & Quotes(strReportName), objConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-            ElseIf BackEndDatabase = clsDataHandler.DBType.SQL Then
+            ElseIf BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnGotData = OpenRecordsetEx(objConnection, objrecordSet, "Select * from [" & tableResKey & "tblHostsListForObjectEnum" & "] where [Report Name] = " & Quotes(strReportName))
             End If
             If blnGotData Then
@@ -244,14 +244,14 @@ L1:
                 End While
                 ' The recordset is closed only when it was opened. The connection is closed
                 ' whenever it was opened.
-                If BackEndDatabase = clsDataHandler.DBType.ACCESS Then
+                If BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call CloseRecordset(objrecordSet, True)
                 Else
                     'SQL
                     Call CloseRecordsetEx(objrecordSet)
                 End If
             End If
-            If BackEndDatabase = clsDataHandler.DBType.ACCESS Then
+            If BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Call CloseConnection(objConnection)
             Else
                 Call CloseDBConnectionEx(objConnection)
@@ -275,7 +275,7 @@ L1:
                 Else
                     strSource = Mid(strReportSource, 2)
                 End If
-                If BackEndDatabase = clsDataHandler.DBType.ACCESS Then
+                If BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     strQuery = "Select * from [tblStatus] where [Src] = " & Quotes("\\" & strSource) & "  And " & "[ReportName] = " & Quotes(strReportName)
                 Else
                     strQuery = "Select * from [BRtblStatus] where [Src] = " & Quotes("\\" & strSource) & "  And " & "[ReportName] = " & Quotes(strReportName)
@@ -320,7 +320,7 @@ L1:
         ' A length of zero means no servers were given, so no query runs and nothing is added.
         If Len(strSource) Then
             strSource = "(" & Strings.Left(strSource, Len(strSource) - 1) & ")"
-            If BackEndDatabase = clsDataHandler.DBType.ACCESS Then
+            If BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConnection = CreateObject("ADODB.Connection")
                 If OpenConnection(objConnection, strVNFieldName) Then
                     objrecordSet = CreateObject("ADODB.Recordset")
@@ -336,7 +336,7 @@ L1:
                     End If
                     CloseConnection(objConnection)
                 End If
-            ElseIf BackEndDatabase = clsDataHandler.DBType.SQL Then
+            ElseIf BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If OpenDBConnectionEx(objConnection, strVNFieldName) Then
                     If OpenRecordsetEx(objConnection, objrecordSet, "Select * from [EnumerationtblShares]" & " where [ServerName] in " & strSource) Then
                         While Not (objrecordSet.EOF)
@@ -402,10 +402,10 @@ L1:
             Cursor.Current = Cursors.WaitCursor
             ' Hosts without a status row are enumerated before the shares are read, so their
             ' shares are in the Enumerator database when the next line loads them.
-            If AnyHostNotRecorded(colReports, "Reports-Enumeration-Shares", IIf(BackEndDatabase = clsDataHandler.DBType.ACCESS, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
+            If AnyHostNotRecorded(colReports, "Reports-Enumeration-Shares", IIf(BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
                 EnumerateShareDomains(colReports)
             End If
-            LoadSharesForServers(lvwFolders, IIf(BackEndDatabase = clsDataHandler.DBType.ACCESS, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), _sharedFolderCollection, colReports)
+            LoadSharesForServers(lvwFolders, IIf(BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), _sharedFolderCollection, colReports)
             UpdateFolderButtons()
             cmdCancel.Enabled = IsAnySharedFolderSelectedInListview(lvwFolders)
             Cursor.Current = Cursors.Default
@@ -417,10 +417,10 @@ L1:
             Dim colReports As New List(Of String)
             LoadHostNames(_reportSelection.ReportKey, colReports)
             Cursor.Current = Cursors.WaitCursor
-            If AnyHostNotRecorded(colReports, "Reports-Enumeration-Shares", IIf(BackEndDatabase = clsDataHandler.DBType.ACCESS, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
+            If AnyHostNotRecorded(colReports, "Reports-Enumeration-Shares", IIf(BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
                 EnumerateShareDomains(colReports)
             End If
-            LoadSharesForServers(lvwFolders, IIf(BackEndDatabase = clsDataHandler.DBType.ACCESS, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), _sharedFolderCollection, colReports)
+            LoadSharesForServers(lvwFolders, IIf(BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), _sharedFolderCollection, colReports)
             UpdateFolderButtons()
             cmdCancel.Enabled = IsAnySharedFolderSelectedInListview(lvwFolders)
             Cursor.Current = Cursors.Default

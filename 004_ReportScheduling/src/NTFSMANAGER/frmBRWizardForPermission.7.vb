@@ -559,7 +559,7 @@ Partial Public Class frmBRWizardForPermission
 
     End Sub
 
-    Private Sub AddDomain_Click(sender As Object, e As EventArgs) Handles cmdAddDomain.Click
+    Private Sub AddDomain_Click(sender As Object, e As EventArgs) Handles NavigateButton.Click
         Try
             ' The tree is refilled only if enumerating the domains in the forest succeeded.
             If ADConnectionManager.EnumerateDomainsInForest() = True Then

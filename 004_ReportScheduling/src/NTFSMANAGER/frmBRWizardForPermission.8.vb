@@ -242,9 +242,9 @@ Error_Handler:
     End Sub
 
     Private Sub LoadDomainAccountsClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdLoadDomainAccounts.Click
-        Dim dlgDomainAccounts As frmAccLoadDlg
+        Dim dlgDomainAccounts As NTFSManagerDomainScanner.frmAccLoadDlg
         Dim dlgresult As DialogResult
-        dlgDomainAccounts = New frmAccLoadDlg
+        dlgDomainAccounts = New NTFSManagerDomainScanner.frmAccLoadDlg
 
         dlgresult = New DialogResult
 
@@ -318,11 +318,11 @@ Error_Handler:
                         ' called for every computer, whichever backend is active. The chosen value
                         ' becomes strDBName. The Access branch opens it, and the SQL Server branch
                         ' puts it into the query as the database name.
-                        AddDCAllAccountsListToListView(ComputerName, IIf(ADConnectionManager.BackEndDatabase = BackEndDatabase.Access, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        AddDCAllAccountsListToListView(ComputerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
 
                     For Each ComputerName In SelectedWk.Keys
-                        AddAllWksAccountsListToListView(ComputerName, IIf(ADConnectionManager.BackEndDatabase = BackEndDatabase.Access, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        AddAllWksAccountsListToListView(ComputerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
             End Select
 
@@ -401,18 +401,18 @@ Error_Handler:
         conAllAccounts = Nothing
         rsAllAccounts = Nothing
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' ServerName is stored with a leading "\\", so computer "FS01" is matched as "\\FS01".
             strAllAccounts = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & Quotes("\\" & strServerName)
         Else
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.SQLServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' Doubling "]" keeps the database name inside its brackets: "Enum]DB" becomes
                 ' "[Enum]]DB]". The table is read from that database's dbo schema.
                 strAllAccounts = "Select [Account Name],[Account Type],[ServerName] from [" & Replace(strDBName, "]", "]]") & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & Quotes("\\" & strServerName)
             End If
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             conAllAccounts = CreateObject("ADODB.Connection")
             rsAllAccounts = CreateObject("ADODB.Recordset")
 
@@ -445,7 +445,7 @@ Error_Handler:
             ' closed only after a successful open.
             CloseConnection(conAllAccounts)
         Else
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.SQLServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If OpenDBConnectionEx(conAllAccounts, strDBName) Then
                     If OpenRecordsetEx(conAllAccounts, rsAllAccounts, strAllAccounts) = True Then
                         While Not rsAllAccounts.EOF
@@ -504,15 +504,15 @@ Error_Handler:
         conAllAccounts = Nothing
         rsAllAccounts = Nothing
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             strAllAccounts = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & Quotes("\\" & ServerName)
         Else
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.SQLServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 strAllAccounts = "Select [Account Name],[Account Type],[ServerName] from [" & Replace(strDBName, "]", "]]") & "].dbo.[EnumerationtblAllAccounts] where [ServerName]= " & Quotes("\\" & ServerName)
             End If
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             conAllAccounts = CreateObject("ADODB.Connection")
             rsAllAccounts = CreateObject("ADODB.Recordset")
 
@@ -535,7 +535,7 @@ Error_Handler:
             End If
             CloseConnection(conAllAccounts)
         Else
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.SQLServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If OpenDBConnectionEx(conAllAccounts, strDBName) Then
                     If OpenRecordsetEx(conAllAccounts, rsAllAccounts, strAllAccounts) = True Then
                         While Not rsAllAccounts.EOF

@@ -96,7 +96,7 @@ Namespace NTFSMANAGER
 
 		Private _sharedFolderCollection As Collection
 		Private _currentDomain As String
-		Private _reportObjectType As ReportScheduling.NTFSManagerCommon.ObjectTypeEnum
+		Private _reportObjectType As NTFSManagerCommon.ObjectTypeEnum
 		Private _hideIdenticalPending As Boolean
 		Private _currentProfileName As String
 

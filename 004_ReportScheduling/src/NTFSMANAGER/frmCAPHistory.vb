@@ -29,7 +29,7 @@ Public Class frmCAPHistory
     Dim m_ReportToDate As String
     Dim m_ReportViewtype As String
     Dim m_ReportDate As String = String.Empty
-    Private WithEvents objProcessingDlg As ReportProgress
+    Private WithEvents objProcessingDlg As ReportScheduling.ProgressDialogController
     Private WithEvents objProgressDlg As ProgressDialogForm
     Dim m_blnReferesh As Boolean = False
     Dim m_isload As Boolean
@@ -136,9 +136,9 @@ Public Class frmCAPHistory
 
     Private Sub frmCAPHistoryViewer_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Checks the report database for the active backend before any query runs.
-        If (ADConnectionManager.BackEndDatabase = DBType.ACCESS2003DB) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             GObj_DataHandler.CheckDb("ViewReport")
-        ElseIf (ADConnectionManager.BackEndDatabase = DBType.SQL2005DB) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
             GObj_DataHandler.CheckSQLDBTables("ViewReport")
         End If
         cmbSelect.SelectedItem = "Show All"
@@ -279,7 +279,7 @@ ErrHandler:
     Public Sub Collect(Optional ByVal blnRefresh As Boolean = False)
         isReferesh = blnRefresh
         Dim objProgress As Object = New ProgressDialogForm()
-        objProcessingDlg = New ReportProgress()
+        objProcessingDlg = New ReportScheduling.ProgressDialogController()
         objProcessingDlg.ProgressDialog = objProgress
         objProcessingDlg.DataCollectorObject = Me
         objProcessingDlg.ShowDialog()
@@ -375,10 +375,10 @@ ErrHandler:
         objcolumn1.ColumnName = "Task Status"
         objcolumn1.DataType = System.Type.GetType("System.String ")
         objdatatable.Columns.Add(objcolumn1)
-        If (ADConnectionManager.BackEndDatabase = DBType.ACCESS2003DB) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             objConnection = CreateObject("ADODB.Connection")
             blnfSuccess = OpenConnection(objConnection, GObj_DataHandler.DbName("ViewReport"))
-        ElseIf (ADConnectionManager.BackEndDatabase = DBType.SQL2005DB) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
             blnfSuccess = OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("ViewReport"))
             strTablename = GObj_DataHandler.GetTableResName("ViewReport")
         End If
@@ -389,7 +389,7 @@ ErrHandler:
             GoTo Myexit
         End If
         If (blnfSuccess) Then
-            If (ADConnectionManager.BackEndDatabase = DBType.ACCESS2003DB) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 objRecordset = CreateObject("ADODB.Recordset")
                 If (cmbSelect.Text = "Show All") Then
                     ' strToDate is the day after the chosen To date at midnight, so "<=" covers
@@ -406,7 +406,7 @@ ErrHandler:
                     strQuery = "Select * from [tblCAPHistory] Where Date >=#" & strFromDate & "# And Date <=#" & strToDate & "# ORDER BY Date DESC"
                     blnSuccess = OpenRecordSet(objRecordset, strQuery, objConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
                 End If
-            ElseIf (ADConnectionManager.BackEndDatabase = DBType.SQL2005DB) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 ' The SQL Server query has no date or task filter, so every row in the table is
                 ' read. On this backend the date range and action type are applied only by the
                 ' RowFilter set after loading.
@@ -498,7 +498,7 @@ ErrHandler:
                     txtCurrentlyProcessedFolderName.Text = ""
                     txtStatus.Text = "No Data Found"
                 End If
-                If (ADConnectionManager.BackEndDatabase = DBType.ACCESS2003DB) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     CloseRecordset(objRecordset, True)
                 Else
                     CloseRecordsetEx(objRecordset)
@@ -506,7 +506,7 @@ ErrHandler:
             End If
             ' The connection is closed only when it was opened. The recordset is closed only when
             ' the query succeeded.
-            If (ADConnectionManager.BackEndDatabase = DBType.ACCESS2003DB) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)
@@ -628,19 +628,19 @@ Myexit:
         objColumn.ColumnName = "Date and Time"
         objColumn.DataType = System.Type.GetType("System.Date ")
         objdatatable.Columns.Add(objColumn)
-        If (ADConnectionManager.BackEndDatabase = DBType.ACCESS2003DB) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             objConnection = CreateObject("ADODB.Connection")
             blnfSuccess = OpenConnection(objConnection, GObj_DataHandler.DbName("ViewReport"))
-        ElseIf (ADConnectionManager.BackEndDatabase = DBType.SQL2005DB) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
             blnfSuccess = OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("ViewReport"))
             strTablename = GObj_DataHandler.GetTableResName("ViewReport")
         End If
         If (blnfSuccess) Then
-            If (ADConnectionManager.BackEndDatabase = DBType.ACCESS2003DB) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 objRecordset = CreateObject("ADODB.Recordset")
                 strQuery = "Select Date from [tblCAPHistory] ORDER BY Date"
                 blnSuccess = OpenRecordSet(objRecordset, strQuery, objConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-            ElseIf (ADConnectionManager.BackEndDatabase = DBType.SQL2005DB) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 strQuery = "Select Date from [" & strTablename & "tblCAPHistory] ORDER BY Date"
                 blnSuccess = OpenRecordsetEx(objConnection, objRecordset, strQuery)
             End If
@@ -680,7 +680,7 @@ Myexit:
                 Else
                     dtpToDate.Value = DateTime.Now.ToShortDateString()
                 End If
-                If (ADConnectionManager.BackEndDatabase = DBType.ACCESS2003DB) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     CloseRecordset(objRecordset, True)
                 Else
                     CloseRecordsetEx(objRecordset)
@@ -690,7 +690,7 @@ Myexit:
                 dtpFromDate.Value = DateTime.Now.ToShortDateString()
                 dtpToDate.Value = DateTime.Now.ToShortDateString()
             End If
-            If (ADConnectionManager.BackEndDatabase = DBType.ACCESS2003DB) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)

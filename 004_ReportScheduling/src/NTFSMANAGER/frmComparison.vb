@@ -22,7 +22,7 @@ Public Class frmComparison
     Private CompareSpecifiedtable As New DataSet
     Private _CompareParmater As New ComparisonInputs()
     Private _ReportCompareParameters As New List(Of ComparisonInputs)
-    Private WithEvents objProcessingDlg As New ReportProgress()
+    Private WithEvents objProcessingDlg As New ReportScheduling.ProgressDialogController()
     Private objProgressDisplay As New ProgressDialogForm()
     Private _exportpath As String = String.Empty
     Private _eventid As String = String.Empty
@@ -100,7 +100,7 @@ Public Class frmComparison
 
         ' Assigning the WithEvents field moves the onReportCollectionCanceled handler to the new
         ' dialog.
-        objProcessingDlg = New ReportProgress()
+        objProcessingDlg = New ReportScheduling.ProgressDialogController()
         objProcessingDlg.ProgressDialog = objprogressDisplay
         objProcessingDlg.DataCollectorObject = Me
         objProcessingDlg.ShowCancelButton(False)

@@ -263,8 +263,8 @@ Repeat3:
             Sid = e.IdentityReference
             Dim UncPath As String = SourcePermissionsList.CheckedItems(0).Text
             Dim ComputerName As String = ""
-            b.AccountProfileManager.GetComputerNameFromUncPath(UncPath, ComputerName)
-            b.AccountProfileManager.TranslateAccountSid(Sid, ComputerName, ObjSid, " ")
+            ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(UncPath, ComputerName)
+            ReportScheduling.DomainTreeHelpers.TranslateAccountSid(Sid, ComputerName, ObjSid, " ")
             ' An unresolved account gets its SID appended so that separate unknown accounts stay
             ' distinguishable in the list.
             If ObjSid = "Unknown Account" Then
@@ -299,8 +299,8 @@ Repeat3:
             Sid = e.IdentityReference
             Dim UncPath As String = SourcePermissionsList.CheckedItems(0).Text
             Dim ComputerName As String = ""
-            b.AccountProfileManager.GetComputerNameFromUncPath(UncPath, ComputerName)
-            b.AccountProfileManager.TranslateAccountSid(Sid, ComputerName, ObjSid, " ")
+            ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(UncPath, ComputerName)
+            ReportScheduling.DomainTreeHelpers.TranslateAccountSid(Sid, ComputerName, ObjSid, " ")
             If ObjSid = "Unknown Account" Then
                 ObjSid = "Unknown Account(" + Sid.ToString + ")"
             End If

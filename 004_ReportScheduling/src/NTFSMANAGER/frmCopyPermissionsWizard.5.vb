@@ -7,9 +7,7 @@ Namespace NTFSMANAGER
 Partial Public Class FrmCopyPermissionsWizard
     Inherits Form
 
-    Private Property mobjProcessingDialog As ReportProgress
 
-    Public Property IsInputFromProgram As Object
 
     ''' <summary>
     ''' Returns True when at least one folder path in the list has no status row for the report
@@ -180,12 +178,12 @@ Partial Public Class FrmCopyPermissionsWizard
         End If
 
 
-        AppServices.Forms.ShareSelectionForm.gobjReportInfo = _searchInfo
-        dlgResult = AppServices.Forms.ShareSelectionForm.ShowDialog()
+        My.Forms.ShareSelectionForm.gobjReportInfo = _searchInfo
+        dlgResult = My.Forms.ShareSelectionForm.ShowDialog()
         ' On cancel the dialog reference is cleared and nothing is collected, leaving the current
         ' lists untouched.
         If dlgResult = DialogResult.Cancel Then
-            AppServices.Forms.ShareSelectionForm = Nothing
+            My.Forms.ShareSelectionForm = Nothing
             Exit Sub
         End If
 
@@ -197,8 +195,8 @@ Partial Public Class FrmCopyPermissionsWizard
             blnAllSharesSelected = False
         End If
 
-        CollectSelectedShares(AppServices.Forms.ShareSelectionForm.tvwEnterprise, False, blnAllSharesSelected)
-        AppServices.Forms.ShareSelectionForm = Nothing
+        CollectSelectedShares(My.Forms.ShareSelectionForm.tvwEnterprise, False, blnAllSharesSelected)
+        My.Forms.ShareSelectionForm = Nothing
 
         ' Input given from the program skips the per-user or per-server share processing; only the
         ' remove button is refreshed.
@@ -248,21 +246,21 @@ Partial Public Class FrmCopyPermissionsWizard
 
     End Sub
 
-    Private Sub OnImportClick(sender As System.Object, e As System.EventArgs) Handles btnImport.Click
+    Private Sub OnImportClick(sender As System.Object, e As System.EventArgs) Handles PreviousButton.Click
         On Error GoTo Handler
 
-        AppServices.Forms.MainForm.dlgOpenFile.FileName = ""
-        AppServices.Forms.MainForm.dlgOpenFile.Filter = "Text Documents (*.txt)|*.txt"
+        My.Forms.MainForm.dlgOpenFile.FileName = ""
+        My.Forms.MainForm.dlgOpenFile.Filter = "Text Documents (*.txt)|*.txt"
 
-        If AppServices.Forms.MainForm.dlgOpenFile.ShowDialog() = DialogResult.OK Then
-            _importFilePath = AppServices.Forms.MainForm.dlgOpenFile.FileName
+        If My.Forms.MainForm.dlgOpenFile.ShowDialog() = DialogResult.OK Then
+            _importFilePath = My.Forms.MainForm.dlgOpenFile.FileName
 
 
             If Not ISEmpty(_importFilePath) Then
-                mobjProcessingDialog = New ReportProgress
+                mobjProcessingDialog = New ReportScheduling.ProgressDialogController
                 mobjProcessingDialog.DialogCaption = "Importing..."
                 mobjProcessingDialog.DataCollectorObject = Me
-                mobjProcessingDialog.ProgressDialog = AppServices.Forms.frmProgressDialog
+                mobjProcessingDialog.ProgressDialog = My.Forms.frmProgressDialog
                 mobjProcessingDialog.ShowDialog()
             End If
         Else
@@ -459,21 +457,21 @@ ErrorHandler:
 
     End Sub
 
-    Private Sub OnTargetImportClick(sender As System.Object, e As System.EventArgs) Handles btnTargetImport.Click
+    Private Sub OnTargetImportClick(sender As System.Object, e As System.EventArgs) Handles RetryButton.Click
         On Error GoTo Handler
 
-        AppServices.Forms.MainForm.dlgOpenFile.FileName = ""
-        AppServices.Forms.MainForm.dlgOpenFile.Filter = "Text Documents (*.txt)|*.txt"
-        If AppServices.Forms.MainForm.dlgOpenFile.ShowDialog() = DialogResult.OK Then
+        My.Forms.MainForm.dlgOpenFile.FileName = ""
+        My.Forms.MainForm.dlgOpenFile.Filter = "Text Documents (*.txt)|*.txt"
+        If My.Forms.MainForm.dlgOpenFile.ShowDialog() = DialogResult.OK Then
 
-            _importFilePath = AppServices.Forms.MainForm.dlgOpenFile.FileName
+            _importFilePath = My.Forms.MainForm.dlgOpenFile.FileName
 
 
             If Not ISEmpty(_importFilePath) Then
-                mobjProcessingDialog = New ReportProgress
+                mobjProcessingDialog = New ReportScheduling.ProgressDialogController
                 mobjProcessingDialog.DialogCaption = "Importing..."
                 mobjProcessingDialog.DataCollectorObject = Me
-                mobjProcessingDialog.ProgressDialog = AppServices.Forms.frmProgressDialog
+                mobjProcessingDialog.ProgressDialog = My.Forms.frmProgressDialog
                 mobjProcessingDialog.ShowDialog()
             End If
         Else

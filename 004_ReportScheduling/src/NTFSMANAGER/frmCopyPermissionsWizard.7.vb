@@ -31,7 +31,7 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim strReSelInh As String = String.Empty
         Try
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.MSAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' The delete runs before the connection is opened, so re-saving a task replaces
                 ' its row instead of adding a second one. The delete is not undone if the insert
                 ' below fails.
@@ -45,7 +45,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 rc = DomainTreeHelpers.OpenDBConnectionEx(Cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If rc Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.MSAccess Then 'Backend Database Access
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then 'Backend Database Access
                     rs = CreateObject("ADODB.Recordset")
                     ' "where 1=2" matches no rows, so this opens an empty, updatable recordset
                     ' with the table's columns, used only to append the new row.
@@ -84,13 +84,13 @@ Partial Public Class FrmCopyPermissionsWizard
 
                     ' The recordset is closed with the helper that matches the backend, and before
                     ' its connection is closed.
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.MSAccess Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         DomainTreeHelpers.CloseRecordset(rs, True)
                     Else
                         DomainTreeHelpers.CloseRecordsetEx(rs)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     DomainTreeHelpers.CloseConnection(Cn)
                 Else
                     DomainTreeHelpers.CloseDBConnectionEx(Cn)
@@ -131,24 +131,24 @@ Partial Public Class FrmCopyPermissionsWizard
 
             ' Each saver gets the Access file name or the SQL Server database name, depending on
             ' the configured backend.
-            SaveSourceFoldersList(SourcePermissionsList, REPORT_ID, strTaskName, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.MSAccess, _
+            SaveSourceFoldersList(SourcePermissionsList, REPORT_ID, strTaskName, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
                          StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager"))
 
-            SaveTargetFoldersList(TargetPermissionsList, REPORT_ID, strTaskName, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.MSAccess, _
+            SaveTargetFoldersList(TargetPermissionsList, REPORT_ID, strTaskName, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
                         StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager"))
 
 
-            SaveSourceCheckedIndices(SourcePermissionsList.CheckedIndices, REPORT_ID, strTaskName, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.MSAccess, _
+            SaveSourceCheckedIndices(SourcePermissionsList.CheckedIndices, REPORT_ID, strTaskName, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
                            StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager"))
 
-            SaveResultsCheckedIndices(ResultsList.CheckedIndices, REPORT_ID, strTaskName, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.MSAccess, _
+            SaveResultsCheckedIndices(ResultsList.CheckedIndices, REPORT_ID, strTaskName, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
                            StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager"))
 
 
-            SavePropertyColumnWidth(ResultsList, PrimaryListView, SecondaryListView, strTaskName, REPORT_ID, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.MSAccess, _
+            SavePropertyColumnWidth(ResultsList, PrimaryListView, SecondaryListView, strTaskName, REPORT_ID, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
                                     StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager"))
 
-            SaveCheckedAccounts(ResultsList, PrimaryListView, SecondaryListView, strTaskName, REPORT_ID, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.MSAccess, _
+            SaveCheckedAccounts(ResultsList, PrimaryListView, SecondaryListView, strTaskName, REPORT_ID, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
                                   StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager"))
 
 
@@ -185,7 +185,7 @@ Partial Public Class FrmCopyPermissionsWizard
             For Each dcServer As String In SelectedDC.Keys
                 Dim strSearchOption As String = String.Empty
                 SelectedDC.TryGetValue(dcServer, strSearchOption)
-                DomainTreeHelpers.SaveSelectedServerForAccountEnumerationforCopy(strTaskName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.MSAccess, _
+                DomainTreeHelpers.SaveSelectedServerForAccountEnumerationforCopy(strTaskName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
                 StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager"), dcServer, strSearchOption, DCOption, "", "")
 
             Next
@@ -195,7 +195,7 @@ Partial Public Class FrmCopyPermissionsWizard
             For Each wkServer As String In SelectedWk.Keys
                 Dim strWkDomName As String = String.Empty
                 SelectedWk.TryGetValue(wkServer, strWkDomName)
-                DomainTreeHelpers.SaveSelectedServerForAccountEnumerationforCopy(strTaskName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.MSAccess, _
+                DomainTreeHelpers.SaveSelectedServerForAccountEnumerationforCopy(strTaskName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
                 StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager"), "", "", DCOption, wkServer, strWkDomName)
             Next
 
@@ -236,20 +236,20 @@ Partial Public Class FrmCopyPermissionsWizard
         Try
             ' Only the Access and SQL Server 2005 backends open a connection. With any other
             ' backend value nothing is deleted or written.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.MSAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objCon = CreateObject("ADODB.Connection")
                 blnOpen = DomainTreeHelpers.OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.MSSQLSERVER2005 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnOpen = DomainTreeHelpers.OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If blnOpen Then
                 strAnalyserName = pstrTaskName
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ' Option 128 is ADO's adExecuteNoRecords, since the delete returns no rows.
                     objCon.Execute("Delete from [tblCopyHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(pstrTaskName) & " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(pEnumObjType), , 128S)
                     objRs = CreateObject("ADODB.Recordset")
                     blnGetDbRs = DomainTreeHelpers.OpenRecordSet(objRs, "Select * from tblCopyHostsListForObjectEnum where 1=2", objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.MSSQLSERVER2005 Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     objCon.Execute("Delete from [PermissionManagertblCopyHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(pstrTaskName) & " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(pEnumObjType), , 128S)
                     blnGetDbRs = DomainTreeHelpers.OpenRecordsetEx(objCon, objRs, "Select * from [PermissionManagertblHostsListForObjectEnum] where 1=2")
                 End If
@@ -269,13 +269,13 @@ Partial Public Class FrmCopyPermissionsWizard
                         objRs("ProfileName") = pstrProfileName
                         objRs.Update()
                     Next
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.MSAccess Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         DomainTreeHelpers.CloseRecordset(objRs, True)
                     Else
                         DomainTreeHelpers.CloseRecordsetEx(objRs)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = TypeOfBackEndDatabase.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     DomainTreeHelpers.CloseConnection(objCon)
                 Else
                     DomainTreeHelpers.CloseDBConnectionEx(objCon)

@@ -10,7 +10,6 @@ Namespace NTFSMANAGER
 Partial Public Class FrmCopyPermissionsWizard
     Inherits System.Windows.Forms.Form
 
-    Public Property Rights As System.Windows.Forms.ListView
 
     ''' <summary>
     ''' Writes one profile row for the given host into the grant host list. Any earlier row with the
@@ -38,7 +37,7 @@ Partial Public Class FrmCopyPermissionsWizard
         ' saved.
         Try
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.ADMBackEndDatabase.DBBackEndMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 objDBConnection1 = CreateObject("ADODB.Connection")
 
@@ -54,7 +53,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
                 strTaskName = strHostName
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.ADMBackEndDatabase.DBBackEndMDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                     ' The delete runs before the insert so that one row per host and object type
                     ' is left. The third argument, 128, is the ADO option for a command that
@@ -96,7 +95,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
                     objDBRecordSet1.Update()
 
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.ADMBackEndDatabase.DBBackEndMDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                         CloseRecordset(objDBRecordSet1, True)
 
@@ -110,7 +109,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
                 ' The connection is closed even when the recordset failed to open, so an early
                 ' failure does not leave it open.
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.ADMBackEndDatabase.DBBackEndMDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                     CloseConnection(objDBConnection1)
 
@@ -301,13 +300,13 @@ Partial Public Class FrmCopyPermissionsWizard
 
             ' Only the Access and SQL Server back ends open a connection. For any other value
             ' nothing is written and no host input option is saved.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.ADMBackEndDatabase.DBBackEndMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 objDBConnection1 = CreateObject("ADODB.Connection")
 
                 blnConnection = OpenConnection(objDBConnection1, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
 
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.ADMBackEndDatabase.DBBackEndSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 blnConnection = OpenDBConnectionEx(objDBConnection1, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
 
@@ -318,7 +317,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 strReportName = strDBName
                 strTaskName = strHostName
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.ADMBackEndDatabase.DBBackEndMDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                     ' The delete is keyed on strDBName and the object type. These are the same
                     ' values the new row is written with, so a repeated save replaces the entry.
@@ -332,7 +331,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     blnRecordset = OpenRecordSet(objDBRecordSet1, "Select * from tblCopyHostsListForObjectEnum where 1=2", _
                                                 objDBConnection1, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
-                ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.ADMBackEndDatabase.DBBackEndSQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                     objDBConnection1.Execute("Delete from [PermissionManagertblCopyHostsListForObjectEnum] where [TaskName] = " _
                                              & Quotes(strDBName) _
@@ -358,7 +357,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
                     objDBRecordSet1.Update()
 
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.ADMBackEndDatabase.DBBackEndMDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                         CloseRecordset(objDBRecordSet1, True)
 
@@ -369,7 +368,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.ADMBackEndDatabase.DBBackEndMDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                     CloseConnection(objDBConnection1)
 
@@ -409,7 +408,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
         ' The Access path must create the COM connection object before opening it. The SQL path
         ' lets OpenDBConnectionEx supply one.
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.ADMBackEndDatabase.DBBackEndMDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Zap("tblCopySelectedAccounts", strDBName, "[TaskName] = " & Quotes(strTaskName))
             dbCon = CreateObject("ADODB.Connection") 'open connection
 
@@ -420,7 +419,7 @@ Partial Public Class FrmCopyPermissionsWizard
         End If
 
         If blnconnection = True Then
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.ADMBackEndDatabase.DBBackEndMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 recSet = CreateObject("ADODB.Recordset") 'open recordset
 
                 blnrecordset = OpenRecordSet(recSet, "Select * from [tblCopySelectedAccounts] where 1=2", _
@@ -449,7 +448,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     recSet.Update()
                 Next
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.ADMBackEndDatabase.DBBackEndMDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(recSet, True)
                 Else
                     CloseRecordsetEx(recSet)
@@ -457,7 +456,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.ADMBackEndDatabase.DBBackEndMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(dbCon)
             Else
                 CloseDBConnectionEx(dbCon)
@@ -465,7 +464,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
         End If
 
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.ADMBackEndDatabase.DBBackEndMDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
             CloseRecordset(recSet, True)
 
@@ -475,7 +474,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
         End If
 
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.ADMBackEndDatabase.DBBackEndMDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
             CloseConnection(dbCon)
 

@@ -26,34 +26,34 @@ Partial Public Class frmGrantPermissionWizard
 
         Try
 
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
                 ' The old rows for this task are deleted before the connection is opened. If the
                 ' open or the insert fails later, the task is left with no rows at all.
-                AccountProfileManager.Zap("tblGrantSelectedAceTypes", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+                DomainTreeHelpers.Zap("tblGrantSelectedAceTypes", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
 
                 cn = CreateObject("ADODB.Connection")
-                RetVal = AccountProfileManager.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                RetVal = DomainTreeHelpers.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
 
             Else
                 ' On SQL Server the table name carries the "PermissionManager" prefix and the
                 ' database comes from SingleSQLDbName. The Access path uses the bare table name in
                 ' the database from DbName.
-                AccountProfileManager.ZapSQLTable("[PermissionManagertblGrantSelectedAceTypes]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+                DomainTreeHelpers.ZapSQLTable("[PermissionManagertblGrantSelectedAceTypes]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
 
-                RetVal = AccountProfileManager.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                RetVal = DomainTreeHelpers.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
 
             If RetVal Then
 
 
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     rs = CreateObject("ADODB.Recordset")
                     ' "where 1=2" returns no rows. The recordset is opened only for its columns,
                     ' so AddNew can append to the table without reading existing data.
-                    RecordSet = AccountProfileManager.OpenRecordSet(rs, "Select * from [tblGrantSelectedAceTypes] where 1=2", cn, AccountProfileManager.CursorType.adOpenForwardOnly, AccountProfileManager.LockType.adLockOptimistic)
+                    RecordSet = DomainTreeHelpers.OpenRecordSet(rs, "Select * from [tblGrantSelectedAceTypes] where 1=2", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    RecordSet = AccountProfileManager.OpenRecordsetEx(cn, rs, "Select * from [PermissionManagertblGrantSelectedAceTypes] where 1=2")
+                    RecordSet = DomainTreeHelpers.OpenRecordsetEx(cn, rs, "Select * from [PermissionManagertblGrantSelectedAceTypes] where 1=2")
                 End If
 
                 If (RecordSet) Then
@@ -65,23 +65,23 @@ Partial Public Class frmGrantPermissionWizard
                         rs.Update()
                     End If
 
-                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
+                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                         ' The close call must match the backend used to open. CloseRecordset with
                         ' True is used for Access and CloseRecordsetEx for SQL Server, just as
                         ' OpenRecordSet and OpenRecordsetEx were chosen above.
-                        Call AccountProfileManager.CloseRecordset(rs, True)
+                        Call DomainTreeHelpers.CloseRecordset(rs, True)
                     Else
-                        Call AccountProfileManager.CloseRecordsetEx(rs)
+                        Call DomainTreeHelpers.CloseRecordsetEx(rs)
                     End If
 
                 End If
 
                 ' The connection is closed only when it opened. When RetVal is False, no recordset
                 ' or connection work happens after the delete.
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
-                    AccountProfileManager.CloseConnection(cn)
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
+                    DomainTreeHelpers.CloseConnection(cn)
                 Else
-                    AccountProfileManager.CloseDBConnectionEx(cn)
+                    DomainTreeHelpers.CloseDBConnectionEx(cn)
                 End If
 
             End If
@@ -109,31 +109,31 @@ Partial Public Class frmGrantPermissionWizard
 
         Try
 
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
                 ' The delete runs even when BasicPermissions is empty, so clearing every basic
                 ' selection also clears the stored rows for the task.
-                AccountProfileManager.Zap("tblSelectedBasicPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+                DomainTreeHelpers.Zap("tblSelectedBasicPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
 
                 cn = CreateObject("ADODB.Connection")
-                RetVal = AccountProfileManager.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                RetVal = DomainTreeHelpers.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
 
             Else
-                AccountProfileManager.ZapSQLTable("[PowerSearchtblSelectedBasicPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+                DomainTreeHelpers.ZapSQLTable("[PowerSearchtblSelectedBasicPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
 
-                RetVal = AccountProfileManager.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                RetVal = DomainTreeHelpers.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
             If RetVal Then
 
 
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     rs = CreateObject("ADODB.Recordset")
                     ' For Access the recordset is opened forward-only with optimistic locking,
                     ' which is enough to append rows.
-                    RecordSet = AccountProfileManager.OpenRecordSet(rs, "Select * from [tblSelectedBasicPermissions] where 1=2", cn, AccountProfileManager.CursorType.adOpenForwardOnly, AccountProfileManager.LockType.adLockOptimistic)
+                    RecordSet = DomainTreeHelpers.OpenRecordSet(rs, "Select * from [tblSelectedBasicPermissions] where 1=2", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    RecordSet = AccountProfileManager.OpenRecordsetEx(cn, rs, "Select * from [PowerSearchtblSelectedBasicPermissions] where 1=2")
+                    RecordSet = DomainTreeHelpers.OpenRecordsetEx(cn, rs, "Select * from [PowerSearchtblSelectedBasicPermissions] where 1=2")
                 End If
 
                 If (RecordSet) Then
@@ -150,18 +150,18 @@ Partial Public Class frmGrantPermissionWizard
                     Next
 
 
-                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
-                        Call AccountProfileManager.CloseRecordset(rs, True)
+                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
+                        Call DomainTreeHelpers.CloseRecordset(rs, True)
                     Else
-                        Call AccountProfileManager.CloseRecordsetEx(rs)
+                        Call DomainTreeHelpers.CloseRecordsetEx(rs)
                     End If
 
                 End If
 
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
-                    AccountProfileManager.CloseConnection(cn)
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
+                    DomainTreeHelpers.CloseConnection(cn)
                 Else
-                    AccountProfileManager.CloseDBConnectionEx(cn)
+                    DomainTreeHelpers.CloseDBConnectionEx(cn)
                 End If
 
             End If
@@ -186,26 +186,26 @@ Partial Public Class frmGrantPermissionWizard
 
         Try
 
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
-                AccountProfileManager.Zap("tblSelectedAdvancedPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
+                DomainTreeHelpers.Zap("tblSelectedAdvancedPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
 
                 cn = CreateObject("ADODB.Connection")
-                RetVal = AccountProfileManager.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                RetVal = DomainTreeHelpers.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
-                AccountProfileManager.ZapSQLTable("[PowerSearchtblSelectedAdvancedPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+                DomainTreeHelpers.ZapSQLTable("[PowerSearchtblSelectedAdvancedPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
 
-                RetVal = AccountProfileManager.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                RetVal = DomainTreeHelpers.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
             If RetVal Then
 
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
                     rs = CreateObject("ADODB.Recordset")
-                    RecordSet = AccountProfileManager.OpenRecordSet(rs, "Select * from [tblSelectedAdvancedPermissions] where 1=2", cn, AccountProfileManager.CursorType.adOpenForwardOnly, AccountProfileManager.LockType.adLockOptimistic)
+                    RecordSet = DomainTreeHelpers.OpenRecordSet(rs, "Select * from [tblSelectedAdvancedPermissions] where 1=2", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
                 Else
-                    RecordSet = AccountProfileManager.OpenRecordsetEx(cn, rs, "Select * from [PowerSearchtblSelectedAdvancedPermissions] where 1=2")
+                    RecordSet = DomainTreeHelpers.OpenRecordsetEx(cn, rs, "Select * from [PowerSearchtblSelectedAdvancedPermissions] where 1=2")
                 End If
 
                 If (RecordSet) Then
@@ -219,18 +219,18 @@ Partial Public Class frmGrantPermissionWizard
                         End If
                     Next
 
-                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
-                        Call AccountProfileManager.CloseRecordset(rs, True)
+                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
+                        Call DomainTreeHelpers.CloseRecordset(rs, True)
                     Else
-                        Call AccountProfileManager.CloseRecordsetEx(rs)
+                        Call DomainTreeHelpers.CloseRecordsetEx(rs)
                     End If
 
                 End If
 
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
-                    AccountProfileManager.CloseConnection(cn)
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
+                    DomainTreeHelpers.CloseConnection(cn)
                 Else
-                    AccountProfileManager.CloseDBConnectionEx(cn)
+                    DomainTreeHelpers.CloseDBConnectionEx(cn)
                 End If
 
             End If
@@ -255,23 +255,23 @@ Partial Public Class frmGrantPermissionWizard
 
         Try
 
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
-                AccountProfileManager.Zap("tblSelectedCommonPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
+                DomainTreeHelpers.Zap("tblSelectedCommonPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
 
                 cn = CreateObject("ADODB.Connection")
-                RetVal = AccountProfileManager.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                RetVal = DomainTreeHelpers.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
-                AccountProfileManager.ZapSQLTable("[PowerSearchtblSelectedCommonPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+                DomainTreeHelpers.ZapSQLTable("[PowerSearchtblSelectedCommonPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
 
-                RetVal = AccountProfileManager.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                RetVal = DomainTreeHelpers.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
             If RetVal Then
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     rs = CreateObject("ADODB.Recordset")
-                    RecordSet = AccountProfileManager.OpenRecordSet(rs, "Select * from [tblSelectedCommonPermissions] where 1=2", cn, AccountProfileManager.CursorType.adOpenForwardOnly, AccountProfileManager.LockType.adLockOptimistic)
+                    RecordSet = DomainTreeHelpers.OpenRecordSet(rs, "Select * from [tblSelectedCommonPermissions] where 1=2", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    RecordSet = AccountProfileManager.OpenRecordsetEx(cn, rs, "Select * from [PowerSearchtblSelectedCommonPermissions] where 1=2")
+                    RecordSet = DomainTreeHelpers.OpenRecordsetEx(cn, rs, "Select * from [PowerSearchtblSelectedCommonPermissions] where 1=2")
                 End If
 
 
@@ -288,18 +288,18 @@ Partial Public Class frmGrantPermissionWizard
                         End If
                     Next
 
-                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
-                        Call AccountProfileManager.CloseRecordset(rs, True)
+                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
+                        Call DomainTreeHelpers.CloseRecordset(rs, True)
                     Else
-                        Call AccountProfileManager.CloseRecordsetEx(rs)
+                        Call DomainTreeHelpers.CloseRecordsetEx(rs)
                     End If
 
                 End If
 
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
-                    AccountProfileManager.CloseConnection(cn)
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
+                    DomainTreeHelpers.CloseConnection(cn)
                 Else
-                    AccountProfileManager.CloseDBConnectionEx(cn)
+                    DomainTreeHelpers.CloseDBConnectionEx(cn)
                 End If
 
             End If
@@ -325,26 +325,26 @@ Partial Public Class frmGrantPermissionWizard
 
         Try
 
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
-                AccountProfileManager.Zap("tblGrantSearchReports", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
+                DomainTreeHelpers.Zap("tblGrantSearchReports", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
 
                 cn = CreateObject("ADODB.Connection")
-                RetVal = AccountProfileManager.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                RetVal = DomainTreeHelpers.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
 
             Else
-                AccountProfileManager.ZapSQLTable("[PermissionManagertblGrantSearchReports]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & AccountProfileManager.Quotes(SearchTaskName))
+                DomainTreeHelpers.ZapSQLTable("[PermissionManagertblGrantSearchReports]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
 
-                RetVal = AccountProfileManager.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                RetVal = DomainTreeHelpers.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
 
 
             If RetVal Then
 
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     rs = CreateObject("ADODB.Recordset")
-                    RecordSet = AccountProfileManager.OpenRecordSet(rs, "Select * from [tblGrantSearchReports] where 1=2", cn, AccountProfileManager.CursorType.adOpenForwardOnly, AccountProfileManager.LockType.adLockOptimistic)
+                    RecordSet = DomainTreeHelpers.OpenRecordSet(rs, "Select * from [tblGrantSearchReports] where 1=2", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    RecordSet = AccountProfileManager.OpenRecordsetEx(cn, rs, "Select * from [PermissionManagertblGrantSearchReports] where 1=2")
+                    RecordSet = DomainTreeHelpers.OpenRecordsetEx(cn, rs, "Select * from [PermissionManagertblGrantSearchReports] where 1=2")
                 End If
 
 
@@ -367,18 +367,18 @@ Partial Public Class frmGrantPermissionWizard
                         rs.Update()
                     End If
 
-                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
-                        Call AccountProfileManager.CloseRecordset(rs, True)
+                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
+                        Call DomainTreeHelpers.CloseRecordset(rs, True)
                     Else
-                        Call AccountProfileManager.CloseRecordsetEx(rs)
+                        Call DomainTreeHelpers.CloseRecordsetEx(rs)
                     End If
 
                 End If
 
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.msAccess) Then
-                    AccountProfileManager.CloseConnection(cn)
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
+                    DomainTreeHelpers.CloseConnection(cn)
                 Else
-                    AccountProfileManager.CloseDBConnectionEx(cn)
+                    DomainTreeHelpers.CloseDBConnectionEx(cn)
                 End If
 
             End If
@@ -408,15 +408,15 @@ Partial Public Class frmGrantPermissionWizard
 
         ' Nothing is deleted or written when either the path or the report ID is empty. The task
         ' name itself is not checked.
-        If (Not AccountProfileManager.ISEmpty(strDBFullPath) And Not AccountProfileManager.ISEmpty(strReportID)) Then
+        If (Not DomainTreeHelpers.ISEmpty(strDBFullPath) And Not DomainTreeHelpers.ISEmpty(strReportID)) Then
 
             ' The delete runs before the connection opens, so a failed open still leaves the task
             ' with no options row.
-            Call AccountProfileManager.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & AccountProfileManager.Quotes(strTaskName))
+            Call DomainTreeHelpers.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
 
-            If AccountProfileManager.OpenDBConnectionEx(cn, strDBFullPath) Then
+            If DomainTreeHelpers.OpenDBConnectionEx(cn, strDBFullPath) Then
 
-                If (AccountProfileManager.OpenRecordsetEx(cn, rs, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE 1=2")) Then
+                If (DomainTreeHelpers.OpenRecordsetEx(cn, rs, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE 1=2")) Then
 
                     ' Each boolean becomes "Y" or "N". For example, blnHideIdenticalPermissions =
                     ' False writes "N" to "Hide Identical Permissions".
@@ -435,11 +435,11 @@ Partial Public Class frmGrantPermissionWizard
 
                     rs.Update()
 
-                    AccountProfileManager.CloseRecordsetEx(rs)
+                    DomainTreeHelpers.CloseRecordsetEx(rs)
 
                 End If
 
-                AccountProfileManager.CloseDBConnectionEx(cn)
+                DomainTreeHelpers.CloseDBConnectionEx(cn)
 
             End If
         End If
@@ -447,8 +447,8 @@ Partial Public Class frmGrantPermissionWizard
 L0:
         ' This also runs after a normal finish, so it only closes what is still assigned when
         ' control gets here.
-        If Not (rs Is Nothing) Then AccountProfileManager.CloseRecordsetEx(rs)
-        If Not (cn Is Nothing) Then AccountProfileManager.CloseDBConnectionEx(cn)
+        If Not (rs Is Nothing) Then DomainTreeHelpers.CloseRecordsetEx(rs)
+        If Not (cn Is Nothing) Then DomainTreeHelpers.CloseDBConnectionEx(cn)
         Exit Sub
 L1:
         Call NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveFolderPermBuiltinReportLevelOptionsSQLForSearch")

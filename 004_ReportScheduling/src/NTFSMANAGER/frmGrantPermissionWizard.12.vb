@@ -19,17 +19,17 @@ Partial Public Class frmGrantPermissionWizard
         Dim blnisRSOpenFine As Boolean
         Try
             ''Open an Account Names list Connection
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.Microsoft_Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objHostConnection = CreateObject("ADODB.Connection")
                 blnRetVal = OpenConnection(objHostConnection, GObj_DataHandler.DbName("Permission Manager"))
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.SQL_Server Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnRetVal = OpenDBConnectionEx(objHostConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             ''Open recordset containing Computer Names If Connection Successful
             If blnRetVal = True Then
                 ' The Report Name column gets the same value as the report ID.
                 strReportName$ = strReportID
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.Microsoft_Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ' The 128 option is ADO's adExecuteNoRecords, so the delete builds no
                     ' recordset. Clearing rows for this task and object type first means a rerun
                     ' replaces the host list instead of adding to it.
@@ -38,7 +38,7 @@ Partial Public Class frmGrantPermissionWizard
                     ' The "where 1=2" filter opens an empty recordset that still has the table's
                     ' columns, so AddNew can append rows without loading the existing ones.
                     blnisRSOpenFine = OpenRecordSet(HostRS, "Select * from tblGrantHostsListForObjectEnum where 1=2", objHostConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.SQL_Server Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     objHostConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strReportID) & " and [Enum Object Type] = " & Quotes(pHostType), , 128S)
                     blnisRSOpenFine = OpenRecordsetEx(objHostConnection, HostRS, "Select * from [PermissionManagertblHostsListForObjectEnum] where 1=2")
                 End If
@@ -62,14 +62,14 @@ Partial Public Class frmGrantPermissionWizard
                         HostRS("ProfileName") = strProfileName
                         HostRS.Update()
                     Next
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.Microsoft_Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         blnisRSOpenFine = True
                         Call CloseRecordset(HostRS, blnisRSOpenFine)
                     Else
                         Call CloseRecordsetEx(HostRS)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.Microsoft_Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call CloseConnection(objHostConnection)
                 Else
                     Call CloseDBConnectionEx(objHostConnection)
@@ -99,7 +99,7 @@ Partial Public Class frmGrantPermissionWizard
         Dim blnPrimaryKey As Boolean
         Try
             ''Open an Account Names list Connection
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.Microsoft_Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objHostConnection = CreateObject("ADODB.Connection")
                 blnRetVal = OpenConnection(objHostConnection, GObj_DataHandler.DbName("Permission Manager"))
             Else
@@ -108,7 +108,7 @@ Partial Public Class frmGrantPermissionWizard
             ''Open recordset containing Computer Names If Connection Successful
             If blnRetVal = True Then
                 strTaskName$ = strReportID
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.Microsoft_Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objHostConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName$) & " and [Enum Object Type] = " & Quotes(HostType), , 128S)
                     HostRS = CreateObject("ADODB.Recordset")
                     blnisRSOpenFine = OpenRecordSet(HostRS, "Select * from tblGrantHostsListForObjectEnum where 1=2", objHostConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
@@ -128,14 +128,14 @@ Partial Public Class frmGrantPermissionWizard
                     HostRS("HostOption") = 2
                     HostRS("ProfileName") = strProfileName
                     HostRS.Update()
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.Microsoft_Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         blnPrimaryKey = True
                         Call CloseRecordset(HostRS, blnPrimaryKey)
                     Else
                         Call CloseRecordsetEx(HostRS)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.Microsoft_Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call CloseConnection(objHostConnection)
                 Else
                     Call CloseDBConnectionEx(objHostConnection)
@@ -162,21 +162,21 @@ Partial Public Class frmGrantPermissionWizard
 
         Try
             ''Open an Account Names list Connection
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.Microsoft_Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objHostConnection = CreateObject("ADODB.Connection")
                 blnRetVal = OpenConnection(objHostConnection, GObj_DataHandler.DbName("Permission Manager"))
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.SQL_Server Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnRetVal = OpenDBConnectionEx(objHostConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             ''Open recordset containing Computer Names If Connection Successful
             If blnRetVal = True Then
                 strReportName$ = strReportID
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.Microsoft_Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                     objHostConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strReportID) & " and [Enum Object Type] = " & Quotes(pHostType), , 128S)
                     HostRS = CreateObject("ADODB.Recordset")
                     blnisRSOpenFine = OpenRecordSet(HostRS, "Select * from tblGrantHostsListForObjectEnum where 1=2", objHostConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.SQL_Server Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     objHostConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strReportID) & " and [Enum Object Type] = " & Quotes(pHostType), , 128S)
                     blnisRSOpenFine = OpenRecordsetEx(objHostConnection, HostRS, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
                 End If
@@ -196,7 +196,7 @@ Partial Public Class frmGrantPermissionWizard
                     HostRS("HostOption") = arrHostOption
                     HostRS("ProfileName") = strProfileName
                     HostRS.Update()
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.Microsoft_Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         blnisRSOpenFine = True
                         Call CloseRecordset(HostRS, blnisRSOpenFine)
                     Else
@@ -205,7 +205,7 @@ Partial Public Class frmGrantPermissionWizard
                 End If
                 ' The host row is written and the connection closed before the input option is
                 ' saved, which uses its own storage call.
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.Microsoft_Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call CloseConnection(objHostConnection)
                 Else
                     Call CloseDBConnectionEx(objHostConnection)
@@ -330,10 +330,10 @@ Partial Public Class frmGrantPermissionWizard
         Dim blnisRSOpenFine As Boolean = False
 
         ''Open an Account Names list Connection
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.Microsoft_Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objHostConnection = CreateObject("ADODB.Connection")
             blnRetVal = OpenConnection(objHostConnection, GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.SQL_Server Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnRetVal = OpenDBConnectionEx(objHostConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
         End If
 
@@ -345,11 +345,11 @@ Partial Public Class frmGrantPermissionWizard
             Dim blnSuccess As Boolean
             strTaskName = strEnumerationType
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.Microsoft_Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objHostConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(HostType), , 128S)
                 HostRS = CreateObject("ADODB.Recordset")
                 blnisRSOpenFine = OpenRecordSet(HostRS, "Select * from tblGrantHostsListForObjectEnum where 1=2", objHostConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.SQL_Server Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 objHostConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(HostType), , 128S)
                 blnisRSOpenFine = OpenRecordsetEx(objHostConnection, HostRS, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
             End If
@@ -376,14 +376,14 @@ Partial Public Class frmGrantPermissionWizard
                     HostRS.Update()
 
                 Next
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.Microsoft_Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     blnSuccess = True
                     Call CloseRecordset(HostRS, blnSuccess)
                 Else
                     Call CloseRecordsetEx(HostRS)
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ConnectionOption.Microsoft_Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Call CloseConnection(objHostConnection)
             Else
                 Call CloseDBConnectionEx(objHostConnection)

@@ -208,7 +208,7 @@ Partial Public Class frmGrantPermissionWizard
                     If strPrifileName <> "--Select a Profile--" Then
 
                         'enumerate all the computers from selected profile
-                        ReportScheduling.AccountProfileManager.GetComputerListView(strPrifileName, lstComputers)
+                        ReportScheduling.DomainTreeHelpers.GetComputerListView(strPrifileName, lstComputers)
 
                         Dim lstPrinciples As New List(Of String)
 
@@ -371,13 +371,13 @@ Partial Public Class frmGrantPermissionWizard
         ' An empty entry leaves blnIsValid False, so it gets the format message instead of being
         ' added.
         If Not String.IsNullOrEmpty(strValue) Then
-            blnIsValid = ReportScheduling.AccountProfileManager.IsValidAccountName(strValue)
+            blnIsValid = ReportScheduling.DomainTreeHelpers.IsValidAccountName(strValue)
         End If
 
         'Avoid Duplicate
         If blnIsValid = True Then
 
-            If ReportScheduling.AccountProfileManager.ListItemPresent(lvwSelectedAccounts, strValue) = False Then
+            If ReportScheduling.DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, strValue) = False Then
                 ' The key is the lowercased name, while the text keeps the typed case.
                 lvwSelectedAccounts.Items.Add(LCase(strValue), strValue, "")
 
@@ -387,7 +387,7 @@ Partial Public Class frmGrantPermissionWizard
                 _txtAccountSearch.Text = String.Empty
             Else
 
-                MessageBox.Show(ReportScheduling.AccountProfileManager.Quotes(strValue) & " already exists in the list.", "NTFS Security Manager", _
+                MessageBox.Show(ReportScheduling.DomainTreeHelpers.Quotes(strValue) & " already exists in the list.", "NTFS Security Manager", _
                         MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
             End If
@@ -427,7 +427,7 @@ Partial Public Class frmGrantPermissionWizard
         End If
     End Sub
     Private Sub cmdNewProfile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        ReportScheduling.AccountProfileManager.CreateAccountProfile(_cboAccountType)
+        ReportScheduling.DomainTreeHelpers.CreateAccountProfile(_cboAccountType)
     End Sub
 
     Private Sub cmdEditUserProf_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -442,7 +442,7 @@ Partial Public Class frmGrantPermissionWizard
                     If Support.GetItemData(_cboAccountType, _cboAccountType.SelectedIndex) <> -1 Then
 
                         strTempVal = Support.GetItemString(_cboAccountType, _cboAccountType.SelectedIndex)
-                        ReportScheduling.AccountProfileManager.EditAccountProfile(strTempVal)
+                        ReportScheduling.DomainTreeHelpers.EditAccountProfile(strTempVal)
 
 
                     End If
@@ -488,7 +488,7 @@ Partial Public Class frmGrantPermissionWizard
                 ' The placeholder and blank text load nothing, but ResetSelection still runs.
                 If _cboAccountType.Text.ToString <> "--Select a Profile--" _
                   And _cboAccountType.Text.ToString <> "" Then
-                    ReportScheduling.AccountProfileManager.GetSavedUserAccounts(_cboAccountType.Text, dctSavedUserAccounts)
+                    ReportScheduling.DomainTreeHelpers.GetSavedUserAccounts(_cboAccountType.Text, dctSavedUserAccounts)
                     AddAccountsFromProfile(lvwSelectedAccounts, dctSavedUserAccounts)
                 End If
             End If
@@ -604,9 +604,9 @@ Partial Public Class frmGrantPermissionWizard
 
         If ADConnectionManager.BackEndDatabase = 0 Then
             objConn = CreateObject("ADODB.Connection")
-            blnOpen = ReportScheduling.AccountProfileManager.OpenConnection(objConn, ServerName)
+            blnOpen = ReportScheduling.DomainTreeHelpers.OpenConnection(objConn, ServerName)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            blnOpen = ReportScheduling.AccountProfileManager.OpenDBConnectionEx(objConn, ServerName)
+            blnOpen = ReportScheduling.DomainTreeHelpers.OpenDBConnectionEx(objConn, ServerName)
         End If
 
         If blnOpen = True Then
@@ -616,14 +616,14 @@ Partial Public Class frmGrantPermissionWizard
                 objRS = CreateObject("ADODB.Recordset")
                 ' A forward-only, read-only recordset is enough because rows are read once, front
                 ' to back.
-                blnOpenRecordset = ReportScheduling.AccountProfileManager.OpenRecordSet(objRS, "Select * from [tblAccountsList] where [TaskName] = " & _
-                                            ReportScheduling.AccountProfileManager.Quotes(TaskName), objConn, _
-                                            ReportScheduling.AccountProfileManager.CursorType.adOpenForwardOnly, _
-                                            ReportScheduling.AccountProfileManager.LockType.adLockReadOnly)
+                blnOpenRecordset = ReportScheduling.DomainTreeHelpers.OpenRecordSet(objRS, "Select * from [tblAccountsList] where [TaskName] = " & _
+                                            ReportScheduling.DomainTreeHelpers.Quotes(TaskName), objConn, _
+                                            ReportScheduling.DomainTreeHelpers.CursorType.adOpenForwardOnly, _
+                                            ReportScheduling.DomainTreeHelpers.LockType.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
 
-                blnOpenRecordset = ReportScheduling.AccountProfileManager.OpenRecordsetEx(objConn, objRS, "Select * from [PowerSearchtblAccountsList] where [TaskName] = " & _
-                                            ReportScheduling.AccountProfileManager.Quotes(TaskName))
+                blnOpenRecordset = ReportScheduling.DomainTreeHelpers.OpenRecordsetEx(objConn, objRS, "Select * from [PowerSearchtblAccountsList] where [TaskName] = " & _
+                                            ReportScheduling.DomainTreeHelpers.Quotes(TaskName))
             End If
 
             If blnOpenRecordset = True Then
@@ -639,18 +639,18 @@ Partial Public Class frmGrantPermissionWizard
                 Loop
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    ReportScheduling.AccountProfileManager.CloseRecordset(objRS, True)
+                    ReportScheduling.DomainTreeHelpers.CloseRecordset(objRS, True)
                 Else
-                    ReportScheduling.AccountProfileManager.CloseRecordsetEx(objRS)
+                    ReportScheduling.DomainTreeHelpers.CloseRecordsetEx(objRS)
                 End If
             End If
 
             ' The connection is closed only when it opened, and the recordset only when it opened,
             ' each by the close call matching its backend.
             If ADConnectionManager.BackEndDatabase = 0 Then
-                ReportScheduling.AccountProfileManager.CloseConnection(objConn)
+                ReportScheduling.DomainTreeHelpers.CloseConnection(objConn)
             Else
-                ReportScheduling.AccountProfileManager.CloseDBConnectionEx(objConn)
+                ReportScheduling.DomainTreeHelpers.CloseDBConnectionEx(objConn)
             End If
 
 

@@ -160,7 +160,7 @@ Partial Public Class frmGrantPermissionWizard
         ' Only this flag is reset. With no saved row, the other two keep whatever the caller
         ' passed in.
         blnHideIdenticalPermissions = False
-        If ADConnectionManager.BackEndDatabase = SearchResultsDatabaseType.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             pADOConnection = CreateObject("ADODB.Connection")
             pADORecordSet = CreateObject("ADODB.Recordset")
             If OpenConnection(pADOConnection, strDBFullPath) = True Then
@@ -176,7 +176,7 @@ Partial Public Class frmGrantPermissionWizard
                 Call CloseConnection(pADOConnection)
             End If
 
-        ElseIf ADConnectionManager.BackEndDatabase = SearchResultsDatabaseType.SqlServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If (OpenDBConnectionEx(pADOConnection, strDBFullPath) = True) Then
                 ' The SQL Server table carries a "PowerSearch" prefix that the Access table does
                 ' not have.
@@ -193,7 +193,7 @@ Partial Public Class frmGrantPermissionWizard
         End If
 
 LocalErrHandler:
-        If (ADConnectionManager.BackEndDatabase = SearchResultsDatabaseType.Access) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             'Close and delete objects
             If Not pADORecordSet Is Nothing Then
                 ' A nonzero State means the object is still open.
@@ -204,7 +204,7 @@ LocalErrHandler:
             End If
             pADOConnection = Nothing
             pADORecordSet = Nothing
-        ElseIf (ADConnectionManager.BackEndDatabase = SearchResultsDatabaseType.SqlServer) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
             ' Close and delete objects
             CloseRecordsetEx(pADORecordSet)
             CloseDBConnectionEx(SqlCon)
@@ -234,29 +234,29 @@ LocalErrHandler:
         ' Reset on every load, so the evaluation-limit message can appear once per load.
         IsAddingFolder = False
 
-        If gVssEvalType = VSSEvalType.Evaluation Then
+        If gVssEvalType = VSSEvalType.VssEvalTypeEval Then
             _isEvaluationVersion = True
         Else
             _isEvaluationVersion = False
         End If
 
-        If ADConnectionManager.BackEndDatabase = SearchResultsDatabaseType.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             pADOConnection = CreateObject("ADODB.Connection")
             blnFlag = OpenConnection(pADOConnection, GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf ADConnectionManager.BackEndDatabase = SearchResultsDatabaseType.SqlServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnFlag = OpenDBConnectionEx(pADOConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             ' With Access, strTableName stays empty, so the queries use the bare table names.
             strTableName = GObj_DataHandler.GetTableResName("Permission Manager")
         End If
 
         If (blnFlag = True) Then
-            If ADConnectionManager.BackEndDatabase = SearchResultsDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 pADORecordSet = CreateObject("ADODB.Recordset")
                 strSQL = "Select * from [tblGrantSharedFoldersList] where [TaskName] = " & Quotes(strTaskName)
                 blnResult = OpenRecordSet(pADORecordSet, strSQL, pADOConnection, CursorType.adOpenForwardOnly, _
                  LockType.adLockReadOnly)
             Else
-                If ADConnectionManager.BackEndDatabase = SearchResultsDatabaseType.SqlServer Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     strSQL = "Select * from [" & strTableName & "tblGrantSharedFoldersList] where [TaskName] = " & Quotes(strTaskName)
                     blnResult = OpenRecordsetEx(pADOConnection, pADORecordSet, strSQL)
                 End If
@@ -293,14 +293,14 @@ LocalErrHandler:
                     End If
                     pADORecordSet.MoveNext()
                 Loop
-                If ADConnectionManager.BackEndDatabase = SearchResultsDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(pADORecordSet, True)
                 Else
                     CloseRecordsetEx(pADORecordSet)
                 End If
 
             End If
-            If ADConnectionManager.BackEndDatabase = SearchResultsDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(pADOConnection)
             Else
                 CloseDBConnectionEx(pADOConnection)
@@ -323,10 +323,10 @@ LocalErrHandler:
 
         Try
             Cursor.Current = Cursors.WaitCursor
-            If ADConnectionManager.BackEndDatabase = SearchResultsDatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 pADOConnection = CreateObject("ADODB.Connection")
                 blnFlag = OpenConnection(pADOConnection, GObj_DataHandler.DbName("Power Search"))
-            ElseIf ADConnectionManager.BackEndDatabase = SearchResultsDatabaseType.SqlServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnFlag = OpenDBConnectionEx(pADOConnection, GObj_DataHandler.SingleSQLDbName("Power Search"))
                 strTableName = GObj_DataHandler.GetTableResName("Power Search")
             End If
@@ -335,10 +335,10 @@ LocalErrHandler:
             ' "[tblHostsListForObjectEnum]".
             strSql = "Select distinct * from [" & strTableName & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strReportName) & " And [Enum Object Type] = " & Quotes(stroption)
             If blnFlag = True Then
-                If ADConnectionManager.BackEndDatabase = SearchResultsDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     pADORecordSet = CreateObject("ADODB.Recordset")
                     blnResult = OpenRecordSet(pADORecordSet, strSql, pADOConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = SearchResultsDatabaseType.SqlServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     blnResult = OpenRecordsetEx(pADOConnection, pADORecordSet, strSql)
                 End If
 
@@ -369,13 +369,13 @@ LocalErrHandler:
                         End If
                         pADORecordSet.MoveNext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = SearchResultsDatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(pADORecordSet, True)
                     Else
                         CloseRecordsetEx(pADORecordSet)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = SearchResultsDatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(pADOConnection)
                 Else
                     CloseDBConnectionEx(pADOConnection)

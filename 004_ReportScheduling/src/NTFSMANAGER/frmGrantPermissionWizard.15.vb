@@ -24,7 +24,7 @@ Partial Public Class frmGrantPermissionWizard
 
         Dim strApplyonto As String = String.Empty
         Dim mstrItem As String
-        ReportScheduling.AccountProfileManager.GetSelectedApplyontooptionforGrant(ReportName, strApplyonto, mblnApplyAllFolders)
+        ReportScheduling.DomainTreeHelpers.GetSelectedApplyontooptionforGrant(ReportName, strApplyonto, mblnApplyAllFolders)
         ' The comparison ignores case, but the combo gets the item's own spelling. If nothing
         ' matches, the combo text is left as it was.
         For Each mstrItem In _cboPermissionLevel.Items
@@ -57,7 +57,7 @@ Partial Public Class frmGrantPermissionWizard
         ' The argument order follows the callee's parameter order, not the order of the
         ' declarations above, and the rules are read back from these variables. Swapping any two
         ' arguments silently swaps two rules on screen.
-        ReportScheduling.AccountProfileManager.GetSelectedApplyRules(ReportName, mblnContainersorOu, mblnColumns, mblnOU, mblnLocalGroups, mblnReplacePermissions, mblnGlobalGroups, mblnMembers, mblnCreateGroups)
+        ReportScheduling.DomainTreeHelpers.GetSelectedApplyRules(ReportName, mblnContainersorOu, mblnColumns, mblnOU, mblnLocalGroups, mblnReplacePermissions, mblnGlobalGroups, mblnMembers, mblnCreateGroups)
         If mblnContainersorOu Then
             _optReadOnly.Checked = True
             _optDeny.Checked = True
@@ -195,9 +195,9 @@ Partial Public Class frmGrantPermissionWizard
             mresult = False
             malreadyexists = False
 
-            If ADConnectionManager.BackEndDatabase = BEDatabase.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mobjConnection = CreateObject("ADODB.Connection")
-                mconflag = ReportScheduling.AccountProfileManager.OpenConnection(mobjConnection, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                mconflag = ReportScheduling.DomainTreeHelpers.OpenConnection(mobjConnection, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
 
                 If mconflag Then
 
@@ -216,19 +216,19 @@ Partial Public Class frmGrantPermissionWizard
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BEDatabase.AccessDatabase Then
-                    ReportScheduling.AccountProfileManager.CloseRecordset(mobjRs, True)
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    ReportScheduling.DomainTreeHelpers.CloseRecordset(mobjRs, True)
                 Else
-                    ReportScheduling.AccountProfileManager.CloseRecordsetEx(mobjRs)
+                    ReportScheduling.DomainTreeHelpers.CloseRecordsetEx(mobjRs)
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BEDatabase.AccessDatabase Then
-                    ReportScheduling.AccountProfileManager.CloseConnection(mobjConnection)
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    ReportScheduling.DomainTreeHelpers.CloseConnection(mobjConnection)
                 Else
-                    ReportScheduling.AccountProfileManager.CloseDBConnectionEx(mobjConnection)
+                    ReportScheduling.DomainTreeHelpers.CloseDBConnectionEx(mobjConnection)
                 End If
             Else
-                mconflag = ReportScheduling.AccountProfileManager.OpenDBConnectionEx(mobjConnection, ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                mconflag = ReportScheduling.DomainTreeHelpers.OpenDBConnectionEx(mobjConnection, ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 strTableResName = ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
                 If mconflag Then
                     mobjRs = CreateObject("ADODB.Recordset")
@@ -245,17 +245,17 @@ Partial Public Class frmGrantPermissionWizard
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BEDatabase.SQLServer Then
-                    ReportScheduling.AccountProfileManager.CloseRecordset(mobjRs, True)
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+                    ReportScheduling.DomainTreeHelpers.CloseRecordset(mobjRs, True)
                 Else
-                    ReportScheduling.AccountProfileManager.CloseRecordsetEx(mobjRs)
+                    ReportScheduling.DomainTreeHelpers.CloseRecordsetEx(mobjRs)
                 End If
 
 
-                If ADConnectionManager.BackEndDatabase = BEDatabase.SQLServer Then
-                    ReportScheduling.AccountProfileManager.CloseConnection(mobjConnection)
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+                    ReportScheduling.DomainTreeHelpers.CloseConnection(mobjConnection)
                 Else
-                    ReportScheduling.AccountProfileManager.CloseDBConnectionEx(mobjConnection)
+                    ReportScheduling.DomainTreeHelpers.CloseDBConnectionEx(mobjConnection)
                 End If
             End If
 
@@ -291,13 +291,13 @@ Partial Public Class frmGrantPermissionWizard
             'Create an instance of the enumerator class and call the method which will collect the user/group
             Dim ObjEnumeration As New NTFSManagerAnalyser.Enumerator
             ObjEnumeration.GObj_DataHandler = ReportScheduling.StartupHelpers.GObj_DataHandler
-            ObjEnumeration.ConnectionMGRObject = ReportScheduling.NTFSManagerCommon.gobjConnectionMGR
+            ObjEnumeration.ConnectionMGRObject = NTFSManagerCommon.gobjConnectionMGR
             ObjEnumeration.PermissionsReportFolderNameWindowHandle = Handle.ToInt32
-            If ADConnectionManager.BackEndDatabase = BEDatabase.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' The enumerator tables are checked for the current backend before any accounts
                 ' are collected.
                 ReportScheduling.StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = BEDatabase.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ReportScheduling.StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -335,10 +335,10 @@ Partial Public Class frmGrantPermissionWizard
 
         Dim strSQLResultset As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = BEDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             strSQLResultset = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = ?"
         Else
-            If ADConnectionManager.BackEndDatabase = BEDatabase.SQLServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' strDBName is placed into the query as a database identifier. The SQL connection
                 ' below opens with an empty database name, so the table must be reached by this
                 ' three-part name.
@@ -352,8 +352,8 @@ Partial Public Class frmGrantPermissionWizard
 
         objgrdview.DataSource = Nothing
 
-        If ADConnectionManager.BackEndDatabase = BEDatabase.AccessDatabase Then
-            If (ReportScheduling.AccountProfileManager.OpenOLEDBConnection(ADOConnectionObject, strDBName)) Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+            If (ReportScheduling.DomainTreeHelpers.OpenOLEDBConnection(ADOConnectionObject, strDBName)) Then
                 mDataAdapter = New OleDb.OleDbDataAdapter(strSQLResultset, ADOConnectionObject)
                 ' The ServerName column is matched with a leading double backslash: "SRV01" is
                 ' looked up as "\\SRV01". OleDb binds ? placeholders by position, so the parameter
@@ -366,11 +366,11 @@ Partial Public Class frmGrantPermissionWizard
             End If
             ' This close runs even when the open failed, so it is called with whatever the open
             ' call left in the variable.
-            ReportScheduling.AccountProfileManager.CloseOLEDBConnection(ADOConnectionObject)
+            ReportScheduling.DomainTreeHelpers.CloseOLEDBConnection(ADOConnectionObject)
         Else
             ''For SQLDB loading DC Accounts
-            If ADConnectionManager.BackEndDatabase = BEDatabase.SQLServer Then
-                If ReportScheduling.AccountProfileManager.OpenSQLConnection(sqlconnectionobject, "") Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+                If ReportScheduling.DomainTreeHelpers.OpenSQLConnection(sqlconnectionobject, "") Then
                     mSQLDataAdapter = New SqlDataAdapter(strSQLResultset, sqlconnectionobject)
                     mSQLDataAdapter.SelectCommand.Parameters.AddWithValue("@ServerName", "\\" & strServerName)
                     mdataset = New DataSet
@@ -379,7 +379,7 @@ Partial Public Class frmGrantPermissionWizard
                     objgrdview.DataSource = mdataset.Tables("ResultTable")
                     mSQLDataAdapter = Nothing
                 End If
-                ReportScheduling.AccountProfileManager.CloseSQLConnection(sqlconnectionobject, False)
+                ReportScheduling.DomainTreeHelpers.CloseSQLConnection(sqlconnectionobject, False)
             End If
         End If
 
@@ -411,12 +411,12 @@ Partial Public Class frmGrantPermissionWizard
                     For Each mintKey In SelectedDC.Keys
                         ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both
                         ' called on every pass, whichever backend is in use.
-                        AddDCAllAccountsListToListView(mintKey, IIf(ADConnectionManager.BackEndDatabase = BEDatabase.AccessDatabase, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Enumerator"), ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        AddDCAllAccountsListToListView(mintKey, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Enumerator"), ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))
 
                     Next
 
                     For Each mstrServer In SelectedWk.Keys
-                        AddAllWksAccountsListToListView(mstrServer, IIf(ADConnectionManager.BackEndDatabase = BEDatabase.AccessDatabase, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Enumerator"), ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        AddAllWksAccountsListToListView(mstrServer, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Enumerator"), ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
 
 
@@ -452,7 +452,7 @@ Partial Public Class frmGrantPermissionWizard
     Public Sub CollectSelectedShares1(ByRef trvShareFolder As TreeView, ByVal blnIsCanelled As Boolean, ByVal blnCollect As Boolean)
         Try
             Dim mtvNode As TreeNode
-            Dim mobjShare As ReportScheduling.FolderSelection
+            Dim mobjShare As ReportScheduling.SharedFolderOptions
             Dim strSharedFolderName As String = String.Empty
             Dim strCaption As String = String.Empty
 
@@ -466,7 +466,7 @@ Partial Public Class frmGrantPermissionWizard
                     ''Check whether the Caption has the SharedFolderName and whether to Collect .
                     If blnCollect AndAlso Not String.IsNullOrEmpty(strCaption) AndAlso strCaption.StartsWith("*$^&@") Then
 
-                        mobjShare = New ReportScheduling.FolderSelection ''Creates an instance of Share Object
+                        mobjShare = New ReportScheduling.SharedFolderOptions ''Creates an instance of Share Object
                         mobjShare.SharedFolderName = mtvNode.Text ''Set the shared folder name
 
                         mblnSubFolders = mobjShare.IncludeSubFolders ''Stores the Include SubFolder Flag
@@ -510,7 +510,7 @@ Partial Public Class frmGrantPermissionWizard
     Public Sub SearchSharesSubNodes1(ByRef PresentNode As TreeNode, ByVal blnIsCancelled As Boolean, ByVal blnCollect As Boolean)
         Try
             Dim mtvNode As TreeNode
-            Dim mobjShare As ReportScheduling.FolderSelection
+            Dim mobjShare As ReportScheduling.SharedFolderOptions
 
             Dim strSharedFolderName As String = String.Empty
             Dim strCaption As String = String.Empty
@@ -526,7 +526,7 @@ Partial Public Class frmGrantPermissionWizard
                 ''Check whether the Caption has the SharedFolderName and whether to Collect .
                 If blnCollect AndAlso Not String.IsNullOrEmpty(strCaption) AndAlso strCaption.StartsWith("*$^&@") Then
 
-                    mobjShare = New ReportScheduling.FolderSelection ''Creates an instance of Share Object
+                    mobjShare = New ReportScheduling.SharedFolderOptions ''Creates an instance of Share Object
                     mobjShare.SharedFolderName = PresentNode.Text  ''Set the shared folder name
 
                     mblnSubFolders = mobjShare.IncludeSubFolders   ''Stores the Include SubFolder Flag
@@ -563,7 +563,7 @@ Partial Public Class frmGrantPermissionWizard
                         ''Check whether the Caption has the SharedFolderName and whether to Collect .
                         If blnCollect AndAlso Not String.IsNullOrEmpty(strCaption) AndAlso strCaption.StartsWith("*$^&@") Then
 
-                            mobjShare = New ReportScheduling.FolderSelection ''Creates an instance of Share Object
+                            mobjShare = New ReportScheduling.SharedFolderOptions ''Creates an instance of Share Object
                             mobjShare.SharedFolderName = mtvNode.Text  ''Set the shared folder name
 
                             mblnSubFolders = mobjShare.IncludeSubFolders  ''Stores the Include SubFolder Flag
@@ -633,7 +633,7 @@ Partial Public Class frmGrantPermissionWizard
 
                     'Stores the Include SubFolder Flag
                     'Stores the Subfolder Level Of Traversal
-                    Dim mobjObject As New ReportScheduling.FolderSelection
+                    Dim mobjObject As New ReportScheduling.SharedFolderOptions
 
 
                     mobjObject.SharedFolderName = strShareName

@@ -15,16 +15,16 @@ Namespace NTFSMANAGER
             Dim strSql As String = String.Empty
             Dim objConn As Object = Nothing
             Dim objRS As Object = Nothing
-            If (ADConnectionManager.BackEndDatabase = DataSourceName.CollectData) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 ' Only rows whose ServerName carries the \\ prefix can match. SRV01 is compared as
                 ' '\\SRV01'.
                 strSql = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & SqlTextLiteral("\\" + ServerName)
-            ElseIf (ADConnectionManager.BackEndDatabase = DataSourceName.EnumData) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 ' The enumeration tables are read through a three-part name, so the database name
                 ' is bracketed and not passed as a value.
                 strSql = "Select [Account Name],[Account Type],[ServerName] from " & SqlBracketName(strDBName) & ".dbo.[EnumerationtblAllAccounts] where [ServerName]= " & SqlTextLiteral("\\" + ServerName)
             End If
-            If (ADConnectionManager.BackEndDatabase = DataSourceName.CollectData) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 objConn = CreateObject("ADODB.Connection")
                 objRS = CreateObject("ADODB.Recordset")
                 If (DomainTreeHelpers.OpenConnection(objConn, strDBName) = True) Then
@@ -50,7 +50,7 @@ Namespace NTFSMANAGER
                 ' This close runs even when opening failed. In the EnumData branch the close runs
                 ' only after a successful open.
                 DomainTreeHelpers.CloseConnection(objConn)
-            ElseIf (ADConnectionManager.BackEndDatabase = DataSourceName.EnumData) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 ' Unlike the CollectData branch, objConn and objRS are still Nothing when passed
                 ' to these helpers.
                 If (DomainTreeHelpers.OpenDBConnectionEx(objConn, strDBName) = True) Then
@@ -80,12 +80,12 @@ Namespace NTFSMANAGER
             Dim strSql As String = String.Empty
             Dim objConn As Object = Nothing
             Dim objRS As Object = Nothing
-            If (ADConnectionManager.BackEndDatabase = DataSourceName.CollectData) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 strSql = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " + SqlTextLiteral("\\" + strServerName)
-            ElseIf (ADConnectionManager.BackEndDatabase = DataSourceName.EnumData) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 strSql = "Select [Account Name],[Account Type],[ServerName] from " & SqlBracketName(strDBName) & ".dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " + SqlTextLiteral("\\" + strServerName)
             End If
-            If (ADConnectionManager.BackEndDatabase = DataSourceName.CollectData) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 objConn = CreateObject("ADODB.Connection")
                 objRS = CreateObject("ADODB.Recordset")
                 If (DomainTreeHelpers.OpenConnection(objConn, strDBName) = True) Then
@@ -103,7 +103,7 @@ Namespace NTFSMANAGER
                     End If
                 End If
                 DomainTreeHelpers.CloseConnection(objConn)
-            ElseIf (ADConnectionManager.BackEndDatabase = DataSourceName.EnumData) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 If (DomainTreeHelpers.OpenDBConnectionEx(objConn, strDBName) = True) Then
                     If (DomainTreeHelpers.OpenRecordsetEx(objConn, objRS, strSql) = True) Then
                         Do While objRS.EOF = False
@@ -192,7 +192,7 @@ Namespace NTFSMANAGER
             End Try
         End Sub
 
-        Private Sub OnRemoveAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRemoveAccounts.Click
+        Private Sub OnRemoveAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _cmdDeselectAll.Click
             Dim Slectedindex As Integer = 0
             Try
                 If (lvwSelectedAccounts.Items.Count > 0) Then
@@ -285,9 +285,9 @@ Namespace NTFSMANAGER
             End Try
         End Sub
 
-        Private Sub OnBrowseClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdBrowse.Click
+        Private Sub OnBrowseClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles _cmdRemoveSelected.Click
             Dim DiaResult As System.Windows.Forms.DialogResult
-            Dim frmAccLoadDlg As New frmAccLoadDlg
+            Dim frmAccLoadDlg As New NTFSManagerDomainScanner.frmAccLoadDlg
             DiaResult = New System.Windows.Forms.DialogResult
             Try
                 DiaResult = frmAccLoadDlg.ShowDialog

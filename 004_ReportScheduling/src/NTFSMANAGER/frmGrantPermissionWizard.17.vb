@@ -28,7 +28,7 @@ Partial Public Class frmGrantPermissionWizard
                         ' Only tags that begin with the marker prefix count as shares here; other
                         ' ticked nodes are passed over.
                         If m_strTagvalue.StartsWith("*$^&@") Then
-                            Dim objgrpPermission As New FolderSelection
+                            Dim objgrpPermission As New ReportScheduling.SharedFolderOptions
                             objgrpPermission.SharedFolderName = PresentNode.Text
                             ' Only the name is set, so the options stored are those a new
                             ' FolderSelection starts with.
@@ -74,7 +74,7 @@ Partial Public Class frmGrantPermissionWizard
                         If blnCollect Then
                             If Not String.IsNullOrEmpty(m_strTagvalue) Then
                                 If m_strTagvalue.StartsWith("*$^&@") Then
-                                    Dim objgrpPermission As New FolderSelection
+                                    Dim objgrpPermission As New ReportScheduling.SharedFolderOptions
                                     objgrpPermission.SharedFolderName = objChildNode.Text
                                     m_blnIncludeSubFolders = objgrpPermission.IncludeSubFolders
                                     m_intSubFolderLevel = objgrpPermission.SubFolderLevel
@@ -140,7 +140,7 @@ Partial Public Class frmGrantPermissionWizard
                             ' #SHARE# exactly, while listing needs the marker prefix. A node can
                             ' pass one test and fail the other.
                             If m_strTagvalue = "#SHARE#" Then
-                                Dim objgrpPermission As New FolderSelection
+                                Dim objgrpPermission As New ReportScheduling.SharedFolderOptions
                                 objgrpPermission.SharedFolderName = objMasterNode.Text
                                 m_blnIncludeSubFolders = objgrpPermission.IncludeSubFolders
                                 m_intSubFolderLevel = objgrpPermission.SubFolderLevel
@@ -197,7 +197,7 @@ Partial Public Class frmGrantPermissionWizard
                 If blnCollect Then
                     If Not String.IsNullOrEmpty(m_strTagvalue) Then
                         If m_strTagvalue.StartsWith("*$^&@") Then
-                            Dim objgrpPermission As New FolderSelection
+                            Dim objgrpPermission As New ReportScheduling.SharedFolderOptions
                             objgrpPermission.SharedFolderName = PresentNode.Text
                             m_blnIncludeSubFolders = objgrpPermission.IncludeSubFolders
                             m_intSubFolderLevel = objgrpPermission.SubFolderLevel
@@ -228,7 +228,7 @@ Partial Public Class frmGrantPermissionWizard
                         If blnCollect Then
                             If Not String.IsNullOrEmpty(m_strTagvalue) Then
                                 If m_strTagvalue.StartsWith("*$^&@") Then
-                                    Dim objgrpPermission As New FolderSelection
+                                    Dim objgrpPermission As New ReportScheduling.SharedFolderOptions
                                     objgrpPermission.SharedFolderName = objChildNode.Text
                                     m_blnIncludeSubFolders = objgrpPermission.IncludeSubFolders
                                     m_intSubFolderLevel = objgrpPermission.SubFolderLevel
@@ -289,7 +289,7 @@ Partial Public Class frmGrantPermissionWizard
                     If blnCollect Then
                         If Not String.IsNullOrEmpty(m_strTagvalue) Then
                             If m_strTagvalue = "#SHARE#" Then
-                                Dim objgrpPermission As New FolderSelection
+                                Dim objgrpPermission As New ReportScheduling.SharedFolderOptions
                                 objgrpPermission.SharedFolderName = objMasterNode.Text
                                 m_blnIncludeSubFolders = objgrpPermission.IncludeSubFolders
                                 m_intSubFolderLevel = objgrpPermission.SubFolderLevel
@@ -343,7 +343,7 @@ Partial Public Class frmGrantPermissionWizard
                 If blnCollect Then
                     If Not String.IsNullOrEmpty(m_strTagvalue) Then
                         If m_strTagvalue.StartsWith("*$^&@") Then
-                            Dim objgrpPermission As New FolderSelection
+                            Dim objgrpPermission As New ReportScheduling.SharedFolderOptions
                             objgrpPermission.SharedFolderName = PresentNode.Text
                             m_blnIncludeSubFolders = objgrpPermission.IncludeSubFolders
                             m_intSubFolderLevel = objgrpPermission.SubFolderLevel
@@ -379,7 +379,7 @@ Partial Public Class frmGrantPermissionWizard
                         If blnCollect Then
                             If Not String.IsNullOrEmpty(m_strTagvalue) Then
                                 If m_strTagvalue.StartsWith("*$^&@") Then
-                                    Dim objgrpPermission As New FolderSelection
+                                    Dim objgrpPermission As New ReportScheduling.SharedFolderOptions
                                     objgrpPermission.SharedFolderName = objChildNode.Text
                                     m_blnIncludeSubFolders = objgrpPermission.IncludeSubFolders
                                     m_intSubFolderLevel = objgrpPermission.SubFolderLevel

@@ -11,7 +11,7 @@ Partial Public Class frmGrantPermissionWizard
     Private Sub AddSharedFolderToListviewWithLimit(ByRef lstv As ListView, ByRef strSharePointName As String, ByVal strLocalPath As String)
 
         Dim lvwItem As ListViewItem
-        Dim objNTFS As FolderSelection
+        Dim objNTFS As ReportScheduling.SharedFolderOptions
         Dim blnIncludeSubFolder As Boolean
         Dim shtSubFolderLevel As Short
 
@@ -32,7 +32,7 @@ Partial Public Class frmGrantPermissionWizard
                     If Not _isEvaluationVersion Then
                         lvwItem = lstv.Items.Add(LCase(strSharePointName), strSharePointName, strLocalPath)
                         Err.Clear()
-                        objNTFS = New FolderSelection
+                        objNTFS = New ReportScheduling.SharedFolderOptions
                         objNTFS.SharedFolderName = strSharePointName
                         blnIncludeSubFolder = objNTFS.IncludeSubFolders
                         shtSubFolderLevel = objNTFS.SubFolderLevel
@@ -62,7 +62,7 @@ Partial Public Class frmGrantPermissionWizard
                         If lstv.Items.Count < 5 Then
                             lvwItem = lstv.Items.Add(LCase(strSharePointName), strSharePointName, strLocalPath)
                             Err.Clear()
-                            objNTFS = New FolderSelection
+                            objNTFS = New ReportScheduling.SharedFolderOptions
                             objNTFS.SharedFolderName = strSharePointName
                             blnIncludeSubFolder = objNTFS.IncludeSubFolders
                             shtSubFolderLevel = objNTFS.SubFolderLevel
@@ -211,7 +211,7 @@ Partial Public Class frmGrantPermissionWizard
     Private Sub AddSharedFolderToListview(ByRef lstv As ListView, ByRef strSharePointName As String, ByVal strLocalPath As String)
 
         Dim lvwItem As ListViewItem
-        Dim objNTFS As FolderSelection
+        Dim objNTFS As ReportScheduling.SharedFolderOptions
         Dim blnIncludeSubFolder As Boolean
         Dim shtSubFolderLevel As Short
 
@@ -222,7 +222,7 @@ Partial Public Class frmGrantPermissionWizard
                 If lvwItem Is Nothing Then
                     lvwItem = lstv.Items.Add(LCase(strSharePointName), strSharePointName, strLocalPath)
                     Err.Clear()
-                    objNTFS = New FolderSelection
+                    objNTFS = New ReportScheduling.SharedFolderOptions
                     objNTFS.SharedFolderName = strSharePointName
                     blnIncludeSubFolder = objNTFS.IncludeSubFolders
                     shtSubFolderLevel = objNTFS.SubFolderLevel
@@ -260,7 +260,7 @@ Partial Public Class frmGrantPermissionWizard
     ''' </summary>
     Private Sub AddCollectedUserIfAbsent(ByRef lstv As ListView, ByRef strSharePointName As String, ByVal strLocalPath As String)
         Try
-            If Not AccountProfileManager.ListItemPresent(lvwSelectedAccounts, strSharePointName) Then
+            If Not DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, strSharePointName) Then
                 AddAccountItem(lvwSelectedAccounts, strSharePointName, strSharePointName, "")
                 lvwSelectedAccounts.Items(lvwSelectedAccounts.Items.Count - 1).Selected = True
             End If
@@ -468,7 +468,7 @@ Partial Public Class frmGrantPermissionWizard
     ''' </summary>
     Private Sub AddCollectedUserToListview(ByRef lstv As ListView, ByRef strSharePointName As String, ByRef strUserAccount As String, ByVal strLocalPath As String)
         Try
-            If Not AccountProfileManager.ListItemPresent(lvwSelectedAccounts, strSharePointName) Then
+            If Not DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, strSharePointName) Then
                 AddAccountItem(lvwSelectedAccounts, strSharePointName, strUserAccount, strLocalPath)
                 ' Selects the last row, which is the new row only if AddAccountItem appends at the
                 ' end.

@@ -47,7 +47,7 @@ Partial Public Class frmGrantPermissionWizard
         End Try
     End Sub
 
-    Private Sub ResetSelection(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdReset.Click
+    Private Sub ResetSelection(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _cmdEditAccount.Click
         Try
             If lvwSelectedAccounts.Items.Count > 0 Then lvwSelectedAccounts.Items.Clear()
             _cboAccountType.Text = "--Select a Profile--"
@@ -61,7 +61,7 @@ Partial Public Class frmGrantPermissionWizard
 #Region "Events"
 
     Private Sub ShowProfileComboTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles sbtnDetail.Click
-        AccountProfileManager.ShowTipForUserProfile(ToolTipInfo, _cboAccountType, _cboAccountType)
+        DomainTreeHelpers.ShowTipForUserProfile(ToolTipInfo, _cboAccountType, _cboAccountType)
     End Sub
 
     ''' <summary>
@@ -346,13 +346,13 @@ Partial Public Class frmGrantPermissionWizard
     End Sub
 
     Private Sub ShowSavedProfileTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnProfileDetailHelp.Click
-        AccountProfileManager.ShowTipForUserProfile(ToolTipInfo, SelectionComboBox, SelectionComboBox)
+        DomainTreeHelpers.ShowTipForUserProfile(ToolTipInfo, SelectionComboBox, SelectionComboBox)
     End Sub
 
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
         ' Profiles are loaded before MyBase.OnLoad raises Load, so the combo is already filled
         ' when Load handlers run.
-        AccountProfileManager.LoadSavedShareProfiles(SelectionComboBox)
+        DomainTreeHelpers.LoadSavedShareProfiles(SelectionComboBox)
         MyBase.OnLoad(e)
     End Sub
 
@@ -365,7 +365,7 @@ Partial Public Class frmGrantPermissionWizard
                 ' still refreshed below in every case.
                 If SelectionComboBox.Text.ToString = "--Select a Profile--" OrElse SelectionComboBox.Text.ToString = "" Then
                 Else
-                    AccountProfileManager.GetSavedShareFolders(SelectionComboBox.Text, colSharePath)
+                    DomainTreeHelpers.GetSavedShareFolders(SelectionComboBox.Text, colSharePath)
                     AddSharesFromProfile(lvwFolders, colSharePath)
                 End If
             End If
@@ -401,7 +401,7 @@ Partial Public Class frmGrantPermissionWizard
 
                     ' An invalid path stops the whole import. Entries already added stay, the rest
                     ' are not processed, and the combo falls back to the placeholder.
-                    If AccountProfileManager.IsValidUNCPath(strComputerPath) = False Then
+                    If DomainTreeHelpers.IsValidUNCPath(strComputerPath) = False Then
                         MsgBox("The share/folder UNC path is incorrect.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                         SelectionComboBox.Text = "--Select a Profile--"
                         Exit Sub
@@ -409,7 +409,7 @@ Partial Public Class frmGrantPermissionWizard
 
 
                     'get the ListItem present
-                    If AccountProfileManager.ListItemPresent(lvwFolders, strComputerPath) = True Then
+                    If DomainTreeHelpers.ListItemPresent(lvwFolders, strComputerPath) = True Then
                         ' Paths already in lvwFolders are skipped without a message, so loading a
                         ' profile twice adds nothing twice.
                         Continue For
@@ -418,10 +418,10 @@ Partial Public Class frmGrantPermissionWizard
                     ' When GB_FullVersion is False this lookup runs as well as the one below, and
                     ' a failure in either ends the import.
                     If Not NTFSManagerCommon.mGlob.GB_FullVersion Then
-                        If AccountProfileManager.GetComputerNameFromUncPath(strComputerPath, strComputerName) Then
-                            If AccountProfileManager.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, _
+                        If DomainTreeHelpers.GetComputerNameFromUncPath(strComputerPath, strComputerName) Then
+                            If DomainTreeHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, _
                              sDomainName, sSid, aErr) Then
-                                If AccountProfileManager.ISEmpty(sDomainName) Then
+                                If DomainTreeHelpers.ISEmpty(sDomainName) Then
                                     MsgBox("Unable to determine the domain to which the computer belongs.", _
                                              MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                     SelectionComboBox.Text = "--Select a Profile--"
@@ -447,10 +447,10 @@ Partial Public Class frmGrantPermissionWizard
                     ' A domain lookup that fails or returns an empty name ends the import at this
                     ' entry. If no computer name can be taken from the path, the lookup is skipped
                     ' and the path can still be added.
-                    If AccountProfileManager.GetComputerNameFromUncPath(strComputerPath, strComputerName) Then
-                        If AccountProfileManager.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, _
+                    If DomainTreeHelpers.GetComputerNameFromUncPath(strComputerPath, strComputerName) Then
+                        If DomainTreeHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, _
                            sDomainName, sSid, aErr) Then
-                            If AccountProfileManager.ISEmpty(sDomainName) Then
+                            If DomainTreeHelpers.ISEmpty(sDomainName) Then
                                 MsgBox("Unable to determine the domain to which the computer belongs.", _
                                     MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                 SelectionComboBox.Text = "--Select a Profile--"

@@ -39,7 +39,7 @@ Partial Public Class frmGrantPermissionWizard
     Friend WithEvents FolderTreeView As Treeviewandcheckbox
     Friend WithEvents BrowseFolderButton As System.Windows.Forms.Button
     Friend WithEvents InheritCheckBox As System.Windows.Forms.CheckBox
-    Private WithEvents mobjProcessingDialog As ReportScheduling.ProcessingDialog
+    Private WithEvents mobjProcessingDialog As ReportScheduling.ProgressDialogController
 #End Region
 
     ''' <summary>
@@ -371,9 +371,7 @@ Partial Public Class frmGrantPermissionWizard
         End Set
     End Property
 
-    Public Property Modifysharename() As String
 
-    Public Property IsLoadfromModify() As Boolean
 
     ''' <summary>
     ''' Returns and replaces the ServerProfiles dictionary itself, not a copy.

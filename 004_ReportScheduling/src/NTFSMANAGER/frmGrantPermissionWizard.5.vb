@@ -410,7 +410,7 @@ Partial Public Class frmGrantPermissionWizard
 
                 ' Prepare reads _importFilePath and mobjProcessingDialog, so both are set before
                 ' the dialog is shown.
-                mobjProcessingDialog = New ReportProgress
+                mobjProcessingDialog = New ReportScheduling.ProgressDialogController
 
                 mobjProcessingDialog.DialogCaption = "Importing..."
                 mobjProcessingDialog.DataCollectorObject = Me

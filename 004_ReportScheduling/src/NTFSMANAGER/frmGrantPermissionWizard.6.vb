@@ -588,21 +588,6 @@ Partial Public Class frmGrantPermissionWizard
         Call ShowToolTip("Enter user or group account names for which you" & vbCrLf & "would like to view permissions on files/folders. " & vbCrLf & vbCrLf & "Example. " & vbCrLf & "For Builtin account, BUILTIN\Administrators" & vbCrLf & "For domain account, <Domain Name>\<account Name>" & vbCrLf & "For Local account, <Server Name>\<Account name>", _txtAccountSearch, "Specify User/Group Accounts", ToolTipIcon.Info)
     End Sub
     
-    ''' <summary>
-    ''' The form's shared HelpToolTip is reused. Each call overwrites its title and icon, and the
-    ''' tip closes after 15000 ms, which is 15 seconds.
-    ''' </summary>
-    Private Sub ShowToolTip(ByVal strText As String, ByRef objOwner As System.Windows.Forms.IWin32Window, Optional ByVal strTitle As String = "", Optional ByRef enmIcon As System.Windows.Forms.ToolTipIcon = ToolTipIcon.None)
-        Dim objToolTip As ToolTip = HelpToolTip
-        objToolTip.ToolTipTitle = strTitle
-        objToolTip.ToolTipIcon = enmIcon
-        ' With ShowAlways False, the tip is shown only while the form is active.
-        objToolTip.ShowAlways = False
-        objToolTip.BackColor = System.Drawing.Color.AliceBlue
-        objToolTip.Show(strText, objOwner, 15000)
-        ' This clears only the local reference; HelpToolTip itself stays on the form.
-        objToolTip = Nothing
-    End Sub
     
 End Class
 End Namespace

@@ -135,20 +135,20 @@ Partial Public Class frmGrantPermissionWizard
 
             ' Neither backend matching leaves blnIsOpen False, so nothing is queried and an empty
             ' string is returned.
-            If ADConnectionManager.BackEndDatabase = Databases.DBTypeAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConnection = CreateObject("ADODB.Connection")
                 blnIsOpen = OpenConnection(objConnection, GObj_DataHandler.DbName("Power Search"))
-            ElseIf ADConnectionManager.BackEndDatabase = Databases.DBTypeSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnIsOpen = OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Power Search"))
                 ResName = GObj_DataHandler.GetTableResName("Power Search")
             End If
 
             If blnIsOpen Then
 
-                If ADConnectionManager.BackEndDatabase = Databases.DBTypeAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRecordset = CreateObject("ADODB.Recordset")
                     blnIsRecordSetOpen = OpenRecordSet(objRecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName), objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = Databases.DBTypeSQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     blnIsRecordSetOpen = OpenRecordsetEx(objConnection, objRecordset, "Select * from [" & ResName & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName))
                 End If
 
@@ -163,7 +163,7 @@ Partial Public Class frmGrantPermissionWizard
                         strServerList &= Quotes("\\" & strHostName) & ","
                         objRecordset.MoveNext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = Databases.DBTypeAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objRecordset, True)
                     Else
                         CloseRecordsetEx(objRecordset)
@@ -171,7 +171,7 @@ Partial Public Class frmGrantPermissionWizard
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = Databases.DBTypeAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)
@@ -217,7 +217,7 @@ Partial Public Class frmGrantPermissionWizard
         ' At least one of report ID or task name must be set. With both empty, no query runs.
         If ISEmpty(strReportID) = False Or ISEmpty(strTaskName) = False Then
 
-            If ADConnectionManager.BackEndDatabase = Databases.DBTypeAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConnection = CreateObject("ADODB.Connection")
                 blnIsOpen = OpenConnection(objConnection, strDBFullPath)
                 ' Access tables have no prefix, so any prefix passed in is dropped. The SQL path
@@ -249,7 +249,7 @@ Partial Public Class frmGrantPermissionWizard
                 strSQL &= strWhereCond
 
 
-                If ADConnectionManager.BackEndDatabase = Databases.DBTypeAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRecordset = CreateObject("ADODB.Recordset")
                     blnIsRecordSetOpen = OpenRecordSet(objRecordset, strSQL, objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
                 Else
@@ -265,7 +265,7 @@ Partial Public Class frmGrantPermissionWizard
 
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = Databases.DBTypeAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objRecordset, True)
                     Else
                         CloseRecordsetEx(objRecordset)
@@ -273,7 +273,7 @@ Partial Public Class frmGrantPermissionWizard
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = Databases.DBTypeAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)
@@ -287,7 +287,7 @@ Partial Public Class frmGrantPermissionWizard
 L0:
         If Not objRecordset Is Nothing Then
 
-            If ADConnectionManager.BackEndDatabase = Databases.DBTypeAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseRecordset(objRecordset, True)
             Else
                 CloseRecordsetEx(objRecordset)
@@ -297,7 +297,7 @@ L0:
 
         If Not objConnection Is Nothing Then
 
-            If ADConnectionManager.BackEndDatabase = Databases.DBTypeAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)
@@ -434,9 +434,9 @@ L1:
                                     AddAccountProfileToDBUserEnumeration(strSearchNameToSave, "Reports-Enumeration-UserGroups", strGroupName)
                                 End If
 
-                                If ADConnectionManager.BackEndDatabase = Databases.DBTypeAccess Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                     SaveAccountsListForScanProfileGrant(lvwSelectedAccounts, strSearchNameToSave, REPORT_ID, GObj_DataHandler.DbName("Permission Manager"))
-                                ElseIf ADConnectionManager.BackEndDatabase = Databases.DBTypeSQL Then
+                                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                                     ' The SQL path passes a name built from the local machine name
                                     ' where the Access path passes a database file path.
                                     SaveAccountsListForScanProfileSQLGrant(lvwSelectedAccounts, strSearchNameToSave, REPORT_ID, "NTFSSecurityManager-" & My.Computer.Name)
@@ -449,9 +449,9 @@ L1:
                                 AddServersForPermissionsReportsInDBInteractive(strName, "Reports-Enumeration-UserGroups", strSearchNameToSave, 0, "")
                                 ValidateProfileAndStoreServers(strSearchNameToSave)
 
-                                If ADConnectionManager.BackEndDatabase = Databases.DBTypeAccess Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                     SaveAccountsListForGrant(lvwSelectedAccounts, strSearchNameToSave, REPORT_ID, strName, GObj_DataHandler.DbName("Permission Manager"))
-                                ElseIf ADConnectionManager.BackEndDatabase = Databases.DBTypeSQL Then
+                                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                                     SaveAccountsListSQLforGrant(lvwSelectedAccounts, strSearchNameToSave, REPORT_ID, strName, "NTFSSecurityManager-" & My.Computer.Name)
                                 End If
 
@@ -463,9 +463,9 @@ L1:
 
                         ' With no enumeration profile selected, accounts are saved with an empty
                         ' profile name.
-                        If ADConnectionManager.BackEndDatabase = Databases.DBTypeAccess Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             SaveAccountsListForGrant(lvwSelectedAccounts, strSearchNameToSave, REPORT_ID, "", GObj_DataHandler.DbName("Permission Manager"))
-                        ElseIf ADConnectionManager.BackEndDatabase = Databases.DBTypeSQL Then
+                        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                             SaveAccountsListSQLforGrant(lvwSelectedAccounts, strSearchNameToSave, REPORT_ID, "", "NTFSSecurityManager-" & My.Computer.Name)
                         End If
 
@@ -474,7 +474,7 @@ L1:
 
                     ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called
                     ' whichever backend is active.
-                    SaveGrantSharedFoldersList(lvwFolders, REPORT_ID, strSearchNameToSave, _sharedFolders, IIf(ADConnectionManager.BackEndDatabase = Databases.DBTypeAccess, GObj_DataHandler.DbName("Permission Manager"), GObj_DataHandler.SingleSQLDbName("Permission Manager")), GObj_DataHandler.GetTableResName("Permission Manager"))
+                    SaveGrantSharedFoldersList(lvwFolders, REPORT_ID, strSearchNameToSave, _sharedFolders, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Permission Manager"), GObj_DataHandler.SingleSQLDbName("Permission Manager")), GObj_DataHandler.GetTableResName("Permission Manager"))
 
                     SaveSelectedAceList(strSearchNameToSave, GetSelectedAceType())
 
@@ -510,14 +510,14 @@ L1:
                     For Each strDCServer As String In SelectedDC.Keys
                         Dim strDCName As String = String.Empty
                         SelectedDC.TryGetValue(strDCServer, strDCName)
-                        SaveSelectedServerForAccountEnumerationforGrant(strSearchNameToSave, IIf(ADConnectionManager.BackEndDatabase = Databases.DBTypeAccess, GObj_DataHandler.DbName("Permission Manager"), GObj_DataHandler.SingleSQLDbName("Permission Manager")), GObj_DataHandler.GetTableResName("Permission Manager"), strDCServer, strDCName, DCOption, "", "")
+                        SaveSelectedServerForAccountEnumerationforGrant(strSearchNameToSave, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Permission Manager"), GObj_DataHandler.SingleSQLDbName("Permission Manager")), GObj_DataHandler.GetTableResName("Permission Manager"), strDCServer, strDCName, DCOption, "", "")
                     Next
 
                     ' Workstations are saved with empty domain controller fields and an empty
                     ' workstation name.
                     For Each strWkServer As String In SelectedWk.Keys
                         Dim strWkName As String = String.Empty
-                        SaveSelectedServerForAccountEnumerationforGrant(strSearchNameToSave, IIf(ADConnectionManager.BackEndDatabase = Databases.DBTypeAccess, GObj_DataHandler.DbName("Permission Manager"), GObj_DataHandler.SingleSQLDbName("Permission Manager")), GObj_DataHandler.GetTableResName("Permission Manager"), "", "", DCOption, strWkServer, strWkName)
+                        SaveSelectedServerForAccountEnumerationforGrant(strSearchNameToSave, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Permission Manager"), GObj_DataHandler.SingleSQLDbName("Permission Manager")), GObj_DataHandler.GetTableResName("Permission Manager"), "", "", DCOption, strWkServer, strWkName)
                     Next
 
                     UpdateServersForSearchReports(_currentDomain, strSearchNameToSave)

@@ -181,7 +181,7 @@ Partial Public Class frmGrantPermissionWizard
         Dim intFolderLevel As Int16
         Dim objConnection As Object = Nothing
         Dim objRecordSet As Object = Nothing
-        Dim objFolderInfo As FolderSelection
+        Dim objFolderInfo As ReportScheduling.SharedFolderOptions
         Dim strFolderPath As String = String.Empty
         Dim strServerName As String = String.Empty
         Dim blnOK As Boolean = False
@@ -204,11 +204,11 @@ Partial Public Class frmGrantPermissionWizard
             objConnection = CreateObject("ADODB.Connection")
             ' The task's existing rows are deleted before the connection is opened. If opening
             ' then fails, the old rows are already gone.
-            Call AccountProfileManager.Zap("tblGrantSharedFoldersList", strSearchDBFullPath, "[TaskName] = " & AccountProfileManager.Quotes(strTaskName))
-            blnOK = AccountProfileManager.OpenConnection(objConnection, strSearchDBFullPath)
+            Call DomainTreeHelpers.Zap("tblGrantSharedFoldersList", strSearchDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+            blnOK = DomainTreeHelpers.OpenConnection(objConnection, strSearchDBFullPath)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            Call AccountProfileManager.ZapSQLTable("[" + PrefixforTableName + "tblGrantSharedFoldersList]", strSearchDBFullPath, "[TaskName] = " & AccountProfileManager.Quotes(strTaskName))
-            blnOK = AccountProfileManager.OpenDBConnectionEx(objConnection, strSearchDBFullPath)
+            Call DomainTreeHelpers.ZapSQLTable("[" + PrefixforTableName + "tblGrantSharedFoldersList]", strSearchDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+            blnOK = DomainTreeHelpers.OpenDBConnectionEx(objConnection, strSearchDBFullPath)
         End If
 
         If blnOK = True Then
@@ -216,9 +216,9 @@ Partial Public Class frmGrantPermissionWizard
                 objRecordSet = CreateObject("ADODB.Recordset")
                 ' The "where 1=2" filter returns no rows. It opens the table's columns only, for
                 ' AddNew.
-                blnRecordSet = AccountProfileManager.OpenRecordSet(objRecordSet, "Select * from [tblGrantSharedFoldersList] where 1=2", objConnection, AccountProfileManager.CursorType.adOpenForwardOnly, AccountProfileManager.LockType.adLockOptimistic)
+                blnRecordSet = DomainTreeHelpers.OpenRecordSet(objRecordSet, "Select * from [tblGrantSharedFoldersList] where 1=2", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                blnRecordSet = AccountProfileManager.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [" + PrefixforTableName + "tblGrantSharedFoldersList] where 1=2")
+                blnRecordSet = DomainTreeHelpers.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [" + PrefixforTableName + "tblGrantSharedFoldersList] where 1=2")
             End If
 
             If blnRecordSet = True Then
@@ -231,7 +231,7 @@ Partial Public Class frmGrantPermissionWizard
                     strIncludeImage = lvwObjectList.Items(introw).ImageKey
                     ' The collection is keyed by the lower-cased path, so the lookup uses LCase to
                     ' match.
-                    objFolderInfo = CType(ColObjectListInfo.Item(LCase(strFolderPath)), FolderSelection)
+                    objFolderInfo = CType(ColObjectListInfo.Item(LCase(strFolderPath)), ReportScheduling.SharedFolderOptions)
                     If objFolderInfo IsNot Nothing Then
                         blnIncludeSubfolders = objFolderInfo.IncludeSubFolders
                         intFolderLevel = objFolderInfo.SubFolderLevel
@@ -262,15 +262,15 @@ Partial Public Class frmGrantPermissionWizard
                     objRecordSet.Update()
                 Next
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call AccountProfileManager.CloseRecordset(objRecordSet, True)
+                    Call DomainTreeHelpers.CloseRecordset(objRecordSet, True)
                 Else
-                    Call AccountProfileManager.CloseRecordsetEx(objRecordSet)
+                    Call DomainTreeHelpers.CloseRecordsetEx(objRecordSet)
                 End If
             End If
             If ADConnectionManager.BackEndDatabase = 0 Then
-                Call AccountProfileManager.CloseConnection(objConnection)
+                Call DomainTreeHelpers.CloseConnection(objConnection)
             Else
-                Call AccountProfileManager.CloseDBConnectionEx(objConnection)
+                Call DomainTreeHelpers.CloseDBConnectionEx(objConnection)
             End If
 
         End If
@@ -292,20 +292,20 @@ Partial Public Class frmGrantPermissionWizard
         Dim strIncludeFiles As String
 
         ' An empty database path or report ID exits before anything is deleted.
-        If AccountProfileManager.ISEmpty(strDBFullPath) Then Exit Sub
-        If AccountProfileManager.ISEmpty(strReportID) Then Exit Sub
+        If DomainTreeHelpers.ISEmpty(strDBFullPath) Then Exit Sub
+        If DomainTreeHelpers.ISEmpty(strReportID) Then Exit Sub
 
         If ADConnectionManager.BackEndDatabase = 0 Then
             ' The delete runs before the connection is opened. If opening fails, the task's
             ' previous options are removed and none are written.
-            Call AccountProfileManager.Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & AccountProfileManager.Quotes(strTaskName))
+            Call DomainTreeHelpers.Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
             objConn = CreateObject("ADODB.Connection")
-            blnOK = AccountProfileManager.OpenConnection(objConn, strDBFullPath)
+            blnOK = DomainTreeHelpers.OpenConnection(objConn, strDBFullPath)
         Else
             ' On the non-zero backend the table name uses the fixed "PowerSearch" prefix, not a
             ' caller-supplied one.
-            Call AccountProfileManager.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & AccountProfileManager.Quotes(strTaskName))
-            blnOK = AccountProfileManager.OpenDBConnectionEx(objConn, strDBFullPath)
+            Call DomainTreeHelpers.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+            blnOK = DomainTreeHelpers.OpenDBConnectionEx(objConn, strDBFullPath)
         End If
 
         If blnOK = True Then
@@ -313,9 +313,9 @@ Partial Public Class frmGrantPermissionWizard
             If ADConnectionManager.BackEndDatabase = 0 Then
                 objRS = CreateObject("ADODB.Recordset")
                 ' The "WHERE 1=2" filter gives an empty recordset, used only for AddNew.
-                blnRSFlag = AccountProfileManager.OpenRecordSet(objRS, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE 1=2", objConn, AccountProfileManager.CursorType.adOpenForwardOnly, AccountProfileManager.LockType.adLockOptimistic)
+                blnRSFlag = DomainTreeHelpers.OpenRecordSet(objRS, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE 1=2", objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             Else
-                blnRSFlag = AccountProfileManager.OpenRecordsetEx(objConn, objRS, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE 1=2")
+                blnRSFlag = DomainTreeHelpers.OpenRecordsetEx(objConn, objRS, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE 1=2")
             End If
 
             If blnRSFlag = True Then
@@ -332,16 +332,16 @@ Partial Public Class frmGrantPermissionWizard
                 objRS.Update()
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call AccountProfileManager.CloseRecordset(objRS, True)
+                    Call DomainTreeHelpers.CloseRecordset(objRS, True)
                 Else
-                    Call AccountProfileManager.CloseRecordsetEx(objRS)
+                    Call DomainTreeHelpers.CloseRecordsetEx(objRS)
                 End If
             End If
 
             If ADConnectionManager.BackEndDatabase = 0 Then
-                Call AccountProfileManager.CloseConnection(objConn)
+                Call DomainTreeHelpers.CloseConnection(objConn)
             Else
-                Call AccountProfileManager.CloseDBConnectionEx(objConn)
+                Call DomainTreeHelpers.CloseDBConnectionEx(objConn)
             End If
 
         End If
@@ -350,16 +350,16 @@ Partial Public Class frmGrantPermissionWizard
 LineExit:
         If objRS IsNot Nothing Then
             If ADConnectionManager.BackEndDatabase = 0 Then
-                Call AccountProfileManager.CloseRecordset(objRS, True)
+                Call DomainTreeHelpers.CloseRecordset(objRS, True)
             Else
-                Call AccountProfileManager.CloseRecordsetEx(objRS)
+                Call DomainTreeHelpers.CloseRecordsetEx(objRS)
             End If
         End If
         If objConn IsNot Nothing Then
             If ADConnectionManager.BackEndDatabase = 0 Then
-                Call AccountProfileManager.CloseConnection(objConn)
+                Call DomainTreeHelpers.CloseConnection(objConn)
             Else
-                Call AccountProfileManager.CloseDBConnectionEx(objConn)
+                Call DomainTreeHelpers.CloseDBConnectionEx(objConn)
             End If
         End If
 
@@ -388,14 +388,14 @@ ErrHandler:
         Try
             If ADConnectionManager.BackEndDatabase = 0 Then
                 objADOConnection = CreateObject("ADODB.Connection")
-                blnOK = AccountProfileManager.OpenConnection(objADOConnection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                blnOK = DomainTreeHelpers.OpenConnection(objADOConnection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
                 ' The Access table name has no prefix. The SQL Server name below is prefixed with
                 ' the resource name from GetTableResName.
-                strSQL = "Update [tblGrantHostsListForObjectEnum] Set [TaskName]=" + AccountProfileManager.Quotes(strTaskName) + "where [TaskName]=" + AccountProfileManager.Quotes(Me._currentDomain)
+                strSQL = "Update [tblGrantHostsListForObjectEnum] Set [TaskName]=" + DomainTreeHelpers.Quotes(strTaskName) + "where [TaskName]=" + DomainTreeHelpers.Quotes(Me._currentDomain)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                blnOK = AccountProfileManager.OpenDBConnectionEx(objADOConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                blnOK = DomainTreeHelpers.OpenDBConnectionEx(objADOConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 strTableName = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
-                strSQL = "Update [" + strTableName + "tblGrantHostsListForObjectEnum] Set [TaskName]=" + AccountProfileManager.Quotes(strTaskName) + "where [TaskName]=" + AccountProfileManager.Quotes(Me._currentDomain)
+                strSQL = "Update [" + strTableName + "tblGrantHostsListForObjectEnum] Set [TaskName]=" + DomainTreeHelpers.Quotes(strTaskName) + "where [TaskName]=" + DomainTreeHelpers.Quotes(Me._currentDomain)
             End If
 
             If blnOK Then
@@ -403,9 +403,9 @@ ErrHandler:
                 ' the statement changes nothing.
                 objADOConnection.Execute(strSQL)
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call AccountProfileManager.CloseConnection(objADOConnection)
+                    Call DomainTreeHelpers.CloseConnection(objADOConnection)
                 Else
-                    Call AccountProfileManager.CloseDBConnectionEx(objADOConnection)
+                    Call DomainTreeHelpers.CloseDBConnectionEx(objADOConnection)
                 End If
 
             End If

@@ -12,18 +12,18 @@ Partial Public Class frmGrantPermissionWizard
         Dim bln_RecordsetOpen As Boolean = False
         Dim Strsql As String
         Try
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 ActiveConnection = CreateObject("ADODB.Connection")
                 bln_ConnectionOpen = OpenConnection(ActiveConnection, GObj_DataHandler.DbName("Power Search"))
-            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSSql) Then
+            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 bln_ConnectionOpen = OpenDBConnectionEx(ActiveConnection, GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If (bln_ConnectionOpen) Then
                 Strsql = "Update " & "[" & "tblHostsListForObjectEnum" & "] Set " & "[TaskName]=" & Quotes(NewTaskname) & "where " & "[TaskName]=" & Quotes(_currentDomain)
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     ActiveRecordset = CreateObject("ADODB.Recordset")
                     bln_RecordsetOpen = OpenRecordSet(ActiveRecordset, "Select " & "[TaskName]" & " from " & "tblHostsListForObjectEnum" & " where " & "[Taskname]=" & Quotes(_currentDomain), ActiveConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
-                ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSSql) Then
+                ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                     bln_RecordsetOpen = OpenRecordsetEx(ActiveConnection, ActiveRecordset, "Select " & "[TaskName]" & " from " & "tblHostsListForObjectEnum" & " where " & "[Taskname]=" & Quotes(_currentDomain))
                 End If
                 If (bln_RecordsetOpen) Then
@@ -33,13 +33,13 @@ Partial Public Class frmGrantPermissionWizard
                         ActiveRecordset.Update()
                         ActiveRecordset.MoveNext()
                     End While
-                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                         CloseRecordset(ActiveRecordset, True)
                     Else
                         CloseRecordsetEx(ActiveRecordset)
                     End If
                 End If
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     CloseConnection(ActiveConnection)
                 Else
                     CloseDBConnectionEx(ActiveConnection)
@@ -58,18 +58,18 @@ Partial Public Class frmGrantPermissionWizard
         Dim Strsql As String = String.Empty
         Dim StrTableName As String = String.Empty
         Try
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 ActiveConnection = CreateObject("ADODB.Connection")
                 bln_ConnectionOpen = OpenConnection(ActiveConnection, GObj_DataHandler.DbName("Permission Manager"))
                 Strsql = "Update " & "[" & "tblGrantReportHostInputSettings" & "] Set " & "[TaskName]=" & Quotes(NewTaskname) & "where " & "[TaskName]=" & Quotes(_currentDomain)
-            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSSql) Then
+            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 bln_ConnectionOpen = OpenDBConnectionEx(ActiveConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 StrTableName = GObj_DataHandler.GetTableResName("Permission Manager")
                 Strsql = "Update " & "[" & StrTableName & "tblGrantReportHostInputSettings" & "] Set " & "[TaskName]=" & Quotes(NewTaskname) & "where " & "[TaskName]=" & Quotes(_currentDomain)
             End If
             If (bln_ConnectionOpen) Then
                 ActiveConnection.Execute(Strsql)
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     CloseConnection(ActiveConnection)
                 Else
                     CloseDBConnectionEx(ActiveConnection)
@@ -87,17 +87,17 @@ Partial Public Class frmGrantPermissionWizard
         Dim bln_ConnectionOpen As Boolean = False
         Dim bln_RecordsetOpen As Boolean = False
         Try
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 ActiveConnection = CreateObject("ADODB.Connection")
                 bln_ConnectionOpen = OpenConnection(ActiveConnection, GObj_DataHandler.DbName("Power Search"))
-            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSSql) Then
+            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 bln_ConnectionOpen = OpenDBConnectionEx(ActiveConnection, GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If (bln_ConnectionOpen) Then
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     ActiveRecordset = CreateObject("ADODB.Recordset")
                     bln_RecordsetOpen = OpenRecordSet(ActiveRecordset, "Select " & "[TaskName]" & " from " & "tblReportHostInputSettings" & " where " & "[Taskname]=" & Quotes(_currentDomain), ActiveConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
-                ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSSql) Then
+                ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                     bln_RecordsetOpen = OpenRecordsetEx(ActiveConnection, ActiveRecordset, "Select " & "[TaskName]" & " from " & "tblReportHostInputSettings" & " where " & "[Taskname]=" & Quotes(_currentDomain))
                 End If
                 If (bln_RecordsetOpen) Then
@@ -106,13 +106,13 @@ Partial Public Class frmGrantPermissionWizard
                         ActiveRecordset.Update()
                         ActiveRecordset.MoveNext()
                     End While
-                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                         CloseRecordset(ActiveRecordset, True)
                     Else
                         CloseRecordsetEx(ActiveRecordset)
                     End If
                 End If
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     CloseConnection(ActiveConnection)
                 Else
                     CloseDBConnectionEx(ActiveConnection)
@@ -137,19 +137,19 @@ Partial Public Class frmGrantPermissionWizard
         Dim StrCopyInheritance As String = String.Empty
         Dim StrRemoveInheritance As String = String.Empty
         Try
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 Zap("tblGrantSelectedApplyRules", GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & Quotes(ObjTaskname))
                 ActiveConnection = CreateObject("ADODB.Connection")
                 bln_ConnectionOpen = OpenConnection(ActiveConnection, GObj_DataHandler.DbName("Permission Manager"))
-            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSSql) Then
+            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 ZapSQLTable("[PermissionManagertblGrantSelectedApplyRules]", GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & Quotes(ObjTaskname))
                 bln_ConnectionOpen = OpenDBConnectionEx(ActiveConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If (bln_ConnectionOpen) Then
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     ActiveRecordset = CreateObject("ADODB.Recordset")
                     bln_RecordsetOpen = OpenRecordSet(ActiveRecordset, "Select " & "*" & " from " & "[tblGrantSelectedApplyRules]" & " where " & "1=2", ActiveConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
-                ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSSql) Then
+                ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                     bln_RecordsetOpen = OpenRecordsetEx(ActiveConnection, ActiveRecordset, "Select " & "*" & " from " & "[PermissionManagertblGrantSelectedApplyRules]" & " where " & "1=2")
                 End If
                 If (bln_RecordsetOpen) Then
@@ -178,15 +178,15 @@ Partial Public Class frmGrantPermissionWizard
                         ActiveRecordset("RemoveInheritance") = StrRemoveInheritance
                         ActiveRecordset.Update()
                     End If
-                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                         CloseRecordset(ActiveRecordset, True)
-                    ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSSql) Then
+                    ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                         CloseRecordsetEx(ActiveRecordset)
                     End If
                 End If
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     CloseConnection(ActiveConnection)
-                ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSSql) Then
+                ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                     CloseDBConnectionEx(ActiveConnection)
                 End If
             End If
@@ -202,19 +202,19 @@ Partial Public Class frmGrantPermissionWizard
         Dim bln_RecordsetOpen As Boolean = False
         Dim ObjApplyontoMode As String = String.Empty
         Try
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 Zap("tblGrantSelectedApplyontoOption", GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & Quotes(ObjTaskname))
                 ActiveConnection = CreateObject("ADODB.Connection")
                 bln_ConnectionOpen = OpenConnection(ActiveConnection, GObj_DataHandler.DbName("Permission Manager"))
-            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSSql) Then
+            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 ZapSQLTable("[PermissionManagertblGrantSelectedApplyontoOption]", GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & Quotes(ObjTaskname))
                 bln_ConnectionOpen = OpenDBConnectionEx(ActiveConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If (bln_ConnectionOpen) Then
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     ActiveRecordset = CreateObject("ADODB.Recordset")
                     bln_RecordsetOpen = OpenRecordSet(ActiveRecordset, "Select " & "*" & " from " & "[tblGrantSelectedApplyontoOption]" & " where " & "1=2", ActiveConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
-                ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSSql) Then
+                ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                     bln_RecordsetOpen = OpenRecordsetEx(ActiveConnection, ActiveRecordset, "Select " & "*" & " from " & "[PermissionManagertblGrantSelectedApplyontoOption]" & " where " & "1=2")
                 End If
                 If (bln_RecordsetOpen) Then
@@ -229,15 +229,15 @@ Partial Public Class frmGrantPermissionWizard
                         ActiveRecordset("Mode") = ObjApplyontoMode
                         ActiveRecordset.Update()
                     End If
-                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                         CloseRecordset(ActiveRecordset, True)
-                    ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSSql) Then
+                    ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                         CloseRecordsetEx(ActiveRecordset)
                     End If
                 End If
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     CloseConnection(ActiveConnection)
-                ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSSql) Then
+                ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                     CloseDBConnectionEx(ActiveConnection)
                 End If
             End If
@@ -252,7 +252,7 @@ Partial Public Class frmGrantPermissionWizard
         Dim bln_ConnectionOpen As Boolean = False
         Dim bln_RecordsetOpen As Boolean = False
         Try
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 Zap("tblGrantSelectedPermissions", GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & Quotes(ObjTaskname))
                 ActiveConnection = CreateObject("ADODB.Connection")
                 bln_ConnectionOpen = OpenConnection(ActiveConnection, GObj_DataHandler.DbName("Permission Manager"))
@@ -261,7 +261,7 @@ Partial Public Class frmGrantPermissionWizard
                 bln_ConnectionOpen = OpenDBConnectionEx(ActiveConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If (bln_ConnectionOpen) Then
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     ActiveRecordset = CreateObject("ADODB.Recordset")
                     bln_RecordsetOpen = OpenRecordSet(ActiveRecordset, "Select " & "*" & " from " & "[tblGrantSelectedPermissions]" & " where " & "1=2", ActiveConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -277,13 +277,13 @@ Partial Public Class frmGrantPermissionWizard
                             ActiveRecordset.Update()
                         End If
                     Next
-                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                         CloseRecordset(ActiveRecordset, True)
                     Else
                         CloseRecordsetEx(ActiveRecordset)
                     End If
                 End If
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDb.MSAccess) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     CloseConnection(ActiveConnection)
                 Else
                     CloseDBConnectionEx(ActiveConnection)

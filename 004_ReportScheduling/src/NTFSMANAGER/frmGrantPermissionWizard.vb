@@ -63,14 +63,14 @@ Partial Public Class frmGrantPermissionWizard
     ''' </summary>
     Private _sharedFolders As Collection
     Private SelectedServer As String
-    Private mobjTopDSO As ReportScheduling.NTFSManagerCommon.ObjectTypeEnum
+    Private mobjTopDSO As NTFSManagerCommon.ObjectTypeEnum
     Private _includeInheritedFiles As Boolean
     Private _importFilePath As String
     ''' <summary>
     ''' The same WithEvents rule applies here: handlers follow whatever instance is stored in this
     ''' field.
     ''' </summary>
-    Friend WithEvents ProcessingDialog As ReportScheduling.ProcessingDialog
+    Friend WithEvents ProcessingDialog As ReportScheduling.ProgressDialogController
     Private mstrReportPath As String
     Private mstrFormats As String
     Private mstrReportSavedDetails As String

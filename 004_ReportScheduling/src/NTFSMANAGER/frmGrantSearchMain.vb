@@ -243,7 +243,7 @@ ErrHandler:
                 ' Otherwise the SQL table name gets a "PermissionManager" prefix and the database
                 ' name ends in this computer's name. Rows match on TaskName equal to the quoted
                 ' search name.
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackendDatabase.AccessDatabasefile Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call DomainTreeHelpers.Zap(strTablename, NTFSManagerCommon.mGlob.CurrentPath("PermissionManager.dat", True), "[TaskName]=" & DomainTreeHelpers.Quotes(SearchName))
                 Else
                     Call DomainTreeHelpers.ZapSQLTable("PermissionManager" & strTablename, "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & DomainTreeHelpers.Quotes(SearchName))

@@ -8,7 +8,7 @@ Imports ReportScheduling
 Namespace NTFSMANAGER
 Public Class frmHistoryWindow
     Public Const MODULE_NAME As String = "frmHistoryWindow"
-    Private WithEvents objProcessingDlg As ReportProgress = New ReportProgress
+    Private WithEvents objProcessingDlg As ReportScheduling.ProgressDialogController = New ReportScheduling.ProgressDialogController
     Private _EventId As String = String.Empty
 
     Public Sub New()
@@ -36,7 +36,7 @@ Public Class frmHistoryWindow
         objProgressbar.lblPercentage.Visible = False
         ' Each operation gets a new ReportProgress with Me as its data collector, replacing the
         ' instance created with the field.
-        objProcessingDlg = New ReportProgress
+        objProcessingDlg = New ReportScheduling.ProgressDialogController
         objProcessingDlg.ProgressDialog = objProgressbar
         objProcessingDlg.DataCollectorObject = Me
         objProcessingDlg.ShowCancelButton(False)

@@ -8,7 +8,7 @@ Public Class frmManagerReport
     Private mstrReportDBName As String
     Private mstrFieldDisplayName As String
     Private mobjSelectionInfo As BuiltinReportSelectionInfo
-    Private WithEvents objProcessingDlg As ReportProgress
+    Private WithEvents objProcessingDlg As ReportScheduling.ProgressDialogController
     Private blnIsReferesh As Boolean = False
     Private mstrReportDate As String = String.Empty
     Public Property ReportDate() As String
@@ -153,7 +153,7 @@ Public Class frmManagerReport
     Public Sub Collect(Optional ByVal blnRefresh As Boolean = False)
         isReferesh = blnRefresh
         Dim gobj_OperationThread As Object = New ProgressDialogForm
-        objProcessingDlg = New ReportProgress
+        objProcessingDlg = New ReportScheduling.ProgressDialogController
         ' The dialog holds this form as its data collector, so it can call back into it while
         ' shown modally.
         objProcessingDlg.ProgressDialog = gobj_OperationThread
@@ -167,20 +167,20 @@ Public Class frmManagerReport
         Dim blnIsPowerSearch As Boolean = True
         ' Only Access and SQL back ends are handled. Any other value leaves strSql empty and the
         ' grid is not filled.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEnd.Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             'to get database path
             modStr = "PermissionManager.dat"
             strDBPath = NTFSManagerCommon.mGlob.CurrentPath(modStr)
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEnd.SQL Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             ' Computer name PC01 gives database "NTFSSecurityManager-PC01". The hyphen is why the
             ' name is bracketed in the SQL Server query below.
             strDBPath = "NTFSSecurityManager-" & My.Computer.Name
         End If
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEnd.Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             strSql = "Select [Folder/File Path],[CAP Name] from [tblManagerCAPReports]"
             Call FillDGrid(Grd1, strSql, strDBPath, , , blnIsPowerSearch)
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEnd.SQL Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             strSql = "Select [Folder/File Path],[CAP Name] from [" & strDBPath & "].dbo.[tblManagerCAPReports]"
             Call FillDGridSQL(Grd1, strSql, strDBPath, , , blnIsPowerSearch)
         End If
@@ -190,19 +190,19 @@ Public Class frmManagerReport
         Dim strDBPath As String = String.Empty
         Dim modStr As String = String.Empty
         Dim blnIsPowerSearch As Boolean = True
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEnd.Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             'to get database path
             modStr = "PermissionManager.dat"
             strDBPath = NTFSManagerCommon.mGlob.CurrentPath(modStr)
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEnd.SQL Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             ' Same per-machine database name as the CAP report, e.g. "NTFSSecurityManager-PC01".
             strDBPath = "NTFSSecurityManager-" & My.Computer.Name
         End If
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEnd.Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             strSql = "Select [Folder/File Path],[Permissions],[Access control Type],[Inherited],[ApplyTo],[User/Group Name] from [tblManagerReports]"
             Call FillDGrid(Grd1, strSql, strDBPath, , , blnIsPowerSearch)
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEnd.SQL Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             strSql = "Select [Folder/File Path],[Permissions],[Access control Type],[Inherited],[ApplyTo],[User/Group Name] from [" & strDBPath & "].dbo.[tblManagerReports]"
             Call FillDGridSQL(Grd1, strSql, strDBPath, , , blnIsPowerSearch)
         End If
@@ -217,7 +217,7 @@ Public Class frmManagerReport
         Dim modStatus As String = String.Empty
         r = New NTFSManagerAnalyser.Reports
         ' Set before the handler is handed to r on the next line, and only for the SQL back end.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEnd.SQL Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             StartupHelpers.GObj_DataHandler.Gstr_TableTimeStamp = "PowerSearch"
         End If
         r.GObj_DataHandler = StartupHelpers.GObj_DataHandler
@@ -285,11 +285,11 @@ Public Class frmManagerReport
             ' Freezes repainting of this window while the grid fills. LockWindowUpdate(0) near the
             ' end of the method releases it, so any exit between the two leaves the window frozen.
             LockWindowUpdate(Me.Handle.ToInt32)
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEnd.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' Power search results on Access come from PowerSearch.dat, not from the
                 ' PermissionManager.dat used by the fill methods above.
                 strDBPath = NTFSManagerCommon.mGlob.CurrentPath("PowerSearch.dat")
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEnd.SQL Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 strDBPath = "NTFSSecurityManager-" & My.Computer.Name
             End If
             For intCount = 0 To UBound(mobjSelectionInfo.SharedFolderList)
@@ -301,9 +301,9 @@ Public Class frmManagerReport
                 If Not ISEmpty(Trim(mobjSelectionInfo.SharedFolderList(intCount))) Then
                     r.PutUNCFolderPathName(mobjSelectionInfo.SharedFolderList(intCount))
                     strQuery = r.Query
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEnd.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Call FillDGrid(Grd1, strQuery, strDBPath, r.GetGridHeader, False, blnCancelled)
-                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEnd.SQL Then
+                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         Call FillDGridSQL(Grd1, strQuery, strDBPath, r.GetGridHeader, False, blnCancelled)
                     End If
                     ReportViewerSQLQuery = strQuery
@@ -339,9 +339,9 @@ Public Class frmManagerReport
                 End If
             End If
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEnd.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Call FillDGrid(Grd1, r.Query, StartupHelpers.GObj_DataHandler.DbName("Reports"), r.GetGridHeader, StartupHelpers.gblnSortColumn2, True)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEnd.SQL Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 Call FillDGridSQL(Grd1, r.Query, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Reports"), r.GetGridHeader, StartupHelpers.gblnSortColumn2, True)
             End If
             ReportViewerSQLQuery = r.Query
@@ -750,7 +750,7 @@ ErrHandler:
         Dim objRecordSet As Object = Nothing
         Dim strSQL As String
         Dim dbPath As String
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEnd.Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             strStatus = ""
             ' Status rows are keyed by window handle text. CollectReport stores
             ' Me.Handle.ToString() as r.CurrentWindowHandle, so callers must pass the same form of
@@ -768,7 +768,7 @@ ErrHandler:
                 Call CloseRecordset(objRecordSet)
             End If
             Call CloseConnection(objConnection)
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEnd.SQL Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             dbPath = "NTFSSecurityManager-" & My.Computer.Name
             If OpenDBConnectionEx(objConnection, dbPath) = True Then
                 ' Cleared only after the connection opens, so on the SQL back end a failed open
@@ -787,7 +787,7 @@ ErrHandler:
 ' Reached from both the normal path and the error handler. On Access it closes anything still
 ' open, so an error after opening still releases the connection.
 ExitHandler:
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEnd.Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If Not objConnection Is Nothing Then
                 Call CloseConnection(objConnection)
             End If

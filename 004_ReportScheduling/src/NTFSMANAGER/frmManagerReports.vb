@@ -43,7 +43,7 @@ Public Class frmManagerReports
     ''' <summary>
     ''' Replaced by Collect on each run; Nothing before the first run.
     ''' </summary>
-    Private WithEvents objProcessingDlg As ReportProgress
+    Private WithEvents objProcessingDlg As ReportScheduling.ProgressDialogController
     Dim _blnIsReferesh As Boolean = False
 #End Region
 
@@ -386,7 +386,7 @@ Public Class frmManagerReports
         isReferesh = blnRefresh
 
         Dim objPD As Object = New ProgressDialogForm
-        objProcessingDlg = New ReportProgress
+        objProcessingDlg = New ReportScheduling.ProgressDialogController
         ' create progress dialog info
         objProcessingDlg.ProgressDialog = objPD
         objProcessingDlg.DataCollectorObject = Me

@@ -20,7 +20,7 @@ Public Class frmNewUserProfile
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
         Try
             If ValidateInput() Then
-                If AccountProfileManager.IsValidProfileName(txtUserName.Text.Trim.ToString, "\") Then
+                If DomainTreeHelpers.IsValidProfileName(txtUserName.Text.Trim.ToString, "\") Then
                     If Not ProfileManagment.IsProfileExists(txtUserName.Text.Trim.ToString) Then
                         ' OK is set only after every check passes. On any failure the dialog stays
                         ' open for correction.
@@ -31,8 +31,8 @@ Public Class frmNewUserProfile
                         Exit Sub
                     End If
                 Else
-                    AccountProfileManager.ShowTip(HelpToolTip, "Please retype your user name in one of the following formats:" + vbCrLf + " domain\username (or workgroup\username or computername\username)", txtUserName, "Stored User Names and Passwords", ToolTipIcon.Info)
-                    AccountProfileManager.ShowTip(HelpToolTip, "Please retype your user name in one of the following formats:" + vbCrLf + " domain\username (or workgroup\username or computername\username)", txtUserName, "Stored User Names and Passwords", ToolTipIcon.Info)
+                    DomainTreeHelpers.ShowTip(HelpToolTip, "Please retype your user name in one of the following formats:" + vbCrLf + " domain\username (or workgroup\username or computername\username)", txtUserName, "Stored User Names and Passwords", ToolTipIcon.Info)
+                    DomainTreeHelpers.ShowTip(HelpToolTip, "Please retype your user name in one of the following formats:" + vbCrLf + " domain\username (or workgroup\username or computername\username)", txtUserName, "Stored User Names and Passwords", ToolTipIcon.Info)
                 End If
             End If
 
@@ -78,21 +78,21 @@ Public Class frmNewUserProfile
                         If String.Equals(txtPassword.Text.ToString, txtxConfirmPassword.Text.ToString) Then
                             IsValid = True
                         Else
-                            AccountProfileManager.ShowTip(HelpToolTip, "Password and confirm password must be same.", txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
-                            AccountProfileManager.ShowTip(HelpToolTip, "Password and confirm password must be same.", txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
+                            DomainTreeHelpers.ShowTip(HelpToolTip, "Password and confirm password must be same.", txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
+                            DomainTreeHelpers.ShowTip(HelpToolTip, "Password and confirm password must be same.", txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
                         End If
                     Else
-                        AccountProfileManager.ShowTip(HelpToolTip, "Enter password.", txtxConfirmPassword, "NTFS Security Manager", ToolTipIcon.Info)
-                        AccountProfileManager.ShowTip(HelpToolTip, "Enter password.", txtxConfirmPassword, "NTFS Security Manager", ToolTipIcon.Info)
+                        DomainTreeHelpers.ShowTip(HelpToolTip, "Enter password.", txtxConfirmPassword, "NTFS Security Manager", ToolTipIcon.Info)
+                        DomainTreeHelpers.ShowTip(HelpToolTip, "Enter password.", txtxConfirmPassword, "NTFS Security Manager", ToolTipIcon.Info)
                     End If
                 Else
-                    AccountProfileManager.ShowTip(HelpToolTip, "Enter password.", txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
-                    AccountProfileManager.ShowTip(HelpToolTip, "Enter password.", txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
+                    DomainTreeHelpers.ShowTip(HelpToolTip, "Enter password.", txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
+                    DomainTreeHelpers.ShowTip(HelpToolTip, "Enter password.", txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
                 End If
             Else
-                AccountProfileManager.ShowTip(HelpToolTip, "Please retype your user name in one of the following formats:" + vbCrLf + _
+                DomainTreeHelpers.ShowTip(HelpToolTip, "Please retype your user name in one of the following formats:" + vbCrLf + _
                                                        " domain\username (or workgroup\username or computername\username)", txtUserName, "NTFS Security Manager", ToolTipIcon.Info)
-                AccountProfileManager.ShowTip(HelpToolTip, "Please retype your user name in one of the following formats:" + vbCrLf + _
+                DomainTreeHelpers.ShowTip(HelpToolTip, "Please retype your user name in one of the following formats:" + vbCrLf + _
                                                        " domain\username (or workgroup\username or computername\username)", txtUserName, "NTFS Security Manager", ToolTipIcon.Info)
             End If
             Return IsValid

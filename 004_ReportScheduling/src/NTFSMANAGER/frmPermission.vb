@@ -20,27 +20,27 @@ Public Class frmPermission
     End Sub
 
     Public Sub FillDataReportonGrid()
-        AccountProfileManager.InitializeDataGridView(Grd1, False)
+        DomainTreeHelpers.InitializeDataGridView(Grd1, False)
 
         Dim PermissionQuery As String = String.Empty
         Dim backendpath As String = String.Empty
         ' For any other backend type, backendpath stays empty and no rows load.
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             backendpath = CurrentPath("PermissionManager.dat", True)
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Sqlserver Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             backendpath = "NTFSSecurityManager-" & My.Computer.Name
         End If
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             PermissionQuery = "Select [Path],[AccountName],[Security],[AccessType],[Inherited],[ApplyTo] from [tblManagerReports] Where [Path] like '%\\testhost.example\test folder%'"
-            AccountProfileManager.FillDGrid(Grd1, PermissionQuery, backendpath, "", False, False)
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Sqlserver Then
-            AccountProfileManager.FillDGridSQL(Grd1, PermissionQuery, backendpath, "Permission Report", False, False)
+            DomainTreeHelpers.FillDGrid(Grd1, PermissionQuery, backendpath, "", False, False)
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+            DomainTreeHelpers.FillDGridSQL(Grd1, PermissionQuery, backendpath, "Permission Report", False, False)
         End If
     End Sub
 
     Private Sub grd1_CellPainting(ByVal sender As Object, ByVal e As DataGridViewCellPaintingEventArgs)
         Dim dg As DataGridView = CType(sender, DataGridView)
-        AccountProfileManager.MergeSelectedRow_orginal(dg, 0, e, False)
+        DomainTreeHelpers.MergeSelectedRow_orginal(dg, 0, e, False)
     End Sub
 
 End Class

@@ -30,7 +30,7 @@ Namespace NTFSMANAGER
 Public Class frmPermissionReports
 
     Private Const ModuleName As String = "NTFSMANAGER-Main-frmPowerSearchReports"
-    Private WithEvents objProcessingDlg As ReportProgress
+    Private WithEvents objProcessingDlg As ReportScheduling.ProgressDialogController
     Public Property ReportDate As String = String.Empty
     Public Property isReferesh As Boolean = False
     ''' <summary>
@@ -183,7 +183,7 @@ Public Class frmPermissionReports
         isReferesh = blnRefresh
 
         Dim aProgDlg2 As Object = New ProgressDialogForm
-        objProcessingDlg = New ReportProgress
+        objProcessingDlg = New ReportScheduling.ProgressDialogController
 
         objProcessingDlg.ProgressDialog = aProgDlg2
         objProcessingDlg.DataCollectorObject = Me
@@ -201,7 +201,7 @@ Public Class frmPermissionReports
         Dim objReports As New Reports
         Dim i As Integer
         ' Under SQL Server Express this sets the table-name prefix used for power search data.
-        If ADConnectionManager.BackEndDatabase = Enums.DatabaseEnum.MicrosoftSQLServerExpress Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             GObj_DataHandler.Gstr_TableTimeStamp = "PowerSearch"
         End If
         objReports.GObj_DataHandler = GObj_DataHandler
@@ -281,12 +281,12 @@ Public Class frmPermissionReports
             ' LockWindowUpdate(0) further down; any new exit between the two has to release it,
             ' because Win32 allows only one locked window at a time.
             LockWindowUpdate(Me.Handle.ToInt32)
-            If ADConnectionManager.BackEndDatabase = Enums.DatabaseEnum.MicrosoftAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 ' These file and database names must match the ones
                 ' GetPowerSearchDataCollectionStatus opens.
                 ServerName = CurrentPath("PowerSearch.dat", True)
-            ElseIf ADConnectionManager.BackEndDatabase = Enums.DatabaseEnum.MicrosoftSQLServerExpress Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 ServerName = "NTFSSecurityManager-" & My.Computer.Name
             End If
@@ -301,9 +301,9 @@ Public Class frmPermissionReports
 
                     reportName = objReports.Query
 
-                    If ADConnectionManager.BackEndDatabase = Enums.DatabaseEnum.MicrosoftAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         FillDGrid(Grd1, reportName, ServerName, objReports.GetGridHeader, False, FirstEntry)
-                    ElseIf ADConnectionManager.BackEndDatabase = Enums.DatabaseEnum.MicrosoftSQLServerExpress Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         FillDGridSQL(Grd1, reportName, ServerName, objReports.GetGridHeader, False, FirstEntry)
                     End If
                     ' Inside the loop these are overwritten on each pass, so after the loop they
@@ -344,9 +344,9 @@ Public Class frmPermissionReports
                     objReports.Collect(mBuiltinReportSelectionInfo.ReportKey, Me.Handle.ToInt32, blnRefresh, Nothing, mBuiltinReportSelectionInfo.ServerList, mBuiltinReportSelectionInfo.GroupsList, Nothing, Nothing, Nothing, False)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = Enums.DatabaseEnum.MicrosoftAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 FillDGrid(Grd1, objReports.Query, GObj_DataHandler.DbName("Reports"), objReports.GetGridHeader, gblnSortColumn2, True)
-            ElseIf ADConnectionManager.BackEndDatabase = Enums.DatabaseEnum.MicrosoftSQLServerExpress Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 FillDGridSQL(Grd1, objReports.Query, GObj_DataHandler.SingleSQLDbName("Reports"), objReports.GetGridHeader, gblnSortColumn2, True)
             End If
 
@@ -387,15 +387,15 @@ Public Class frmPermissionReports
 
             ' IIf evaluates both of its arguments, so DbName and SingleSQLDbName are both called
             ' whatever the back end is.
-            GetFolderPermReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = Enums.DatabaseEnum.MicrosoftAccess, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), mBuiltinReportSelectionInfo.ReportKey, definedUser, GObj_DataHandler.GetTableResName("Power Search"))
-            GetFolderOptionsForSharedFolder(mBuiltinReportSelectionInfo.SharedFolderList(0), IIf(ADConnectionManager.BackEndDatabase = Enums.DatabaseEnum.MicrosoftAccess, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), mBuiltinReportSelectionInfo.ReportKey, BlSQLDBExist, objSQLAuthenticationType, GObj_DataHandler.GetTableResName("Power Search"))
+            GetFolderPermReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), mBuiltinReportSelectionInfo.ReportKey, definedUser, GObj_DataHandler.GetTableResName("Power Search"))
+            GetFolderOptionsForSharedFolder(mBuiltinReportSelectionInfo.SharedFolderList(0), IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), mBuiltinReportSelectionInfo.ReportKey, BlSQLDBExist, objSQLAuthenticationType, GObj_DataHandler.GetTableResName("Power Search"))
 
             ' Pipe-joined key. For example, folder \\srv\share with no SQL database,
             ' authentication 0 and no defined user gives "\\srv\share|False|0|False".
             currentdatabasetype = mBuiltinReportSelectionInfo.SharedFolderList(0) & "|" & BlSQLDBExist & "|" & objSQLAuthenticationType & "|" & definedUser
 
             GetBuiltinReportStatus(currentdatabasetype, mBuiltinReportSelectionInfo.SearchReportName,
-                                   IIf(ADConnectionManager.BackEndDatabase = Enums.DatabaseEnum.MicrosoftAccess, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), objSQLInstanceName, GObj_DataHandler.GetTableResName("Power Search"), ReportDate)
+                                   IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), objSQLInstanceName, GObj_DataHandler.GetTableResName("Power Search"), ReportDate)
         End If
 
         LockWindowUpdate(0)
@@ -778,7 +778,7 @@ Bye:
         Dim strSql As String
         Dim strFileName As String
 
-        If ADConnectionManager.BackEndDatabase = Enums.DatabaseEnum.MicrosoftAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             strStatus = ""
             strSql = "Select [ReportStatus] from tblStatus where [CurrentWindowHandle]=" & Quotes(windowhandle)
 
@@ -797,7 +797,7 @@ Bye:
             End If
 
             CloseConnection(objCmd)
-        ElseIf ADConnectionManager.BackEndDatabase = Enums.DatabaseEnum.MicrosoftSQLServerExpress Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If OpenDBConnectionEx(objCmd, "NTFSSecurityManager-" & My.Computer.Name) = True Then
                 strStatus = String.Empty
                 strSql = "Select [ReportStatus] from [PowerSearchtblStatus]" & " where [CurrentWindowHandle]=" & Quotes(windowhandle)
@@ -811,7 +811,7 @@ Bye:
             CloseDBConnectionEx(objCmd)
         End If
 Bye:
-        If ADConnectionManager.BackEndDatabase = Enums.DatabaseEnum.MicrosoftAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If Not objCmd Is Nothing Then Call CloseConnection(objCmd)
             If Not objRs Is Nothing Then CloseRecordset(objRs, True)
         End If
@@ -843,19 +843,19 @@ Bye1:
         Dim DatabaseName As String = String.Empty
         Dim strFileName As String
         Dim strSQLCommand As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = Enums.DatabaseEnum.MicrosoftAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
             strFileName = "PermissionManager.dat"
             DatabaseName = CurrentPath(strFileName, True)
-        ElseIf ADConnectionManager.BackEndDatabase = Enums.DatabaseEnum.MicrosoftSQLServerExpress Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             DatabaseName = "NTFSSecurityManager-" & My.Computer.Name
         End If
 
-        If ADConnectionManager.BackEndDatabase = Enums.DatabaseEnum.MicrosoftAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
             strSQLCommand = "Select [Path],[AccountName],[Security],[AccessType],[Inherited],[ApplyTo] from [tblManagerReports] Where [Path] like '%\\fileserver.example\test folder%'"
             FillDGrid(Me.Grd1, strSQLCommand, DatabaseName, "", False, False)
-        ElseIf ADConnectionManager.BackEndDatabase = Enums.DatabaseEnum.MicrosoftSQLServerExpress Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             FillDGridSQL(Me.Grd1, strSQLCommand, DatabaseName, "Permission Report", False, False)
 
         End If

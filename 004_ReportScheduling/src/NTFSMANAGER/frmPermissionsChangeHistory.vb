@@ -22,7 +22,7 @@ Public Class frmPermissionsChangeHistory
 
 #Region " Dialog Objects "
     'progress dialog object used when collecting the data
-    Private WithEvents objProcessingDlg As ReportProgress
+    Private WithEvents objProcessingDlg As ReportScheduling.ProgressDialogController
 
     Private WithEvents objProgressDlg As ProgressDialogForm
 
@@ -129,9 +129,9 @@ Public Class frmPermissionsChangeHistory
     End Sub
 
     Private Sub frmPermissionsChangeHistory_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Load
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = enumBackEndDatabaseType.Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             GObj_DataHandler.CheckDb("ViewReport")
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = enumBackEndDatabaseType.SingleSQL Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             GObj_DataHandler.CheckSQLDBTables("ViewReport")
         End If
         ReportSelector.SelectedItem = "Show All"
@@ -270,7 +270,7 @@ ErrHandler:
         'Collect the processing
         isReferesh = blnRefresh
         Dim objProgress As Object = New ProgressDialogForm
-        objProcessingDlg = New ReportProgress
+        objProcessingDlg = New ReportScheduling.ProgressDialogController
         objProcessingDlg.ProgressDialog = objProgress
         objProcessingDlg.DataCollectorObject = Me
         objProcessingDlg.ShowDialog()
@@ -399,11 +399,11 @@ ErrHandler:
         column.DataType = Type.GetType("System.String ")
         objDatatable.Columns.Add(column)
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = enumBackEndDatabaseType.Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objAccessConnection = CreateObject("ADODB.Connection")
             blnConnected = OpenConnection(objAccessConnection, GObj_DataHandler.DbName("ViewReport"))
 
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = enumBackEndDatabaseType.SingleSQL Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnConnected = OpenDBConnectionEx(objAccessConnection, GObj_DataHandler.SingleSQLDbName("ViewReport"))
             tablename = GObj_DataHandler.GetTableResName("ViewReport")
 
@@ -422,7 +422,7 @@ ErrHandler:
 
         If blnConnected Then
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = enumBackEndDatabaseType.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 objRsAccess = CreateObject("ADODB.Recordset")
 
@@ -460,7 +460,7 @@ ErrHandler:
                     el = OpenRecordSet(objRsAccess, strSql, objAccessConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
                 End If
 
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = enumBackEndDatabaseType.SingleSQL Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 strSql = "Select * from [" & tablename & "tblViewReport] ORDER BY Date DESC"
                 el = OpenRecordsetEx(objAccessConnection, objRsAccess, strSql)
             End If
@@ -577,7 +577,7 @@ ErrHandler:
                     txtStatus.Text = "No Data Found"
                 End If
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = enumBackEndDatabaseType.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(objRsAccess, True)
                 Else
                     CloseRecordsetEx(objRsAccess)
@@ -585,7 +585,7 @@ ErrHandler:
 
 
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = enumBackEndDatabaseType.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objAccessConnection)
             Else
                 CloseDBConnectionEx(objAccessConnection)
@@ -728,11 +728,11 @@ ErrHandler:
         objDatatable.Columns.Add(column)
 
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = enumBackEndDatabaseType.Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objAccessConnection = CreateObject("ADODB.Connection")
             blnConnected = OpenConnection(objAccessConnection, GObj_DataHandler.DbName("ViewReport"))
 
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = enumBackEndDatabaseType.SingleSQL Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnConnected = OpenDBConnectionEx(objAccessConnection, GObj_DataHandler.SingleSQLDbName("ViewReport"))
             tablename = GObj_DataHandler.GetTableResName("ViewReport")
 
@@ -740,14 +740,14 @@ ErrHandler:
 
 
         If blnConnected Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = enumBackEndDatabaseType.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objRsAccess = CreateObject("ADODB.Recordset")
 
                 ' The ascending ORDER BY is what makes the first row the earliest entry and the
                 ' last row the latest one, as the code below expects.
                 strSql = "Select Date from [tblViewReport] ORDER BY Date"
                 el = OpenRecordSet(objRsAccess, strSql, objAccessConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = enumBackEndDatabaseType.SingleSQL Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 strSql = "Select Date from [" & tablename & "tblViewReport] ORDER BY Date"
                 el = OpenRecordsetEx(objAccessConnection, objRsAccess, strSql)
             End If
@@ -793,7 +793,7 @@ ErrHandler:
 
                 End If
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = enumBackEndDatabaseType.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(objRsAccess, True)
                 Else
                     CloseRecordsetEx(objRsAccess)
@@ -803,7 +803,7 @@ ErrHandler:
                 ToDatePicker.Value = Date.Now.ToShortDateString
             End If
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = enumBackEndDatabaseType.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objAccessConnection)
             Else
                 CloseDBConnectionEx(objAccessConnection)

@@ -259,11 +259,11 @@ Partial Public Class frmPermissionsModifier
                 ' AllowDomainSelection picks the fill mode, "unchecked" or "computers", for both
                 ' fills.
                 If gobjReportInfo.AllowDomainSelection = True Then
-                    AccountProfileManager.FillTreeWithScanProfileComputersWithDomains(FolderTree, gobjReportInfo.LoadOnlyDomain, False, "unchecked", True, True)
-                    AccountProfileManager.FillTreeWithDomainsEXWithSeperator(FolderTree, gobjReportInfo.LoadOnlyDomain, False, "unchecked", False)
+                    DomainTreeHelpers.FillTreeWithScanProfileComputersWithDomains(FolderTree, gobjReportInfo.LoadOnlyDomain, False, "unchecked", True, True)
+                    DomainTreeHelpers.FillTreeWithDomainsEXWithSeperator(FolderTree, gobjReportInfo.LoadOnlyDomain, False, "unchecked", False)
                 Else
-                    AccountProfileManager.FillTreeWithScanProfileComputersWithDomains(FolderTree, gobjReportInfo.LoadOnlyDomain, False, "computers", True, True)
-                    AccountProfileManager.FillTreeWithDomainsEXWithSeperator(FolderTree, gobjReportInfo.LoadOnlyDomain, False, "computers", False)
+                    DomainTreeHelpers.FillTreeWithScanProfileComputersWithDomains(FolderTree, gobjReportInfo.LoadOnlyDomain, False, "computers", True, True)
+                    DomainTreeHelpers.FillTreeWithDomainsEXWithSeperator(FolderTree, gobjReportInfo.LoadOnlyDomain, False, "computers", False)
                 End If
             Else
                 MessageBox.Show("This option is applicable for enumerating computers in a domain using Active Directory Services.", PRODUCT_NAME, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -331,7 +331,7 @@ Partial Public Class frmPermissionsModifier
                     Managerinfo.ReportCategory = "Permission Manager"
                     Managerinfo.IspermissionReport = True
                     Managerinfo.IsSearchReport = True
-                    AccountProfileManager.IsSearchReport = True
+                    DomainTreeHelpers.IsSearchReport = True
                     control = New frmGrantPermissionWizard
                 Else
                     Managerinfo = Nothing
@@ -362,8 +362,8 @@ Partial Public Class frmPermissionsModifier
                     '' Log the Report status of Grant Permissions
                     TaskStatusReport(Managerinfo.IsErrorFreeStatus, Managerinfo.ErrorDescription)
 
-                    AccountProfileManager.LoadAppliedGrantpermissionsDetail("<Grant permissions Report>", Managerinfo.SharedFolderList, Managerinfo.SelectedAccounts, Managerinfo.ApplyPermissions, Managerinfo.SelectedAceTypes, Managerinfo.SelectedApplyonto, Managerinfo.SearchReportName)
-                    AccountProfileManager.AddGrantReport("<Grant permissions>", Managerinfo.SharedFolderList, Managerinfo.SelectedAccounts, Managerinfo.ApplyPermissions, Managerinfo.SelectedAceTypes, Managerinfo.SelectedApplyonto, Managerinfo.SearchReportName, Managerinfo.SelectedOptions, Managerinfo.IsErrorFreeStatus, Managerinfo.ErrorDescription)
+                    DomainTreeHelpers.LoadAppliedGrantpermissionsDetail("<Grant permissions Report>", Managerinfo.SharedFolderList, Managerinfo.SelectedAccounts, Managerinfo.ApplyPermissions, Managerinfo.SelectedAceTypes, Managerinfo.SelectedApplyonto, Managerinfo.SearchReportName)
+                    DomainTreeHelpers.AddGrantReport("<Grant permissions>", Managerinfo.SharedFolderList, Managerinfo.SelectedAccounts, Managerinfo.ApplyPermissions, Managerinfo.SelectedAceTypes, Managerinfo.SelectedApplyonto, Managerinfo.SearchReportName, Managerinfo.SelectedOptions, Managerinfo.IsErrorFreeStatus, Managerinfo.ErrorDescription)
 
                     Analyser = Nothing
                 End If
@@ -432,13 +432,13 @@ Partial Public Class frmPermissionsModifier
                 ' Saved share profiles and local drives are loaded only when domain selection is
                 ' allowed.
                 If gobjReportInfo.AllowDomainSelection = True Then
-                    AccountProfileManager.FillTreeWithScanProfileComputersWithDomains(FolderTree, gobjReportInfo.LoadOnlyDomain, False, "unchecked", True, True)
+                    DomainTreeHelpers.FillTreeWithScanProfileComputersWithDomains(FolderTree, gobjReportInfo.LoadOnlyDomain, False, "unchecked", True, True)
                     LoadSavedShareProfiles(FolderTree)
-                    AccountProfileManager.FillTreeWithDomainsEXWithSeperator(FolderTree, gobjReportInfo.LoadOnlyDomain, False, "unchecked", False)
+                    DomainTreeHelpers.FillTreeWithDomainsEXWithSeperator(FolderTree, gobjReportInfo.LoadOnlyDomain, False, "unchecked", False)
                     PopulateLocalDrives(FolderTree)
                 Else
-                    AccountProfileManager.FillTreeWithScanProfileComputersWithDomains(FolderTree, gobjReportInfo.LoadOnlyDomain, False, "computers", True, True)
-                    AccountProfileManager.FillTreeWithDomainsEXWithSeperator(FolderTree, gobjReportInfo.LoadOnlyDomain, False, "computers", False)
+                    DomainTreeHelpers.FillTreeWithScanProfileComputersWithDomains(FolderTree, gobjReportInfo.LoadOnlyDomain, False, "computers", True, True)
+                    DomainTreeHelpers.FillTreeWithDomainsEXWithSeperator(FolderTree, gobjReportInfo.LoadOnlyDomain, False, "computers", False)
                 End If
                 ResetViewState()
             Else
@@ -561,7 +561,7 @@ Partial Public Class frmPermissionsModifier
                         ' AccessType 0 is Allow in AccessControlType, so any other value is
                         ' reported as Deny.
                         RemoveAdvancedAccountModifierLog("Remove Advanced Account", SharedFolder, SelecteduserName, allowdeny, IIf(shareEnum.Shares(lstindex(0)).AccessType <> 0, "Deny", "Allow"), GetAppliesToText(SharedFolder, shareEnum.Shares(lstindex(0)).Propagationflag, shareEnum.Shares(lstindex(0)).inheritanceflag), strResult)
-                        AccountProfileManager.ModifierReport("Remove Advanced Account", SharedFolder, SelecteduserName, allowdeny, False, IIf(shareEnum.Shares(lstindex(0)).AccessType <> 0, "Deny", "Allow"), strResult, GetAppliesToText(SharedFolder, shareEnum.Shares(lstindex(0)).Propagationflag, shareEnum.Shares(lstindex(0)).inheritanceflag))
+                        DomainTreeHelpers.ModifierReport("Remove Advanced Account", SharedFolder, SelecteduserName, allowdeny, False, IIf(shareEnum.Shares(lstindex(0)).AccessType <> 0, "Deny", "Allow"), strResult, GetAppliesToText(SharedFolder, shareEnum.Shares(lstindex(0)).Propagationflag, shareEnum.Shares(lstindex(0)).inheritanceflag))
                         Managerinfo = Nothing
                         Analyser = Nothing
                         ' The cache is rebuilt from the folder, so the grids show the access list

@@ -134,7 +134,7 @@ Partial Public Class frmPermissionsModifier
             objPermissionMgr.ReportCategory = "Permission Manager"
             objPermissionMgr.IspermissionReport = True
             objPermissionMgr.IsSearchReport = True
-            AccountProfileManager.IsSearchReport = True
+            DomainTreeHelpers.IsSearchReport = True
 
             strSharePath = _fallbackFolderPath
             objAccountSelection = New frmAccountSelection
@@ -218,7 +218,7 @@ Partial Public Class frmPermissionsModifier
                                 strParameter = strParameter & stError
                             Next
                         End If
-                        AccountProfileManager.ModifierReport("Add new Accounts", strSharePath, stAccount, "ReadandExecute", True, "Allow", strParameter, "This folder, subfolders and files")
+                        DomainTreeHelpers.ModifierReport("Add new Accounts", strSharePath, stAccount, "ReadandExecute", True, "Allow", strParameter, "This folder, subfolders and files")
 
                         objPermissionMgr = Nothing
                         objNtfsPermission = Nothing

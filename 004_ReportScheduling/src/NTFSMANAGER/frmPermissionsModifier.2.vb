@@ -45,7 +45,7 @@ Partial Public Class frmPermissionsModifier
     Friend WithEvents SeparatorLine2 As Microsoft.VisualBasic.PowerPacks.LineShape
 
     Private WithEvents mobjProcessingDialog As ProgressDialogController
-    Private WithEvents mobjupdateDialog As ReportProgress
+    Private WithEvents mobjupdateDialog As ReportScheduling.ProgressDialogController
 
     ''' <summary>
     ''' IsErrorFreeStatus
@@ -141,7 +141,6 @@ Partial Public Class frmPermissionsModifier
     ''' New Applied Permissions
     ''' </summary>
     ''' <remarks></remarks>
-    Public Property BRSelectionInfoObject As PermissionManagerinfo
 
     ''' <summary>
     ''' Selectedpath
@@ -276,9 +275,9 @@ Partial Public Class frmPermissionsModifier
         _isConfirmed = False
 
         ' Only the MSAccess and MSSQL back ends get a table check. Any other back end skips it.
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DBType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             GObj_DataHandler.CheckDb("ViewReport")
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.DBType.MSSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             GObj_DataHandler.CheckSQLDBTables("ViewReport")
         End If
 

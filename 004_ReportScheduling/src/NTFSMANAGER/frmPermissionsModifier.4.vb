@@ -29,7 +29,7 @@ Partial Public Class frmPermissionsModifier
          ' Both explicit and inherited rules are listed, with identities as SIDs, so each one can
          ' be resolved against the server that holds the item.
          For Each objfilesystemaccessrule As System.Security.AccessControl.FileSystemAccessRule In objfilesecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
-            Dim userrights As String = AccountProfileManager.TranslateAccountSid(objfilesystemaccessrule.IdentityReference, empoyeeaccountname, _ownerSid, _ownerName)
+            Dim userrights As String = DomainTreeHelpers.TranslateAccountSid(objfilesystemaccessrule.IdentityReference, empoyeeaccountname, _ownerSid, _ownerName)
             shareEnum.Add(filepath, userrights, objfilesystemaccessrule.FileSystemRights, objfilesystemaccessrule.AccessControlType, objfilesystemaccessrule.InheritanceFlags, objfilesystemaccessrule.PropagationFlags, objfilesystemaccessrule.IsInherited, objfilesystemaccessrule.IdentityReference)
          Next
          FillAccountGridWithDelegate(SecondaryGrid, ResultsGrid)
@@ -162,7 +162,7 @@ Partial Public Class frmPermissionsModifier
    ''' <param name="sender">Triggering object</param>
    ''' <param name="e">Additional inforamation</param>
    ''' <remarks>Triggering object is used to pass additional information on events.</remarks>
-   Private Sub UpdatePermissions(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUpdate.Click
+   Private Sub UpdatePermissions(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SecondActionButton.Click
       Dim infotostore As New PermissionManagerinfo
       Dim allowdenyoptionriginaltext As String = String.Empty
       Dim allowPer As System.Security.AccessControl.FileSystemRights = Nothing
@@ -179,7 +179,7 @@ Partial Public Class frmPermissionsModifier
          _evalWarningShown = False
          ' In Evaluation mode _isLicensed is True, which sends the click through the count check
          ' in the Else branch. Any other mode runs the update directly.
-         If gVssEvalType = VSSEvalType.Evaluation Then
+         If gVssEvalType = VSSEvalType.VssEvalTypeEval Then
             _isLicensed = True
          Else
             _isLicensed = False
@@ -259,7 +259,7 @@ PermissionUpdation:
                   Next
                End If
                If (Not String.IsNullOrWhiteSpace(OLDadvancedpermission) And Not String.IsNullOrWhiteSpace(_currentFolderPath)) Then
-                  AccountProfileManager.ModifierReport("Update Basic Permission", shareEnum.Shares(0).sharepath, selectedaccountname, OLDadvancedpermission, True, _currentFolderPath, finalstatus, "This folder, subfolders and files")
+                  DomainTreeHelpers.ModifierReport("Update Basic Permission", shareEnum.Shares(0).sharepath, selectedaccountname, OLDadvancedpermission, True, _currentFolderPath, finalstatus, "This folder, subfolders and files")
                End If
             Else
                ' This is the same reset as in the basic branch. AdvAllowDenyPermission sets the
@@ -279,7 +279,7 @@ PermissionUpdation:
                   Next
                End If
                If (Not String.IsNullOrWhiteSpace(OLDadvancedpermission) And Not String.IsNullOrWhiteSpace(_currentFolderPath)) Then
-                  AccountProfileManager.ModifierReport("Update Advanced Permission", shareEnum.Shares(0).sharepath, selectedaccountname, OLDadvancedpermission, True, _currentFolderPath, finalstatus, GetAppliesToText(shareEnum.Shares(0).sharepath, propagationflag, inheritanceflag))
+                  DomainTreeHelpers.ModifierReport("Update Advanced Permission", shareEnum.Shares(0).sharepath, selectedaccountname, OLDadvancedpermission, True, _currentFolderPath, finalstatus, GetAppliesToText(shareEnum.Shares(0).sharepath, propagationflag, inheritanceflag))
                End If
             End If
 
@@ -679,7 +679,7 @@ PermissionUpdation:
    ''' <returns>IsConnected (true or false).</returns> 
    ''' <remarks></remarks>
    Public Function ShowWindowsConnectionDialog(ByVal handle As Integer, ByVal Servername As String) As Boolean
-      Dim NewNr As New NETRESOURCE()
+      Dim NewNr As New NTFSManagerCommon.Utilities.NETRESOURCE()
       Dim IsConnected As Boolean = False
       Dim network As String = String.Empty
       Dim nRetCode As Integer

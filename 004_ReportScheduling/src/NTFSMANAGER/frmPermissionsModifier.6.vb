@@ -79,12 +79,12 @@ Partial Public Class frmPermissionsModifier
                 ' Catch logs the error with the controls still disabled.
                 ProcessshareinputandConnect(tvwClickedNode.Parent.Parent.Parent.Text & "\" & tvwClickedNode.Parent.Text, True, tvwClickedNode, True)
                 'Get the Computername from share name
-                If AccountProfileManager.GetComputerNameFromUncPath(_currentUncPath, mstrComputerName) Then
+                If DomainTreeHelpers.GetComputerNameFromUncPath(_currentUncPath, mstrComputerName) Then
                     'Get the Computer domain of the selected item
-                    If AccountProfileManager.GetComputerDomainName(mstrComputerName, Nothing, Nothing, True, Handle.ToInt32, mstrDomainName, mstrUserName, lngReserved) Then
+                    If DomainTreeHelpers.GetComputerDomainName(mstrComputerName, Nothing, Nothing, True, Handle.ToInt32, mstrDomainName, mstrUserName, lngReserved) Then
                         ' An empty domain skips account loading, but execution still falls through
                         ' to the check handling below.
-                        If AccountProfileManager.ISEmpty(mstrDomainName) = False Then
+                        If DomainTreeHelpers.ISEmpty(mstrDomainName) = False Then
                             ' IsErrorFreeStatus is read only after "EnumerateAccounts" has run,
                             ' and the grids and ACL are filled only when it is true.
                             statusupdater.StartProcess(Nothing, "EnumerateAccounts", Nothing)
@@ -117,10 +117,10 @@ Partial Public Class frmPermissionsModifier
                 _currentUncPath = tvwClickedNode.Name
                 _fallbackFolderPath = _currentUncPath
                 'Get the Computername from selected file/folder name
-                If AccountProfileManager.GetComputerNameFromUncPath(_currentUncPath, mstrComputerName) Then
+                If DomainTreeHelpers.GetComputerNameFromUncPath(_currentUncPath, mstrComputerName) Then
                     'Get the Computer domain of the selected item
-                    If AccountProfileManager.GetComputerDomainName(mstrComputerName, Nothing, Nothing, True, Handle.ToInt32, mstrDomainName, mstrUserName, lngReserved) Then
-                        If AccountProfileManager.ISEmpty(mstrDomainName) = False Then
+                    If DomainTreeHelpers.GetComputerDomainName(mstrComputerName, Nothing, Nothing, True, Handle.ToInt32, mstrDomainName, mstrUserName, lngReserved) Then
+                        If DomainTreeHelpers.ISEmpty(mstrDomainName) = False Then
                             statusupdater.StartProcess(Nothing, "EnumerateAccounts", Nothing)
                             If IsErrorFreeStatus Then
                                 FillAccountGridWithDelegate(SecondaryGrid, ResultsGrid)
@@ -152,10 +152,10 @@ Partial Public Class frmPermissionsModifier
                 _currentUncPath = tvwClickedNode.Text
                 _fallbackFolderPath = _currentUncPath
                 'Get the Computername among selected node
-                If AccountProfileManager.GetComputerNameFromUncPath(_currentUncPath, mstrComputerName) Then
+                If DomainTreeHelpers.GetComputerNameFromUncPath(_currentUncPath, mstrComputerName) Then
                     'Get the Computer domain of the selected item
-                    If AccountProfileManager.GetComputerDomainName(mstrComputerName, Nothing, Nothing, True, Handle.ToInt32, mstrDomainName, mstrUserName, lngReserved) Then
-                        If AccountProfileManager.ISEmpty(mstrDomainName) = False Then
+                    If DomainTreeHelpers.GetComputerDomainName(mstrComputerName, Nothing, Nothing, True, Handle.ToInt32, mstrDomainName, mstrUserName, lngReserved) Then
+                        If DomainTreeHelpers.ISEmpty(mstrDomainName) = False Then
                             statusupdater.StartProcess(Nothing, "EnumerateAccounts", Nothing)
                             If IsErrorFreeStatus Then
                                 FillAccountGridWithDelegate(SecondaryGrid, ResultsGrid)
@@ -314,7 +314,7 @@ Partial Public Class frmPermissionsModifier
                 'Condition check whether the Default options variable of AllowDomainSelected properties is True
                 If gobjReportInfo.AllowDomainSelection Then
                     'If yes then pass the node to SetParentNodeChkImage procedure 
-                    AccountProfileManager.SetParentNodeChkImage(tvwClickedNode)
+                    DomainTreeHelpers.SetParentNodeChkImage(tvwClickedNode)
                 End If
 
                 'The condition checks whether the selected node is Checked
@@ -415,7 +415,7 @@ Partial Public Class frmPermissionsModifier
         'Convert the keydata to short variable
         Dim bytShiftValue As Short = e.KeyData \ &H10000
         'Get the flag value from IgnoreKeyboardInputForNodeSelection by passing the keycode
-        _ignoreKeyboardInput = AccountProfileManager.IgnoreKeyboardInputForNodeSelection(bytKeyCode)
+        _ignoreKeyboardInput = DomainTreeHelpers.IgnoreKeyboardInputForNodeSelection(bytKeyCode)
         'If no equal to flase control is passed to the next statment
         If _ignoreKeyboardInput = False Then
             'Assign bytkeycode value to 0

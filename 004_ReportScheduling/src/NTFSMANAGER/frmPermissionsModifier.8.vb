@@ -6,12 +6,6 @@ Partial Public Class frmPermissionsModifier
     Inherits System.Windows.Forms.Form
 
 #Region "PermissionModification"
-    Public Property [IsBasicAccountSelected]() As Boolean
-    Public Property [AllowPermissionList]() As List(Of String)
-    Public Property [SelectedAccount]() As Dictionary(Of Int32, String)
-    Public Property [lstindex]() As List(Of Int32)
-    Public Property selectedaccountname As String
-    Public Property selectedaccountSid As System.Security.Principal.SecurityIdentifier
     Private Sub ToggleAdvancedPermissionOnSpace(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ThirdGrid.KeyDown
         If e.KeyCode = Keys.Space Then
             If ThirdGrid.CurrentCell.ColumnIndex = 1 Or ThirdGrid.CurrentCell.ColumnIndex = 2 Then

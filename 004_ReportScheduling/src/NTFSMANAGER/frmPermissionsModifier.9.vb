@@ -49,18 +49,18 @@ Partial Public Class frmPermissionsModifier
 
     Private Sub BrowseImportFile(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' The file name is cleared so the dialog does not open prefilled with the previous choice.
-        AppServices.Forms.MainForm.OpenFileDialog1.FileName = ""
-        AppServices.Forms.MainForm.OpenFileDialog1.Filter = "Text Documents (*.txt)|*.txt"
-        If AppServices.Forms.MainForm.OpenFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            _importFilePath = AppServices.Forms.MainForm.OpenFileDialog1.FileName
+        My.Forms.MainForm.OpenFileDialog1.FileName = ""
+        My.Forms.MainForm.OpenFileDialog1.Filter = "Text Documents (*.txt)|*.txt"
+        If My.Forms.MainForm.OpenFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            _importFilePath = My.Forms.MainForm.OpenFileDialog1.FileName
         End If
-        If Not AccountProfileManager.ISEmpty(_importFilePath) Then
-            mobjupdateDialog = New ProcessingDialog
+        If Not DomainTreeHelpers.ISEmpty(_importFilePath) Then
+            mobjupdateDialog = New ReportScheduling.ProgressDialogController
             mobjupdateDialog.DialogCaption = "Importing..."
             ' The ProcessingDialog is given this form as its data collector, and it shows modally
             ' until CloseDialog is called.
             mobjupdateDialog.DataCollectorObject = Me
-            mobjupdateDialog.ProgressDialog = AppServices.Forms.frmProgressDialog
+            mobjupdateDialog.ProgressDialog = My.Forms.frmProgressDialog
             mobjupdateDialog.ShowDialog()
         End If
 
@@ -103,7 +103,7 @@ Partial Public Class frmPermissionsModifier
         Dim strActualComputer As String = ""
 
         ' Ensure that user have specified flat file name.
-        If Not AccountProfileManager.ISEmpty(strFilePathName) Then
+        If Not DomainTreeHelpers.ISEmpty(strFilePathName) Then
 
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
@@ -130,7 +130,7 @@ Partial Public Class frmPermissionsModifier
                 ' Ensure that UNC path is valid one.
                 Dim mstrUNCPath As String = Trim(strUNCPath)
 
-                If AccountProfileManager.IsValidUNCPath(mstrUNCPath) Then
+                If DomainTreeHelpers.IsValidUNCPath(mstrUNCPath) Then
 
                     If (mobjupdateDialog IsNot Nothing) Then
                         mobjupdateDialog.SetReportItemDescription(strUNCPath)
@@ -143,13 +143,13 @@ Partial Public Class frmPermissionsModifier
                     Dim strErrorDesc As Object = Nothing
 
                     ' Call the subroutine to get the computer name from UNC path..
-                    AccountProfileManager.GetComputerNameFromUncPath(strUNCPath, strComputer)
+                    DomainTreeHelpers.GetComputerNameFromUncPath(strUNCPath, strComputer)
 
                     ' Call the subroutine to get the domain name and actual computer name from the computer name.
-                    AccountProfileManager.GetComputerDomainName(strComputer, Nothing, Nothing, True, Me.Handle.ToInt32, strActualComputer, strDomainName, strErrorDesc)
+                    DomainTreeHelpers.GetComputerDomainName(strComputer, Nothing, Nothing, True, Me.Handle.ToInt32, strActualComputer, strDomainName, strErrorDesc)
 
                     ' Add shared folders to the Folder list screen.
-                    If Not AccountProfileManager.ISEmpty(strActualComputer) And Not AccountProfileManager.ISEmpty(strDomainName) Then
+                    If Not DomainTreeHelpers.ISEmpty(strActualComputer) And Not DomainTreeHelpers.ISEmpty(strDomainName) Then
                         ' Ensure that UNC path has valid folder path.
                         If System.IO.Directory.Exists(strUNCPath) Then
                             ' Add UNC path to the folder tree view.
@@ -216,7 +216,7 @@ ErrorHandler:
             ' In VSSEvaluation mode the handler first jumps to Mylabel for the task limit check
             ' and only comes back to Line0 while the count is below EvalRestrictionvalue; in any
             ' other mode it goes straight to Line0.
-            If mGlob.gVssEvalType = mGlob.VSSEvalType.VSSEvaluation Then
+            If mGlob.gVssEvalType = mGlob.VSSEvalType.VssEvalTypeEval Then
                 _isLicensed = True
             Else
                 _isLicensed = False
@@ -284,7 +284,7 @@ Line0:
                     End If
                     mGlob.RemoveBasicAccountModifierLog("Remove Basic Account", strSharedFolder, strUNCpath, strMessage)
 
-                    AccountProfileManager.ModifierReport("Remove Basic Account", strSharedFolder, strUNCpath, " ", True, " ", strMessage, " ")
+                    DomainTreeHelpers.ModifierReport("Remove Basic Account", strSharedFolder, strUNCpath, " ", True, " ", strMessage, " ")
 
                     myInfo = Nothing
                     collector = Nothing
@@ -443,7 +443,7 @@ Line1:
         Try
             _evalWarningShown = False
 
-            If mGlob.gVssEvalType = mGlob.VSSEvalType.VSSEvaluation Then
+            If mGlob.gVssEvalType = mGlob.VSSEvalType.VssEvalTypeEval Then
                 _isLicensed = True
             Else
                 _isLicensed = False
@@ -496,7 +496,7 @@ Line0:
                                 strMessage += strErrorMessage
                             Next
                         End If
-                        AccountProfileManager.ModifierReport("Allow Inheritance", _accountName, " ", " ", True, " ", strMessage, " ")
+                        DomainTreeHelpers.ModifierReport("Allow Inheritance", _accountName, " ", " ", True, " ", strMessage, " ")
 
                         BRSelectionInfoObject = Nothing
                         fInheritanceOptions = Nothing
@@ -532,7 +532,7 @@ Line0:
                             strMessage += strErrorMessage
                         Next
                     End If
-                    AccountProfileManager.ModifierReport("Allow Inheritance", _accountName, " ", " ", True, " ", strMessage, " ")
+                    DomainTreeHelpers.ModifierReport("Allow Inheritance", _accountName, " ", " ", True, " ", strMessage, " ")
                     collector = Nothing
 
                 Else
@@ -572,7 +572,7 @@ Line0:
                                     strMessage += strErrorMessage
                                 Next
                             End If
-                            AccountProfileManager.ModifierReport("Copy Inheritance", _accountName, " ", " ", True, " ", strMessage, " ")
+                            DomainTreeHelpers.ModifierReport("Copy Inheritance", _accountName, " ", " ", True, " ", strMessage, " ")
 
                         ElseIf BRSelectionInfoObject.inheritanceoptions = 1 Then
                             mGlob.InheritanceLog("Remove Inheritance", _accountName)
@@ -587,7 +587,7 @@ Line0:
                                     strMessage += strErrorMessage
                                 Next
                             End If
-                            AccountProfileManager.ModifierReport("Remove Inheritance", _accountName, " ", " ", True, " ", strMessage, " ")
+                            DomainTreeHelpers.ModifierReport("Remove Inheritance", _accountName, " ", " ", True, " ", strMessage, " ")
                         End If
                         collector = Nothing
 

@@ -290,7 +290,7 @@ Err_Handler:
                 objTable = arrNTFSAuditorTables(arrIndex)
 
                 'Delete the search from each table(Shares, accounts, permissions ... )
-                If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ' Access store: rows whose TaskName matches are deleted from this table inside
                     ' PermissionManager.dat.
                     DomainTreeHelpers.Zap(objTable, mGlob.CurrentPath("PermissionManager.dat", True), "[TaskName]=" & DomainTreeHelpers.Quotes(SearchName))
@@ -335,7 +335,7 @@ Err_Handler:
                 objTable = arrNTFSAuditorTables(arrIndex)
 
                 'Delete the search from each table(Shares, accounts, permissions ... )
-                If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     DomainTreeHelpers.Zap(objTable, mGlob.CurrentPath("PermissionManager.dat", True), "[TaskName]=" & DomainTreeHelpers.Quotes(SearchName))
                 Else
                     DomainTreeHelpers.ZapSQLTable("PermissionManager" & objTable, "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & DomainTreeHelpers.Quotes(SearchName))
@@ -383,7 +383,7 @@ Err_Handler:
                         Exit Sub
                     End If
                 ElseIf String.Equals("Copy", Reporttype) Then
-                    If gVssEvalType = VSSEvalType.Evaluation Then
+                    If gVssEvalType = VSSEvalType.VssEvalTypeEval Then
                         ' In the evaluation build a copy template can only be reopened while
                         ' ReportExists returns True. A False result, including a failed database
                         ' read, blocks it with the limit message.
@@ -422,20 +422,20 @@ Err_Handler:
         Dim TotalBuiltinReport As Integer = 0
         Dim StrResource As String = String.Empty
 
-        If (ADConnectionManager.BackEndDatabase = DatabaseType.Access) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             objConnection = CreateObject("ADODB.Connection")
             Isisexists = DomainTreeHelpers.OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("ViewReport"))
-        ElseIf (ADConnectionManager.BackEndDatabase = DatabaseType.MsSqlServer) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
             Isisexists = DomainTreeHelpers.OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("ViewReport"))
             StrResource = StartupHelpers.GObj_DataHandler.GetTableResName("ViewReport")
         End If
 
         If Isisexists Then
-            If (ADConnectionManager.BackEndDatabase = DatabaseType.Access) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 objRecordset = CreateObject("ADODB.Recordset")
                 strSQL = "Select * from [tblViewReport] Where TaskName like '<Copy Permissions>%' ORDER BY Date"
                 recordOpen = DomainTreeHelpers.OpenRecordSet(objRecordset, strSQL, objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-            ElseIf (ADConnectionManager.BackEndDatabase = DatabaseType.MsSqlServer) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 strSQL = "Select * from [" & StrResource & "tblViewReport] Where TaskName like '<Copy Permissions>%' ORDER BY Date"
                 recordOpen = DomainTreeHelpers.OpenRecordsetEx(objConnection, objRecordset, strSQL)
             End If
@@ -452,7 +452,7 @@ Err_Handler:
                 End While
                 Return True
             Else
-                If (ADConnectionManager.BackEndDatabase = DatabaseType.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     DomainTreeHelpers.CloseRecordset(objRecordset, True)
                 Else
                     DomainTreeHelpers.CloseRecordsetEx(objRecordset)
@@ -460,7 +460,7 @@ Err_Handler:
             End If
         End If
 
-        If (ADConnectionManager.BackEndDatabase = DatabaseType.Access) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             DomainTreeHelpers.CloseConnection(objConnection)
         Else
             DomainTreeHelpers.CloseDBConnectionEx(objConnection)
@@ -945,7 +945,7 @@ Err_Handler:
                 objTable = arrNTFSAuditorTables(arrIndex)
 
                 'Delete the search from each table(Shares, accounts, permissions ... )
-                If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     DomainTreeHelpers.Zap(objTable, mGlob.CurrentPath("PermissionManager.dat", True), "[TaskName]=" & DomainTreeHelpers.Quotes(SearchName))
                 Else
                     DomainTreeHelpers.ZapSQLTable("PermissionManager" & objTable, "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & DomainTreeHelpers.Quotes(SearchName))

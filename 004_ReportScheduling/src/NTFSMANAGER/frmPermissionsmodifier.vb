@@ -190,7 +190,7 @@ Partial Public Class frmPermissionsModifier
     ''' attaches them to the new one; assigning Nothing detaches them.
     ''' </summary>
     Friend WithEvents _processingDialog As ReportScheduling.ProgressDialogController
-    Friend WithEvents _updateDialogForm As ReportScheduling.ProcessingDialog
+    Friend WithEvents _updateDialogForm As ReportScheduling.ProgressDialogController
 
     Private _ownerName As String = String.Empty
     Private _ownerSid As String = String.Empty
@@ -268,9 +268,9 @@ Partial Public Class frmPermissionsModifier
 
     Private _isSelectingFolder As Boolean
     Private _isSharedFolder As Boolean
-    Private _folderInfo As ReportScheduling.NTFSManagerCommon.ReportHostInputOptionEnum
+    Private _folderInfo As NTFSManagerCommon.ReportHostInputOptionEnum
     Private _folderPath2 As String
-    Private _rightsInfo As ReportScheduling.NTFSManagerCommon.ScanProfileTypeEnum
+    Private _rightsInfo As NTFSManagerCommon.ScanProfileTypeEnum
     ''' <summary>
     ''' A Visual Basic Collection indexes from 1, not 0. The field stays Nothing until it is
     ''' assigned.
@@ -308,7 +308,7 @@ Partial Public Class frmPermissionsModifier
     ''' for the user name and password connects with the current user's credentials.
     ''' </summary>
     Private Declare Auto Function WNetAddConnection3 Lib "mpr.dll" (ByVal hwndOwner As IntPtr, _
-    <MarshalAs(UnmanagedType.Struct)> ByRef lpNetResource As NetResource, ByVal lpPassword As String, _
+    <MarshalAs(UnmanagedType.Struct)> ByRef lpNetResource As NTFSManagerCommon.Utilities.NETRESOURCE, ByVal lpPassword As String, _
     ByVal lpUserName As String, ByVal dwFlags As Integer) As Integer
 
     ''' <summary>

@@ -11,7 +11,7 @@ Public Class frmPowerSearchReports
     Private StrFieldDisplayName As String
     Private objSearchMenuSelection As BuiltinReportSelectionInfo
 
-    Private WithEvents objProcessingDlg As ReportProgress
+    Private WithEvents objProcessingDlg As ReportScheduling.ProgressDialogController
 
     Private m_blnRefresh As Boolean = False
     Private m_strReportDate As String = String.Empty
@@ -218,7 +218,7 @@ Public Class frmPowerSearchReports
     Public Sub Collect(Optional ByVal blnRefresh As Boolean = False)
         Me.isReferesh = blnRefresh
         Dim objDataStats As Object = New ProgressDialogForm
-        objProcessingDlg = New ReportProgress
+        objProcessingDlg = New ReportScheduling.ProgressDialogController
         objProcessingDlg.ProgressDialog = objDataStats
         objProcessingDlg.DataCollectorObject = Me
         objProcessingDlg.ShowDialog()

@@ -28,13 +28,13 @@ Partial Public Class frmPowerSearchWizard
         Try
 
             'Clear existing rows of the task
-            Call AccountProfileManager.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & AccountProfileManager.Quotes(strTaskName))
+            Call DomainTreeHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
 
             'Open Connection
-            If AccountProfileManager.OpenDBConnectionEx(objADOCmd, strDBName) = True Then
+            If DomainTreeHelpers.OpenDBConnectionEx(objADOCmd, strDBName) = True Then
 
                 'Open Recordset
-                If AccountProfileManager.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblAccountsList] where 1=2") = True Then
+                If DomainTreeHelpers.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblAccountsList] where 1=2") = True Then
 
                     For i = 0 To objListView.Items.Count - 1
 
@@ -44,7 +44,7 @@ Partial Public Class frmPowerSearchWizard
 
                         ' With a blank task name, TaskName keeps its column default, so those rows
                         ' are not matched by the task-scoped delete above.
-                        If AccountProfileManager.ISEmpty(Trim(strTaskName)) = False Then
+                        If DomainTreeHelpers.ISEmpty(Trim(strTaskName)) = False Then
                             objADORs("TaskName").Value = strTaskName
                         End If
 
@@ -58,11 +58,11 @@ Partial Public Class frmPowerSearchWizard
 
                     Next
 
-                    Call AccountProfileManager.CloseRecordsetEx(objADORs)
+                    Call DomainTreeHelpers.CloseRecordsetEx(objADORs)
 
                 End If
 
-                Call AccountProfileManager.CloseDBConnectionEx(objADOCmd)
+                Call DomainTreeHelpers.CloseDBConnectionEx(objADOCmd)
 
             End If
 
@@ -71,8 +71,8 @@ Partial Public Class frmPowerSearchWizard
             ' close helpers are called here because the failure may have happened with either one
             ' still open.
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "SaveAccountsListSQLSearch")
-            Call AccountProfileManager.CloseRecordsetEx(objADORs)
-            Call AccountProfileManager.CloseDBConnectionEx(objADOCmd)
+            Call DomainTreeHelpers.CloseRecordsetEx(objADORs)
+            Call DomainTreeHelpers.CloseDBConnectionEx(objADOCmd)
         Finally
             objADORs = Nothing
         End Try
@@ -94,19 +94,19 @@ Partial Public Class frmPowerSearchWizard
         Dim strHostName As String
 
         'Clear existing rows of the task
-        Call AccountProfileManager.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & AccountProfileManager.Quotes(strTaskName))
+        Call DomainTreeHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
 
         'Open Connection
-        If AccountProfileManager.OpenDBConnectionEx(objADOCmd, strDBName) = True Then
+        If DomainTreeHelpers.OpenDBConnectionEx(objADOCmd, strDBName) = True Then
 
             'Open Recordset
-            If AccountProfileManager.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblAccountsList] where 1=2") = True Then
+            If DomainTreeHelpers.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblAccountsList] where 1=2") = True Then
 
                 For i = 0 To objListView.Items.Count - 1
 
                     objADORs.AddNew()
 
-                    If AccountProfileManager.ISEmpty(Trim(strTaskName)) = False Then
+                    If DomainTreeHelpers.ISEmpty(Trim(strTaskName)) = False Then
                         objADORs("TaskName").Value = strTaskName
                     End If
 
@@ -133,11 +133,11 @@ Partial Public Class frmPowerSearchWizard
 
                 Next
 
-                Call AccountProfileManager.CloseRecordsetEx(objADORs)
+                Call DomainTreeHelpers.CloseRecordsetEx(objADORs)
 
             End If
 
-            Call AccountProfileManager.CloseDBConnectionEx(objADOCmd)
+            Call DomainTreeHelpers.CloseDBConnectionEx(objADOCmd)
 
         End If
 
@@ -178,9 +178,9 @@ Partial Public Class frmPowerSearchWizard
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 'Open Connection
                 objADOCmd = CreateObject("ADODB.Connection")
-                blnOpen = AccountProfileManager.OpenConnection(objADOCmd, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                blnOpen = DomainTreeHelpers.OpenConnection(objADOCmd, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                blnOpen = AccountProfileManager.OpenDBConnectionEx(objADOCmd, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                blnOpen = DomainTreeHelpers.OpenDBConnectionEx(objADOCmd, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
 
@@ -191,16 +191,16 @@ Partial Public Class frmPowerSearchWizard
                     ' The delete is limited to this task and object type, so rows of other object
                     ' types for the same task remain. Option 128 is adExecuteNoRecords, which
                     ' means no result set is built.
-                    objADOCmd.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & AccountProfileManager.Quotes(strTaskName) & _
-                                           " and [Enum Object Type] = " & AccountProfileManager.Quotes(strObjectType), , 128S)
+                    objADOCmd.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName) & _
+                                           " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(strObjectType), , 128S)
                     objADORs = CreateObject("ADODB.Recordset")
-                    blnOpenRs = AccountProfileManager.OpenRecordSet(objADORs, "Select * from tblHostsListForObjectEnum where 1=2", objADOCmd, _
-                    AccountProfileManager.CursorType.adOpenForwardOnly, AccountProfileManager.LockType.adLockOptimistic)
+                    blnOpenRs = DomainTreeHelpers.OpenRecordSet(objADORs, "Select * from tblHostsListForObjectEnum where 1=2", objADOCmd, _
+                    DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                    objADOCmd.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & AccountProfileManager.Quotes(strTaskName) & _
-                                      " and [Enum Object Type] = " & AccountProfileManager.Quotes(strObjectType), , 128S)
-                    blnOpenRs = AccountProfileManager.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
+                    objADOCmd.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName) & _
+                                      " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(strObjectType), , 128S)
+                    blnOpenRs = DomainTreeHelpers.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
                 End If
 
                 If blnOpenRs = True Then
@@ -228,17 +228,17 @@ Partial Public Class frmPowerSearchWizard
                     ' The recordset and connection have to be closed with the helper that matches
                     ' the back end that opened them.
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                        Call AccountProfileManager.CloseRecordset(objADORs, True)
+                        Call DomainTreeHelpers.CloseRecordset(objADORs, True)
                     Else
-                        Call AccountProfileManager.CloseRecordsetEx(objADORs)
+                        Call DomainTreeHelpers.CloseRecordsetEx(objADORs)
                     End If
 
                 End If
 
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    Call AccountProfileManager.CloseConnection(objADOCmd)
+                    Call DomainTreeHelpers.CloseConnection(objADOCmd)
                 Else
-                    Call AccountProfileManager.CloseDBConnectionEx(objADOCmd)
+                    Call DomainTreeHelpers.CloseDBConnectionEx(objADOCmd)
                 End If
 
             End If
@@ -270,10 +270,10 @@ Partial Public Class frmPowerSearchWizard
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 'Open Connection
                 objADOCmd = CreateObject("ADODB.Connection")
-                blnOpen = AccountProfileManager.OpenConnection(objADOCmd, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                blnOpen = DomainTreeHelpers.OpenConnection(objADOCmd, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
 
             Else
-                blnOpen = AccountProfileManager.OpenDBConnectionEx(objADOCmd, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                blnOpen = DomainTreeHelpers.OpenDBConnectionEx(objADOCmd, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
             If blnOpen = True Then
@@ -284,15 +284,15 @@ Partial Public Class frmPowerSearchWizard
                 ' below are keyed on it. Here any non-zero BackEndDatabase takes the SQL Server
                 ' path, whereas the other methods require exactly 1.
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    objADOCmd.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & AccountProfileManager.Quotes(strTaskName) & _
-                                           " and [Enum Object Type] = " & AccountProfileManager.Quotes(strObjectType), , 128S)
+                    objADOCmd.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName) & _
+                                           " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(strObjectType), , 128S)
                     objADORs = CreateObject("ADODB.Recordset")
-                    blnOpenRs = AccountProfileManager.OpenRecordSet(objADORs, "Select * from tblHostsListForObjectEnum where 1=2", objADOCmd, _
-                    AccountProfileManager.CursorType.adOpenForwardOnly, AccountProfileManager.LockType.adLockOptimistic)
+                    blnOpenRs = DomainTreeHelpers.OpenRecordSet(objADORs, "Select * from tblHostsListForObjectEnum where 1=2", objADOCmd, _
+                    DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    objADOCmd.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & AccountProfileManager.Quotes(strTaskName) & _
-                                   " and [Enum Object Type] = " & AccountProfileManager.Quotes(strObjectType), , 128S)
-                    blnOpenRs = AccountProfileManager.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
+                    objADOCmd.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName) & _
+                                   " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(strObjectType), , 128S)
+                    blnOpenRs = DomainTreeHelpers.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
                 End If
 
 
@@ -312,17 +312,17 @@ Partial Public Class frmPowerSearchWizard
                     objADORs.Update()
 
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                        Call AccountProfileManager.CloseRecordset(objADORs, True)
+                        Call DomainTreeHelpers.CloseRecordset(objADORs, True)
                     Else
-                        Call AccountProfileManager.CloseRecordsetEx(objADORs)
+                        Call DomainTreeHelpers.CloseRecordsetEx(objADORs)
                     End If
 
                 End If
 
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    Call AccountProfileManager.CloseConnection(objADOCmd)
+                    Call DomainTreeHelpers.CloseConnection(objADOCmd)
                 Else
-                    Call AccountProfileManager.CloseDBConnectionEx(objADOCmd)
+                    Call DomainTreeHelpers.CloseDBConnectionEx(objADOCmd)
                 End If
 
             End If
@@ -356,9 +356,9 @@ Partial Public Class frmPowerSearchWizard
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 'Open Connection
                 objADOCmd = CreateObject("ADODB.Connection")
-                blnOpen = AccountProfileManager.OpenConnection(objADOCmd, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                blnOpen = DomainTreeHelpers.OpenConnection(objADOCmd, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                blnOpen = AccountProfileManager.OpenDBConnectionEx(objADOCmd, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                blnOpen = DomainTreeHelpers.OpenDBConnectionEx(objADOCmd, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
             If blnOpen = True Then
@@ -369,19 +369,19 @@ Partial Public Class frmPowerSearchWizard
                 strTaskName = strReportName
 
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    objADOCmd.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & AccountProfileManager.Quotes(strReportName) & _
-                                            " and [Enum Object Type] = " & AccountProfileManager.Quotes(strObjectType), , 128S)
+                    objADOCmd.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strReportName) & _
+                                            " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(strObjectType), , 128S)
 
                     objADORs = CreateObject("ADODB.Recordset")
-                    blnOpenRs = AccountProfileManager.OpenRecordSet(objADORs, "Select * from tblHostsListForObjectEnum where 1=2", objADOCmd, _
-                    AccountProfileManager.CursorType.adOpenForwardOnly, AccountProfileManager.LockType.adLockOptimistic)
+                    blnOpenRs = DomainTreeHelpers.OpenRecordSet(objADORs, "Select * from tblHostsListForObjectEnum where 1=2", objADOCmd, _
+                    DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
 
-                    objADOCmd.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & AccountProfileManager.Quotes(strReportName) & _
-                                            " and [Enum Object Type] = " & AccountProfileManager.Quotes(strObjectType), , 128S)
+                    objADOCmd.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strReportName) & _
+                                            " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(strObjectType), , 128S)
 
-                    blnOpenRs = AccountProfileManager.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
+                    blnOpenRs = DomainTreeHelpers.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
 
                 End If
 
@@ -400,22 +400,22 @@ Partial Public Class frmPowerSearchWizard
                     objADORs.Update()
 
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                        Call AccountProfileManager.CloseRecordset(objADORs, True)
+                        Call DomainTreeHelpers.CloseRecordset(objADORs, True)
                     Else
-                        Call AccountProfileManager.CloseRecordsetEx(objADORs)
+                        Call DomainTreeHelpers.CloseRecordsetEx(objADORs)
                     End If
 
                 End If
 
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    Call AccountProfileManager.CloseConnection(objADOCmd)
+                    Call DomainTreeHelpers.CloseConnection(objADOCmd)
                 Else
-                    Call AccountProfileManager.CloseDBConnectionEx(objADOCmd)
+                    Call DomainTreeHelpers.CloseDBConnectionEx(objADOCmd)
                 End If
 
                 ' This runs only when the connection opened, and after it has been closed. It
                 ' records that the report's hosts come from the network input option.
-                Call AccountProfileManager.SavePermissionReportHostInputOption(strTaskName, NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, vbNullString, _
+                Call DomainTreeHelpers.SavePermissionReportHostInputOption(strTaskName, NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, vbNullString, _
                                                                     0, True, strReportName)
 
             End If
@@ -450,13 +450,13 @@ Partial Public Class frmPowerSearchWizard
 
                     ' If a profile's domains fall outside the evaluation limits, a message is
                     ' shown and nothing is stored.
-                    If AccountProfileManager.IsValidScanProfileDomainList(_cboFilter.SelectedItem.ToString) = False Then
-                        AccountProfileManager.ShowAppEvalDomainRestrictionMessage()
+                    If DomainTreeHelpers.IsValidScanProfileDomainList(_cboFilter.SelectedItem.ToString) = False Then
+                        DomainTreeHelpers.ShowAppEvalDomainRestrictionMessage()
                         blnReturn = False
                         Return False
                     Else
 
-                        AccountProfileManager.GetComputerListView(_cboFilter.SelectedItem.ToString, objStringCollection)
+                        DomainTreeHelpers.GetComputerListView(_cboFilter.SelectedItem.ToString, objStringCollection)
 
                         ' A profile with no computers still returns True, even though no host rows
                         ' are written.
@@ -473,7 +473,7 @@ Partial Public Class frmPowerSearchWizard
 
             Else
 
-                AccountProfileManager.GetComputerListView(_cboFilter.SelectedItem.ToString, objStringCollection)
+                DomainTreeHelpers.GetComputerListView(_cboFilter.SelectedItem.ToString, objStringCollection)
 
                 If objStringCollection.Count > 0 Then
                     strObjectType = "Reports-Enumeration-UserGroups"

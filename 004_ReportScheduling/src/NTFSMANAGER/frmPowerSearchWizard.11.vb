@@ -73,11 +73,11 @@ Partial Public Class frmPowerSearchWizard
 
         ' Only the Mdb and Sylk back ends are handled. For any other, bOpen stays False and the
         ' method returns without writing.
-        If ADConnectionManager.BackEndDatabase = BackEndDb.Mdb Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             lConn = CreateObject("ADODB.Connection")
             bOpen = DomainTreeHelpers.OpenConnection(lConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
         Else
-            If ADConnectionManager.BackEndDatabase = BackEndDb.Sylk Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 bOpen = DomainTreeHelpers.OpenDBConnectionEx(lConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
         End If
@@ -85,7 +85,7 @@ Partial Public Class frmPowerSearchWizard
 
         Dim strTask As String = strTaskName
 
-        If ADConnectionManager.BackEndDatabase = BackEndDb.Mdb Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
             'Delete all previous entries with the same TASK and HostType 
             lConn.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTask) &
@@ -94,7 +94,7 @@ Partial Public Class frmPowerSearchWizard
             bOpen = DomainTreeHelpers.OpenRecordSet(lrsel, "Select * from tblHostsListForObjectEnum where 1=2",
                                 lConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDb.Sylk Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             'Delete all previous entries with the same TASK and HostType 
             lConn.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTask) &
                           " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(objType), , CShort(128))
@@ -118,13 +118,13 @@ Partial Public Class frmPowerSearchWizard
                 lrsel.Update()
             Next
             ' The close routine must match the back end that opened the recordset and connection.
-            If ADConnectionManager.BackEndDatabase = BackEndDb.Mdb Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Call DomainTreeHelpers.CloseRecordset(lrsel, True)
             Else
                 Call DomainTreeHelpers.CloseRecordsetEx(lrsel)
             End If
         End If
-        If ADConnectionManager.BackEndDatabase = BackEndDb.Mdb Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Call DomainTreeHelpers.CloseConnection(lConn)
         Else
             Call DomainTreeHelpers.CloseDBConnectionEx(lConn)
@@ -301,7 +301,7 @@ Partial Public Class frmPowerSearchWizard
                     If Not String.IsNullOrEmpty(strLocalDC) Then
                         CollectAllPrincipalAccounts(strLocalDC)
                         Dim dblComputers As New List(Of String)
-                        BuildAccountTypeFilter(strDCQuery, lvwSelectedAccounts, strLocalDC, CStr(IIf(ADConnectionManager.BackEndDatabase = BackEndDb.Mdb, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))), IsUser, IsLocalGroup, isGlobalGroup)
+                        BuildAccountTypeFilter(strDCQuery, lvwSelectedAccounts, strLocalDC, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))), IsUser, IsLocalGroup, isGlobalGroup)
                     End If
                 ElseIf objItem = 1 Then
                     Dim strSelectedProfile As String = String.Empty
@@ -309,7 +309,7 @@ Partial Public Class frmPowerSearchWizard
                     If Not strSelectedProfile = "--Select a Profile--" Then
                         Call DomainTreeHelpers.GetComputerListView(strSelectedProfile, colHosts)
                         Dim colComputers As New List(Of String)
-                        Call CollectServersWithoutStatus(colHosts, "Reports-Enumeration-UserGroups", CStr(IIf(ADConnectionManager.BackEndDatabase = BackEndDb.Mdb, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))), colComputers, StartupHelpers.GObj_DataHandler.GetTableResName("Enumerator"))
+                        Call CollectServersWithoutStatus(colHosts, "Reports-Enumeration-UserGroups", CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))), colComputers, StartupHelpers.GObj_DataHandler.GetTableResName("Enumerator"))
                         ' Enumeration runs only when at least one computer was collected for the
                         ' profile.
                         If colComputers.Count > 0 Then
@@ -318,11 +318,11 @@ Partial Public Class frmPowerSearchWizard
                     End If
                 End If
                 If objItem = 0 Then
-                    BuildAccountTypeFilter(strDCQuery, lvwSelectedAccounts, strLocalDC, CStr(IIf(ADConnectionManager.BackEndDatabase = BackEndDb.Mdb, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))), IsUser, IsLocalGroup, isGlobalGroup)
+                    BuildAccountTypeFilter(strDCQuery, lvwSelectedAccounts, strLocalDC, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))), IsUser, IsLocalGroup, isGlobalGroup)
                 ElseIf objItem = 1 Then
                     ' colHosts is filled only on the key 1 path, so this overload works from the
                     ' profile's host list.
-                    BuildAccountTypeFilter(lvwSelectedAccounts, colHosts, CStr(IIf(ADConnectionManager.BackEndDatabase = BackEndDb.Mdb, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))), IsUser, IsLocalGroup, isGlobalGroup)
+                    BuildAccountTypeFilter(lvwSelectedAccounts, colHosts, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))), IsUser, IsLocalGroup, isGlobalGroup)
                 End If
             Next objItem
         Catch ex As Exception
@@ -352,9 +352,9 @@ Partial Public Class frmPowerSearchWizard
             strHosts(intIndex) = strReqCaption
             ' Makes sure the Enumerator database (Mdb) or its tables (Sylk) exist before they are
             ' used.
-            If ADConnectionManager.BackEndDatabase = BackEndDb.Mdb Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDb.Sylk Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
         Catch ex As Exception

@@ -31,10 +31,10 @@ Partial Public Class frmPowerSearchWizard
                         ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both
                         ' called for every server. Only the one matching the back end is passed
                         ' on.
-                        AddDCAllAccountsListToListView(StrItem, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        AddDCAllAccountsListToListView(StrItem, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
                     For Each StrItem As String In SelectedWk.Keys
-                        AddAllWksAccountsListToListView(StrItem, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        AddAllWksAccountsListToListView(StrItem, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))
                     Next StrItem
             End Select
         Catch ex As Exception
@@ -236,16 +236,16 @@ Partial Public Class frmPowerSearchWizard
         Dim RS As Object
         Conn = Nothing
         RS = Nothing
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' Server names are stored with a leading "\\", e.g. ServerName "FS01" matches rows
             ' where [ServerName] = '\\FS01'.
             strSQL = String.Concat("Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= ", DomainTreeHelpers.Quotes("\\" & ServerName))
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQLServer Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             ' SQL Server needs the database-qualified name; the table carries the "Enumeration"
             ' prefix there, unlike the Access table.
             strSQL = String.Concat("Select [Account Name],[Account Type],[ServerName] from [", strDBName, "].dbo.[EnumerationtblAllAccounts] where [ServerName]= ", DomainTreeHelpers.Quotes("\\" & ServerName))
         End If
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Conn = CreateObject("ADODB.Connection")
             RS = CreateObject("ADODB.Recordset")
             If DomainTreeHelpers.OpenConnection(Conn, strDBName) = True Then
@@ -271,7 +271,7 @@ Partial Public Class frmPowerSearchWizard
             ' In the Access branch the connection is closed even when opening failed. In the SQL
             ' Server branch it is closed only after a successful open.
             DomainTreeHelpers.CloseConnection(Conn)
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQLServer Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If DomainTreeHelpers.OpenDBConnectionEx(Conn, strDBName) = True Then
                 If (DomainTreeHelpers.OpenRecordsetEx(Conn, RS, strSQL) = True) Then
                     While Not RS.EOF
@@ -296,13 +296,13 @@ Partial Public Class frmPowerSearchWizard
         Conn = Nothing
         RS = Nothing
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             strSQL = String.Concat("Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = ", DomainTreeHelpers.Quotes("\\" & strServerName))
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQLServer Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             strSQL = String.Concat("Select [Account Name],[Account Type],[ServerName] from [", strDBName, "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = ", DomainTreeHelpers.Quotes("\\" & strServerName))
         End If
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Conn = CreateObject("ADODB.Connection")
             RS = CreateObject("ADODB.Recordset")
             If DomainTreeHelpers.OpenConnection(Conn, strDBName) = True Then
@@ -319,7 +319,7 @@ Partial Public Class frmPowerSearchWizard
                 End If
             End If
             DomainTreeHelpers.CloseConnection(Conn)
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQLServer Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If DomainTreeHelpers.OpenDBConnectionEx(Conn, strDBName) = True Then
                 If (DomainTreeHelpers.OpenRecordsetEx(Conn, RS, strSQL) = True) Then
                     While Not RS.EOF

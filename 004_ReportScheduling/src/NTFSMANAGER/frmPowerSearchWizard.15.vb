@@ -30,7 +30,7 @@ Partial Public Class frmPowerSearchWizard
 
             For Each itm As ListViewItem In options.Items
 
-                If Not AccountProfileManager.ListItemPresent(selectionLstview, itm.Text) Then
+                If Not DomainTreeHelpers.ListItemPresent(selectionLstview, itm.Text) Then
 
                     itmSelectedAccount = selectionLstview.Items.Add(itm.Text, itm.Text, "")
 
@@ -59,7 +59,7 @@ Partial Public Class frmPowerSearchWizard
     ''' <summary>
     ''' With nothing selected, the click removes nothing and only selects the last item.
     ''' </summary>
-    Private Sub OnRemoveAccountsClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdRemoveAccounts.Click
+    Private Sub OnRemoveAccountsClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _cmdStop.Click
 
 
         Dim itm As ListViewItem
@@ -103,18 +103,18 @@ Partial Public Class frmPowerSearchWizard
         strUserName = Trim(_txtAccountFilter.Text)
 
         If Not String.IsNullOrEmpty(strUserName) Then
-            bFound = AccountProfileManager.IsValidAccountName(strUserName)
+            bFound = DomainTreeHelpers.IsValidAccountName(strUserName)
         End If
 
         If bFound Then
-            If Not AccountProfileManager.ListItemPresent(lvwSelectedAccounts, strUserName) Then
+            If Not DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, strUserName) Then
                 ' The key is lowercased while the shown text keeps the case as typed.
                 lvwSelectedAccounts.Items.Add(LCase(strUserName), strUserName, "")
                 ' The box is cleared only after a successful add, so rejected input stays for
                 ' correction.
                 _txtAccountFilter.Text = String.Empty
             Else
-                MessageBox.Show(AccountProfileManager.Quotes(strUserName) + " already exists in the list.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(DomainTreeHelpers.Quotes(strUserName) + " already exists in the list.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
         Else
             MessageBox.Show("Enter a valid account name in Domain Name\Account Name format.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -130,7 +130,7 @@ Partial Public Class frmPowerSearchWizard
         End If
     End Sub
     Private Sub OnCreateProfileClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
-        AccountProfileManager.CreateAccountProfile(_cboFilter)
+        DomainTreeHelpers.CreateAccountProfile(_cboFilter)
 
     End Sub
     Private Sub OnEditProfileClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
@@ -143,7 +143,7 @@ Partial Public Class frmPowerSearchWizard
                     ' its display string, not by ItemData.
                     If Not VB6.GetItemData(_cboFilter, _cboFilter.SelectedIndex) = -1 Then
                         strUserTag = VB6.GetItemString(_cboFilter, _cboFilter.SelectedIndex)
-                        AccountProfileManager.EditAccountProfile(strUserTag)
+                        DomainTreeHelpers.EditAccountProfile(strUserTag)
                     End If
                 End If
             End If
@@ -167,8 +167,8 @@ Partial Public Class frmPowerSearchWizard
 
     End Sub
 
-    Private Sub OnBrowseClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdBrowse.Click
-        Dim cmDgUserList As frmAccLoadDlg = New frmAccLoadDlg()
+    Private Sub OnBrowseClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _cmdSelectAccounts.Click
+        Dim cmDgUserList As NTFSManagerDomainScanner.frmAccLoadDlg = New NTFSManagerDomainScanner.frmAccLoadDlg()
         Dim result As DialogResult = Nothing
 
         Try
@@ -221,7 +221,7 @@ Partial Public Class frmPowerSearchWizard
         Dim strServer As String = String.Empty
         Dim blnIncludeSubFolders As Boolean = False
         Dim intSubFolderLevel As Integer = 0
-        Dim shareListInfoAdv As FolderSelection
+        Dim shareListInfoAdv As ReportScheduling.SharedFolderOptions
         Try
 
             For Each node In trvShareFolder.Nodes
@@ -233,7 +233,7 @@ Partial Public Class frmPowerSearchWizard
                             ' while listing needs the "*$^&@" prefix. So one node feeds at most
                             ' one of the two.
                             If strAllShares = "#SHARE#" Then
-                                shareListInfoAdv = New FolderSelection()
+                                shareListInfoAdv = New ReportScheduling.SharedFolderOptions()
                                 shareListInfoAdv.SharedFolderName = node.Text
                                 blnIncludeSubFolders = shareListInfoAdv.IncludeSubFolders
                                 intSubFolderLevel = shareListInfoAdv.SubFolderLevel
@@ -284,7 +284,7 @@ Partial Public Class frmPowerSearchWizard
         Dim strServer As String = String.Empty
         Dim blnIncludeSubFolders As Boolean = False
         Dim intSubFolderLevel As Integer = 0
-        Dim shareListInfoAdv As FolderSelection
+        Dim shareListInfoAdv As ReportScheduling.SharedFolderOptions
 
         Try
             If ((PresentNode IsNot Nothing) And PresentNode.ImageKey = "checked1" And Not (PresentNode.Tag = "server" Or PresentNode.Tag = "scanserver")) Then
@@ -292,7 +292,7 @@ Partial Public Class frmPowerSearchWizard
                 If blnCollect Then
                     If Not String.IsNullOrEmpty(strAllShares) Then
                         If strAllShares.StartsWith("*$^&@") Then
-                            shareListInfoAdv = New FolderSelection()
+                            shareListInfoAdv = New ReportScheduling.SharedFolderOptions()
                             shareListInfoAdv.SharedFolderName = PresentNode.Text
                             blnIncludeSubFolders = shareListInfoAdv.IncludeSubFolders
                             intSubFolderLevel = shareListInfoAdv.SubFolderLevel
@@ -328,7 +328,7 @@ Partial Public Class frmPowerSearchWizard
                         If blnCollect Then
                             If Not String.IsNullOrEmpty(strAllShares) Then
                                 If strAllShares.StartsWith("*$^&@") Then
-                                    shareListInfoAdv = New FolderSelection()
+                                    shareListInfoAdv = New ReportScheduling.SharedFolderOptions()
                                     shareListInfoAdv.SharedFolderName = node.Text
                                     blnIncludeSubFolders = shareListInfoAdv.IncludeSubFolders
                                     intSubFolderLevel = shareListInfoAdv.SubFolderLevel
@@ -383,7 +383,7 @@ Partial Public Class frmPowerSearchWizard
         Dim strServer As String = String.Empty
         Dim blnIncludeSubFolders As Boolean = False
         Dim intSubFolderLevel As Integer = 0
-        Dim shareListInfoAdv As FolderSelection
+        Dim shareListInfoAdv As ReportScheduling.SharedFolderOptions
         Try
 
             For Each node In trvShareFolder.Nodes
@@ -394,7 +394,7 @@ Partial Public Class frmPowerSearchWizard
                     If blnCollect Then
                         If Not String.IsNullOrEmpty(strAllShares) Then
                             If strAllShares = "#SHARE#" Then
-                                shareListInfoAdv = New FolderSelection()
+                                shareListInfoAdv = New ReportScheduling.SharedFolderOptions()
                                 shareListInfoAdv.SharedFolderName = node.Text
                                 blnIncludeSubFolders = shareListInfoAdv.IncludeSubFolders
                                 intSubFolderLevel = shareListInfoAdv.SubFolderLevel

@@ -170,7 +170,7 @@ Partial Public Class frmPowerSearchWizard
         Try
             ' Duplicates are detected by display name, not by SID, so two accounts with the same
             ' text are listed once.
-            If (Not AccountProfileManager.ListItemPresent(lvwSelectedAccounts, strUserName)) Then
+            If (Not DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, strUserName)) Then
                 AddAccountListItem(lvwSelectedAccounts, strUserName, strSid, domainName)
                 ' The new item is taken to be the last one. It is selected without clearing
                 ' earlier selections, so every collected account ends up selected.
@@ -225,7 +225,7 @@ Partial Public Class frmPowerSearchWizard
         End Try
     End Sub
 
-    Private Sub ResetButtonClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdReset.Click
+    Private Sub ResetButtonClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _cmdExportCsv.Click
         Try
             If lvwSelectedAccounts.Items.Count > 0 Then
                 lvwSelectedAccounts.Items.Clear()
@@ -237,15 +237,15 @@ Partial Public Class frmPowerSearchWizard
     End Sub
 
     Private Sub ShowSelectedProfileTip(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSaveAccounts.Click
-        AccountProfileManager.ShowTipForUserProfile(ToolTipGeneral, _cboFilter, _cboFilter)
+        DomainTreeHelpers.ShowTipForUserProfile(ToolTipGeneral, _cboFilter, _cboFilter)
     End Sub
 
     Private Sub ShowSavedProfilesTip(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSaveFolders.Click
-        AccountProfileManager.ShowTipForUserProfile(ToolTipGeneral, _cboFilter, _cboSortOrder)
+        DomainTreeHelpers.ShowTipForUserProfile(ToolTipGeneral, _cboFilter, _cboSortOrder)
     End Sub
 
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
-        AccountProfileManager.LoadSavedShareProfiles(_cboSortOrder)
+        DomainTreeHelpers.LoadSavedShareProfiles(_cboSortOrder)
         ' Profiles are loaded before the base call because MyBase.OnLoad raises the Load event, so
         ' handlers of that event see a filled list.
         MyBase.OnLoad(e)
@@ -259,7 +259,7 @@ Partial Public Class frmPowerSearchWizard
                 ' The placeholder text written back on every failure in AddSharesFromProfile is
                 ' ignored here, as is empty text. UpdateButtonStates still runs in both cases.
                 If _cboSortOrder.Text.ToString() <> "--Select a Profile--" AndAlso _cboSortOrder.Text.ToString() <> "" Then
-                    AccountProfileManager.GetSavedShareFolders(_cboSortOrder.Text, lstSavedUsers)
+                    DomainTreeHelpers.GetSavedShareFolders(_cboSortOrder.Text, lstSavedUsers)
                     AddSharesFromProfile(Me.lvwFolders, lstSavedUsers)
                 End If
             End If
@@ -290,18 +290,18 @@ Partial Public Class frmPowerSearchWizard
                         strFolderPath = Mid(strFolderPath, 1, Len(strFolderPath) - 1)
                     End If
                     ' An invalid path aborts the rest of the profile, not just this entry.
-                    If Not AccountProfileManager.IsValidUNCPath(strFolderPath) Then
+                    If Not DomainTreeHelpers.IsValidUNCPath(strFolderPath) Then
                         MsgBox("The share/folder UNC path is incorrect.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                         _cboSortOrder.Text = "--Select a Profile--"
                         Exit Sub
                     End If
 
-                    If AccountProfileManager.ListItemPresent(objListView, strFolderPath) Then
+                    If DomainTreeHelpers.ListItemPresent(objListView, strFolderPath) Then
                     Else
                         If Not mGlob.GB_FullVersion Then
-                            If AccountProfileManager.GetComputerNameFromUncPath(strFolderPath, strComputerName) Then
-                                If AccountProfileManager.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomainName, strPDCName, objComputerDetails) Then
-                                    If AccountProfileManager.ISEmpty(strDomainName) Then
+                            If DomainTreeHelpers.GetComputerNameFromUncPath(strFolderPath, strComputerName) Then
+                                If DomainTreeHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomainName, strPDCName, objComputerDetails) Then
+                                    If DomainTreeHelpers.ISEmpty(strDomainName) Then
                                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                         _cboSortOrder.Text = "--Select a Profile--"
                                         Exit Sub
@@ -325,9 +325,9 @@ Partial Public Class frmPowerSearchWizard
                         ' profile combo and stops the loop, and shares added so far stay in the
                         ' list. If no computer name can be taken from the path, the domain check
                         ' is skipped and the share is still considered.
-                        If AccountProfileManager.GetComputerNameFromUncPath(strFolderPath, strComputerName) Then
-                            If AccountProfileManager.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomainName, strPDCName, objComputerDetails) Then
-                                If AccountProfileManager.ISEmpty(strDomainName) Then
+                        If DomainTreeHelpers.GetComputerNameFromUncPath(strFolderPath, strComputerName) Then
+                            If DomainTreeHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomainName, strPDCName, objComputerDetails) Then
+                                If DomainTreeHelpers.ISEmpty(strDomainName) Then
                                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                     _cboSortOrder.Text = "--Select a Profile--"
                                     Exit Sub

@@ -272,10 +272,10 @@ Err_Handler:
         Dim strTaskNameGetHostDetail As String = Mid(strEnumObjectType, InStr(strEnumObjectType, "-") + 1)
 
 
-        If ADConnectionManager.BackEndDatabase = ConnType.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objCommand = CreateObject("ADODB.Connection")
             blnConnectionOpened = DomainTreeHelpers.OpenConnection(objCommand, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-        ElseIf ADConnectionManager.BackEndDatabase = ConnType.SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnConnectionOpened = DomainTreeHelpers.OpenDBConnectionEx(objCommand, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             ' Only SQL sets a table prefix. For Access it stays empty, so the queries below name
             ' the bare tables.
@@ -284,10 +284,10 @@ Err_Handler:
 
 
         If blnConnectionOpened Then
-            If ADConnectionManager.BackEndDatabase = ConnType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objRecordset = CreateObject("ADODB.Recordset")
                 blnDataAvailable = DomainTreeHelpers.OpenRecordSet(objRecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName) & " And [Enum Object Type] = " & DomainTreeHelpers.Quotes(strEnumObjectType), objCommand, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = ConnType.SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnDataAvailable = DomainTreeHelpers.OpenRecordsetEx(objCommand, objRecordset, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName) & " And [Enum Object Type] = " & DomainTreeHelpers.Quotes(strEnumObjectType))
             End If
 
@@ -308,14 +308,14 @@ Err_Handler:
 
                     objRecordset.MoveNext()
                 Loop
-                If ADConnectionManager.BackEndDatabase = ConnType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     DomainTreeHelpers.CloseRecordset(objRecordset, True)
                 Else
                     DomainTreeHelpers.CloseRecordsetEx(objRecordset)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = ConnType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 DomainTreeHelpers.CloseConnection(objCommand)
             Else
                 DomainTreeHelpers.CloseDBConnectionEx(objCommand)
@@ -422,10 +422,10 @@ Err_Handler:
 
             Next
             ' Tables are checked before enumeration so the enumerator has somewhere to write.
-            If ADConnectionManager.BackEndDatabase = ConnType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 Call StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = ConnType.SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 Call StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             [Enum].CollectFolderWithDictionary(aryUserIdPassword, False)
@@ -463,10 +463,10 @@ Err_Handler:
         blnDataAvailable = False
         strTableResName = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = ConnType.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
             blnConnectionOpened = DomainTreeHelpers.OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-        ElseIf ADConnectionManager.BackEndDatabase = ConnType.SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnConnectionOpened = DomainTreeHelpers.OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
         End If
@@ -474,13 +474,13 @@ Err_Handler:
         objEnum = New Enumerator
 
         If blnConnectionOpened Then
-            If ADConnectionManager.BackEndDatabase = ConnType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objRecordset = CreateObject("ADODB.Recordset")
                 ' 3 is adUseClient. A client cursor makes RecordCount (used below) return the real
                 ' count instead of -1; the SQL branch asks for the same.
                 objRecordset.CursorLocation = 3
                 blnDataAvailable = DomainTreeHelpers.OpenRecordSet(objRecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName) & " And [Enum Object Type] = " & DomainTreeHelpers.Quotes("Reports-Enumeration-Shares"), objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = ConnType.SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnDataAvailable = DomainTreeHelpers.OpenRecordsetEx_WithLocation(objConnection, objRecordset, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName) & " And [Enum Object Type] = " & DomainTreeHelpers.Quotes("Reports-Enumeration-Shares"), DomainTreeHelpers.CursorLocation.adUseClient)
             End If
 
@@ -490,9 +490,9 @@ Err_Handler:
                     StartupHelpers.GObj_DataHandler.GStr_Resource = "Reports"
                     StartupHelpers.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
                     objEnum.GObj_DataHandler = StartupHelpers.GObj_DataHandler
-                    If ADConnectionManager.BackEndDatabase = ConnType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Call StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-                    ElseIf ADConnectionManager.BackEndDatabase = ConnType.SQL Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         Call StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                     End If
                     ' Sized to the row count so each host gets one slot.
@@ -522,14 +522,14 @@ Err_Handler:
 
                     objRecordset.MoveNext()
                 Loop
-                If ADConnectionManager.BackEndDatabase = ConnType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     DomainTreeHelpers.CloseRecordset(objRecordset, True)
                 Else
                     DomainTreeHelpers.CloseRecordsetEx(objRecordset)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = ConnType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 DomainTreeHelpers.CloseConnection(objConnection)
             Else
                 DomainTreeHelpers.CloseDBConnectionEx(objConnection)

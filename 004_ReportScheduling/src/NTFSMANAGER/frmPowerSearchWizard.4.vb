@@ -493,7 +493,7 @@ Partial Public Class frmPowerSearchWizard
             _importFilePath = My.Forms.MainForm.CDial.FileName
             If Not DomainTreeHelpers.ISEmpty(_importFilePath) Then
 
-                mobjProcessingDialog = New ReportProgress()
+                mobjProcessingDialog = New ReportScheduling.ProgressDialogController()
                 mobjProcessingDialog.DialogCaption = "Importing..."
                 mobjProcessingDialog.DataCollectorObject = Me
                 mobjProcessingDialog.ProgressDialog = frmProgressDialog

@@ -24,7 +24,7 @@ Partial Public Class frmPowerSearchWizard
         ' "Enumeration-Shares". With no "-", InStr is 0 and the whole name is kept.
         Dim strReportName As String = Mid(DbName, InStr(DbName, "-") + 1)
         If (Servernames.Count > 0) Then
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.enumBackEndDatabase.Accesss Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' Access tables carry no database prefix; for SQL Server, strDBName is put in
                 ' front of the table name.
                 strDBName = String.Empty
@@ -77,7 +77,7 @@ Partial Public Class frmPowerSearchWizard
             ' Drops the trailing comma and wraps the list in parentheses, e.g.
             ' "('\\SRV01','\\SRV02')".
             strAddCondition = "(" & Strings.Left(strAddCondition, Len(strAddCondition) - 1) & ")"
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.enumBackEndDatabase.Accesss Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rsObjects = CreateObject("ADODB.Connection")
                 If OpenConnection(rsObjects, DbName) Then
                     rsDb = CreateObject("ADODB.Recordset")
@@ -93,7 +93,7 @@ Partial Public Class frmPowerSearchWizard
                     End If
                     CloseConnection(rsObjects)
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.enumBackEndDatabase.SqlDatabase Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If OpenDBConnectionEx(rsObjects, DbName) Then
                     If OpenRecordsetEx(rsObjects, rsDb, "Select * from [" & strDBName & "tblShares] where [ServerName] in " & strAddCondition) Then
                         Do
@@ -233,7 +233,7 @@ Partial Public Class frmPowerSearchWizard
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called whatever
             ' the backend is.
-            If HasServersWithoutStatus(servernames, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.enumBackEndDatabase.Accesss, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
+            If HasServersWithoutStatus(servernames, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
                 CollectSharesForHosts(servernames)
             End If
 
@@ -266,7 +266,7 @@ Partial Public Class frmPowerSearchWizard
                 LoadHostNamesFromDatabase(strReportName, servernames)
             End If
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-            If HasServersWithoutStatus(servernames, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.enumBackEndDatabase.Accesss, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
+            If HasServersWithoutStatus(servernames, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
                 CollectSharesForHosts(servernames)
 
 
@@ -293,7 +293,7 @@ Partial Public Class frmPowerSearchWizard
         Dim MsSqlDtAdptforListview As SqlDataAdapter
 
         Dim strQuery As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.enumBackEndDatabase.Accesss Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' Without a filter there is no ORDER BY; with one, rows are sorted by account name.
             If ISEmpty(strFilter) Then
                 strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " & Quotes("\\" & ServerName)
@@ -301,7 +301,7 @@ Partial Public Class frmPowerSearchWizard
                 strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " & Quotes("\\" & ServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
 
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.enumBackEndDatabase.SqlDatabase Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
             If ISEmpty(strFilter) Then
                 ' SQL Server uses the fully qualified [db].dbo.[table] name because the connection
@@ -321,7 +321,7 @@ Partial Public Class frmPowerSearchWizard
         ' Clearing the grid first means a failed load leaves it empty rather than showing stale
         ' rows.
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.enumBackEndDatabase.Accesss Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If OpenOLEDBConnection(DbConn, strDBName) Then
                 DbDataAdpt = New OleDbDataAdapter(strQuery, DbConn)
                 objADDtAdp = New OleDbDataAdapter(dcQuery, DbConn)
@@ -337,7 +337,7 @@ Partial Public Class frmPowerSearchWizard
             End If
             ' Close is called even when the open failed.
             CloseOLEDBConnection(DbConn)
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.enumBackEndDatabase.SqlDatabase Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If OpenSQLConnection(ObjDb, "") Then
                 MsSqlDtAdpt = New SqlDataAdapter(strQuery, ObjDb)
                 MsSqlDtAdptforListview = New SqlDataAdapter(dcQuery, ObjDb)
@@ -371,7 +371,7 @@ Partial Public Class frmPowerSearchWizard
         Try
             CollectServersWithoutStatus = False
             Dim strQuery As String
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.enumBackEndDatabase.Accesss Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 strDBName = String.Empty
             End If
             strReportName = Mid(DbName, InStr(DbName, "-") + 1)
@@ -435,9 +435,9 @@ Partial Public Class frmPowerSearchWizard
             Next
             ' The backend decides whether the Access database or the SQL Server tables are
             ' checked.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.enumBackEndDatabase.Accesss Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.enumBackEndDatabase.SqlDatabase Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -498,14 +498,14 @@ Partial Public Class frmPowerSearchWizard
             strServers = Strings.Left(strServers, Len(strServers) - 1)
         End If
 
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.enumBackEndDatabase.Accesss Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If ISEmpty(strFilter) Then
                 ' DISTINCT collapses rows repeated for the same account, type and server.
                 strQuery = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in ( " & strServers & ")"
             Else
                 strQuery = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in (" & strServers & ")  And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.enumBackEndDatabase.SqlDatabase Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If ISEmpty(strFilter) Then
                 strQuery = "Select distinct [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] in ( " & strServers & ")"
             Else
@@ -518,7 +518,7 @@ Partial Public Class frmPowerSearchWizard
         ObjDb = Nothing
         ' Clearing the grid first means a failed load leaves it empty.
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.enumBackEndDatabase.Accesss Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If OpenOLEDBConnection(DbConn, strDBName) Then
                 DbDataAdpt = New OleDbDataAdapter(strQuery, DbConn)
                 Objdtset = New DataSet
@@ -527,7 +527,7 @@ Partial Public Class frmPowerSearchWizard
             End If
             ' Close is called even when the open failed.
             CloseOLEDBConnection(DbConn)
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.enumBackEndDatabase.SqlDatabase Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If OpenSQLConnection(ObjDb, "") Then
                 MsSqlDtAdpt = New SqlDataAdapter(strQuery, ObjDb)
                 Objdtset = New DataSet

@@ -55,22 +55,6 @@ Partial Public Class frmPowerSearchWizard
 
     End Sub
 
-    Private Sub ShowAccountsTooltip(ByVal sender As System.Object, ByVal e As System.EventArgs)
-
-        Dim strText As String
-        Dim intX As ToolTipIcon = ToolTipIcon.Info
-
-        strText = "Enter user or group account names for which you" & vbNewLine & _
-                  "would like to view permissions on files/folders. " & vbNewLine & vbNewLine & _
-                  "Example. " & vbNewLine & _
-                  "For Builtin account, BUILTIN\Administrators" & vbNewLine & _
-                  "For domain account, <Domain Name>\<account Name>" & vbNewLine & _
-                  "For Local account, <Server Name>\<Account name>"
-
-        Call ShowTooltip(strText, _txtAccountFilter, _
-                         "Specify User/Group Accounts", intX)
-
-    End Sub
     Private Sub ShowTooltip(ByVal MessageInfo As String, ByRef ControlName As IWin32Window, _
                             Optional ByVal Caption As String = "", _
                             Optional ByRef icon As ToolTipIcon = ToolTipIcon.None)
@@ -187,11 +171,11 @@ Partial Public Class frmPowerSearchWizard
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConn = CreateObject("ADODB.Connection")
                 blnOpen = DomainTreeHelpers.OpenConnection(objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
 
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseType.SQLServerDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnOpen = DomainTreeHelpers.OpenDBConnectionEx(objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 strResName = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
             End If
@@ -200,13 +184,13 @@ Partial Public Class frmPowerSearchWizard
             If blnOpen Then
 
                 'Get All the Found Host Name
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRs = CreateObject("ADODB.Recordset")
                     blnRsOpen = DomainTreeHelpers.OpenRecordSet(objRs, "Select * from [tblHostsListForObjectEnum] where " & _
                                                "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName), objConn, _
                                                DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
 
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseType.SQLServerDB Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                     blnRsOpen = DomainTreeHelpers.OpenRecordsetEx(objConn, objRs, "Select * from [" & strResName & "tblHostsListForObjectEnum] where " & _
                                                 "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
@@ -222,7 +206,7 @@ Partial Public Class frmPowerSearchWizard
                         objRs.MoveNext()
                     Loop
 
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.AccessDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         blnRes = True
                         DomainTreeHelpers.CloseRecordset(objRs, blnRes)
                     Else
@@ -231,7 +215,7 @@ Partial Public Class frmPowerSearchWizard
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     DomainTreeHelpers.CloseConnection(objConn)
                 Else
                     DomainTreeHelpers.CloseDBConnectionEx(objConn)
@@ -267,7 +251,7 @@ Partial Public Class frmPowerSearchWizard
 
         If DomainTreeHelpers.ISEmpty(strReportID) = False Or DomainTreeHelpers.ISEmpty(strTaskName) = False Then
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConn = CreateObject("ADODB.Connection")
                 blnFOpen = DomainTreeHelpers.OpenConnection(objConn, strDBFullPath)
                 strResName = ""
@@ -294,7 +278,7 @@ Partial Public Class frmPowerSearchWizard
 
                 strSQL = strSQL & strWhereClause
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRs = CreateObject("ADODB.Recordset")
 
                     blnOpen = DomainTreeHelpers.OpenRecordSet(objRs, strSQL, objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
@@ -306,14 +290,14 @@ Partial Public Class frmPowerSearchWizard
                     If objRs.EOF = False Then
                         blnHideIdenticalPermissions = IIf(objRs("Hide Identical Permissions").Value = "Y", True, False)
                     End If
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.AccessDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         DomainTreeHelpers.CloseRecordset(objRs, True)
                     Else
                         DomainTreeHelpers.CloseRecordsetEx(objRs)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     DomainTreeHelpers.CloseConnection(objConn)
                 Else
                     DomainTreeHelpers.CloseDBConnectionEx(objConn)
@@ -326,7 +310,7 @@ Partial Public Class frmPowerSearchWizard
 CloseHandler:
 
         If Not objRs Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 DomainTreeHelpers.CloseRecordset(objRs, True)
             Else
                 DomainTreeHelpers.CloseRecordsetEx(objRs)
@@ -335,7 +319,7 @@ CloseHandler:
 
 
         If Not objConn Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseType.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 DomainTreeHelpers.CloseConnection(objConn)
             Else
                 DomainTreeHelpers.CloseDBConnectionEx(objConn)

@@ -27,7 +27,7 @@ Partial Public Class frmPowerSearchWizard
         Dim L_blnHideIdenticalPermissions As String
         On Error GoTo ErrHandler
         If Not DomainTreeHelpers.ISEmpty(strDBFullPath) And Not DomainTreeHelpers.ISEmpty(strReportID) Then
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' The delete runs on its own before the connection is opened. If opening the
                 ' connection or the recordset fails afterwards, the old row is already gone and no
                 ' new row is written.
@@ -41,7 +41,7 @@ Partial Public Class frmPowerSearchWizard
                 L_blnOpen = DomainTreeHelpers.OpenDBConnectionEx(L_objConn, strDBFullPath)
             End If
             If L_blnOpen = True Then
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     L_objRS = CreateObject("ADODB.Recordset")
                     ' The condition 1=2 can never match, so the recordset opens empty but still
                     ' has the table's columns. It is used only so AddNew can insert the row.
@@ -65,14 +65,14 @@ Partial Public Class frmPowerSearchWizard
                     ' After this close, L_objRS is still not Nothing, so CleanUp closes it a
                     ' second time. The close helpers must therefore accept an object that is
                     ' already closed. The same applies to the connection.
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Call DomainTreeHelpers.CloseRecordset(L_objRS)
                     Else
                         Call DomainTreeHelpers.CloseRecordsetEx(L_objRS)
                     End If
 
                 End If
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call DomainTreeHelpers.CloseConnection(L_objConn)
                 Else
                     Call DomainTreeHelpers.CloseDBConnectionEx(L_objConn)
@@ -83,14 +83,14 @@ Partial Public Class frmPowerSearchWizard
 ' way.
 CleanUp:
         If L_objRS IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Call DomainTreeHelpers.CloseRecordset(L_objRS)
             Else
                 Call DomainTreeHelpers.CloseRecordsetEx(L_objRS)
             End If
         End If
         If L_objConn IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Call DomainTreeHelpers.CloseConnection(L_objConn)
             Else
                 Call DomainTreeHelpers.CloseDBConnectionEx(L_objConn)
@@ -118,11 +118,11 @@ ErrHandler:
         Dim L_StrQuery As String = String.Empty
         Dim L_strTableNameRes As String = String.Empty
         Try
-            If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 L_objConn = CreateObject("ADODB.Connection")
                 L_blnOpen = DomainTreeHelpers.OpenConnection(L_objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
                 L_StrQuery = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & DomainTreeHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(_lastDomainName)
-            ElseIf (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SingleTable) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 L_blnOpen = DomainTreeHelpers.OpenDBConnectionEx(L_objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 L_strTableNameRes = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
                 ' On SingleTable, the table name is the text from GetTableResName placed directly
@@ -131,7 +131,7 @@ ErrHandler:
             End If
             If (L_blnOpen = True) Then
                 L_objConn.Execute(L_StrQuery)
-                If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     Call DomainTreeHelpers.CloseConnection(L_objConn)
                 Else
                     Call DomainTreeHelpers.CloseDBConnectionEx(L_objConn)
@@ -154,19 +154,19 @@ ErrHandler:
         Dim L_blnOpen As Boolean = False
         Dim L_blnRSOpen As Boolean = False
         Try
-            If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 L_objConn = CreateObject("ADODB.Connection")
                 L_blnOpen = DomainTreeHelpers.OpenConnection(L_objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-            ElseIf (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SingleTable) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 L_blnOpen = DomainTreeHelpers.OpenDBConnectionEx(L_objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If (L_blnOpen = True) Then
                 Dim strQuery As String
                 strQuery = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & DomainTreeHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(_lastDomainName)
-                If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     L_objRS = CreateObject("ADODB.Recordset")
                     L_blnRSOpen = DomainTreeHelpers.OpenRecordSet(L_objRS, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & DomainTreeHelpers.Quotes(_lastDomainName), L_objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
-                ElseIf (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SingleTable) Then
+                ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                     L_blnRSOpen = DomainTreeHelpers.OpenRecordsetEx(L_objConn, L_objRS, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & DomainTreeHelpers.Quotes(_lastDomainName))
                 End If
                 ' Each matching record is given the new name and saved before the cursor moves on.
@@ -177,13 +177,13 @@ ErrHandler:
                         L_objRS.Update()
                         L_objRS.MoveNext()
                     End While
-                    If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                         Call DomainTreeHelpers.CloseRecordset(L_objRS)
                     Else
                         Call DomainTreeHelpers.CloseRecordsetEx(L_objRS)
                     End If
                 End If
-                If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     Call DomainTreeHelpers.CloseConnection(L_objConn)
                 Else
                     Call DomainTreeHelpers.CloseDBConnectionEx(L_objConn)
@@ -206,11 +206,11 @@ ErrHandler:
         Dim L_StrQuery As String = String.Empty
         Dim L_strTableNameRes As String = String.Empty
         Try
-            If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 L_objConn = CreateObject("ADODB.Connection")
                 L_blnOpen = DomainTreeHelpers.OpenConnection(L_objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
                 L_StrQuery = "Update [tblReportHostInputSettings] Set [TaskName]=" & DomainTreeHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(_lastDomainName)
-            ElseIf (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SingleTable) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 L_blnOpen = DomainTreeHelpers.OpenDBConnectionEx(L_objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 L_strTableNameRes = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
                 ' The SingleTable table name is built the same way as in ReplaceTaskNameOnServers:
@@ -219,7 +219,7 @@ ErrHandler:
             End If
             If (L_blnOpen = True) Then
                 L_objConn.Execute(L_StrQuery)
-                If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     Call DomainTreeHelpers.CloseConnection(L_objConn)
                 Else
                     Call DomainTreeHelpers.CloseDBConnectionEx(L_objConn)
@@ -242,17 +242,17 @@ ErrHandler:
         Dim L_blnOpen As Boolean = False
         Dim L_blnRSOpen As Boolean = False
         Try
-            If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 L_objConn = CreateObject("ADODB.Connection")
                 L_blnOpen = DomainTreeHelpers.OpenConnection(L_objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-            ElseIf (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SingleTable) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 L_blnOpen = DomainTreeHelpers.OpenDBConnectionEx(L_objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If (L_blnOpen = True) Then
-                If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     L_objRS = CreateObject("ADODB.Recordset")
                     L_blnRSOpen = DomainTreeHelpers.OpenRecordSet(L_objRS, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & DomainTreeHelpers.Quotes(_lastDomainName), L_objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
-                ElseIf (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.SingleTable) Then
+                ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                     L_blnRSOpen = DomainTreeHelpers.OpenRecordsetEx(L_objConn, L_objRS, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & DomainTreeHelpers.Quotes(_lastDomainName))
                 End If
                 If (L_blnRSOpen = True) Then
@@ -261,13 +261,13 @@ ErrHandler:
                         L_objRS.Update()
                         L_objRS.MoveNext()
                     End While
-                    If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                         Call DomainTreeHelpers.CloseRecordset(L_objRS)
                     Else
                         Call DomainTreeHelpers.CloseRecordsetEx(L_objRS)
                     End If
                 End If
-                If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     Call DomainTreeHelpers.CloseConnection(L_objConn)
                 Else
                     Call DomainTreeHelpers.CloseDBConnectionEx(L_objConn)
@@ -291,7 +291,7 @@ ErrHandler:
         Dim L_blnRSOpen As Boolean = False
         Dim aceType As String
         Try
-            If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 'Delete existing entries for the given task name
                 Call DomainTreeHelpers.Zap("tblSelectedAceTypes", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
                 L_objConn = CreateObject("ADODB.Connection")
@@ -303,7 +303,7 @@ ErrHandler:
                 L_blnOpen = DomainTreeHelpers.OpenDBConnectionEx(L_objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If (L_blnOpen = True) Then
-                If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     L_objRS = CreateObject("ADODB.Recordset")
                     ' The condition 1=2 opens an empty recordset that has the table's columns. It
                     ' is used only for AddNew.
@@ -324,13 +324,13 @@ ErrHandler:
                             L_objRS.Update()
                         End If
                     Next
-                    If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                         Call DomainTreeHelpers.CloseRecordset(L_objRS)
                     Else
                         Call DomainTreeHelpers.CloseRecordsetEx(L_objRS)
                     End If
                 End If
-                If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     Call DomainTreeHelpers.CloseConnection(L_objConn)
                 Else
                     Call DomainTreeHelpers.CloseDBConnectionEx(L_objConn)
@@ -353,7 +353,7 @@ ErrHandler:
         Dim L_blnRSOpen As Boolean = False
         Dim Basicpermission As String
         Try
-            If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 'Delete existing entries for the given task name
                 Call DomainTreeHelpers.Zap("tblSelectedBasicPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
                 L_objConn = CreateObject("ADODB.Connection")
@@ -365,7 +365,7 @@ ErrHandler:
                 L_blnOpen = DomainTreeHelpers.OpenDBConnectionEx(L_objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If (L_blnOpen = True) Then
-                If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     L_objRS = CreateObject("ADODB.Recordset")
                     ' The condition 1=2 gives an empty recordset that has the table's columns,
                     ' ready for AddNew.
@@ -384,13 +384,13 @@ ErrHandler:
                             L_objRS.Update()
                         End If
                     Next
-                    If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                         Call DomainTreeHelpers.CloseRecordset(L_objRS)
                     Else
                         Call DomainTreeHelpers.CloseRecordsetEx(L_objRS)
                     End If
                 End If
-                If (ADConnectionManager.BackEndDatabase = ADConnectionManager.DatabaseType.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     Call DomainTreeHelpers.CloseConnection(L_objConn)
                 Else
                     Call DomainTreeHelpers.CloseDBConnectionEx(L_objConn)

@@ -18,7 +18,7 @@ Partial Public Class frmPowerSearchWizard
         blnOpenConn = False
         Dim blnOpenRecordset As Boolean = False
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' Earlier rows for this task are deleted before the connection opens. Saving the
                 ' same task again therefore replaces its list instead of appending to it.
                 Zap("tblSelectedAdvancedPermissions", GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & Quotes(strTaskName))
@@ -32,7 +32,7 @@ Partial Public Class frmPowerSearchWizard
                 blnOpenConn = OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnOpenConn = True Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRecordset = CreateObject("ADODB.Recordset")
                     ' "where 1=2" matches no row, so the recordset carries only the table's
                     ' columns and is used just for AddNew. No stored rows are fetched.
@@ -53,13 +53,13 @@ Partial Public Class frmPowerSearchWizard
                     Next
                     ' The recordset must be closed with the helper that matches the back end that
                     ' opened it.
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objRecordset, True)
                     Else
                         CloseRecordsetEx(objRecordset)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)
@@ -85,7 +85,7 @@ Partial Public Class frmPowerSearchWizard
         blnOpenConn = False
         Dim blnOpenRecordset As Boolean = False
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Zap("tblSelectedCommonPermissions", GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & Quotes(strTaskName))
                 objConnection = CreateObject("ADODB.Connection")
                 blnOpenConn = OpenConnection(objConnection, GObj_DataHandler.DbName("Power Search"))
@@ -94,7 +94,7 @@ Partial Public Class frmPowerSearchWizard
                 blnOpenConn = OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnOpenConn = True Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRecordset = CreateObject("ADODB.Recordset")
                     blnOpenRecordset = OpenRecordSet(objRecordset, "Select * from [tblSelectedCommonPermissions] where 1=2", objConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -109,13 +109,13 @@ Partial Public Class frmPowerSearchWizard
                             objRecordset.Update()
                         End If
                     Next
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objRecordset, True)
                     Else
                         CloseRecordsetEx(objRecordset)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)
@@ -142,7 +142,7 @@ Partial Public Class frmPowerSearchWizard
         objRecordset = Nothing
         Dim blnOpenRecordset As Boolean = False
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Zap("tblSearchReports", GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & Quotes(strTaskName))
                 objConnection = CreateObject("ADODB.Connection")
                 blnSuccess = OpenConnection(objConnection, GObj_DataHandler.DbName("Power Search"))
@@ -151,7 +151,7 @@ Partial Public Class frmPowerSearchWizard
                 blnSuccess = OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnSuccess = True Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRecordset = CreateObject("ADODB.Recordset")
                     blnOpenRecordset = OpenRecordSet(objRecordset, "Select * from [tblSearchReports] where 1=2", objConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
 
@@ -181,13 +181,13 @@ Partial Public Class frmPowerSearchWizard
                         objRecordset("IsBasic") = strIsBasic
                         objRecordset.Update()
                     End If
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objRecordset, True)
                     Else
                         CloseRecordsetEx(objRecordset)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)
@@ -366,7 +366,7 @@ ErrorHandler:
         objRecordset = Nothing
         blnOpenConn = False
         Dim blnOpenRecordset As Boolean = False
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Zap("tblAccountsList", strDBName, "[TaskName] = " & Quotes(strTaskName))
             objConnection = CreateObject("ADODB.Connection")
             blnOpenConn = OpenConnection(objConnection, strDBName)
@@ -375,7 +375,7 @@ ErrorHandler:
             blnOpenConn = OpenDBConnectionEx(objConnection, strDBName)
         End If
         If blnOpenConn = True Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objRecordset = CreateObject("ADODB.Recordset")
                 blnOpenRecordset = OpenRecordSet(objRecordset, "Select * from [tblAccountsList] where 1=2", objConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
             Else
@@ -395,24 +395,24 @@ ErrorHandler:
                     objRecordset("ReportID").Value = strReportID
                     objRecordset.Update()
                 Next
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(objRecordset, True)
                 Else
                     CloseRecordsetEx(objRecordset)
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)
             End If
         End If
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(objRecordset, True)
         Else
             CloseRecordsetEx(objRecordset)
         End If
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseConnection(objConnection)
         Else
             CloseDBConnectionEx(objConnection)

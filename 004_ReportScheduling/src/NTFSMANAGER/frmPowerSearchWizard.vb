@@ -71,8 +71,6 @@ Partial Public Class frmPowerSearchWizard
 	Friend WithEvents optShowInherited As System.Windows.Forms.RadioButton
 	Friend WithEvents optShowBoth As System.Windows.Forms.RadioButton
 	Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
-	Friend WithEvents cmdRemove As System.Windows.Forms.Button
-	Friend WithEvents cmdReset As System.Windows.Forms.Button
 	Friend WithEvents Button1 As System.Windows.Forms.Button
 	Friend WithEvents Label5 As System.Windows.Forms.Label
 	Friend WithEvents Label7 As System.Windows.Forms.Label
@@ -119,7 +117,7 @@ Partial Public Class frmPowerSearchWizard
 	Private Const SelectServerHint As String = "Select one or more server(s) to enumerate the shared folders and a server to view all the user/group accounts available."
 	Private _collectedFolders As Collection
 	Dim _selectedServer As String
-	Dim _reportProfile As ReportScheduling.NTFSManagerCommon.ObjectTypeEnum
+	Dim _reportProfile As NTFSManagerCommon.ObjectTypeEnum
 	Dim _showParentPermissionWarning As Boolean
 	Dim _importFilePath As String
 	Dim _selectedDomain As String

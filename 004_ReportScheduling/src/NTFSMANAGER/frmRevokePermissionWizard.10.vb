@@ -20,30 +20,30 @@ Partial Public Class frmRevokePermissionWizard
         Dim strAdvancedPermission As String
 
         Try
-            If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' Every row for this task is deleted before the new ones are written, so saving
                 ' the same task again replaces its permissions rather than adding to them. If the
                 ' list is empty, the task ends up with no rows.
-                AccountProfileManager.Zap("tblSelectedAdvancedPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), ("[TaskName] = " & AccountProfileManager.Quotes(strTaskName)))
+                DomainTreeHelpers.Zap("tblSelectedAdvancedPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), ("[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName)))
                 adoCon = CreateObject("ADODB.Connection")
-                blnConnection = AccountProfileManager.OpenConnection(adoCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                blnConnection = DomainTreeHelpers.OpenConnection(adoCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
                 ' SQL Server table names carry the database name as a prefix, for example
                 ' PowerSearchtblSelectedAdvancedPermissions in place of the Access name
                 ' tblSelectedAdvancedPermissions.
-                AccountProfileManager.ZapSQLTable("[PowerSearchtblSelectedAdvancedPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), ("[TaskName] = " & AccountProfileManager.Quotes(strTaskName)))
+                DomainTreeHelpers.ZapSQLTable("[PowerSearchtblSelectedAdvancedPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), ("[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName)))
                 ' On SQL Server no connection object is created here; adoCon is passed in as
                 ' Nothing.
-                blnConnection = AccountProfileManager.OpenDBConnectionEx(adoCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                blnConnection = DomainTreeHelpers.OpenDBConnectionEx(adoCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnConnection Then
-                If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     adoRst = CreateObject("ADODB.Recordset")
                     ' The 1=2 filter opens an empty recordset that still has the table's columns,
                     ' so AddNew can be used without reading any existing rows.
-                    blnRecordset = AccountProfileManager.OpenRecordSet(adoRst, "Select * from [tblSelectedAdvancedPermissions] where 1=2", adoCon, AccountProfileManager.CursorType.adOpenForwardOnly, AccountProfileManager.LockType.adLockOptimistic)
+                    blnRecordset = DomainTreeHelpers.OpenRecordSet(adoRst, "Select * from [tblSelectedAdvancedPermissions] where 1=2", adoCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    blnRecordset = AccountProfileManager.OpenRecordsetEx(adoCon, adoRst, "Select * from [PowerSearchtblSelectedAdvancedPermissions] where 1=2")
+                    blnRecordset = DomainTreeHelpers.OpenRecordsetEx(adoCon, adoRst, "Select * from [PowerSearchtblSelectedAdvancedPermissions] where 1=2")
                 End If
 
                 If blnRecordset Then
@@ -60,18 +60,18 @@ Partial Public Class frmRevokePermissionWizard
 
                     ' The close call has to match the back end that opened the recordset:
                     ' CloseRecordset for Access and CloseRecordsetEx for SQL Server.
-                    If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
-                        AccountProfileManager.CloseRecordset(adoRst, True)
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                        DomainTreeHelpers.CloseRecordset(adoRst, True)
                     Else
-                        AccountProfileManager.CloseRecordsetEx(adoRst)
+                        DomainTreeHelpers.CloseRecordsetEx(adoRst)
                     End If
                 End If
                 ' The connection is closed with the matching back-end call, whether or not the
                 ' recordset opened.
-                If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
-                    AccountProfileManager.CloseConnection(adoCon)
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    DomainTreeHelpers.CloseConnection(adoCon)
                 Else
-                    AccountProfileManager.CloseDBConnectionEx(adoCon)
+                    DomainTreeHelpers.CloseDBConnectionEx(adoCon)
                 End If
 
             End If
@@ -91,20 +91,20 @@ Partial Public Class frmRevokePermissionWizard
         Dim strCommonPermission As String
 
         Try
-            If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
-                AccountProfileManager.Zap("tblSelectedCommonPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), ("[TaskName] = " & AccountProfileManager.Quotes(strTaskName)))
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                DomainTreeHelpers.Zap("tblSelectedCommonPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), ("[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName)))
                 adoCon = CreateObject("ADODB.Connection")
-                blnConnection = AccountProfileManager.OpenConnection(adoCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                blnConnection = DomainTreeHelpers.OpenConnection(adoCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
-                AccountProfileManager.ZapSQLTable("[PowerSearchtblSelectedCommonPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), ("[TaskName] = " & AccountProfileManager.Quotes(strTaskName)))
-                blnConnection = AccountProfileManager.OpenDBConnectionEx(adoCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                DomainTreeHelpers.ZapSQLTable("[PowerSearchtblSelectedCommonPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), ("[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName)))
+                blnConnection = DomainTreeHelpers.OpenDBConnectionEx(adoCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnConnection Then
-                If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     adoRst = CreateObject("ADODB.Recordset")
-                    blnRecordset = AccountProfileManager.OpenRecordSet(adoRst, "Select * from [tblSelectedCommonPermissions] where 1=2", adoCon, AccountProfileManager.CursorType.adOpenForwardOnly, AccountProfileManager.LockType.adLockOptimistic)
+                    blnRecordset = DomainTreeHelpers.OpenRecordSet(adoRst, "Select * from [tblSelectedCommonPermissions] where 1=2", adoCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    blnRecordset = AccountProfileManager.OpenRecordsetEx(adoCon, adoRst, "Select * from [PowerSearchtblSelectedCommonPermissions] where 1=2")
+                    blnRecordset = DomainTreeHelpers.OpenRecordsetEx(adoCon, adoRst, "Select * from [PowerSearchtblSelectedCommonPermissions] where 1=2")
                 End If
                 If blnRecordset Then
 
@@ -117,16 +117,16 @@ Partial Public Class frmRevokePermissionWizard
                         End If
                     Next
 
-                    If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
-                        AccountProfileManager.CloseRecordset(adoRst, True)
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                        DomainTreeHelpers.CloseRecordset(adoRst, True)
                     Else
-                        AccountProfileManager.CloseRecordsetEx(adoRst)
+                        DomainTreeHelpers.CloseRecordsetEx(adoRst)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
-                    AccountProfileManager.CloseConnection(adoCon)
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    DomainTreeHelpers.CloseConnection(adoCon)
                 Else
-                    AccountProfileManager.CloseDBConnectionEx(adoCon)
+                    DomainTreeHelpers.CloseDBConnectionEx(adoCon)
                 End If
 
             End If
@@ -146,22 +146,22 @@ Partial Public Class frmRevokePermissionWizard
         Dim blnConnection As Boolean = False
         Dim blnRecordset As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' Report details go to the "Permission Manager" database, while the permission
                 ' lists go to "Power Search". Only one report row is kept per task.
-                AccountProfileManager.Zap("tblRevokeSearchReports", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), ("[TaskName] = " & AccountProfileManager.Quotes(strTaskName)))
+                DomainTreeHelpers.Zap("tblRevokeSearchReports", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), ("[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName)))
                 adoCon = CreateObject("ADODB.Connection")
-                blnConnection = AccountProfileManager.OpenConnection(adoCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                blnConnection = DomainTreeHelpers.OpenConnection(adoCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
             Else
-                AccountProfileManager.ZapSQLTable("[PermissionManagertblRevokeSearchReports]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), ("[TaskName] = " & AccountProfileManager.Quotes(strTaskName)))
-                blnConnection = AccountProfileManager.OpenDBConnectionEx(adoCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                DomainTreeHelpers.ZapSQLTable("[PermissionManagertblRevokeSearchReports]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), ("[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName)))
+                blnConnection = DomainTreeHelpers.OpenDBConnectionEx(adoCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If blnConnection Then
-                If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     adoRst = CreateObject("ADODB.Recordset")
-                    blnRecordset = AccountProfileManager.OpenRecordSet(adoRst, "Select * from [tblRevokeSearchReports] where 1=2", adoCon, AccountProfileManager.CursorType.adOpenForwardOnly, AccountProfileManager.LockType.adLockOptimistic)
+                    blnRecordset = DomainTreeHelpers.OpenRecordSet(adoRst, "Select * from [tblRevokeSearchReports] where 1=2", adoCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    blnRecordset = AccountProfileManager.OpenRecordsetEx(adoCon, adoRst, "Select * from [PermissionManagertblRevokeSearchReports] where 1=2")
+                    blnRecordset = DomainTreeHelpers.OpenRecordsetEx(adoCon, adoRst, "Select * from [PermissionManagertblRevokeSearchReports] where 1=2")
                 End If
 
                 If blnRecordset Then
@@ -181,16 +181,16 @@ Partial Public Class frmRevokePermissionWizard
                         adoRst("GlobalGroup") = IIf(blnGlobalGroups, "Y", "N")
                         adoRst.Update()
                     End If
-                    If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
-                        AccountProfileManager.CloseRecordset(adoRst, True)
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                        DomainTreeHelpers.CloseRecordset(adoRst, True)
                     Else
-                        AccountProfileManager.CloseRecordsetEx(adoRst)
+                        DomainTreeHelpers.CloseRecordsetEx(adoRst)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
-                    AccountProfileManager.CloseConnection(adoCon)
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    DomainTreeHelpers.CloseConnection(adoCon)
                 Else
-                    AccountProfileManager.CloseDBConnectionEx(adoCon)
+                    DomainTreeHelpers.CloseDBConnectionEx(adoCon)
                 End If
             End If
 
@@ -324,7 +324,7 @@ errHandler:
         Dim blnConnection As Boolean = False
         Dim blnRecordSet As Boolean = False
 
-        If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Zap("tblAccountsList", strDBName, ("[TaskName] = " & Quotes(strTaskName)))
             dbHostingReport = CreateObject("ADODB.Connection")
             blnConnection = OpenConnection(dbHostingReport, strDBName)
@@ -334,9 +334,9 @@ errHandler:
         End If
 
         If blnConnection Then
-            If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rstADHostingreport = CreateObject("ADODB.Recordset")
-                blnRecordSet = OpenRecordSet(rstADHostingreport, "Select * from [tblAccountsList] where 1=2", dbHostingReport, AccountProfileManager.CursorType.adOpenForwardOnly, AccountProfileManager.LockType.adLockOptimistic)
+                blnRecordSet = OpenRecordSet(rstADHostingreport, "Select * from [tblAccountsList] where 1=2", dbHostingReport, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             Else
                 blnRecordSet = OpenRecordsetEx(dbHostingReport, rstADHostingreport, "Select * from [PowerSearchtblAccountsList] where 1=2")
             End If
@@ -357,14 +357,14 @@ errHandler:
 
                     rstADHostingreport.Update()
                 Next
-                If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(rstADHostingreport, True)
                 Else
                     CloseRecordsetEx(rstADHostingreport)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(dbHostingReport)
             Else
                 CloseDBConnectionEx(dbHostingReport)
@@ -372,13 +372,13 @@ errHandler:
         End If
 
 
-        If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(rstADHostingreport, True)
         Else
             CloseRecordsetEx(rstADHostingreport)
         End If
 
-        If ADConnectionManager.BackEndDatabase = DatabaseSelected.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseConnection(dbHostingReport)
         Else
             CloseDBConnectionEx(dbHostingReport)

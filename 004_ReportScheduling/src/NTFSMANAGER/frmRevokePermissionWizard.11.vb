@@ -112,7 +112,7 @@ Partial Public Class frmRevokePermissionWizard
         ' The back end decides both the table and the helper set: Access uses
         ' tblRevokeAccountsList with the Access helpers, SQL uses the PermissionManager-prefixed
         ' table with the Ex helpers. The same choice must be made at each open and close below.
-        If ADConnectionManager.BackEndDatabase = BackEndDatabases.MicrosoftAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Zap("tblRevokeAccountsList", strDBName, "[TaskName] = " & Quotes(strTaskName))
             cn = CreateObject("ADODB.Connection")
             boolResult = OpenConnection(cn, strDBName)
@@ -121,7 +121,7 @@ Partial Public Class frmRevokePermissionWizard
             boolResult = OpenDBConnectionEx(cn, strDBName)
         End If
         If (boolResult) Then
-            If ADConnectionManager.BackEndDatabase = BackEndDatabases.MicrosoftAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rs = CreateObject("ADODB.Recordset")
                 ' Forward-only with optimistic locking is enough because rows are only appended,
                 ' never read back or revisited.
@@ -141,13 +141,13 @@ Partial Public Class frmRevokePermissionWizard
                     rs("ReportID").Value = strReportID
                     rs.Update()
                 Next
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.MicrosoftAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(rs, True)
                 Else
                     CloseRecordsetEx(rs)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDatabases.MicrosoftAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(cn)
             Else
                 CloseDBConnectionEx(cn)
@@ -155,12 +155,12 @@ Partial Public Class frmRevokePermissionWizard
         End If
         ' These closes run on every path that completes normally, including when the connection or
         ' recordset did not open and after the closes above have already run.
-        If ADConnectionManager.BackEndDatabase = BackEndDatabases.MicrosoftAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(rs, True)
         Else
             CloseRecordsetEx(rs)
         End If
-        If ADConnectionManager.BackEndDatabase = BackEndDatabases.MicrosoftAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseConnection(cn)
         Else
             CloseDBConnectionEx(cn)

@@ -81,13 +81,13 @@ Partial Public Class frmRevokePermissionWizard
 
             'Receive the database type and then open the DB applicable to the type
 
-            If ADConnectionManager.BackEndDatabase = PrivateEnum.IniDatabaseType.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 'Access DB
                 objConn = CreateObject("ADODB.Connection")
                 ' For Access, the caller creates the ADODB connection object before opening it.
                 ' The SQL Server helper receives objConn by reference instead.
                 blnIsAdded = OpenConnection(objConn, GObj_DataHandler.DbName("Permission Manager"))
-            ElseIf ADConnectionManager.BackEndDatabase = PrivateEnum.IniDatabaseType.SqlServerDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 'Sql server DB
                 blnIsAdded = OpenDBConnectionEx(objConn, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
@@ -101,7 +101,7 @@ Partial Public Class frmRevokePermissionWizard
 
                 'Receive the database type and then update the DB applicable to the type
 
-                If ADConnectionManager.BackEndDatabase = PrivateEnum.IniDatabaseType.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     'Access DB
                     'Remove all entries in the DB for the given task profile except for the server group option
                     objConn.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , 128S)
@@ -114,7 +114,7 @@ Partial Public Class frmRevokePermissionWizard
                     ' Update.
                     blnOK = OpenRecordSet(objRs, "Select * from tblRevokeHostsListForObjectEnum where 1=2", objConn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
 
-                ElseIf ADConnectionManager.BackEndDatabase = PrivateEnum.IniDatabaseType.SqlServerDB Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     'Sql server DB
 
                     'Remove all entries in the DB for the given task profile except for the server group option
@@ -154,7 +154,7 @@ Partial Public Class frmRevokePermissionWizard
 
                     'Receive the database type and then close it by the applicable close function
 
-                    If ADConnectionManager.BackEndDatabase = PrivateEnum.IniDatabaseType.AccessDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         'Access DB
                         blnFieldsAdded = True
                         ' Access recordsets are closed with blnFieldsAdded set to True because
@@ -169,7 +169,7 @@ Partial Public Class frmRevokePermissionWizard
 
                 'Receive the database type and then close it by the applicable close function
 
-                If ADConnectionManager.BackEndDatabase = PrivateEnum.IniDatabaseType.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     'Access DB
                     CloseConnection(objConn)
                 Else
@@ -199,7 +199,7 @@ Partial Public Class frmRevokePermissionWizard
         Dim blnFieldsAdded As Boolean = False
         Try
             'Receive the database type and then open the DB applicable to the type
-            If ADConnectionManager.BackEndDatabase = PrivateEnum.IniDatabaseType.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 'Access DB
                 objConn = CreateObject("ADODB.Connection")
                 ' Any backend other than Access is treated as SQL Server here, unlike the host
@@ -216,7 +216,7 @@ Partial Public Class frmRevokePermissionWizard
                 strTaskName1 = strTaskName
 
                 'Receive the database type and then update the DB applicable to the type
-                If ADConnectionManager.BackEndDatabase = PrivateEnum.IniDatabaseType.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     'Access DB
                     'Remove all entries in the DB for the given task profile except for the server group option
                     objConn.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName1) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , 128S)
@@ -253,7 +253,7 @@ Partial Public Class frmRevokePermissionWizard
                     objRs.Update()
 
                     'Receive the database type and then close it by the applicable close function
-                    If ADConnectionManager.BackEndDatabase = PrivateEnum.IniDatabaseType.AccessDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         'Access DB
                         blnFieldsAdded = True
                         CloseRecordset(objRs, blnFieldsAdded)
@@ -264,7 +264,7 @@ Partial Public Class frmRevokePermissionWizard
                 End If
 
                 'Receive the database type and then close it by the applicable close function
-                If ADConnectionManager.BackEndDatabase = PrivateEnum.IniDatabaseType.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     'Access DB
                     CloseConnection(objConn)
                 Else
@@ -295,11 +295,11 @@ Partial Public Class frmRevokePermissionWizard
         Dim blnFieldsAdded As Boolean = False
         Try
             'Receive the database type and then open the DB applicable to the type
-            If ADConnectionManager.BackEndDatabase = PrivateEnum.IniDatabaseType.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 'Access DB
                 objConn = CreateObject("ADODB.Connection")
                 blnIsAdded = OpenConnection(objConn, GObj_DataHandler.DbName("Permission Manager"))
-            ElseIf ADConnectionManager.BackEndDatabase = PrivateEnum.IniDatabaseType.SqlServerDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 'SQL server DB
                 blnIsAdded = OpenDBConnectionEx(objConn, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
@@ -309,7 +309,7 @@ Partial Public Class frmRevokePermissionWizard
                 'Current Task Name
                 strReportName = strTaskName
                 'Receive the database type and then update the DB applicable to the type
-                If ADConnectionManager.BackEndDatabase = PrivateEnum.IniDatabaseType.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     'Access DB
                     'Remove all entries in the DB for the given task profile except for the server group option
                     objConn.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , 128S)
@@ -319,7 +319,7 @@ Partial Public Class frmRevokePermissionWizard
                     objRs = CreateObject("ADODB.Recordset")
                     blnOK = OpenRecordSet(objRs, "Select * from tblRevokeHostsListForObjectEnum where 1=2", objConn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
 
-                ElseIf ADConnectionManager.BackEndDatabase = PrivateEnum.IniDatabaseType.SqlServerDB Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     'SQL server DB
 
                     'Remove all entries in the DB for the given task profile except for the server group option
@@ -352,7 +352,7 @@ Partial Public Class frmRevokePermissionWizard
                     objRs.Update()
 
                     'Receive the database type and then close it by the applicable close function
-                    If ADConnectionManager.BackEndDatabase = PrivateEnum.IniDatabaseType.AccessDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         'Access DB
                         blnFieldsAdded = True
                         CloseRecordset(objRs, blnFieldsAdded)
@@ -363,7 +363,7 @@ Partial Public Class frmRevokePermissionWizard
                 End If
 
                 'Receive the database type and then close it by the applicable close function
-                If ADConnectionManager.BackEndDatabase = PrivateEnum.IniDatabaseType.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     'Access DB
                     CloseConnection(objConn)
                 Else

@@ -22,10 +22,10 @@ Partial Public Class frmRevokePermissionWizard
         '--Intialize the local variables
         Dim Cn As Object = Nothing, Rs As Object = Nothing, Connected As Boolean = False, RSOpened As Boolean = False
         Dim strTaskName As String
-        If ADConnectionManager.BackEndDatabase = BackEndDB.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Cn = CreateObject("ADODB.Connection")
             Connected = OpenConnection(Cn, GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLDataBase Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             Connected = OpenDBConnectionEx(Cn, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
         End If
 
@@ -34,7 +34,7 @@ Partial Public Class frmRevokePermissionWizard
             strTaskName = FilePath
 
             '--For access
-            If ADConnectionManager.BackEndDatabase = BackEndDB.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' 128 is the ADODB adExecuteNoRecords option, so no recordset is built for the
                 ' delete.
                 Cn.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & _
@@ -45,7 +45,7 @@ Partial Public Class frmRevokePermissionWizard
                 ' columns for AddNew.
                 RSOpened = OpenRecordSet(Rs, "Select * from tblRevokeHostsListForObjectEnum where 1=2", Cn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 '--For SQL Data Base
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLDataBase Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 Cn.Execute("Delete from [PermissionManagertblRevokeHostsListForObjectEnum]" & _
                                                                       " where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strObjectType), , CShort(128))
                 RSOpened = OpenRecordsetEx(Cn, Rs, "Select * from [PermissionManagertblRevokeHostsListForObjectEnum] where 1=2")
@@ -73,14 +73,14 @@ Partial Public Class frmRevokePermissionWizard
                     Rs.Update()
 
                 Next Item
-                If ADConnectionManager.BackEndDatabase = BackEndDB.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(Rs, True)
                 Else
                     CloseRecordsetEx(Rs)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = BackEndDB.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(Cn)
             Else
                 CloseDBConnectionEx(Cn)
@@ -251,7 +251,7 @@ Partial Public Class frmRevokePermissionWizard
                         Dim lstDomainHostComputers As New List(Of String)
                         ' The Enumerator database name depends on the back end: an Access file
                         ' name or a SQL database name.
-                        BuildAccountTypeFilter(strDCQuery, lvwSelectedAccounts, strDomainName, IIf(ADConnectionManager.BackEndDatabase = BackEndDB.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
+                        BuildAccountTypeFilter(strDCQuery, lvwSelectedAccounts, strDomainName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
                     End If
 
                 ElseIf intKey = 1 Then
@@ -263,7 +263,7 @@ Partial Public Class frmRevokePermissionWizard
                         GetComputerListView(SelectedProfile, lstUserHostComputers)
 
                         Dim lstProfiledGrouped As New List(Of String)
-                        ScanHostsForReports(lstUserHostComputers, "Reports-Enumeration-UserGroups", IIf(ADConnectionManager.BackEndDatabase = BackEndDB.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), lstProfiledGrouped, GObj_DataHandler.GetTableResName("Enumerator"))
+                        ScanHostsForReports(lstUserHostComputers, "Reports-Enumeration-UserGroups", IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), lstProfiledGrouped, GObj_DataHandler.GetTableResName("Enumerator"))
                         ' Hosts are loaded for enumeration only when the scan returned at least
                         ' one.
                         If lstProfiledGrouped.Count > 0 Then
@@ -275,10 +275,10 @@ Partial Public Class frmRevokePermissionWizard
                 End If
 
                 If intKey = 0 Then
-                    BuildAccountTypeFilter(strDCQuery, lvwSelectedAccounts, strDomainName, IIf(ADConnectionManager.BackEndDatabase = BackEndDB.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
+                    BuildAccountTypeFilter(strDCQuery, lvwSelectedAccounts, strDomainName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
                 ElseIf intKey = 1 Then
 
-                    BuildAccountTypeFilter(lvwSelectedAccounts, lstUserHostComputers, IIf(ADConnectionManager.BackEndDatabase = BackEndDB.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
+                    BuildAccountTypeFilter(lvwSelectedAccounts, lstUserHostComputers, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
 
                 End If
             Next intKey
@@ -318,9 +318,9 @@ Partial Public Class frmRevokePermissionWizard
             arrVarGroupByItems(intArrItemsCount) = valueName
 
             '--Check the back end and accordingly call the function to collect data.
-            If ADConnectionManager.BackEndDatabase = BackEndDB.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SQLDataBase Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 

@@ -16,21 +16,21 @@ Partial Public Class frmRevokePermissionWizard
         blnRecordOpened = False
         ' Cleared first, so a failed connection or query leaves the list empty.
         FavLView.Items.Clear()
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objDBConnection = CreateObject("ADODB.Connection")
             blnDSNOpened = OpenConnection(objDBConnection, strDSN)
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQL Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnDSNOpened = OpenDBConnectionEx(objDBConnection, strDSN)
         End If
         ' When the back end is neither Access nor SQL Server, nothing is opened and the list stays
         ' empty.
         If blnDSNOpened = True Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objDBRecordSet = CreateObject("ADODB.Recordset")
                 ' Access and SQL Server keep the account list in differently named tables.
                 blnRecordOpened = OpenRecordSet(objDBRecordSet, "Select * from [tblAccountsList] where [TaskName] = " & Quotes(strTaskName), _
                 objDBConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQL Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnRecordOpened = OpenRecordsetEx(objDBConnection, objDBRecordSet, "Select * from [PowerSearchtblAccountsList] where [TaskName] = " & Quotes(strTaskName))
             End If
             If blnRecordOpened = True Then
@@ -40,13 +40,13 @@ Partial Public Class frmRevokePermissionWizard
                     FavLView.Items.Add(LCase(objDBRecordSet("Account Name").Value), objDBRecordSet("Account Name").Value, "").Tag = objDBRecordSet("ServerName").Value
                     objDBRecordSet.MoveNext()
                 End While
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(objDBRecordSet)
                 Else
                     CloseRecordsetEx(objDBRecordSet)
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objDBConnection)
             Else
                 CloseDBConnectionEx(objDBConnection)
@@ -230,7 +230,7 @@ Partial Public Class frmRevokePermissionWizard
         ' Only this flag is reset here; with no matching row the other two keep whatever the
         ' caller passed in.
         blnHideIdenticalPermissions = False
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objDBConnection = CreateObject("ADODB.Connection")
             objDBRecordSet = CreateObject("ADODB.Recordset")
             If OpenConnection(objDBConnection, strDBFullPath) Then
@@ -246,7 +246,7 @@ Partial Public Class frmRevokePermissionWizard
                 End If
                 CloseConnection(objDBConnection)
             End If
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQL Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If OpenDBConnectionEx(objDBConnection, strDBFullPath) Then
                 If OpenRecordsetEx(objDBConnection, objDBRecordSet, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE [TaskName] = " & Quotes(strReportID)) Then
                     If objDBRecordSet.EOF = False Then
@@ -262,7 +262,7 @@ Partial Public Class frmRevokePermissionWizard
 ' Normal completion also falls through to this label, so this cleanup runs on success and on error
 ' alike.
 Err_Handler:
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' A nonzero ADO State means the object is still open.
             If objDBRecordSet IsNot Nothing AndAlso objDBRecordSet.State Then
                 objDBRecordSet.Close()
@@ -272,7 +272,7 @@ Err_Handler:
             End If
             objDBConnection = Nothing
             objDBRecordSet = Nothing
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQL Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             CloseRecordsetEx(objDBRecordSet)
             CloseDBConnectionEx(cnn)
             objCommand = Nothing
@@ -304,20 +304,20 @@ Err_Handler:
         Else
             _isEvaluation = False
         End If
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ObjDBConnection = CreateObject("ADODB.Connection")
             blnDSNOpened = OpenConnection(ObjDBConnection, GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQL Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnDSNOpened = OpenDBConnectionEx(ObjDBConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             strDBTableResName = GObj_DataHandler.GetTableResName("Permission Manager")
         End If
 
         If blnDSNOpened = True Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ObjRS = CreateObject("ADODB.Recordset")
                 strSQLString = "Select * from [tblRevokeSharedFoldersList] where [TaskName] = " & Quotes(strTaskName)
                 blnOpenRecordSet = OpenRecordSet(ObjRS, strSQLString, ObjDBConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSSQL Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' On SQL Server the table name carries the prefix from GetTableResName; Access
                 ' uses the bare name.
                 strSQLString = "Select * from [" & strDBTableResName & "tblRevokeSharedFoldersList] where [TaskName] = " & Quotes(strTaskName)
@@ -362,13 +362,13 @@ Err_Handler:
                     Err.Clear()
                     ObjRS.MoveNext()
                 End While
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(ObjRS)
                 Else
                     CloseRecordsetEx(ObjRS)
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(ObjDBConnection)
             Else
                 CloseDBConnectionEx(ObjDBConnection)

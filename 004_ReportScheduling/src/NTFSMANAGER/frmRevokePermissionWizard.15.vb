@@ -10,7 +10,7 @@ Imports System.Data
 Imports System.Data.OleDb
 Imports System.Data.SqlClient
 Imports NTFSMANAGER.NTFSManagerCommon
-Imports NTFSMANAGER.NTFSManagerCommon.mGlob
+Imports NTFSManagerCommon.mGlob
 Imports System.Management
 Imports Microsoft.VisualBasic.PowerPacks
 Imports System.DirectoryServices

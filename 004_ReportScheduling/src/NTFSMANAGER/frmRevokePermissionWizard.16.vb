@@ -218,15 +218,15 @@ Partial Public Class frmRevokePermissionWizard
         Dim strQry As String = String.Empty
         objcnnMain = Nothing
         objRecordset = Nothing
-        If ADConnectionManager.BackEndDatabase = DatabaseType.ADOX Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' Server names are stored with a leading "\\", so "FS01" is matched as "\\FS01".
             strQry = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & DomainTreeHelpers.Quotes("\\" & ServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.SQLSERVER Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             ' On SQL Server the table is qualified by strDBName, giving a three-part name.
             strQry = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName]= " & DomainTreeHelpers.Quotes("\\" & ServerName)
         End If
         ' If the back end is neither type, the query stays empty and nothing is loaded.
-        If (ADConnectionManager.BackEndDatabase = DatabaseType.ADOX) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             objcnnMain = CreateObject("ADODB.Connection")
             objRecordset = CreateObject("ADODB.Recordset")
             If DomainTreeHelpers.OpenConnection(objcnnMain, strDBName) Then
@@ -251,7 +251,7 @@ Partial Public Class frmRevokePermissionWizard
             ' The Access path closes the connection even when opening failed. The SQL Server path
             ' below closes it only after a successful open.
             DomainTreeHelpers.CloseConnection(objcnnMain)
-        ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.SQLSERVER Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If DomainTreeHelpers.OpenDBConnectionEx(objcnnMain, strDBName) Then
                 If DomainTreeHelpers.OpenRecordsetEx(objcnnMain, objRecordset, strQry) Then
                     Dim strAccountName As String
@@ -282,13 +282,13 @@ Partial Public Class frmRevokePermissionWizard
         Dim strQry As String = String.Empty
         objcnnMain = Nothing
         objRecordset = Nothing
-        If ADConnectionManager.BackEndDatabase = DatabaseType.ADOX Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' Server names carry the same leading "\\" as in the workstation query.
             strQry = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & DomainTreeHelpers.Quotes("\\" & strServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.SQLSERVER Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             strQry = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & DomainTreeHelpers.Quotes("\\" & strServerName)
         End If
-        If (ADConnectionManager.BackEndDatabase = DatabaseType.ADOX) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             objcnnMain = CreateObject("ADODB.Connection")
             objRecordset = CreateObject("ADODB.Recordset")
             If DomainTreeHelpers.OpenConnection(objcnnMain, strDBName) Then
@@ -309,7 +309,7 @@ Partial Public Class frmRevokePermissionWizard
                 End If
             End If
             DomainTreeHelpers.CloseConnection(objcnnMain)
-        ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.SQLSERVER Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If DomainTreeHelpers.OpenDBConnectionEx(objcnnMain, strDBName) Then
                 If DomainTreeHelpers.OpenRecordsetEx(objcnnMain, objRecordset, strQry) Then
                     Dim strAccountName As String

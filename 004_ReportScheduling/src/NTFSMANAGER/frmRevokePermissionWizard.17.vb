@@ -86,7 +86,7 @@ Partial Public Class frmRevokePermissionWizard
     ''' </summary>
     Private Sub BrowseClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles browseButton.Click
 
-        Dim frmAccLoadObj As New frmAccLoadDlg
+        Dim frmAccLoadObj As New NTFSManagerDomainScanner.frmAccLoadDlg
         Dim frmMyDialogRes As DialogResult
         Try
             frmMyDialogRes = frmAccLoadObj.ShowDialog

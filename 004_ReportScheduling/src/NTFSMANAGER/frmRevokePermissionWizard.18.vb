@@ -169,7 +169,7 @@ Partial Public Class frmRevokePermissionWizard
         Try
             ' Re-read on every call, so a change to gVssEvalType takes effect on the next folder
             ' added.
-            If gVssEvalType = VSSEvalType.Evaluation Then
+            If gVssEvalType = VSSEvalType.VssEvalTypeEval Then
                 _isEvaluation = True
             Else
                 _isEvaluation = False

@@ -101,7 +101,7 @@ Partial Public Class frmRevokePermissionWizard
         Try
             ' Presence is tested by account name only. The same name found under a second path is
             ' not added again and keeps its first path and domain.
-            If AccountProfileManager.ListItemPresent(lvwSelectedAccounts, AccountName) = False Then
+            If DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, AccountName) = False Then
                 AddAccountItem(lvwSelectedAccounts, AccountName, DirPath, DomainName)
                 ' Selects the last row, taken to be the one just added.
                 lvwSelectedAccounts.Items.Item(lvwSelectedAccounts.Items.Count - 1).Selected = True
@@ -162,7 +162,7 @@ Partial Public Class frmRevokePermissionWizard
     End Sub
 
     '   Description       :   Procdure for clearing the selected accounts and the profile selection.
-    Private Sub OnResetClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdReset.Click
+    Private Sub OnResetClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles SelectAllButton.Click
         Try
             If lvwSelectedAccounts.Items.Count > 0 Then
                 lvwSelectedAccounts.Items.Clear()
@@ -304,7 +304,7 @@ Partial Public Class frmRevokePermissionWizard
                     If Not _directorySecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier)) Is Nothing Then
                         For Each _accessRule In _directorySecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
                             If _accessRule.IsInherited = False Then
-                                _accountDisplayName = AccountProfileManager.TranslateAccountSid(_accessRule.IdentityReference, _serverName, _exportFilePath, _lastFolderPath)
+                                _accountDisplayName = DomainTreeHelpers.TranslateAccountSid(_accessRule.IdentityReference, _serverName, _exportFilePath, _lastFolderPath)
                                 ' The key is the path and the text is the account name, so one row
                                 ' is added per explicit rule. An account with separate allow and
                                 ' deny rules appears twice, and several rows share one key.
@@ -319,7 +319,7 @@ Partial Public Class frmRevokePermissionWizard
                         ' For files, inherited rules are excluded by the call itself.
                         For Each _accessRule In _fileSecurity.GetAccessRules(True, False, GetType(System.Security.Principal.SecurityIdentifier))
                             If _accessRule.IsInherited = False Then
-                                _accountDisplayName = AccountProfileManager.TranslateAccountSid(_accessRule.IdentityReference, _serverName, _exportFilePath, _lastFolderPath)
+                                _accountDisplayName = DomainTreeHelpers.TranslateAccountSid(_accessRule.IdentityReference, _serverName, _exportFilePath, _lastFolderPath)
                                 lvwSelectedAccounts.Items.Add(_folderPath2, _accountDisplayName, " ")
                             End If
                         Next
@@ -341,75 +341,75 @@ Partial Public Class frmRevokePermissionWizard
             lintAccountCount = 0
             NotesTextBox.Clear()
             ' Blank bold lines separate the sections of the summary.
-            AccountProfileManager.MakeBold("" & vbCrLf & "", NotesTextBox)
-            AccountProfileManager.MakeBold("Selected Revoke Mode:" & vbCrLf & "", NotesTextBox)
+            DomainTreeHelpers.MakeBold("" & vbCrLf & "", NotesTextBox)
+            DomainTreeHelpers.MakeBold("Selected Revoke Mode:" & vbCrLf & "", NotesTextBox)
             If RevokeMode = 0 Then
-                AccountProfileManager.MakeNormal("Revoke all existing accounts and their permissions from the selected shared folder(s)/file(s)." & vbCrLf & "", NotesTextBox)
+                DomainTreeHelpers.MakeNormal("Revoke all existing accounts and their permissions from the selected shared folder(s)/file(s)." & vbCrLf & "", NotesTextBox)
             Else
-                AccountProfileManager.MakeNormal("Revoke the selected set of accounts and their permissions from the selected shared folder(s)/file(s)." & vbCrLf & "", NotesTextBox)
+                DomainTreeHelpers.MakeNormal("Revoke the selected set of accounts and their permissions from the selected shared folder(s)/file(s)." & vbCrLf & "", NotesTextBox)
             End If
             If ApplySubdirsCheckBox.Checked Then
-                AccountProfileManager.MakeNormal("Apply to all the sub-folders." & vbCrLf & "", NotesTextBox)
+                DomainTreeHelpers.MakeNormal("Apply to all the sub-folders." & vbCrLf & "", NotesTextBox)
             End If
             If FilesCheckBox2.Checked Then
-                AccountProfileManager.MakeNormal("Include files present inside folders. " & vbCrLf & "", NotesTextBox)
+                DomainTreeHelpers.MakeNormal("Include files present inside folders. " & vbCrLf & "", NotesTextBox)
             End If
-            AccountProfileManager.MakeBold("" & vbCrLf & "", NotesTextBox)
-            AccountProfileManager.MakeBold("Selected shared folder(s)/file(s):" & vbCrLf & "", NotesTextBox)
+            DomainTreeHelpers.MakeBold("" & vbCrLf & "", NotesTextBox)
+            DomainTreeHelpers.MakeBold("Selected shared folder(s)/file(s):" & vbCrLf & "", NotesTextBox)
             ' Numbered from 1 for display; this loop also moves the shared _aceCount field.
             For _aceCount = 0 To lvwFolders.Items.Count - 1
                 lstrFolder = lvwFolders.Items(_aceCount).Text
-                AccountProfileManager.MakeNormal(CStr(_aceCount + 1) & "." & Space(1) & lstrFolder & vbCrLf & "", NotesTextBox)
+                DomainTreeHelpers.MakeNormal(CStr(_aceCount + 1) & "." & Space(1) & lstrFolder & vbCrLf & "", NotesTextBox)
             Next
             ' Mode 0 revokes everything, so no account or permission sections are written.
             If RevokeMode = 0 Then
             Else
-                AccountProfileManager.MakeBold("" & vbCrLf & "", NotesTextBox)
-                AccountProfileManager.MakeBold("Accounts selection mode:" & vbCrLf & "", NotesTextBox)
+                DomainTreeHelpers.MakeBold("" & vbCrLf & "", NotesTextBox)
+                DomainTreeHelpers.MakeBold("Accounts selection mode:" & vbCrLf & "", NotesTextBox)
                 ' ReplaceRadio means every explicit account, so no account list follows.
                 If ReplaceRadio.Checked Then
-                    AccountProfileManager.MakeNormal("All existing explicit accounts." & vbCrLf & "", NotesTextBox)
+                    DomainTreeHelpers.MakeNormal("All existing explicit accounts." & vbCrLf & "", NotesTextBox)
                 Else
-                    AccountProfileManager.MakeNormal("Selected accounts." & vbCrLf & "", NotesTextBox)
-                    AccountProfileManager.MakeBold("" & vbCrLf & "", NotesTextBox)
-                    AccountProfileManager.MakeBold("Accounts:" & vbCrLf & "", NotesTextBox)
+                    DomainTreeHelpers.MakeNormal("Selected accounts." & vbCrLf & "", NotesTextBox)
+                    DomainTreeHelpers.MakeBold("" & vbCrLf & "", NotesTextBox)
+                    DomainTreeHelpers.MakeBold("Accounts:" & vbCrLf & "", NotesTextBox)
                     lintAccountCount = 1
                     For Each lvwitem In lvwSelectedAccounts.Items
                         _accountName = lvwitem.Text.Trim
-                        AccountProfileManager.MakeNormal(CStr(lintAccountCount) & "." & Space(1) & _accountName & vbCrLf & "", NotesTextBox)
+                        DomainTreeHelpers.MakeNormal(CStr(lintAccountCount) & "." & Space(1) & _accountName & vbCrLf & "", NotesTextBox)
                         lintAccountCount = lintAccountCount + 1
                     Next
                 End If
-                AccountProfileManager.MakeBold("" & vbCrLf & "", NotesTextBox)
-                AccountProfileManager.MakeBold("Permissions selection mode:" & vbCrLf & "", NotesTextBox)
+                DomainTreeHelpers.MakeBold("" & vbCrLf & "", NotesTextBox)
+                DomainTreeHelpers.MakeBold("Permissions selection mode:" & vbCrLf & "", NotesTextBox)
                 If ApplyToAllRadio.Checked Then
                     If ReplaceCheckBox.Checked Then
-                        AccountProfileManager.MakeNormal("Selected permissions with exact permissions match" & vbCrLf & "", NotesTextBox)
+                        DomainTreeHelpers.MakeNormal("Selected permissions with exact permissions match" & vbCrLf & "", NotesTextBox)
                     Else
-                        AccountProfileManager.MakeNormal("Selected permissions" & vbCrLf & "", NotesTextBox)
+                        DomainTreeHelpers.MakeNormal("Selected permissions" & vbCrLf & "", NotesTextBox)
                     End If
                     If ApplyPermissionList.Count > 0 Then
-                        AccountProfileManager.MakeBold("" & vbCrLf & "", NotesTextBox)
-                        AccountProfileManager.MakeBold("Permissions:" & vbCrLf & "", NotesTextBox)
+                        DomainTreeHelpers.MakeBold("" & vbCrLf & "", NotesTextBox)
+                        DomainTreeHelpers.MakeBold("Permissions:" & vbCrLf & "", NotesTextBox)
                         lintAccountCount = 1
                         For Each lstrPermissionName In ApplyPermissionList
-                            AccountProfileManager.MakeNormal(CStr(lintAccountCount) & "." & Space(1) & lstrPermissionName & vbCrLf & "", NotesTextBox)
+                            DomainTreeHelpers.MakeNormal(CStr(lintAccountCount) & "." & Space(1) & lstrPermissionName & vbCrLf & "", NotesTextBox)
                             lintAccountCount = lintAccountCount + 1
                         Next
                     End If
-                    AccountProfileManager.MakeBold("" & vbCrLf & "", NotesTextBox)
-                    AccountProfileManager.MakeBold("Access control type:" & vbCrLf & "", NotesTextBox)
+                    DomainTreeHelpers.MakeBold("" & vbCrLf & "", NotesTextBox)
+                    DomainTreeHelpers.MakeBold("Access control type:" & vbCrLf & "", NotesTextBox)
                     ' InheritCheckBox is reported as Allow. When neither box is checked, the
                     ' heading is written with no line under it.
                     If InheritCheckBox.Checked And DenyCheckBox.Checked Then
-                        AccountProfileManager.MakeNormal("Allow and Deny" & vbCrLf & "", NotesTextBox)
+                        DomainTreeHelpers.MakeNormal("Allow and Deny" & vbCrLf & "", NotesTextBox)
                     ElseIf InheritCheckBox.Checked Then
-                        AccountProfileManager.MakeNormal("Allow" & vbCrLf & "", NotesTextBox)
+                        DomainTreeHelpers.MakeNormal("Allow" & vbCrLf & "", NotesTextBox)
                     ElseIf DenyCheckBox.Checked Then
-                        AccountProfileManager.MakeNormal("Deny" & vbCrLf & "", NotesTextBox)
+                        DomainTreeHelpers.MakeNormal("Deny" & vbCrLf & "", NotesTextBox)
                     End If
                 Else
-                    AccountProfileManager.MakeNormal("All existing permissions" & vbCrLf & "", NotesTextBox)
+                    DomainTreeHelpers.MakeNormal("All existing permissions" & vbCrLf & "", NotesTextBox)
                 End If
             End If
         Catch ex As Exception

@@ -14,7 +14,7 @@ Partial Public Class frmRevokePermissionWizard
 
     ' Variable to store the current step of the wizard.
     ' Dialog box to display the progress information while the data is being processed.
-    Private WithEvents mobjProcessingDialog As ReportScheduling.ProcessingDialog
+    Private WithEvents mobjProcessingDialog As ReportScheduling.ProgressDialogController
     ' Variable to store the report name for a Ready Template.
 
     Dim _applyPermissionList As List(Of String)
@@ -206,7 +206,7 @@ Partial Public Class frmRevokePermissionWizard
                     ' Activated fires every time the form regains focus, so this shared flag makes
                     ' the step 1 check run once per opening. OnFormClosed clears it for the next
                     ' opening.
-                    If Not ReportScheduling.AccountProfileManager.IsInputAlreadyGiven Then
+                    If Not ReportScheduling.DomainTreeHelpers.IsInputAlreadyGiven Then
                         If Me.Visible Then
                             On Error Resume Next
                             If _currentStep = 1 Then
@@ -215,7 +215,7 @@ Partial Public Class frmRevokePermissionWizard
                                 If lvwFolders.Items.Count = 0 Then
                                     ' The flag is set only when no folder has been entered yet at
                                     ' step 1.
-                                    ReportScheduling.AccountProfileManager.IsInputAlreadyGiven = True
+                                    ReportScheduling.DomainTreeHelpers.IsInputAlreadyGiven = True
                                 End If
 
                             End If
@@ -230,7 +230,7 @@ Partial Public Class frmRevokePermissionWizard
 
     Private Sub OnFormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' Reset here so the next wizard instance starts with the activation check armed again.
-        ReportScheduling.AccountProfileManager.IsInputAlreadyGiven = False
+        ReportScheduling.DomainTreeHelpers.IsInputAlreadyGiven = False
     End Sub
 
     ''' <summary>
@@ -279,7 +279,7 @@ Partial Public Class frmRevokePermissionWizard
             InitFolderList(lvwFolders)
             InitAccountList()
             DisableAccountControls()
-            ReportScheduling.AccountProfileManager.LoadSavedAccountProfiles(AccountComboBox)
+            ReportScheduling.DomainTreeHelpers.LoadSavedAccountProfiles(AccountComboBox)
             DisableStepControl()
 
             ' initialize the page for all other settings here

@@ -154,7 +154,7 @@ Partial Public Class frmRevokePermissionWizard
     End Sub
 
     Private Sub ShowProfileTip(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles AccountProfileTipButton.Click
-        Call AccountProfileManager.ShowTipForUserProfile(HelpToolTip, AccountComboBox, AccountComboBox)
+        Call DomainTreeHelpers.ShowTipForUserProfile(HelpToolTip, AccountComboBox, AccountComboBox)
     End Sub
 
     Private Sub OnSelectedAccountsOptionChecked(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles InheritRadio.CheckedChanged
@@ -169,14 +169,14 @@ Partial Public Class frmRevokePermissionWizard
     End Sub
 
     Private Sub ShowSavedProfileTip(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles SavedProfileTipButton.Click
-        Call AccountProfileManager.ShowTipForUserProfile(HelpToolTip, PermissionComboBox, PermissionComboBox)
+        Call DomainTreeHelpers.ShowTipForUserProfile(HelpToolTip, PermissionComboBox, PermissionComboBox)
     End Sub
 
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
 
         ' The saved profiles are loaded before MyBase.OnLoad raises the Load event, so Load
         ' handlers see a filled combo box.
-        Call AccountProfileManager.LoadSavedShareProfiles(PermissionComboBox)
+        Call DomainTreeHelpers.LoadSavedShareProfiles(PermissionComboBox)
         MyBase.OnLoad(e)
 
     End Sub
@@ -191,7 +191,7 @@ Partial Public Class frmRevokePermissionWizard
                 ' The placeholder and empty text are skipped, so resetting the combo after an
                 ' error does not reload a profile.
                 If (PermissionComboBox.Text.ToString <> "--Select a Profile--") AndAlso (PermissionComboBox.Text.ToString <> "") Then
-                    Call AccountProfileManager.GetSavedShareFolders(PermissionComboBox.Text, colShareFolder)
+                    Call DomainTreeHelpers.GetSavedShareFolders(PermissionComboBox.Text, colShareFolder)
                     Call AddSharesFromProfile(lvwFolders, colShareFolder)
                 End If
             End If
@@ -243,7 +243,7 @@ Partial Public Class frmRevokePermissionWizard
                         strUserName = Strings.Mid(strUserName, 1, Len(strUserName) - 1)
                     End If
 
-                    If AccountProfileManager.IsValidUNCPath(strUserName) = False Then
+                    If DomainTreeHelpers.IsValidUNCPath(strUserName) = False Then
                         MsgBox("The share/folder UNC path is incorrect.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                         PermissionComboBox.Text = "--Select a Profile--"
                         Exit Sub
@@ -251,13 +251,13 @@ Partial Public Class frmRevokePermissionWizard
 
                     ' The duplicate test uses the trimmed path and always looks in lvwFolders,
                     ' whatever list was passed in.
-                    If AccountProfileManager.ListItemPresent(lvwFolders, strUserName) = False Then
+                    If DomainTreeHelpers.ListItemPresent(lvwFolders, strUserName) = False Then
 
                         If NTFSManagerCommon.mGlob.GB_FullVersion = False Then
 
-                            If AccountProfileManager.GetComputerNameFromUncPath(strUserName, Computer) = True Then
-                                If AccountProfileManager.GetComputerDomainName(Computer, , , True, Me.Handle.ToInt32(), strDomain, strDomainOrganizationalUnit, objError) Then
-                                    If AccountProfileManager.ISEmpty(strDomain) Then
+                            If DomainTreeHelpers.GetComputerNameFromUncPath(strUserName, Computer) = True Then
+                                If DomainTreeHelpers.GetComputerDomainName(Computer, , , True, Me.Handle.ToInt32(), strDomain, strDomainOrganizationalUnit, objError) Then
+                                    If DomainTreeHelpers.ISEmpty(strDomain) Then
                                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                         PermissionComboBox.Text = "--Select a Profile--"
                                         Exit Sub
@@ -283,9 +283,9 @@ Partial Public Class frmRevokePermissionWizard
 
                         ' If no computer name can be taken from the path, the domain lookup is
                         ' skipped and the item goes on to the existence check.
-                        If AccountProfileManager.GetComputerNameFromUncPath(strUserName, Computer) Then
-                            If AccountProfileManager.GetComputerDomainName(Computer, , , True, Me.Handle.ToInt32(), strDomain, strDomainOrganizationalUnit, objError) Then
-                                If AccountProfileManager.ISEmpty(strDomain) Then
+                        If DomainTreeHelpers.GetComputerNameFromUncPath(strUserName, Computer) Then
+                            If DomainTreeHelpers.GetComputerDomainName(Computer, , , True, Me.Handle.ToInt32(), strDomain, strDomainOrganizationalUnit, objError) Then
+                                If DomainTreeHelpers.ISEmpty(strDomain) Then
                                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                     PermissionComboBox.Text = "--Select a Profile--"
                                     Exit Sub

@@ -221,7 +221,7 @@ Partial Public Class frmRevokePermissionWizard
     Private Sub AddFolderToList(ByRef targetListView As ListView, ByRef folderPath As String, ByRef sharedFolders As Collection, ByVal imageKey As String)
         On Error Resume Next
         ' The edition is re-read on every call rather than cached.
-        If mGlob.gVssEvalType = mGlob.VSSEvalType.Evaluation Then
+        If mGlob.gVssEvalType = mGlob.VSSEvalType.VssEvalTypeEval Then
             _isEvaluation = True
         Else
             _isEvaluation = False
@@ -525,7 +525,7 @@ Partial Public Class frmRevokePermissionWizard
         If My.Forms.MainForm.dlgOpenFile.ShowDialog() = DialogResult.OK Then
             _importFilePath = My.Forms.MainForm.dlgOpenFile.FileName
             If Not DomainTreeHelpers.ISEmpty(_importFilePath) Then
-                mobjProcessingDialog = New ReportProgress()
+                mobjProcessingDialog = New ReportScheduling.ProgressDialogController()
                 mobjProcessingDialog.DialogCaption = "Importing..."
                 ' The progress dialog receives this form as its data collector and runs modally
                 ' until the import ends.

@@ -141,10 +141,10 @@ Partial Public Class frmRevokePermissionWizard
                                 End If
                                 ' If the back end is neither Access nor SQL Server, no account
                                 ' list is saved here.
-                                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ScanManager.DatabaseType.MsAccess Then
+                                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                     SaveAccountsListForScanProfileRevoke(lvwSelectedAccounts, strSearchName, REPORT_ID, GObj_DataHandler.DbName("Permission Manager"))
 
-                                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ScanManager.DatabaseType.SqlServer Then
+                                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                                     ' On SQL Server the target database name is
                                     ' "NTFSSecurityManager-" followed by this machine's name.
                                     SaveAccountsListForScanProfileSQLRevoke(lvwSelectedAccounts, strSearchName, REPORT_ID, "NTFSSecurityManager-" + My.Computer.Name)
@@ -159,9 +159,9 @@ Partial Public Class frmRevokePermissionWizard
                                 ' added, so it sees them.
                                 ValidateProfileAndStoreServers(strSearchName)
 
-                                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ScanManager.DatabaseType.MsAccess Then
+                                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                     SaveAccountsListForRevoke(lvwSelectedAccounts, strSearchName, REPORT_ID, strAccounts, GObj_DataHandler.DbName("Permission Manager"))
-                                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ScanManager.DatabaseType.SqlServer Then
+                                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                                     SaveAccountsListSQLforRevoke(lvwSelectedAccounts, strSearchName, REPORT_ID, strAccounts, "NTFSSecurityManager-" + My.Computer.Name)
                                 End If
 
@@ -169,9 +169,9 @@ Partial Public Class frmRevokePermissionWizard
 
                         Next
                     Else
-                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ScanManager.DatabaseType.MsAccess Then
+                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             SaveAccountsListForRevoke(lvwSelectedAccounts, strSearchName, REPORT_ID, "", GObj_DataHandler.DbName("Permission Manager"))
-                        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ScanManager.DatabaseType.SqlServer Then
+                        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                             SaveAccountsListSQLforRevoke(lvwSelectedAccounts, strSearchName, REPORT_ID, "", "NTFSSecurityManager-" + My.Computer.Name)
                         End If
                     End If
@@ -179,9 +179,9 @@ Partial Public Class frmRevokePermissionWizard
                     ' The all-account list is saved in addition to the per-account lists above,
                     ' never in place of them.
                     If RevokeMode = 0 Or ReplaceRadio.Checked Then
-                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ScanManager.DatabaseType.MsAccess Then
+                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             SaveAccountsListForRevokeAllAccount(lvwSelectedAccounts, strSearchName, REPORT_ID, GObj_DataHandler.DbName("Permission Manager"))
-                        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ScanManager.DatabaseType.SqlServer Then
+                        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                             SaveAccountsListforRevokeAllAccountSql(lvwSelectedAccounts, strSearchName, REPORT_ID, "NTFSSecurityManager-" + My.Computer.Name)
                         End If
 
@@ -190,7 +190,7 @@ Partial Public Class frmRevokePermissionWizard
 
                     ' IIf evaluates both branches, so DbName and SingleSQLDbName are both called
                     ' whatever the back end is.
-                    SaveRevokeSharedFolders(lvwFolders, REPORT_ID, strSearchName, SelectedServers, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ScanManager.DatabaseType.MsAccess, GObj_DataHandler.DbName("Permission Manager"), GObj_DataHandler.SingleSQLDbName("Permission Manager")), GObj_DataHandler.GetTableResName("Permission Manager"), Me.ApplySubdirsCheckBox.CheckState = CheckState.Checked, Me.FilesCheckBox2.CheckState = CheckState.Checked)
+                    SaveRevokeSharedFolders(lvwFolders, REPORT_ID, strSearchName, SelectedServers, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Permission Manager"), GObj_DataHandler.SingleSQLDbName("Permission Manager")), GObj_DataHandler.GetTableResName("Permission Manager"), Me.ApplySubdirsCheckBox.CheckState = CheckState.Checked, Me.FilesCheckBox2.CheckState = CheckState.Checked)
                     SaveRevokeSelectedAceTypes(strSearchName, GetSelectedAceType())
                     ' This must run before SaveRevokeSelectedPermissions, because it clears and
                     ' rebuilds ApplyPermissionList from the tree.
@@ -218,12 +218,12 @@ Partial Public Class frmRevokePermissionWizard
                         Dim strDCFullName As String = String.Empty
 
                         SelectedDC.TryGetValue(item1, strDCFullName)
-                        SaveSelectedServerForAccountEnumerationforRevoke(strSearchName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ScanManager.DatabaseType.MsAccess, GObj_DataHandler.DbName("Permission Manager"), GObj_DataHandler.SingleSQLDbName("Permission Manager")), GObj_DataHandler.GetTableResName("Permission Manager"), item1, strDCFullName, DCOption, "", "")
+                        SaveSelectedServerForAccountEnumerationforRevoke(strSearchName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Permission Manager"), GObj_DataHandler.SingleSQLDbName("Permission Manager")), GObj_DataHandler.GetTableResName("Permission Manager"), item1, strDCFullName, DCOption, "", "")
                     Next
                     For Each item2 As String In SelectedWk.Keys
                         Dim strMachineName As String = String.Empty
                         SelectedWk.TryGetValue(item2, strMachineName)
-                        SaveSelectedServerForAccountEnumerationforRevoke(strSearchName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ScanManager.DatabaseType.MsAccess, GObj_DataHandler.DbName("Permission Manager"), GObj_DataHandler.SingleSQLDbName("Permission Manager")), GObj_DataHandler.GetTableResName("Permission Manager"), "", "", DCOption, item2, strMachineName)
+                        SaveSelectedServerForAccountEnumerationforRevoke(strSearchName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Permission Manager"), GObj_DataHandler.SingleSQLDbName("Permission Manager")), GObj_DataHandler.GetTableResName("Permission Manager"), "", "", DCOption, item2, strMachineName)
                     Next
 
                     UpdateRevokeHostsTaskName(_currentStatus, strSearchName)

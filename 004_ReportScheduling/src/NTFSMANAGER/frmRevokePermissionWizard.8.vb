@@ -49,22 +49,22 @@ Partial Public Class frmRevokePermissionWizard
         End If
         ' The old rows are deleted before the connection is opened. If the connection then fails,
         ' the task has no saved folders at all.
-        If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             conDB = CreateObject("ADODB.Connection")
             DomainTreeHelpers.Zap("tblRevokeSharedFoldersList", strDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
             blnConnectionResult = DomainTreeHelpers.OpenConnection(conDB, strDBFullPath)
-        ElseIf ADConnectionManager.BackEndDatabase = eBackEnd.edMSSql Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             DomainTreeHelpers.ZapSQLTable("[" & strResName & "tblRevokeSharedFoldersList]", strDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
             blnConnectionResult = DomainTreeHelpers.OpenDBConnectionEx(conDB, strDBFullPath)
         End If
 
         If blnConnectionResult = True Then
-            If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rsDB = CreateObject("ADODB.Recordset")
                 ' "where 1=2" matches no rows. It opens an empty updatable recordset that supplies
                 ' the field layout for AddNew without reading existing data.
                 blnFolderRecordOpen = DomainTreeHelpers.OpenRecordSet(rsDB, "Select * from [tblRevokeSharedFoldersList] where 1=2", conDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = eBackEnd.edMSSql Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnFolderRecordOpen = DomainTreeHelpers.OpenRecordsetEx(conDB, rsDB, "Select * from [" & strResName & "tblRevokeSharedFoldersList] where 1=2")
             End If
             If blnFolderRecordOpen = True Then
@@ -112,13 +112,13 @@ Partial Public Class frmRevokePermissionWizard
                 Next
                 ' The recordset and the connection are closed with the helper that matches the
                 ' backend that opened them.
-                If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     DomainTreeHelpers.CloseRecordset(rsDB, True)
                 Else
                     DomainTreeHelpers.CloseRecordsetEx(rsDB)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 DomainTreeHelpers.CloseConnection(conDB)
             Else
                 DomainTreeHelpers.CloseDBConnectionEx(conDB)
@@ -141,7 +141,7 @@ Partial Public Class frmRevokePermissionWizard
         Dim strIncludeFiles As String
         Dim strExactPermissions As String
         If DomainTreeHelpers.ISEmpty(strDBFullPath) = False And DomainTreeHelpers.ISEmpty(strReportID) = False Then
-            If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' The task's old options row is deleted first, so only one row per task remains
                 ' after the insert.
                 DomainTreeHelpers.Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
@@ -152,7 +152,7 @@ Partial Public Class frmRevokePermissionWizard
                 blnConnection = DomainTreeHelpers.OpenDBConnectionEx(conDB, strDBFullPath)
             End If
             If blnConnection = True Then
-                If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     rsDB = CreateObject("ADODB.Recordset")
                     blnRecordsetOpen = DomainTreeHelpers.OpenRecordSet(rsDB, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE 1=2", conDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
@@ -170,13 +170,13 @@ Partial Public Class frmRevokePermissionWizard
                     rsDB.Fields("Include Files").Value = strIncludeFiles
                     rsDB.Fields("Show Exact Permissions").Value = strExactPermissions
                     rsDB.Update()
-                    If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         DomainTreeHelpers.CloseRecordset(rsDB, True)
                     Else
                         DomainTreeHelpers.CloseRecordsetEx(rsDB)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     DomainTreeHelpers.CloseConnection(conDB)
                 Else
                     DomainTreeHelpers.CloseDBConnectionEx(conDB)
@@ -188,14 +188,14 @@ Partial Public Class frmRevokePermissionWizard
 FuncExit:
 
         If rsDB Is Nothing = False Then
-            If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 DomainTreeHelpers.CloseRecordset(rsDB, True)
             Else
                 DomainTreeHelpers.CloseRecordsetEx(rsDB)
             End If
         End If
         If conDB Is Nothing = False Then
-            If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 DomainTreeHelpers.CloseConnection(conDB)
             Else
                 DomainTreeHelpers.CloseDBConnectionEx(conDB)
@@ -221,13 +221,13 @@ Err:
         Dim strResName As String = String.Empty
         Dim strSQL As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 dbCon = CreateObject("ADODB.Connection")
                 ' Access opens the database file named by DbName. SQL Server uses SingleSQLDbName
                 ' and prefixes the table with GetTableResName.
                 blnConnection = DomainTreeHelpers.OpenConnection(dbCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
                 strSQL = "Update [tblRevokeHostsListForObjectEnum] Set [TaskName]=" & DomainTreeHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(_currentStatus)
-            ElseIf ADConnectionManager.BackEndDatabase = eBackEnd.edMSSql Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnConnection = DomainTreeHelpers.OpenDBConnectionEx(dbCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 strResName = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
                 strSQL = "Update [" & strResName & "tblRevokeHostsListForObjectEnum] Set [TaskName]=" & DomainTreeHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(_currentStatus)
@@ -235,7 +235,7 @@ Err:
             ' If the connection cannot be opened, nothing is renamed and nothing is logged.
             If blnConnection = True Then
                 dbCon.Execute(strSQL)
-                If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     DomainTreeHelpers.CloseConnection(dbCon)
                 Else
                     DomainTreeHelpers.CloseDBConnectionEx(dbCon)
@@ -259,21 +259,21 @@ Err:
         Dim blnRecordsetOpen As Boolean = False
         Dim strSQL As String
         Try
-            If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 dbCon = CreateObject("ADODB.Connection")
                 blnConnection = DomainTreeHelpers.OpenConnection(dbCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
-                If ADConnectionManager.BackEndDatabase = eBackEnd.edMSSql Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     blnConnection = DomainTreeHelpers.OpenDBConnectionEx(dbCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 End If
             End If
             If blnConnection = True Then
                 strSQL = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & DomainTreeHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(_currentStatus)
-                If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     rsDB = CreateObject("ADODB.Recordset")
                     blnRecordsetOpen = DomainTreeHelpers.OpenRecordSet(rsDB, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & DomainTreeHelpers.Quotes(_currentStatus), dbCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    If ADConnectionManager.BackEndDatabase = eBackEnd.edMSSql Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         blnRecordsetOpen = DomainTreeHelpers.OpenRecordsetEx(dbCon, rsDB, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & DomainTreeHelpers.Quotes(_currentStatus))
                     End If
                 End If
@@ -285,13 +285,13 @@ Err:
                         rsDB.Update()
                         rsDB.MoveNext()
                     End While
-                    If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         DomainTreeHelpers.CloseRecordset(rsDB, True)
                     Else
                         DomainTreeHelpers.CloseRecordsetEx(rsDB)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     DomainTreeHelpers.CloseConnection(dbCon)
                 Else
                     DomainTreeHelpers.CloseDBConnectionEx(dbCon)
@@ -315,11 +315,11 @@ Err:
         Dim strResName As String = String.Empty
         Dim strSQL As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 dbCon = CreateObject("ADODB.Connection")
                 blnConnection = DomainTreeHelpers.OpenConnection(dbCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
                 strSQL = "Update [tblRevokeReportHostInputSettings] Set [TaskName]=" & DomainTreeHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(_currentStatus)
-            ElseIf ADConnectionManager.BackEndDatabase = eBackEnd.edMSSql Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' On SQL Server the table is prefixed with the resource name returned for
                 ' "Permission Manager".
                 blnConnection = DomainTreeHelpers.OpenDBConnectionEx(dbCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
@@ -329,7 +329,7 @@ Err:
             ' If the connection cannot be opened, nothing is renamed and nothing is logged.
             If blnConnection = True Then
                 dbCon.Execute(strSQL)
-                If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     DomainTreeHelpers.CloseConnection(dbCon)
                 Else
                     DomainTreeHelpers.CloseDBConnectionEx(dbCon)
@@ -350,20 +350,20 @@ Err:
         blnConnection = False
         Dim blnRecordsetOpen As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 dbCon = CreateObject("ADODB.Connection")
                 blnConnection = DomainTreeHelpers.OpenConnection(dbCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
-                If ADConnectionManager.BackEndDatabase = eBackEnd.edMSSql Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     blnConnection = DomainTreeHelpers.OpenDBConnectionEx(dbCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 End If
             End If
             If blnConnection = True Then
-                If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     rsDB = CreateObject("ADODB.Recordset")
                     blnRecordsetOpen = DomainTreeHelpers.OpenRecordSet(rsDB, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & DomainTreeHelpers.Quotes(_currentStatus), dbCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    If ADConnectionManager.BackEndDatabase = eBackEnd.edMSSql Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         blnRecordsetOpen = DomainTreeHelpers.OpenRecordsetEx(dbCon, rsDB, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & DomainTreeHelpers.Quotes(_currentStatus))
                     End If
                 End If
@@ -374,13 +374,13 @@ Err:
                         rsDB.Update()
                         rsDB.MoveNext()
                     End While
-                    If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         DomainTreeHelpers.CloseRecordset(rsDB, True)
                     Else
                         DomainTreeHelpers.CloseRecordsetEx(rsDB)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = eBackEnd.edMsAcces Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     DomainTreeHelpers.CloseConnection(dbCon)
                 Else
                     DomainTreeHelpers.CloseDBConnectionEx(dbCon)

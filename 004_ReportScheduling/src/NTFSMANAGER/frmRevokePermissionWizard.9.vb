@@ -21,7 +21,7 @@ Partial Public Class frmRevokePermissionWizard
         strResetExistAccountMode = String.Empty
         strModifyExistAccountMode = String.Empty
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' Deleting the task's rows first turns each save into a replace. Without it,
                 ' saving the same task twice would add a second row. The delete runs before the
                 ' connection below is opened and is not part of the insert that follows.
@@ -37,7 +37,7 @@ Partial Public Class frmRevokePermissionWizard
                 blnSuccessful = DomainTreeHelpers.OpenDBConnectionEx(pConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If blnSuccessful Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     pRecordsetAccount = CreateObject("ADODB.Recordset")
                     ' The 1=2 filter matches no rows, so the recordset opens empty with only the
                     ' table's columns. That is enough for AddNew and avoids reading existing data.
@@ -66,13 +66,13 @@ Partial Public Class frmRevokePermissionWizard
                     End If
                     ' The recordset is closed before its connection. Each branch closes with the
                     ' helpers that match the ones it opened with.
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Call DomainTreeHelpers.CloseRecordset(pRecordsetAccount, True)
                     Else
                         Call DomainTreeHelpers.CloseRecordsetEx(pRecordsetAccount)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call DomainTreeHelpers.CloseConnection(pConnection)
                 Else
                     Call DomainTreeHelpers.CloseDBConnectionEx(pConnection)
@@ -96,7 +96,7 @@ Partial Public Class frmRevokePermissionWizard
         Dim blnSuccessful As Boolean = False
         strMode = String.Empty
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 DomainTreeHelpers.Zap("tblGrantSelectedApplyontoOption", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(TaskName))
                 pConnection = CreateObject("ADODB.Connection")
                 blnSuccessful = DomainTreeHelpers.OpenConnection(pConnection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
@@ -105,7 +105,7 @@ Partial Public Class frmRevokePermissionWizard
                 blnSuccessful = DomainTreeHelpers.OpenDBConnectionEx(pConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If blnSuccessful Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     pRecordsetAccount = CreateObject("ADODB.Recordset")
                     oResult = DomainTreeHelpers.OpenRecordSet(pRecordsetAccount, "Select * from [tblGrantSelectedApplyontoOption] where 1=2", pConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
@@ -123,13 +123,13 @@ Partial Public Class frmRevokePermissionWizard
                         pRecordsetAccount("Mode") = strMode
                         pRecordsetAccount.Update()
                     End If
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Call DomainTreeHelpers.CloseRecordset(pRecordsetAccount, True)
                     Else
                         Call DomainTreeHelpers.CloseRecordsetEx(pRecordsetAccount)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call DomainTreeHelpers.CloseConnection(pConnection)
                 Else
                     Call DomainTreeHelpers.CloseDBConnectionEx(pConnection)
@@ -150,7 +150,7 @@ Partial Public Class frmRevokePermissionWizard
         Dim oResult As Boolean = False
         Dim blnSuccessful As Boolean = False
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' The delete targets the Power Search table, so it is only these basic-permission
                 ' rows that are replaced.
                 DomainTreeHelpers.Zap("tblSelectedBasicPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(TaskName))
@@ -161,7 +161,7 @@ Partial Public Class frmRevokePermissionWizard
                 blnSuccessful = DomainTreeHelpers.OpenDBConnectionEx(pConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnSuccessful Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     pRecordsetAccount = CreateObject("ADODB.Recordset")
                     oResult = DomainTreeHelpers.OpenRecordSet(pRecordsetAccount, "Select * from [tblSelectedBasicPermissions] where 1=2", pConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
@@ -180,13 +180,13 @@ Partial Public Class frmRevokePermissionWizard
                             pRecordsetAccount.Update()
                         End If
                     Next
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Call DomainTreeHelpers.CloseRecordset(pRecordsetAccount, True)
                     Else
                         Call DomainTreeHelpers.CloseRecordsetEx(pRecordsetAccount)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call DomainTreeHelpers.CloseConnection(pConnection)
                 Else
                     Call DomainTreeHelpers.CloseDBConnectionEx(pConnection)
@@ -207,7 +207,7 @@ Partial Public Class frmRevokePermissionWizard
         Dim oResult As Boolean = False
         Dim blnSuccessful As Boolean = False
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 DomainTreeHelpers.Zap("tblRevokeSelectedPermissions", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(TaskName))
                 pConnection = CreateObject("ADODB.Connection")
                 blnSuccessful = DomainTreeHelpers.OpenConnection(pConnection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
@@ -216,7 +216,7 @@ Partial Public Class frmRevokePermissionWizard
                 blnSuccessful = DomainTreeHelpers.OpenDBConnectionEx(pConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If blnSuccessful Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     pRecordsetAccount = CreateObject("ADODB.Recordset")
                     oResult = DomainTreeHelpers.OpenRecordSet(pRecordsetAccount, "Select * from [tblRevokeSelectedPermissions] where 1=2", pConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
@@ -234,13 +234,13 @@ Partial Public Class frmRevokePermissionWizard
                             pRecordsetAccount.Update()
                         End If
                     Next
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Call DomainTreeHelpers.CloseRecordset(pRecordsetAccount, True)
                     Else
                         Call DomainTreeHelpers.CloseRecordsetEx(pRecordsetAccount)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call DomainTreeHelpers.CloseConnection(pConnection)
                 Else
                     Call DomainTreeHelpers.CloseDBConnectionEx(pConnection)
@@ -268,7 +268,7 @@ Partial Public Class frmRevokePermissionWizard
         strRevokeSelectedpermissions = String.Empty
         strExactPermissionMode = String.Empty
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' The whole option row for the task is deleted and rewritten, so each saved flag
                 ' comes only from this call's arguments.
                 DomainTreeHelpers.Zap("tblRevokeoptions", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(TaskName))
@@ -279,7 +279,7 @@ Partial Public Class frmRevokePermissionWizard
                 blnSuccessful = DomainTreeHelpers.OpenDBConnectionEx(pConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If blnSuccessful Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     pRecordsetAccount = CreateObject("ADODB.Recordset")
                     oResult = DomainTreeHelpers.OpenRecordSet(pRecordsetAccount, "Select * from [tblRevokeoptions] where 1=2", pConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
@@ -306,13 +306,13 @@ Partial Public Class frmRevokePermissionWizard
                         pRecordsetAccount("ExactPermissionMode") = strExactPermissionMode
                         pRecordsetAccount.Update()
                     End If
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Call DomainTreeHelpers.CloseRecordset(pRecordsetAccount, True)
                     Else
                         Call DomainTreeHelpers.CloseRecordsetEx(pRecordsetAccount)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call DomainTreeHelpers.CloseConnection(pConnection)
                 Else
                     Call DomainTreeHelpers.CloseDBConnectionEx(pConnection)
@@ -333,7 +333,7 @@ Partial Public Class frmRevokePermissionWizard
         Dim oResult As Boolean = False
         Dim blnSuccessful As Boolean = False
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' The delete is keyed only on TaskName, so two tasks with the same name share and
                 ' overwrite each other's rows.
                 DomainTreeHelpers.Zap("tblRevokeSelectedAceTypes", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(TaskName))
@@ -344,7 +344,7 @@ Partial Public Class frmRevokePermissionWizard
                 blnSuccessful = DomainTreeHelpers.OpenDBConnectionEx(pConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If blnSuccessful Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     pRecordsetAccount = CreateObject("ADODB.Recordset")
                     oResult = DomainTreeHelpers.OpenRecordSet(pRecordsetAccount, "Select * from [tblRevokeSelectedAceTypes] where 1=2", pConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
@@ -363,13 +363,13 @@ Partial Public Class frmRevokePermissionWizard
                             pRecordsetAccount.Update()
                         End If
                     Next
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Call DomainTreeHelpers.CloseRecordset(pRecordsetAccount, True)
                     Else
                         Call DomainTreeHelpers.CloseRecordsetEx(pRecordsetAccount)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsBackend.BackEndDatabase.MSAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call DomainTreeHelpers.CloseConnection(pConnection)
                 Else
                     Call DomainTreeHelpers.CloseDBConnectionEx(pConnection)

@@ -108,7 +108,7 @@ Partial Public Class frmRevokePermissionWizard
     ''' </summary>
     Private SelectedServers As Collection
     Private _currentServer As String
-    Private _accountLookup As ReportScheduling.NTFSManagerCommon.ObjectTypeEnum
+    Private _accountLookup As NTFSManagerCommon.ObjectTypeEnum
     Private _includeFilesWithParentPermissions As Boolean
     Private _importFilePath As String
     Private _serverName As String

@@ -798,7 +798,7 @@ Partial Public Class frmStartupWizard
             ' state.
             If NetBrowserRadio.Checked Then
 
-                ADConnectionManager.EnumerationMode = EnumMode.ComputerEnumMode.NetBrowserMode
+                ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService
                 strMode = "Browser Service"
                 MaxPages = 3
                 m_IsAllCmptZero = False
@@ -819,7 +819,7 @@ Partial Public Class frmStartupWizard
 
             ElseIf AdRadio.Checked Then
 
-                ADConnectionManager.EnumerationMode = EnumMode.ComputerEnumMode.ADMode
+                ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory
                 strMode = "Active Directory"
                 m_IsAllCmptZero = True
                 MaxPages = 3
@@ -1429,10 +1429,10 @@ Partial Public Class frmStartupWizard
                         ' Setting Checked raises optAD_CheckedChanged only when the value actually
                         ' changes. That handler writes EnumerationMode and calls ToggleFrames
                         ' again, which on page 2 runs ValidateSQLSettings a second time.
-                        If ADConnectionManager.EnumerationMode = EnumMode.ComputerEnumMode.NetBrowserMode Then
+                        If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
                             NetBrowserRadio.Checked = True
                             m_IsAllCmptZero = False
-                        ElseIf ADConnectionManager.EnumerationMode = EnumMode.ComputerEnumMode.ADMode Then
+                        ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
                             AdRadio.Checked = True
                             m_IsAllCmptZero = True
                         End If
@@ -1446,7 +1446,7 @@ Partial Public Class frmStartupWizard
 
                 ElseIf m_IsAllCmptZero = True AndAlso PageIndex = 41 Then
 
-                    If ADConnectionManager.EnumerationMode = EnumMode.ComputerEnumMode.ADMode Then
+                    If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
 
                     Else
                         EmptyPanel.BringToFront()

@@ -120,7 +120,7 @@ Friend Class AboutForm
 			Call AppendTextToRichTextBox(txtLicenseInfo, lstrInfo)
 			
 			'evaluation expired
-		ElseIf NTFSManagerCommon.mGlob.gVssEvalType = NTFSManagerCommon.mGlob.VSSEvalType.VSSEVT_Expired Or NTFSManagerCommon.mGlob.gblnEvalExpired Then 
+		ElseIf NTFSManagerCommon.mGlob.gVssEvalType = NTFSManagerCommon.mGlob.VSSEvalType.VSSEvalTypeExpired Or NTFSManagerCommon.mGlob.gblnEvalExpired Then 
 			
 			lstrInfo = "Your " & NTFSManagerCommon.mGlob.gstrLicenseDisplayName & " has expired." & vbCrLf & vbCrLf
 			Call AppendTextToRichTextBox(txtLicenseInfo, lstrInfo, System.Drawing.Color.Red)
@@ -129,7 +129,7 @@ Friend Class AboutForm
 			Call AppendTextToRichTextBox(txtLicenseInfo, lstrInfo)
 			cmdPurchase.Text = "&Purchase..."
 			'commercial version
-		ElseIf NTFSManagerCommon.mGlob.gVssEvalType = NTFSManagerCommon.mGlob.VSSEvalType.VSSEVT_Commercial Or  NTFSManagerCommon.mGlob.gVssEvalType = NTFSManagerCommon.mGlob.VSSEvalType.VSSEVT_EntCommercial Then 
+		ElseIf NTFSManagerCommon.mGlob.gVssEvalType = NTFSManagerCommon.mGlob.VSSEvalType.VssEvalTypeFull Or  NTFSManagerCommon.mGlob.gVssEvalType = NTFSManagerCommon.mGlob.VSSEvalType.VssEvalTypeCorporate Then 
 			
 			lstrInfo = "License Type: " & NTFSManagerCommon.mGlob.gstrLicenseDisplayName & vbCrLf & vbCrLf & "This product is licensed to: " & NTFSManagerCommon.mGlob.gstrCustomerName & vbCrLf & vbCrLf & NTFSManagerCommon.mGlob.gstrLicenseDescription
 			Call AppendTextToRichTextBox(txtLicenseInfo, lstrInfo)
@@ -137,7 +137,7 @@ Friend Class AboutForm
 			cmdPurchase.Tag = "http://www.pelvera.com"
 			
 			'evaluation NFR is installed
-		ElseIf NTFSManagerCommon.mGlob.gVssEvalType = NTFSManagerCommon.mGlob.VSSEvalType.VSSEVT_EvalNFR Then 
+		ElseIf NTFSManagerCommon.mGlob.gVssEvalType = NTFSManagerCommon.mGlob.VSSEvalType.VssEvalTypeFullFeature Then 
 			
 			' The sentence is built in pieces so only the two numbers are red. For example, day 5
 			' of 30 reads "You are on day 5 of your 30 day evaluation period."
@@ -164,7 +164,7 @@ Friend Class AboutForm
 			cmdPurchase.Tag = "http://www.pelvera.com"
 			
 			'evaluation Beta is installed
-		ElseIf NTFSManagerCommon.mGlob.gVssEvalType = NTFSManagerCommon.mGlob.VSSEvalType.VSSEVT_EvalBeta Then 
+		ElseIf NTFSManagerCommon.mGlob.gVssEvalType = NTFSManagerCommon.mGlob.VSSEvalType.VssEvalTypeEval Then 
 			
 			lstrInfo = "You are on day" & Space(1)
 			Call AppendTextToRichTextBox(txtLicenseInfo, lstrInfo, System.Drawing.Color.Black)

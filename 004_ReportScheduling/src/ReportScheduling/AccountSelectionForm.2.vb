@@ -10,7 +10,7 @@ Partial Class AccountSelectionForm
 
     Friend WithEvents FolderTextColumn As System.Windows.Forms.DataGridViewTextBoxColumn
 
-    Private WithEvents mobjProcessingDialog As ReportProgress
+    Private WithEvents mobjProcessingDialog As ProgressDialogController
 
     ''' <summary>
     ''' Backed by _selectedAccount. Setting the report title through this property replaces that
@@ -708,11 +708,11 @@ errHandler:
         ' Set the datahandler property
         SetDataHandler(Me, "Reports")
         ' SetDataHandler must run before these checks, which use StartupHelpers.GObj_DataHandler.
-        If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
             ' Check the DB path
             StartupHelpers.GObj_DataHandler.CheckDb("Reports")
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndType.SQLSERVER Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             ' Generate db tables if deleted and recreated
             StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Reports")
         End If
@@ -734,10 +734,10 @@ errHandler:
         cmdOK.Enabled = False
         cmdCancel.Enabled = False
         ' Initialize the Reportdata db
-        If ADConnectionManager.BackEndDatabase = BackEndType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' Check the DB path
             StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndType.SQLSERVER Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             ' Generate db tables if deleted and recreated
             StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
         End If

@@ -243,10 +243,10 @@ ErrHandler:
 		' A first child with image "torch" marks a domain whose servers are not yet listed. Nodes
 		' without it skip the lookup.
 		If n.FirstNode.ImageKey = "torch" Then
-			My.Forms.MainForm.msg.Text = "Searching servers in '" & n.Text & "' domain..."
-			DomainTreeHelpers.FillTreeWithComputers(tvwDomServers, n, False, "unchecked", "", True)
+			My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & n.Text & "' domain..."
+			DomainTreeHelpers.FillTreeWithComputersEX(tvwDomServers, n, False, "unchecked", "", True)
 			System.Windows.Forms.Application.DoEvents()
-			My.Forms.MainForm.msg.Text = ""
+			My.Forms.MainForm.MessageLabel.Text = ""
 		End If
 	End Sub
 
@@ -294,10 +294,10 @@ ErrHandler:
 		Dim n As System.Windows.Forms.TreeNode
 		n = e.Node
 		If n.FirstNode.ImageKey = "torch" Then
-			My.Forms.MainForm.msg.Text = "Searching servers in '" & n.Text & "' domain..."
-			DomainTreeHelpers.FillTreeWithComputers(tvwUserListServers, n, False, "greencomputer", "", True)
+			My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & n.Text & "' domain..."
+			DomainTreeHelpers.FillTreeWithComputersEX(tvwUserListServers, n, False, "greencomputer", "", True)
 			System.Windows.Forms.Application.DoEvents()
-			My.Forms.MainForm.msg.Text = ""
+			My.Forms.MainForm.MessageLabel.Text = ""
 		End If
 	End Sub
 
@@ -343,10 +343,10 @@ ErrHandler:
 		Dim n As System.Windows.Forms.TreeNode
 		n = e.Node
 		If n.FirstNode.ImageKey = "torch" Then
-			My.Forms.MainForm.msg.Text = "Searching servers in '" & n.Text & "' domain..."
-			DomainTreeHelpers.FillTreeWithComputers(tvwSharedFolderListServers, n, False, "unchecked", "", True)
+			My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & n.Text & "' domain..."
+			DomainTreeHelpers.FillTreeWithComputersEX(tvwSharedFolderListServers, n, False, "unchecked", "", True)
 			System.Windows.Forms.Application.DoEvents()
-			My.Forms.MainForm.msg.Text = ""
+			My.Forms.MainForm.MessageLabel.Text = ""
 		End If
 	End Sub
 

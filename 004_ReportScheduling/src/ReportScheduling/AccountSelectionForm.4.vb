@@ -216,7 +216,7 @@ Partial Friend Class AccountSelectionForm
         lObj_Recordset.CursorLocation = 3 'adUseClient
 
         ' Loads only rows for this report that are not tied to a task.
-        DomainTreeHelpers.OpenRecordSet(lObj_Recordset, "Select * from tbltCustomList where [ReportID] = " & DomainTreeHelpers.Quotes(tvwInput.SelectedNode.Name) & " and  [TaskName] is null", LVar_String, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
+        DomainTreeHelpers.OpenRecordSet(lObj_Recordset, "Select * from tbltCustomList where [ReportID] = " & mGlob.Quotes(tvwInput.SelectedNode.Name) & " and  [TaskName] is null", LVar_String, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
 
         'Loads all the Accounts
         While Not lObj_Recordset.EOF

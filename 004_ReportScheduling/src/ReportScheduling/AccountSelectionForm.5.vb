@@ -198,11 +198,11 @@ Partial Friend Class AccountSelectionForm
                         ' The tree is filled when it is empty or when a new report has just been
                         ' loaded, so an earlier selection survives Back and Next.
                         If tvwUserListServers.Nodes.Count = 0 Or (Not (tvwUserListServers.Nodes.Count = 0) And _isLoaded = True) Then
-                            Call DomainTreeHelpers.FillTreeWithDomains(tvwUserListServers, False, False, "computers", False)
+                            Call DomainTreeHelpers.FillTreeWithDomainsEX(tvwUserListServers, False, False, "computers", False)
                         End If
                     End If
                     If tvwSharedFolderListServers.Nodes.Count = 0 Or (Not (tvwSharedFolderListServers.Nodes.Count = 0) And _isLoaded = True) Then
-                        Call DomainTreeHelpers.FillTreeWithDomains(tvwSharedFolderListServers, False, False, "computers", False)
+                        Call DomainTreeHelpers.FillTreeWithDomainsEX(tvwSharedFolderListServers, False, False, "computers", False)
                     End If
                     If _isLoaded = True Then
                         _reportObjectType = DomainTreeHelpers.GetPermReportObjectTypeForID(tvwInput.SelectedNode.Name)
@@ -230,9 +230,9 @@ Partial Friend Class AccountSelectionForm
                         ' even when those flags are set. An empty result means the file is
                         ' missing, so it is created for whichever back end is in use.
                         If Len(Dir$(mDBPath, FileAttribute.ReadOnly Or FileAttribute.Hidden Or FileAttribute.System)) = 0 Then  'File Create
-                            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseType.AccessDB Then
+                            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                 StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-                            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseType.SQLDB Then
+                            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                                 StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                             End If
                         End If
@@ -247,7 +247,7 @@ Partial Friend Class AccountSelectionForm
                     If tvwDomServers.Nodes.Count = 0 Or (Not (tvwDomServers.Nodes.Count = 0) And _isLoaded = True) Then
                         objXMLEnumerator = New NTFSManagerAnalyser.Reports
                         _isOnlyDomainReport = CBool(objXMLEnumerator.IsOnlyDomainReport(tvwInput.SelectedNode.Name))
-                        Call DomainTreeHelpers.FillTreeWithDomains(tvwDomServers, _isOnlyDomainReport, False, "unchecked", False)
+                        Call DomainTreeHelpers.FillTreeWithDomainsEX(tvwDomServers, _isOnlyDomainReport, False, "unchecked", False)
                         If _isOnlyDomainReport = True Then
                             optDomServers1.Text = "&Select Domain"
                         Else

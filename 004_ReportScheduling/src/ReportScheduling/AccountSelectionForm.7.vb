@@ -439,7 +439,7 @@ Partial Friend Class AccountSelectionForm
                     ' Each server name gets a "\\" prefix to match the ServerName column. With
                     ' SRV1 and SRV2 selected, the clause becomes
                     ' (Quotes("\\SRV1"),Quotes("\\SRV2")).
-                    strCompareClause = strCompareClause & DomainTreeHelpers.Quotes("\\" & strServerName) & ","
+                    strCompareClause = strCompareClause & mGlob.Quotes("\\" & strServerName) & ","
                     nodChild = nodChild.NextNode
                 End While
             End If

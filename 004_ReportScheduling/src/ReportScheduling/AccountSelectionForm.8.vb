@@ -313,7 +313,7 @@ L0:
 		
 		If Not ISEmpty(_currentFolder) Then
 			
-			mobjProcessingDialog = New ReportProgress
+			mobjProcessingDialog = New ProgressDialogController
 			mobjProcessingDialog.DialogCaption = "Importing..."
 			mobjProcessingDialog.DataCollectorObject = Me
 			
@@ -399,7 +399,7 @@ L0:
 		Resume ExitRoutine
 	End Function
 	
-	Private Sub MergeSelectedRowsOnPaint(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles Grd1.CellPainting
+	Private Sub MergeSelectedRowsOnPaint(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles ResultsGrid.CellPainting
 		
 		MergeSelectedRow(eventSender, 0, eventArgs)
 		

@@ -145,7 +145,7 @@ Partial Friend Class ArchiveExportForm
             lblSelected.Text = lblSelected.Text & ", starting " & FormatDateTime(objSch.m_strStartDate, DateFormat.GeneralDate)
         End If
         If objSch.m_blnEndDate = True Then
-            If Not DatabaseHelper.ISEmpty(objSch.m_strEndDate) Then
+            If Not DomainTreeHelpers.ISEmpty(objSch.m_strEndDate) Then
                 lblSelected.Text = lblSelected.Text & " and ending " & FormatDateTime(objSch.m_strEndDate, DateFormat.GeneralDate)
             End If
         End If
@@ -215,7 +215,7 @@ Partial Friend Class ArchiveExportForm
             lblCaption.Width = p_grdSummary.Columns(0).Width
             lblCaption.Text = p_tvwReports.Nodes(intTvwIndex).Text
             varName = p_tvwReports.Nodes(intTvwIndex).Text
-            varName = DatabaseHelper.GetDisplayTabNameFromInternalTabName(varName)
+            varName = DomainTreeHelpers.GetDisplayTabNameFromInternalTabName(varName)
 
             ' Column layout is 0 name, 1 view link, 2 export format, 3 export path, 4 printer and
             ' 5 e-mail.
@@ -280,22 +280,22 @@ Partial Friend Class ArchiveExportForm
         If p_objC.Items.Count = 0 Then Exit Sub
         ' The index is a Short, so more than 32767 items overflows.
         For intTvwIndex = 0 To CShort(p_objC.Items.Count - 1)
-            strCSVreportid = strCSVreportid & DatabaseHelper.Quotes(p_objC.Items(intTvwIndex)) & ","
+            strCSVreportid = strCSVreportid & mGlob.Quotes(p_objC.Items(intTvwIndex)) & ","
         Next intTvwIndex
         ' This drops the trailing comma, so 'a','b', becomes 'a','b'.
         strCSVreportid = Microsoft.VisualBasic.Left(strCSVreportid, Len(strCSVreportid) - 1)
         arrRec = CreateObject("ADODB.Connection")
         ' The connection is closed only when it opened. If opening fails, no rows are deleted.
-        If DatabaseHelper.OpenConnection(arrRec, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
+        If DomainTreeHelpers.OpenConnection(arrRec, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
             ' With a task name, only that task's rows are pruned. With an empty name, every row
             ' whose report is not in the list is deleted, across all tasks.
-            If Not DatabaseHelper.ISEmpty(strTN) Then
+            If Not DomainTreeHelpers.ISEmpty(strTN) Then
                 ' 128 is the ADO adExecuteNoRecords option, so no recordset is returned for these
                 ' deletes.
-                arrRec.Execute("Delete from tblScheduledReports where [TaskName] = " & DatabaseHelper.Quotes(strTN) & " and  [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
+                arrRec.Execute("Delete from tblScheduledReports where [TaskName] = " & mGlob.Quotes(strTN) & " and  [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
                 ' The same quoted list is matched against [Report Name], [STab] and [ReportID], so
                 ' all three columns must hold the same identifiers as the items.
-                arrRec.Execute("Delete from tblSchedules where [TaskName] = " & DatabaseHelper.Quotes(strTN) & " and [STab] not in (" & strCSVreportid & ")", , CShort(128))
+                arrRec.Execute("Delete from tblSchedules where [TaskName] = " & mGlob.Quotes(strTN) & " and [STab] not in (" & strCSVreportid & ")", , CShort(128))
             Else
                 arrRec.Execute("Delete from tblScheduledReports where [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
                 arrRec.Execute("Delete from tblSchedules where [STab] not in (" & strCSVreportid & ")", , CShort(128))
@@ -304,23 +304,23 @@ Partial Friend Class ArchiveExportForm
             ' p_bSI chooses which pair of tables is pruned: the domain scan tables or the two
             ' criteria tables.
             If p_bSI Then
-                If Not DatabaseHelper.ISEmpty(strTN) Then
-                    arrRec.Execute("Delete from tblDomainScanOption where [TaskName] = " & DatabaseHelper.Quotes(strTN) & " and [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
-                    arrRec.Execute("Delete from tblDomainSummaryHostsList where [TaskName] = " & DatabaseHelper.Quotes(strTN) & " and [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
+                If Not DomainTreeHelpers.ISEmpty(strTN) Then
+                    arrRec.Execute("Delete from tblDomainScanOption where [TaskName] = " & mGlob.Quotes(strTN) & " and [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
+                    arrRec.Execute("Delete from tblDomainSummaryHostsList where [TaskName] = " & mGlob.Quotes(strTN) & " and [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
                 Else
                     arrRec.Execute("Delete from tblDomainScanOption where [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
                     arrRec.Execute("Delete from tblDomainSummaryHostsList where [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
                 End If
             Else
-                If Not DatabaseHelper.ISEmpty(strTN) Then
-                    arrRec.Execute("Delete from tblCriteria1 where [TaskName] = " & DatabaseHelper.Quotes(strTN) & " and [ReportID] not in (" & strCSVreportid & ")", , CShort(128))
-                    arrRec.Execute("Delete from tblCriteria2 where [TaskName] = " & DatabaseHelper.Quotes(strTN) & " and [ReportID] not in (" & strCSVreportid & ")", , CShort(128))
+                If Not DomainTreeHelpers.ISEmpty(strTN) Then
+                    arrRec.Execute("Delete from tblCriteria1 where [TaskName] = " & mGlob.Quotes(strTN) & " and [ReportID] not in (" & strCSVreportid & ")", , CShort(128))
+                    arrRec.Execute("Delete from tblCriteria2 where [TaskName] = " & mGlob.Quotes(strTN) & " and [ReportID] not in (" & strCSVreportid & ")", , CShort(128))
                 Else
                     arrRec.Execute("Delete from tblCriteria1 where [ReportID] not in (" & strCSVreportid & ")", , CShort(128))
                     arrRec.Execute("Delete from tblCriteria2 where [ReportID] not in (" & strCSVreportid & ")", , CShort(128))
                 End If
             End If
-            DatabaseHelper.CloseConnection(arrRec)
+            DomainTreeHelpers.CloseConnection(arrRec)
         End If
         arrRec = Nothing
 

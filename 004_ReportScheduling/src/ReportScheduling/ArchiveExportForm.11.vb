@@ -29,7 +29,7 @@ Partial Friend Class ArchiveExportForm
 		Dim blnIsTaskExists As Boolean
 		' Existence is checked before the job is read. A task missing from the database is flagged
 		' as re-created, and its schedule controls keep the defaults loaded above.
-		blnIsTaskExists = DatabaseHelper.IsTaskExists(taskName)
+		blnIsTaskExists = DomainTreeHelpers.IsTaskExists(taskName)
 
 		'Get Details about selected tasks..
 		Result = ReadJobDetails(taskName, taskInfo)

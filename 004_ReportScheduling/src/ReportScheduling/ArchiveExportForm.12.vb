@@ -8,7 +8,6 @@ Partial Friend Class ArchiveExportForm
 
     'Enumeration
 
-    Private Const PermissionsEditWarning As String = "You cannot change the scheduled report for 'Permissions Reports' category during edit operation." & vbCrLf & "Click Next to proceed."
 
     'Declarations
 

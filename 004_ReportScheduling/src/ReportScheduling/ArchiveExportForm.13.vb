@@ -32,12 +32,12 @@ Partial Friend Class ArchiveExportForm
         statusReportName = Mid(objectType, InStr(objectType, "-") + 1)
 
         VarDbObj = CreateObject("ADODB.Connection")
-        isOpen = DatabaseHelper.OpenConnection(VarDbObj, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+        isOpen = DomainTreeHelpers.OpenConnection(VarDbObj, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 
         If isOpen = True Then
             VarSelRS = CreateObject("ADODB.Recordset")
-            isOpen = DatabaseHelper.OpenRecordSet(VarSelRS, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & DatabaseHelper.Quotes(reportName) & " And [Enum Object Type] = " & DatabaseHelper.Quotes(objectType), VarDbObj, _
-                                      DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockReadOnly)
+            isOpen = DomainTreeHelpers.OpenRecordSet(VarSelRS, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportName) & " And [Enum Object Type] = " & mGlob.Quotes(objectType), VarDbObj, _
+                                      mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
 
             If isOpen = True Then
                 Do While VarSelRS.EOF = False
@@ -51,11 +51,11 @@ Partial Friend Class ArchiveExportForm
 
                     ' The status table stores the source as a UNC host, so the bare name is
                     ' prefixed with two backslashes, e.g. "\\HOST".
-                    statusQuery = "Select * from tblStatus where [Src] = " & DatabaseHelper.Quotes("\\" & hostName) & "  And [ReportName] = " & DatabaseHelper.Quotes(statusReportName)
+                    statusQuery = "Select * from tblStatus where [Src] = " & mGlob.Quotes("\\" & hostName) & "  And [ReportName] = " & mGlob.Quotes(statusReportName)
 
                     ' Hosts come from the temp schedule database, but status rows are looked up in
                     ' the database at dbPath.
-                    isOpen = DatabaseHelper.HasData(statusQuery, dbPath)
+                    isOpen = DomainTreeHelpers.HasData(statusQuery, dbPath)
 
                     ' The first host without a status row decides the result, so the remaining
                     ' hosts are skipped; the jump still lands before the recordset is closed.
@@ -70,10 +70,10 @@ NextPart:
                 ' isOpen held the last HasData result (False after the jump), so it is reset to
                 ' pass True to CloseRecordset whichever way the loop ended.
                 isOpen = True
-                DatabaseHelper.CloseRecordset(VarSelRS, isOpen)
+                DomainTreeHelpers.CloseRecordset(VarSelRS, isOpen)
             End If
 
-            DatabaseHelper.CloseConnection(VarDbObj)
+            DomainTreeHelpers.CloseConnection(VarDbObj)
         End If
 
         ' Also False when the connection or recordset cannot be opened or the report has no hosts.
@@ -103,7 +103,7 @@ NextPart:
         hosts = Nothing
 
         VarDbObj = CreateObject("ADODB.Connection")
-        isOpen = DatabaseHelper.OpenConnection(VarDbObj, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+        isOpen = DomainTreeHelpers.OpenConnection(VarDbObj, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 
         If isOpen = True Then
             VarSelRS = CreateObject("ADODB.Recordset")
@@ -111,8 +111,8 @@ NextPart:
             ' forward-only server cursor can report -1.
             VarSelRS.CursorLocation = 3 ' adUseClient
 
-            isOpen = DatabaseHelper.OpenRecordSet(VarSelRS, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & DatabaseHelper.Quotes(reportName) & " And [Enum Object Type] = " & DatabaseHelper.Quotes(objectType), VarDbObj, _
-                                        DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockReadOnly)
+            isOpen = DomainTreeHelpers.OpenRecordSet(VarSelRS, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportName) & " And [Enum Object Type] = " & mGlob.Quotes(objectType), VarDbObj, _
+                                        mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
 
             If isOpen = True Then
                 noHosts = VarSelRS.EOF()
@@ -150,10 +150,10 @@ NextPart:
                 Loop
 
                 isOpen = True
-                DatabaseHelper.CloseRecordset(VarSelRS, isOpen)
+                DomainTreeHelpers.CloseRecordset(VarSelRS, isOpen)
             End If
 
-            DatabaseHelper.CloseConnection(VarDbObj)
+            DomainTreeHelpers.CloseConnection(VarDbObj)
         End If
 
         ' Enumeration runs only after the recordset and connection are closed, with hosts in
@@ -202,17 +202,17 @@ NextPart:
         End If
 
         ' With no box checked the list stays empty and is passed on empty.
-        If DatabaseHelper.ISEmpty(accountTypes) = False Then
+        If DomainTreeHelpers.ISEmpty(accountTypes) = False Then
             accountTypes = Strings.Left(accountTypes, Len(accountTypes) - 1)
         End If
 
         VarDbObj = CreateObject("ADODB.Connection")
 
-        If DatabaseHelper.OpenConnection(VarDbObj, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
+        If DomainTreeHelpers.OpenConnection(VarDbObj, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
             VarSelRS = CreateObject("ADODB.Recordset")
             ' The host list here is always the user-and-group enumeration type, whatever object
             ' type was collected elsewhere.
-            If DatabaseHelper.OpenRecordSet(VarSelRS, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & DatabaseHelper.Quotes(reportId) & " And [Enum Object Type] = " & DatabaseHelper.Quotes("Reports-Enumeration-UserGroups"), VarDbObj, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockReadOnly) Then
+            If DomainTreeHelpers.OpenRecordSet(VarSelRS, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportId) & " And [Enum Object Type] = " & mGlob.Quotes("Reports-Enumeration-UserGroups"), VarDbObj, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) Then
                 Do While VarSelRS.EOF = False
                     hostName = VarSelRS("Host Name").Value
 
@@ -221,13 +221,13 @@ NextPart:
                     End If
 
                     ' Called once per host row, each time for dgAccountList.
-                    DatabaseHelper.LoadAllAccountsListToListView(dgAccountList, hostName, accountTypes, dbPath)
+                    DomainTreeHelpers.LoadAllAccountsListToListView(dgAccountList, hostName, accountTypes, dbPath)
 
                     VarSelRS.MoveNext()
                 Loop
-                DatabaseHelper.CloseRecordset(VarSelRS, True)
+                DomainTreeHelpers.CloseRecordset(VarSelRS, True)
             End If
-            DatabaseHelper.CloseConnection(VarDbObj)
+            DomainTreeHelpers.CloseConnection(VarDbObj)
         End If
 
         UpdateButtonStates()
@@ -254,9 +254,9 @@ NextPart:
 
         VarDbObj = CreateObject("ADODB.Connection")
 
-        If DatabaseHelper.OpenConnection(VarDbObj, dbPath) = True Then
+        If DomainTreeHelpers.OpenConnection(VarDbObj, dbPath) = True Then
             VarSelRS = CreateObject("ADODB.Recordset")
-            If DatabaseHelper.OpenRecordSet(VarSelRS, "Select * from [tblAccountsList] where [ReportID] = " & DatabaseHelper.Quotes(reportId), VarDbObj, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockReadOnly) = True Then
+            If DomainTreeHelpers.OpenRecordSet(VarSelRS, "Select * from [tblAccountsList] where [ReportID] = " & mGlob.Quotes(reportId), VarDbObj, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) = True Then
                 Do While VarSelRS.EOF = False
                     ' The key is the lower-cased name and the visible text keeps the stored case.
                     accountsList.Items.Add(LCase(VarSelRS("Account Name").Value), VarSelRS("Account Name").Value, "")
@@ -264,9 +264,9 @@ NextPart:
                     VarSelRS.MoveNext()
                 Loop
 
-                DatabaseHelper.CloseRecordset(VarSelRS, True)
+                DomainTreeHelpers.CloseRecordset(VarSelRS, True)
             End If
-            DatabaseHelper.CloseConnection(VarDbObj)
+            DomainTreeHelpers.CloseConnection(VarDbObj)
         End If
 
         ' The remove button follows the list count, since an empty list has nothing to remove.
@@ -299,22 +299,22 @@ NextPart:
 
         VarDbObj = CreateObject("ADODB.Connection")
 
-        If DatabaseHelper.OpenConnection(VarDbObj, dbPath) = True Then
+        If DomainTreeHelpers.OpenConnection(VarDbObj, dbPath) = True Then
             VarSelRs = CreateObject("ADODB.Recordset")
             ' No object type filter here, so every host row of the report is used, and the host
             ' name is passed as stored, including any part before a backslash.
-            If DatabaseHelper.OpenRecordSet(VarSelRs, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & DatabaseHelper.Quotes(reportId), VarDbObj, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockReadOnly) = True Then
+            If DomainTreeHelpers.OpenRecordSet(VarSelRs, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportId), VarDbObj, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) = True Then
                 Do While VarSelRs.EOF = False
                     hostName = VarSelRs("Host Name").Value
 
                     ' The whole selected list is passed for each host.
-                    DatabaseHelper.SaveAccountsList(lvwSelectedAccounts, taskName, reportId, hostName, dbPath, "")
+                    DomainTreeHelpers.SaveAccountsList(lvwSelectedAccounts, taskName, reportId, hostName, dbPath, "")
 
                     VarSelRs.MoveNext()
                 Loop
-                DatabaseHelper.CloseRecordset(VarSelRs, True)
+                DomainTreeHelpers.CloseRecordset(VarSelRs, True)
             End If
-            DatabaseHelper.CloseConnection(VarDbObj)
+            DomainTreeHelpers.CloseConnection(VarDbObj)
         End If
 
     End Sub
@@ -464,7 +464,7 @@ NextPart:
 
                     ' Accounts already in the selected list are skipped, so a repeated add does
                     ' not save a duplicate.
-                    If DatabaseHelper.ListItemPresent(lvwSelectedAccounts, Me.dgAccountList.SelectedRows(rowIndex).Cells(0).Value.ToString()) = False Then
+                    If DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, Me.dgAccountList.SelectedRows(rowIndex).Cells(0).Value.ToString()) = False Then
                         AddGridRowToList(lvwSelectedAccounts, Me.dgAccountList.SelectedRows(rowIndex))
 
                         lvwSelectedAccounts.Items(lvwSelectedAccounts.Items.Count - 1).Selected = True
@@ -500,7 +500,7 @@ NextPart:
                 ' The database row is deleted before the list item, because the name is read from
                 ' the selection that removing the item would change; only the first selected item
                 ' is removed per click.
-                DatabaseHelper.Zap("tblAccountsList", StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), "[ReportID] = " & DatabaseHelper.Quotes(tvwReports.SelectedNode.Name) & " And [Account Name] = " & DatabaseHelper.Quotes(lvwSelectedAccounts.SelectedItems(0).Text))
+                DomainTreeHelpers.Zap("tblAccountsList", StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), "[ReportID] = " & mGlob.Quotes(tvwReports.SelectedNode.Name) & " And [Account Name] = " & mGlob.Quotes(lvwSelectedAccounts.SelectedItems(0).Text))
                 RemoveListItemAt(lvwSelectedAccounts, lvwSelectedAccounts.SelectedItems(0).Index)
 
                 If lvwSelectedAccounts.Items.Count > 0 Then
@@ -585,13 +585,13 @@ NextPart:
             folderPath = Mid(folderPath, 1, Len(folderPath) - 1)
         End If
 
-        If DatabaseHelper.IsValidUNCPath(folderPath) = False Then
+        If DomainTreeHelpers.IsValidUNCPath(folderPath) = False Then
             MsgBox("The share/folder UNC path is incorrect.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "NTFS Security Manager")
             Exit Sub
         End If
 
         ' The duplicate check runs on the trimmed path, before any network lookup.
-        If DatabaseHelper.ListItemPresent(lvwFolders, folderPath) Then
+        If DomainTreeHelpers.ListItemPresent(lvwFolders, folderPath) Then
             MsgBox("The specified share/folder UNC path already exists in the list.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "NTFS Security Manager")
             Exit Sub
         End If
@@ -599,11 +599,11 @@ NextPart:
         ' Outside the full version a folder is added only if its computer's domain resolves and is
         ' in the evaluation list; a failed lookup blocks the add.
         If GB_FullVersion = False Then
-            If DatabaseHelper.GetComputerNameFromUncPath(folderPath, computerName) = True Then
-                If DatabaseHelper.GetComputerDomainName(computerName, Nothing, Nothing, True, Handle.ToInt32, domainName, domainComputerName, errorInfo) = True Then
-                    If DatabaseHelper.ISEmpty(domainName) = False Then
-                        If DatabaseHelper.LookupEvaluationDomainList(domainName, NTFSManagerCommon.gvarAppEvaluationDomainList) = False Then
-                            DatabaseHelper.ShowAppEvalDomainRestrictionMessage()
+            If DomainTreeHelpers.GetComputerNameFromUncPath(folderPath, computerName) = True Then
+                If DomainTreeHelpers.GetComputerDomainName(computerName, Nothing, Nothing, True, Handle.ToInt32, domainName, domainComputerName, errorInfo) = True Then
+                    If DomainTreeHelpers.ISEmpty(domainName) = False Then
+                        If DomainTreeHelpers.LookupEvaluationDomainList(domainName, NTFSManagerCommon.gvarAppEvaluationDomainList) = False Then
+                            DomainTreeHelpers.ShowAppEvalDomainRestrictionMessage()
                             Exit Sub
                         End If
                     Else
@@ -627,10 +627,10 @@ NextPart:
 
         ' Repeated for every version to build the folder key; both return values are ignored here,
         ' so a failed lookup leaves the names empty and the folder is added with an empty key.
-        DatabaseHelper.GetComputerNameFromUncPath(folderPath, computerName)
-        DatabaseHelper.GetComputerDomainName(computerName, Nothing, Nothing, True, Handle.ToInt32, domainName, domainComputerName, errorInfo)
+        DomainTreeHelpers.GetComputerNameFromUncPath(folderPath, computerName)
+        DomainTreeHelpers.GetComputerDomainName(computerName, Nothing, Nothing, True, Handle.ToInt32, domainName, domainComputerName, errorInfo)
 
-        If DatabaseHelper.ISEmpty(domainName) = False And DatabaseHelper.ISEmpty(domainComputerName) = False Then
+        If DomainTreeHelpers.ISEmpty(domainName) = False And DomainTreeHelpers.ISEmpty(domainComputerName) = False Then
             Dim folderKey As String = String.Empty
             ' E.g. domain "EXAMPLE" and computer "SRV01" give the key "DEXAMPLE\SRV01".
             folderKey = "D" & domainName & "\" & domainComputerName

@@ -26,7 +26,7 @@ Partial Friend Class ArchiveExportForm
                 ' back from there, so both places must stay in step.
                 folderItem = folderList.Items.Add(LCase(folderPath), folderPath, domainName)
                 Err.Clear()
-                Dim folderEntry As New SharedFolderEntry
+                Dim folderEntry As New SharedFolderOptions
                 With folderEntry
                     .SharedFolderName = folderPath
                     includeSubFolders = .IncludeSubFolders
@@ -76,17 +76,17 @@ Partial Friend Class ArchiveExportForm
 
     Private Sub ToggleAllFolderCheckStates()
 
-        DatabaseHelper.ModifyListItemCheckState(lvwFolders, False)
+        DomainTreeHelpers.ModifyListItemCheckState(lvwFolders, False)
 
     End Sub
 
     Private Sub EditSelectedFolderSettings(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdEditFolderSettings.Click
 
-        Dim folderEntry As SharedFolderEntry
+        Dim folderEntry As SharedFolderOptions
         Dim isSelected As Boolean = lvwFolders.SelectedItems.Count > 0
 
         If isSelected Then
-            folderEntry = New SharedFolderEntry
+            folderEntry = New SharedFolderOptions
             With folderEntry
                 .SharedFolderName = lvwFolders.SelectedItems.Item(0).Text
                 ' Column 1 holds the Boolean written out as "True" or "False" and is converted
@@ -124,7 +124,7 @@ Partial Friend Class ArchiveExportForm
         If Not listItem Is Nothing Then
             ' The collection is keyed by the lower-cased path; this routine has no error trap, so
             ' a path missing from the collection raises an error.
-            With CType(folderCollection.Item(LCase(folderPath)), SharedFolderEntry)
+            With CType(folderCollection.Item(LCase(folderPath)), SharedFolderOptions)
                 If listItem.SubItems.Count > 1 Then
                     listItem.SubItems(1).Text = includeSubFolders
                 Else
@@ -182,13 +182,13 @@ Partial Friend Class ArchiveExportForm
 
         connection = CreateObject("ADODB.Connection")
 
-        If DatabaseHelper.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
+        If DomainTreeHelpers.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
             recordset = CreateObject("ADODB.Recordset")
 
             ' 3 is adUseClient; a client-side cursor makes RecordCount known before the loop, and
             ' the ReDim of hostNames below sizes the array from it.
             recordset.CursorLocation = 3
-            If DatabaseHelper.OpenRecordSet(recordset, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & DatabaseHelper.Quotes(reportName) & " And [Enum Object Type] = " & DatabaseHelper.Quotes("Reports-Enumeration-Shares"), connection, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockReadOnly) Then
+            If DomainTreeHelpers.OpenRecordSet(recordset, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportName) & " And [Enum Object Type] = " & mGlob.Quotes("Reports-Enumeration-Shares"), connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) Then
 
                 isEmptyResult = recordset.EOF
                 If Not isEmptyResult Then
@@ -227,9 +227,9 @@ Partial Friend Class ArchiveExportForm
 
                     recordset.MoveNext()
                 Loop
-                DatabaseHelper.CloseRecordset(recordset, True)
+                DomainTreeHelpers.CloseRecordset(recordset, True)
             End If
-            DatabaseHelper.CloseConnection(connection)
+            DomainTreeHelpers.CloseConnection(connection)
         End If
 
         If isEmptyResult = False Then
@@ -252,11 +252,11 @@ Partial Friend Class ArchiveExportForm
         serverFilter = BuildServerFilter(reportName)
         ' An empty filter means no host rows were read, and the query is skipped because an empty
         ' "in" list cannot be built.
-        If Not DatabaseHelper.ISEmpty(serverFilter) Then
+        If Not DomainTreeHelpers.ISEmpty(serverFilter) Then
             connection = CreateObject("ADODB.Connection")
-            If DatabaseHelper.OpenConnection(connection, databasePath) Then
+            If DomainTreeHelpers.OpenConnection(connection, databasePath) Then
                 recordset = CreateObject("ADODB.Recordset")
-                If DatabaseHelper.OpenRecordSet(recordset, "Select * from [tblShares] where [ServerName] in " & serverFilter, connection, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockReadOnly) Then
+                If DomainTreeHelpers.OpenRecordSet(recordset, "Select * from [tblShares] where [ServerName] in " & serverFilter, connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) Then
                     Do Until recordset.EOF
                         ' Share paths are lower-cased here, so list text, list keys and collection
                         ' keys all use one case.
@@ -264,9 +264,9 @@ Partial Friend Class ArchiveExportForm
                         AddFolderItem(lvwFolders, sharePath, folderCollection, recordset("DomainName").value)
                         recordset.MoveNext()
                     Loop
-                    DatabaseHelper.CloseRecordset(recordset, True)
+                    DomainTreeHelpers.CloseRecordset(recordset, True)
                 End If
-                DatabaseHelper.CloseConnection(connection)
+                DomainTreeHelpers.CloseConnection(connection)
             End If
         End If
 
@@ -289,24 +289,24 @@ Partial Friend Class ArchiveExportForm
         recordset = Nothing
         connection = CreateObject("ADODB.Connection")
 
-        If DatabaseHelper.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
+        If DomainTreeHelpers.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
             recordset = CreateObject("ADODB.Recordset")
             ' Unlike LoadReportFolders, this query does not filter on [Enum Object Type], so every
             ' host row for the report is included.
-            If DatabaseHelper.OpenRecordSet(recordset, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & DatabaseHelper.Quotes(reportName), connection, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockReadOnly) Then
+            If DomainTreeHelpers.OpenRecordSet(recordset, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportName), connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) Then
                 Do Until recordset.EOF
                     hostName = CStr(recordset("Host Name").Value)
                     If Not InStr(hostName, "\") = 0 Then
                         hostName = Mid(hostName, InStr(hostName, "\") + 1)
                     End If
-                    ' Each host becomes "\\host" passed through DatabaseHelper.Quotes, followed by
+                    ' Each host becomes "\\host" passed through mGlob.Quotes, followed by
                     ' a comma.
-                    serverList = serverList & DatabaseHelper.Quotes("\\" & hostName) & ","
+                    serverList = serverList & mGlob.Quotes("\\" & hostName) & ","
                     recordset.MoveNext()
                 Loop
-                DatabaseHelper.CloseRecordset(recordset, True)
+                DomainTreeHelpers.CloseRecordset(recordset, True)
             End If
-            DatabaseHelper.CloseConnection(connection)
+            DomainTreeHelpers.CloseConnection(connection)
         End If
         hasServers = Not Len(serverList) = 0
 
@@ -429,7 +429,7 @@ Partial Friend Class ArchiveExportForm
         Dim itemIndex As Short, subFolderLevel As Short
         Dim connection As Object
         Dim recordset As Object = Nothing
-        Dim folderEntry As SharedFolderEntry
+        Dim folderEntry As SharedFolderOptions
         Dim domainName As String = String.Empty
 
         If TypeOf folderList Is ListView = False Then Exit Sub
@@ -442,14 +442,14 @@ Partial Friend Class ArchiveExportForm
 
         ' Existing rows for this report are deleted before the checked folders are written, so a
         ' save replaces the stored list rather than adding to it.
-        DatabaseHelper.Zap("tblSharedFoldersList", databasePath, "[ReportID] = " & DatabaseHelper.Quotes(reportId))
+        DomainTreeHelpers.Zap("tblSharedFoldersList", databasePath, "[ReportID] = " & mGlob.Quotes(reportId))
 
-        If DatabaseHelper.OpenConnection(connection, databasePath) Then
+        If DomainTreeHelpers.OpenConnection(connection, databasePath) Then
             recordset = CreateObject("ADODB.Recordset")
 
             ' The condition matches no row; the recordset is opened only so AddNew can append to
             ' the table.
-            If DatabaseHelper.OpenRecordSet(recordset, "Select * from [tblSharedFoldersList] where 1=2", connection, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockOptimistic) Then
+            If DomainTreeHelpers.OpenRecordSet(recordset, "Select * from [tblSharedFoldersList] where 1=2", connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic) Then
                 Dim folderPath As String
                 Dim serverName As String
                 For itemIndex = 0 To folderList.Items.Count - 1
@@ -463,7 +463,7 @@ Partial Friend Class ArchiveExportForm
                         domainName = folderList.Items.Item(itemIndex).ImageKey
                         ' Looked up by the lower-cased path, the same key AddFolderItem used when
                         ' filling the collection.
-                        folderEntry = CType(folderCollection.Item(LCase(folderPath)), SharedFolderEntry)
+                        folderEntry = CType(folderCollection.Item(LCase(folderPath)), SharedFolderOptions)
                         includeSubFolders = folderEntry.IncludeSubFolders
                         subFolderLevel = folderEntry.SubFolderLevel
                         recordset.AddNew()
@@ -477,9 +477,9 @@ Partial Friend Class ArchiveExportForm
                         recordset.Update()
                     End If
                 Next
-                DatabaseHelper.CloseRecordset(recordset, True)
+                DomainTreeHelpers.CloseRecordset(recordset, True)
             End If
-            DatabaseHelper.CloseConnection(connection)
+            DomainTreeHelpers.CloseConnection(connection)
         End If
 
     End Sub

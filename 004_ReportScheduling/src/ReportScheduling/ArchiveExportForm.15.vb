@@ -65,7 +65,7 @@ Partial Friend Class ArchiveExportForm
         ' The field holds the last chosen file and stays Nothing only until a file has been picked
         ' once.
         If Not IsNothing(_currentFolderPath) Then
-            mobjProcessingDialog = New ReportProgress
+            mobjProcessingDialog = New ProgressDialogController
             mobjProcessingDialog.DialogCaption = "Importing..."
             mobjProcessingDialog.DataCollectorObject = Me
             mobjProcessingDialog.ProgressDialog = My.Forms.frmProgressDialog
@@ -296,7 +296,7 @@ EventErrHandler:
     Private Sub OnSchedulePeriodChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtpStartTime.ValueChanged
         BuildScheduleSummary()
     End Sub
-    Private Sub OnScheduleTimeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles UDWeek.ValueChanged
+    Private Sub OnScheduleTimeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles WeekIntervalUpDown.ValueChanged
         BuildScheduleSummary()
     End Sub
     Private Sub OnScheduleDayChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles UDMonthDay.ValueChanged

@@ -46,13 +46,13 @@ Partial Friend Class ArchiveExportForm
                 ' Success is set first and then withdrawn when no usable address was produced.
                 ValidateFromAddress = True
                 If String.IsNullOrEmpty(strFromAddress) Then
-                    DatabaseHelper.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", fromTB, "E-mail", ToolTipIcon.Info)
-                    DatabaseHelper.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", fromTB, "E-mail", ToolTipIcon.Info)
+                    DomainTreeHelpers.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", fromTB, "E-mail", ToolTipIcon.Info)
+                    DomainTreeHelpers.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", fromTB, "E-mail", ToolTipIcon.Info)
                     ValidateFromAddress = False
                 End If
             Else
-                DatabaseHelper.ShowTip(ToolTip1, "Enter a value for From address.", fromTB, "E-mail", ToolTipIcon.Info)
-                DatabaseHelper.ShowTip(ToolTip1, "Enter a value for From address.", fromTB, "E-mail", ToolTipIcon.Info)
+                DomainTreeHelpers.ShowTip(ToolTip1, "Enter a value for From address.", fromTB, "E-mail", ToolTipIcon.Info)
+                DomainTreeHelpers.ShowTip(ToolTip1, "Enter a value for From address.", fromTB, "E-mail", ToolTipIcon.Info)
                 ValidateFromAddress = False
             End If
         Catch ex As Exception
@@ -94,13 +94,13 @@ Partial Friend Class ArchiveExportForm
 
                 ValidateFromAddressRich = True
                 If String.IsNullOrEmpty(strFromAddress) Then
-                    DatabaseHelper.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", fromTB, "E-mail", ToolTipIcon.Info)
-                    DatabaseHelper.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", fromTB, "E-mail", ToolTipIcon.Info)
+                    DomainTreeHelpers.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", fromTB, "E-mail", ToolTipIcon.Info)
+                    DomainTreeHelpers.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", fromTB, "E-mail", ToolTipIcon.Info)
                     ValidateFromAddressRich = False
                 End If
             Else
-                DatabaseHelper.ShowTip(ToolTip1, "Enter a value for From address.", fromTB, "E-mail", ToolTipIcon.Info)
-                DatabaseHelper.ShowTip(ToolTip1, "Enter a value for From address.", fromTB, "E-mail", ToolTipIcon.Info)
+                DomainTreeHelpers.ShowTip(ToolTip1, "Enter a value for From address.", fromTB, "E-mail", ToolTipIcon.Info)
+                DomainTreeHelpers.ShowTip(ToolTip1, "Enter a value for From address.", fromTB, "E-mail", ToolTipIcon.Info)
                 ValidateFromAddressRich = False
             End If
         Catch ex As Exception
@@ -268,7 +268,7 @@ Partial Friend Class ArchiveExportForm
             If _cboAccountType.Items.Count > 0 Then
                 If Not _cboAccountType.SelectedIndex < 0 Then
                     name = VB6.GetItemString(_cboAccountType, _cboAccountType.SelectedIndex)
-                    Call DatabaseHelper.InvokeScanProfileDialog(_cboAccountType, name, NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionCreateNew, tagValue, 1)
+                    Call DomainTreeHelpers.InvokeScanProfileDialog(_cboAccountType, name, NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionCreateNew, tagValue, 1)
                 End If
             End If
         Catch ex As Exception
@@ -294,7 +294,7 @@ Partial Friend Class ArchiveExportForm
                     ' entries carrying another value.
                     If Not VB6.GetItemData(_cboAccountType, _cboAccountType.SelectedIndex) = -1 Then
                         name = VB6.GetItemString(_cboAccountType, _cboAccountType.SelectedIndex)
-                        Call DatabaseHelper.InvokeScanProfileDialog(_cboAccountType, name, NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionEditExisting, tagValue, 1)
+                        Call DomainTreeHelpers.InvokeScanProfileDialog(_cboAccountType, name, NTFSManagerCommon.ScanProfileCreationDispositionEnum.spDispositionEditExisting, tagValue, 1)
                     End If
                 End If
             End If
@@ -329,12 +329,12 @@ Partial Friend Class ArchiveExportForm
         Try
             If Not GB_FullVersion Then
                 If Not (_cboAccountType.SelectedItem.ToString = "--Select a Profile--" Or _cboAccountType.SelectedItem.ToString = String.Empty) Then
-                    If Not DatabaseHelper.IsValidScanProfileDomainList(_cboAccountType.SelectedItem.ToString()) Then
-                        DatabaseHelper.ShowAppEvalDomainRestrictionMessage()
+                    If Not DomainTreeHelpers.IsValidScanProfileDomainList(_cboAccountType.SelectedItem.ToString()) Then
+                        DomainTreeHelpers.ShowAppEvalDomainRestrictionMessage()
                         Return False
                     End If
 
-                    DatabaseHelper.GetComputerListView(_cboAccountType.SelectedItem.ToString(), serverList)
+                    DomainTreeHelpers.GetComputerListView(_cboAccountType.SelectedItem.ToString(), serverList)
 
                     ' Servers are written only when the profile has any, but True is still
                     ' returned for an empty list.
@@ -345,7 +345,7 @@ Partial Friend Class ArchiveExportForm
                 End If
             Else
                 'No restriction of domains when you buy license version
-                DatabaseHelper.GetComputerListView(_cboAccountType.SelectedItem.ToString(), serverList)
+                DomainTreeHelpers.GetComputerListView(_cboAccountType.SelectedItem.ToString(), serverList)
                 ' The full edition skips both the placeholder check and the domain check and reads
                 ' the selected profile directly.
                 If serverList.Count > 0 Then
@@ -379,16 +379,16 @@ Partial Friend Class ArchiveExportForm
 
         ' If the connection cannot be opened, nothing is stored and no error is reported to the
         ' caller.
-        If DatabaseHelper.OpenConnection(conTempScheduleInfo, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
+        If DomainTreeHelpers.OpenConnection(conTempScheduleInfo, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
             ReportName = ReportName
             ' Rows for this report and object type are deleted first, so repeated calls replace
             ' the host list instead of adding to it. The ADO option 128 (adExecuteNoRecords) means
             ' no recordset is built for the delete.
-            conTempScheduleInfo.Execute("Delete from tblHostsListForObjectEnum where [Report Name] = " & DatabaseHelper.Quotes(ReportName) & " and [Enum Object Type] = " & DatabaseHelper.Quotes(RepObjtype), , CShort(128))
+            conTempScheduleInfo.Execute("Delete from tblHostsListForObjectEnum where [Report Name] = " & mGlob.Quotes(ReportName) & " and [Enum Object Type] = " & mGlob.Quotes(RepObjtype), , CShort(128))
             rsTemp = CreateObject("ADODB.Recordset")
             ' The "1=2" condition opens an empty recordset only for its columns, so AddNew can
             ' append rows without loading the existing ones.
-            If DatabaseHelper.OpenRecordSet(rsTemp, "Select * from tblHostsListForObjectEnum where 1=2", conTempScheduleInfo, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockOptimistic) = True Then
+            If DomainTreeHelpers.OpenRecordSet(rsTemp, "Select * from tblHostsListForObjectEnum where 1=2", conTempScheduleInfo, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic) = True Then
                 For Each Servername In Servernames
                     CompName = Nothing
                     HostName = Servername
@@ -405,9 +405,9 @@ Partial Friend Class ArchiveExportForm
                         .Update()
                     End With
                 Next
-                DatabaseHelper.CloseRecordset(rsTemp, True)
+                DomainTreeHelpers.CloseRecordset(rsTemp, True)
             End If
-            DatabaseHelper.CloseConnection(conTempScheduleInfo)
+            DomainTreeHelpers.CloseConnection(conTempScheduleInfo)
         End If
 
     End Sub
@@ -433,8 +433,8 @@ Partial Friend Class ArchiveExportForm
                     If Not String.IsNullOrEmpty(strCompName) Then
                         ' Status rows store the source with a leading "\\", so the bare computer
                         ' name is prefixed to match.
-                        strSql = "Select * from tblStatus where [Src] = " & DatabaseHelper.Quotes("\\" & strCompName) & "  And [ReportName] = " & DatabaseHelper.Quotes(strReportName)
-                        If DatabaseHelper.HasData(strSql, sDBName) = False Then
+                        strSql = "Select * from tblStatus where [Src] = " & mGlob.Quotes("\\" & strCompName) & "  And [ReportName] = " & mGlob.Quotes(strReportName)
+                        If DomainTreeHelpers.HasData(strSql, sDBName) = False Then
                             If Not String.IsNullOrEmpty(strCompName) Then
                                 ' HostNameList is appended to and never cleared here. Entries
                                 ' already present are not added twice.
@@ -537,7 +537,7 @@ Partial Friend Class ArchiveExportForm
             strCondition = strCondition & "'" & chkLocalGroup.Text & "',"
         End If
 
-        If Not DatabaseHelper.ISEmpty(strCondition) Then
+        If Not DomainTreeHelpers.ISEmpty(strCondition) Then
             ' The trailing comma is dropped. For example, "'User','X'," becomes "'User','X'". When
             ' nothing is checked, the condition stays empty and no type filter is applied.
             strCondition = VB.Left(strCondition, Len(strCondition) - 1)
@@ -576,12 +576,12 @@ Partial Friend Class ArchiveExportForm
             ' literal, so "SRV'1" becomes '\\SRV''1'.
             strServerNameFilter = strServerNameFilter + "'\\" & Replace(Servername, "'", "''") + "',"
         Next
-        If Not DatabaseHelper.ISEmpty(strServerNameFilter) Then
+        If Not DomainTreeHelpers.ISEmpty(strServerNameFilter) Then
             strServerNameFilter = VB.Left(strServerNameFilter, Len(strServerNameFilter) - 1)
         End If
 
         ' Without a type filter, all account types are listed and no sort order is requested.
-        If DatabaseHelper.ISEmpty(strFilter) Then
+        If DomainTreeHelpers.ISEmpty(strFilter) Then
             strSQL = "Select distinct [Account Name],[Account Type] from [tblAllAccounts] where [ServerName] in ( " & strServerNameFilter & ")"
         Else
             ' DISTINCT on name and type means an account found on several servers appears once per
@@ -592,7 +592,7 @@ Partial Friend Class ArchiveExportForm
         cnAllObjectList = Nothing
         ADPTAllObjectList = Nothing
         objgrdview.DataSource = Nothing
-        If DatabaseHelper.OpenOLEDBConnection(cnAllObjectList, strDBName) = True Then
+        If DomainTreeHelpers.OpenOLEDBConnection(cnAllObjectList, strDBName) = True Then
             ADPTAllObjectList = New OleDb.OleDbDataAdapter(strSQL, cnAllObjectList)
             DS = New DataSet
             ' Fill loads the rows into memory, so the grid stays bound after the connection is
@@ -600,7 +600,7 @@ Partial Friend Class ArchiveExportForm
             ADPTAllObjectList.Fill(DS, "ResultTable")
             objgrdview.DataSource = DS.Tables("ResultTable")
         End If
-        DatabaseHelper.CloseOLEDBConnection(cnAllObjectList)
+        DomainTreeHelpers.CloseOLEDBConnection(cnAllObjectList)
     End Sub
 
 End Class

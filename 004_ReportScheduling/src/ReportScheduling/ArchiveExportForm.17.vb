@@ -44,16 +44,16 @@ Partial Friend Class ArchiveExportForm
         'create a connection object
         adoConn = CreateObject("ADODB.Connection")
 
-        strSQL = "Select distinct * from tblHostsListForObjectEnum where [Report Name] = " & DatabaseHelper.Quotes(strReportName) & " And [Enum Object Type] = " & DatabaseHelper.Quotes(strEnumObjectType)
+        strSQL = "Select distinct * from tblHostsListForObjectEnum where [Report Name] = " & mGlob.Quotes(strReportName) & " And [Enum Object Type] = " & mGlob.Quotes(strEnumObjectType)
 
-        bResult = DatabaseHelper.OpenConnection(adoConn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+        bResult = DomainTreeHelpers.OpenConnection(adoConn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
         If bResult = True Then
 
 
             'create a recordset object
             adoRs = CreateObject("ADODB.Recordset")
 
-            bResult = DatabaseHelper.OpenRecordSet(adoRs, strSQL, adoConn, DatabaseHelper.CursorTypes.adOpenForwardOnly, DatabaseHelper.LockTypes.adLockReadOnly)
+            bResult = DomainTreeHelpers.OpenRecordSet(adoRs, strSQL, adoConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
 
             If bResult = True Then
 
@@ -91,14 +91,14 @@ Partial Friend Class ArchiveExportForm
 
                 End While
 
-                DatabaseHelper.CloseRecordset(adoRs, True)
+                DomainTreeHelpers.CloseRecordset(adoRs, True)
 
 
             End If
-            DatabaseHelper.CloseConnection(adoConn)
+            DomainTreeHelpers.CloseConnection(adoConn)
         End If
 
-        DatabaseHelper.LockWindowUpdate(0)
+        DomainTreeHelpers.LockWindowUpdate(0)
 
         ' This runs on every path, so the wait cursor is restored even when the database could not
         ' be opened.

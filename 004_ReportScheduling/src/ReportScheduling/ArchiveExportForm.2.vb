@@ -48,7 +48,7 @@ Partial Class ArchiveExportForm
     Public WithEvents ChkPrint As System.Windows.Forms.CheckBox
     Public WithEvents cboPrinters As System.Windows.Forms.ComboBox
     Public WithEvents lblPrinter As System.Windows.Forms.Label
-    Private WithEvents mobjProcessingDialog As ReportProgress
+    Private WithEvents mobjProcessingDialog As ProgressDialogController
 
 
     ''' <summary>
@@ -86,7 +86,7 @@ Partial Class ArchiveExportForm
         BuildScheduleSummary()
     End Sub
 
-    Private Sub OnPageRefreshRequested(sender As Object, e As System.EventArgs) Handles cboWeek.SelectedIndexChanged
+    Private Sub OnPageRefreshRequested(sender As Object, e As System.EventArgs) Handles WeekComboBox.SelectedIndexChanged
         BuildScheduleSummary()
     End Sub
 
@@ -105,7 +105,7 @@ Partial Class ArchiveExportForm
             UpdateActionLabel()
             UpdateDescriptionLabel()
             LoadReportTree(sSql, True, "unchecked")
-            If Not DatabaseHelper.ISEmpty(SelectedBuiltinReportName) Then
+            If Not DomainTreeHelpers.ISEmpty(SelectedBuiltinReportName) Then
                 ' Searches every tree level for a node whose key equals the stored report name.
                 Dim node = tvwReports.Nodes.Find(SelectedBuiltinReportName, True)(0)
                 tvwReports.SelectedNode = node
@@ -130,10 +130,10 @@ Partial Class ArchiveExportForm
             hWnd = tvwReports.Handle
             ' Drawing of the tree is suspended while it is cleared and refilled to avoid flicker;
             ' passing 0 releases the lock.
-            DatabaseHelper.LockWindowUpdate(hWnd.ToInt32)
+            DomainTreeHelpers.LockWindowUpdate(hWnd.ToInt32)
             tvwReports.Nodes.Clear()
             tvwReports.Nodes.Add("No report category selected")
-            DatabaseHelper.LockWindowUpdate(0)
+            DomainTreeHelpers.LockWindowUpdate(0)
         End If
         ' A category change always leaves Back disabled and then re-evaluates Next.
         cmdBack.Enabled = False
@@ -172,7 +172,7 @@ Partial Class ArchiveExportForm
     End Sub
 
     Private Sub OnSelectAllFoldersChanged(sender As Object, e As System.EventArgs) Handles chkSelectAllFolders.CheckStateChanged
-        DatabaseHelper.ModifyListItemCheckState(lvwFolders, chkSelectAllFolders.CheckState = System.Windows.Forms.CheckState.Checked)
+        DomainTreeHelpers.ModifyListItemCheckState(lvwFolders, chkSelectAllFolders.CheckState = System.Windows.Forms.CheckState.Checked)
     End Sub
 
     Private Sub OnBrowseExportPath(sender As Object, e As System.EventArgs) Handles CmdBrowse.Click
@@ -180,12 +180,12 @@ Partial Class ArchiveExportForm
         ' non-empty result is copied.
         On Error Resume Next
         Dim strPath As String = ""
-        strPath = DatabaseHelper.ActivateDlg(Me.Handle.ToInt32)
+        strPath = mGlob.ActivateDlg(Me.Handle.ToInt32)
         If strPath <> "" Then txtExportPath.Text = strPath
     End Sub
 
     Private Sub SelectAllFolders()
-        DatabaseHelper.ModifyListItemCheckState(lvwFolders, 1)
+        DomainTreeHelpers.ModifyListItemCheckState(lvwFolders, 1)
     End Sub
 
     Private Sub OnAddAccountClicked(sender As Object, e As System.EventArgs) Handles cmdShowAccounts.Click

@@ -103,9 +103,9 @@ Partial Friend Class ArchiveExportForm
 
         ' An e-mail format must be selected, or SelectedItem is Nothing and ToString throws.
         settings.EmailFormat = _cboDomainFilter.SelectedItem.ToString
-        DatabaseHelper.GetPreviousSettings(settings.SMTPServer, settings.FromAddress)
-        settings.MailBody = DatabaseHelper.strmailbody
-        settings.MailSubject = DatabaseHelper.strmailsubject
+        DomainTreeHelpers.GetPreviousSettings(settings.SMTPServer, settings.FromAddress)
+        settings.MailBody = mGlob.strmailbody
+        settings.MailSubject = mGlob.strmailsubject
 
         If _chkIncludeInherited.Checked Then
             settings.ISZIP = True
@@ -210,7 +210,7 @@ Partial Friend Class ArchiveExportForm
                 ' The connection is created late bound. It is closed only inside the branch where
                 ' opening succeeded.
                 ReportID = CreateObject("ADODB.Connection")
-                If DatabaseHelper.OpenConnection(ReportID, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
+                If DomainTreeHelpers.OpenConnection(ReportID, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
 
                     Dim strReportName As String = _currentCriteria.ReportName
                     NewReport = New NTFSManagerAnalyser.Reports
@@ -245,7 +245,7 @@ Partial Friend Class ArchiveExportForm
                     CriteriaType1 = Nothing
                     CriteriaType2 = Nothing
                     CustomGroupsArr = Nothing
-                    DatabaseHelper.CloseConnection(ReportID)
+                    DomainTreeHelpers.CloseConnection(ReportID)
                     NewReport = Nothing
                     ' Replaying a node click with MouseButtons.None reloads the report's displayed
                     ' criteria from the saved values.
@@ -288,7 +288,7 @@ Partial Friend Class ArchiveExportForm
         Next LeafNode
     End Sub
 
-    Private Sub OnSelectReportClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdDomainList0.Click, cmdDomainList1.Click, cmdDomainList3.Click, cmdSelectAccount0.Click
+    Private Sub OnSelectReportClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdDomainList0.Click, cmdDomainList1.Click, cmdDomainList3.Click, _cmdSelectAll.Click
         Dim isshare As Boolean
         Dim isPermissionSummary As Boolean
         Dim tvwAccounts As Object

@@ -15,10 +15,10 @@ Partial Friend Class ArchiveExportForm
 
         ' The schedule tables are checked before anything reads TempScheduleInfo further down. A
         ' back end that is neither Access nor SQL Server gets no check.
-        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEndDatabaseType.Access) Then
+        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             Call GObj_DataHandler.CheckDb("TempScheduleInfo")
             Call GObj_DataHandler.CheckDb("Enumerator")
-        ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEndDatabaseType.SqlServer) Then
+        ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
             Call GObj_DataHandler.CheckSQLDBTables("TempScheduleInfo")
             Call GObj_DataHandler.CheckSQLDBTables("Enumerator")
         End If
@@ -154,7 +154,7 @@ Partial Friend Class ArchiveExportForm
         ' _currentPage is -1. Everything set above is in place before it runs, so this call has to
         ' stay after the settings are loaded.
         Call cmdNext_Click(cmdNext, New System.EventArgs())
-        My.Forms.MainForm.msg.Text = ""
+        My.Forms.MainForm.MessageLabel.Text = ""
 
     End Sub
 

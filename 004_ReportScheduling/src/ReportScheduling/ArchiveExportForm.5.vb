@@ -22,7 +22,7 @@ Partial Friend Class ArchiveExportForm
 		_isFolderListLoaded = False
 		' Repainting is frozen while panels are swapped. It is released at the end of both the
 		' Finish and the step branches.
-		DatabaseHelper.LockWindowUpdate(Me.Handle.ToInt32())
+		DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32())
 		UpdateActionLabel2()
 		UpdateDescriptionLabel2()
 		' Every panel is hidden first, so only the panel opened by the current step is visible.
@@ -45,7 +45,7 @@ Partial Friend Class ArchiveExportForm
 			' Any page index of zero or more counts as custom data; a negative index does not.
 			gTaskSettings.HasCustomData = _currentPage >= 0
 			_scheduleInfo.m_strTaskParameters = Trim(TxtTaskName.Text)
-			My.Forms.MainForm.msg.Text = "Saving task details..."
+			My.Forms.MainForm.MessageLabel.Text = "Saving task details..."
 			' The parentheses pass Mode by value, so the callee cannot change gTaskSettings.Mode
 			' through a ByRef parameter.
 			saved = SaveScheduleTask((gTaskSettings.Mode))
@@ -62,7 +62,7 @@ Partial Friend Class ArchiveExportForm
 			If _hasReports Then
 				SaveReportSettings(tvwReports.SelectedNode.Name, _isStandardReport, False, tvwReports.SelectedNode.Text, tvwReports.SelectedNode.Text)
 			End If
-			isStandardTask = CBool(IIf(gTaskSettings.TaskType = DatabaseHelper.TaskType2.TaskTypeStandard, True, False))
+			isStandardTask = CBool(IIf(gTaskSettings.TaskType = DomainTreeHelpers.TaskType2.TaskTypeStandard, True, False))
 			If Not (tvwReports.SelectedNode Is Nothing) Then
 				' The node name is "Report" plus the numeric ID, so "Report215" gives 215. CShort
 				' throws if the rest is not a number.
@@ -78,18 +78,18 @@ Partial Friend Class ArchiveExportForm
 					gTaskSettings.HasReportRequiringSharesListSelection = True
 				End If
 			End If
-			DatabaseHelper.MoveDataForTaskEx("Source", gTaskSettings)
-			My.Forms.MainForm.msg.Text = ""
+			DomainTreeHelpers.MoveDataForTaskEx("Source", gTaskSettings)
+			My.Forms.MainForm.MessageLabel.Text = ""
 			' Messages appear only on success. A failed save is recorded only in TaskError, and
 			' the form still closes.
 			If saved Then
 				If gTaskSettings.Mode = "Create" Then
 					MsgBox("Task created successfully.", MsgBoxStyle.Information, "NTFS Security Manager")
 				Else
-					MsgBox(DatabaseHelper.Quotes(Trim(TxtTaskName.Text)) & " has been updated.", MsgBoxStyle.Information, "NTFS Security Manager")
+					MsgBox(mGlob.Quotes(Trim(TxtTaskName.Text)) & " has been updated.", MsgBoxStyle.Information, "NTFS Security Manager")
 				End If
 			End If
-			DatabaseHelper.LockWindowUpdate(0)
+			DomainTreeHelpers.LockWindowUpdate(0)
 			' Set before Close so the flag is already true while the form closes.
 			_isFinishAllowed = True
 			Close()
@@ -118,7 +118,7 @@ Partial Friend Class ArchiveExportForm
 					If _clickHandled Then
 						LoadReportList()
 						UpdatePermissionTitles()
-						_exporter = DatabaseHelper.GetPermReportObjectTypeForID(tvwReports.SelectedNode.Name)
+						_exporter = DomainTreeHelpers.GetPermReportObjectTypeForID(tvwReports.SelectedNode.Name)
 						If _exporter = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFolders Then
 							lblHideIdenticalPerm.Text = "&Do not display folders that have the same permissions as the parent folder"
 						ElseIf _exporter = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFiles Then
@@ -157,7 +157,7 @@ Partial Friend Class ArchiveExportForm
 								LoadHostsIntoList(_txtAccountFilter, tvwReports.SelectedNode.Name, "Reports-Enumeration-UserGroups")
 							ElseIf hostOption = 2 Then
 								OptAllAccounts.Checked = True
-								DatabaseHelper.LoadSelectedScanProfile(profileName, _cboAccountType)
+								DomainTreeHelpers.LoadSelectedScanProfile(profileName, _cboAccountType)
 							End If
 						Else
 							LoadHostsIntoList(_txtAccountFilter, tvwReports.SelectedNode.Name, "Reports-Enumeration-UserGroups")
@@ -196,7 +196,7 @@ Partial Friend Class ArchiveExportForm
 							' The placeholder item means no profile was chosen. hostList then
 							' stays empty.
 							If Not (_cboAccountType.SelectedItem.ToString() = "--Select a Profile--") Then
-								DatabaseHelper.GetComputerListView(_cboAccountType.SelectedItem.ToString(), hostList)
+								DomainTreeHelpers.GetComputerListView(_cboAccountType.SelectedItem.ToString(), hostList)
 								unscannedHosts = New List(Of String)
 								' Backend type 0 uses DbName; any other type uses SingleSQLDbName.
 								CollectUnscannedHosts(hostList, "Reports-Enumeration-UserGroups", CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))), unscannedHosts)
@@ -262,7 +262,7 @@ Partial Friend Class ArchiveExportForm
 						_isExportStepActive = True
 					ElseIf _isPasswordSet Then
 						SaveSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), _folderCollection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
-						DatabaseHelper.SaveFolderPermBuiltinReportLevelOptions(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = CheckState.Checked, "", False, False)
+						DomainTreeHelpers.SaveFolderPermBuiltinReportLevelOptions(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = CheckState.Checked, "", False, False)
 						RefreshSummary()
 						fraSummary.Visible = True
 						txtSchedule.Focus()
@@ -285,7 +285,7 @@ Partial Friend Class ArchiveExportForm
 				Case 7
 					If _includeUserGroupColumn Then
 						SaveSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), _folderCollection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
-						DatabaseHelper.SaveFolderPermBuiltinReportLevelOptions(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = CheckState.Checked, "", False, False)
+						DomainTreeHelpers.SaveFolderPermBuiltinReportLevelOptions(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = CheckState.Checked, "", False, False)
 						SaveSelectedAccounts(Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 						RefreshSummary()
 						fraSummary.Visible = True
@@ -299,7 +299,7 @@ Partial Friend Class ArchiveExportForm
 				_isFinishAllowed = False
 			End If
 			System.Windows.Forms.Cursor.Current = Cursors.Default
-			DatabaseHelper.LockWindowUpdate(0)
+			DomainTreeHelpers.LockWindowUpdate(0)
 		End If
 	End Sub
 
@@ -329,7 +329,7 @@ Partial Friend Class ArchiveExportForm
 		keepSearching = True
 		Do While keepSearching
 			taskName = "__@ARKVolatileTask" & CStr(index) & "@__"
-			If Not DatabaseHelper.IsTaskExists(taskName) Then
+			If Not DomainTreeHelpers.IsTaskExists(taskName) Then
 				Exit Do
 			End If
 			index = index + 1

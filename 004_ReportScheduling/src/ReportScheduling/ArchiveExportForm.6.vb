@@ -54,7 +54,7 @@ Partial Friend Class ArchiveExportForm
             _scheduleInfo.m_strTaskName = Trim(TxtTaskName.Text)
             gTaskSettings.TaskType = IIf(_isStandardReport, TaskType2.TaskTypeStandard, TaskType2.TaskTypeBuiltin)
             _scheduleInfo.m_strTaskParameters = Trim(TxtTaskName.Text)
-            My.Forms.MainForm.msg.Text = "Saving task details..."
+            My.Forms.MainForm.MessageLabel.Text = "Saving task details..."
             blnValidate = Me.SaveScheduleTask(gTaskSettings.Mode)
             gTaskSettings.TaskError = Not blnValidate
             ' Only a new task gets a row in tblScheduleMain. Editing passes the task name to
@@ -78,7 +78,7 @@ Partial Friend Class ArchiveExportForm
             gTaskSettings.HasReportRequiringUsersListSelection = False
             MoveDataForTaskEx("Source", gTaskSettings)
 
-            My.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.MessageLabel.Text = ""
 
             ' The message appears only when the save succeeded, but the form closes either way;
             ' TaskError keeps the failure.

@@ -252,8 +252,8 @@ Partial Friend Class ArchiveExportForm
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
 
-    Private Sub LoadSelectedHosts(ByRef grdHostGrid As Object, ByRef pstrHostTab As String, ByRef IsBuiltInHost As Boolean, ByRef HostType As ReportHostType)
-        Dim lintListType As ComputerListType
+    Private Sub LoadSelectedHosts(ByRef grdHostGrid As Object, ByRef pstrHostTab As String, ByRef IsBuiltInHost As Boolean, ByRef HostType As NTFSManagerCommon.ReportHostTypeEnum)
+        Dim lintListType As NTFSManagerCommon.ScanProfileTypeEnum
         On Error GoTo ErrorHandler
         Dim intInputOption As Short
         Dim lstrLineString As String
@@ -284,7 +284,7 @@ ErrorHandler:
         Resume ExitHandler
     End Sub
 
-    Private Sub AddAppliedProfileRow(ByRef grdHostGrid As Object, ByRef pstrHostTab As String, ByRef IsBuiltInHost As Boolean, ByRef pstrLineString As String, ByRef objScanProfileCB As ComputerListType)
+    Private Sub AddAppliedProfileRow(ByRef grdHostGrid As Object, ByRef pstrHostTab As String, ByRef IsBuiltInHost As Boolean, ByRef pstrLineString As String, ByRef objScanProfileCB As NTFSManagerCommon.ScanProfileTypeEnum)
         Dim lobjConn As Object
         Dim lobjRecordSetTmp As Object
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor

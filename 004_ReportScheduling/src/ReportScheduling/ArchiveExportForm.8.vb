@@ -159,7 +159,7 @@ Partial Friend Class ArchiveExportForm
 			If iLenOfReportName < 300 Then
 				'1. Checking if any previous data have settings or not
 				StartupHelpers.GObj_DataHandler.GStr_Tab = "Reports-" & sReportName
-				bHasData = DomainTreeHelpers.HasData("Select * from [tblCriteria1] where [ReportID] = " & DomainTreeHelpers.Quotes(sReportName), StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+				bHasData = DomainTreeHelpers.HasData("Select * from [tblCriteria1] where [ReportID] = " & mGlob.Quotes(sReportName), StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 				' A report counts as new when tblCriteria1 holds no rows for it.
 				bIsNewReport = Not bHasData
 				If Not bHasData Then
@@ -228,23 +228,23 @@ Partial Friend Class ArchiveExportForm
 			End If
 			' Option 128 is adExecuteNoRecords, since no recordset is needed from these
 			' statements.
-			oConnection.Execute("Delete from tblCriteria1 where [ReportID] = " & DomainTreeHelpers.Quotes(sReportName), , 128)
-			oConnection.Execute("Delete from tblCriteria2 where [ReportID] = " & DomainTreeHelpers.Quotes(sReportName), , 128)
+			oConnection.Execute("Delete from tblCriteria1 where [ReportID] = " & mGlob.Quotes(sReportName), , 128)
+			oConnection.Execute("Delete from tblCriteria2 where [ReportID] = " & mGlob.Quotes(sReportName), , 128)
 		End If
-        Dim sCriteria1 As String = "Select [Criteria1] from tblCriteria1 where ReportID = " & DomainTreeHelpers.Quotes(sReportName)
+        Dim sCriteria1 As String = "Select [Criteria1] from tblCriteria1 where ReportID = " & mGlob.Quotes(sReportName)
 		If Not DomainTreeHelpers.HasData(sCriteria1, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
 			For iIndex = 0 To lCriteria1UpperBound
-                oConnection.Execute("Insert into tblCriteria1 ([ReportID], [Criteria1]) values(" & DomainTreeHelpers.Quotes(sReportName) & "," & DomainTreeHelpers.Quotes(oCriteria1(iIndex)) & ")", , 128)
+                oConnection.Execute("Insert into tblCriteria1 ([ReportID], [Criteria1]) values(" & mGlob.Quotes(sReportName) & "," & mGlob.Quotes(oCriteria1(iIndex)) & ")", , 128)
 			Next iIndex
 		End If
 		'3. Saving Criteria2
         If Not IsNothing(oCriteria2) Then
 			' Criteria2 is written only when its first element is non-empty.
 			If oCriteria2(0) <> "" Then
-                sCriteria1 = "Select [Criteria2] from tblCriteria2 where ReportID = " & DomainTreeHelpers.Quotes(sReportName)
+                sCriteria1 = "Select [Criteria2] from tblCriteria2 where ReportID = " & mGlob.Quotes(sReportName)
                 If Not DomainTreeHelpers.HasData(sCriteria1, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
                     For iIndex = 0 To lCriteria2UpperBound
-                        oConnection.Execute("Insert into tblCriteria2 ([ReportID],[Criteria2]) values(" & DomainTreeHelpers.Quotes(sReportName) & "," & DomainTreeHelpers.Quotes(oCriteria2(iIndex)) & ")", , 128)
+                        oConnection.Execute("Insert into tblCriteria2 ([ReportID],[Criteria2]) values(" & mGlob.Quotes(sReportName) & "," & mGlob.Quotes(oCriteria2(iIndex)) & ")", , 128)
                     Next iIndex
 				End If
 			End If
@@ -253,7 +253,7 @@ Partial Friend Class ArchiveExportForm
 		If Not IsNothing(oPermissionEntries) Then
 			If oPermissionEntries(0) <> "" Then
 				' Old custom rows are cleared only when new entries are supplied.
-				oConnection.Execute("Delete from tbltCustomList where ReportID = " & DomainTreeHelpers.Quotes(sReportName), , 128)
+				oConnection.Execute("Delete from tbltCustomList where ReportID = " & mGlob.Quotes(sReportName), , 128)
                 For iIndex = 0 To UBound(oPermissionEntries)
                     ' Each entry must hold "text|tag"; "abc|xyz" splits into "abc" and "xyz", and
                     ' an entry without "|" raises an error that is skipped.
@@ -262,7 +262,7 @@ Partial Friend Class ArchiveExportForm
                     Dim sNodeTag As String
                     sNodeText = Mid(oPermissionEntries(iIndex), 1, iSeparatorPos - 1) ' NodeText
                     sNodeTag = Mid(oPermissionEntries(iIndex), iSeparatorPos + 1) ' NodeTag
-                    oConnection.Execute("Insert into tbltCustomList ([ReportID],[NodeText],[NodeTag]) values(" & DomainTreeHelpers.Quotes(sReportName) & "," & DomainTreeHelpers.Quotes(sNodeText) & "," & DomainTreeHelpers.Quotes(sNodeTag) & " )", , 128)
+                    oConnection.Execute("Insert into tbltCustomList ([ReportID],[NodeText],[NodeTag]) values(" & mGlob.Quotes(sReportName) & "," & mGlob.Quotes(sNodeText) & "," & mGlob.Quotes(sNodeTag) & " )", , 128)
                 Next iIndex
 			End If
 		End If

@@ -12,7 +12,7 @@ Partial Friend Class ArchiveExportForm
         Dim vstrMails As List(Of String)
 
         cnn = CreateObject("ADODB.Connection")
-        If Not DatabaseHelper.OpenConnection(cnn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
+        If Not DomainTreeHelpers.OpenConnection(cnn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
             Exit Sub
         End If
 
@@ -20,15 +20,15 @@ Partial Friend Class ArchiveExportForm
 
         ' The condition is never true, so this opens an empty recordset that only supplies the
         ' table's columns for AddNew.
-        If Not DatabaseHelper.OpenRecordSet(rs, "Select * from tblScheduledReports where 1=2", cnn, DatabaseHelper.CursorTypes.adOpenDynamic, DatabaseHelper.LockTypes.adLockPessimistic) Then
-            DatabaseHelper.CloseConnection(cnn)
+        If Not DomainTreeHelpers.OpenRecordSet(rs, "Select * from tblScheduledReports where 1=2", cnn, mGlob.CursorTypeEnum.adOpenDynamic, mGlob.LockTypeEnum.adLockPessimistic) Then
+            DomainTreeHelpers.CloseConnection(cnn)
             Exit Sub
         End If
 
         ' On create, a row of defaults is written only if no row with this report name exists yet.
         ' A duplicate name leaves the existing row untouched.
         If m_flgIsCreate Then
-            If Not DatabaseHelper.HasData("Select [Report Name] from tblScheduledReports where [Report Name] = " & DatabaseHelper.Quotes(strTaskName), StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
+            If Not DomainTreeHelpers.HasData("Select [Report Name] from tblScheduledReports where [Report Name] = " & mGlob.Quotes(strTaskName), StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
                 rs.AddNew()
                 rs("Report Name") = strTaskName
                 rs("Export") = "Y"
@@ -57,7 +57,7 @@ Partial Friend Class ArchiveExportForm
 
             ' Deleting before AddNew replaces the report's settings, so there is one row per
             ' report name.
-            cnn.Execute("Delete from tblScheduledReports where [Report Name] = " & DatabaseHelper.Quotes(strTaskName))
+            cnn.Execute("Delete from tblScheduledReports where [Report Name] = " & mGlob.Quotes(strTaskName))
             rs.AddNew()
             rs("Report Name") = strTaskName
             rs("Export") = IIf(_availableItems.ExportReport = True, "Y", "N")
@@ -84,10 +84,10 @@ Partial Friend Class ArchiveExportForm
 
             rs("To Address") = vstrMail
 
-            rs("From Address") = DatabaseHelper.strfromaddress
-            rs("Mail Subject") = DatabaseHelper.strmailsubject
-            rs("Mail Body") = DatabaseHelper.strmailbody
-            rs("SMTP Server") = DatabaseHelper.strmailserver
+            rs("From Address") = mGlob.strfromaddress
+            rs("Mail Subject") = mGlob.strmailsubject
+            rs("Mail Body") = mGlob.strmailbody
+            rs("SMTP Server") = mGlob.strmailserver
 
             If _availableItems.ISZIP Then
                 rs("Is Zip") = "Y"
@@ -104,14 +104,14 @@ Partial Friend Class ArchiveExportForm
             _availableItems.IsDirty = False
         End If
 
-        DatabaseHelper.CloseRecordset(rs, True)
-        DatabaseHelper.CloseConnection(cnn)
+        DomainTreeHelpers.CloseRecordset(rs, True)
+        DomainTreeHelpers.CloseConnection(cnn)
 
     End Sub
 
     Private Function LoadDefaultSchedule(ByRef cTask As TaskSchedule) As Boolean
         Dim blnReturn As Boolean
-        blnReturn = DatabaseHelper.GetDefaultSchedule(cTask)
+        blnReturn = DomainTreeHelpers.GetDefaultSchedule(cTask)
 
         ' Setting this text raises TextChanged, which resets the stored password to ".".
         txtRunas.Text = cTask.m_strRunAs
@@ -155,7 +155,7 @@ Partial Friend Class ArchiveExportForm
             Case "Weekly"
 
                 strTempWeekDays = ""
-                vNames = DatabaseHelper.GetWeekDayNames()
+                vNames = DomainTreeHelpers.GetWeekDayNames()
                 If IsNothing(vNames) = False Then
                     If chkday0.CheckState = CheckState.Checked Then strTempWeekDays = strTempWeekDays & vNames(0) & " | "
                     If chkday1.CheckState = CheckState.Checked Then strTempWeekDays = strTempWeekDays & vNames(1) & " | "
@@ -206,7 +206,7 @@ Partial Friend Class ArchiveExportForm
                 Me._scheduleInfo.m_strStartTime = VB6.Format(dtpStartTime.Value, "hh:mm")
         End Select
 
-        SaveScheduleTask = DatabaseHelper.SaveTask(strTaskName, Me._scheduleInfo)
+        SaveScheduleTask = DomainTreeHelpers.SaveTask(strTaskName, Me._scheduleInfo)
 
     End Function
 
@@ -221,7 +221,7 @@ Partial Friend Class ArchiveExportForm
         ' The name is checked only when a task is created. For other actions the existing name is
         ' kept.
         If strActionTaken = "Create" Then
-            If Not DatabaseHelper.IsTaskNameValid(strTaskName, strActionTaken) Then
+            If Not DomainTreeHelpers.IsTaskNameValid(strTaskName, strActionTaken) Then
                 If TxtTaskName.Enabled = True And TxtTaskName.Visible Then TxtTaskName.Focus()
                 Exit Function
             End If
@@ -234,7 +234,7 @@ Partial Friend Class ArchiveExportForm
                     ' The value is converted to a whole number and written back in both branches,
                     ' so the box shows the value that was checked.
                     intMonthDay = Convert.ToInt16(varMonthDay.Value)
-                    If Not DatabaseHelper.ValidDayofMonth(CStr(_scheduleInfo.m_varMonthsSel), intMonthDay) Then
+                    If Not DomainTreeHelpers.ValidDayofMonth(CStr(_scheduleInfo.m_varMonthsSel), intMonthDay) Then
                         varMonthDay.Value = intMonthDay
                         Exit Function
                     Else

@@ -170,7 +170,7 @@ Partial Friend Class ArchiveExportForm
     ''' This is a public field, not a property, so any caller can replace or change the task
     ''' settings without this form being told.
     ''' </summary>
-    Public gTaskSettings As TaskSettings
+    Public gTaskSettings As ScheduledTask
 
 #End Region
 

@@ -28,8 +28,8 @@ Friend Class ChooseComputersForm
         Select Case GStr_SrcFrmName
 
             Case "frmSchedule"
-                DomainTreeHelpers.FillTreeWithDomains(tvwEnterprise, False, True, "unchecked", False)
-                Me.Text = "Select Domains/Servers for " & DomainTreeHelpers.Quotes(gstrTaskName)
+                DomainTreeHelpers.FillTreeWithDomainsEX(tvwEnterprise, False, True, "unchecked", False)
+                Me.Text = "Select Domains/Servers for " & mGlob.Quotes(gstrTaskName)
                 If GStr_DomLst <> "" Then
                     ' GStr_DomLst is comma separated. For "CORP,CORP\SRV1" the keys "DCORP" and
                     ' "DCORP\SRV1" are added, but only the entry without a backslash is marked
@@ -49,8 +49,8 @@ Friend Class ChooseComputersForm
                 tvwEnterprise.ShowRootLines = True
                 tvwEnterprise.ShowLines = True
                 tvwEnterprise.ShowPlusMinus = True
-                DomainTreeHelpers.FillTreeWithComputers(tvwEnterprise, Nothing, False, "uncheckednew", GStrDomainName, False)
-                Me.Text = "Select Servers for " & DomainTreeHelpers.Quotes(GStrDomainName)
+                DomainTreeHelpers.FillTreeWithComputersEX(tvwEnterprise, Nothing, False, "uncheckednew", GStrDomainName, False)
+                Me.Text = "Select Servers for " & mGlob.Quotes(GStrDomainName)
                 Dim snp As Object
                 If GStr_SrcFrmName = "frmSelectHosts" Then
                     snp = My.Forms.HostSelectionForm.lstFavourites
@@ -61,7 +61,7 @@ Friend Class ChooseComputersForm
                 For iLoop = 0 To snp.Items.Count - 1
                     SelectedTree.Nodes.Add("D" & GStrDomainName & "\" & snp.Items(iLoop), "")
                 Next iLoop
-                FillTreeWithComputers()
+                FillTreeWithComputersEX()
 
         End Select
         tvwEnterprise.Nodes(0).Expand()
@@ -103,21 +103,21 @@ Friend Class ChooseComputersForm
         ' Other expansions do nothing here.
         If Node.ImageKey = "net" Then
         ElseIf Node.FirstNode.ImageKey = "torch" Then
-            My.Forms.MainForm.msg.Text = "Searching servers in '" & Node.Text & "' domain..."
+            My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & Node.Text & "' domain..."
             ' Comparison mode loads servers with "greencomputer", an image the click handler never
             ' toggles.
             If GStr_SrcFrmName = "frmComparison1" Then
-                DomainTreeHelpers.FillTreeWithComputers(tvwEnterprise, Node, False, "greencomputer", "", True)
+                DomainTreeHelpers.FillTreeWithComputersEX(tvwEnterprise, Node, False, "greencomputer", "", True)
             Else
-                DomainTreeHelpers.FillTreeWithComputers(tvwEnterprise, Node, False, "uncheckednew", "", True)
+                DomainTreeHelpers.FillTreeWithComputersEX(tvwEnterprise, Node, False, "uncheckednew", "", True)
             End If
             ' If the placeholder is still first, no servers were loaded, so there is nothing to
             ' mark.
             If Node.FirstNode.ImageKey <> "torch" Then
-                FillTreeWithComputers(Node)
+                FillTreeWithComputersEX(Node)
             End If
             System.Windows.Forms.Application.DoEvents()
-            My.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.MessageLabel.Text = ""
         End If
     End Sub
 #End Region
@@ -195,7 +195,7 @@ Friend Class ChooseComputersForm
     End Sub
 #End Region
 #Region "Fill Tree With Computers"
-    Private Sub FillTreeWithComputers(Optional ByRef Node As System.Windows.Forms.TreeNode = Nothing)
+    Private Sub FillTreeWithComputersEX(Optional ByRef Node As System.Windows.Forms.TreeNode = Nothing)
         On Error Resume Next
         If SelectedTree.Nodes.Count = 0 Then Exit Sub
         Dim tvn As System.Windows.Forms.TreeNode

@@ -91,21 +91,21 @@ Friend Class CriteriaSettingsForm
 
         ' Stored custom list entries are loaded only for the groups list range (101 to 299).
         If blnAdded = True Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEndDB.AccessDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 obj = CreateObject("ADODB.Connection")
                 rs = CreateObject("ADODB.Recordset")
                 booOpen = DomainTreeHelpers.OpenConnection(obj, GObj_DataHandler.DbName("TempScheduleInfo"))
                 If booOpen = True Then
-                    booRet = DomainTreeHelpers.OpenRecordSet(rs, "Select * from tbltCustomList where ReportID = " & DomainTreeHelpers.Quotes(pstrTitle), obj, _
+                    booRet = DomainTreeHelpers.OpenRecordSet(rs, "Select * from tbltCustomList where ReportID = " & mGlob.Quotes(pstrTitle), obj, _
                             DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
                 End If
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEndDB.SQLSingleDatabase Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 booOpen = DomainTreeHelpers.OpenDBConnectionEx(obj, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                 strCriteria1ResName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
                 If booOpen = True Then
                     booRet = DomainTreeHelpers.OpenRecordsetEx(obj, rs, "Select * from [" & strCriteria1ResName & "tbltCustomList] " & _
-                        "where ReportID = " & DomainTreeHelpers.Quotes(pstrTitle))
+                        "where ReportID = " & mGlob.Quotes(pstrTitle))
                 End If
             End If
             ' The recordset is closed only if it opened. The connection is closed whenever it
@@ -122,15 +122,15 @@ Friend Class CriteriaSettingsForm
                         End If
                         rs.MoveNext()
                     Loop
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEndDB.AccessDatabase Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         DomainTreeHelpers.CloseRecordset(rs, True)
-                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEndDB.SQLSingleDatabase Then
+                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         DomainTreeHelpers.CloseRecordsetEx(rs)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEndDB.AccessDatabase Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     DomainTreeHelpers.CloseConnection(obj)
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.BackEndDB.SQLSingleDatabase Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     DomainTreeHelpers.CloseDBConnectionEx(obj)
                 End If
             End If
@@ -327,9 +327,9 @@ Friend Class CriteriaSettingsForm
         ' entry is removed from both the custom list table and the saved Criteria2 table for this
         ' report.
         DomainTreeHelpers.Zap("tbltCustomList", GObj_DataHandler.DbName("TempScheduleInfo"),
-               "ReportID = " & DomainTreeHelpers.Quotes(reportid) & " and lcase(NodeText) = " & DomainTreeHelpers.Quotes(strKey))
+               "ReportID = " & mGlob.Quotes(reportid) & " and lcase(NodeText) = " & mGlob.Quotes(strKey))
         DomainTreeHelpers.Zap("tblCriteria2", GObj_DataHandler.DbName("TempScheduleInfo"),
-               "ReportID = " & DomainTreeHelpers.Quotes(reportid) & " and lcase(Criteria2) = " & DomainTreeHelpers.Quotes(strKey))
+               "ReportID = " & mGlob.Quotes(reportid) & " and lcase(Criteria2) = " & mGlob.Quotes(strKey))
         tvwAccounts.SelectedNode = tvwAccounts.Nodes(nextKey)
 
     End Sub

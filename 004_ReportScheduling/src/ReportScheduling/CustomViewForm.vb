@@ -59,9 +59,9 @@ Friend Class CustomViewForm
                 Str_SFields = "[" & mStr_ResName & "], " & Str_SFields
             End If
         End If
-        If ADConnectionManager.BackEndDatabase = SupportedSolutionTypes.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Bool_Status = OpenConnection(mObj_ActiveConn, GObj_DataHandler.DbName("CustomView"))
-        ElseIf ADConnectionManager.BackEndDatabase = SupportedSolutionTypes.MsSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             Bool_Status = OpenDBConnectionEx(mObj_ActiveConn, GObj_DataHandler.SingleSQLDbName("CustomView"))
             tmpTblResName = GObj_DataHandler.GetTableResName("CustomView")
         End If
@@ -74,7 +74,7 @@ Friend Class CustomViewForm
             ' that column.
             Str_Sql = Str_Sql & IIf(Len(mStr_Domain) = 0, "", " And [Domain Name]=" & Quotes(mStr_Domain))
             Str_Sql = Str_Sql & IIf(Len(mStr_Host) = 0, "", " And [Host Name]=" & Quotes(mStr_Host))
-            If ADConnectionManager.BackEndDatabase = SupportedSolutionTypes.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Bool_Status = OpenRecordSet(mObj_ActiveTable, Str_Sql, mObj_ActiveConn, CursorType.adOpenForwardOnly, LockType.adLockPessimistic)
             Else
                 Bool_Status = OpenRecordsetEx(mObj_ActiveConn, mObj_ActiveTable, Str_Sql)
@@ -104,14 +104,14 @@ Friend Class CustomViewForm
                     End If
 
                 End If
-                If ADConnectionManager.BackEndDatabase = SupportedSolutionTypes.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(mObj_ActiveTable, False)
                 Else
                     CloseRecordsetEx(mObj_ActiveTable)
                 End If
 
             End If
-            If ADConnectionManager.BackEndDatabase = SupportedSolutionTypes.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(mObj_ActiveConn)
             Else
                 CloseDBConnectionEx(mObj_ActiveConn)
@@ -133,7 +133,7 @@ Friend Class CustomViewForm
 ' references.
 Cleanup:
         If Not mObj_ActiveTable Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = SupportedSolutionTypes.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseRecordset(mObj_ActiveTable, False)
             Else
                 CloseRecordsetEx(mObj_ActiveTable)
@@ -143,7 +143,7 @@ Cleanup:
         End If
         If Not mObj_ActiveConn Is Nothing Then
 
-            If ADConnectionManager.BackEndDatabase = SupportedSolutionTypes.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(mObj_ActiveConn)
             Else
                 CloseDBConnectionEx(mObj_ActiveConn)
@@ -172,7 +172,7 @@ ErrHandler:
 
         ' With Access, the ADO connection and recordset objects are created here, before the fill
         ' methods open them.
-        If ADConnectionManager.BackEndDatabase = SupportedSolutionTypes.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             mObj_ActiveConn = CreateObject("ADODB.Connection")
             mObj_ActiveTable = CreateObject("ADODB.Recordset")
         End If
@@ -219,10 +219,10 @@ ErrHandler:
     Private Sub FillLstFields()
 
         Dim Bool_Status As Boolean
-        If ADConnectionManager.BackEndDatabase = SupportedSolutionTypes.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             OpenConnection(mObj_ActiveConn, GObj_DataHandler.DbName("."))
             OpenRecordSet(mObj_ActiveTable, mStr_DefaultQuery, mObj_ActiveConn, CursorType.adOpenDynamic, LockType.adLockPessimistic)
-        ElseIf ADConnectionManager.BackEndDatabase = SupportedSolutionTypes.MsSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             Bool_Status = OpenDBConnectionEx(mObj_ActiveConn, GObj_DataHandler.SingleSQLDbName("."))
             If Bool_Status Then OpenRecordsetEx(mObj_ActiveConn, mObj_ActiveTable, mStr_DefaultQuery)
         End If
@@ -238,7 +238,7 @@ ErrHandler:
             LstFields.SetItemChecked(LstFields.Items.Count - 1, True)
             i_FieldIndex = i_FieldIndex + 1
         Loop
-        If ADConnectionManager.BackEndDatabase = SupportedSolutionTypes.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(mObj_ActiveTable, False)
         Else
             CloseRecordsetEx(mObj_ActiveTable)
@@ -252,7 +252,7 @@ ErrHandler:
         Dim tmpTblResName As String
 
         tmpTblResName = String.Empty
-        If ADConnectionManager.BackEndDatabase = SupportedSolutionTypes.MsSQL Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             tmpTblResName = GObj_DataHandler.GetTableResName("CustomView")
         End If
 
@@ -260,10 +260,10 @@ ErrHandler:
         Str_Fields = Str_Fields & IIf(Len(mStr_Domain) = 0, "", " And [Domain Name]=" & Quotes(mStr_Domain))
         Str_Fields = Str_Fields & IIf(Len(mStr_Host) = 0, "", " And [Host Name]=" & Quotes(mStr_Host))
         Dim Bool_Status As Boolean
-        If ADConnectionManager.BackEndDatabase = SupportedSolutionTypes.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             OpenConnection(mObj_ActiveConn, GObj_DataHandler.DbName("CustomView"))
             OpenRecordSet(mObj_ActiveTable, Str_Fields, mObj_ActiveConn, CursorType.adOpenDynamic, LockType.adLockPessimistic)
-        ElseIf ADConnectionManager.BackEndDatabase = SupportedSolutionTypes.MsSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             Bool_Status = OpenDBConnectionEx(mObj_ActiveConn, GObj_DataHandler.SingleSQLDbName("CustomView"))
             If Bool_Status Then OpenRecordsetEx(mObj_ActiveConn, mObj_ActiveTable, Str_Fields)
         End If
@@ -279,7 +279,7 @@ ErrHandler:
             Next
             mObj_ActiveTable.MoveNext()
         Loop
-        If ADConnectionManager.BackEndDatabase = SupportedSolutionTypes.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(mObj_ActiveTable, False)
         Else
             CloseRecordsetEx(mObj_ActiveTable)

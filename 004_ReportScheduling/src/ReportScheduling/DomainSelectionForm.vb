@@ -72,7 +72,7 @@ Friend Class DomainSelectionForm
                 If Not DomainTreeHelpers.LookupEvaluationDomainList(varLocalNameSpace, NTFSManagerCommon.gvarAppEvaluationDomainList) Then
                     ' DefaultButton2 makes "No" the default, so pressing Enter does not commit the
                     ' one-time domain choice.
-                    If MsgBox("This evaluation version of NTFS Security Manager generates reports for a single domain only. The domain you select now will be the only domain used by this application for evaluation purposes." & vbNewLine & vbNewLine & "Do you wish to select " & DomainTreeHelpers.Quotes(varLocalNameSpace) & " domain for evaluating NTFS Security Manager?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "NTFS Security Manager") = MsgBoxResult.Yes Then
+                    If MsgBox("This evaluation version of NTFS Security Manager generates reports for a single domain only. The domain you select now will be the only domain used by this application for evaluation purposes." & vbNewLine & vbNewLine & "Do you wish to select " & mGlob.Quotes(varLocalNameSpace) & " domain for evaluating NTFS Security Manager?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "NTFS Security Manager") = MsgBoxResult.Yes Then
                         If Not mobjDomainSelectionObject Is Nothing Then
                             ' The name is saved first; the in-memory list and the selection object
                             ' change only if the save succeeds, so a failed save leaves both
@@ -98,8 +98,8 @@ Friend Class DomainSelectionForm
         ' Refetches the domain list into the database first; LoadAllDomains then reads it back.
         ' The target is the MDB file path for an MDB back end, otherwise a per-computer database
         ' name.
-        DomainTreeHelpers.GetDomainList(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.adMDBDatabase, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)), True)
-        LoadAllDomains(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.adMDBDatabase, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)))
+        DomainTreeHelpers.GetDomainList(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)), True)
+        LoadAllDomains(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)))
         DomainTreeHelpers.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
@@ -112,7 +112,7 @@ Friend Class DomainSelectionForm
 			' Paints the form before window updates are locked for the slow load.
 			Me.Refresh()
 			DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32())
-			LoadAllDomains(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.adMDBDatabase, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)))
+			LoadAllDomains(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)))
 		End If
 		ButtonToggle()
 ' Reached on success and after errors, so the window lock and wait cursor are always released.
@@ -153,11 +153,11 @@ ErrHandler:
         Dbcn = String.Empty
         VTableName = String.Empty
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.adSQLCeDatabase Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             VTableName = "MainDB"
         End If
 
-		If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.adMDBDatabase Then
+		If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             cn = CreateObject("ADODB.Connection")
             rs = CreateObject("ADODB.Recordset")
             lRetValue = DomainTreeHelpers.OpenConnection(cn, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True))
@@ -169,7 +169,7 @@ ErrHandler:
                 End If
             End If
         Else
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.adSQLCeDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 lRetValue = DomainTreeHelpers.OpenDBConnectionEx(cn, "NTFSSecurityManager-" & My.Computer.Name)
 

@@ -19,7 +19,7 @@ Friend Class DomainSelectionForm2
 	'   Creation Date : 14/MARCH/2009
 	'------------------------------------------------------------------------
 	
-	Private DomainSelectionFormObject As clsADOGetDomains
+	Private DomainSelectionFormObject As DomainSelectionInfo
 	
 	Private Const ModuleName As String = "NTFSMANAGER-Main-frmAppEvalDomainSelection" 'Module Level String variable
 	
@@ -90,7 +90,7 @@ Friend Class DomainSelectionForm2
 		' AddSelecetedPermisisonstoDictionary skips a name already present.
 		If NTFSManagerCommon.EvalComputers.Count = 3 Then
 			' DefaultButton2 makes No the default, so pressing Enter does not confirm the choice.
-			If MsgBox("This evaluation version of NTFS Security Manager generates reports for three computers only. The computers you select now will be used by this application for evaluation purposes." & vbCrLf & vbCrLf & "Do you wish to select " & DomainTreeHelpers.Quotes(DomainTreeHelpers.MakeFormattedEvalServerName()) & " computers for evaluating NTFS Security Manager?", MsgBoxStyle.ApplicationModal + MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "NTFS Security Manager") = MsgBoxResult.Yes Then
+			If MsgBox("This evaluation version of NTFS Security Manager generates reports for three computers only. The computers you select now will be used by this application for evaluation purposes." & vbCrLf & vbCrLf & "Do you wish to select " & mGlob.Quotes(DomainTreeHelpers.MakeFormattedEvalServerName()) & " computers for evaluating NTFS Security Manager?", MsgBoxStyle.ApplicationModal + MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "NTFS Security Manager") = MsgBoxResult.Yes Then
 				If Not (NTFSManagerCommon.EvalComputers Is Nothing) Then
 					If DomainTreeHelpers.SaveEvaluationComputersName(NTFSManagerCommon.EvalComputers) Then
                         ' The flag is set before Close so whoever reads the object sees the choice
@@ -116,8 +116,8 @@ Friend Class DomainSelectionForm2
 		' IIf evaluates both branches, so both the list-file path and the connection name are
 		' built every time. Access uses the .lst file path. Otherwise the name is
 		' "NTFSSecurityManager-" followed by the computer name.
-		Call DomainTreeHelpers.GetDomainList(IIf(ADConnectionManager.BackEndDatabase = BackEndType.Access, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name), True)
-		LoadAllDomains(IIf(ADConnectionManager.BackEndDatabase = BackEndType.Access, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name))
+		Call DomainTreeHelpers.GetDomainList(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name), True)
+		LoadAllDomains(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name))
 		
         ' Passing 0 releases the lock taken above. Drawing stays frozen until this call.
         DomainTreeHelpers.LockWindowUpdate(0)
@@ -143,7 +143,7 @@ Friend Class DomainSelectionForm2
             Me.Refresh()
             DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32)
 
-            DomainTreeHelpers.FillTreeWithDomains(Me.DomainTree, False, False, "computers", False)
+            DomainTreeHelpers.FillTreeWithDomainsEX(Me.DomainTree, False, False, "computers", False)
         End If
 
         ' This runs on every activation, so OK always reflects the check boxes as they are now.
@@ -198,13 +198,13 @@ frmAppEvalDomainSelectionForm_Activate_Err:
 		
 		Dim StrMDom As Object
 		StrMDom = String.Empty
-		If (ADConnectionManager.BackEndDatabase = BackEndType.SQLServer) Then
+		If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
 			' For SQL Server this is written straight in front of the table name, for example
 			' "[MainDBtblDomains]".
 			StrMDom = "MainDB"
 		End If
 		
-		If (ADConnectionManager.BackEndDatabase = BackEndType.Access) Then
+		If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 			'Create the Connection Objects
 			dbDomains = CreateObject("ADODB.Connection", "")
 			rsDomains = CreateObject("ADODB.Recordset", "")
@@ -222,7 +222,7 @@ frmAppEvalDomainSelectionForm_Activate_Err:
 				
 			End If
 		Else
-			If (ADConnectionManager.BackEndDatabase = BackEndType.SQLServer) Then
+			If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
 				DomnCreated = DomainTreeHelpers.OpenDBConnectionEx(dbDomains, "NTFSSecurityManager-" & My.Computer.Name)
 				If DomnCreated = True Then
 					If (ADConnectionManager.EnumerationMode = ADPropertiesMode) Then
@@ -329,19 +329,19 @@ LoadAllDomains_Err:
         Dim ClickedNodeAt As TreeNode
 
         ClickedNodeAt = e.Node
-        My.Forms.MainForm.msg.Text = "Searching servers in '" & ClickedNodeAt.Text & "' domain..."
+        My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & ClickedNodeAt.Text & "' domain..."
 
         ' Computers are filled only while the first child carries the "torch" image key.
         If ClickedNodeAt.FirstNode.ImageKey = "torch" Then
 
             'Fill the nodes of the selected domains here
-            DomainTreeHelpers.FillTreeWithComputers(DomainTree, ClickedNodeAt, False, "greencomputer", "", True)
+            DomainTreeHelpers.FillTreeWithComputersEX(DomainTree, ClickedNodeAt, False, "greencomputer", "", True)
 
         End If
 
         ' Pending messages are processed before the status text is cleared.
         Application.DoEvents()
-        My.Forms.MainForm.msg.Text = ""
+        My.Forms.MainForm.MessageLabel.Text = ""
 
         'Go Check or uncheck all the children nodes too.
         If ClickedNodeAt.Checked Then

@@ -30,7 +30,7 @@ Namespace ReportScheduling
 
             ' Connections are only made for an Access back end. For any other back end both flags
             ' stay False and the method does nothing.
-            If (ADConnectionManager.BackEndDatabase = BackEndDBType.MSAccess) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
                 cnnADO = CreateObject("ADODB.Connection")
                 cnnADOFrom = CreateObject("ADODB.Connection")
@@ -70,7 +70,7 @@ Namespace ReportScheduling
 
                     End If
 
-                    If (ADConnectionManager.BackEndDatabase = BackEndDBType.MSAccess) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                         ' A forward-only, read-only cursor is enough because each source row is
                         ' read once, in order, and never changed.
                         IsRecordsetOpened = OpenRecordSet(rsReports, strReportTypeSelectQuery, cnnADO, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)

@@ -53,13 +53,13 @@ Partial Module DomainTreeHelpers
   Public Sub LoadAllAccountsListToListView(ByRef objgrdview As DataGridView, ByRef strServerName As String, ByRef strFilter As String, ByRef strDBName As String)
     On Error Resume Next
     Dim strSTMT As String = String.Empty
-    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDBType.Access Then
+    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
       If ISEmpty(strFilter) Then
         strSTMT = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & Quotes("\\" & strServerName)
       Else
         strSTMT = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & Quotes("\\" & strServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
       End If
-    Else : If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDBType.SqlServer Then
+    Else : If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
         If ISEmpty(strFilter) Then
           strSTMT = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] = " & Quotes("\\" & strServerName)
         Else
@@ -72,7 +72,7 @@ Partial Module DomainTreeHelpers
     Dim objSQLConnection As SqlConnection = Nothing
     Dim SQLAllAccViewAdapter As SqlDataAdapter
     objgrdview.DataSource = Nothing
-    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDBType.Access Then
+    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
       If OpenOLEDBConnection(objConnection, strDBName) Then
         AllAccViewAdapter = New OleDbDataAdapter(strSTMT, objConnection)
         Dim AllAccviewds As DataSet = New DataSet
@@ -80,7 +80,7 @@ Partial Module DomainTreeHelpers
         objgrdview.DataSource = AllAccviewds.Tables("ResultTable")
       End If
       CloseOLEDBConnection(objConnection)
-    Else : If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDBType.SqlServer Then
+    Else : If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
         If OpenSQLConnection(objSQLConnection, "") Then
           SQLAllAccViewAdapter = New SqlDataAdapter(strSTMT, objSQLConnection)
           Dim SQLAllAccViewds As DataSet = New DataSet
@@ -132,7 +132,7 @@ Partial Module DomainTreeHelpers
     blnConnOpen = False
     Dim isOpen As Boolean = False
 
-    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDBType.Access Then
+    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
       Zap("tblAccountsList", strDBName, "[ReportID] = " & Quotes(strReportID))
       objDB = CreateObject("ADODB.Connection")
       blnConnOpen = OpenConnection(objDB, strDBName)
@@ -142,7 +142,7 @@ Partial Module DomainTreeHelpers
     End If
 
     If blnConnOpen Then
-      If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDBType.Access Then
+      If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
         objRS = CreateObject("ADODB.Recordset")
         isOpen = OpenRecordSet(objRS, "Select * from [tblAccountsList] where 1=2", objDB, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
       Else
@@ -165,27 +165,27 @@ Partial Module DomainTreeHelpers
           objRS.Update()
         Next
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDBType.Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
           CloseRecordset(objRS, True)
         Else
           CloseRecordsetEx(objRS)
         End If
       End If
 
-      If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDBType.Access Then
+      If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
         CloseConnection(objDB)
       Else
         CloseDBConnectionEx(objDB)
       End If
     End If
 
-    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDBType.Access Then
+    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
       CloseRecordset(objRS, True)
     Else
       CloseRecordsetEx(objRS)
     End If
 
-    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDBType.Access Then
+    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
       CloseConnection(objDB)
     Else
       CloseDBConnectionEx(objDB)

@@ -27,7 +27,7 @@ Partial Module DomainTreeHelpers
         myConnection = False : ReportExists = False
         ' With Access a new ADODB connection is made here. With SQL Server the helper fills
         ' myConn, and table names get the strResName prefix.
-        If ADConnectionManager.BackEndDatabase = Database.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             'open the database
             myConn = CreateObject("ADODB.Connection")
             myConnection = OpenConnection(myConn, strDBName)
@@ -35,7 +35,7 @@ Partial Module DomainTreeHelpers
             myConnection = OpenDBConnectionEx(myConn, strDBName)
         End If
         If myConnection Then
-            If ADConnectionManager.BackEndDatabase = Database.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 'Open the recordset
                 rsReports = CreateObject("ADODB.Recordset")
                 ReportExists = OpenRecordSet(rsReports, _
@@ -101,15 +101,15 @@ Partial Module DomainTreeHelpers
                 End If
 
                 'Close the recordset
-                If ADConnectionManager.BackEndDatabase = Database.Access Then
-                    blnTmp = CloseRecordset(rsReports, True)
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    CloseRecordset(rsReports, True)
                 Else
                     CloseRecordsetEx(rsReports)
                 End If
             End If
 
             ''Close the database
-            If ADConnectionManager.BackEndDatabase = Database.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(myConn)
             Else
                 CloseDBConnectionEx(myConn)
@@ -119,14 +119,14 @@ Partial Module DomainTreeHelpers
         ' is still Nothing.
         objReports = Nothing
 
-        If ADConnectionManager.BackEndDatabase = Database.Access Then
-            blnTmp = CloseRecordset(rsReports, True)
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+            CloseRecordset(rsReports, True)
         Else
             CloseRecordsetEx(rsReports)
         End If
 
 
-        If ADConnectionManager.BackEndDatabase = Database.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseConnection(myConn)
         Else
             CloseDBConnectionEx(myConn)
@@ -210,7 +210,7 @@ Partial Module DomainTreeHelpers
         ' Nothing is read unless a report ID or a task name is given.
         If Not ISEmpty(strReportID) Or Not ISEmpty(strTaskName) Then
             'Open the database
-            If ADConnectionManager.BackEndDatabase = Database.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 myConn = CreateObject("ADODB.Connection")
                 blnSuccess = OpenConnection(myConn, strDBFullPath)
                 ' The Access tables have no prefix, so the resource name is cleared.
@@ -235,7 +235,7 @@ Partial Module DomainTreeHelpers
                 End If
                 strSQL = strSQL & strCriteria
                 'Open the recordset
-                If ADConnectionManager.BackEndDatabase = Database.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     rsOptions = CreateObject("ADODB.Recordset")
                     blnSuccess = OpenRecordSet(rsOptions, strSQL, myConn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
                 Else
@@ -250,14 +250,14 @@ Partial Module DomainTreeHelpers
                         blnIncludeSid = IIf(rsOptions("Include SID").Value = "Y", True, False)
                     End If
                     'Close the recordset
-                    If ADConnectionManager.BackEndDatabase = Database.Access Then
-                        blnTmp = CloseRecordset(rsOptions, True)
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                        CloseRecordset(rsOptions, True)
                     Else
                         CloseRecordsetEx(rsOptions)
                     End If
                 End If
                 'close the database
-                If ADConnectionManager.BackEndDatabase = Database.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(myConn)
                 Else
                     CloseDBConnectionEx(myConn)
@@ -268,14 +268,14 @@ Partial Module DomainTreeHelpers
 ' released either way.
 SubExit:
         If Not rsOptions Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = Database.Access Then
-                blnTmp = CloseRecordset(rsOptions, True)
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                CloseRecordset(rsOptions, True)
             Else
                 CloseRecordsetEx(rsOptions)
             End If
         End If
         If Not myConn Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = Database.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(myConn)
             Else
                 CloseDBConnectionEx(myConn)
@@ -304,7 +304,7 @@ SubError:
         strIncludeSID = String.Empty
         If Not ISEmpty(strDBFullPath) And Not ISEmpty(strReportID) Then
             'open the database
-            If ADConnectionManager.BackEndDatabase = Database.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' The delete runs through its own call on the database path, before this method
                 ' opens its connection.
                 Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[ReportID] = " & Quotes(strReportID))
@@ -316,7 +316,7 @@ SubError:
             End If
             If blnSuccess Then
                 'Open the recordset
-                If ADConnectionManager.BackEndDatabase = Database.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     rsOptions = CreateObject("ADODB.Recordset")
                     ' WHERE 1=2 returns no rows. This gives an empty recordset shaped like the
                     ' table for AddNew, without reading existing data. Optimistic locking makes it
@@ -336,13 +336,13 @@ SubError:
                     rsOptions("Include Membership").Value = strIncludeMember
                     rsOptions("Include SID").Value = strIncludeSID
                     rsOptions.Update()
-                    If ADConnectionManager.BackEndDatabase = Database.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(rsOptions, True)
                     Else
                         CloseRecordsetEx(rsOptions)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = Database.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(myConn)
                 Else
                     CloseDBConnectionEx(myConn)
@@ -351,14 +351,14 @@ SubError:
         End If
 SubExit:
         If Not rsOptions Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = Database.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseRecordset(rsOptions, True)
             Else
                 CloseRecordsetEx(rsOptions)
             End If
         End If
         If Not myConn Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = Database.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(myConn)
             Else
                 CloseDBConnectionEx(myConn)

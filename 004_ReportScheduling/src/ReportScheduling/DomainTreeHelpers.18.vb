@@ -241,7 +241,7 @@ Err_Handler:
         WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "LoadSavedProfiles")
         Resume Exit_Path
     End Sub
-    Public Function ShowProfileManagerDialog(ByVal dialogButtons As ReportConstants.DialogStyle, ByRef varProfileInfo As Object, Optional ByVal spFlags As Integer = 1) As NTFSManagerCommon.ScanProfileDialogResultEnum
+    Public Function ShowProfileManagerDialog(ByVal dialogButtons As NTFSManagerCommon.ScanProfileDialogStyleEnum, ByRef varProfileInfo As Object, Optional ByVal spFlags As Integer = 1) As NTFSManagerCommon.ScanProfileDialogResultEnum
         On Error GoTo Err_Handler
         ' Cancel is returned when Initialize fails or any error is logged.
         Dim varResult As NTFSManagerCommon.ScanProfileDialogResultEnum = NTFSManagerCommon.ScanProfileDialogResultEnum.spDialogResultCancel

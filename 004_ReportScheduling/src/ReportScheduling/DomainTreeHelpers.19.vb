@@ -216,7 +216,7 @@ Err_Renamed:
         ''' changed, or when the previously applied profile is gone from the list and the combo
         ''' falls back to its first item.
         ''' </summary>
-        Public Function InvokeScanProfileMgr(ByVal dialogButtons As ReportConstants.DialogStyle, ByRef dialogResult As NTFSManagerCommon.ScanProfileDialogResultEnum, Optional ByRef objProfilesCombo As System.Windows.Forms.ComboBox = Nothing, Optional ByVal strCurrentlyAppliedProfileName As String = "IsMissing", Optional ByRef varNewlyAppliedProfileName As String = "IsMissing") As Boolean
+        Public Function InvokeScanProfileMgr(ByVal dialogButtons As NTFSManagerCommon.ScanProfileDialogStyleEnum, ByRef dialogResult As NTFSManagerCommon.ScanProfileDialogResultEnum, Optional ByRef objProfilesCombo As System.Windows.Forms.ComboBox = Nothing, Optional ByVal strCurrentlyAppliedProfileName As String = "IsMissing", Optional ByRef varNewlyAppliedProfileName As String = "IsMissing") As Boolean
             On Error GoTo Err_Renamed
             Dim objNewProfile As Object = Nothing, dlgReturnValue As Boolean
             dlgReturnValue = False

@@ -50,9 +50,9 @@ Partial Module DomainTreeHelpers
 
         Str_Query_SSM = String.Empty
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ENMBackendDatabase.Microsoft_Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Str_Query_SSM = NTFS_MDB_COMPUTER_QUERY
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ENMBackendDatabase.SQL_Server Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             Str_Query_SSM = "Select * from [" & "MainDBtblServers" & "]"
         End If
 
@@ -62,15 +62,15 @@ Partial Module DomainTreeHelpers
 
         ' An empty cache for this domain triggers the COM scan, which fills the cache before it is
         ' read below.
-        If HasData(Str_Qry, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ENMBackendDatabase.Microsoft_Access, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager" & "-" & My.Computer.Name)) = False Then
+        If HasData(Str_Qry, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager" & "-" & My.Computer.Name)) = False Then
 
             Obj_ARKInfo = CreateObject("NTFSManagerSupport.ARKInfo")
 
             With Obj_ARKInfo
                 .ErrorLogFileName = NTFSManagerCommon.mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ENMBackendDatabase.Microsoft_Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     .IsMDB = True
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ENMBackendDatabase.SQL_Server Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     .IsMDB = False
 
                     ' The condition 1=2 returns no rows. It opens only the table's columns, and
@@ -88,7 +88,7 @@ Partial Module DomainTreeHelpers
 
             ' The Access path opened no connection for the scan, so only the SQL Server objects
             ' need closing.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ENMBackendDatabase.SQL_Server Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseRecordsetEx(Rs_Oracle)
                 CloseDBConnectionEx(Conn_Oracle)
             End If
@@ -96,13 +96,13 @@ Partial Module DomainTreeHelpers
             Obj_ARKInfo = Nothing
         End If
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ENMBackendDatabase.Microsoft_Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Conn = CreateObject("ADODB.Connection")
             Rs = CreateObject("ADODB.Recordset")
 
             OpenConnection(Conn, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True))
             OpenRecordSet(Rs, "Select * from tblServers where [" & "Domain Name" & "]" & "=" & "'" & Replace(Str_Domain, "'", "''") & "'", Conn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ENMBackendDatabase.SQL_Server Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If OpenDBConnectionEx(Conn, "NTFSSecurityManager" & "-" & My.Computer.Name) = True Then
                 OpenRecordsetEx(Conn, Rs, "Select * from [" & "MainDBtblServers" & "] where [" & "Domain Name" & "]" & "=" & "'" & Replace(Str_Domain, "'", "''") & "'")
             End If
@@ -234,7 +234,7 @@ Partial Module DomainTreeHelpers
 ' are always closed.
 L0:
         ' The close helpers are chosen by backend to match the helpers that opened Rs and Conn.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ENMBackendDatabase.Microsoft_Access Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(Rs, True)
             CloseConnection(Conn)
         Else
@@ -261,7 +261,7 @@ L1:
         End If
     End Function
 
-    Public Function Nvl(ByVal AData As Object, ByRef AStr_Default As String) As Object
+    Public Function Nvl(ByVal AData As Object, Optional ByRef AStr_Default As String = "") As Object
         ' Only DBNull is replaced by the default. Nothing and other values are returned unchanged.
         If IsDBNull(AData) Then Nvl = AStr_Default Else Nvl = AData
     End Function

@@ -99,10 +99,10 @@ CommitError:
 
 CommitExit:
         ' Both the recordset and the connection are closed here only when the backend is Access.
-        If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(objRsSQL, True)
         End If
-        If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseConnection(objSQLConnct)
         End If
         Exit Function
@@ -228,8 +228,8 @@ CommitError:
             ' enumerates again.
             If blnRefreshList = True Then
 
-                If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
-                    If ADConnectionManager.EnumerationMode = DomainEnumMode.XMLEnumeration Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
                         Zap("tblDomains", strDatabasePathName, "")
                         Zap("tblServers", strDatabasePathName, "")
                     Else
@@ -237,7 +237,7 @@ CommitError:
                         Zap("tblADServers", strDatabasePathName, "")
                     End If
                 Else
-                    If ADConnectionManager.EnumerationMode = DomainEnumMode.XMLEnumeration Then
+                    If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
                         ZapSQLTable("[MainDBtblDomains]", strDatabasePathName, "")
                         ZapSQLTable("[MainDBtblServers]", strDatabasePathName, "")
                     Else
@@ -249,15 +249,15 @@ CommitError:
             End If
 
 
-            If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
-                If ADConnectionManager.EnumerationMode = DomainEnumMode.XMLEnumeration Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
                     strSQLQuery = NTFS_MDB_DOMAIN_QUERY
                 Else
                     strSQLQuery = "Select * from [tblADDomains]"
                 End If
             Else
-                If ADConnectionManager.BackEndDatabase = DBType.SQLServer Then
-                    If ADConnectionManager.EnumerationMode = DomainEnumMode.XMLEnumeration Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+                    If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
                         strSQLQuery = "Select * from [MainDBtblDomains]"
                     Else
                         strSQLQuery = "Select * from [MainDBtblADDomains]"
@@ -270,11 +270,11 @@ CommitError:
             If Not HasData(strSQLQuery, strDatabasePathName) Then
                 o = CreateObject("NTFSManagerSupport.ARKInfo")
                 o.ErrorLogFileName = CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-                If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     o.IsMDB = True
-                ElseIf ADConnectionManager.BackEndDatabase = DBType.SQLServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     o.IsMDB = False
-                    If ADConnectionManager.EnumerationMode = DomainEnumMode.XMLEnumeration Then
+                    If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
                         ' This empty recordset gives the enumerator the column layout of
                         ' MainDBtblDomains. If it cannot be opened, the function returns False
                         ' without enumerating.
@@ -283,7 +283,7 @@ CommitError:
                     End If
                 End If
                 '~~> Depending on enumeration mode respective functions will be called for enumerating the domains in network.
-                If ADConnectionManager.EnumerationMode = DomainEnumMode.XMLEnumeration Then
+                If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
                     o.GetDomainList(strDatabasePathName)
                 Else
                     ADConnectionManager.ShowStatusForDomainEnumeration()
@@ -291,8 +291,8 @@ CommitError:
 
                 ' The recordset and connection were opened only for SQL Server in XML mode, so
                 ' they are closed only in that case.
-                If ADConnectionManager.BackEndDatabase = DBType.SQLServer Then
-                    If ADConnectionManager.EnumerationMode = DomainEnumMode.XMLEnumeration Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+                    If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
                         CloseRecordsetEx(RsSQLConnct)
                         CloseDBConnectionEx(objSQLConnct)
                     End If
@@ -425,7 +425,7 @@ CommitError:
 
         Try
 
-            If gFennodexEvalType = FENNODEXEvalType.TrialVersion Then
+            If gVssEvalType = VSSEvalType.VssEvalTypeEval Then
                 isEvalType = True
             Else
                 isEvalType = False

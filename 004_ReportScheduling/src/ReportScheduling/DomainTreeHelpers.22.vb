@@ -34,7 +34,7 @@ Partial Module DomainTreeHelpers
         Dim IsFullLicence As Boolean
 
         Try
-            If gFennodexEvalType = mGlob.FENNODEXEvalType.FennodexLic Then
+            If gVssEvalType = mGlob.VSSEvalType.VssEvalTypeEval Then
                 blnDemo = True
             Else
                 blnDemo = False
@@ -53,11 +53,11 @@ Partial Module DomainTreeHelpers
 
             ' Permission reports always read from the Jet file, whatever back end is configured.
             If IsPermissionReport = False Then
-                If ADConnectionManager.BackEndDatabase = DataBase.Jet_Oledb Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                     Bln_DBopen = OpenOLEDBConnection(dbConnect, strDBFullPath)
 
-                ElseIf ADConnectionManager.BackEndDatabase = DataBase.SQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                     Bln_DBopen = OpenSQLConnection(dbConnectsql, "")
 
@@ -68,12 +68,12 @@ Partial Module DomainTreeHelpers
             If Bln_DBopen = True Then
                 If IsPermissionReport = False Then
 
-                    If ADConnectionManager.BackEndDatabase = DataBase.Jet_Oledb Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         MyDataAdapter = New OleDbDataAdapter(strQuery, dbConnect)
                         Ds = New DataSet
                         MyDataAdapter.Fill(Ds, "ResultTable")
 
-                    ElseIf ADConnectionManager.BackEndDatabase = DataBase.SQL Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                         MyDataAdaptersql = New SqlDataAdapter(strQuery, dbConnectsql)
                         Ds = New DataSet
@@ -88,7 +88,7 @@ Partial Module DomainTreeHelpers
                 If IsPermissionReport = False Then
 
 
-                    If ADConnectionManager.BackEndDatabase = DataBase.SQL Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         MyDataAdaptersql = Nothing
                         CloseSQLConnection(dbConnectsql, True)
                     End If
@@ -208,7 +208,7 @@ Partial Module DomainTreeHelpers
             adbr_DataAdapter.Fill(ads_DataSet, "ResultTable")
             MainForm.ShowPbar()
             If ads_DataSet.Tables("ResultTable").Rows.Count > 0 Then
-                MainForm.msg.Text = "Displaying details"
+                MainForm.MessageLabel.Text = "Displaying details"
                 pbForm = New FennodexProgressControl
                 pbForm.Initialize()
                 pbForm.Maximum = ads_DataSet.Tables("ResultTable").Rows.Count
@@ -255,7 +255,7 @@ Partial Module DomainTreeHelpers
                 For Each adr_Row In ads_DataSet.Tables("ResultTable").Rows
                     ' pbForm is created only when the table has rows, and this loop runs only
                     ' then, so it is never Nothing here.
-                    MainForm.msg.Text = "Displayed " & pbForm.Value & " of " & pbForm.Maximum
+                    MainForm.MessageLabel.Text = "Displayed " & pbForm.Value & " of " & pbForm.Maximum
                     ' Rows are appended after any rows already in the grid; clearing only happens
                     ' when blnClearGrid resets ColumnCount to 0.
                     .RowCount = .RowCount + 1

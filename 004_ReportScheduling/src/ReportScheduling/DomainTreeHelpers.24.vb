@@ -120,7 +120,7 @@ Partial Module DomainTreeHelpers
         Dim blnIsOpenRecordSet As Boolean = False
         Try
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 objConnectionEmployees = CreateObject("ADODB.Connection")
                 objRecordSetEmployees = CreateObject("ADODB.Recordset")
@@ -133,7 +133,7 @@ Partial Module DomainTreeHelpers
 
             If blnOpenMode = True Then
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     blnIsOpenRecordSet = OpenRecordSet(objRecordSetEmployees, "Select * from tblCustomPropertySettings", objConnectionEmployees, CursorType.adOpenDynamic, LockType.adLockPessimistic)
                 Else
                     blnIsOpenRecordSet = OpenRecordsetEx(objConnectionEmployees, objRecordSetEmployees, "Select * from [InfotblCustomPropertySettings]")
@@ -174,13 +174,13 @@ Partial Module DomainTreeHelpers
                     ' Finally close the recordset
 
 
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objRecordSetEmployees, True)
                     Else
                         CloseRecordsetEx(objRecordSetEmployees)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objConnectionEmployees)
                 Else
                     CloseDBConnectionEx(objConnectionEmployees)
@@ -193,12 +193,12 @@ Partial Module DomainTreeHelpers
         Finally
             ' The recordset and connection are closed again here so an exception after opening
             ' still releases them. On the normal path the Close helpers run twice.
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseRecordset(objRecordSetEmployees, True)
             Else
                 CloseRecordsetEx(objRecordSetEmployees)
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objConnectionEmployees)
             Else
                 CloseDBConnectionEx(objConnectionEmployees)
@@ -214,7 +214,7 @@ Partial Module DomainTreeHelpers
         Try
 
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConnectionEmployees = CreateObject("ADODB.Connection")
                 If OpenConnection(objConnectionEmployees, StartupHelpers.GObj_DataHandler.DbName("Filter")) Then
 
@@ -246,7 +246,7 @@ Partial Module DomainTreeHelpers
             WriteToLog(Err.Number, Err.Description, "mGlob", "SetActionPaneAlertSetting")
 
         Finally
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objConnectionEmployees)
             Else
                 CloseDBConnectionEx(objConnectionEmployees)
@@ -262,7 +262,7 @@ Partial Module DomainTreeHelpers
         Try
 
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConnectionEmployees = CreateObject("ADODB.Connection")
                 If OpenConnection(objConnectionEmployees, StartupHelpers.GObj_DataHandler.DbName("Filter")) Then
                     objConnectionEmployees.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnShowActionPaneSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ShowActionPane'", , CShort(128))
@@ -283,7 +283,7 @@ Partial Module DomainTreeHelpers
             WriteToLog(Err.Number, Err.Description, "mGlob", "SetShowActionPaneSetting")
 
         Finally
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objConnectionEmployees)
             Else
                 CloseDBConnectionEx(objConnectionEmployees)
@@ -300,7 +300,7 @@ Partial Module DomainTreeHelpers
         Try
 
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConnectionEmployees = CreateObject("ADODB.Connection")
                 If OpenConnection(objConnectionEmployees, StartupHelpers.GObj_DataHandler.DbName("Filter")) Then
                     objConnectionEmployees.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnAutoHideModeSetting = True, "Y", "N") & "' WHERE [Property Name] = 'AutoHideMode'", , CShort(128))
@@ -319,7 +319,7 @@ Partial Module DomainTreeHelpers
             WriteToLog(Err.Number, Err.Description, "mGlob", "SetAutoHideModeSetting")
 
         Finally
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objConnectionEmployees)
             Else
                 'Close SQL Connection Handled here
@@ -445,9 +445,9 @@ ErrorHandler:
         If String.IsNullOrEmpty(DomainProfileName) Then
             Select Case ADConnectionManager.EnumerationMode
 
-                Case EnumerationMode.DirectoryServices
+                Case mGlob.ServerEnumeration.ActiveDirectory
                     PopulateDomainNodes(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
-                Case EnumerationMode.DomainScanner
+                Case mGlob.ServerEnumeration.BrowserService
 
 
                     ADConnectionManager.GetADDomainsEX(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)

@@ -47,20 +47,20 @@ Partial Module DomainTreeHelpers
             domain = strDomainName
         End If
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndAccessTo.msAccess Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             sSql = NTFS_MDB_COMPUTER_QUERY
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndAccessTo.msSql Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             sSql = "Select * from [MainDBtblServers]"
         End If
         retStatus = True
         ' Doubling single quotes keeps the domain inside the SQL literal, so ab'c becomes ab''c.
         ' The Access file path or the per-machine SQL connection name picks the store to check.
-        If HasData(sSql & " where [Domain Name]='" & Replace(domain, "'", "''") & "'", IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndAccessTo.msAccess, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
+        If HasData(sSql & " where [Domain Name]='" & Replace(domain, "'", "''") & "'", IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
             SF = CreateObject("NTFSManagerSupport.ARKInfo")
             SF.ErrorLogFileName = mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndAccessTo.msAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 SF.IsMDB = True
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndAccessTo.msSql Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 SF.IsMDB = False
                 ' The 1=2 filter returns no rows but opens a recordset with the table's columns
                 ' for the collector to write into. It must stay open until GetComputersInDomain
@@ -69,7 +69,7 @@ Partial Module DomainTreeHelpers
                 SF.rsSQLConnct = rst
             End If
             SF.GetComputersInDomain(domain, mGlob.CurrentPath("NTFSManagerMain.lst", True), 0)
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndAccessTo.msSql Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseRecordsetEx(rst)
                 CloseDBConnectionEx(clcn)
             End If
@@ -77,12 +77,12 @@ Partial Module DomainTreeHelpers
         End If
         ' The hosts are queried only after any collection above, so freshly collected rows are
         ' read in the same call.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndAccessTo.msAccess Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             mdbConct = CreateObject("ADODB.Connection")
             mdbRst = CreateObject("ADODB.Recordset")
             OpenConnection(mdbConct, mGlob.CurrentPath("NTFSManagerMain.lst", True))
             OpenRecordSet(mdbRst, "Select * from tblServers where [Domain Name]='" & Replace(domain, "'", "''") & "'", mdbConct, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndAccessTo.msSql Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If OpenDBConnectionEx(mdbConct, "NTFSSecurityManager-" & My.Computer.Name) = True Then
                 OpenRecordsetEx(mdbConct, mdbRst, "Select * from [MainDBtblServers] where [Domain Name]='" & Replace(domain, "'", "''") & "'")
             End If
@@ -200,7 +200,7 @@ Err_Handler:
         Resume CloseAllObjects
 CloseAllObjects:
         ' The close helpers must match the helpers that opened the objects for the active backend.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndAccessTo.msAccess Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(mdbRst, True) ' Close the Recordset
             CloseConnection(mdbConct) ' Close the Connection
         Else
@@ -221,7 +221,7 @@ CloseAllObjects:
         Try
             strStatus = String.Empty
             ReportDate = String.Empty
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndAccessTo.msAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 strSQL = "Select [ReportStatus],[ReportDate] from tblStatus where [ReportName]=" & Quotes(strReportID) & " and [Folder Path]=" & Quotes(strFolderPath)
                 conn = CreateObject("ADODB.Connection")
                 rst = CreateObject("ADODB.Recordset")
@@ -234,7 +234,7 @@ CloseAllObjects:
                     CloseRecordset(rst, True)
                 End If
                 CloseConnection(conn)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndAccessTo.msSql Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' strResName prefixes the SQL table name, so "R1" reads [R1tblStatus].
                 strSQL = "Select [ReportStatus],[ReportDate] from [" & strResName & "tblStatus] where [ReportName]=" & Quotes(strReportID) & " and [Folder Path]=" & Quotes(strFolderPath)
                 If OpenDBConnectionEx(conn, strReportDBName) = True Then
@@ -250,7 +250,7 @@ CloseAllObjects:
             ' filled outputs.
             mGlob.WriteToLog(Err.Number, Err.Description, "modglob", "GetBuiltinReportStatus")
         Finally
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndAccessTo.msAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 If Not conn Is Nothing Then CloseConnection(conn)
                 If Not rst Is Nothing Then CloseRecordset(rst, True)
             Else

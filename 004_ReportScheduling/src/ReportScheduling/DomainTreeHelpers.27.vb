@@ -23,7 +23,7 @@ Partial Module DomainTreeHelpers
             ReportDate = String.Empty
 
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ConnectionType.JET Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 strSQL = "Select [ReportStatus],[ReportDate] from tblStatus where [TaskName]=" & Quotes(strReportID) & " and [Folder Path]=" & Quotes(strFolderPath)
 
                 ''Create the Connection Object
@@ -45,7 +45,7 @@ Partial Module DomainTreeHelpers
                 End If
                 ''Close The Connection Object
                 CloseConnection(objConnection)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ConnectionType.MSSQL Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 strSQL = "Select [ReportStatus],[ReportDate] from [" + EscapeIdentifierPart(strResName) + "tblStatus] where [TaskName]=" & Quotes(strReportID) & " and [Folder Path]=" & Quotes(strFolderPath)
 
                 If (OpenDBConnectionEx(objConnection, strReportDBName) = True) Then
@@ -66,7 +66,7 @@ Partial Module DomainTreeHelpers
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "modglob", "GetSearchReportStatus")
         Finally
             'CLeanup
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ConnectionType.JET Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 If objConnection IsNot Nothing Then
                     CloseConnection(objConnection)
                 End If
@@ -179,7 +179,7 @@ L0:
 
         blnHideIdenticalPermissions = False
         'Create the Connection Object
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ConnectionType.JET Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
             If OpenConnection(objConnection, strDBFullPath) Then
                 'Create the RecordSet Object
@@ -193,7 +193,7 @@ L0:
                 CloseConnection(objConnection)
             End If
         Else
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ConnectionType.MSSQL Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If OpenDBConnectionEx(objConnection, strDBFullPath) Then
                     If OpenRecordsetEx(objConnection, objRecordset, "SELECT * FROM [" + EscapeIdentifierPart(strResName) + "tblFolderPermReportLevelOptions] WHERE [ReportID] = " & Quotes(strReportID)) Then
                         If Not objRecordset.EOF Then
@@ -206,7 +206,7 @@ L0:
             End If
         End If
 L0:
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ConnectionType.JET Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If (Not objRecordset Is Nothing) Then
                 If objRecordset.State Then
                     objRecordset.Close()
@@ -221,7 +221,7 @@ L0:
             objConnection = Nothing
             objRecordset = Nothing
         Else
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ConnectionType.MSSQL Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseRecordsetEx(objRecordset)
                 CloseDBConnectionEx(objSqlConnection)
                 objSqlCommand = Nothing
@@ -236,7 +236,7 @@ L0:
         Dim objRecordset As Object
         Dim fullPath As String
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ConnectionType.JET Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             'Initialize
             strStatus = ""
 
@@ -261,7 +261,7 @@ L0:
             End If
             ''Close The Connection Object
             CloseConnection(objConnection)
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ConnectionType.MSSQL Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If OpenDBConnectionEx(objConnection, "NTFSSecurityManager-" + My.Computer.Name) Then
                 strStatus = ""
 
@@ -278,7 +278,7 @@ L0:
         End If
 
 L0:
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ConnectionType.JET Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If Not objConnection Is Nothing Then
                 CloseConnection(objConnection)
             End If
@@ -304,7 +304,7 @@ L1:
             iSubFolderLevelOption = 0
 
             'Create the Connection Object
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ConnectionType.JET Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConnection = CreateObject("ADODB.Connection")
                 objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strDBFullPath)
                 If objConnection.State Then
@@ -320,7 +320,7 @@ L1:
                     End If
                     objConnection.Close()
                 End If
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ConnectionType.MSSQL Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 strSQL = "SELECT * FROM [" + EscapeIdentifierPart(strResName) + "tblSharedFoldersList] WHERE [Folder Path] = " & Quotes(varSharedFolder) & " AND [ReportID] = " & Quotes(strReportID)
 
                     If OpenDBConnectionEx(objConnection, strDBFullPath) Then
@@ -336,7 +336,7 @@ L1:
 
             End If
         Catch ex As Exception
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ConnectionType.JET Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 If Not objRecordset Is Nothing Then
                     If objRecordset.State Then
                         objRecordset.Close()
@@ -350,7 +350,7 @@ L1:
 
                 objConnection = Nothing
                 objRecordset = Nothing
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ConnectionType.MSSQL Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseRecordsetEx(objRecordset)
                 CloseDBConnectionEx(objConnection)
             End If

@@ -46,7 +46,7 @@ Partial Module DomainTreeHelpers
         Dim Mailer As Pelvera.DirectoryServices.Mailer     'Object for Maile page
         Try
 
-            If NTFSManagerCommon.mGlob.gFennodexEvalType = NTFSManagerCommon.mGlob.FENNODEXEvalType.Trial Then
+            If NTFSManagerCommon.mGlob.gVssEvalType = NTFSManagerCommon.mGlob.VSSEvalType.VssEvalTypeEval Then
                 blnTrial = True
             Else
                 blnTrial = False
@@ -93,9 +93,9 @@ Partial Module DomainTreeHelpers
             ' configured backend. Other reports follow the backend, and a backend that is neither
             ' OLE DB nor SQL Server leaves blnResult False.
             If (IsPermissionReport = False) Then
-                If ADConnectionManager.BackEndDatabase = LicenseManager.LicenseManager.DataBase.OLEDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     blnResult = OpenOLEDBConnection(objCon, strDBFullPath)
-                ElseIf (ADConnectionManager.BackEndDatabase = LicenseManager.LicenseManager.DataBase.SQLSERVER) Then
+                ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                     blnResult = OpenSQLConnection(GobjConString, "")
                 End If
             Else
@@ -103,11 +103,11 @@ Partial Module DomainTreeHelpers
             End If
             If blnResult Then
                 If (IsPermissionReport = False) Then
-                    If ADConnectionManager.BackEndDatabase = LicenseManager.LicenseManager.DataBase.OLEDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         objAdp = New System.Data.OleDb.OleDbDataAdapter(strQuery, objCon)
                         Ds = New DataSet()
                         objAdp.Fill(Ds, "ResultTable")
-                    ElseIf (ADConnectionManager.BackEndDatabase = LicenseManager.LicenseManager.DataBase.SQLSERVER) Then
+                    ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                         GobjAdap = New SqlClient.SqlDataAdapter(strQuery, GobjConString)
                         Ds = New DataSet()
                         GobjAdap.Fill(Ds, "ResultTable")
@@ -123,7 +123,7 @@ Partial Module DomainTreeHelpers
                 ' the data is already held in memory. The OLE DB connection is closed further
                 ' down.
                 If (IsPermissionReport = False) Then
-                    If (ADConnectionManager.BackEndDatabase = LicenseManager.LicenseManager.DataBase.SQLSERVER) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                         GobjAdap = Nothing
                         Call CloseSQLConnection(GobjConString, True)
                     End If
@@ -167,7 +167,7 @@ Partial Module DomainTreeHelpers
             End If
             ' This covers the OLE DB cases only; the SQL Server connection was closed after the
             ' fill.
-            If (ADConnectionManager.BackEndDatabase = LicenseManager.LicenseManager.DataBase.OLEDB Or IsPermissionReport = True) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Or IsPermissionReport = True) Then
                 Call CloseOLEDBConnection(objCon)
                 LockWindowUpdate(0)
             End If
@@ -217,7 +217,7 @@ Partial Module DomainTreeHelpers
         Dim mailer As Pelvera.DirectoryServices.Mailer       'Object for Maile page
         Try
 
-            If NTFSManagerCommon.mGlob.gFennodexEvalType = NTFSManagerCommon.mGlob.FENNODEXEvalType.Trial Then
+            If NTFSManagerCommon.mGlob.gVssEvalType = NTFSManagerCommon.mGlob.VSSEvalType.VssEvalTypeEval Then
                 blnTrial = True
             Else
                 blnTrial = False
@@ -604,9 +604,9 @@ L1:
             ' The OLE DB backend uses the profile file in the application path. SQL Server uses a
             ' database named after this computer, for example "NTFSSecurityManager-WS01" on a
             ' machine named WS01. Any other backend leaves the name empty.
-            If (ADConnectionManager.BackEndDatabase = LicenseManager.LicenseManager.DataBase.OLEDB) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 strEnterprisedb = CurrentPath(ENTERPRISE_USER_PROFILE_DATABASE, True)
-            ElseIf (ADConnectionManager.BackEndDatabase = LicenseManager.LicenseManager.DataBase.SQLSERVER) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 strEnterprisedb = "NTFSSecurityManager-" & My.Computer.Name
             End If
 

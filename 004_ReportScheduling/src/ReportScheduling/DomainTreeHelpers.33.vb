@@ -21,7 +21,7 @@ Partial Module DomainTreeHelpers
         Get
             Dim strTableNames() As String = Nothing
             Dim strDbName As Object = String.Empty
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsadConnectionManager.enBE.bSQLSERVER Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 strDbName = DOM_DB
             End If
 
@@ -57,7 +57,7 @@ Partial Module DomainTreeHelpers
         isOpen = False
 
         Try
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsadConnectionManager.enBE.bMSACCESS) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 cn = CreateObject("ADODB.Connection")
                 rst = CreateObject("ADODB.Recordset")
                 isOpen = OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Filter"))
@@ -66,7 +66,7 @@ Partial Module DomainTreeHelpers
             End If
             If isOpen Then
 
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsadConnectionManager.enBE.bMSACCESS) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
                     ConnStatus = OpenRecordSet(rst, "Select * from tblCustomPropertySettings", cn, CursorType.adOpenDynamic, LockType.adLockPessimistic)
                 Else
@@ -93,14 +93,14 @@ Partial Module DomainTreeHelpers
                         retval = True
                     End While
 
-                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsadConnectionManager.enBE.bMSACCESS) Then
+                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                         CloseRecordset(rst, True)
                     Else
                         CloseRecordsetEx(rst)
                     End If
                 End If
 
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsadConnectionManager.enBE.bMSACCESS) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     CloseConnection(cn)
                 Else
                     CloseDBConnectionEx(cn)
@@ -113,13 +113,13 @@ Partial Module DomainTreeHelpers
         Finally
             ' The Finally block calls the close helpers on every path, including when opening or
             ' reading threw before the explicit closes above.
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsadConnectionManager.enBE.bMSACCESS) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 CloseRecordset(rst, True)
             Else
                 CloseRecordsetEx(rst)
             End If
 
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsadConnectionManager.enBE.bMSACCESS) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 CloseConnection(cn)
             Else
                 CloseDBConnectionEx(cn)
@@ -240,12 +240,12 @@ Partial Module DomainTreeHelpers
         Dim strConnString As String = String.Empty
 
         Try
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = clsadConnectionManager.enBE.bSQLSERVER) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 ' If the auth mode is neither of these, the connection string stays empty and Open
                 ' throws. That is logged and returns False.
-                If (NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = clsadConnectionManager.enConnection.bSQLAUTH) Then
+                If (NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = AuthenticationMode.SQLAuthentication) Then
                     strConnString = "Data Source=" & NTFSManagerCommon.ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDatabaseName & ";User ID=" & NTFSManagerCommon.ADConnectionManager.SQLServerUserName & ";Password=" & NTFSManagerCommon.ADConnectionManager.SQLServerUserPassword
-                ElseIf (NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = clsadConnectionManager.enConnection.bWinNT) Then
+                ElseIf (NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = AuthenticationMode.WindowsAuthentication) Then
                     strConnString = "Data Source=" & NTFSManagerCommon.ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDatabaseName & ";Integrated Security=SSPI"
                 End If
                 objConnectionObject = New SqlConnection(strConnString)

@@ -56,7 +56,7 @@ Partial Module DomainTreeHelpers
             ' grd1 is created only when there are rows, and the row loop below uses it only in
             ' that case.
             If _MasterSet.Tables("ResultTable").Rows.Count > 0 Then
-                My.Forms.MainForm.msg.Text = "Displaying details"
+                My.Forms.MainForm.MessageLabel.Text = "Displaying details"
 
                 grd1 = New NTFSMANAGER.VssProgressControl
                 grd1.Initialize()
@@ -109,7 +109,7 @@ Partial Module DomainTreeHelpers
                 For Each Row In _MasterSet.Tables("ResultTable").Rows
                     ' The value is read before Increment, so the first row shows "Displayed 0 of
                     ' N".
-                    My.Forms.MainForm.msg.Text = "Displayed " & grd1.Value & " of " & grd1.Maximum
+                    My.Forms.MainForm.MessageLabel.Text = "Displayed " & grd1.Value & " of " & grd1.Maximum
                     .RowCount += 1
                     bln_isSame = False
                     If StartupHelpers.GObj_DataHandler.GStr_Tab = "Resources-Folders" Or StartupHelpers.GObj_DataHandler.GStr_Tab = "Resources-Files" Then

@@ -340,7 +340,7 @@ L1:
         ReportInPreviewMode = False
         intResult = 0
         Try
-            If gVssEvalType = VSSEvalType.TRIAL Then
+            If gVssEvalType = VSSEvalType.VssEvalTypeEval Then
                 blnIsTrialVersion = True
             Else
                 blnIsTrialVersion = False
@@ -449,14 +449,14 @@ L1:
         Try
             ' Access goes through a late-bound ADODB connection and a forward-only recordset.
             ' Other back ends use the shared Ex helpers.
-            If ADConnectionManager.BackEndDatabase = BackEndOptions.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Conn = CreateObject("ADODB.Connection")
                 Result = OpenConnection(Conn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
                 Result = OpenDBConnectionEx(Conn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If Result Then
-                If ADConnectionManager.BackEndDatabase = BackEndOptions.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     rsSearchReportCollection = CreateObject("ADODB.Recordset")
                     blnFound = OpenRecordSet(rsSearchReportCollection, "Select * from [tblSearchReports]", Conn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -476,13 +476,13 @@ L1:
                         End If
                         rsSearchReportCollection.MoveNext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = BackEndOptions.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(rsSearchReportCollection, True)
                     Else
                         CloseRecordsetEx(rsSearchReportCollection)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = BackEndOptions.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(Conn)
                 Else
                     CloseDBConnectionEx(Conn)

@@ -23,7 +23,7 @@ Partial Module DomainTreeHelpers
         Dim mBEddActive As Boolean = False
         Try
             'Get Backend database Reader
-            If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mBEConCurrent = CreateObject("ADODB.Connection")
                 'Open Backend Database Connection
                 mBEActive = OpenConnection(mBEConCurrent, StartupHelpers.GObj_DataHandler.DbName(PERMISSION_MANAGER))
@@ -38,7 +38,7 @@ Partial Module DomainTreeHelpers
 
                 ' Access and SQL Server use different table names. The SQL Server tables carry a
                 ' PermissionManager prefix, so any rename must change both strings.
-                If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mBEDataReader = CreateObject("ADODB.Recordset")
                     ' The cursor is forward-only, which fits the single front-to-back pass below.
                     mBEddActive = OpenRecordSet(mBEDataReader, "Select * from [tblCentralPolicyDetails] where [TaskName]=" & Quotes(strTaskName), mBEConCurrent, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
@@ -64,7 +64,7 @@ Partial Module DomainTreeHelpers
                         Loop
                     End If
                     'Close Recordset
-                    If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(mBEDataReader, True)
                     Else
                         CloseRecordsetEx(mBEDataReader)
@@ -72,7 +72,7 @@ Partial Module DomainTreeHelpers
                 End If
 
                 'Close the Connetion Start
-                If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(mBEConCurrent)
                 Else
                     CloseDBConnectionEx(mBEConCurrent)
@@ -96,7 +96,7 @@ Partial Module DomainTreeHelpers
         Dim mBEddActive As Boolean = False
         Try
             'Get Backend database Reader
-            If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mBEConCurrent = CreateObject("ADODB.Connection")
                 'Open Backend Database Connection
                 mBEActive = OpenConnection(mBEConCurrent, StartupHelpers.GObj_DataHandler.DbName(PERMISSION_MANAGER))
@@ -107,7 +107,7 @@ Partial Module DomainTreeHelpers
             End If
             If mBEActive Then
 
-                If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mBEDataReader = CreateObject("ADODB.Recordset")
                     mBEddActive = OpenRecordSet(mBEDataReader, "Select * from [tblGrantSelectedAceTypes] where [TaskName]=" & Quotes(strTaskName), mBEConCurrent, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -129,7 +129,7 @@ Partial Module DomainTreeHelpers
                         Loop
                     End If
                     'Close Recordset
-                    If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(mBEDataReader, True)
                     Else
                         CloseRecordsetEx(mBEDataReader)
@@ -137,7 +137,7 @@ Partial Module DomainTreeHelpers
                 End If
 
                 'Close the Connetion Start
-                If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(mBEConCurrent)
                 Else
                     CloseDBConnectionEx(mBEConCurrent)
@@ -163,7 +163,7 @@ Partial Module DomainTreeHelpers
         Dim mBEddActive As Boolean = False
         Try
             'Get Backend database Reader
-            If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mBEConCurrent = CreateObject("ADODB.Connection")
                 'Open Backend Database Connection
                 mBEActive = OpenConnection(mBEConCurrent, StartupHelpers.GObj_DataHandler.DbName(PERMISSION_MANAGER))
@@ -174,7 +174,7 @@ Partial Module DomainTreeHelpers
             End If
             If mBEActive Then
 
-                If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mBEDataReader = CreateObject("ADODB.Recordset")
                     mBEddActive = OpenRecordSet(mBEDataReader, "Select * from [tblRevokeSelectedAceTypes] where [TaskName]=" & Quotes(strTaskName), mBEConCurrent, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -196,7 +196,7 @@ Partial Module DomainTreeHelpers
                         Loop
                     End If
                     'Close Recordset
-                    If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(mBEDataReader, True)
                     Else
                         CloseRecordsetEx(mBEDataReader)
@@ -204,7 +204,7 @@ Partial Module DomainTreeHelpers
                 End If
 
                 'Close the Connetion Start
-                If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(mBEConCurrent)
                 Else
                     CloseDBConnectionEx(mBEConCurrent)
@@ -231,7 +231,7 @@ Partial Module DomainTreeHelpers
 
         Try
             'Get Backend database Reader
-            If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 mBEConCurrent = CreateObject("ADODB.Connection")
                 'Open Backend Database Connection
@@ -241,7 +241,7 @@ Partial Module DomainTreeHelpers
             End If
             If mBEActive Then
 
-                If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mBEDataReader = CreateObject("ADODB.Recordset")
                     mBEddActive = OpenRecordSet(mBEDataReader, "Select * from [tblRevokeCAPSharedFoldersList] where [TaskName]=" & Quotes(strTaskName), mBEConCurrent, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -269,7 +269,7 @@ Partial Module DomainTreeHelpers
                             mBEDataReader.Movenext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(mBEDataReader, True)
                     Else
                         CloseRecordsetEx(mBEDataReader)
@@ -277,7 +277,7 @@ Partial Module DomainTreeHelpers
                 End If
 
                 'Close the Connetion Start
-                If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(mBEConCurrent)
                 Else
                     CloseDBConnectionEx(mBEConCurrent)
@@ -309,7 +309,7 @@ Partial Module DomainTreeHelpers
 
         Try
             'Get Backend database Reader
-            If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 mBEConCurrent = CreateObject("ADODB.Connection")
                 'Open Backend Database Connection
@@ -319,7 +319,7 @@ Partial Module DomainTreeHelpers
             End If
             If mBEActive Then
 
-                If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mBEDataReader = CreateObject("ADODB.Recordset")
                     mBEddActive = OpenRecordSet(mBEDataReader, "Select * from [tblApplyCAPSharedFoldersList] where [TaskName]=" & Quotes(strTaskName), mBEConCurrent, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -344,7 +344,7 @@ Partial Module DomainTreeHelpers
                             mBEDataReader.Movenext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(mBEDataReader, True)
                     Else
                         CloseRecordsetEx(mBEDataReader)
@@ -352,7 +352,7 @@ Partial Module DomainTreeHelpers
                 End If
 
                 'Close the Connetion Start
-                If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(mBEConCurrent)
                 Else
                     CloseDBConnectionEx(mBEConCurrent)
@@ -379,7 +379,7 @@ Partial Module DomainTreeHelpers
 
         Try
             'Get Backend database Reader
-            If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 mBEConCurrent = CreateObject("ADODB.Connection")
                 'Open Backend Database Connection
@@ -389,7 +389,7 @@ Partial Module DomainTreeHelpers
             End If
             If mBEActive Then
 
-                If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mBEDataReader = CreateObject("ADODB.Recordset")
                     mBEddActive = OpenRecordSet(mBEDataReader, "Select * from [tblGrantSharedFoldersList] where [TaskName]=" & Quotes(strTaskName), mBEConCurrent, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -411,7 +411,7 @@ Partial Module DomainTreeHelpers
                             mBEDataReader.Movenext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(mBEDataReader, True)
                     Else
                         CloseRecordsetEx(mBEDataReader)
@@ -419,7 +419,7 @@ Partial Module DomainTreeHelpers
                 End If
 
                 'Close the Connetion Start
-                If ADConnectionManager.BackEndDatabase = prjConstants.enmBackendType.DatabaseType_Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(mBEConCurrent)
                 Else
                     CloseDBConnectionEx(mBEConCurrent)

@@ -17,7 +17,7 @@ Partial Module DomainTreeHelpers
         Dim RetfillPolicy = False
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 Con = CreateObject("ADODB.Connection")
 
@@ -27,7 +27,7 @@ Partial Module DomainTreeHelpers
             End If
 
             If Ret Then
-                If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Rs = CreateObject("ADODB.Recordset")
                     ' The SQL tables share the Access table names with a PermissionManager prefix.
                     ' A rename has to be made in both branches.
@@ -48,7 +48,7 @@ Partial Module DomainTreeHelpers
 
                     ' Each close call must match the backend that opened the recordset. The
                     ' recordset is closed only when the open call reported success.
-                    If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(Rs, True)
                     Else
                         CloseRecordsetEx(Rs)
@@ -58,7 +58,7 @@ Partial Module DomainTreeHelpers
 
                 ' Reached only when the connection opened. The close call must match the backend
                 ' used to open it.
-                If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(Con)
                 Else
                     CloseDBConnectionEx(Con)
@@ -87,12 +87,12 @@ Partial Module DomainTreeHelpers
         Try
 
             ' Only the Access path creates the ADODB connection object here before opening it.
-            If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Con = CreateObject("ADODB.Connection")
 
                 Ret = OpenConnection(Con, GObj_DataHandler.DbName(Permission_Manager))
 
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SingleSQLDb Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' The SQL branch opens a database named from this machine, not the SingleSQLDbName
                 ' used by the other readers. On a machine named SRV01 the name is
                 ' "NTFSSecurityManager-SRV01".
@@ -102,10 +102,10 @@ Partial Module DomainTreeHelpers
 
             If Ret Then
 
-                If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Rs = CreateObject("ADODB.Recordset")
                     RetfillPolicy = OpenRecordSet(Rs, "Select * from [tblGrantAccountsList] where [TaskName] = " & Quotes(strReportName), Con, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SingleSQLDb Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     RetfillPolicy = OpenRecordsetEx(Con, Rs, "Select * from [PermissionManagertblGrantAccountsList] where [TaskName] = " & Quotes(strReportName))
                 End If
                 If RetfillPolicy Then
@@ -114,7 +114,7 @@ Partial Module DomainTreeHelpers
                         Rs.MoveNext()
                     Loop
                     ' Rows are read forward only once, then the recordset is closed.
-                    If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(Rs, True)
                     Else
                         CloseRecordsetEx(Rs)
@@ -123,7 +123,7 @@ Partial Module DomainTreeHelpers
                 End If
 
 
-                If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(Con)
                 Else
                     CloseDBConnectionEx(Con)
@@ -153,12 +153,12 @@ Partial Module DomainTreeHelpers
         Dim lstSelectedAccounts As New List(Of String)
         Try
 
-            If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Con = CreateObject("ADODB.Connection")
 
                 Ret = OpenConnection(Con, GObj_DataHandler.DbName(Permission_Manager))
 
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SingleSQLDb Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' Uses the same machine-based database name as the grant accounts reader, not
                 ' SingleSQLDbName.
                 Ret = OpenDBConnectionEx(Con, "NTFSSecurityManager-" & My.Computer.Name)
@@ -167,10 +167,10 @@ Partial Module DomainTreeHelpers
 
             If Ret Then
 
-                If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Rs = CreateObject("ADODB.Recordset")
                     RetfillPolicy = OpenRecordSet(Rs, "Select * from [tblRevokeAccountsList] where [TaskName] = " & Quotes(strReportName), Con, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.SingleSQLDb Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     RetfillPolicy = OpenRecordsetEx(Con, Rs, "Select * from [PermissionManagertblRevokeAccountsList] where [TaskName] = " & Quotes(strReportName))
                 End If
                 If RetfillPolicy Then
@@ -178,7 +178,7 @@ Partial Module DomainTreeHelpers
                         lstSelectedAccounts.Add(Rs("Account Name").Value)
                         Rs.MoveNext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(Rs, True)
                     Else
                         CloseRecordsetEx(Rs)
@@ -187,7 +187,7 @@ Partial Module DomainTreeHelpers
                 End If
 
 
-                If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(Con)
                 Else
                     CloseDBConnectionEx(Con)
@@ -214,7 +214,7 @@ Partial Module DomainTreeHelpers
         Dim RetfillPolicy = False
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 Con = CreateObject("ADODB.Connection")
 
@@ -224,7 +224,7 @@ Partial Module DomainTreeHelpers
             End If
 
             If Ret Then
-                If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Rs = CreateObject("ADODB.Recordset")
                     RetfillPolicy = OpenRecordSet(Rs, "Select * from [tblRevokeCAPOptions] where [TaskName]=" & Quotes(strTaskName), Con, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -247,7 +247,7 @@ Partial Module DomainTreeHelpers
                         Loop
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(Rs, True)
                     Else
                         CloseRecordsetEx(Rs)
@@ -255,7 +255,7 @@ Partial Module DomainTreeHelpers
                 End If
 
 
-                If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(Con)
                 Else
                     CloseDBConnectionEx(Con)
@@ -281,7 +281,7 @@ Partial Module DomainTreeHelpers
         Dim RetfillPolicy = False
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 Con = CreateObject("ADODB.Connection")
 
@@ -291,7 +291,7 @@ Partial Module DomainTreeHelpers
             End If
 
             If Ret Then
-                If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Rs = CreateObject("ADODB.Recordset")
                     RetfillPolicy = OpenRecordSet(Rs, "Select * from [tblRevokeoptions] where [TaskName]=" & Quotes(strTaskName), Con, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -317,7 +317,7 @@ Partial Module DomainTreeHelpers
                         Loop
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(Rs, True)
                     Else
                         CloseRecordsetEx(Rs)
@@ -325,7 +325,7 @@ Partial Module DomainTreeHelpers
                 End If
 
 
-                If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(Con)
                 Else
                     CloseDBConnectionEx(Con)
@@ -354,7 +354,7 @@ Partial Module DomainTreeHelpers
         Dim strPermision As String
 
         Try
-            If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 Con = CreateObject("ADODB.Connection")
 
@@ -364,7 +364,7 @@ Partial Module DomainTreeHelpers
             End If
 
             If Ret Then
-                If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Rs = CreateObject("ADODB.Recordset")
                     RetfillPolicy = OpenRecordSet(Rs, "Select * from [tblGrantSelectedPermissions] where [TaskName]=" & Quotes(strTaskName), Con, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -381,7 +381,7 @@ Partial Module DomainTreeHelpers
                         End If
                         Rs.Movenext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(Rs, True)
                     Else
                         CloseRecordsetEx(Rs)
@@ -389,7 +389,7 @@ Partial Module DomainTreeHelpers
                 End If
 
 
-                If ADConnectionManager.BackEndDatabase = BackEndDB.AccessDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(Con)
                 Else
                     CloseDBConnectionEx(Con)

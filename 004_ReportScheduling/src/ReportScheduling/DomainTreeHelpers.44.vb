@@ -28,14 +28,14 @@ Namespace ReportScheduling
                 ' Access keeps a separate file per module, opened by DbName, with bare table
                 ' names. SQL Server uses one shared database, so its table names carry a module
                 ' prefix.
-                If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objConn = CreateObject("ADODB.Connection")
                     blnResult = OpenConnection(objConn, GObj_DataHandler.DbName(PERMISSION_MANAGER))
                 Else
                     blnResult = OpenDBConnectionEx(objConn, GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
                 End If
                 If blnResult = True Then
-                    If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         objRs = CreateObject("ADODB.Recordset")
                         ' The task name is spliced into the SQL through Quotes. A forward-only
                         ' cursor is enough because the rows are read once, front to back.
@@ -57,13 +57,13 @@ Namespace ReportScheduling
                         Loop
                         ' The recordset is closed only when it opened, and the connection only
                         ' when it opened, each with the call that matches the back end.
-                        If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             CloseRecordset(objRs, True) 'CloseRecordset
                         Else
                             CloseRecordsetEx(objRs)
                         End If
                     End If
-                    If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseConnection(objConn) 'Close connection 
                     Else
                         CloseDBConnectionEx(objConn) 'Close connection 
@@ -92,7 +92,7 @@ Namespace ReportScheduling
             Dim strUniqueCAPName As String = String.Empty
 
             Try
-                If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objConn = CreateObject("ADODB.Connection")
                     blnResult = OpenConnection(objConn, GObj_DataHandler.DbName(PERMISSION_MANAGER))
                 Else
@@ -100,7 +100,7 @@ Namespace ReportScheduling
                 End If
 
                 If blnResult = True Then
-                    If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         objRs = CreateObject("ADODB.Recordset")
                         blnOpenExec = OpenRecordSet(objRs, "Select * from [tblRevokeCAPSearchReports] where [TaskName]=" & Quotes(ReportName), objConn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                     Else
@@ -119,7 +119,7 @@ Namespace ReportScheduling
                             User = IIf(strUserProfile = "Y", True, False)
                         End If
 
-                        If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             CloseRecordset(objRs, True) 'CloseRecordset
                         Else
                             CloseRecordsetEx(objRs)
@@ -127,7 +127,7 @@ Namespace ReportScheduling
 
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseConnection(objConn) 'Close connection 
                     Else
                         CloseDBConnectionEx(objConn) 'Close connection 
@@ -155,7 +155,7 @@ Namespace ReportScheduling
             Dim strUniqueCAPName As String = String.Empty
 
             Try
-                If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objConn = CreateObject("ADODB.Connection")
                     blnResult = OpenConnection(objConn, GObj_DataHandler.DbName(PERMISSION_MANAGER))
                 Else
@@ -163,7 +163,7 @@ Namespace ReportScheduling
                 End If
 
                 If blnResult = True Then
-                    If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         objRs = CreateObject("ADODB.Recordset")
                         blnOpenExec = OpenRecordSet(objRs, "Select * from [tblApplyCAPSearchReports] where [TaskName]=" & Quotes(ReportName), objConn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                     Else
@@ -181,7 +181,7 @@ Namespace ReportScheduling
                             User = IIf(strUserProfile = "Y", True, False)
                         End If
 
-                        If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             CloseRecordset(objRs, True) 'CloseRecordset
                         Else
                             CloseRecordsetEx(objRs)
@@ -189,7 +189,7 @@ Namespace ReportScheduling
 
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseConnection(objConn) 'Close connection 
                     Else
                         CloseDBConnectionEx(objConn) 'Close connection 
@@ -219,7 +219,7 @@ Namespace ReportScheduling
             Dim ResultTaO As String = String.Empty
 
             Try
-                If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objConn = CreateObject("ADODB.Connection")
                     blnResult = OpenConnection(objConn, GObj_DataHandler.DbName(PERMISSION_MANAGER))
                 Else
@@ -227,7 +227,7 @@ Namespace ReportScheduling
                 End If
 
                 If blnResult = True Then
-                    If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         objRs = CreateObject("ADODB.Recordset")
                         ' Access uses the bare table name, and SQL Server uses the same name
                         ' prefixed with PermissionManager.
@@ -248,7 +248,7 @@ Namespace ReportScheduling
                             LocalGroup = IIf(ResultTaO = "Y", True, False)
                             GlobalGroup = IIf(ResultAdv = "Y", True, False)
                         End If
-                        If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             CloseRecordset(objRs, True) 'CloseRecordset
                         Else
                             CloseRecordsetEx(objRs)
@@ -256,7 +256,7 @@ Namespace ReportScheduling
 
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseConnection(objConn) 'Close connection 
                     Else
                         CloseDBConnectionEx(objConn) 'Close connection 
@@ -286,7 +286,7 @@ Namespace ReportScheduling
             Dim ResultTaO As String = String.Empty
 
             Try
-                If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objConn = CreateObject("ADODB.Connection")
                     blnResult = OpenConnection(objConn, GObj_DataHandler.DbName(PERMISSION_MANAGER))
                 Else
@@ -295,7 +295,7 @@ Namespace ReportScheduling
 
                 If blnResult = True Then
 
-                    If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         objRs = CreateObject("ADODB.Recordset")
                         blnOpenExec = OpenRecordSet(objRs, "Select * from [tblRevokeSearchReports] where [TaskName]=" & Quotes(ReportName), objConn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                     Else
@@ -316,7 +316,7 @@ Namespace ReportScheduling
 
                         End If
 
-                        If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             CloseRecordset(objRs, True) 'CloseRecordset
                         Else
                             CloseRecordsetEx(objRs)
@@ -324,7 +324,7 @@ Namespace ReportScheduling
 
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseConnection(objConn) 'Close connection 
                     Else
                         CloseDBConnectionEx(objConn) 'Close connection 
@@ -351,14 +351,14 @@ Namespace ReportScheduling
             Dim blnOpenExec As Boolean = False
             Dim strOldPerm As String
             Try
-                If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objConn = CreateObject("ADODB.Connection")
                     blnResult = OpenConnection(objConn, GObj_DataHandler.DbName("Power Search"))
                 Else
                     blnResult = OpenDBConnectionEx(objConn, GObj_DataHandler.SingleSQLDbName("Power Search"))
                 End If
                 If blnResult = True Then
-                    If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         objRs = CreateObject("ADODB.Recordset")
                         blnOpenExec = OpenRecordSet(objRs, "Select * from [tblSelectedAceTypes] where [TaskName]=" & Quotes(strTaskName), objConn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                     Else
@@ -381,13 +381,13 @@ Namespace ReportScheduling
                                 objRs.Movenext()
                             Loop
                         End If
-                        If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             CloseRecordset(objRs, True) 'CloseRecordset
                         Else
                             CloseRecordsetEx(objRs)
                         End If
                     End If
-                    If ADConnectionManager.BackEndDatabase = DBType.MSAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseConnection(objConn) 'Close connection 
                     Else
                         CloseDBConnectionEx(objConn) 'Close connection 

@@ -36,9 +36,9 @@ Partial Module DomainTreeHelpers
         GetComputersInDomain_OnlyDC = True
 
         Select Case ADConnectionManager.BackEndDatabase
-            Case BackEndDatabases.MSAccess
+            Case mGlob.DatabaseOption.MDB
                 lstrCon = NTFS_MDB_COMPUTER_QUERY
-            Case BackEndDatabases.SQLServer
+            Case mGlob.DatabaseOption.SQL
                 lstrCon = "Select * from [MainDBtblServers]"
         End Select
 
@@ -47,15 +47,15 @@ Partial Module DomainTreeHelpers
         lstrCon = lstrCon & " where [Domain Name]='" & Replace(ll_strCon, "'", "''") & "'"
 
         '//////////////////////////////////////////////////////////////////////////
-        If HasData(lstrCon, CType(IIf(ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name), String)) = False Then
+        If HasData(lstrCon, CType(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name), String)) = False Then
             ' Runs only when tblServers has no row at all for this domain; the ARKInfo component
             ' is then asked to fill the store before the rows are read below.
             loARK = CreateObject("NTFSManagerSupport.ARKInfo")
             With loARK
                 .ErrorLogFileName = mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     .IsMDB = True
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabases.SQLServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     .IsMDB = False
                     ' The condition 1=2 matches no row, so this recordset only carries the open
                     ' SQL connection and the table's columns to ARKInfo.
@@ -67,7 +67,7 @@ Partial Module DomainTreeHelpers
 
             ' The temporary SQL objects must stay open until GetComputersInDomain has returned;
             ' they are closed only here.
-            If ADConnectionManager.BackEndDatabase = BackEndDatabases.SQLServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseRecordsetEx(lrsConTemp)
                 CloseDBConnectionEx(lConTemp)
             End If
@@ -75,7 +75,7 @@ Partial Module DomainTreeHelpers
         End If
 
         '///////////////////////////////////////////////////
-        If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             loConnection = CreateObject("ADODB.Connection")
             lrsComputers = CreateObject("ADODB.Recordset")
 
@@ -83,7 +83,7 @@ Partial Module DomainTreeHelpers
             ' This query keeps only DC rows, while the check above counts servers of any type, so
             ' a domain with servers but no DC skips enumeration and is shown as an error.
             OpenRecordSet(lrsComputers, "Select * from tblServers where [Domain Name]='" & Replace(ll_strCon, "'", "''") & "' and [Server Type]='DC'", loConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabases.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If OpenDBConnectionEx(loConnection, "NTFSSecurityManager-" & My.Computer.Name) Then
                 OpenRecordsetEx(loConnection, lrsComputers, "Select * from [MainDBtblServers] where [Domain Name]='" & Replace(ll_strCon, "'", "''") & "' and [Server Type]='DC'")
             End If
@@ -131,7 +131,7 @@ Partial Module DomainTreeHelpers
         End If
         '///
 Cleanup:
-        If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(lrsComputers, True)
             CloseConnection(loConnection)
         Else
@@ -164,11 +164,11 @@ ErrorHandler:
 
         ' FromFile reads tblServers; FromAD enumerates first when the domain has binding options;
         ' any other mode reads tblADServers as it stands.
-        If ADConnectionManager.EnumerationMode = general_EnumerationMode.FromFile Then
+        If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
 
             GetComputersInDomain_OnlyDC(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName,
                 ABWithRoot)
-        ElseIf ADConnectionManager.EnumerationMode = general_EnumerationMode.FromAD Then
+        ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
             Dim l_strADomainName As String = String.Empty
             Dim lMDBName As Object = String.Empty
             Dim lbWithBindingOptions As Boolean
@@ -182,7 +182,7 @@ ErrorHandler:
 
             ' SQL Server table names carry the MainDB prefix, e.g. "[MainDBtblADServers]"; the
             ' Access path uses the bare name.
-            If ADConnectionManager.BackEndDatabase = BackEndDatabases.SQLServer Then lMDBName = MAIN_DB
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then lMDBName = MAIN_DB
             lbWithBindingOptions = ADConnectionManager.GetBindingOptions(l_strADomainName, False, Nothing)
             If lbWithBindingOptions Then
                 ' Both are reset so values from an earlier domain are not the starting values
@@ -200,7 +200,7 @@ ErrorHandler:
                         ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
                 AddNodes_OnlyDC(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
             Else
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ' The filter limits this call to rows of the current domain only.
                     Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(l_strADomainName))
                 Else
@@ -262,7 +262,7 @@ ErrorHandler:
                 lstrDomainName = AStr_DomainName
             End If
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 lConnection = CreateObject("ADODB.Connection")
                 lrsConnection = CreateObject("ADODB.Recordset")
                 lbResult = OpenConnection(lConnection, mGlob.CurrentPath("NTFSManagerMain.lst", True))
@@ -270,7 +270,7 @@ ErrorHandler:
                 lbResult = OpenDBConnectionEx(lConnection, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If lbResult Then
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ' lbWasEnabled records whether the recordset opened; the tree is only changed
                     ' when it did.
                     lbWasEnabled = OpenRecordSet(lrsConnection, "Select * from tblADServers where [Domain Name]='" & Replace(lstrDomainName, "'", "''") & "' and [Server Type]='DC'", lConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
@@ -316,14 +316,14 @@ ErrorHandler:
 
                 ' The recordset is closed only when the connection opened; otherwise it was never
                 ' used.
-                If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(lrsConnection, True)
                 Else
                     CloseRecordsetEx(lrsConnection)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabases.MSAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(lConnection)
             Else
                 CloseDBConnectionEx(lConnection)

@@ -50,10 +50,10 @@ Partial Module DomainTreeHelpers
         Dim ls_SelectQuery As String = String.Empty
 
         'Set Query for Manin Table
-        If ADConnectionManager.BackEndDatabase = BE_TYPE.ACCESS2003 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ls_SelectQuery = NTFS_MDB_COMPUTER_QUERY
 
-        ElseIf ADConnectionManager.BackEndDatabase = BE_TYPE.SQLServer2000 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             ' MAIN_DB is joined directly onto the table name with no separator. This gives Select
             ' * from [MainDBtblServers].
             ls_SelectQuery = "Select * from [" & MAIN_DB & "tblServers]"
@@ -63,7 +63,7 @@ Partial Module DomainTreeHelpers
         ' Single quotes are doubled so the domain text stays inside the SQL literal. For example,
         ' a'b becomes a''b.
         Dim str_Where_Query As String = ls_SelectQuery & " where [Domain Name]='" & Replace(lstr_CurrentItemName, "'", "''") & "'"
-        Dim lbol_IsMDB As Boolean = (ADConnectionManager.BackEndDatabase = BE_TYPE.ACCESS2003)
+        Dim lbol_IsMDB As Boolean = (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB)
         ' IIf evaluates both arguments, so CurrentPath runs even for SQL Server. The result is
         ' either the Access file path or a DSN name such as NTFSSecurityManager-PC01 on a machine
         ' named PC01.
@@ -80,9 +80,9 @@ Partial Module DomainTreeHelpers
                 .ErrorLogFileName = mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
             End With
 
-            If ADConnectionManager.BackEndDatabase = BE_TYPE.ACCESS2003 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 lobj_DirEntryChild.IsMDB = True
-            ElseIf ADConnectionManager.BackEndDatabase = BE_TYPE.SQLServer2000 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 lobj_DirEntryChild.IsMDB = False
 
                 ' The where 1=2 clause matches no row, so the recordset carries only the table's
@@ -99,7 +99,7 @@ Partial Module DomainTreeHelpers
 
             lobj_DirEntryChild.GetComputersInDomain(lstr_CurrentItemName, mGlob.CurrentPath("NTFSManagerMain.lst", True), 0)
 
-            If ADConnectionManager.BackEndDatabase = BE_TYPE.SQLServer2000 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseRecordsetEx(lobj_Rs_DSN)
                 CloseDBConnectionEx(lobj_Con_DSN)
             End If
@@ -107,12 +107,12 @@ Partial Module DomainTreeHelpers
 
         End If
 
-        If (ADConnectionManager.BackEndDatabase = BE_TYPE.ACCESS2003) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             lobj_MainConn = CreateObject("ADODB.Connection")
             lobj_MainRecordSet = CreateObject("ADODB.Recordset")
             OpenConnection(lobj_MainConn, mGlob.CurrentPath("NTFSManagerMain.lst", True))
             OpenRecordSet(lobj_MainRecordSet, "Select * from tblServers where [Domain Name]='" & Replace(lstr_CurrentItemName, "'", "''") & "' and [Server Type]='Member'", lobj_MainConn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-        ElseIf (ADConnectionManager.BackEndDatabase = BE_TYPE.SQLServer2000) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
             If OpenDBConnectionEx(lobj_MainConn, "NTFSSecurityManager-" & My.Computer.Name) Then
                 OpenRecordsetEx(lobj_MainConn, lobj_MainRecordSet, "Select * from [" & MAIN_DB & "tblServers] where [Domain Name]='" & Replace(lstr_CurrentItemName, "'", "''") & "' and [Server Type]='Member'")
             End If
@@ -166,7 +166,7 @@ lbl_FunctionExit:
 
         'close recordset and db
 
-        If (ADConnectionManager.BackEndDatabase = BE_TYPE.ACCESS2003) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             CloseRecordset(lobj_MainRecordSet, True)
             CloseConnection(lobj_MainConn)
         Else
@@ -199,9 +199,9 @@ lb_Err:
         LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
         Processing = True
 
-        If ADConnectionManager.EnumerationMode = EnumerationMode.WithOutCredentialsEnumeration Then
+        If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
             GetComputersInDomain_OnlyWORKSTATIONS(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf ADConnectionManager.EnumerationMode = EnumerationMode.WithCredentialsEnumeration Then
+        ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
 
             Dim lstr_On As String = String.Empty
             If ABWithRoot And (Not ANodeDomain Is Nothing) Then
@@ -210,7 +210,7 @@ lb_Err:
                 lstr_On = AStr_DomainName
             End If
             Dim lstr_DBPath As Object = String.Empty
-            If ADConnectionManager.BackEndDatabase = BE_TYPE.SQLServer2000 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 lstr_DBPath = MAIN_DB
             End If
             Dim lbln_LocalBinding As Boolean = False
@@ -236,7 +236,7 @@ lb_Err:
                 AddNodes_OnlyWORKSTATIONS(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
             Else
 
-                If ADConnectionManager.BackEndDatabase = BE_TYPE.ACCESS2003 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(lstr_On))
                 Else
                     ZapSQLTable("[" & lstr_DBPath & "tblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "[Domain Name]=" & Quotes(lstr_On))
@@ -295,7 +295,7 @@ lb_Err:
 
             'Open Database
 
-            If (ADConnectionManager.BackEndDatabase = BE_TYPE.ACCESS2003) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 lobj_MainConn = CreateObject("ADODB.Connection")
                 lobj_MainRecordSet = CreateObject("ADODB.Recordset")
                 lbl_Lvl1Found = OpenConnection(lobj_MainConn, mGlob.CurrentPath("NTFSManagerMain.lst", True))
@@ -308,7 +308,7 @@ lb_Err:
                 GoTo lbl_Function_Exit
             End If
 
-            If (ADConnectionManager.BackEndDatabase = BE_TYPE.ACCESS2003) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 lbln_RecExists = OpenRecordSet(lobj_MainRecordSet, "Select * from tblADServers where [Domain Name]='" & Replace(lstr_ServerType, "'", "''") & "' and [Server Type]='Member'", lobj_MainConn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
             Else
                 ' This query compares against lowercase 'member', so whether it matches 'Member'
@@ -363,14 +363,14 @@ lb_Err:
             End If
 
 lbl_FunctionExit:
-            If (ADConnectionManager.BackEndDatabase = BE_TYPE.ACCESS2003) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 CloseRecordset(lobj_MainRecordSet, True)
             Else
                 CloseRecordsetEx(lobj_MainRecordSet)
             End If
 
 lbl_Function_Exit:
-            If (ADConnectionManager.BackEndDatabase = BE_TYPE.ACCESS2003) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 CloseConnection(lobj_MainConn)
             Else
                 CloseDBConnectionEx(lobj_MainConn)

@@ -11,7 +11,6 @@ Namespace ReportScheduling
 
     Partial Module DomainTreeHelpers
 
-        Public Declare Function LockWindowUpdate Lib "user32" (ByVal hwndLock As Integer) As Integer
 
         ''' <summary>
         ''' With nothing selected the grid is left as it is. Errors are logged and swallowed.
@@ -103,9 +102,9 @@ Namespace ReportScheduling
             Processing = True
             ' Modes other than fast and AD leave the combo untouched, but the flag and cursor are
             ' still reset.
-            If ADConnectionManager.EnumerationMode = EnumerationModes.rcpEnumerationFast Then
+            If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
                 GetDomainsCombo(cboReference, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
-            ElseIf ADConnectionManager.EnumerationMode = EnumerationModes.rcpEnumerationAD Then
+            ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
                 ADConnectionManager.GetDomainsComboAD(cboReference, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
             End If
 
@@ -133,27 +132,27 @@ Namespace ReportScheduling
             ' check below finds nothing and a fresh enumeration runs. Servers are cleared too so
             ' stale computer lists are not reused.
             If ABForced Then
-                If ADConnectionManager.BackEndDatabase = BackEndDBs.rcpMDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Zap("tblDomains", CurrentPath("NTFSManagerMain.lst", True), "")
                     Zap("tblServers", CurrentPath("NTFSManagerMain.lst", True), "")
                     sRequetedQuery = NTFS_MDB_DOMAIN_QUERY
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndDBs.rcpSQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ZapSQLTable("[" & MAIN_DB & "tblDomains]", "NTFSSecurityManager-" + My.Computer.Name, "")
                     ZapSQLTable("[" & MAIN_DB & "tblServers]", "NTFSSecurityManager-" + My.Computer.Name, "")
                     sRequetedQuery = "Select * from [" & MAIN_DB & "tblDomains]"
 
                 End If
             Else
-                If ADConnectionManager.BackEndDatabase = BackEndDBs.rcpMDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     sRequetedQuery = NTFS_MDB_DOMAIN_QUERY
-                ElseIf ADConnectionManager.BackEndDatabase = BackEndDBs.rcpSQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     sRequetedQuery = "Select * from [" & MAIN_DB & "tblDomains]"
                 End If
             End If
             ' The cache target depends on the backend: a per-machine source name for SQL, or the
             ' .lst file path for MDB. IIf evaluates both arguments, so CurrentPath is called
             ' either way.
-            If Not HasData(sRequetedQuery, IIf(ADConnectionManager.BackEndDatabase = BackEndDBs.rcpSQL, "NTFSSecurityManager-" + My.Computer.Name, CurrentPath("NTFSManagerMain.lst", True))) Then
+            If Not HasData(sRequetedQuery, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL, "NTFSSecurityManager-" + My.Computer.Name, CurrentPath("NTFSManagerMain.lst", True))) Then
                 If AStr_SelPict = "greencomputer" Then
                     ' Only the "greencomputer" picture stamps the refresh time. The default
                     ' "computers" from FillComboWithDomains does not.
@@ -164,7 +163,7 @@ Namespace ReportScheduling
 
                 With svrEnmrtnTool
                     .ErrorLogFileName = (CurrentPath("NTFSSecurityManagerErrorLog.Log", True))
-                    If ADConnectionManager.BackEndDatabase = BackEndDBs.rcpMDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         .IsMDB = True
                     Else
                         .IsMDB = False
@@ -177,18 +176,18 @@ Namespace ReportScheduling
                     ' The .lst path is passed even when the target is SQL.
                     .GetDomainList(CurrentPath("NTFSManagerMain.lst", True))
                 End With
-                If ADConnectionManager.BackEndDatabase = BackEndDBs.rcpSQL Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     CloseRecordsetEx(rsConnect)
                     CloseDBConnectionEx(cmCurCommand)
                 End If
                 svrEnmrtnTool = Nothing
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDBs.rcpMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 lcnMyConnection = CreateObject("ADODB.Connection")
                 lrsDomainList = CreateObject("ADODB.Recordset")
                 bRes = OpenConnection(lcnMyConnection, StartupHelpers.GObj_DataHandler.DbName("DomainList"))
                 If bRes Then bRecordSetRes = OpenRecordSet(lrsDomainList, NTFS_MDB_DOMAIN_QUERY, lcnMyConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDBs.rcpSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 bRes = OpenDBConnectionEx(lcnMyConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("DomainList"))
                 If bRes Then bRecordSetRes = OpenRecordsetEx(lcnMyConnection, lrsDomainList, "Select * from [" & MAIN_DB & "tblDomains]")
             End If
@@ -205,7 +204,7 @@ Namespace ReportScheduling
 ' Both the normal path and the error path reach this point, so the recordset and connection are
 ' closed exactly here.
 L0:
-            If ADConnectionManager.BackEndDatabase = BackEndDBs.rcpMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseRecordset(lrsDomainList, True)
                 CloseConnection(lcnMyConnection)
             Else
@@ -225,9 +224,9 @@ Error_Label:
             Cursor.Current = Cursors.WaitCursor
             Processing = True
 
-            If ADConnectionManager.EnumerationMode = EnumerationModes.rcpEnumerationFast Then
+            If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
                 GetComputersInDomainForCombo(cboReference, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-            ElseIf ADConnectionManager.EnumerationMode = EnumerationModes.rcpEnumerationAD Then
+            ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
                 Dim bLocalBind As Boolean
                 Dim sDomainName As String = String.Empty, sDomainDNS As String = String.Empty
                 Dim sFilter As Object = String.Empty
@@ -241,7 +240,7 @@ Error_Label:
                 End If
 
                 ' For MDB the prefix stays empty, so the table name is just [tblADServers].
-                If ADConnectionManager.BackEndDatabase = BackEndDBs.rcpSQL Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     sFilter = MAIN_DB
                 End If
 
@@ -258,7 +257,7 @@ Error_Label:
                 Else
                     ' Without binding options, the cached AD servers for this domain are deleted,
                     ' and the combo is filled from whatever else is stored.
-                    If ADConnectionManager.BackEndDatabase = BackEndDBs.rcpMDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Zap("tblADServers", CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(sDomainName))
                     Else
                         ZapSQLTable("[" & sFilter & "tblADServers]", "NTFSSecurityManager-" + My.Computer.Name, "[Domain Name]=" & Quotes(sDomainName))
@@ -299,22 +298,22 @@ Error_Label:
             End If
             GetComputersInDomainForCombo = True
 
-            If ADConnectionManager.BackEndDatabase = BackEndDBs.rcpMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 sSqlMain = NTFS_MDB_COMPUTER_QUERY
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDBs.rcpSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 sSqlMain = "Select * from [" & MAIN_DB & "tblServers]"
             End If
             ' Bug TD2.0-21 : use of single quotes rather than double quotes
-            If Not HasData(sSqlMain & " where [Domain Name]='" & Replace(sDomainName, "'", "''") & "'", IIf(ADConnectionManager.BackEndDatabase = BackEndDBs.rcpMDB, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" + My.Computer.Name)) Then
+            If Not HasData(sSqlMain & " where [Domain Name]='" & Replace(sDomainName, "'", "''") & "'", IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" + My.Computer.Name)) Then
                 ' Enumeration runs only when the cache has no rows for this domain. The domain is
                 ' quoted by doubling single quotes, so a'b becomes 'a''b'.
                 svrEnmrtnTool = CreateObject("NTFSManagerSupport.ARKInfo")
 
                 With svrEnmrtnTool
                     .ErrorLogFileName = CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-                    If ADConnectionManager.BackEndDatabase = BackEndDBs.rcpMDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         .IsMDB = True
-                    ElseIf ADConnectionManager.BackEndDatabase = BackEndDBs.rcpSQL Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         .IsMDB = False
                         ' The same empty "where 1=2" recordset gives the enumeration object the
                         ' tblServers columns without reading any cached rows.
@@ -325,18 +324,18 @@ Error_Label:
                     'For that passed the parameter as ".GetComputersInDomain(sDomainName, CurrentPath("NTFSManagerMain.lst"), 0)" at the place of ".GetComputersInDomain(sDomainName, CurrentPath("NTFSManagerMain.lst"), False)"
                     .GetComputersInDomain(sDomainName, CurrentPath("NTFSManagerMain.lst", True), 0)
                 End With
-                If ADConnectionManager.BackEndDatabase = BackEndDBs.rcpSQL Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     CloseRecordsetEx(rsConnect)
                     CloseDBConnectionEx(cmCurCommand)
                 End If
                 svrEnmrtnTool = Nothing
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDBs.rcpMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 lcnMyConnection = CreateObject("ADODB.Connection")
                 lrsComputerList = CreateObject("ADODB.Recordset")
                 OpenConnection(lcnMyConnection, CurrentPath("NTFSManagerMain.lst", True))
                 OpenRecordSet(lrsComputerList, "Select * from tblServers where [Domain Name]='" & Replace(sDomainName, "'", "''") & "'", lcnMyConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDBs.rcpSQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If OpenDBConnectionEx(lcnMyConnection, "NTFSSecurityManager-" + My.Computer.Name) Then
                     OpenRecordsetEx(lcnMyConnection, lrsComputerList, "Select * from [" & MAIN_DB & "tblServers] where [Domain Name]='" & Replace(sDomainName, "'", "''") & "'")
                 End If
@@ -364,7 +363,7 @@ Error_Label:
 
             End If
 L0:
-            If ADConnectionManager.BackEndDatabase = BackEndDBs.rcpMDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseRecordset(lrsComputerList, True)
                 CloseConnection(lcnMyConnection)
             Else

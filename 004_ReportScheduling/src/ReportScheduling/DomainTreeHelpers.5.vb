@@ -21,26 +21,26 @@ Partial Module DomainTreeHelpers
         Dim gHandler As NTFSManagerAnalyser.DataHandler
         gHandler = GObj_DataHandler
         ' Returns before any change when there is no report form or no active MDI child.
-        If gHandler.GFrm Is Nothing Then Return
+        If gHandler.ParentForm Is Nothing Then Return
         If My.Forms.MainForm.ActiveMdiChild Is Nothing Then Return
         ' Clearing the columns first keeps the previous report from showing while the new one is
         ' prepared.
-        gHandler.GFrm.Grd1.ColumnCount = 0
-        gHandler.GFrm.Grd1.Refresh()
+        gHandler.ParentForm.Grd1.ColumnCount = 0
+        gHandler.ParentForm.Grd1.Refresh()
 
         ' Captured before any dialog runs. Only the Policies collector receives it.
-        Dim m_handle As Integer = gHandler.GFrm.Handle.ToInt32
+        Dim m_handle As Integer = gHandler.ParentForm.Handle.ToInt32
         If ShowDialog = False And (gHandler.GStr_Tab = "Resources-Folders" Or gHandler.GStr_Tab = "Resources-Files" Or gHandler.GStr_Tab = "Domains-Summary" Or gHandler.GStr_Tab = "Domains-Shares" Or gHandler.GStr_Tab = "Domains-Applications") Then
             ' Nodes whose icon marks a domain or computer error skip the stored-report check, so
             ' ShowDialog keeps its passed value.
-            If Not (My.Forms.MainForm.ActiveMdiChild.tvwEnterprise.SelectedNode.ImageKey = "domainerror" Or My.Forms.MainForm.ActiveMdiChild.tvwEnterprise.SelectedNode.ImageKey = "computererror") Then
+            If Not (CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise.SelectedNode.ImageKey = "domainerror" Or CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise.SelectedNode.ImageKey = "computererror") Then
                 If gHandler.GStr_Tab = "Resources-Folders" Then
                     Dim sql As String = String.Empty
                     Dim sqlD As String = String.Empty
 
-                    Call SetDomain_Host(My.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gHandler.GStr_Resource)
+                    Call SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, gHandler.GStr_Resource)
 
-                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.Access2000 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         sql = "Select ReportStatus from tblStatus Where Src=" + Quotes("\\" + gHandler.GStr_Host) + " And ReportName = " + Quotes("Folders")
                         sqlD = "Select ReportStatus,ReportDate from tblStatus Where Src=" + Quotes("\\" + gHandler.GStr_Host) + " And ReportName = " + Quotes("Folders")
                     Else
@@ -52,7 +52,7 @@ Partial Module DomainTreeHelpers
                     ' DbName and SingleSQLDbName before choosing one.
                     ShowDialog = Not HasData(sql, IIf(ADConnectionManager.BackEndDatabase = 0, gHandler.DbName("Resources"), gHandler.SingleSQLDbName("Resources")))
                     If ShowDialog = False Then
-                        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.Access2000 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             GetReportStatusWithTableName(sqlD, IIf(ADConnectionManager.BackEndDatabase = 0, gHandler.DbName("Resources"), gHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
                         Else
                             GetReportStatusWithTableName(sqlD, IIf(ADConnectionManager.BackEndDatabase = 0, gHandler.DbName("Resources"), gHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
@@ -65,9 +65,9 @@ Partial Module DomainTreeHelpers
                     Dim sql As String = String.Empty
                     Dim sqlD As String = String.Empty
 
-                    Call SetDomain_Host(My.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gHandler.GStr_Resource)
+                    Call SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, gHandler.GStr_Resource)
 
-                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.Access2000 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         sql = "Select ReportStatus from tblStatus Where Src=" + Quotes("\\" + gHandler.GStr_Host) + " And ReportName = " + Quotes("Files")
                         sqlD = "Select ReportStatus,ReportDate from tblStatus Where Src=" + Quotes("\\" + gHandler.GStr_Host) + " And ReportName = " + Quotes("Files")
                     Else
@@ -78,7 +78,7 @@ Partial Module DomainTreeHelpers
                     ShowDialog = Not HasData(sql, IIf(ADConnectionManager.BackEndDatabase = 0, gHandler.DbName("Resources"), gHandler.SingleSQLDbName("Resources")))
                     If ShowDialog = False Then
 
-                        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.Access2000 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             GetReportStatusWithTableName(sqlD, IIf(ADConnectionManager.BackEndDatabase = 0, gHandler.DbName("Resources"), gHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
                         Else
                             GetReportStatusWithTableName(sqlD, IIf(ADConnectionManager.BackEndDatabase = 0, gHandler.DbName("Resources"), gHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
@@ -89,18 +89,18 @@ Partial Module DomainTreeHelpers
                 ElseIf gHandler.GStr_Tab = "Domains-Summary" Or gHandler.GStr_Tab = "Domains-Shares" Or gHandler.GStr_Tab = "Domains-Applications" Then
                     Dim cFunction As String
 
-                    Call SetDomain_Host(My.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gHandler.GStr_Resource)
+                    Call SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, gHandler.GStr_Resource)
 
                     ' Takes the text after the first hyphen as the report name, so
                     ' "Domains-Shares" gives "Shares".
                     cFunction = Mid(gHandler.GStr_Tab, InStr(gHandler.GStr_Tab, "-") + 1)
                     Dim sql As String = String.Empty
                     Dim sqlD As String = String.Empty
-                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.Access2000 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         sql = "Select ReportStatus from tblStatus Where Src=" + Quotes(gHandler.GStr_Domain) + " And ReportName = " + Quotes(cFunction)
                         sqlD = "Select ReportStatus,ReportDate from tblStatus Where Src=" + Quotes(gHandler.GStr_Domain) + " And ReportName = " + Quotes(cFunction)
                     Else
-                        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.SQLSERVER Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                             sql = "Select ReportStatus from [DomtblStatus] Where Src=" + Quotes(gHandler.GStr_Domain) + " And ReportName = " + Quotes(cFunction)
                             sqlD = "Select ReportStatus,ReportDate from [DomtblStatus] Where Src=" + Quotes(gHandler.GStr_Domain) + " And ReportName = " + Quotes(cFunction)
                         End If
@@ -108,7 +108,7 @@ Partial Module DomainTreeHelpers
                     ShowDialog = Not HasData(sql, IIf(ADConnectionManager.BackEndDatabase = 0, gHandler.DbName("Domains"), gHandler.SingleSQLDbName("Domains")))
                     If ShowDialog = False Then
 
-                        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.Access2000 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             GetReportStatusWithTableName(sqlD, IIf(ADConnectionManager.BackEndDatabase = 0, gHandler.DbName("Domains"), gHandler.SingleSQLDbName("Domains")), ReportGenerated, ReportStatus)
                         Else
                             GetReportStatusWithTableName(sqlD, IIf(ADConnectionManager.BackEndDatabase = 0, gHandler.DbName("Domains"), gHandler.SingleSQLDbName("Domains")), ReportGenerated, ReportStatus)
@@ -118,7 +118,7 @@ Partial Module DomainTreeHelpers
 
                 ElseIf gHandler.GStr_Resource = "EnvironmentInfos" Then
                     Dim cFunction As String
-                    Call SetDomain_Host(My.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gHandler.GStr_Resource)
+                    Call SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, gHandler.GStr_Resource)
 
                     cFunction = Mid(gHandler.GStr_Tab, InStr(gHandler.GStr_Tab, "-") + 1)
                     ShowDialog = Not HasData("Select ReportStatus from [tblStatus] Where Src=" + Quotes(gHandler.GStr_Domain) + " And ReportName = " + Quotes(cFunction), gHandler.DbName(gHandler.GStr_Resource))
@@ -141,15 +141,15 @@ Partial Module DomainTreeHelpers
                 fResources.DomainName = gHandler.GstrCustomDomainName
                 ' Screen updates to the report form are frozen while the dialog is open.
                 ' LockWindowUpdate(0) releases them afterwards.
-                Call LockWindowUpdate(gHandler.GFrm.Handle.ToInt32)
+                Call LockWindowUpdate(gHandler.ParentForm.Handle.ToInt32)
                 Call fResources.ShowDialog(My.Forms.MainForm)
                 fResources = Nothing
                 Call LockWindowUpdate(0)
-                Call gHandler.GFrm.Refresh()
+                Call gHandler.ParentForm.Refresh()
                 ' Confirming the dialog both enables collection and forces it. Cancelling leaves
                 ' the grid to be filled from stored data.
-                bCollectData = Not gHandler.GFrm.IsCancelled
-                ABForced = Not gHandler.GFrm.IsCancelled
+                bCollectData = Not gHandler.ParentForm.IsCancelled
+                ABForced = Not gHandler.ParentForm.IsCancelled
             End If
 
         ElseIf gHandler.GStr_Resource = "Domains" And ShowDialog = True Then
@@ -164,19 +164,19 @@ Partial Module DomainTreeHelpers
                 My.Forms.HostSelectionForm = Nothing
                 ' ScanOption and the profile name are read from the report form after the host
                 ' dialog closes. They stay 0 and empty when no dialog is shown.
-                ScanOption = gHandler.GFrm.ScanOption
-                cScanProfileName = gHandler.GFrm.ScanProfileName
-                Call gHandler.GFrm.Refresh()
-                bCollectData = Not gHandler.GFrm.IsCancelled
-                ABForced = Not gHandler.GFrm.IsCancelled
+                ScanOption = gHandler.ParentForm.ScanOption
+                cScanProfileName = gHandler.ParentForm.ScanProfileName
+                Call gHandler.ParentForm.Refresh()
+                bCollectData = Not gHandler.ParentForm.IsCancelled
+                ABForced = Not gHandler.ParentForm.IsCancelled
             End If
         ElseIf gHandler.GStr_Resource = "EnvironmentInfos" And ShowDialog = True Then
 
         End If
         ' Example: a node with the greencomputer icon shows "Collecting data for 'X' Server...",
         ' and any other node shows "Domain".
-        My.Forms.MainForm.msg.Text = "Collecting data for '" & My.Forms.MainForm.ActiveMdiChild.tvwEnterprise.SelectedNode.Text & "'" & (IIf(My.Forms.MainForm.ActiveMdiChild.tvwEnterprise.SelectedNode.ImageKey = "greencomputer", " Server", " Domain")) & "...     "
-        Call LockWindowUpdate(gHandler.GFrm.Handle.ToInt32)
+        My.Forms.MainForm.MessageLabel.Text = "Collecting data for '" & CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise.SelectedNode.Text & "'" & (IIf(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise.SelectedNode.ImageKey = "greencomputer", " Server", " Domain")) & "...     "
+        Call LockWindowUpdate(gHandler.ParentForm.Handle.ToInt32)
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         ' bCancel is never set to True, so the Else branch always runs.
         Dim bCancel As Boolean = False
@@ -192,13 +192,13 @@ Partial Module DomainTreeHelpers
             cResName = Left(gHandler.GStr_Resource, Len(gHandler.GStr_Resource) - 1)
             ' The C, V and F flags are stripped here and appended again after collection, so they
             ' reflect only the latest run.
-            gHandler.GFrm.Tag = Replace(gHandler.GFrm.Tag, "C", "")
-            gHandler.GFrm.Tag = Replace(gHandler.GFrm.Tag, "V", "")
-            gHandler.GFrm.Tag = Replace(gHandler.GFrm.Tag, "F", "")
+            gHandler.ParentForm.Tag = Replace(gHandler.ParentForm.Tag, "C", "")
+            gHandler.ParentForm.Tag = Replace(gHandler.ParentForm.Tag, "V", "")
+            gHandler.ParentForm.Tag = Replace(gHandler.ParentForm.Tag, "F", "")
             o = CreateObjectForARKManager(cResName)
 
-            Call SetDomain_Host(My.Forms.MainForm.ActiveMdiChild.tvwEnterprise, gHandler.GStr_Resource)
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.SQLSERVER Then
+            Call SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, gHandler.GStr_Resource)
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' The timestamp is set on the shared handler before the collector receives that
                 ' handler.
                 GObj_DataHandler.Gstr_TableTimeStamp = SetTimeStamp(gHandler.GStr_Resource)
@@ -211,13 +211,13 @@ Partial Module DomainTreeHelpers
 
             ElseIf gHandler.GStr_Resource = "Resources" And (gHandler.GStr_Tab = "Resources-Folders" Or gHandler.GStr_Tab = "Resources-Files") Then
 
-                o.ListOfShares = gHandler.GFrm.ListOfShares
-                o.ListOption = gHandler.GFrm.ListOption
-                o.ListWhat = gHandler.GFrm.ListWhat
-                o.Enumerate = gHandler.GFrm.Enumerate
-                o.SubFolderLevel = gHandler.GFrm.SubFolderLevel
-                o.HideIdenticalPermissions = gHandler.GFrm.HideIdenticalPermissions
-                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.SQLSERVER Then
+                o.ListOfShares = gHandler.ParentForm.ListOfShares
+                o.ListOption = gHandler.ParentForm.ListOption
+                o.ListWhat = gHandler.ParentForm.ListWhat
+                o.Enumerate = gHandler.ParentForm.Enumerate
+                o.SubFolderLevel = gHandler.ParentForm.SubFolderLevel
+                o.HideIdenticalPermissions = gHandler.ParentForm.HideIdenticalPermissions
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     o.Gstr_TableTimeStamp = RES_DB
                 End If
                 ' Preset to True, so without collection the grid is still filled from the stored
@@ -245,15 +245,15 @@ Partial Module DomainTreeHelpers
                 End If
                 bReportGenerated = True
                 o.BackEndDatabase = ADConnectionManager.BackEndDatabase
-                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.SQLSERVER Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     o.Gstr_TableTimeStamp = DOM_DB
                 End If
                 ' The computer list is saved only in entire-domain mode, with ScanOption 0, while
                 ' collecting and not cancelled.
-                If ADConnectionManager.EnumerationMode = NTFSManagerCommon.enumDomainEnumOption.EntireDomain Then
+                If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
                     If ScanOption = 0 Then
                         If gHandler.GStr_Tab <> "Domains-Trust" Then
-                            If Not gHandler.GFrm.IsCancelled Then
+                            If Not gHandler.ParentForm.IsCancelled Then
                                 If bCollectData Then
                                     ADConnectionManager.SaveComputerListForADEntireDomainScan(cDomain, gHandler.DbName(gHandler.GStr_Resource), GObj_DataHandler.SingleSQLDbName(gHandler.GStr_Resource))
                                     ScanOption = 1 ' To avoid Double Enumeration
@@ -280,10 +280,10 @@ Partial Module DomainTreeHelpers
                 ' After a cancelled dialog with no collection, an entire-domain scan that stored
                 ' no servers for this domain loses its report rows and its status row. The next
                 ' HasData check then finds nothing, so the scan dialog appears again.
-                If Not bCollectData AndAlso gHandler.GFrm.IsCancelled Then
+                If Not bCollectData AndAlso gHandler.ParentForm.IsCancelled Then
                     Dim cDBPREFIX As Object = String.Empty
-                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.SQLSERVER Then cDBPREFIX = MAIN_DB
-                    If ADConnectionManager.EnumerationMode = NTFSManagerCommon.enumDomainEnumOption.EntireDomain Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then cDBPREFIX = MAIN_DB
+                    If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
 
                         ' Single quotes in the domain name are doubled for the SQL literal, so a'b
                         ' becomes a''b.
@@ -291,14 +291,14 @@ Partial Module DomainTreeHelpers
                         If HasData(strServers, IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" + My.Computer.Name)) = False Then
                             If (gHandler.GStr_Tab <> "Domains-Trust") Then
                                 For i = 0 To UBound(GetTables(gHandler.GStr_Tab))
-                                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.Access2000 Then
+                                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                                         Zap(GetTables(gHandler.GStr_Tab)(i), gHandler.DbName("."), "[Domain Name]=" + Quotes(gHandler.GStr_Domain))
                                     Else
                                         ZapSQLTable(GetTables(gHandler.GStr_Tab)(i), gHandler.SingleSQLDbName("."), "[Domain Name]=" + Quotes(gHandler.GStr_Domain))
                                     End If
                                 Next
-                                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.enumBackEndDatabase.Access2000 Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                     Zap("tblStatus", gHandler.DbName("."), "Src=" + Quotes(gHandler.GStr_Domain) + " And ReportName=" + Quotes(gHandler.CollectionKey))
                                 Else
                                     ZapSQLTable("[" + gHandler.GetTableResName(".") + "tblStatus]", gHandler.SingleSQLDbName("."), "Src=" + Quotes(gHandler.GStr_Domain) + " And ReportName=" + Quotes(gHandler.CollectionKey))
@@ -319,8 +319,8 @@ Partial Module DomainTreeHelpers
             End If
 
             Call LockWindowUpdate(0)
-            gHandler.GFrm.BringToFront()
-            gHandler.GFrm.Refresh()
+            gHandler.ParentForm.BringToFront()
+            gHandler.ParentForm.Refresh()
             System.Windows.Forms.Application.DoEvents()
 
             If bReportGenerated = True Then
@@ -328,39 +328,39 @@ Partial Module DomainTreeHelpers
                 If gHandler.GStr_Tab = "Resources-Folders" Or gHandler.GStr_Tab = "Domains-Summary" Or gHandler.GStr_Tab = "Resources-Files" Or gHandler.GStr_Resource = "EnvironmentInfos" Then
 
                 Else
-                    If strMessage = "Canceled" Then gHandler.GFrm.Tag = gHandler.GFrm.Tag & "C"
-                    If strMessage = "Done" Then gHandler.GFrm.Tag = gHandler.GFrm.Tag & "D"
+                    If strMessage = "Canceled" Then gHandler.ParentForm.Tag = gHandler.ParentForm.Tag & "C"
+                    If strMessage = "Done" Then gHandler.ParentForm.Tag = gHandler.ParentForm.Tag & "D"
                 End If
 
                 If o.IsCustomized Then
-                    gHandler.GFrm.Tag = gHandler.GFrm.Tag & "V"
+                    gHandler.ParentForm.Tag = gHandler.ParentForm.Tag & "V"
                 End If
                 If o.IsFiltered Then
-                    gHandler.GFrm.Tag = gHandler.GFrm.Tag & "F"
+                    gHandler.ParentForm.Tag = gHandler.ParentForm.Tag & "F"
                 End If
                 ' With neither backend the grid stays empty, although the query and database name
                 ' are still stored on the form.
-                If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.Access2000 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call FillDGrid(gHandler.GGrid, o.Query, CStr(gHandler.DbName(".")), "", False, True)
                 Else
-                    If ADConnectionManager.BackEndDatabase = enumBackEndDatabase.SQLSERVER Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         Call FillDGridSQL(gHandler.GGrid, o.Query, CStr(gHandler.SingleSQLDbName(".")), "", False, True)
                     End If
                 End If
 
-                gHandler.GFrm.ReportViewerSQLQuery = o.Query
+                gHandler.ParentForm.ReportViewerSQLQuery = o.Query
                 ' Stores the Access-style name from DbName whichever backend is in use.
-                gHandler.GFrm.ReportDBName = GObj_DataHandler.DbName(".")
-                gHandler.GFrm.ReportDate = ReportGenerated
+                gHandler.ParentForm.ReportDBName = GObj_DataHandler.DbName(".")
+                gHandler.ParentForm.ReportDate = ReportGenerated
             End If
             ' Clears the collector's reference to the shared handler before the collector itself
             ' is dropped.
             o.GObj_DataHandler = Nothing
             o = Nothing
-            gHandler.GFrm.Enabled = True
+            gHandler.ParentForm.Enabled = True
             ' Set even when no report was generated, so the form keeps whatever date the status
             ' lookup or Collect returned.
-            gHandler.GFrm.ReportDate = ReportGenerated
+            gHandler.ParentForm.ReportDate = ReportGenerated
             If gHandler.GStr_Resource = "Events" Then
                 gHandler.GStr_Host = strComp
             End If

@@ -18,7 +18,7 @@ Partial Module DomainTreeHelpers
             Else
                 strSearchString = AStr_DomainName
             End If
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.ACCESS) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 rsSQLMain = CreateObject("ADODB.Connection")
                 rsMain = CreateObject("ADODB.Recordset")
                 isOpenMain = OpenConnection(rsSQLMain, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True))
@@ -26,7 +26,7 @@ Partial Module DomainTreeHelpers
                 isOpenMain = OpenDBConnectionEx(rsSQLMain, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If (isOpenMain) Then
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.ACCESS) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     ' Single quotes are doubled so the domain name stays inside the SQL literal,
                     ' e.g. O'Brien becomes O''Brien.
                     ABLoaded = OpenRecordSet(rsMain, "Select * from tblADServers where [Domain Name]='" & Replace(strSearchString, "'", "''") & "'", rsSQLMain, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
@@ -58,7 +58,7 @@ Partial Module DomainTreeHelpers
                         End If
                     End If
                 End If
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.ACCESS) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     CloseRecordset(rsMain, True)
                 Else
                     CloseRecordsetEx(rsMain)
@@ -66,7 +66,7 @@ Partial Module DomainTreeHelpers
             End If
             ' The connection close runs even when opening it failed; the recordset close above
             ' runs only after a successful open.
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.ACCESS) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 CloseConnection(rsSQLMain)
             Else
                 CloseDBConnectionEx(rsSQLMain)
@@ -106,23 +106,23 @@ Partial Module DomainTreeHelpers
         ' bRet is never set to False, so the function returns True on every path, including after
         ' a logged error.
         bRet = True
-        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.ACCESS) Then
+        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             SQLDB = NTFS_MDB_COMPUTER_QUERY
         Else
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.SQLSERVER) Then SQLDB = "Select * from [MainDBtblServers]"
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then SQLDB = "Select * from [MainDBtblServers]"
         End If
         Dim SQLString As String
         SQLString = SQLDB & " where [Domain Name]='" & Replace(strSearchString, "'", "''") & "'"
         ' When the inventory has no server rows for the domain, the domain's computers are
         ' enumerated first. The DC query below then runs either way.
-        If (Not HasData(SQLString, IIf((NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.ACCESS), NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name))) Then
+        If (Not HasData(SQLString, IIf((NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB), NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name))) Then
 
             Dim ARKInfo As Object = CreateObject("NTFSManagerSupport.ARKInfo")
             ARKInfo.ErrorLogFileName = NTFSManagerCommon.mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.ACCESS) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 ARKInfo.IsMDB = True
             Else
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.SQLSERVER) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                     ARKInfo.IsMDB = False
                     ' The "1=2" condition returns no rows but carries the table's columns. That
                     ' empty recordset is handed to ARKInfo in SQL Server mode.
@@ -137,13 +137,13 @@ Partial Module DomainTreeHelpers
             ARKInfo.GetComputersInDomain(strSearchString, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), 0)
             ' These objects are opened only in SQL Server mode, so they are closed only in that
             ' mode.
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.SQLSERVER) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 CloseRecordsetEx(rsSQLConnct)
                 CloseDBConnectionEx(cnSQLConnct)
             End If
             ARKInfo = Nothing
         End If
-        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.ACCESS) Then
+        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             rsSQLMain = CreateObject("ADODB.Connection")
             rsMainSQL = CreateObject("ADODB.Recordset")
             OpenConnection(rsSQLMain, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True))
@@ -151,7 +151,7 @@ Partial Module DomainTreeHelpers
             ' instead.
             OpenRecordSet(rsMainSQL, "Select * from tblServers where [Domain Name]='" & Replace(strSearchString, "'", "''") & "' and [Server Type]='DC'", rsSQLMain, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
         Else
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.SQLSERVER) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 If (OpenDBConnectionEx(rsSQLMain, "NTFSSecurityManager-" & My.Computer.Name)) Then
                     OpenRecordsetEx(rsSQLMain, rsMainSQL, "Select * from [MainDBtblServers] where [Domain Name]='" & Replace(strSearchString, "'", "''") & "' and [Server Type]='DC'")
                 End If
@@ -181,7 +181,7 @@ Partial Module DomainTreeHelpers
         End If
 ' Reached both on normal completion and through Resume after an error, so cleanup always runs.
 L0:
-        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.ACCESS) Then
+        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             CloseRecordset(rsMainSQL, True)
             CloseConnection(rsSQLMain)
         Else
@@ -204,10 +204,10 @@ L1:
         Dim strSearchString As String
         Dim strArgument As String
         Dim sDBName As String
-        If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = Enumeration_Source.CONST_ADMODE) Then
+        If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory) Then
             GetCompInDomainOnlyDCForCombo(cboReference, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
         Else
-            If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = Enumeration_Source.CONST_MANUALMODE) Then
+            If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService) Then
                 strSearchString = String.Empty
                 strArgument = String.Empty
                 If (ABWithRoot = True And ANodeDomain Is Nothing = False) Then
@@ -218,7 +218,7 @@ L1:
                 sDBName = String.Empty
                 ' In SQL Server mode the prefix builds "[MainDBtblADServers]", the same table name
                 ' the SQL Server queries use. In Access mode it builds "[tblADServers]".
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.SQLSERVER) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                     sDBName = MAIN_DB
                 End If
                 If (NTFSManagerCommon.ADConnectionManager.GetBindingOptions(strSearchString, strArgument, Nothing)) Then
@@ -235,7 +235,7 @@ L1:
                     NTFSManagerCommon.ADConnectionManager.ShowStatusEnumerationCombo(strArgument, "enumerateCombo", NTFSManagerCommon.ADConnectionManager.ServerEnumUserName, NTFSManagerCommon.ADConnectionManager.ServerEnumPassword, NTFSManagerCommon.ADConnectionManager.IsLocalBinding, cboReference, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
                     AddNodesOnlyDCForCombo(cboReference, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
                 Else
-                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.ACCESS) Then
+                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                         ' With no binding options, the domain's rows are passed to Zap with the
                         ' same Domain Name filter before the combo is filled from tblADServers.
                         Zap("tblADServers", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(strSearchString))
@@ -270,7 +270,7 @@ L1:
             Else
                 strSearchString = AStr_DomainName
             End If
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.ACCESS) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 rsSQLMain = CreateObject("ADODB.Connection")
                 rsMain = CreateObject("ADODB.Recordset")
                 isOpenMain = OpenConnection(rsSQLMain, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True))
@@ -278,7 +278,7 @@ L1:
                 isOpenMain = OpenDBConnectionEx(rsSQLMain, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If (isOpenMain) Then
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.ACCESS) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     ABLoaded = OpenRecordSet(rsMain, "Select * from tblADServers where [Domain Name]='" & Replace(strSearchString, "'", "''") & "' and [Server Type]='DC'", rsSQLMain, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
                 Else
                     ABLoaded = OpenRecordsetEx(rsSQLMain, rsMain, "Select * from [MainDBtblADServers] where [Domain Name]='" & Replace(strSearchString, "'", "''") & "' and [Server Type]='DC'")
@@ -309,13 +309,13 @@ L1:
                         End If
                     End If
                 End If
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.ACCESS) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     CloseRecordset(rsMain, True)
                 Else
                     CloseRecordsetEx(rsMain)
                 End If
             End If
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDB.ACCESS) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 CloseConnection(rsSQLMain)
             Else
                 CloseDBConnectionEx(rsSQLMain)

@@ -46,9 +46,9 @@ Partial Module DomainTreeHelpers
         ' Err_Handler also return True.
         GetComputersInDomainComboOnlyWorkStations = True
 
-        If ADConnectionManager.BackEndDatabase = DBType.MDBDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             strQuery = NTFS_MDB_COMPUTER_QUERY
-        ElseIf ADConnectionManager.BackEndDatabase = DBType.MSSqlServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             strQuery = "Select * from [MainDBtblServers]"
         End If
 
@@ -57,7 +57,7 @@ Partial Module DomainTreeHelpers
         Dim strFilterQuery As String = strQuery & " where [Domain Name]='" & Replace(Str_Domain, "'", "''") & "'"
         ' The data source for HasData depends on the backend: the .lst file path for Access, or
         ' the per-machine name "NTFSSecurityManager-" plus the computer name for SQL Server.
-        Dim strDataSource As String = CStr(IIf(ADConnectionManager.BackEndDatabase = DBType.MDBDatabase, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name))
+        Dim strDataSource As String = CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name))
 
         ' The domain is enumerated again only when it has no cached rows at all. If it has rows
         ' but none of type Member, nothing is refreshed and the combo gets no new items.
@@ -66,9 +66,9 @@ Partial Module DomainTreeHelpers
             objARKInfo = CreateObject("NTFSManagerSupport.ARKInfo")
             objARKInfo.ErrorLogFileName = mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
 
-            If ADConnectionManager.BackEndDatabase = DBType.MDBDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objARKInfo.IsMDB = True
-            ElseIf ADConnectionManager.BackEndDatabase = DBType.MSSqlServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 objARKInfo.IsMDB = False
                 ' The "where 1=2" query returns no rows but carries the table's columns, so
                 ' ARKInfo gets an empty recordset to add rows to. If it cannot be opened, the
@@ -82,7 +82,7 @@ Partial Module DomainTreeHelpers
             objARKInfo.GetComputersInDomain(Str_Domain, mGlob.CurrentPath("NTFSManagerMain.lst", True), 0)
 
             ' Only the SQL Server branch opened these objects, so only that branch closes them.
-            If ADConnectionManager.BackEndDatabase = DBType.MSSqlServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseRecordsetEx(objSQLRecordSet)
                 CloseDBConnectionEx(objSQLConnection)
             End If
@@ -91,12 +91,12 @@ Partial Module DomainTreeHelpers
 
         ' Only rows of type Member are listed. If the backend is neither type, objRecordSet stays
         ' Nothing and the EOF test below raises an error that Err_Handler catches.
-        If ADConnectionManager.BackEndDatabase = DBType.MDBDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
             objRecordSet = CreateObject("ADODB.Recordset")
             OpenConnection(objConnection, mGlob.CurrentPath("NTFSManagerMain.lst", True))
             OpenRecordSet(objRecordSet, "Select * from tblServers where [Domain Name]='" & Replace(Str_Domain, "'", "''") & "' and [Server Type]='Member'", objConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-        ElseIf ADConnectionManager.BackEndDatabase = DBType.MSSqlServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If OpenDBConnectionEx(objConnection, "NTFSSecurityManager-" & My.Computer.Name) Then
                 OpenRecordsetEx(objConnection, objRecordSet, "Select * from [MainDBtblServers] where [Domain Name]='" & Replace(Str_Domain, "'", "''") & "' and [Server Type]='Member'")
             End If
@@ -128,7 +128,7 @@ Partial Module DomainTreeHelpers
 
 ' This runs after normal completion and also after an error, through Resume Exit_Function.
 Exit_Function:
-        If ADConnectionManager.BackEndDatabase = DBType.MDBDatabase Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(objRecordSet, True)
             CloseConnection(objConnection)
         Else
@@ -171,7 +171,7 @@ Err_Handler:
                 Str_Domain = AStr_DomainName
             End If
 
-            If ADConnectionManager.BackEndDatabase = DBType.MDBDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConnection = CreateObject("ADODB.Connection")
                 objRecordSet = CreateObject("ADODB.Recordset")
                 IsConnected = OpenConnection(objConnection, mGlob.CurrentPath("NTFSManagerMain.lst", True))
@@ -182,7 +182,7 @@ Err_Handler:
             ' The recordset is opened and closed only when a connection was made. The connection
             ' close below runs either way.
             If IsConnected Then
-                If ADConnectionManager.BackEndDatabase = DBType.MDBDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     blnRecordsetOpened = OpenRecordSet(objRecordSet, "Select * from tblADServers where [Domain Name]='" & Replace(Str_Domain, "'", "''") & "' and [Server Type]='Member'", objConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
                 Else
                     blnRecordsetOpened = OpenRecordsetEx(objConnection, objRecordSet, "Select * from [MainDBtblADServers] where [Domain Name]='" & Replace(Str_Domain, "'", "''") & "' and [Server Type]='member'")
@@ -211,14 +211,14 @@ Err_Handler:
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = DBType.MDBDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(objRecordSet, True)
                 Else
                     CloseRecordsetEx(objRecordSet)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = DBType.MDBDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)
@@ -262,7 +262,7 @@ Err_Handler:
             ' sTable is empty for Access and "MainDB" for SQL Server, so the SQL table name
             ' becomes [MainDBtblADServers].
             sTable = String.Empty
-            If ADConnectionManager.BackEndDatabase = DBType.MSSqlServer Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 sTable = MAIN_DB
             End If
             Dim sCompleteDomainName As String = sDomToDelete
@@ -286,7 +286,7 @@ Err_Handler:
             Else
                 'Zaping the data depending upon the backend--
 
-                If ADConnectionManager.BackEndDatabase = DBType.MDBDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     '---Zaping the data from the table tblADservers----
                     Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(sCompleteDomainName))
                 Else
@@ -330,7 +330,7 @@ Err_Handler:
         objRecordSet = Nothing
 
         Try
-            If ADConnectionManager.BackEndDatabase = DBType.MDBDatabase Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 objConnection = CreateObject("ADODB.Connection")
                 ' The delete runs before the connection is opened. If the open fails, the old row
@@ -339,7 +339,7 @@ Err_Handler:
 
                 blnSuccess = OpenConnection(objConnection, strDBName)
 
-            ElseIf ADConnectionManager.BackEndDatabase = DBType.MSSqlServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 ' strResName is the table name prefix for SQL Server.
                 ZapSQLTable("[" & strResName & "tblGrantAccountEnumerationInfo]", strDBName, _
@@ -351,7 +351,7 @@ Err_Handler:
 
             If blnSuccess Then
 
-                If ADConnectionManager.BackEndDatabase = DBType.MDBDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                     objRecordSet = CreateObject("ADODB.Recordset")
                     ' The "where 1=2" query gives an empty recordset with the table's columns,
@@ -359,7 +359,7 @@ Err_Handler:
                     blnSuccess1 = OpenRecordSet(objRecordSet, "Select * from [tblGrantAccountEnumerationInfo]" _
                                                 & " where 1=2", objConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
 
-                ElseIf ADConnectionManager.BackEndDatabase = DBType.MSSqlServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     blnSuccess1 = OpenRecordsetEx(objConnection, _
                                             objRecordSet, _
                                             "Select * from [" & strResName & "tblGrantAccountEnumerationInfo]" & _
@@ -383,14 +383,14 @@ Err_Handler:
                     objRecordSet.Update()
 
 
-                    If ADConnectionManager.BackEndDatabase = DBType.MDBDatabase Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objRecordSet, True)
                     Else
                         CloseRecordsetEx(objRecordSet)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = DBType.MDBDatabase Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)

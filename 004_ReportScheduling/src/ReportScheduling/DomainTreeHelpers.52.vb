@@ -18,14 +18,14 @@ Partial Module DomainTreeHelpers
         mRS = Nothing
         Try
 
-            If ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.JetEngine Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 mConn = CreateObject("ADODB.Connection")
                 ' The delete runs before the connection is opened. If the open then fails, the old
                 ' row is already gone and nothing replaces it.
                 Zap("tblRevokeAccountEnumerationInfo", strDBName, "[TaskName] = " & Quotes(strTaskName))
                 bSuccess = OpenConnection(mConn, strDBName)
-            ElseIf ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' On SQL Server the strResName prefix goes inside the brackets, so prefix and base
                 ' name form one identifier, such as "[abc" & "tbl...]".
                 ZapSQLTable("[" & strResName & "tblRevokeAccountEnumerationInfo]", strDBName, "[TaskName] = " & Quotes(strTaskName))
@@ -34,12 +34,12 @@ Partial Module DomainTreeHelpers
             End If
 
             If bSuccess Then
-                If ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.JetEngine Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mRS = CreateObject("ADODB.Recordset")
                     ' "where 1=2" matches no rows. The recordset only supplies the table's columns
                     ' for AddNew and reads no existing data.
                     mOpenSucess = OpenRecordSet(mRS, "Select * from [tblRevokeAccountEnumerationInfo] where 1=2", mConn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.SQLServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     mOpenSucess = OpenRecordsetEx(mConn, mRS, "Select * from [" & strResName & "tblRevokeAccountEnumerationInfo] where 1=2")
                 End If
                 If mOpenSucess Then
@@ -54,7 +54,7 @@ Partial Module DomainTreeHelpers
                     mRS("WkDomainName").Value = strWkDomainName
                     mRS.Update()
 
-                    If ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.JetEngine Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Dim bMSRSwap As Boolean = True
                         CloseRecordset(mRS, bMSRSwap)
                     Else
@@ -64,7 +64,7 @@ Partial Module DomainTreeHelpers
 
                 End If
                 ' The connection is closed whether or not the recordset opened.
-                If ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.JetEngine Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(mConn)
                 Else
 
@@ -91,22 +91,22 @@ Partial Module DomainTreeHelpers
         mRS = Nothing
         Try
 
-            If ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.JetEngine Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 mConn = CreateObject("ADODB.Connection")
                 Zap("tblCopyAccountEnumerationInfo", strDBName, "[TaskName] = " & Quotes(strTaskName))
                 bSuccess = OpenConnection(mConn, strDBName)
-            ElseIf ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ZapSQLTable("[" & strResName & "tblCopyAccountEnumerationInfo]", strDBName, "[TaskName] = " & Quotes(strTaskName))
                 bSuccess = OpenDBConnectionEx(mConn, strDBName)
 
             End If
 
             If bSuccess Then
-                If ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.JetEngine Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mRS = CreateObject("ADODB.Recordset")
                     mOpenSucess = OpenRecordSet(mRS, "Select * from [tblCopyAccountEnumerationInfo] where 1=2", mConn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.SQLServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     mOpenSucess = OpenRecordsetEx(mConn, mRS, "Select * from [" & strResName & "tblCopyAccountEnumerationInfo] where 1=2")
                 End If
                 If mOpenSucess Then
@@ -120,7 +120,7 @@ Partial Module DomainTreeHelpers
                     mRS("WkDomainName").Value = strWkDomainName
                     mRS.Update()
 
-                    If ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.JetEngine Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Dim bMSRSwap As Boolean = True
                         CloseRecordset(mRS, bMSRSwap)
                     Else
@@ -129,7 +129,7 @@ Partial Module DomainTreeHelpers
                     End If
 
                 End If
-                If ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.JetEngine Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(mConn)
                 Else
 
@@ -155,22 +155,22 @@ Partial Module DomainTreeHelpers
         mRS = Nothing
         Try
 
-            If ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.JetEngine Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 mConn = CreateObject("ADODB.Connection")
                 Zap("tblAccountEnumerationInfo", strDBName, "[TaskName] = " & Quotes(strTaskName))
                 bSuccess = OpenConnection(mConn, strDBName)
-            ElseIf ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.SQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ZapSQLTable("[" & strResName & "tblAccountEnumerationInfo]", strDBName, "[TaskName] = " & Quotes(strTaskName))
                 bSuccess = OpenDBConnectionEx(mConn, strDBName)
 
             End If
 
             If bSuccess Then
-                If ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.JetEngine Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mRS = CreateObject("ADODB.Recordset")
                     mOpenSucess = OpenRecordSet(mRS, "Select * from [tblAccountEnumerationInfo] where 1=2", mConn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.SQLServer Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     mOpenSucess = OpenRecordsetEx(mConn, mRS, "Select * from [" & strResName & "tblAccountEnumerationInfo] where 1=2")
                 End If
                 If mOpenSucess Then
@@ -184,7 +184,7 @@ Partial Module DomainTreeHelpers
                     mRS("WkDomainName").Value = strWkDomainName
                     mRS.Update()
 
-                    If ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.JetEngine Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Dim bMSRSwap As Boolean = True
                         CloseRecordset(mRS, bMSRSwap)
                     Else
@@ -193,7 +193,7 @@ Partial Module DomainTreeHelpers
                     End If
 
                 End If
-                If ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.JetEngine Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(mConn)
                 Else
 
@@ -223,7 +223,7 @@ Partial Module DomainTreeHelpers
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.JetEngine Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 mConn = CreateObject("ADODB.Connection")
                 bSuccess = OpenConnection(mConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
@@ -234,7 +234,7 @@ Partial Module DomainTreeHelpers
             End If
 
             If bSuccess Then
-                If ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.JetEngine Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mRS = CreateObject("ADODB.Recordset")
                     mOpenSucess = OpenRecordSet(mRS, "Select * from [tblAccountEnumerationInfo] where [TaskName]=" & Quotes(strTaskName), mConn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -265,7 +265,7 @@ Partial Module DomainTreeHelpers
                         End While
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.JetEngine Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Dim bMSRSwap As Boolean = True
                         CloseRecordset(mRS, bMSRSwap)
                     Else
@@ -274,7 +274,7 @@ Partial Module DomainTreeHelpers
                     End If
 
                 End If
-                If ADConnectionManager.BackEndDatabase = mGlob.WizardBackEndDatabase.JetEngine Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(mConn)
                 Else
 

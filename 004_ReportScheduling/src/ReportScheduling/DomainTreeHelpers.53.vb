@@ -16,7 +16,7 @@ Namespace ReportScheduling
             Dim strErrMsg As String = String.Empty
 
             Try
-                If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     AObj_Cnn = CreateObject("ADODB.Connection")
                     AObj_Rs = CreateObject("ADODB.Recordset")
                     AObj_Cnn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Astr_DbName)
@@ -27,10 +27,10 @@ Namespace ReportScheduling
                 ' ADO State is 0 when closed, so a nonzero value means the object is open.
                 If AObj_Cnn.State Then
 
-                    If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         ' Forward-only and read-only is enough because at most one row is read.
                         AObj_Rs.Open(strQuery, AObj_Cnn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-                    ElseIf ADConnectionManager.BackEndDatabase = DatabaseType.SQLServer Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         OpenRecordsetEx(AObj_Cnn, AObj_Rs, strQuery)
                     End If
 
@@ -92,38 +92,38 @@ Namespace ReportScheduling
             Dim strQuery As String = String.Empty
             Try
                 If strResource = "Resources-Folders" Then
-                    If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         strQuery = "Select ReportStatus,ReportDate from tblStatus Where Src=" + Quotes("\\" & StartupHelpers.GObj_DataHandler.GStr_Host) + " And ReportName = " + Quotes("Folders")
                     Else
                         strQuery = "Select ReportStatus,ReportDate from [ResourcetblStatus] Where Src=" + Quotes("\\" & StartupHelpers.GObj_DataHandler.GStr_Host) + " And ReportName = " + Quotes("Folders")
                     End If
-                    If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         ' IIf evaluates both database-name lookups before it picks one.
-                        GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = DatabaseType.Access, StartupHelpers.GObj_DataHandler.DbName("Resources"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
+                        GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Resources"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
                     Else
-                        GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = DatabaseType.Access, StartupHelpers.GObj_DataHandler.DbName("Resources"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
+                        GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Resources"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
                     End If
                 ElseIf strResource = "Resources-Files" Then
-                    If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         strQuery = "Select ReportStatus,ReportDate from tblStatus Where Src=" + Quotes("\\" & StartupHelpers.GObj_DataHandler.GStr_Host) + " And ReportName = " + Quotes("Files")
                     Else
                         strQuery = "Select ReportStatus,ReportDate from [ResourcetblStatus] Where Src=" + Quotes("\\" & StartupHelpers.GObj_DataHandler.GStr_Host) + " And ReportName = " + Quotes("Files")
                     End If
-                    If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
-                        GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = DatabaseType.Access, StartupHelpers.GObj_DataHandler.DbName("Resources"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                        GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Resources"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
                     Else
-                        GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = DatabaseType.Access, StartupHelpers.GObj_DataHandler.DbName("Resources"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
+                        GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Resources"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
                     End If
                 ElseIf strResource = "Domains-Shares" Then
-                    If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         strQuery = "Select ReportStatus,ReportDate from tblStatus Where Src=" + Quotes(StartupHelpers.GObj_DataHandler.GStr_Domain) + " And ReportName = " + Quotes("Shares")
                     Else
                         strQuery = "Select ReportStatus,ReportDate from [DomtblStatus] Where Src=" + Quotes(StartupHelpers.GObj_DataHandler.GStr_Domain) + " And ReportName = " + Quotes("Shares")
                     End If
-                    If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
-                        GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = DatabaseType.Access, StartupHelpers.GObj_DataHandler.DbName("Domains"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Domains")), ReportGenerated, Status)
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                        GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Domains"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Domains")), ReportGenerated, Status)
                     Else
-                        GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = DatabaseType.Access, StartupHelpers.GObj_DataHandler.DbName("Domains"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Domains")), ReportGenerated, Status)
+                        GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Domains"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Domains")), ReportGenerated, Status)
                     End If
                 End If
             Catch ex As Exception
@@ -171,7 +171,7 @@ Namespace ReportScheduling
             Dim BError As Boolean = False
             Dim OpenRecordsetBool As Boolean = False
             Try
-                If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     BobjCnn = CreateObject("ADODB.Connection")
                     BobjRs = CreateObject("ADODB.Recordset")
                     BError = OpenConnection(BobjCnn, StartupHelpers.GObj_DataHandler.DbName("Filter"))
@@ -180,7 +180,7 @@ Namespace ReportScheduling
                 End If
                 ' Recordset work runs only when the open call returned True.
                 If BError Then
-                    If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         OpenRecordsetBool = OpenRecordSet(BobjRs, "Select * from tblCustomPropertySettings", BobjCnn, CursorType.adOpenDynamic, LockType.adLockPessimistic)
                     Else
                         OpenRecordsetBool = OpenRecordsetEx(BobjCnn, BobjRs, "Select * from [" & StartupHelpers.GObj_DataHandler.GetTableResName("Filter") & "tblCustomPropertySettings]")
@@ -196,13 +196,13 @@ Namespace ReportScheduling
                             ' returns False even when the query succeeded.
                             blnIsTable = True
                         End While
-                        If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             CloseRecordset(BobjRs, True)
                         Else
                             CloseRecordsetEx(BobjRs)
                         End If
                     End If
-                    If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseConnection(BobjCnn)
                     Else
                         CloseDBConnectionEx(BobjCnn)
@@ -213,12 +213,12 @@ Namespace ReportScheduling
                 ' Any exception reports False, whatever was read before it.
                 GetStartupWizardSetting = False
             Finally
-                If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(BobjRs, True)
                 Else
                     CloseRecordsetEx(BobjRs)
                 End If
-                If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(BobjCnn)
                 Else
                     CloseDBConnectionEx(BobjCnn)
@@ -230,7 +230,7 @@ Namespace ReportScheduling
             Dim objCon As Object = Nothing
             Dim objRs As Object = Nothing
             Try
-                If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objCon = CreateObject("ADODB.Connection")
                     objRs = CreateObject("ADODB.Recordset")
                     If (OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("Filter"))) Then
@@ -288,7 +288,7 @@ Namespace ReportScheduling
             Dim objRs As Object = Nothing
             Dim strQuery As String = String.Empty
             Try
-                If ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objCon = CreateObject("ADODB.Connection")
                     objRs = CreateObject("ADODB.Recordset")
                     Zap("[tblDomainScanProfileList]", mGlob.CurrentPath("NTFSManagerInfo.src", True), "")

@@ -85,7 +85,7 @@ errhandler:
                 Call SetDomainProfileStatus(strProfileName)
                 'Refresh us if not specified.
                 If Not blnCustomRefresh Then
-                    RefreshData(116, SourceControlMode.SourceControlTreeView)
+                    RefreshData(116, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
                 End If
             End If
         Catch ex As Exception
@@ -103,7 +103,7 @@ errhandler:
             ' The MDB back end keeps the profile list in NTFSManagerInfo.src. The SQL back end
             ' keeps it in an Info-prefixed table of a per-computer database, for example
             ' "NTFSSecurityManager-PC01".
-            If ADConnectionManager.BackEndDatabase = DataBaseName.MDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Zap("[tblDomainScanProfileList]", CurrentPath("NTFSManagerInfo.src", True), "")
             Else
                 ZapSQLTable("[InfotblDomainScanProfileList]", "NTFSSecurityManager-" & _
@@ -113,7 +113,7 @@ errhandler:
             'Refresh us if not specified.
 
             If Not blnCustomRefresh Then
-                RefreshData(116, SourceControlMode.SourceControlTreeView)
+                RefreshData(116, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "ClearDomainProfile")
@@ -156,7 +156,7 @@ errhandler:
 
         Try
             'Open the sequence file.
-            If ADConnectionManager.BackEndDatabase = DataBaseName.MDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 conn = CreateObject("ADODB.Connection")
                 rsDomainScanProfile = CreateObject("ADODB.Recordset")
                 blnConn = OpenConnection(conn, CurrentPath("NTFSManagerInfo.src", True))
@@ -168,7 +168,7 @@ errhandler:
             If blnConn Then
 
                 'Execute ! !
-                If ADConnectionManager.BackEndDatabase = DataBaseName.MDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     booRecSet = OpenRecordSet(rsDomainScanProfile, "Select * from [tblDomainScanProfileList]", conn, CursorType.adOpenDynamic, LockType.adLockPessimistic)
                 Else
                     booRecSet = OpenRecordsetEx(conn, rsDomainScanProfile, "Select * from [InfotblDomainScanProfileList]")
@@ -182,13 +182,13 @@ errhandler:
                     Loop
 
                     'Close rs and conn and clean up
-                    If ADConnectionManager.BackEndDatabase = DataBaseName.MDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(rsDomainScanProfile, True)
                     Else
                         CloseRecordsetEx(rsDomainScanProfile)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = DataBaseName.MDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(conn)
                 Else
                     CloseDBConnectionEx(conn)
@@ -201,12 +201,12 @@ errhandler:
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetDomainProfileStatus")
         Finally
             'Close rs and conn and clean up
-            If ADConnectionManager.BackEndDatabase = DataBaseName.MDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseRecordset(rsDomainScanProfile, True)
             Else
                 CloseRecordsetEx(rsDomainScanProfile)
             End If
-            If ADConnectionManager.BackEndDatabase = DataBaseName.MDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(conn)
             Else
                 CloseDBConnectionEx(conn)
@@ -272,10 +272,10 @@ errhandler:
         End If
 
 exitfunc:
-        If ADConnectionManager.BackEndDatabase = DataBaseName.MDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(rsADOM, True)
         End If
-        If ADConnectionManager.BackEndDatabase = DataBaseName.MDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseConnection(ConnectADOM)
         End If
         Exit Function
@@ -306,7 +306,7 @@ errhandler:
 
         If blnConn Then
             rsADOM = CreateObject("ADODB.Recordset")
-            rsADOM.CursorLocation = adUseClient
+            rsADOM.CursorLocation = CursorLocation.adUseClient
             booRecSet = OpenRecordSet(rsADOM, "SELECT * FROM [tblEvalInfo]", ConnectADOM, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
 
             If booRecSet Then
@@ -333,10 +333,10 @@ errhandler:
         End If
 
 exitfunc:
-        If ADConnectionManager.BackEndDatabase = DataBaseName.MDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(rsADOM, True)
         End If
-        If ADConnectionManager.BackEndDatabase = DataBaseName.MDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseConnection(ConnectADOM)
         End If
         GetAppEvalDomainList = RetVal
@@ -369,7 +369,7 @@ errhandler:
 
         If blnConn Then
             rsADOM = CreateObject("ADODB.Recordset")
-            rsADOM.CursorLocation = adUseClient
+            rsADOM.CursorLocation = CursorLocation.adUseClient
             booRecSet = OpenRecordSet(rsADOM, "SELECT * FROM [tblEvalComputerInfo]", ConnectADOM, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
 
             If booRecSet Then
@@ -399,10 +399,10 @@ errhandler:
         End If
 
 exitfunc:
-        If ADConnectionManager.BackEndDatabase = DataBaseName.MDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(rsADOM, True)
         End If
-        If ADConnectionManager.BackEndDatabase = DataBaseName.MDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseConnection(ConnectADOM)
         End If
         GetAppEvalComputerList = RetVal
@@ -431,7 +431,7 @@ errhandler:
 
         If blnConn Then
             rsADOM = CreateObject("ADODB.Recordset")
-            rsADOM.CursorLocation = adUseClient
+            rsADOM.CursorLocation = CursorLocation.adUseClient
             booRecSet = OpenRecordSet(rsADOM, "SELECT * FROM [tblEvalComputerInfo]", ConnectADOM, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
 
             If booRecSet Then
@@ -455,10 +455,10 @@ errhandler:
         End If
 
 exitfunc:
-        If ADConnectionManager.BackEndDatabase = DataBaseName.MDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(rsADOM, True)
         End If
-        If ADConnectionManager.BackEndDatabase = DataBaseName.MDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseConnection(ConnectADOM)
         End If
         GetAppEvalComputerListCount = RetVal
@@ -552,7 +552,7 @@ errhandler:
         Try
 
             If Not IO.File.Exists(IO.Path.Combine(CurrentPath("Settings", True), SQL_SERVER_SETTINGS)) Then
-                Call CheckandCreateDatabaseSettings(IO.Path.Combine(CurrentPath("Settings", True), SQL_SERVER_SETTINGS), MDB_DATABASE, IIf(ADConnectionManager.CurrentAuthMode = AuthenticationMode.Windows, True, False), ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.EnumerationMode, 30, True)
+                Call CheckandCreateDatabaseSettings(IO.Path.Combine(CurrentPath("Settings", True), SQL_SERVER_SETTINGS), MDB_DATABASE, IIf(ADConnectionManager.CurrentAuthMode = AuthenticationMode.WindowsAuthentication, True, False), ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.EnumerationMode, 30, True)
             End If
 
             Dim linked As Boolean = False
@@ -560,21 +560,21 @@ errhandler:
             ' Any name other than "MDB" selects SQL Server.
             Select Case ldatabasename
                 Case MDB_DATABASE
-                    ADConnectionManager.BackEndDatabase = DataBaseName.MDB
+                    ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
                 Case Else
-                    ADConnectionManager.BackEndDatabase = DataBaseName.SQL_SERVER
+                    ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL
             End Select
 
             ' When not linked, SQL Server authentication is used with the password stored for the
             ' configured user name. Otherwise Windows authentication is used.
             If linked = False Then
 
-                ADConnectionManager.CurrentAuthMode = AuthenticationMode.SQLServer
+                ADConnectionManager.CurrentAuthMode = AuthenticationMode.SQLAuthentication
                 ADConnectionManager.SQLServerUserPassword = (ProfileManagment.GetPasswordForProfile(ADConnectionManager.SQLServerUserName))
 
             Else
 
-                ADConnectionManager.CurrentAuthMode = AuthenticationMode.Windows
+                ADConnectionManager.CurrentAuthMode = AuthenticationMode.WindowsAuthentication
 
             End If
         Catch ex As Exception

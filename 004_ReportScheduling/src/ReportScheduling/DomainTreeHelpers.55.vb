@@ -9,12 +9,12 @@ Partial Module DomainTreeHelpers
             ' requested database is saved.
             If IO.File.Exists(IO.Path.Combine(NTFSManagerCommon.mGlob.CurrentPath("Settings", True), SQL_SERVER_SETTINGS)) = False Then
                 CheckandCreateDatabaseSettings(IO.Path.Combine(NTFSManagerCommon.mGlob.CurrentPath("Settings", True), _
-                                                               SQL_SERVER_SETTINGS), MDB_DATABASE, IIf(NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = AuthenticationMode.WindowsIntegratedSecurity, True, False),
+                                                               SQL_SERVER_SETTINGS), MDB_DATABASE, IIf(NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = AuthenticationMode.WindowsAuthentication, True, False),
                                                NTFSManagerCommon.ADConnectionManager.SQLServerName, NTFSManagerCommon.ADConnectionManager.SQLServerUserName, _
                                                NTFSManagerCommon.ADConnectionManager.EnumerationMode, 30, True)
             Else
                 CheckandCreateDatabaseSettings(IO.Path.Combine(NTFSManagerCommon.mGlob.CurrentPath("Settings", True), SQL_SERVER_SETTINGS), _
-                                               strdatabase, IIf(NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = AuthenticationMode.WindowsIntegratedSecurity, True, False),
+                                               strdatabase, IIf(NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = AuthenticationMode.WindowsAuthentication, True, False),
                                                NTFSManagerCommon.ADConnectionManager.SQLServerName, NTFSManagerCommon.ADConnectionManager.SQLServerUserName, _
                                                NTFSManagerCommon.ADConnectionManager.EnumerationMode, 30, True)
             End If
@@ -39,10 +39,10 @@ Partial Module DomainTreeHelpers
         ' exit path must unlock it.
         LockWindowUpdate(ATTreeView.FindForm().Handle.ToInt32)
         Processing = True
-        If ADConnectionManager.EnumerationMode = EnumerateMode.fromDomainController Then
+        If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
             'Called As Sub
             PopulateDomainServers(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf ADConnectionManager.EnumerationMode = EnumerateMode.fromAllServers Then
+        ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
             Dim strdomainName As String = String.Empty
             ' The node's text names the domain only when a root node is shown and present.
             ' Otherwise the name passed in is used.
@@ -145,10 +145,10 @@ Partial Module DomainTreeHelpers
         ATTreeView.Refresh()
         LockWindowUpdate(ATTreeView.FindForm().Handle.ToInt32)
         Processing = True
-        If ADConnectionManager.EnumerationMode = EnumerateMode.fromDomainController Then
+        If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
             'Called As Sub
             PopulateDomainServers(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf ADConnectionManager.EnumerationMode = EnumerateMode.fromAllServers Then
+        ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
             Dim strdomainName As String = ""
             If ABWithRoot = True And Not ANodeDomain Is Nothing Then
                 strdomainName = ANodeDomain.Text

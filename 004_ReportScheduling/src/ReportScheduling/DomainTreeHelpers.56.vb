@@ -30,9 +30,9 @@ Namespace ReportScheduling
                 strDomain = strDomainVerified
             End If
             strADList = String.Empty
-            If ADConnectionManager.BackEndDatabase = ASX_ADMANAGER_BACKEND_DATABASE.MDB_DATABASE Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 strADList = NTFS_MDB_COMPUTER_QUERY
-            ElseIf ADConnectionManager.BackEndDatabase = ASX_ADMANAGER_BACKEND_DATABASE.SQL_DATABASE Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 strADList = "Select * from [MainDBtblServers]"
             End If
             PopulateDomainServers = True
@@ -40,12 +40,12 @@ Namespace ReportScheduling
             ' a list. Doubling apostrophes keeps a name such as O'Brien from ending the SQL string
             ' early. The second argument is the MDB file path or the SQL connection name,
             ' depending on the backend.
-            If Not HasData(strADList & " where [Domain Name]='" & Replace(strDomain, "'", "''") & "'", IIf(ADConnectionManager.BackEndDatabase = ASX_ADMANAGER_BACKEND_DATABASE.MDB_DATABASE, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) Then
+            If Not HasData(strADList & " where [Domain Name]='" & Replace(strDomain, "'", "''") & "'", IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) Then
                 objARKInfo = CreateObject("NTFSManagerSupport.ARKInfo")
                 objARKInfo.ErrorLogFileName = CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-                If ADConnectionManager.BackEndDatabase = ASX_ADMANAGER_BACKEND_DATABASE.MDB_DATABASE Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objARKInfo.IsMDB = True
-                ElseIf ADConnectionManager.BackEndDatabase = ASX_ADMANAGER_BACKEND_DATABASE.SQL_DATABASE Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     objARKInfo.IsMDB = False
                     ' "where 1=2" matches no rows, so the recordset carries the table's columns
                     ' but no existing data.
@@ -56,18 +56,18 @@ Namespace ReportScheduling
                 End If
                 ' This runs before the read below so that a first-time domain has rows to show.
                 objARKInfo.GetComputersInDomain(strDomain, CurrentPath("NTFSManagerMain.lst", True), 0)
-                If ADConnectionManager.BackEndDatabase = ASX_ADMANAGER_BACKEND_DATABASE.SQL_DATABASE Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     CloseRecordsetEx(objRsC)
                     CloseDBConnectionEx(objConnC)
                 End If
                 objARKInfo = Nothing
             End If
-            If ADConnectionManager.BackEndDatabase = ASX_ADMANAGER_BACKEND_DATABASE.MDB_DATABASE Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConn = CreateObject("ADODB.Connection")
                 objRs = CreateObject("ADODB.Recordset")
                 OpenConnection(objConn, CurrentPath("NTFSManagerMain.lst", True))
                 OpenRecordSet(objRs, "Select * from tblServers where [Domain Name]='" & Replace(strDomain, "'", "''") & "'", objConn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = ASX_ADMANAGER_BACKEND_DATABASE.SQL_DATABASE Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If OpenDBConnectionEx(objConn, "NTFSSecurityManager-" & My.Computer.Name) Then
                     OpenRecordsetEx(objConn, objRs, "Select * from [MainDBtblServers] where [Domain Name]='" & Replace(strDomain, "'", "''") & "'")
                 End If
@@ -208,7 +208,7 @@ Namespace ReportScheduling
 ' This point is reached both after normal completion and by Resume after an error. The closing
 ' calls must match the backend that opened the objects.
 expfunc:
-            If ADConnectionManager.BackEndDatabase = ASX_ADMANAGER_BACKEND_DATABASE.MDB_DATABASE Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseRecordset(objRs, True)
                 CloseConnection(objConn)
             Else

@@ -47,7 +47,7 @@ Partial Module DomainTreeHelpers
                 If GetDomainListForScanProfile(Str_Dom, ObjList_2Dim, ary_domainNames) = True Then
 
                     If Not IsNothing(ObjList_2Dim) = True Then
-                        For A = 0 To UBound(ObjList_2Dim) Step 1
+                        For A As Integer = 0 To UBound(ObjList_2Dim) Step 1
                             If GetComputerListForScanProfile(Str_Dom, ObjList_2Dim(A), ObjList_1Dim, ary_computerNames) = True Then
                                 If Not IsNothing(ObjList_1Dim) Then
                                     For B = 0 To UBound(ObjList_1Dim) Step 1

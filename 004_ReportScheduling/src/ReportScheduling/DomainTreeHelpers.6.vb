@@ -317,7 +317,7 @@ ErrHand:
                         ' With no scan profile all domains are listed; otherwise only the
                         ' profile's domains.
                         If ISEmpty(lStr_lScanProfileName) Then
-                            FillTreeWithDomains(CObj(MainForm.ActiveMdiChild).tvwEnterprise, lBln_RepForDomain, True, "computers", True)
+                            FillTreeWithDomainsEX(CObj(MainForm.ActiveMdiChild).tvwEnterprise, lBln_RepForDomain, True, "computers", True)
                         Else
                             LoadDomainsForProfile(lStr_lScanProfileName, CObj(MainForm.ActiveMdiChild).tvwEnterprise, lBln_RepForDomain, True, "computers")
                         End If

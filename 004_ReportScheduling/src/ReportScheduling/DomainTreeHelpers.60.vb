@@ -105,9 +105,9 @@ Partial Module DomainTreeHelpers
         LockWindowUpdate(ATTreeView.FindForm().Handle.ToInt32())
         Processing = True
 
-        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = EnumerationMode.LocalComputer Then
+        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
             GetComputersInDomainForEnterPrise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf NTFSManagerCommon.ADConnectionManager.EnumerationMode = EnumerationMode.Otherdomain Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
             Dim ADomain As String = String.Empty
             If ABWithRoot And (Not (ANodeDomain Is Nothing)) Then
                 ADomain = ANodeDomain.Text
@@ -118,7 +118,7 @@ Partial Module DomainTreeHelpers
             ' The prefix stays empty for Access and is "MainDB" for SQL Server, which selects
             ' "[tblADServers]" or "[MainDBtblADServers]".
             Dim DBNameStr As Object = String.Empty
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DB.mSQL Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 DBNameStr = MAIN_DB
             End If
 
@@ -137,7 +137,7 @@ Partial Module DomainTreeHelpers
             Else
                 ' With no binding options, this domain's stored rows are deleted first, so the
                 ' fill that follows finds none for it.
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DB.mAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Zap("tblADServers", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(ADomain))
                 Else
                     ZapSQLTable("[" & DBNameStr & "tblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "[Domain Name]=" & Quotes(ADomain))
@@ -188,7 +188,7 @@ Partial Module DomainTreeHelpers
             End If
 
             'Open the connection
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DB.mAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ADOCn = CreateObject("ADODB.Connection")
                 'get the recordset for this
                 ADORs = CreateObject("ADODB.Recordset")
@@ -200,7 +200,7 @@ Partial Module DomainTreeHelpers
 
             If ABln_ConnectionOpen Then
                 'Now get the recordset
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DB.mAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ' Single quotes are doubled so that a domain name containing one stays inside
                     ' the SQL literal. For example, O'Brien becomes O''Brien.
                     ABln_RecordsetOpen = OpenRecordSet(ADORs, "Select * from tblADServers where [Domain Name]='" & Replace(AStr_Domain, "'", "''") & "'", ADOCn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
@@ -255,13 +255,13 @@ Partial Module DomainTreeHelpers
                 End If
                 ' The recordset is closed only when the connection opened, but the connection
                 ' close below runs either way.
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DB.mAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(ADORs, True)
                 Else
                     CloseRecordsetEx(ADORs)
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DB.mAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(ADOCn)
             Else
                 CloseDBConnectionEx(ADOCn)

@@ -50,10 +50,10 @@ Partial Module DomainTreeHelpers
     ' The result is set True before any database work, so a later error that goes through L1 still
     ' returns True.
     GetComputersInDomainForEnterPrise = True
-    If ADConnectionManager.BackEndDatabase = NtfsSecurityDataAccess_Dec.Access Then
+    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
         ComputerList = NTFS_MDB_COMPUTER_QUERY
 
-    ElseIf ADConnectionManager.BackEndDatabase = NtfsSecurityDataAccess_Dec.SQLServer Then
+    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
         ComputerList = "Select * from [MainDBtblServers]"
     End If
 
@@ -61,15 +61,15 @@ Partial Module DomainTreeHelpers
     ' store, and the query below reads the rows back. Single quotes are doubled so the name stays
     ' one SQL string literal.
     If Not HasData(ComputerList & " where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" _
-                   , IIf(ADConnectionManager.BackEndDatabase = NtfsSecurityDataAccess_Dec.Access, _
+                   , IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
                     NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) Then
 
         Dim arkObj As Object = CreateObject("NTFSManagerSupport.ARKInfo")
         arkObj.ErrorLogFileName = NTFSManagerCommon.mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
 
-        If ADConnectionManager.BackEndDatabase = NtfsSecurityDataAccess_Dec.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             arkObj.IsMDB = True
-        ElseIf ADConnectionManager.BackEndDatabase = NtfsSecurityDataAccess_Dec.SQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             arkObj.IsMDB = False
             ' The condition 1=2 matches no rows, so this opens an empty recordset that carries the
             ' table's columns for the scanner.
@@ -78,7 +78,7 @@ Partial Module DomainTreeHelpers
         End If
 
         arkObj.GetComputersInDomain(strDomainName, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), 0)
-        If ADConnectionManager.BackEndDatabase = NtfsSecurityDataAccess_Dec.SQLServer Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             CloseRecordsetEx(rsSQLConnct)
             CloseDBConnectionEx(dbConnection)
         End If
@@ -87,13 +87,13 @@ Partial Module DomainTreeHelpers
 
 
     ' This re-reads the store, so rows written by a scan just above are included.
-    If ADConnectionManager.BackEndDatabase = NtfsSecurityDataAccess_Dec.Access Then
+    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
         objADOConn = CreateObject("ADODB.Connection")
         objADORecSet = CreateObject("ADODB.Recordset")
         OpenConnection(objADOConn, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True))
 
         OpenRecordSet(objADORecSet, "Select * from tblServers where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'", objADOConn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-    ElseIf ADConnectionManager.BackEndDatabase = NtfsSecurityDataAccess_Dec.SQLServer Then
+    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
         If OpenDBConnectionEx(objADOConn, "NTFSSecurityManager-" & My.Computer.Name) Then
             OpenRecordsetEx(objADOConn, objADORecSet, "Select * from [MainDBtblServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'")
         End If
@@ -151,7 +151,7 @@ Partial Module DomainTreeHelpers
 L0:
     ' The Else branch also covers any backend other than Access, using the SQL Server close
     ' helpers.
-    If ADConnectionManager.BackEndDatabase = NtfsSecurityDataAccess_Dec.Access Then
+    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
         CloseRecordset(objADORecSet, True)
         CloseConnection(objADOConn)
     Else

@@ -51,19 +51,19 @@ Partial Module DomainTreeHelpers
         ' below then finds no rows, so the list is fetched again instead of reused.
         If blnAddInTree = True Then
 
-            If ADConnectionManager.BackEndDatabase = BackEndDB_Type.eMDBType Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Zap("tblDomains", CurrentPath("NTFSManagerMain.lst", True), "")
                 Zap("tblServers", CurrentPath("NTFSManagerMain.lst", True), "")
                 strDomainQuery = NTFS_MDB_DOMAIN_QUERY
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDB_Type.eSQLType Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ZapSQLTable("[MainDBtblDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 ZapSQLTable("[MainDBtblServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 strDomainQuery = "Select * from [MainDBtblDomains]"
             End If
         Else
-            If ADConnectionManager.BackEndDatabase = BackEndDB_Type.eMDBType Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 strDomainQuery = NTFS_MDB_DOMAIN_QUERY
-            ElseIf ADConnectionManager.BackEndDatabase = BackEndDB_Type.eSQLType Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     strDomainQuery = "Select * from [MainDBtblDomains]"
             End If
         End If
@@ -71,7 +71,7 @@ Partial Module DomainTreeHelpers
 
         ' The domain list is fetched through ARKInfo only when the stored domain table is empty.
         ' Otherwise the saved rows are read as they are.
-        If Not HasData(strDomainQuery, IIf(ADConnectionManager.BackEndDatabase = BackEndDB_Type.eSQLType, "NTFSSecurityManager-" & My.Computer.Name, CurrentPath("NTFSManagerMain.lst", True))) Then
+        If Not HasData(strDomainQuery, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL, "NTFSSecurityManager-" & My.Computer.Name, CurrentPath("NTFSManagerMain.lst", True))) Then
             ' Only a tree rooted at "greencomputer" records the refresh time, and only when the
             ' domain list had to be fetched.
             If strTopRootNodeKey = "greencomputer" Then
@@ -81,7 +81,7 @@ Partial Module DomainTreeHelpers
             Dim objARK_Report As Object = CreateObject("NTFSManagerSupport.ARKInfo")
             objARK_Report.ErrorLogFileName = CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
 
-            If ADConnectionManager.BackEndDatabase = BackEndDB_Type.eMDBType Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objARK_Report.IsMDB = True
             Else
                 objARK_Report.IsMDB = False
@@ -97,7 +97,7 @@ Partial Module DomainTreeHelpers
 
 
             objARK_Report.GetDomainList(CurrentPath("NTFSManagerMain.lst", True))
-            If ADConnectionManager.BackEndDatabase <> BackEndDB_Type.eMDBType Then
+            If ADConnectionManager.BackEndDatabase <> mGlob.DatabaseOption.MDB Then
                 CloseRecordsetEx(rsSql)
                 CloseDBConnectionEx(conSql)
             End If
@@ -109,7 +109,7 @@ Partial Module DomainTreeHelpers
         rs = CreateObject("ADODB.Recordset")
 
 
-        If ADConnectionManager.BackEndDatabase = BackEndDB_Type.eMDBType Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             dbConnt = CreateObject("ADODB.Connection")
             rs = CreateObject("ADODB.Recordset")
 
@@ -117,7 +117,7 @@ Partial Module DomainTreeHelpers
             If ret Then
                 blnRS = OpenRecordSet(rs, NTFS_MDB_DOMAIN_QUERY, dbConnt, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDB_Type.eSQLType Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             ret = OpenDBConnectionEx(dbConnt, StartupHelpers.GObj_DataHandler.SingleSQLDbName("DomainList"))
             If ret Then
                 blnRS = OpenRecordsetEx(dbConnt, rs, "Select * from [MainDBtblDomains]")
@@ -214,7 +214,7 @@ Partial Module DomainTreeHelpers
 ' connection are closed on every path except the early exit above.
 L0:
         ' Any back end other than the local database is closed with the SQL helpers.
-        If ADConnectionManager.BackEndDatabase = BackEndDB_Type.eMDBType Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(rs, True)
             CloseConnection(dbConnt)
         Else
@@ -277,14 +277,14 @@ Errhandler:
 
             ' The first call passes zero-length buffers, so LookupAccountSid only reports the
             ' sizes it needs in cbAccount and cbDomainName. Its result is not checked.
-            Result = LookupAccountSid(systemname, SIDBytes, accountName, cbAccount, domainName, cbDomainName, sidType)
+            Result = NTFSManagerDataCom.ADObjectEnumeration.LookupAccountSid(systemname, SIDBytes, accountName, cbAccount, domainName, cbDomainName, sidType)
 
             ' Each buffer is sized from its count plus one for the terminating null. The second
             ' call then fills them.
             accountName = StrDup((cbAccount + 1), " ")
             domainName = StrDup((cbDomainName + 1), " ")
 
-            Result = LookupAccountSid(systemname, SIDBytes, accountName, cbAccount, domainName, cbDomainName, sidType)
+            Result = NTFSManagerDataCom.ADObjectEnumeration.LookupAccountSid(systemname, SIDBytes, accountName, cbAccount, domainName, cbDomainName, sidType)
 
             ' After the second call the counts exclude the terminator, so Substring cuts off the
             ' padding. A name with no domain gives a leading "\" that is stripped below. So does a

@@ -184,7 +184,7 @@ Partial Module DomainTreeHelpers
         Try
             ' Whether Access or SQL Server is used is decided by the backend setting each time.
             ' Opening, querying and closing must all follow the same branch.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 AdoCnSearchReport = CreateObject("ADODB.Connection")
                 blnOpenConnection = OpenConnection(AdoCnSearchReport, StartupHelpers.GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -192,7 +192,7 @@ Partial Module DomainTreeHelpers
             End If
 
             If blnOpenConnection Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     AdoRsSearchReport = CreateObject("ADODB.Recordset")
                     ' Access and SQL Server keep these reports in different tables. The SQL Server
                     ' table name has the PermissionManager prefix.
@@ -221,14 +221,14 @@ Partial Module DomainTreeHelpers
                     End If
                     ' The recordset is closed before its connection, and each backend uses its own
                     ' close helper.
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(AdoRsSearchReport, True)
                     Else
                         CloseRecordsetEx(AdoRsSearchReport)
                     End If
 
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(AdoCnSearchReport)
                 Else
                     CloseDBConnectionEx(AdoCnSearchReport)
@@ -255,7 +255,7 @@ Partial Module DomainTreeHelpers
 
         Try
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 AdoCnSearchReport = CreateObject("ADODB.Connection")
                 blnOpenConnection = OpenConnection(AdoCnSearchReport, StartupHelpers.GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -263,7 +263,7 @@ Partial Module DomainTreeHelpers
             End If
 
             If blnOpenConnection Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     AdoRsSearchReport = CreateObject("ADODB.Recordset")
                     blnRecordOpen = OpenRecordSet(AdoRsSearchReport, "Select * from [tblRevokeCAPSearchReports]", AdoCnSearchReport, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -285,13 +285,13 @@ Partial Module DomainTreeHelpers
                         End If
                         AdoRsSearchReport.MoveNext()
                     Loop
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(AdoRsSearchReport, True)
                     Else
                         CloseRecordsetEx(AdoRsSearchReport)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(AdoCnSearchReport)
                 Else
                     CloseDBConnectionEx(AdoCnSearchReport)
@@ -320,7 +320,7 @@ Partial Module DomainTreeHelpers
         Dim applyCAPList As New Dictionary(Of String, String)
 
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 AdoCnSearchReport = CreateObject("ADODB.Connection")
                 blnOpenConnection = OpenConnection(AdoCnSearchReport, StartupHelpers.GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
@@ -328,7 +328,7 @@ Partial Module DomainTreeHelpers
             End If
 
             If blnOpenConnection Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     AdoRsSearchReport = CreateObject("ADODB.Recordset")
                     blnRecordOpen = OpenRecordSet(AdoRsSearchReport, "Select * from [tblApplyCAPSearchReports]", AdoCnSearchReport, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -348,13 +348,13 @@ Partial Module DomainTreeHelpers
                         End If
                         AdoRsSearchReport.MoveNext()
                     Loop
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(AdoRsSearchReport, True)
                     Else
                         CloseRecordsetEx(AdoRsSearchReport)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(AdoCnSearchReport)
                 Else
                     CloseDBConnectionEx(AdoCnSearchReport)

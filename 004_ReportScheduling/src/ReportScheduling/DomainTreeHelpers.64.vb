@@ -19,14 +19,14 @@ Partial Module DomainTreeHelpers
             Try
                 ' Only the Access path creates the connection object here. Every open and close
                 ' below branches on the same back-end setting, so the pairs must stay matched.
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     dbCon = CreateObject("ADODB.Connection")
                     bOpen = OpenConnection(dbCon, StartupHelpers.GObj_DataHandler.DbName(PERMISSION_MANAGER))
                 Else
                     bOpen = OpenDBConnectionEx(dbCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
                 End If
                 If bOpen Then
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         rs = CreateObject("ADODB.Recordset")
                         blnSuccess = OpenRecordSet(rs, "Select * from [" & "tblCopySearchReports]", dbCon, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                     Else
@@ -50,14 +50,14 @@ Partial Module DomainTreeHelpers
                         Loop
                         ' The recordset is closed before its connection. Both closes run only when
                         ' the matching open succeeded.
-                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             blnDbOpen = True
                             CloseRecordset(rs, blnDbOpen)
                         Else
                             CloseRecordsetEx(rs)
                         End If
                     End If
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseConnection(dbCon)
                     Else
                         CloseDBConnectionEx(dbCon)
@@ -81,14 +81,14 @@ Partial Module DomainTreeHelpers
             bOpen = False
             blnSuccess = False
             Try
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     dbCon = CreateObject("ADODB.Connection")
                     bOpen = OpenConnection(dbCon, StartupHelpers.GObj_DataHandler.DbName(PERMISSION_MANAGER))
                 Else
                     bOpen = OpenDBConnectionEx(dbCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
                 End If
                 If bOpen Then
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         rs = CreateObject("ADODB.Recordset")
                         blnSuccess = OpenRecordSet(rs, "Select * from [" & "tblCopySelectedApplyRules] where [TaskName]=" & Quotes(strTaskName), dbCon, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                     Else
@@ -113,14 +113,14 @@ Partial Module DomainTreeHelpers
                                 rs.Movenext
                             Loop
                         End If
-                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             blnDbOpen = True
                             CloseRecordset(rs, blnDbOpen)
                         Else
                             CloseRecordsetEx(rs)
                         End If
                     End If
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseConnection(dbCon)
                     Else
                         CloseDBConnectionEx(dbCon)
@@ -146,19 +146,19 @@ Partial Module DomainTreeHelpers
             blnSuccess = False
             objList = New List(Of String)
             Try
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     dbCon = CreateObject("ADODB.Connection")
                     bOpen = OpenConnection(dbCon, StartupHelpers.GObj_DataHandler.DbName(PERMISSION_MANAGER))
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.SQLEXPRESS Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ' The SQL database name is built from the machine name rather than the data
                     ' handler. On a computer named PC01 it is "NTFSSecurityManager-PC01".
                     bOpen = OpenDBConnectionEx(dbCon, "NTFSSecurityManager-" & My.Computer.Name)
                 End If
                 If bOpen Then
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         rs = CreateObject("ADODB.Recordset")
                         blnSuccess = OpenRecordSet(rs, "Select * from [" & "tblCopyCheckedAccounts] where [TaskName] = " & Quotes(strReportName), dbCon, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.SQLEXPRESS Then
+                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         blnSuccess = OpenRecordsetEx(dbCon, rs, "Select * from [" & "PermissionManagertblCopyCheckedAccounts] where [TaskName] = " & Quotes(strReportName))
                     End If
                     If blnSuccess Then
@@ -173,14 +173,14 @@ Partial Module DomainTreeHelpers
                                 rs.MoveNext
                             End If
                         Loop
-                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             blnDbOpen = True
                             CloseRecordset(rs, blnDbOpen)
                         Else
                             CloseRecordsetEx(rs)
                         End If
                     End If
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseConnection(dbCon)
                     Else
                         CloseDBConnectionEx(dbCon)
@@ -204,14 +204,14 @@ Partial Module DomainTreeHelpers
             bOpen = False
             blnSuccess = False
             Try
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     dbCon = CreateObject("ADODB.Connection")
                     bOpen = OpenConnection(dbCon, StartupHelpers.GObj_DataHandler.DbName(PERMISSION_MANAGER))
                 Else
                     bOpen = OpenDBConnectionEx(dbCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
                 End If
                 If bOpen Then
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         rs = CreateObject("ADODB.Recordset")
                         blnSuccess = OpenRecordSet(rs, "Select * from [" & "tblCopyTargetFoldersList] where [TaskName]=" & Quotes(strTaskName), dbCon, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                     Else
@@ -229,14 +229,14 @@ Partial Module DomainTreeHelpers
                                 rs.Movenext
                             Loop
                         End If
-                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             blnDbOpen = True
                             CloseRecordset(rs, blnDbOpen)
                         Else
                             CloseRecordsetEx(rs)
                         End If
                     End If
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseConnection(dbCon)
                     Else
                         CloseDBConnectionEx(dbCon)

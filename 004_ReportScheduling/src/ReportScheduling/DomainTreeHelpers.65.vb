@@ -18,7 +18,7 @@ Namespace ReportScheduling
             ret = False
             rst = False
             Try
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnection.BackEndDatabases.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objCon = CreateObject("ADODB.Connection")
                     ' Each back end has its own helper pair: OpenConnection goes with
                     ' CloseConnection, and OpenDBConnectionEx goes with CloseDBConnectionEx. Keep
@@ -29,7 +29,7 @@ Namespace ReportScheduling
                 End If
                 ' Open recordset containing chosen source folders
                 If ret Then
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnection.BackEndDatabases.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         objRs = CreateObject("ADODB.Recordset")
                         rst = OpenRecordSet(objRs, "Select * from [tblCopySourceFoldersList] where [TaskName]=" & Quotes(strTaskName), objCon, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                     Else
@@ -46,14 +46,14 @@ Namespace ReportScheduling
                                 objRs.Movenext()
                             Loop
                         End If
-                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnection.BackEndDatabases.Access Then
+                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             retStatus = True
                             CloseRecordset(objRs, retStatus)
                         Else
                             CloseRecordsetEx(objRs)
                         End If
                     End If
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnection.BackEndDatabases.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseConnection(objCon)
                     Else
                         CloseDBConnectionEx(objCon)
@@ -80,7 +80,7 @@ Namespace ReportScheduling
             rst = False
             shareIndex = 0
             Try
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnection.BackEndDatabases.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objCon = CreateObject("ADODB.Connection")
                     ret = OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName(PERMISSION_MANAGER))
                 Else
@@ -88,7 +88,7 @@ Namespace ReportScheduling
                 End If
                 ' Open recordset containing chosen share index
                 If ret Then
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnection.BackEndDatabases.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         objRs = CreateObject("ADODB.Recordset")
                         rst = OpenRecordSet(objRs, "Select * from [tblCopyShareIndex] where [TaskName]=" & Quotes(strTaskName), objCon, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                     Else
@@ -109,14 +109,14 @@ Namespace ReportScheduling
                         ' catch logs it, SourceName is left unchanged, and the recordset and
                         ' connection are not closed.
                         SourceName = lstItems(shareIndex).ToString()
-                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnection.BackEndDatabases.Access Then
+                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             retStatus = True
                             CloseRecordset(objRs, retStatus)
                         Else
                             CloseRecordsetEx(objRs)
                         End If
                     End If
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnection.BackEndDatabases.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseConnection(objCon)
                     Else
                         CloseDBConnectionEx(objCon)
@@ -188,7 +188,7 @@ Namespace ReportScheduling
                     Next
                 End If
                 ' Delete all old records pertaining to view report
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnection.BackEndDatabases.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ' The delete runs before the connection for the insert is opened, so the row
                     ' added below is never affected by it.
                     Zap("tblCAPHistory", StartupHelpers.GObj_DataHandler.DbName("ViewReport"), "[TaskName] = ViewReport")
@@ -199,7 +199,7 @@ Namespace ReportScheduling
                     ret = OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("ViewReport"))
                 End If
                 If ret Then
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnection.BackEndDatabases.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         objRs = CreateObject("ADODB.Recordset")
                         ' The 1=2 filter opens an empty recordset that still carries the table's
                         ' columns, so AddNew can insert without reading any existing rows.
@@ -222,14 +222,14 @@ Namespace ReportScheduling
                             objRs("Task Status") = strstatus
                             objRs.Update()
                         End If
-                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnection.BackEndDatabases.Access Then
+                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             retStatus = True
                             CloseRecordset(objRs, retStatus)
                         Else
                             CloseRecordsetEx(objRs)
                         End If
                     End If
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnection.BackEndDatabases.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseConnection(objCon)
                     Else
                         CloseDBConnectionEx(objCon)
@@ -297,7 +297,7 @@ Namespace ReportScheduling
                     Next
                 End If
                 ' Delete all old records pertaining to view report
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnection.BackEndDatabases.Access Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Zap("tblCAPHistory", StartupHelpers.GObj_DataHandler.DbName("ViewReport"), "[TaskName] = ViewReport")
                     objCon = CreateObject("ADODB.Connection")
                     ret = OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("ViewReport"))
@@ -308,7 +308,7 @@ Namespace ReportScheduling
                     ret = OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("ViewReport"))
                 End If
                 If ret Then
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnection.BackEndDatabases.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         objRs = CreateObject("ADODB.Recordset")
                         rst = OpenRecordSet(objRs, "Select * from [tblCAPHistory] where 1=2", objCon, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                     Else
@@ -326,14 +326,14 @@ Namespace ReportScheduling
                             objRs("Task Status") = strstatus
                             objRs.Update()
                         End If
-                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnection.BackEndDatabases.Access Then
+                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             retStatus = True
                             CloseRecordset(objRs, retStatus)
                         Else
                             CloseRecordsetEx(objRs)
                         End If
                     End If
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ADConnection.BackEndDatabases.Access Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseConnection(objCon)
                     Else
                         CloseDBConnectionEx(objCon)

@@ -31,6 +31,9 @@ Partial Friend Module DomainTreeHelpers
         Public Bottom As Int32
     End Structure
 
+    ' The shell's taskbar query (a Windows host call) that GetTaskBarHeight makes with AppBarData.
+    Private Declare Function SHAppBarMessage Lib "shell32.dll" (ByVal dwMessage As Integer, ByRef pData As AppBarData) As Integer
+
     ''' <summary>
     ''' These are single-bit flags that match the Active Directory userAccountControl values, so
     ''' they combine with Or. Some bits, such as 1024, have no member here.
@@ -137,7 +140,7 @@ Partial Friend Module DomainTreeHelpers
 
 
         Try
-            If NTFSManagerCommon.mGlob.gVssEvalType = NTFSManagerCommon.mGlob.VSSEvalType.NTFSEval Then
+            If NTFSManagerCommon.mGlob.gVssEvalType = NTFSManagerCommon.mGlob.VSSEvalType.VssEvalTypeEval Then
                 EvalMode = True
             Else
                 EvalMode = False
@@ -248,7 +251,7 @@ Partial Friend Module DomainTreeHelpers
 
         Try
 
-            If NTFSManagerCommon.mGlob.gVssEvalType = NTFSManagerCommon.mGlob.VSSEvalType.NTFSEval Then
+            If NTFSManagerCommon.mGlob.gVssEvalType = NTFSManagerCommon.mGlob.VSSEvalType.VssEvalTypeEval Then
                 EvalMode = True
             Else
                 EvalMode = False

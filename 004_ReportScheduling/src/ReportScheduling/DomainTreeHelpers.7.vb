@@ -220,7 +220,7 @@ Err_Handler:
 
         ' Domain and Host are cleared so that values from a previously active form do not carry
         ' over. SetNodeSel then fills in one of them.
-        GObj_DataHandler.GFrm = AFrm
+        GObj_DataHandler.ParentForm = AFrm
         GObj_DataHandler.GGrid = lObjFrm.Grd1
         GObj_DataHandler.GStr_Domain = ""
         GObj_DataHandler.GStr_Host = ""
@@ -246,7 +246,7 @@ Err_Handler:
         Dim lObjFrm As Object
         lObjFrm = AFrm
 
-        GObj_DataHandler.GFrm = AFrm
+        GObj_DataHandler.ParentForm = AFrm
         GObj_DataHandler.GGrid = lObjFrm.dgvReportViewer
         GObj_DataHandler.GStr_Domain = ""
         GObj_DataHandler.GStr_Host = ""

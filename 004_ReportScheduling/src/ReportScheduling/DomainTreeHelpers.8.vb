@@ -40,7 +40,7 @@ Namespace ReportScheduling
 
                 If U.GDt_TreeLastRefresh <> TreeLastRefreshed Then
                     Frm = U
-                    FillTreeWithDomains(Frm.tvwEnterprise, bln_ReturnResults, True, "computers", False)
+                    FillTreeWithDomainsEX(Frm.tvwEnterprise, bln_ReturnResults, True, "computers", False)
 
                     ' Stamping the form makes later activations skip the refill until
                     ' TreeLastRefreshed changes again.

@@ -30,7 +30,7 @@ Partial Module DomainTreeHelpers
         ' Access uses the plain table name in the database chosen by DbName. SQL Server prefixes
         ' the name from GetTableResName and brackets it. blnFromSchedule selects the
         ' TempScheduleInfo store instead of Schedule.
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             If blnFromSchedule Then
                 strTableName = "tblDomainScanOption"
                 strCurrentDbName = GObj_DataHandler.DbName("TempScheduleInfo")
@@ -63,7 +63,7 @@ Partial Module DomainTreeHelpers
             sSQLStr = sSQLStr + " And [TaskName] = " + Quotes(strTaskName)
         End If
 
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             ADOCN = CreateObject("ADODB.Connection")
             blnDBOpen = OpenConnection(ADOCN, strCurrentDbName)
 
@@ -99,13 +99,13 @@ Partial Module DomainTreeHelpers
 
                 ADORS.Update()
 
-                If (ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     Call CloseRecordset(ADORS, True)
                 Else
                     Call CloseRecordsetEx(ADORS)
                 End If
             End If
-            If (ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 Call CloseConnection(ADOCN)
             Else
                 Call CloseDBConnectionEx(ADOCN)
@@ -143,7 +143,7 @@ ErrHandler:
         ' stored option of 0 looks the same as a failure.
         GetDomainScanOption = 0
 
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             If blnFromSchedule Then
                 strTableName = "tblDomainScanOption"
                 strCurrentDbName = GObj_DataHandler.DbName("TempScheduleInfo")
@@ -172,7 +172,7 @@ ErrHandler:
             strSqlStr = strSqlStr + " And [Report Name] = " + Quotes(strReport)
         End If
 
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             ADOCN = CreateObject("ADODB.Connection")
             blnDBOpen = OpenConnection(ADOCN, strCurrentDbName)
 
@@ -195,13 +195,13 @@ ErrHandler:
                     GetDomainScanOption = ADORS("Scan Option").Value
                 End If
 
-                If (ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     Call CloseRecordset(ADORS, True)
                 Else
                     Call CloseRecordsetEx(ADORS)
                 End If
             End If
-            If (ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 Call CloseConnection(ADOCN)
             Else
                 Call CloseDBConnectionEx(ADOCN)
@@ -209,12 +209,12 @@ ErrHandler:
         End If
 
 CleanUp:
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             Call CloseRecordset(ADORS, True)
         Else
             Call CloseRecordsetEx(ADORS)
         End If
-        If (ADConnectionManager.BackEndDatabase = BackEndDatabaseType.Access) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             Call CloseConnection(ADOCN)
         Else
             Call CloseDBConnectionEx(ADOCN)
@@ -417,15 +417,15 @@ ErrHandler:
         ' unchanged.
         Select Case AStr_Resource
             Case "Resources"
-                LObj_Collector.ListOfShares = GObj_DataHandler.GFrm.ListOfShares
-                LObj_Collector.ListOption = GObj_DataHandler.GFrm.ListOption
-                LObj_Collector.ListWhat = GObj_DataHandler.GFrm.ListWhat
-                LObj_Collector.Enumerate = GObj_DataHandler.GFrm.Enumerate
-                LObj_Collector.SubFolderLevel = GObj_DataHandler.GFrm.SubFolderLevel
-                LObj_Collector.HideIdenticalPermissions = GObj_DataHandler.GFrm.HideIdenticalPermissions
+                LObj_Collector.ListOfShares = GObj_DataHandler.ParentForm.ListOfShares
+                LObj_Collector.ListOption = GObj_DataHandler.ParentForm.ListOption
+                LObj_Collector.ListWhat = GObj_DataHandler.ParentForm.ListWhat
+                LObj_Collector.Enumerate = GObj_DataHandler.ParentForm.Enumerate
+                LObj_Collector.SubFolderLevel = GObj_DataHandler.ParentForm.SubFolderLevel
+                LObj_Collector.HideIdenticalPermissions = GObj_DataHandler.ParentForm.HideIdenticalPermissions
 
             Case "Registrys"
-                LObj_Collector.RegDisplayType = GObj_DataHandler.GFrm.DisplayType
+                LObj_Collector.RegDisplayType = GObj_DataHandler.ParentForm.DisplayType
         End Select
         Exit Sub
 ErrHandler:

@@ -54,7 +54,7 @@ Partial Module DomainTreeHelpers
         Dim SQL As String = String.Empty
         Dim rs As Boolean
         Try
-            If ADConnectionManager.BackEndDatabase = AdConnectionForm.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objCn = CreateObject("ADODB.Connection")
                 objRs = CreateObject("ADODB.Recordset")
                 rs = OpenConnection(objCn, CurrentPath("NTFSManagerInfo.src", True))
@@ -96,7 +96,7 @@ Partial Module DomainTreeHelpers
         Dim backupdir As String = String.Empty, DatabasePath As String = String.Empty
 
         Try
-            If ADConnectionManager.BackEndDatabase = AdConnectionForm.DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objCn = CreateObject("ADODB.Connection")
                 objRs = CreateObject("ADODB.Recordset")
                 rs = OpenConnection(objCn, CurrentPath("NTFSManagerInfo.src", True))

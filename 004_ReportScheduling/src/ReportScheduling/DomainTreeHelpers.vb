@@ -2,7 +2,6 @@ Imports NTFSManagerCommon
 
 Namespace ReportScheduling
 Partial Module DomainTreeHelpers
-    Public TreeLastRefreshed As DateTime
 #Region "Constants"
     Public Const NTFS_MDB_DOMAIN_QUERY As String = "Select * from [tblDomains]"
 #End Region
@@ -40,33 +39,33 @@ Partial Module DomainTreeHelpers
         ' A forced refresh empties both cache tables, so the HasData check below finds nothing and
         ' the domain list is rebuilt by a fresh scan.
         If ABForced Then
-            If ADConnectionManager.BackEndDatabase = enDbTypeFlag.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Zap("tblDomains", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
                 Zap("tblServers", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
                 SQLStr = NTFS_MDB_DOMAIN_QUERY
-            ElseIf ADConnectionManager.BackEndDatabase = enDbTypeFlag.SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ZapSQLTable("[MainDBtblDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 ZapSQLTable("[MainDBtblServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 SQLStr = "Select * from [MainDBtblDomains]"
             End If
         Else
-            If ADConnectionManager.BackEndDatabase = enDbTypeFlag.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 SQLStr = NTFS_MDB_DOMAIN_QUERY
-            ElseIf ADConnectionManager.BackEndDatabase = enDbTypeFlag.SQL Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 SQLStr = "Select * from [MainDBtblDomains]"
             End If
         End If
 
         ' IIf evaluates both arguments, so CurrentPath is called even for SQL. SQL uses a
         ' per-machine database name, e.g. computer "PC01" gives "NTFSSecurityManager-PC01".
-        If Not HasData(SQLStr, IIf(ADConnectionManager.BackEndDatabase = enDbTypeFlag.SQL, "NTFSSecurityManager-" & My.Computer.Name, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True))) Then
+        If Not HasData(SQLStr, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL, "NTFSSecurityManager-" & My.Computer.Name, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True))) Then
             ' The refresh time is recorded only for the "greencomputer" image and only when a scan
             ' is about to run.
             If AStr_SelPict = "greencomputer" Then _
               TreeLastRefreshed = Now()
             objServers = CreateObject("NTFSManagerSupport.ARKInfo")
             objServers.ErrorLogFileName = NTFSManagerCommon.mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-            If ADConnectionManager.BackEndDatabase = enDbTypeFlag.ACCESS Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objServers.IsMDB = True
             Else
                 objServers.IsMDB = False
@@ -79,14 +78,14 @@ Partial Module DomainTreeHelpers
             objServers.GetDomainList(NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True))
             ' The SQL recordset and connection are only needed while the component scans, so they
             ' are released right after.
-            If ADConnectionManager.BackEndDatabase = enDbTypeFlag.SQL Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseRecordsetEx(rs)
                 CloseDBConnectionEx(rsq)
             End If
             objServers = Nothing
         End If
 
-        If ADConnectionManager.BackEndDatabase = enDbTypeFlag.ACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
             Connection = CreateObject("ADODB.Connection")
             RecordSet = CreateObject("ADODB.Recordset")
@@ -100,7 +99,7 @@ Partial Module DomainTreeHelpers
                         Connection, _
                         CursorType.adOpenForwardOnly, _
                         LockType.adLockReadOnly)
-        ElseIf ADConnectionManager.BackEndDatabase = enDbTypeFlag.SQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
             bFound = OpenDBConnectionEx(Connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("DomainList"))
 
@@ -138,7 +137,7 @@ Partial Module DomainTreeHelpers
 
 ' Reached on both the normal and the error path, so the cache connection is always closed.
 Error_Handler_Exit:
-        If ADConnectionManager.BackEndDatabase = enDbTypeFlag.ACCESS Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(RecordSet, True)
             CloseConnection(Connection)
         Else

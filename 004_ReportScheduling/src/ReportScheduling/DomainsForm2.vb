@@ -159,7 +159,7 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
         ' The tree is rebuilt only when the shared refresh timestamp has moved since this form
         ' last filled it. Storing it afterwards stops the next activation from refilling.
         If GDt_TreeLastRefresh <> TreeLastRefreshed Then
-            FillTreeWithDomains(tvwEnterprise, True, True, "computers", False)
+            FillTreeWithDomainsEX(tvwEnterprise, True, True, "computers", False)
             GDt_TreeLastRefresh = TreeLastRefreshed
             ' The grid is reloaded for the selected node after the tree is rebuilt.
             NodeClicked(Me, True, ReportDate, ReportStatus, True)
@@ -205,9 +205,9 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
 
         SetDataHandler(Me, C_DomainsSection)
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = eNumDBType.ACCESS_DB Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             GObj_DataHandler.CheckDb(".")
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = eNumDBType.SQL_DB Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             GObj_DataHandler.CheckSQLDBTables(".")
             GObj_DataHandler.CheckSQLDBTables(".")
         End If
@@ -229,7 +229,7 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
 
         'Refresh and set up grid
         Grd1.ColumnCount = 0    'Reset any previous selections
-        FillTreeWithDomains(tvwEnterprise, True, True, "computers", False)
+        FillTreeWithDomainsEX(tvwEnterprise, True, True, "computers", False)
         GDt_TreeLastRefresh = TreeLastRefreshed
 
 
@@ -267,7 +267,7 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
 
         ' Adding domains applies only to LDAP enumeration, so the button and its strip are hidden
         ' otherwise.
-        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = eNumEnumerationMode.LDAP Then
+        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
             CmdAddDomain.Visible = True
             PnlStrip.Visible = True
         Else
@@ -571,7 +571,7 @@ ErrHandler:
         If Not lBlnIsDomainResource Then lStrProfileName = ScanProfileName
 
         If ISEmpty(lStrProfileName) Then
-            FillTreeWithDomains(tvwEnterprise, lBlnIsDomainResource, True, "computers", True)
+            FillTreeWithDomainsEX(tvwEnterprise, lBlnIsDomainResource, True, "computers", True)
         Else
             LoadDomainsForProfile(lStrProfileName, tvwEnterprise, lBlnIsDomainResource, True, "computers")
         End If
@@ -624,7 +624,7 @@ ErrHandler:
             ' The tree is refilled only when enumeration reports success. Storing the timestamp
             ' stops Activated from refilling it again.
             If EnumerateDomainsInForest() = True Then
-                FillTreeWithDomains(tvwEnterprise, True, True, "computers", False)
+                FillTreeWithDomainsEX(tvwEnterprise, True, True, "computers", False)
                 GDt_TreeLastRefresh = TreeLastRefreshed
             End If
 
@@ -660,7 +660,7 @@ ErrHandler:
     End Sub
 
     Private Sub RefreshToolStripMenuItem_Click1(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        FillTreeWithDomains(tvwEnterprise, True, True, "computers", False)
+        FillTreeWithDomainsEX(tvwEnterprise, True, True, "computers", False)
         GDt_TreeLastRefresh = TreeLastRefreshed
 
     End Sub
@@ -680,7 +680,7 @@ ErrHandler:
         Try
             ' Outside LDAP mode the user is told the option does not apply and nothing is
             ' refreshed.
-            If NTFSManagerCommon.ADConnectionManager.EnumerationMode = eNumEnumerationMode.LDAP Then
+            If NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
                 Dim lStrHost As String = ""
                 Dim lBlnIPMode As Boolean = False
                 NTFSManagerCommon.ADConnectionManager.GetBindingOptions(lStrHost, lBlnIPMode, Nothing)

@@ -147,7 +147,7 @@ Partial Friend Class DomainsForm3
         ' this tree reloaded. The stamp is synced before NodeClicked so the next activation
         ' doesn't reload again.
         If GDt_TreeLastRefresh <> TreeLastRefreshed Then
-            FillTreeWithDomains(tvwEnterprise, True, True, "computers", False)
+            FillTreeWithDomainsEX(tvwEnterprise, True, True, "computers", False)
             GDt_TreeLastRefresh = TreeLastRefreshed
             NodeClicked(Me, True, ReportDate, ReportStatus, True)
         End If
@@ -183,9 +183,9 @@ Partial Friend Class DomainsForm3
 
         SetDataHandler(Me, PStr_MainResource)
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ScannerDatabase.MSAccess Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             StartupHelpers.GObj_DataHandler.CheckDb(".")
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = ScannerDatabase.MSSQLServer Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             StartupHelpers.GObj_DataHandler.CheckSQLDBTables(".")
             StartupHelpers.GObj_DataHandler.CheckSQLDBTables(".")
         End If
@@ -209,7 +209,7 @@ Partial Friend Class DomainsForm3
         ' Drops the two designer placeholder columns so that only loaded data columns remain.
         Grd1.ColumnCount = 0
 
-        FillTreeWithDomains(tvwEnterprise, True, True, "computers", False)
+        FillTreeWithDomainsEX(tvwEnterprise, True, True, "computers", False)
         GDt_TreeLastRefresh = TreeLastRefreshed
 
         If Not ISEmpty(PStr_SelectedTab) Then
@@ -471,7 +471,7 @@ L1:
             ProfileName = Me.ScanProfileName
         End If
         If (ISEmpty(ProfileName)) Then
-            Call FillTreeWithDomains(tvwEnterprise, LBo_ReportMode, True, "computers", True)
+            Call FillTreeWithDomainsEX(tvwEnterprise, LBo_ReportMode, True, "computers", True)
         Else
             Call LoadDomainsForProfile(ProfileName, tvwEnterprise, LBo_ReportMode, True, "computers")
         End If
@@ -529,7 +529,7 @@ L1:
         Try
             If (ADConnectionManager.EnumerateDomainsInForest()) Then
 
-                FillTreeWithDomains(tvwEnterprise, True, True, "computers", False)
+                FillTreeWithDomainsEX(tvwEnterprise, True, True, "computers", False)
                 GDt_TreeLastRefresh = TreeLastRefreshed
 
             End If
@@ -556,7 +556,7 @@ L1:
     End Sub
 
     Private Sub CreateProfileToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        FillTreeWithDomains(tvwEnterprise, True, True, "computers", False)
+        FillTreeWithDomainsEX(tvwEnterprise, True, True, "computers", False)
         GDt_TreeLastRefresh = TreeLastRefreshed
     End Sub
 

@@ -178,15 +178,15 @@ Partial Class EnterpriseForm
                             ' The profile type is needed by every apply or save call below.
                             ' Without it the profile is refused and the dialog stays open.
                             If Not DomainTreeHelpers.GetScanProfileType(strReportName, objprofiletype) Then
-                                MsgBox("Unable to retrive profile type for " & DomainTreeHelpers.Quotes(strReportName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
+                                MsgBox("Unable to retrive profile type for " & mGlob.Quotes(strReportName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                 Exit Sub
                             End If
 
                             ' Only these two backend values apply the profile. Any other value
                             ' applies nothing, yet the dialog still closes.
-                            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DataStorageOption.SQLDataBase) Then
+                            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                                 ApplyProfileToReports(Me.tvwApplyToReports, _hostInputOption, strReportName, objprofiletype)
-                            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DataStorageOption.MSDataBase) Then
+                            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                                 ApplyScanProfileToReportsSql(Me.tvwApplyToReports, _hostInputOption, strReportName, objprofiletype)
                             End If
                         End If
@@ -206,14 +206,14 @@ Partial Class EnterpriseForm
                             strReportName = Microsoft.VisualBasic.Compatibility.VB6.Support.GetItemString(Me.cboScanProfiles, Me.cboScanProfiles.SelectedIndex)
 
                             If Not DomainTreeHelpers.GetScanProfileType(strReportName, objprofiletype) Then
-                                MsgBox("Unable to retrive profile type for " & DomainTreeHelpers.Quotes(strReportName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
+                                MsgBox("Unable to retrive profile type for " & mGlob.Quotes(strReportName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                 Exit Sub
                             End If
 
 
-                            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DataStorageOption.SQLDataBase) Then
+                            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                                 ApplyProfileToReports(Me.tvwApplyToReports, _hostInputOption, strReportName, objprofiletype)
-                            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DataStorageOption.MSDataBase) Then
+                            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                                 ApplyScanProfileToReportsSql(Me.tvwApplyToReports, _hostInputOption, strReportName, objprofiletype)
                             End If
 
@@ -242,7 +242,7 @@ Partial Class EnterpriseForm
                                 strReportName = Microsoft.VisualBasic.Compatibility.VB6.Support.GetItemString(Me.cboScanProfiles, Me.cboScanProfiles.SelectedIndex)
 
                                 If Not DomainTreeHelpers.GetScanProfileType(strReportName, objprofiletype) Then
-                                    MsgBox("Unable to retrive profile type for " & DomainTreeHelpers.Quotes(strReportName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
+                                    MsgBox("Unable to retrive profile type for " & mGlob.Quotes(strReportName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                     Exit Sub
                                 End If
 
@@ -332,7 +332,7 @@ Partial Class EnterpriseForm
                                 strReportName = Microsoft.VisualBasic.Compatibility.VB6.Support.GetItemString(Me.cboScanProfiles, Me.cboScanProfiles.SelectedIndex)
 
                                 If Not DomainTreeHelpers.GetScanProfileType(strReportName, objprofiletype) Then
-                                    MsgBox("Unable to retrive profile type for " & DomainTreeHelpers.Quotes(strReportName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
+                                    MsgBox("Unable to retrive profile type for " & mGlob.Quotes(strReportName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                     Exit Sub
                                 End If
 

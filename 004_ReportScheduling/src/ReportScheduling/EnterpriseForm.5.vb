@@ -39,10 +39,10 @@ Partial Friend Class EnterpriseForm
 
         ' Only the SQL Server path sets a table prefix. With Access it stays empty, so statements
         ' name the bare table.
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.Backend.spAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConn = CreateObject("ADODB.Connection")
             bolRetVal = DomainTreeHelpers.OpenConnection(objConn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.Backend.spSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             bolRetVal = DomainTreeHelpers.OpenDBConnectionEx(objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strTablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -65,7 +65,7 @@ Partial Friend Class EnterpriseForm
 
                     ' This delete runs before the recordset below is opened. If that open fails,
                     ' the tab is left with no rows.
-                    objConn.Execute("Delete from [" & strTablePrefix & "tblSchedules] where [STab] = " & DomainTreeHelpers.Quotes(strDestNodeName), , 128S)
+                    objConn.Execute("Delete from [" & strTablePrefix & "tblSchedules] where [STab] = " & mGlob.Quotes(strDestNodeName), , 128S)
 
                 End If
                 strReportName = vbNullString
@@ -73,12 +73,12 @@ Partial Friend Class EnterpriseForm
 
                 DomainTreeHelpers.SaveReportHostInputOption(strDestNodeName, strReportName, bolIsNeedToDeleteDomainEntry, pintHostInputOption, sReportName, intlevel)
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.Backend.spAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRecordSet = CreateObject("ADODB.Recordset")
                     ' "where 1=2" returns no rows. The recordset is opened only to get the table's
                     ' columns for AddNew.
                     bolRetVal = DomainTreeHelpers.OpenRecordSet(objRecordSet, "Select * from tblSchedules where 1=2", objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.Backend.spSQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     bolRetVal = DomainTreeHelpers.OpenRecordsetEx(objConn, objRecordSet, "Select * from [" & strTablePrefix & "tblSchedules] where 1=2")
                 End If
 
@@ -121,7 +121,7 @@ Partial Friend Class EnterpriseForm
 
                     Next
 
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.Backend.spAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         ' bolIsDomainReport is not read again after the trust check, so reusing it
                         ' here does not change which tabs were written.
                         bolIsDomainReport = True
@@ -132,7 +132,7 @@ Partial Friend Class EnterpriseForm
                 End If
             Next
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.Backend.spAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 DomainTreeHelpers.CloseConnection(objConn)
             Else
                 DomainTreeHelpers.CloseDBConnectionEx(objConn)
@@ -161,10 +161,10 @@ Partial Friend Class EnterpriseForm
         Dim strReportName As String
         Dim strTablePrefix As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.Backend.spAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConn = CreateObject("ADODB.Connection")
             bolRetVal = DomainTreeHelpers.OpenConnection(objConn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.Backend.spSQL Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             bolRetVal = DomainTreeHelpers.OpenDBConnectionEx(objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strTablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -175,17 +175,17 @@ Partial Friend Class EnterpriseForm
 
                 strSelectedItem = pobjSourceTreeView.Nodes(lngSourNodes).Name
 
-                objConn.Execute("Delete from [" & strTablePrefix & "tblSchedules] where [STab] = " & DomainTreeHelpers.Quotes(strSelectedItem), , 128S)
+                objConn.Execute("Delete from [" & strTablePrefix & "tblSchedules] where [STab] = " & mGlob.Quotes(strSelectedItem), , 128S)
 
                 strReportName = Nothing
                 bolIsNeedToDeleteDomainEntry = True
 
                 DomainTreeHelpers.SaveReportHostInputOption(strSelectedItem, strReportName, bolIsNeedToDeleteDomainEntry, pintHostInputOption, sReportName, intlevel)
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.Backend.spAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRecordSet = CreateObject("ADODB.Recordset")
                     bolRetVal = DomainTreeHelpers.OpenRecordSet(objRecordSet, "Select * from tblSchedules where 1=2", objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.Backend.spSQL Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     bolRetVal = DomainTreeHelpers.OpenRecordsetEx(objConn, objRecordSet, "Select * from [" & strTablePrefix & "tblSchedules] where 1=2")
                 End If
 
@@ -219,7 +219,7 @@ Partial Friend Class EnterpriseForm
                         End If
                     Next
 
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.Backend.spAccess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         bolIsDomain = True
                         DomainTreeHelpers.CloseRecordset(objRecordSet, bolIsDomain)
                     Else
@@ -230,7 +230,7 @@ Partial Friend Class EnterpriseForm
 
             Next
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.Backend.spAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 DomainTreeHelpers.CloseConnection(objConn)
             Else
                 DomainTreeHelpers.CloseDBConnectionEx(objConn)
@@ -294,7 +294,7 @@ Partial Friend Class EnterpriseForm
         If Not _isLoaded Then
             Me._isLoaded = True
             Me.Refresh()
-            My.Forms.MainForm.msg.Text = "Loading available domains..."
+            My.Forms.MainForm.MessageLabel.Text = "Loading available domains..."
 
             Me._allowDomainSelection = Me.gobjReportInfo.AllowDomainSelection
             ' A MaximumServerSelection of -1 means no limit. Any other value makes HasCheckedNode
@@ -317,7 +317,7 @@ Partial Friend Class EnterpriseForm
                 Me.tvwEnterprise.HideSelection = True
             End If
 
-            My.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.MessageLabel.Text = ""
             If Me.gobjReportInfo.IsSearchReport = False Then
                 ' Keeps the text after the first "|", so "Group|Share Report" gives "Share
                 ' Report". With no "|" the whole name is kept.
@@ -330,16 +330,16 @@ Partial Friend Class EnterpriseForm
             DomainTreeHelpers.LoadSavedProfiles(Me.cboScanProfiles)
             If Me._hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                 If Me.gobjReportInfo.IsDomainReport Then
-                    My.Forms.MainForm.msg.Text = "Loading selected domains..."
+                    My.Forms.MainForm.MessageLabel.Text = "Loading selected domains..."
 
                     Me.LoadScheduledHosts(Me.tvwEnterprise, strReportName, Me.gobjReportInfo.IsStandardReport)
 
                 Else
                     If Me.gobjReportInfo.IsSearchReport = True Then
-                        My.Forms.MainForm.msg.Text = "Loading selected servers..."
+                        My.Forms.MainForm.MessageLabel.Text = "Loading selected servers..."
                         Me.CheckHostsForTask(Me.tvwEnterprise, Me.gobjReportInfo.TempReportName)
                     Else
-                        My.Forms.MainForm.msg.Text = "Loading selected servers..."
+                        My.Forms.MainForm.MessageLabel.Text = "Loading selected servers..."
                         ' Permissions reports load no saved servers into the tree.
                         If Not (Me.gobjReportInfo.IsPermissionsReport) Then
                             Me.LoadServerReportsFromDBIntoTreeView(Me.tvwEnterprise, strReportName, Me.gobjReportInfo.IsStandardReport)
@@ -353,7 +353,7 @@ Partial Friend Class EnterpriseForm
 
             ' An error jumps past this line, so the last "Loading..." text can remain in the
             ' status bar.
-            My.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.MessageLabel.Text = ""
 
             ' Scrolls to the first node only when the tree has more than one node.
             If Me.tvwEnterprise.Nodes.Count > 1 Then

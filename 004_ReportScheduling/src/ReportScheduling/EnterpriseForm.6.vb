@@ -174,7 +174,7 @@ Partial Friend Class EnterpriseForm
 
         ElseIf objNode.FirstNode.ImageKey = "torch" Then
 
-            My.Forms.MainForm.msg.Text = "Searching servers in '" & objNode.Text & "' domain..."
+            My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & objNode.Text & "' domain..."
 
             If _fillUnchecked Then
                 DomainTreeHelpers.FillTreeWithComputersForEnterPrise(tvwEnterprise, objNode, False, "unchecked", "", True)
@@ -185,7 +185,7 @@ Partial Friend Class EnterpriseForm
             ' Window messages queued during the fill are processed before the status text is
             ' cleared.
             System.Windows.Forms.Application.DoEvents()
-            My.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.MessageLabel.Text = ""
 
             ' An already checked domain is unchecked and passed through HandleNodeCheck so the
             ' newly filled servers get the same child, parent and count handling; _isLoadingHosts

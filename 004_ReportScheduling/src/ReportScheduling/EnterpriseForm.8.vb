@@ -35,14 +35,14 @@ Partial Friend Class EnterpriseForm
         Dim strTempTblPrefix As String = String.Empty
 
         ' On Access the table prefix stays empty, so the table name is used unprefixed.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MsAccess Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             adoCon = CreateObject("ADODB.Connection")
             If gobjReportInfo.IsSearchReport = False Then
                 bIsDbOpened = OpenConnection(adoCon, GObj_DataHandler.DbName("Reports"))
             Else
                 bIsDbOpened = OpenConnection(adoCon, GObj_DataHandler.DbName("Power Search"))
             End If
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.SQLServer Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If gobjReportInfo.IsSearchReport = False Then
                 bIsDbOpened = OpenDBConnectionEx(adoCon, GObj_DataHandler.SingleSQLDbName("Reports"))
                 strTempTblPrefix = GObj_DataHandler.GetTableResName("Reports")
@@ -64,12 +64,12 @@ Partial Friend Class EnterpriseForm
                 ' inserts below must use the same TaskName.
                 adoCon.Execute("Delete from [" & strTempTblPrefix & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & Quotes(nType), , CShort(128))
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MsAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 adoRs = CreateObject("ADODB.Recordset")
                 ' The 1=2 filter opens an empty recordset that still carries the table's columns,
                 ' so rows can be added without reading any existing ones.
                 bIsRsOpened = OpenRecordSet(adoRs, "Select * from [" & strTempTblPrefix & "tblHostsListForObjectEnum] where 1=2", adoCon)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.SQLServer Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 bIsRsOpened = OpenRecordsetEx(adoCon, adoRs, "Select * from [" & strTempTblPrefix & "tblHostsListForObjectEnum] where 1=2")
             End If
 
@@ -96,13 +96,13 @@ Partial Friend Class EnterpriseForm
                     adoRs("Enum Object Type") = nType
                     adoRs.Update()
                 Next
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MsAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(adoRs, True)
                 Else
                     CloseRecordsetEx(adoRs)
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MsAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(adoCon)
             Else
                 CloseDBConnectionEx(adoCon)
@@ -129,14 +129,14 @@ Partial Friend Class EnterpriseForm
 
         Dim strTempTblPrefix As String = String.Empty
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MsAccess Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             adoCon = CreateObject("ADODB.Connection")
             If gobjReportInfo.IsSearchReport = False Then
                 bOpened = OpenConnection(adoCon, GObj_DataHandler.DbName("Reports"))
             Else
                 bOpened = OpenConnection(adoCon, GObj_DataHandler.DbName("Power Search"))
             End If
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.SQLServer Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If gobjReportInfo.IsSearchReport = False Then
                 bOpened = OpenDBConnectionEx(adoCon, GObj_DataHandler.SingleSQLDbName("Reports"))
                 strTempTblPrefix = GObj_DataHandler.GetTableResName("Reports")
@@ -154,11 +154,11 @@ Partial Friend Class EnterpriseForm
                 adoCon.Execute("Delete from [" & strTempTblPrefix & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & Quotes(rType), , CShort(128))
             End If
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MsAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 adoRs = CreateObject("ADODB.Recordset")
                 ' No prefix is needed here because it is always empty on Access.
                 bIsRsOpened = OpenRecordSet(adoRs, "Select * from tblHostsListForObjectEnum where 1=2", adoCon)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.SQLServer Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 bIsRsOpened = OpenRecordsetEx(adoCon, adoRs, "Select * from [" & strTempTblPrefix & "tblHostsListForObjectEnum] where 1=2")
             End If
 
@@ -180,13 +180,13 @@ Partial Friend Class EnterpriseForm
                     adoRs("Enum Object Type") = rType
                     adoRs.Update()
                 Next
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MsAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(adoRs, True)
                 Else
                     CloseRecordsetEx(adoRs)
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MsAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(adoCon)
             Else
                 CloseDBConnectionEx(adoCon)
@@ -283,7 +283,7 @@ ErrHandler_Error:
         ' resumes.
         LockWindowUpdate(nHand.ToInt32)
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MsAccess Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             adoCon = CreateObject("ADODB.Connection")
             bIsDbOpened = OpenConnection(adoCon, GObj_DataHandler.DbName("Power Search"))
         Else
@@ -294,7 +294,7 @@ ErrHandler_Error:
         If bIsDbOpened Then
             ' Only rows keyed by TaskName are read, which are the rows written for search reports.
             msg = "Select * from [" & strTempTblPrefix & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strRepFilter)
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MsAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 adoRs = CreateObject("ADODB.Recordset")
                 bIsRsOpened = OpenRecordSet(adoRs, msg, adoCon, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
             Else
@@ -334,14 +334,14 @@ ErrHandler_Error:
                         adoRs.MoveNext()
                     End While
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MsAccess Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(adoRs, True)
                 Else
                     CloseRecordsetEx(adoRs)
                 End If
             End If
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = DatabaseType.MsAccess Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(adoCon)
             Else
                 CloseDBConnectionEx(adoCon)

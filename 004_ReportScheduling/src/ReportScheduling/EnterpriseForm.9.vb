@@ -3,7 +3,7 @@ Namespace ReportScheduling
 Partial Friend Class EnterpriseForm
     Inherits System.Windows.Forms.Form
 
-    Private Sub LoadEnterpriseDomains(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles gqh.Click
+    Private Sub LoadEnterpriseDomains(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddDomainsButton.Click
         Dim strUserName As String = ""
         Dim blnIsServer As Boolean = False
         NTFSManagerCommon.ADConnectionManager.GetBindingOptions(strUserName, blnIsServer, Nothing)
@@ -366,7 +366,7 @@ err_Renamed:
         End Try
     End Sub
 
-    Private Sub ShowScanProfileTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles quQLp.Click
+    Private Sub ShowScanProfileTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InfoButton.Click
         DomainTreeHelpers.ShowTipForComputerProfile(InfoToolTip, cboScanProfiles, cboScanProfiles)
     End Sub
 End Class

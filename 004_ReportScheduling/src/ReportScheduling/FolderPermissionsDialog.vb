@@ -62,7 +62,7 @@ Friend Class FolderPermissionsDialog
 	Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
         ' ActiveMdiChild is a Form, so tvwEnterprise, IsCancelled and the report settings are
         ' bound at run time; the active child must be the report window that has them.
-        Dim oNode As System.Windows.Forms.TreeNode = My.Forms.MainForm.ActiveMdiChild.tvwEnterprise.SelectedNode
+        Dim oNode As System.Windows.Forms.TreeNode = CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise.SelectedNode
 
         If tvwShares.Nodes.Count = 0 Then
             If Not oNode Is Nothing Then
@@ -78,7 +78,7 @@ Friend Class FolderPermissionsDialog
             End If
         End If
 
-        My.Forms.MainForm.ActiveMdiChild.IsCancelled = True
+        CObj(My.Forms.MainForm.ActiveMdiChild).IsCancelled = True
         mbFormLoadComplete = True
 
         Me.Close()
@@ -185,13 +185,13 @@ Friend Class FolderPermissionsDialog
         Else
             iSubFolderLevel = 0
         End If
-        My.Forms.MainForm.ActiveMdiChild.ListOfShares = strSelectedShares
-        My.Forms.MainForm.ActiveMdiChild.ListOption = strListOption
-        My.Forms.MainForm.ActiveMdiChild.SubFolderLevel = iSubFolderLevel
-        My.Forms.MainForm.ActiveMdiChild.Enumerate = (chkinclude.CheckState = System.Windows.Forms.CheckState.Checked)
-        My.Forms.MainForm.ActiveMdiChild.HideIdenticalPermissions = (chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked)
+        CObj(My.Forms.MainForm.ActiveMdiChild).ListOfShares = strSelectedShares
+        CObj(My.Forms.MainForm.ActiveMdiChild).ListOption = strListOption
+        CObj(My.Forms.MainForm.ActiveMdiChild).SubFolderLevel = iSubFolderLevel
+        CObj(My.Forms.MainForm.ActiveMdiChild).Enumerate = (chkinclude.CheckState = System.Windows.Forms.CheckState.Checked)
+        CObj(My.Forms.MainForm.ActiveMdiChild).HideIdenticalPermissions = (chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked)
 
-        oNode = My.Forms.MainForm.ActiveMdiChild.tvwEnterprise.SelectedNode
+        oNode = CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise.SelectedNode
 
         If Not oNode Is Nothing Then
             oNode.ImageKey = "greencomputer"
@@ -221,7 +221,7 @@ Friend Class FolderPermissionsDialog
 
         ' The report window stays marked cancelled until Load reaches its end, so a failure in
         ' between reads as a cancel.
-        My.Forms.MainForm.ActiveMdiChild.IsCancelled = True
+        CObj(My.Forms.MainForm.ActiveMdiChild).IsCancelled = True
 
         If mObjectType = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFiles Then
 
@@ -243,7 +243,7 @@ Friend Class FolderPermissionsDialog
 
         mbFormLoadComplete = False
         mbInLoad = False
-        My.Forms.MainForm.ActiveMdiChild.IsCancelled = False
+        CObj(My.Forms.MainForm.ActiveMdiChild).IsCancelled = False
         tvwShares.ImageList = My.Forms.MainForm.img16by16
 
         ' Setting this raises optSelectShare_CheckedChanged, which disables the tree until "Select
@@ -288,7 +288,7 @@ Friend Class FolderPermissionsDialog
         ' Only CloseReason.None marks the report window as cancelled here; other closes keep the
         ' IsCancelled value set by Load, OK or Cancel.
         If UnloadMode = System.Windows.Forms.CloseReason.None Then
-            My.Forms.MainForm.ActiveMdiChild.IsCancelled = True
+            CObj(My.Forms.MainForm.ActiveMdiChild).IsCancelled = True
         End If
 		eventArgs.Cancel = Cancel
 	End Sub
@@ -341,7 +341,7 @@ Friend Class FolderPermissionsDialog
         Dim strUserName As String, strPassword As String
 
         Try
-            rs = My.Forms.MainForm.ActiveMdiChild.tvwEnterprise
+            rs = CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             ' Takes the text after the first backslash, so "DOMAIN\SERVER" gives "SERVER"; text
             ' without a backslash is used whole.
@@ -350,9 +350,9 @@ Friend Class FolderPermissionsDialog
                 ' Host names are stored with a leading "\\" and compared upper-cased, so "server"
                 ' matches "\\SERVER". The MDB back end (0) uses UCase and the SQL back end (1)
                 ' uses UPPER.
-                strSQLcheckComp = "Select * from tblShares Where UCase([Host Name])=" & DomainTreeHelpers.Quotes("\\" & UCase(sHostName))
+                strSQLcheckComp = "Select * from tblShares Where UCase([Host Name])=" & mGlob.Quotes("\\" & UCase(sHostName))
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                strSQLcheckComp = "Select * from [ResourcetblShares] Where UPPER([Host Name])=" & DomainTreeHelpers.Quotes("\\" & UCase(sHostName))
+                strSQLcheckComp = "Select * from [ResourcetblShares] Where UPPER([Host Name])=" & mGlob.Quotes("\\" & UCase(sHostName))
             End If
 
             ' The computer is queried for its shares only when the shares table has no rows for
@@ -412,12 +412,12 @@ Friend Class FolderPermissionsDialog
                 cnt = CreateObject("ADODB.Connection")
                 cnt2 = CreateObject("ADODB.Recordset")
                 DomainTreeHelpers.OpenConnection(cnt, StartupHelpers.GObj_DataHandler.DbName("Resources"))
-                DomainTreeHelpers.OpenRecordSet(cnt2, "Select * from tblShares where [Host Name] = " & DomainTreeHelpers.Quotes("\\" & sHostName) & " order by [Shares Name]", cnt, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
+                DomainTreeHelpers.OpenRecordSet(cnt2, "Select * from tblShares where [Host Name] = " & mGlob.Quotes("\\" & sHostName) & " order by [Shares Name]", cnt, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
 
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
 
                 If DomainTreeHelpers.OpenDBConnectionEx(cnt, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")) Then
-                    DomainTreeHelpers.OpenRecordsetEx(cnt, cnt2, "Select * from [" & StartupHelpers.GObj_DataHandler.GetTableResName("Resources") & "tblShares] where [Host Name] = " & DomainTreeHelpers.Quotes("\\" & sHostName) & " order by [Shares Name]")
+                    DomainTreeHelpers.OpenRecordsetEx(cnt, cnt2, "Select * from [" & StartupHelpers.GObj_DataHandler.GetTableResName("Resources") & "tblShares] where [Host Name] = " & mGlob.Quotes("\\" & sHostName) & " order by [Shares Name]")
                 End If
 
             End If

@@ -11,7 +11,7 @@ Friend Class FolderSelectionForm
 	''' <summary>
 	''' Must be set before the form is shown, because Activated reads both of its list views.
 	''' </summary>
-	Public gSharedFolderInfo As SharedFolderData
+	Public gSharedFolderInfo As SharedFolderOptions
 	Private bAllowFormActivatedEvent As Boolean
 	
 	Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click

@@ -112,13 +112,13 @@ Partial Friend Class HostSelectionForm
 
         ' delete any existing records for this domain, if any
         ' there may be some records were inserted by the SaveComputer()
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseOption.modbc Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Zap(StrSrcTable, GObj_DataHandler.DbName("."), StrWhere)
         End If
 
         StrWhere = StrWhere & " And TaskName is null"
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseOption.modbc Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Zap(StrSrcTable, CurrentPath("NTFSManagerInfo.src", True), StrWhere)
         End If
 
@@ -188,7 +188,7 @@ LOCAL_ERR:
         ZapSQLTable("[" & StrResTblName & "tblDomainSummaryHostsList]", "NTFSSecurityManager-" & My.Computer.Name, StrWhere)
         StrWhere = StrWhere & " And TaskName is null"
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseOption.MSSQL Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             ZapSQLTable(StrSrcTable, GObj_DataHandler.SingleSQLDbName("."), StrWhere)
         End If
 
@@ -303,7 +303,7 @@ LOCAL_ERR:
 
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseOption.modbc Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 FillListBox()
             Else
                 FillListBoxSQL()
@@ -314,7 +314,7 @@ LOCAL_ERR:
             Call optScanOption_1_CheckedChanged2()
             InitCtlLocks(True)
 
-            My.Forms.MainForm.msg.Text = "Collecting server-list for '" & GStrDomain & "' Domain...     "
+            My.Forms.MainForm.MessageLabel.Text = "Collecting server-list for '" & GStrDomain & "' Domain...     "
 
             LockWindowUpdate(My.Forms.MainForm.Handle.ToInt32())
 
@@ -329,23 +329,23 @@ LOCAL_ERR:
                     Dim LStrSourceTable As Object
                     LStrSourceTable = String.Empty
 
-                    If ADConnectionManager.BackEndDatabase = BackEndDatabaseOption.MSSQL Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         LStrSourceTable = "MainDB"
                     End If
 
-                    If ADConnectionManager.EnumerationMode = EnumerationModeOption.modeNT4 Then
+                    If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
 
 
                         LStrSQL = "Select * from [" & LStrSourceTable & "tblServers] where [Domain Name] =" & Quotes(GStrDomain)
 
-                        If Not HasData(LStrSQL, IIf(ADConnectionManager.BackEndDatabase = BackEndDatabaseOption.modbc, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) Then
+                        If Not HasData(LStrSQL, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) Then
                             ' get the servers for this domain from the network
 
                             l_objARKInfo = CreateObject("NTFSManagerSupport.ARKInfo")
                             l_objARKInfo.ErrorLogFileName = CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-                            If ADConnectionManager.BackEndDatabase = BackEndDatabaseOption.modbc Then
+                            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                 l_objARKInfo.IsMDB = True
-                            ElseIf ADConnectionManager.BackEndDatabase = BackEndDatabaseOption.MSSQL Then
+                            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                                 l_objARKInfo.IsMDB = False
                                 If Not GetSQLRecordSet(LObjCn, LObjRs, "NTFSSecurityManager-" & My.Computer.Name, _
                                             "Select * from [" & LStrSourceTable & "tblServers]" & " where 1=2") Then Exit Sub
@@ -355,7 +355,7 @@ LOCAL_ERR:
                             LIRecordCount = l_objARKInfo.GetComputersInDomain(GStrDomain, CurrentPath("NTFSManagerMain.lst", True))
 
 
-                            If ADConnectionManager.BackEndDatabase = BackEndDatabaseOption.MSSQL Then
+                            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                                 CloseRecordsetEx(LObjRs)
                                 CloseDBConnectionEx(LObjCn)
                             End If
@@ -367,13 +367,13 @@ LOCAL_ERR:
                                 SetLocksOnCtls(False)
                                 UpdateDomainTreeNodeToComputerError()
                                 LBResult = False
-                                My.Forms.MainForm.msg.Text = ""
+                                My.Forms.MainForm.MessageLabel.Text = ""
                                 MsgBox("No servers/workstations found in " & Quotes(GStrDomain), MsgBoxStyle.Information, "NTFS Security Manager")
 
                             End If
                         End If
 
-                    ElseIf ADConnectionManager.EnumerationMode = EnumerationModeOption.modeAD Then
+                    ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
 
                         If IGShwSelectionOption = 0 Then
                             lstFavourites.Items.Clear()
@@ -381,7 +381,7 @@ LOCAL_ERR:
 
                         LStrSQL = "Select * from [" & LStrSourceTable & "tblADServers] where [Domain Name] =" & Quotes(GStrDomain)
 
-                        If Not HasData(LStrSQL, IIf(ADConnectionManager.BackEndDatabase = BackEndDatabaseOption.modbc, _
+                        If Not HasData(LStrSQL, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
                                         CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) Then
                             Dim LDicComputerNames As Dictionary(Of String, String)
                             Dim LObjTreeNode As System.Windows.Forms.TreeNode
@@ -399,7 +399,7 @@ LOCAL_ERR:
                                 SetLocksOnCtls(False)
                                 UpdateDomainTreeNodeToComputerError()
                                 LBResult = False
-                                My.Forms.MainForm.msg.Text = ""
+                                My.Forms.MainForm.MessageLabel.Text = ""
                                 MsgBox("No servers/workstations found in " & Quotes(GStrDomain), MsgBoxStyle.Information, "NTFS Security Manager")
 
                                 LObjTreeNode = Nothing
@@ -421,7 +421,7 @@ LOCAL_ERR:
                 End If
 
             End If
-            My.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.MessageLabel.Text = ""
 
             System.Windows.Forms.Application.DoEvents()
 
@@ -458,7 +458,7 @@ LOCAL_ERR:
 
         l_Image = My.Forms.MainForm.ImgToolBar.Images("domains")
         Me.Icon = Drawing.Icon.FromHandle(l_Image.GetHicon())
-        My.Forms.MainForm.msg.Text = ""
+        My.Forms.MainForm.MessageLabel.Text = ""
 
         If GStrSrcTaskName = "" Or GStrSrcTaskName = "ExportPlus" Or GStrSrcTaskName = "PrintPlus" Then
             GbFormLoading = False
@@ -488,7 +488,7 @@ LOCAL_ERR:
         cmdOK.Enabled = False
         InitCtlLocks(True)
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseOption.modbc Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             FillListBox()
         Else
             FillListBoxSQL()
@@ -662,19 +662,19 @@ LOCAL_ERR:
 
             LStrServerList = String.Empty
 
-            If ADConnectionManager.BackEndDatabase = BackEndDatabaseOption.MSSQL Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 LStrServerList = "MainDB"
             End If
 
-            If ADConnectionManager.EnumerationMode = EnumerationModeOption.modeNT4 Then
+            If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
                 If HasData("Select * from [" & LStrServerList & "tblServers] where [Domain Name] = " & Quotes(GStrDomain) & " And [Host Name] = " & Quotes(GStrHostName), _
-                            IIf(ADConnectionManager.BackEndDatabase = BackEndDatabaseOption.modbc, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
+                            IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
                     MsgBox("The specified host was not found in the '" & GStrDomain & "' domain", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                     GoTo LOCAL_EXIT
                 End If
-            ElseIf ADConnectionManager.EnumerationMode = EnumerationModeOption.modeAD Then
+            ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
                 If HasData("Select * from [" & LStrServerList & "tblADServers] where [Domain Name] = " & Quotes(GStrDomain) & " And [Host Name] = " & Quotes(GStrHostName), _
-                            IIf(ADConnectionManager.BackEndDatabase = BackEndDatabaseOption.modbc, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
+                            IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
                     MsgBox("The specified host was not found in the '" & GStrDomain & "' domain", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                     GoTo LOCAL_EXIT
                 End If
@@ -795,7 +795,7 @@ LOCAL_EXIT:
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor ' show the hourglass cursor
 
-        My.Forms.MainForm.msg.Text = "Preparing server-list ..."
+        My.Forms.MainForm.MessageLabel.Text = "Preparing server-list ..."
 
         If GInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
 
@@ -819,14 +819,14 @@ LOCAL_EXIT:
                         LStrScanProfileName = GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
 
                         If Not (GetScanProfileType(LStrScanProfileName, LExpProfileType)) Then
-                            My.Forms.MainForm.msg.Text = Nothing
+                            My.Forms.MainForm.MessageLabel.Text = Nothing
                             System.Windows.Forms.Cursor.Current = Cursors.Default
                             MsgBox("Unable to retrive profile type for " & Quotes(LStrScanProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                             Exit Sub
                         End If
 
 
-                        If ADConnectionManager.BackEndDatabase = BackEndDatabaseOption.modbc Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                             LBSaveResult = SaveComputerListForScanProfile(GObj_DataHandler.DbName("."), LStrScanProfileName, GStrDomain)
 
@@ -837,7 +837,7 @@ LOCAL_EXIT:
                         End If
 
                         If LBSaveResult = False Then
-                            My.Forms.MainForm.msg.Text = Nothing
+                            My.Forms.MainForm.MessageLabel.Text = Nothing
                             System.Windows.Forms.Cursor.Current = Cursors.Default
                             MsgBox("No computers were found in the " & Quotes(GStrDomain) & " domain for the " & Quotes(LStrScanProfileName) & " profile.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
 
@@ -853,7 +853,7 @@ LOCAL_EXIT:
 
         Call SaveReportHostInputOption(GStrReportProfileName, Nothing, False, GInputOption, LStrScanProfileName, LExpProfileType)
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabaseOption.modbc Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             SaveComputerListForDomain(GStrDomain)
         Else
             SaveComputerListForDomainSQL(GStrDomain)
@@ -868,7 +868,7 @@ LOCAL_EXIT:
 
 PLGBL_EXIT_PROC:
         System.Windows.Forms.Cursor.Current = Cursors.Default
-        My.Forms.MainForm.msg.Text = Nothing
+        My.Forms.MainForm.MessageLabel.Text = Nothing
         Exit Sub
 
 LOCAL_ERR:

@@ -27,12 +27,12 @@ Partial Friend Class MainForm
 			' at once.
 			_isActivated = True
 			
-			If gVssEvalType = VSSEvalType.eTrial Or gVssEvalType = VSSEvalType.eValueEdition Or gVssEvalType = VSSEvalType.eNotStarted Or gblnEvalExpired Then
+			If gVssEvalType = VSSEvalType.VssEvalTypeEval Or gVssEvalType = VSSEvalType.VssEvalTypeEval Or gVssEvalType = VSSEvalType.VSSEvalTypeExpired Or gblnEvalExpired Then
 				'show modal form
 				Dim dialogStyle As NTFSManagerCommon.DialogButtonStyleEnum
 				' Not started or expired gets only a Close button; trial and value edition get a
 				' Start button.
-				If gVssEvalType = VSSEvalType.eNotStarted Or gblnEvalExpired = True Then
+				If gVssEvalType = VSSEvalType.VSSEvalTypeExpired Or gblnEvalExpired = True Then
 					dialogStyle = NTFSManagerCommon.DialogButtonStyleEnum.DialogButtonClose
 				Else
 					dialogStyle = NTFSManagerCommon.DialogButtonStyleEnum.DialogButtonStart
@@ -48,7 +48,7 @@ Partial Friend Class MainForm
 				End If
 			End If
 			
-			If gVssEvalType = VSSEvalType.eTrial Or gVssEvalType = VSSEvalType.eValueEdition Then
+			If gVssEvalType = VSSEvalType.VssEvalTypeEval Or gVssEvalType = VSSEvalType.VssEvalTypeEval Then
 				Me.Text = "NTFS Security Manager v2.2 (Evaluation Version)"
 			Else
 				Me.Text = "NTFS Security Manager v2.2"
@@ -56,9 +56,9 @@ Partial Friend Class MainForm
 			Dim flag As Boolean
 			' Not started or expired evaluation means the form closes after the about dialog;
 			' trial and every other state keep it open.
-			If gVssEvalType = VSSEvalType.eNotStarted Or gblnEvalExpired Or IsNothing(Trim(gstrLicenseType)) Then
+			If gVssEvalType = VSSEvalType.VSSEvalTypeExpired Or gblnEvalExpired Or IsNothing(Trim(gstrLicenseType)) Then
 				flag = False
-			ElseIf gVssEvalType = VSSEvalType.eTrial Then
+			ElseIf gVssEvalType = VSSEvalType.VssEvalTypeEval Then
 				flag = True
 			Else
 				flag = True
@@ -136,11 +136,11 @@ Partial Friend Class MainForm
 		If mnuActionPane.Checked = True Then
 			Splitter1.Visible = True
 			' The strip is shown only in auto-hide mode.
-			If _isAutoHide = True Then ActionPaneStrip.Visible = True
+			If _isAutoHide = True Then tbAction.Visible = True
 		Else
 			Splitter1.Visible = False
 			fraActionPane.Visible = False
-			ActionPaneStrip.Visible = False
+			tbAction.Visible = False
 		End If
 	End Sub
 	
@@ -150,13 +150,13 @@ Partial Friend Class MainForm
 	Private Sub cmdAutoHide_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
 		If _isAutoHide Then
 			_isAutoHide = False
-			cmdAutoHide.Image = AutoHideOffIcon.Image
+			pbAutoHide.Image = pbHideOFF.Image
 			' Leaving auto-hide hides the strip; the new mode is saved through
 			' SetAutoHideModeSetting.
-			ActionPaneStrip.Visible = False
+			tbAction.Visible = False
 		Else
 			_isAutoHide = True
-			cmdAutoHide.Image = AutoHideOnIcon.Image
+			pbAutoHide.Image = pbHideON.Image
 		End If
 		
 		DomainTreeHelpers.SetAutoHideModeSetting(_isAutoHide)
@@ -216,7 +216,7 @@ Partial Friend Class MainForm
 	End Sub
 	
 	Private Sub OnActionNodeSelected(ByVal sender As Object, ByVal e As System.EventArgs)
-		If Not TvwActionStandard.SelectedNode Is Nothing Then RunSelectedAction(cmdRunAction, New System.EventArgs())
+		If Not TvwActionStandard.SelectedNode Is Nothing Then RunSelectedAction(cmdOpen, New System.EventArgs())
 	End Sub
 	
 	Private Sub OnActionTreeKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
@@ -229,7 +229,7 @@ Partial Friend Class MainForm
 	
 	Private Sub OnActionNodeClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
 		TvwActionStandard.SelectedNode = e.Node
-		If Not TvwActionStandard.SelectedNode Is Nothing Then RunSelectedAction(cmdRunAction, New System.EventArgs())
+		If Not TvwActionStandard.SelectedNode Is Nothing Then RunSelectedAction(cmdOpen, New System.EventArgs())
 	End Sub
 	
 	Private Sub RunSelectedAction(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
@@ -344,7 +344,7 @@ Partial Friend Class MainForm
 			' frmResources.
 			If intLoopCount <> 0 Then
 				DomainTreeHelpers.SetMenuFor("Main", 0, 0)
-				Me.ContextMenuStrip = ContxtmnuForMdiForm
+				Me.ContextMenuStrip = mnuContectMenu
 				Me.ContextMenuStrip.Show(Me, New System.Drawing.Point(e.X, e.Y))
 			End If
 		End If
@@ -400,22 +400,22 @@ Partial Friend Class MainForm
 	End Sub
 	
 	Private Sub OnActionNodeActivated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
-		If Not TvwActionStandard.SelectedNode Is Nothing Then RunSelectedAction(cmdRunAction, New System.EventArgs())
+		If Not TvwActionStandard.SelectedNode Is Nothing Then RunSelectedAction(cmdOpen, New System.EventArgs())
 	End Sub
 	
 	Private Sub OnAlertCheckRequested(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
-		LoadActionPaneSettings(cmdAlertCheck, New System.EventArgs())
+		LoadActionPaneSettings(Me, New System.EventArgs())
 	End Sub
 	
 	Private Sub OnAutoHideToggleClicked(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
-		cmdAutoHide_Click(cmdAutoHide, New System.EventArgs())
+		cmdAutoHide_Click(pbAutoHide, New System.EventArgs())
 	End Sub
 	
 	Private Sub OnAutoHideMenuOpening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
 		If _isAutoHide = True Then
-			OptActPaneAutoHide.Checked = True
+			cmnuActionAutoHide.Checked = True
 		Else
-			OptActPaneAutoHide.Checked = False
+			cmnuActionAutoHide.Checked = False
 		End If
 	End Sub
 	

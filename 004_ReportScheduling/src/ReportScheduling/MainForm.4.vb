@@ -200,7 +200,7 @@ Partial Friend Class MainForm
 
     End Sub
 
-    Private Sub OnSpareMenuClick2(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuHelp.Click
+    Private Sub OnSpareMenuClick2(ByVal sender As Object, ByVal e As System.EventArgs) Handles HelpMenu.Click
 
     End Sub
 
@@ -262,7 +262,7 @@ Partial Friend Class MainForm
         Dim blnResult As Boolean
         Dim dlgResult As NTFSManagerCommon.ScanProfileDialogResultEnum
 
-        blnResult = DomainTreeHelpers.InvokeScanProfileMgr(CType(2, ReportConstants.DialogStyle), dlgResult, Nothing, "IsMissing", "IsMissing")
+        blnResult = DomainTreeHelpers.InvokeScanProfileMgr(CType(2, NTFSManagerCommon.ScanProfileDialogStyleEnum), dlgResult, Nothing, "IsMissing", "IsMissing")
     End Sub
 
     Private Sub OpenScanProfilesMenu(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -270,7 +270,7 @@ Partial Friend Class MainForm
 
         On Error GoTo ErrorHandler
 
-        DomainTreeHelpers.InvokeScanProfileMgr(CType(2, ReportConstants.DialogStyle), dlgResult, Nothing, "IsMissing", "IsMissing")
+        DomainTreeHelpers.InvokeScanProfileMgr(CType(2, NTFSManagerCommon.ScanProfileDialogStyleEnum), dlgResult, Nothing, "IsMissing", "IsMissing")
         ' Without this exit, a successful call would fall through into the handler and log an
         ' error.
         Exit Sub

@@ -89,14 +89,14 @@ Partial Friend Class MainForm
         Try
             'For Evaluation Period.....
             Select Case ADConnectionManager.BackEndDatabase
-                Case BackEndDatabaseType.MSAccess
+                Case mGlob.DatabaseOption.MDB
                     StartupHelpers.GObj_DataHandler.CheckDb("ViewReport")
-                Case BackEndDatabaseType.SqlDatabase
+                Case mGlob.DatabaseOption.SQL
                     StartupHelpers.GObj_DataHandler.CheckSQLDBTables("ViewReport")
             End Select
             ' Only the evaluation edition is quota-limited; every other edition skips the count.
             ' The flag is recomputed on every click.
-            If gVssEvalType = VSSEvalType.Evaluation Then
+            If gVssEvalType = VSSEvalType.VssEvalTypeEval Then
                 _isAutoHidden = True
             Else
                 _isAutoHidden = False
@@ -191,24 +191,24 @@ Partial Friend Class MainForm
         ' For Access an ADODB connection is created here. For SQL, OpenDBConnectionEx receives
         ' Nothing, and the table name gets the prefix from GetTableResName.
         Select Case ADConnectionManager.BackEndDatabase
-            Case BackEndDatabaseType.MSAccess
+            Case mGlob.DatabaseOption.MDB
                 dbViewrpt = CreateObject("ADODB.Connection")
                 bIsDbConnected = DomainTreeHelpers.OpenConnection(dbViewrpt, StartupHelpers.GObj_DataHandler.DbName("ViewReport"))
-            Case BackEndDatabaseType.SqlDatabase
+            Case mGlob.DatabaseOption.SQL
                 bIsDbConnected = DomainTreeHelpers.OpenDBConnectionEx(dbViewrpt, StartupHelpers.GObj_DataHandler.SingleSQLDbName("ViewReport"))
                 strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("ViewReport")
         End Select
 
         If bIsDbConnected Then
             Select Case ADConnectionManager.BackEndDatabase
-                Case BackEndDatabaseType.MSAccess
+                Case mGlob.DatabaseOption.MDB
                     rst = CreateObject("ADODB.Recordset")
                     ' The LIKE prefix must match the task text the copy reports are stored under,
                     ' "<Copy Permissions>" as OnCopyPermissionsClick passes to
                     ' AddCopyPermisssionReport. A different task text would not be counted.
                     strSql = "Select * from [tblViewReport] Where TaskName like '<Copy Permissions>%' ORDER BY Date"
                     blnIsRecordResult = DomainTreeHelpers.OpenRecordSet(rst, strSql, dbViewrpt, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-                Case BackEndDatabaseType.SqlDatabase
+                Case mGlob.DatabaseOption.SQL
                     strSql = "Select * from [" & strTableResName & "tblViewReport] Where TaskName like '<Copy Permissions>%' ORDER BY Date"
                     blnIsRecordResult = DomainTreeHelpers.OpenRecordsetEx(dbViewrpt, rst, strSql)
             End Select
@@ -230,7 +230,7 @@ Partial Friend Class MainForm
                 Return True
             Else
                 Select Case ADConnectionManager.BackEndDatabase
-                    Case BackEndDatabaseType.MSAccess
+                    Case mGlob.DatabaseOption.MDB
                         Call DomainTreeHelpers.CloseRecordset(rst, True)
                     Case Else
                         Call DomainTreeHelpers.CloseRecordsetEx(rst)
@@ -238,7 +238,7 @@ Partial Friend Class MainForm
             End If
         End If
         Select Case ADConnectionManager.BackEndDatabase
-            Case BackEndDatabaseType.MSAccess
+            Case mGlob.DatabaseOption.MDB
                 Call DomainTreeHelpers.CloseConnection(dbViewrpt)
             Case Else
                 Call DomainTreeHelpers.CloseDBConnectionEx(dbViewrpt)

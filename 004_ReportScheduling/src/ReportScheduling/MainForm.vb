@@ -11,7 +11,6 @@ Partial Friend Class MainForm
 
 #Region "Properties"
 
-    Public WithEvents custom As System.Windows.Forms.ToolStripStatusLabel
     Public WithEvents vssProgBar As DataGridView
 
 #End Region
@@ -52,12 +51,12 @@ Partial Friend Class MainForm
         Else
             ' Refresh needs at least one column. Print, preview and export each need at least one
             ' row.
-            MnuReportRefresh.Enabled = (ActiveMdiChild.Grd1.columncount > 0)
-            print.Enabled = (ActiveMdiChild.Grd1.rowcount >= 1)
-            MnuReportPrint.Enabled = (ActiveMdiChild.Grd1.rowcount >= 1)
-            preview.Enabled = (ActiveMdiChild.Grd1.rowcount >= 1)
-            export.Enabled = (ActiveMdiChild.Grd1.rowcount >= 1)
-            MnuToolExport.Enabled = (ActiveMdiChild.Grd1.rowcount >= 1)
+            MnuReportRefresh.Enabled = (CObj(ActiveMdiChild).Grd1.columncount > 0)
+            print.Enabled = (CObj(ActiveMdiChild).Grd1.rowcount >= 1)
+            MnuReportPrint.Enabled = (CObj(ActiveMdiChild).Grd1.rowcount >= 1)
+            preview.Enabled = (CObj(ActiveMdiChild).Grd1.rowcount >= 1)
+            export.Enabled = (CObj(ActiveMdiChild).Grd1.rowcount >= 1)
+            MnuToolExport.Enabled = (CObj(ActiveMdiChild).Grd1.rowcount >= 1)
         End If
         Exit Sub
 ErrHandler:
@@ -91,12 +90,12 @@ ErrHandler:
             export.Enabled = False
             MnuToolExport.Enabled = False
         Else
-            MnuReportRefresh.Enabled = (ActiveMdiChild.dgvReportViewer.columncount > 0)
-            print.Enabled = (ActiveMdiChild.dgvReportViewer.rowcount >= 1)
-            MnuReportPrint.Enabled = (ActiveMdiChild.dgvReportViewer.rowcount >= 1)
-            preview.Enabled = (ActiveMdiChild.dgvReportViewer.rowcount >= 1)
-            export.Enabled = (ActiveMdiChild.dgvReportViewer.rowcount >= 1)
-            MnuToolExport.Enabled = (ActiveMdiChild.dgvReportViewer.rowcount >= 1)
+            MnuReportRefresh.Enabled = (CObj(ActiveMdiChild).dgvReportViewer.columncount > 0)
+            print.Enabled = (CObj(ActiveMdiChild).dgvReportViewer.rowcount >= 1)
+            MnuReportPrint.Enabled = (CObj(ActiveMdiChild).dgvReportViewer.rowcount >= 1)
+            preview.Enabled = (CObj(ActiveMdiChild).dgvReportViewer.rowcount >= 1)
+            export.Enabled = (CObj(ActiveMdiChild).dgvReportViewer.rowcount >= 1)
+            MnuToolExport.Enabled = (CObj(ActiveMdiChild).dgvReportViewer.rowcount >= 1)
         End If
         Exit Sub
 ErrHandler:
@@ -147,8 +146,8 @@ ErrHandler:
             InitializeForAppChanges()
             mGlob.blnIsPathChanged = False
         End If
-        If gVssEvalType = VSSEvalType.EvalModeExpired Or _
-           gVssEvalType = VSSEvalType.EvalTypeReportHistory Then
+        If gVssEvalType = VSSEvalType.VSSEvalTypeExpired Or _
+           gVssEvalType = VSSEvalType.VssEvalTypeEval Then
             Me.Text = "NTFS Security Manager v2.2 (Evaluation Version)"
 
         Else
@@ -158,7 +157,7 @@ ErrHandler:
 
         ' Closes the main window when there is no evaluation type, the evaluation has expired, or
         ' no license type is set. Exit Sub skips any further work on the closing form.
-        If gVssEvalType = VSSEvalType.EvalTypeNone Or gblnEvalExpired = True Or IsNothing(gstrLicenseType) Then
+        If gVssEvalType = VSSEvalType.VSSEvalTypeExpired Or gblnEvalExpired = True Or IsNothing(gstrLicenseType) Then
             Me.Close()
             Exit Sub
 
@@ -251,33 +250,33 @@ ErrHandler:
         ' through its tree to a domain and host and then shown from its SQL query.
         If ((ActiveMdiChild.Name = "frmBuiltinReport") Or (ActiveMdiChild.Name = "frmPowerSearchReports")) Then
 
-            If (ActiveMdiChild.BRSelectionInfoObject.IspermissionReport And Not ActiveMdiChild.BRSelectionInfoObject.IsSearchReport) Then
+            If (CObj(ActiveMdiChild).BRSelectionInfoObject.IspermissionReport And Not CObj(ActiveMdiChild).BRSelectionInfoObject.IsSearchReport) Then
                 Dim dtActivemDIChild As New DataTable
-                SavePermissionDataInTableForReportViwer(ActiveMdiChild.Grd1, dtActivemDIChild)
-                ShowReportViewerForPermissionReports(ActiveMdiChild, dtActivemDIChild, ReportViewAction.ShowReportViewWindow, ActiveMdiChild.FieldDisplayName, "Nothing", "Nothing", ActiveMdiChild.ReportDate)
+                SavePermissionDataInTableForReportViwer(CObj(ActiveMdiChild).Grd1, dtActivemDIChild)
+                ShowReportViewerForPermissionReports(ActiveMdiChild, dtActivemDIChild, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow, CObj(ActiveMdiChild).FieldDisplayName, "Nothing", "Nothing", CObj(ActiveMdiChild).ReportDate)
             Else
-                If (ActiveMdiChild.BRSelectionInfoObject.IsSearchReport) Then
+                If (CObj(ActiveMdiChild).BRSelectionInfoObject.IsSearchReport) Then
                     ' The unsaved-search placeholder is shown in the header without its angle
                     ' brackets.
-                    If (String.Equals(ActiveMdiChild.BRSelectionInfoObject.SearchReportName, "<New search(unsaved)>", StringComparison.InvariantCultureIgnoreCase)) Then
-                        ActiveMdiChild.ReportHeaderName = "New search(unsaved)"
+                    If (String.Equals(CObj(ActiveMdiChild).BRSelectionInfoObject.SearchReportName, "<New search(unsaved)>", StringComparison.InvariantCultureIgnoreCase)) Then
+                        CObj(ActiveMdiChild).ReportHeaderName = "New search(unsaved)"
                     Else
-                        ActiveMdiChild.ReportHeaderName = ActiveMdiChild.BRSelectionInfoObject.SearchReportName
+                        CObj(ActiveMdiChild).ReportHeaderName = CObj(ActiveMdiChild).BRSelectionInfoObject.SearchReportName
                     End If
                 End If
                 Dim objdtfrmBuiltinReport As New DataTable
-                SavePermissionDataInTableForReportViwer(ActiveMdiChild.Grd1, objdtfrmBuiltinReport)
-                ShowReportViewerForPermissionReports(ActiveMdiChild, objdtfrmBuiltinReport, ReportViewAction.ShowReportViewWindow, ActiveMdiChild.FieldDisplayName, "Nothing", "Nothing", ActiveMdiChild.ReportDate)
+                SavePermissionDataInTableForReportViwer(CObj(ActiveMdiChild).Grd1, objdtfrmBuiltinReport)
+                ShowReportViewerForPermissionReports(ActiveMdiChild, objdtfrmBuiltinReport, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow, CObj(ActiveMdiChild).FieldDisplayName, "Nothing", "Nothing", CObj(ActiveMdiChild).ReportDate)
             End If
         ElseIf ((ActiveMdiChild.Name = "frmPermissionsChangeHistory") Or (ActiveMdiChild.Name = "frmCAPHistory")) Then
 
             Dim dtclassAces As New DataTable
-            SavePermissionDataInTableForReportViwer(ActiveMdiChild.dgvReportViewer, dtclassAces)
-            ActiveMdiChild.ReportHeaderName = "Change History"
-            ShowReportViewerForPermissionChangeReports(ActiveMdiChild, dtclassAces, ActiveMdiChild.Fromdate, ActiveMdiChild.Todate, ActiveMdiChild.Viewmode, ReportViewAction.ShowReportViewWindow, Nothing, "Nothing", "Nothing", ActiveMdiChild.ReportDate)
+            SavePermissionDataInTableForReportViwer(CObj(ActiveMdiChild).dgvReportViewer, dtclassAces)
+            CObj(ActiveMdiChild).ReportHeaderName = "Change History"
+            ShowReportViewerForPermissionChangeReports(ActiveMdiChild, dtclassAces, CObj(ActiveMdiChild).Fromdate, CObj(ActiveMdiChild).Todate, CObj(ActiveMdiChild).Viewmode, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow, Nothing, "Nothing", "Nothing", CObj(ActiveMdiChild).ReportDate)
         Else
-            GetDomainHost(ActiveMdiChild.tvwEnterprise, StartupHelpers.GObj_DataHandler.GStr_Resource, strResource, strHostName)
-            ShowReportViewerEX(ActiveMdiChild, ActiveMdiChild.ReportViewerSQLQuery, ActiveMdiChild.ReportDBName, ReportViewAction.ShowReportViewWindow, "", _
+            GetDomainHost(CObj(ActiveMdiChild).tvwEnterprise, StartupHelpers.GObj_DataHandler.GStr_Resource, strResource, strHostName)
+            ShowReportViewerEX(ActiveMdiChild, CObj(ActiveMdiChild).ReportViewerSQLQuery, CObj(ActiveMdiChild).ReportDBName, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow, "", _
                  strResource, strHostName, False, Nothing)
         End If
         LockWindowUpdate(0)
@@ -287,7 +286,7 @@ ErrHandler:
 
     Public Sub MnuReportRefresh_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuReportRefresh.Click
 
-        RefreshData(Keys.F5, SourceControlMode.SourceControlNothing)
+        RefreshData(Keys.F5, NTFSManagerCommon.SourceControlEnum.SourceControlNothing)
 
 
     End Sub

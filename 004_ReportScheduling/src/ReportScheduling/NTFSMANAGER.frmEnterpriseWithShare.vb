@@ -54,7 +54,7 @@ Partial Friend Class ShareSelectionForm
                 If TabSaveOK Then
                     ' 128 is the ADO adExecuteNoRecords option, so the delete returns no
                     ' recordset.
-                    ADOConnLocal.Execute("Delete from [" & SQLTBN & "tblSchedules] where [STab] = " & DomainTreeHelpers.Quotes(ParentTab), , 128S)
+                    ADOConnLocal.Execute("Delete from [" & SQLTBN & "tblSchedules] where [STab] = " & mGlob.Quotes(ParentTab), , 128S)
                 End If
 
                 'UseTempTables 
@@ -157,7 +157,7 @@ Partial Friend Class ShareSelectionForm
             For ParentCount = 0 To CType(ReportTree.Nodes.Count - 1, Int16)
                 ParentTab = ReportTree.Nodes(ParentCount).Name
 
-                ADOConnLocal.Execute("Delete from [" & SQLTBN & "tblSchedules] where [STab] = " & DomainTreeHelpers.Quotes(ParentTab), , 128S)
+                ADOConnLocal.Execute("Delete from [" & SQLTBN & "tblSchedules] where [STab] = " & mGlob.Quotes(ParentTab), , 128S)
 
                 DomainTreeHelpers.SaveReportHostInputOption(ParentTab, Nothing, True, HostInputOption, ScanProfileName, ListType)
 
@@ -285,7 +285,7 @@ Partial Friend Class ShareSelectionForm
 
             Me.Refresh()
 
-            My.Forms.MainForm.msg.Text = "Loading available domains..."
+            My.Forms.MainForm.MessageLabel.Text = "Loading available domains..."
 
             _allowDomainSelection = gobjReportInfo.AllowDomainSelection
             ' A maximum of -1 means any number of servers; HasCheckedServer relies on this flag.
@@ -307,7 +307,7 @@ Partial Friend Class ShareSelectionForm
                 tvwEnterprise.HideSelection = False
             End If
 
-            My.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.MessageLabel.Text = ""
 
             If gobjReportInfo.IsSearchReport = False Then
                 ' The profile is whatever follows the first "|" in the report name, so
@@ -323,14 +323,14 @@ Partial Friend Class ShareSelectionForm
 
             If _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                 If gobjReportInfo.IsDomainReport Then
-                    My.Forms.MainForm.msg.Text = "Loading selected domains..."
+                    My.Forms.MainForm.MessageLabel.Text = "Loading selected domains..."
                     LoadDomainHostChecks(tvwEnterprise, ScanProfileName, gobjReportInfo.IsStandardReport)
                 Else
                     If gobjReportInfo.IsSearchReport Then
-                        My.Forms.MainForm.msg.Text = "Loading selected servers..."
+                        My.Forms.MainForm.MessageLabel.Text = "Loading selected servers..."
                         LoadTaskHostSelection(tvwEnterprise, gobjReportInfo.TempReportName)
                     Else
-                        My.Forms.MainForm.msg.Text = "Loading selected servers..."
+                        My.Forms.MainForm.MessageLabel.Text = "Loading selected servers..."
                         If gobjReportInfo.IsPermissionsReport = False Then
                             LoadSelectedServers(tvwEnterprise, ScanProfileName, gobjReportInfo.IsStandardReport)
                         Else
@@ -343,7 +343,7 @@ Partial Friend Class ShareSelectionForm
                 DomainTreeHelpers.LoadSelectedScanProfile(_profileName, cboScanProfiles)
             End If
 
-            My.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.MessageLabel.Text = ""
 
             ' Scrolls back to the first root node after filling, which can leave the view scrolled
             ' down.

@@ -18,17 +18,17 @@ Private Sub DeleteStaleScheduleRows(ByRef txtCtrl As Object, ByRef SaveSearch As
     ' would be empty.
     If txtCtrl.Items.Count = 0 Then Exit Sub
     For lIndex = 0 To txtCtrl.Items.Count - 1
-        strReportList = strReportList & DomainTreeHelpers.Quotes(txtCtrl.Items(lIndex)) & ","
+        strReportList = strReportList & mGlob.Quotes(txtCtrl.Items(lIndex)) & ","
     Next
     ' Drops the comma left after the last item, e.g. three items give three quoted names with two
     ' commas between them.
     strReportList = Strings.Left(strReportList, Len(strReportList) - 1)
 
-    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSACCESS Then
+    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
         cn = CreateObject("ADODB.Connection")
         blnissave = DomainTreeHelpers.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 
-    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.SQLSERVER Then
+    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
         blnissave = DomainTreeHelpers.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
         ' Only SQL Server gets a table-name prefix; on Access strlSQL stays empty, so the
         ' bracketed names are bare.
@@ -39,9 +39,9 @@ Private Sub DeleteStaleScheduleRows(ByRef txtCtrl As Object, ByRef SaveSearch As
         If DomainTreeHelpers.ISEmpty(TaskName) = False Then
             ' 128 is ADO's adExecuteNoRecords, so no recordset is built for these deletes.
             cn.Execute("Delete from [" & strlSQL & "tblScheduledReports] where [TaskName] = " _
-                  & DomainTreeHelpers.Quotes(TaskName) & " and  [Report Name] not in (" & strReportList & ")", , 128S)
+                  & mGlob.Quotes(TaskName) & " and  [Report Name] not in (" & strReportList & ")", , 128S)
             cn.Execute("Delete from [" & strlSQL & "tblSchedules] where [TaskName] = " _
-                           & DomainTreeHelpers.Quotes(TaskName) & " and [STab] not in (" & strReportList & ")", , 128S)
+                           & mGlob.Quotes(TaskName) & " and [STab] not in (" & strReportList & ")", , 128S)
         Else
             cn.Execute("Delete from [" & strlSQL & "tblScheduledReports] where [Report Name] not in (" & strReportList & ")", , 128S)
             cn.Execute("Delete from [" & strlSQL & "tblSchedules] where [STab] not in (" & strReportList & ")", , 128S)
@@ -52,10 +52,10 @@ Private Sub DeleteStaleScheduleRows(ByRef txtCtrl As Object, ByRef SaveSearch As
             If DomainTreeHelpers.ISEmpty(TaskName) = False Then
 
                 cn.Execute("Delete from [" & strlSQL & "tblDomainScanOption] where [TaskName] = " _
-                  & DomainTreeHelpers.Quotes(TaskName) & " and [Report Name] not in (" & strReportList & ")", , 128S)
+                  & mGlob.Quotes(TaskName) & " and [Report Name] not in (" & strReportList & ")", , 128S)
 
                 cn.Execute("Delete from [" & strlSQL & "tblDomainSummaryHostsList] where [TaskName] = " _
-                  & DomainTreeHelpers.Quotes(TaskName) & " and [Report Name] not in (" & strReportList & ")", , 128S)
+                  & mGlob.Quotes(TaskName) & " and [Report Name] not in (" & strReportList & ")", , 128S)
             Else
 
                 cn.Execute("Delete from [" & strlSQL & "tblDomainScanOption] where [Report Name] not in (" & strReportList & ")", , 128S)
@@ -66,15 +66,15 @@ Private Sub DeleteStaleScheduleRows(ByRef txtCtrl As Object, ByRef SaveSearch As
         Else
             If DomainTreeHelpers.ISEmpty(TaskName) = False Then
                 cn.Execute("Delete from [" & strlSQL & "tblCriteria1] where [TaskName] = " _
-                         & DomainTreeHelpers.Quotes(TaskName) & " and [ReportID] not in (" & strReportList & ")", , 128S)
+                         & mGlob.Quotes(TaskName) & " and [ReportID] not in (" & strReportList & ")", , 128S)
                 cn.Execute("Delete from [" & strlSQL & "tblCriteria2] where [TaskName] = " _
-                         & DomainTreeHelpers.Quotes(TaskName) & " and [ReportID] not in (" & strReportList & ")", , 128S)
+                         & mGlob.Quotes(TaskName) & " and [ReportID] not in (" & strReportList & ")", , 128S)
             Else
                 cn.Execute("Delete from [" & strlSQL & "tblCriteria1] where [ReportID] not in (" & strReportList & ")", , 128S)
                 cn.Execute("Delete from [" & strlSQL & "tblCriteria2] where [ReportID] not in (" & strReportList & ")", , 128S)
             End If
         End If
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabaseType.MSACCESS Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             DomainTreeHelpers.CloseConnection(cn)
         Else
             Call DomainTreeHelpers.CloseDBConnectionEx(cn)

@@ -37,11 +37,11 @@ Partial Friend Class PowerExportForm
         ' On Error Resume Next lets every path reach that release, so it must stay the last step.
         DomainTreeHelpers.LockWindowUpdate(CType(objListView.Handle, System.IntPtr).ToInt32)
 
-        If ADConnectionManager.BackEndDatabase = ConnectionManager.Database.Access Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
             objCon = CreateObject("ADODB.Connection")
             blnOK = DomainTreeHelpers.OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = ConnectionManager.Database.MSSQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
             blnOK = DomainTreeHelpers.OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strTableName2 = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
@@ -49,16 +49,16 @@ Partial Friend Class PowerExportForm
 
         ' For Access the prefix is empty and the bare table name is used. For SQL Server the table
         ' name gets the resolved resource-name prefix.
-        strSql = "Select * from [" + strTableName2 + "tblSharedFoldersList] where [ReportID] = " & DomainTreeHelpers.Quotes(strIndexID)
+        strSql = "Select * from [" + strTableName2 + "tblSharedFoldersList] where [ReportID] = " & mGlob.Quotes(strIndexID)
 
         If blnOK Then
 
-            If ADConnectionManager.BackEndDatabase = ConnectionManager.Database.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 objRstItems = CreateObject("ADODB.Recordset")
                 blnRecOpen =
                     DomainTreeHelpers.OpenRecordSet(objRstItems, strSql, objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = ConnectionManager.Database.MSSQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 blnRecOpen = DomainTreeHelpers.OpenRecordsetEx(objCon, objRstItems, strSql)
             End If
@@ -158,7 +158,7 @@ Partial Friend Class PowerExportForm
 
                 ' Recordsets and connections are closed with the helper for the same backend that
                 ' opened them.
-                If ADConnectionManager.BackEndDatabase = ConnectionManager.Database.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                     DomainTreeHelpers.CloseRecordset(objRstItems)
                 Else
@@ -167,7 +167,7 @@ Partial Friend Class PowerExportForm
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = ConnectionManager.Database.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 DomainTreeHelpers.CloseConnection(objCon)
             Else
@@ -483,10 +483,10 @@ Partial Friend Class PowerExportForm
 		objListView.Text = String.Empty
 		blnOK = False
 		
-		If ADConnectionManager.BackEndDatabase = ConnectionManager.Database.Access Then
+		If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 			objCon = CreateObject("ADODB.Connection")
 			blnOK = DomainTreeHelpers.OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
-		ElseIf ADConnectionManager.BackEndDatabase = ConnectionManager.Database.MSSQLServer Then
+		ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
             blnOK = DomainTreeHelpers.OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strTableName2 = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
@@ -494,16 +494,16 @@ Partial Friend Class PowerExportForm
 
         ' Rows must match both the report name and the object type.
         strSql = "Select * from [" + strTableName2 + "tblHostsListForObjectEnum] where [Report Name] = " & _
-            DomainTreeHelpers.Quotes(strReportName) & " And [Enum Object Type] = " & DomainTreeHelpers.Quotes(enumObjectType)
+            mGlob.Quotes(strReportName) & " And [Enum Object Type] = " & mGlob.Quotes(enumObjectType)
 
         If blnOK Then
 
-            If ADConnectionManager.BackEndDatabase = ConnectionManager.Database.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 objRstItems = CreateObject("ADODB.Recordset")
                 blnRecOpen =
                     DomainTreeHelpers.OpenRecordSet(objRstItems, strSql, objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = ConnectionManager.Database.MSSQLServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 blnRecOpen = DomainTreeHelpers.OpenRecordsetEx(objCon, objRstItems, strSql)
             End If
@@ -528,7 +528,7 @@ Partial Friend Class PowerExportForm
                     objRstItems.MoveNext()
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = ConnectionManager.Database.Access Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                     DomainTreeHelpers.CloseRecordset(objRstItems)
                 Else
@@ -537,7 +537,7 @@ Partial Friend Class PowerExportForm
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = ConnectionManager.Database.Access Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 DomainTreeHelpers.CloseConnection(objCon)
             Else

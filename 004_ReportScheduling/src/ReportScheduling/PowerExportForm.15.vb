@@ -26,10 +26,10 @@ Partial Friend Class PowerExportForm
         'Initialize values
         bRes = True
 
-        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             lobj_Connection = CreateObject("ADODB.Connection")
             lbln_Open = OpenConnection(lobj_Connection, GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.sDB Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             lbln_Open = OpenDBConnectionEx(lobj_Connection, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             ' On SQL Server, table names carry a prefix from GetTableResName. On Access the prefix
             ' stays empty, so the bracketed name is the plain table.
@@ -52,7 +52,7 @@ Partial Friend Class PowerExportForm
 
             ' Each close call must match the way the connection was opened, ADO directly for
             ' Access and the Ex helpers for SQL Server.
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(lobj_Connection)
             Else
                 CloseDBConnectionEx(lobj_Connection)
@@ -92,22 +92,22 @@ Partial Friend Class PowerExportForm
         ' returns 0 and Mid starts at 1, so the whole flag is used.
         sDomainName = VB.Mid(pEnumFlag, InStr(pEnumFlag, "-") + 1)
 
-        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             lobj_Connection = CreateObject("ADODB.Connection")
             lbln_Open = OpenConnection(lobj_Connection, GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.sDB Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             lbln_Open = OpenDBConnectionEx(lobj_Connection, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             lstrTableResName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
 
         If lbln_Open = True Then
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 lobj_Recordset = CreateObject("ADODB.Recordset")
                 lbln_DataExists = OpenRecordSet(lobj_Recordset, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & Quotes(pReportName) & " And [Enum Object Type] = " & Quotes(pEnumFlag), lobj_Connection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
                 ' Access keeps tblStatus without a prefix, so the caller's prefix is cleared here.
                 ' The parameter is ByVal, so the caller's value is unchanged.
                 lstrInstanceName = String.Empty
-            ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.sDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 lbln_DataExists = OpenRecordsetEx(lobj_Connection, lobj_Recordset, "Select * from [" & lstrTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(pReportName) & " And [Enum Object Type] = " & Quotes(pEnumFlag))
             End If
 
@@ -134,14 +134,14 @@ Partial Friend Class PowerExportForm
                     lobj_Recordset.MoveNext()
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(lobj_Recordset, True)
                 Else
                     CloseRecordsetEx(lobj_Recordset)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(lobj_Connection)
             Else
                 CloseDBConnectionEx(lobj_Connection)
@@ -175,10 +175,10 @@ Partial Friend Class PowerExportForm
         Dim lstrInstanceName As String = String.Empty
 
 
-        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             lobj_Connection = CreateObject("ADODB.Connection")
             lbln_Open = OpenConnection(lobj_Connection, GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.sDB Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             lbln_Open = OpenDBConnectionEx(lobj_Connection, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             lstrInstanceName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -186,13 +186,13 @@ Partial Friend Class PowerExportForm
         lobjEnumerator = New Enumerator
 
         If lbln_Open = True Then
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 lobj_Recordset = CreateObject("ADODB.Recordset")
                 ' A value of 3 is adUseClient. A client-side cursor is needed so RecordCount below
                 ' returns the real row count and not -1.
                 lobj_Recordset.CursorLocation = 3
                 lbln_DataExists = OpenRecordSet(lobj_Recordset, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & Quotes(pReportName) & " And [Enum Object Type] = " & Quotes(pEnumFlag), lobj_Connection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.sDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' The client cursor location is required here for the same RecordCount reason as
                 ' the Access branch.
                 lbln_DataExists = OpenRecordsetEx_WithLocation(lobj_Connection, lobj_Recordset, "Select * from [" & lstrInstanceName & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(pReportName) & " And [Enum Object Type] = " & Quotes(pEnumFlag), CursorLocation.adUseClient)
@@ -208,9 +208,9 @@ Partial Friend Class PowerExportForm
                     GObj_DataHandler.GStr_Resource = "Reports"
                     GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
                     lobjEnumerator.GObj_DataHandler = GObj_DataHandler
-                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         GObj_DataHandler.CheckDb("Enumerator")
-                    ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.sDB Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         GObj_DataHandler.CheckSQLDBTables("Enumerator")
                     End If
                     ' The array bounds rely on RecordCount being accurate, which holds only with
@@ -227,14 +227,14 @@ Partial Friend Class PowerExportForm
                     lobj_Recordset.MoveNext()
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(lobj_Recordset, True)
                 Else
                     CloseRecordsetEx(lobj_Recordset)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(lobj_Connection)
             Else
                 CloseDBConnectionEx(lobj_Connection)
@@ -284,22 +284,22 @@ Partial Friend Class PowerExportForm
             lstr_WhereString = VB.Left(lstr_WhereString, Len(lstr_WhereString) - 1)
         End If
 
-        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             lobj_Connection = CreateObject("ADODB.Connection")
             lbln_Open = OpenConnection(lobj_Connection, GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.sDB Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             lbln_Open = OpenDBConnectionEx(lobj_Connection, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             LstrInstanceName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
 
         If lbln_Open = True Then
 
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 lobj_Recordset = CreateObject("ADODB.Recordset")
                 ' lbln_EOF receives the open result, so True here means the recordset opened, not
                 ' that it is at its end.
                 lbln_EOF = OpenRecordSet(lobj_Recordset, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & Quotes(pReportName) & " And [Enum Object Type] = " & Quotes("Reports-Enumeration-UserGroups"), lobj_Connection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.sDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 lbln_EOF = OpenRecordsetEx(lobj_Connection, lobj_Recordset, "Select * from [" & LstrInstanceName & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(pReportName) & " And [Enum Object Type] = " & Quotes("Reports-Enumeration-UserGroups"))
             End If
 
@@ -313,14 +313,14 @@ Partial Friend Class PowerExportForm
                     lobj_Recordset.MoveNext()
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(lobj_Recordset, True)
                 Else
                     CloseRecordsetEx(lobj_Recordset)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(lobj_Connection)
             Else
                 CloseDBConnectionEx(lobj_Connection)
@@ -346,19 +346,19 @@ Partial Friend Class PowerExportForm
 
 
         Try
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 lobj_Connection = CreateObject("ADODB.Connection")
                 lbln_Open = OpenConnection(lobj_Connection, pIniFileName)
-            ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.sDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 lbln_Open = OpenDBConnectionEx(lobj_Connection, pIniFileName)
             End If
 
 
             If lbln_Open = True Then
-                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     lobj_Recordset = CreateObject("ADODB.Recordset")
                     bRes = OpenRecordSet(lobj_Recordset, "Select * from [tblAccountsList] where [ReportID] = " & Quotes(pReportName), lobj_Connection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.sDB Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     bRes = OpenRecordsetEx(lobj_Connection, lobj_Recordset, "Select * from [" & pInstanceName & "tblAccountsList] where [ReportID] = " & Quotes(pReportName))
                 End If
 
@@ -372,14 +372,14 @@ Partial Friend Class PowerExportForm
 
                         lobj_Recordset.MoveNext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(lobj_Recordset, True)
                     Else
                         CloseRecordsetEx(lobj_Recordset)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(lobj_Connection)
                 Else
                     CloseDBConnectionEx(lobj_Connection)
@@ -415,22 +415,22 @@ Partial Friend Class PowerExportForm
 
         Dim lstrHostName As String = Nothing
 
-        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             lobj_Connection = CreateObject("ADODB.Connection")
             lbln_Open = OpenConnection(lobj_Connection, pIniFileName)
-        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.sDB Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             lbln_Open = OpenDBConnectionEx(lobj_Connection, pIniFileName)
         End If
 
         If lbln_Open = True Then
 
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 lobj_Recordset = CreateObject("ADODB.Recordset")
                 ' Hosts are selected by report name alone, with no filter on enumeration type. The
                 ' same account list is saved once for every host row. With no host rows, nothing
                 ' is saved.
                 bRes = OpenRecordSet(lobj_Recordset, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & Quotes(pReportName), lobj_Connection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.sDB Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 bRes = OpenRecordsetEx(lobj_Connection, lobj_Recordset, "Select * from [" & pInstanceName & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(pReportName))
             End If
 
@@ -447,7 +447,7 @@ Partial Friend Class PowerExportForm
                 ' the stored value unchanged.
                 My.Settings.ReuseEnumeration = Me.IncludeDisabledCheckBox.Checked
                 My.Settings.Save()
-                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(lobj_Recordset, True)
                 Else
                     CloseRecordsetEx(lobj_Recordset)
@@ -455,7 +455,7 @@ Partial Friend Class PowerExportForm
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DBType.mDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(lobj_Connection)
             Else
                 CloseDBConnectionEx(lobj_Connection)

@@ -82,7 +82,7 @@ Partial Friend Class PowerExportForm
 				' The row is removed from the store before the list item, and the filter uses the
 				' selected report node's Name. A report node must therefore be selected. Only the
 				' first selected account is removed.
-				If ADConnectionManager.BackEndDatabase = eDBMode.AccessDB Then
+				If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 					Zap("tblAccountsList", StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), "[ReportID] = " & Quotes(tvwReports.SelectedNode.Name) & " And [Account Name] = " & Quotes(lvwSelectedAccounts.SelectedItems(0).Text))
 				Else
 					If ADConnectionManager.BackEndDatabase = eDBMode.SQLDB Then
@@ -376,23 +376,23 @@ L0:
 		blnOpenConnection = False
 		blnOpenRecordset = False
 		
-		If ADConnectionManager.BackEndDatabase = eDBMode.AccessDB Then
+		If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 			objConnection = CreateObject("ADODB.Connection")
 			blnOpenConnection = OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 			
-		ElseIf ADConnectionManager.BackEndDatabase = eDBMode.SQLDB Then
+		ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 			blnOpenConnection = OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
 			strDBName = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
 		End If
 		objEnumerator = New Enumerator
 		
 		If blnOpenConnection Then
-			If ADConnectionManager.BackEndDatabase = eDBMode.AccessDB Then
+			If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 				objRst = CreateObject("ADODB.Recordset")
 				objRst.CursorLocation = 3 'set the property to accept the recent changes made in DB
 				' Only hosts stored for this report with the shares enumeration type are read.
 				blnOpenRecordset = OpenRecordSet(objRst, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strRptName) & " And [Enum Object Type] = " & Quotes("Reports-Enumeration-Shares"), objConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-			ElseIf ADConnectionManager.BackEndDatabase = eDBMode.SQLDB Then 
+			ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then 
 				blnOpenRecordset = OpenRecordsetEx_WithLocation(objConnection, objRst, "Select * from [" & strDBName & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strRptName) & " And [Enum Object Type] = " & Quotes("Reports-Enumeration-Shares"), CursorLocation.adUseClient)
 			End If
 			
@@ -404,7 +404,7 @@ L0:
 					StartupHelpers.GObj_DataHandler.GStr_Resource = "Reports"
 					StartupHelpers.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
 					objEnumerator.GObj_DataHandler = StartupHelpers.GObj_DataHandler
-					If ADConnectionManager.BackEndDatabase = eDBMode.AccessDB Then
+					If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 						StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
 					ElseIf ADConnectionManager.BackEndDatabase = eDBMode.SQLDB Then 
 						StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
@@ -434,13 +434,13 @@ L0:
 					objRst.MoveNext()
 				End While
 				
-				If ADConnectionManager.BackEndDatabase = eDBMode.AccessDB Then
+				If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 					CloseRecordset(objRst, True)
 				Else
 					CloseRecordsetEx(objRst)
 				End If
 			End If
-			If ADConnectionManager.BackEndDatabase = eDBMode.AccessDB Then
+			If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 				CloseConnection(objConnection)
 			Else
 				CloseDBConnectionEx(objConnection)
@@ -471,17 +471,17 @@ L0:
 		' With no hosts for the report, nothing is queried, but the first existing folder is still
 		' selected below.
 		If Not ISEmpty(strServers) Then
-			If ADConnectionManager.BackEndDatabase = eDBMode.AccessDB Then
+			If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 				objConnection = CreateObject("ADODB.Connection")
 				blnDBOpen = OpenConnection(objConnection, strDBName)
-			ElseIf ADConnectionManager.BackEndDatabase = eDBMode.SQLDB Then 
+			ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then 
 				blnDBOpen = OpenDBConnectionEx(objConnection, strDBName)
 			End If
 			If blnDBOpen Then
-				If ADConnectionManager.BackEndDatabase = eDBMode.AccessDB Then
+				If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 					objRst = CreateObject("ADODB.Recordset")
 					blnRstOpen = OpenRecordSet(objRst, "Select * from [tblShares] where [ServerName] in " & strServers, objConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-				ElseIf ADConnectionManager.BackEndDatabase = eDBMode.SQLDB Then 
+				ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then 
 					blnRstOpen = OpenRecordsetEx(objConnection, objRst, "Select * from [" & strTablePrefix & "tblShares] where [ServerName] in " & strServers)
 				End If
 				If blnRstOpen Then
@@ -491,13 +491,13 @@ L0:
 						AddFolderListItem(lvwFolders, LCase(objRst("Share Path").Value), colFolderNames, objRst("DomainName").value)
 						objRst.MoveNext()
 					End While
-					If ADConnectionManager.BackEndDatabase = eDBMode.AccessDB Then
+					If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 						CloseRecordset(objRst, True)
 					Else
 						CloseRecordsetEx(objRst)
 					End If
 				End If
-				If ADConnectionManager.BackEndDatabase = eDBMode.AccessDB Then
+				If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 					CloseConnection(objConnection)
 				Else
 					CloseDBConnectionEx(objConnection)

@@ -35,30 +35,30 @@ Partial Friend Class PowerExportForm
         ' Access uses the plain table name. SQL Server prepends the table prefix resolved for
         ' "TempScheduleInfo".
         Select Case NTFSManagerCommon.ADConnectionManager.BackEndDatabase
-            Case DBServerType.Access
+            Case mGlob.DatabaseOption.MDB
                 strDBName = StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")
                 strTableName = "tblHostsListForObjectEnum"
-            Case DBServerType.SQLServer
+            Case mGlob.DatabaseOption.SQL
                 strDBName = StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")
                 strTableName = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo") & "tblHostsListForObjectEnum"
         End Select
 
         blnResult = False
         Select Case NTFSManagerCommon.ADConnectionManager.BackEndDatabase
-            Case DBServerType.Access
+            Case mGlob.DatabaseOption.MDB
                 connCursor = CreateObject("ADODB.Connection")
                 blnResult = OpenConnection(connCursor, strDBName)
-            Case DBServerType.SQLServer
+            Case mGlob.DatabaseOption.SQL
                 blnResult = OpenDBConnectionEx(connCursor, strDBName)
         End Select
 
         If blnResult = True Then
             Select Case NTFSManagerCommon.ADConnectionManager.BackEndDatabase
-                Case DBServerType.Access
+                Case mGlob.DatabaseOption.MDB
                     strSQL = "Select * from [" & strTableName & "] where [Report Name] = " & Quotes(strReportID)
                     rsCursor = CreateObject("ADODB.Recordset")
                     blnResult = OpenRecordSet(rsCursor, strSQL, connCursor, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-                Case DBServerType.SQLServer
+                Case mGlob.DatabaseOption.SQL
                     strSQL = "Select * from [" & strTableName & "] where [Report Name] = " & Quotes(strReportID)
                     blnResult = OpenRecordsetEx(connCursor, rsCursor, strSQL)
             End Select
@@ -84,17 +84,17 @@ Partial Friend Class PowerExportForm
                 Loop
 
                 Select Case NTFSManagerCommon.ADConnectionManager.BackEndDatabase
-                    Case DBServerType.Access
+                    Case mGlob.DatabaseOption.MDB
                         CloseRecordset(rsCursor, True)
-                    Case DBServerType.SQLServer
+                    Case mGlob.DatabaseOption.SQL
                         CloseRecordsetEx(rsCursor)
                 End Select
             End If
 
             Select Case NTFSManagerCommon.ADConnectionManager.BackEndDatabase
-                Case DBServerType.Access
+                Case mGlob.DatabaseOption.MDB
                     CloseConnection(connCursor)
-                Case DBServerType.SQLServer
+                Case mGlob.DatabaseOption.SQL
                     CloseDBConnectionEx(connCursor)
             End Select
         End If
@@ -247,14 +247,14 @@ Partial Friend Class PowerExportForm
         If plvwFolder.Items.Count = 0 Then Exit Sub
 
         Select Case NTFSManagerCommon.ADConnectionManager.BackEndDatabase
-            Case DBServerType.Access
+            Case mGlob.DatabaseOption.MDB
                 cnnADO = CreateObject("ADODB.Connection")
                 ' The report's existing rows are deleted before the connection is opened. This
                 ' makes the save a full replacement of the report's folder list, not an append. It
                 ' also means the delete has already happened before any insert below runs.
                 Call Zap("tblSharedFoldersList", pstrDBName, "[ReportID] = " & Quotes(pstrReportID))
                 blnOpen = OpenConnection(cnnADO, pstrDBName)
-            Case DBServerType.SQLServer
+            Case mGlob.DatabaseOption.SQL
                 ' SQL Server names are built from the table prefix in square brackets, matching
                 ' the insert query below.
                 Call ZapSQLTable("[" & pstrTablePrefix & "tblSharedFoldersList]", pstrDBName, "[ReportID] = " & Quotes(pstrReportID))
@@ -264,12 +264,12 @@ Partial Friend Class PowerExportForm
         If blnOpen = True Then
 
             Select Case NTFSManagerCommon.ADConnectionManager.BackEndDatabase
-                Case DBServerType.Access
+                Case mGlob.DatabaseOption.MDB
                     rsCustomizedReportList = CreateObject("ADODB.Recordset")
                     ' "where 1=2" never matches a row. It opens an empty, updatable recordset
                     ' whose only use is AddNew for inserting rows.
                     blnResult = OpenRecordSet(rsCustomizedReportList, "Select * from [tblSharedFoldersList] where 1=2", cnnADO, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
-                Case DBServerType.SQLServer
+                Case mGlob.DatabaseOption.SQL
                     blnResult = OpenRecordsetEx(cnnADO, rsCustomizedReportList, "Select * from [" & pstrTablePrefix & "tblSharedFoldersList] where 1=2")
             End Select
 
@@ -300,17 +300,17 @@ Partial Friend Class PowerExportForm
                     rsCustomizedReportList.Update()
                 Next
                 Select Case NTFSManagerCommon.ADConnectionManager.BackEndDatabase
-                    Case DBServerType.Access
+                    Case mGlob.DatabaseOption.MDB
                         CloseRecordset(rsCustomizedReportList, True)
-                    Case DBServerType.SQLServer
+                    Case mGlob.DatabaseOption.SQL
                         CloseRecordsetEx(rsCustomizedReportList)
                 End Select
             End If
 
             Select Case NTFSManagerCommon.ADConnectionManager.BackEndDatabase
-                Case DBServerType.Access
+                Case mGlob.DatabaseOption.MDB
                     CloseConnection(cnnADO)
-                Case DBServerType.SQLServer
+                Case mGlob.DatabaseOption.SQL
                     CloseDBConnectionEx(cnnADO)
             End Select
         End If
@@ -385,7 +385,7 @@ Partial Friend Class PowerExportForm
         End If
 
         If IsNothing(_exportFolder) = False Then
-            mobjProcessingDialog = New ImportProgressDialog
+            mobjProcessingDialog = New ProgressDialogController
             mobjProcessingDialog.DialogCaption = "Importing..."
             mobjProcessingDialog.DataCollectorObject = Me
             mobjProcessingDialog.ProgressDialog = My.Forms.frmProgressDialog

@@ -24,11 +24,11 @@ Partial Friend Class PowerExportForm
 
         Select Case (ADConnectionManager.BackEndDatabase)
 
-            Case (ConnectionBackEndType.MSAccess)
+            Case (mGlob.DatabaseOption.MDB)
                 dbconn = CreateObject("ADODB.Connection")
                 res = DomainTreeHelpers.OpenConnection(dbconn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 
-            Case (ConnectionBackEndType.MSSQL)
+            Case (mGlob.DatabaseOption.SQL)
 
                 res = DomainTreeHelpers.OpenDBConnectionEx(dbconn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                 appname = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
@@ -37,10 +37,10 @@ Partial Friend Class PowerExportForm
 
         If (res = True) Then
             Select Case (ADConnectionManager.BackEndDatabase)
-                Case (ConnectionBackEndType.MSAccess)
+                Case (mGlob.DatabaseOption.MDB)
                     rs = CreateObject("ADODB.Recordset")
                     isADmangercore = DomainTreeHelpers.OpenRecordSet(rs, "Select * from [tblScheduledReports]", dbconn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-                Case (ConnectionBackEndType.MSSQL)
+                Case (mGlob.DatabaseOption.SQL)
                     ' On SQL Server the table name carries the prefix from GetTableResName, so the
                     ' query reads "[" & prefix & "tblScheduledReports]".
                     isADmangercore = DomainTreeHelpers.OpenRecordsetEx(dbconn, rs, "Select * from [" & appname & "tblScheduledReports]")
@@ -72,18 +72,18 @@ Partial Friend Class PowerExportForm
                 ' it opened. Each uses the helper pair that matches the back end.
                 Select Case (ADConnectionManager.BackEndDatabase)
 
-                    Case (ConnectionBackEndType.MSAccess)
+                    Case (mGlob.DatabaseOption.MDB)
                         DomainTreeHelpers.CloseRecordset(rs, True)
-                    Case (ConnectionBackEndType.MSSQL)
+                    Case (mGlob.DatabaseOption.SQL)
                         DomainTreeHelpers.CloseRecordsetEx(rs)
                 End Select
             End If
 
             Select Case (ADConnectionManager.BackEndDatabase)
 
-                Case (ConnectionBackEndType.MSAccess)
+                Case (mGlob.DatabaseOption.MDB)
                     DomainTreeHelpers.CloseConnection(dbconn)
-                Case (ConnectionBackEndType.MSSQL)
+                Case (mGlob.DatabaseOption.SQL)
                     DomainTreeHelpers.CloseDBConnectionEx(dbconn)
             End Select
         End If
@@ -195,10 +195,10 @@ Partial Friend Class PowerExportForm
             ' Outside Create mode the four shared mail values always overwrite the dialog's fields
             ' before it opens.
             If Not gTaskSettings.Mode = "Create" Then
-                _additionalMailSettings.SmtpServerTextBox.Text = DomainTreeHelpers.strmailserver
-                _additionalMailSettings.FromTextBox.Text = DomainTreeHelpers.strfromaddress
-                _additionalMailSettings.SubjectTextBox.Text = DomainTreeHelpers.strmailsubject
-                _additionalMailSettings.MailBodyBox.Text = DomainTreeHelpers.strmailbody
+                _additionalMailSettings.SmtpServerTextBox.Text = mGlob.strmailserver
+                _additionalMailSettings.FromTextBox.Text = mGlob.strfromaddress
+                _additionalMailSettings.SubjectTextBox.Text = mGlob.strmailsubject
+                _additionalMailSettings.MailBodyBox.Text = mGlob.strmailbody
                 _additionalMailSettings.ToTextBox.Text = NotesTextBox.Text.Trim()
 
                 Dim r As DialogResult = _additionalMailSettings.ShowDialog()
@@ -206,10 +206,10 @@ Partial Friend Class PowerExportForm
                 ' Only OK writes back. Cancel leaves the shared mail values and the recipient box
                 ' unchanged.
                 If r = DialogResult.OK Then
-                    DomainTreeHelpers.strmailbody = _additionalMailSettings.MailBodyBox.Text
-                    DomainTreeHelpers.strmailsubject = _additionalMailSettings.SubjectTextBox.Text
-                    DomainTreeHelpers.strfromaddress = _additionalMailSettings.FromTextBox.Text
-                    DomainTreeHelpers.strmailserver = _additionalMailSettings.SmtpServerTextBox.Text
+                    mGlob.strmailbody = _additionalMailSettings.MailBodyBox.Text
+                    mGlob.strmailsubject = _additionalMailSettings.SubjectTextBox.Text
+                    mGlob.strfromaddress = _additionalMailSettings.FromTextBox.Text
+                    mGlob.strmailserver = _additionalMailSettings.SmtpServerTextBox.Text
                     NotesTextBox.Text = _additionalMailSettings.ToTextBox.Text.Trim()
                 End If
 
@@ -224,10 +224,10 @@ Partial Friend Class PowerExportForm
                 ' If the previous settings still leave server or sender blank, all four shared
                 ' values are copied in, replacing any subject and body typed earlier.
                 If _additionalMailSettings.SmtpServerTextBox.Text = "" Or _additionalMailSettings.FromTextBox.Text = "" Then
-                    _additionalMailSettings.MailBodyBox.Text = DomainTreeHelpers.strmailbody
-                    _additionalMailSettings.SubjectTextBox.Text = DomainTreeHelpers.strmailsubject
-                    _additionalMailSettings.FromTextBox.Text = DomainTreeHelpers.strfromaddress
-                    _additionalMailSettings.SmtpServerTextBox.Text = DomainTreeHelpers.strmailserver
+                    _additionalMailSettings.MailBodyBox.Text = mGlob.strmailbody
+                    _additionalMailSettings.SubjectTextBox.Text = mGlob.strmailsubject
+                    _additionalMailSettings.FromTextBox.Text = mGlob.strfromaddress
+                    _additionalMailSettings.SmtpServerTextBox.Text = mGlob.strmailserver
 
                 End If
 
@@ -238,10 +238,10 @@ Partial Friend Class PowerExportForm
 
                 If r = DialogResult.OK Then
 
-                    DomainTreeHelpers.strmailbody = _additionalMailSettings.MailBodyBox.Text
-                    DomainTreeHelpers.strmailsubject = _additionalMailSettings.SubjectTextBox.Text
-                    DomainTreeHelpers.strfromaddress = _additionalMailSettings.FromTextBox.Text
-                    DomainTreeHelpers.strmailserver = _additionalMailSettings.SmtpServerTextBox.Text
+                    mGlob.strmailbody = _additionalMailSettings.MailBodyBox.Text
+                    mGlob.strmailsubject = _additionalMailSettings.SubjectTextBox.Text
+                    mGlob.strfromaddress = _additionalMailSettings.FromTextBox.Text
+                    mGlob.strmailserver = _additionalMailSettings.SmtpServerTextBox.Text
                     NotesTextBox.Text = _additionalMailSettings.ToTextBox.Text.Trim()
                 End If
             End If
@@ -299,9 +299,9 @@ Partial Friend Class PowerExportForm
     Public Sub SetInitialEmailSettings()
         Try
             'Set Mail server and email address fields
-            DomainTreeHelpers.GetPreviousSettings(DomainTreeHelpers.strmailserver, DomainTreeHelpers.strfromaddress)
-            DomainTreeHelpers.strmailsubject = "Reports generated by NTFS Security Auditor"
-            DomainTreeHelpers.strmailbody = "Please find the attached report generated by NTFS Security Auditor"
+            DomainTreeHelpers.GetPreviousSettings(mGlob.strmailserver, mGlob.strfromaddress)
+            mGlob.strmailsubject = "Reports generated by NTFS Security Auditor"
+            mGlob.strmailbody = "Please find the attached report generated by NTFS Security Auditor"
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerExport", "SetInitialEmailSettings")

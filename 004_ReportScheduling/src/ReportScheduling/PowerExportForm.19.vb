@@ -165,7 +165,7 @@ Partial Friend Class PowerExportForm
             strHostName = RepName
             ' The old rows are deleted first so that saving the same report again does not
             ' duplicate hosts. 128 is adExecuteNoRecords, so no recordset is built for the delete.
-            cnScannedItems.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & DomainTreeHelpers.Quotes(strHostName) & " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(strTabName), , 128S)
+            cnScannedItems.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(strHostName) & " and [Enum Object Type] = " & mGlob.Quotes(strTabName), , 128S)
 
             If ADConnectionManager.BackEndDatabase = 0 Then
                 tScannedItems = CreateObject("ADODB.Recordset")
@@ -232,7 +232,7 @@ Partial Friend Class PowerExportForm
                     If Not String.IsNullOrEmpty(strHost) Then
                         ' tblStatus keeps sources in UNC form, so host "SRV01" is matched as
                         ' "\\SRV01".
-                        strQuery = "Select * from [" & strTableResName & "tblStatus] where [Src] = " & DomainTreeHelpers.Quotes("\\" & strHost) & "  And [ReportName] = " & DomainTreeHelpers.Quotes(strReportName)
+                        strQuery = "Select * from [" & strTableResName & "tblStatus] where [Src] = " & mGlob.Quotes("\\" & strHost) & "  And [ReportName] = " & mGlob.Quotes(strReportName)
                         If Not DomainTreeHelpers.HasData(strQuery, strDBName) Then
                             If Not String.IsNullOrEmpty(strHost) Then
                                 If Not lstMissingHosts.Contains(strHost) Then lstMissingHosts.Add(strHost)
@@ -434,7 +434,7 @@ Partial Friend Class PowerExportForm
                 strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
             End If
 
-            StrProfileQuery = "Select distinct * from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & DomainTreeHelpers.Quotes(strReportName) & " And [Enum Object Type] = " & DomainTreeHelpers.Quotes(CurrentProfileName)
+            StrProfileQuery = "Select distinct * from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(strReportName) & " And [Enum Object Type] = " & mGlob.Quotes(CurrentProfileName)
             If blnConnAD Then
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     rsTempSchedInfo = CreateObject("ADODB.Recordset")
@@ -492,7 +492,7 @@ Partial Friend Class PowerExportForm
     ''' Adds the typed account to lvwSelectedAccounts after checking its format and looking for
     ''' duplicates. Blank input is never validated, so it gets the invalid-format message.
     ''' </summary>
-    Private Sub OnAddAccountClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAddAccount_Profile.Click
+    Private Sub OnAddAccountClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
         Dim bIsValidAccount As Boolean
         Dim strAccount As String = String.Empty
         Dim strToolTipText As String = String.Empty
@@ -512,7 +512,7 @@ Partial Friend Class PowerExportForm
 
                 SearchTextBox.Text = String.Empty
             Else
-                MessageBox.Show(DomainTreeHelpers.Quotes(strAccount) & " already exists in the list.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(mGlob.Quotes(strAccount) & " already exists in the list.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
         Else
             MessageBox.Show("Specify a valid account name in Domain\Account format.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -537,7 +537,7 @@ Partial Friend Class PowerExportForm
         cmdNext.Enabled = lvwSelectedAccounts.Items.Count > 0
     End Sub
 
-    Private Sub ShowAccountTooltips(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAccountHelp.Click
+    Private Sub ShowAccountTooltips(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BrowseButton.Click
 
         ' Shows the accepted account formats next to SearchTextBox.
         Me.ShowBalloonTip("Enter user or group account names for which you" & vbCrLf & "would like to view permissions on files/folders. " & vbCrLf & vbCrLf & "Example. " & vbCrLf & "For Builtin account, BUILTIN\Administrators" & vbCrLf & "For domain account, <Domain Name>\<account Name>" & vbCrLf & "For Local account, <Server Name>\<Account name>", Me.SearchTextBox, "Specify User/Group Accounts", ToolTipIcon.Info)

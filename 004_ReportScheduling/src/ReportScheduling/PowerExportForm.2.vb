@@ -67,7 +67,7 @@ Partial Friend Class PowerExportForm
     ''' WithEvents detaches any handler declared with Handles objStatusUpdater from the old instance
     ''' and attaches it to the new one on each assignment. Assigning Nothing stops those handlers.
     ''' </summary>
-    Private WithEvents objStatusUpdater As Pelvera.Windows.Application.UI.ProcessStatusUpdater
+    Private WithEvents objStatusUpdater As Pelvera.Windows.Application.UI.ProcessStatusUpdater = New Pelvera.Windows.Application.UI.ProcessStatusUpdater(True)
 
     ''' <summary>
     ''' Reads and writes _progressValue with no range check, so any Integer passes through

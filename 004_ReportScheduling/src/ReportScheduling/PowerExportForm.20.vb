@@ -8,8 +8,6 @@ Namespace ReportScheduling
 Partial Friend Class PowerExportForm
     Inherits System.Windows.Forms.Form
 
-    Public Property SelectedDC As Dictionary(Of String, String)
-    Public Property SelectedWk As Dictionary(Of String, String)
 
     ''' <summary>
     ''' This uses the shared ToolTip1, so the title, icon and balloon settings persist for later
@@ -38,13 +36,13 @@ Partial Friend Class PowerExportForm
 
     End Sub
 
-    Private Sub OnKeyDownEnter(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles fraMain.KeyDown
+    Private Sub OnKeyDownEnter(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles SearchTextBox.KeyDown
         ' Key value 13 is Enter. It runs the add-account handler with SaveButton as the sender.
         If eventArgs.KeyValue = 13 Then
             OnAddAccountClick(SaveButton, New System.EventArgs())
         End If
     End Sub
-    Private Sub OnToolTipMouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles fraMain.MouseDown
+    Private Sub OnToolTipMouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles SearchTextBox.MouseDown
         ToolTip1.RemoveAll()
     End Sub
     Private Sub SaveSelectedAccounts2(ByVal Filepath As String, ByVal SourceType As String, ByVal FilterTag As String, ByVal ProfileName As String)
@@ -78,7 +76,7 @@ Partial Friend Class PowerExportForm
         End Try
     End Sub
 
-    Private Sub OnCreateProfileClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCreateAccountProfile.Click
+    Private Sub OnCreateProfileClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles PrintButton.Click
         Call CreateAccountProfile(ExportFormatComboBox)
 
 

@@ -23,12 +23,12 @@ Partial Friend Class PowerExportForm
 
             ' The store keeps ServerName with a leading "\\", so the bare name passed in is
             ' prefixed before matching. For example, SRV01 is matched as \\SRV01.
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & DomainTreeHelpers.Quotes("\\" & strServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & mGlob.Quotes("\\" & strServerName)
 
         ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
 
             ' On SQL Server the table is qualified with the database name and the dbo schema.
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & DomainTreeHelpers.Quotes("\\" & strServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & mGlob.Quotes("\\" & strServerName)
 
         End If
 
@@ -108,11 +108,11 @@ Partial Friend Class PowerExportForm
 
             ' The store keeps ServerName with a leading "\\", so the bare name passed in is
             ' prefixed before matching. For example, SRV01 is matched as \\SRV01.
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & DomainTreeHelpers.Quotes("\\" & ServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & mGlob.Quotes("\\" & ServerName)
 
         ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
 
-            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName]= " & DomainTreeHelpers.Quotes("\\" & ServerName)
+            strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName]= " & mGlob.Quotes("\\" & ServerName)
 
         End If
 
@@ -237,7 +237,7 @@ Partial Friend Class PowerExportForm
             ' The inserts below always write "Reports-Enumeration-UserGroups", so this delete
             ' clears those rows only when strType holds that value. 128 is the ADO
             ' adExecuteNoRecords option.
-            objROMDB.Execute("Delete from [" & strRes & "tblHostsListForObjectEnum] where [Report Name] = " & DomainTreeHelpers.Quotes(strReportName) & " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(strType), , 128S)
+            objROMDB.Execute("Delete from [" & strRes & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & mGlob.Quotes(strType), , 128S)
             For Each StrSN As String In Me.SelectedDC.Keys
 
                 strAllHosts = strReportName
@@ -370,7 +370,7 @@ Partial Friend Class PowerExportForm
 
         ' Only the report name is filtered, so rows of every Enum Object Type for this report are
         ' loaded.
-        Dim strQuery As String = "Select * from [" & strRes & "tblHostsListForObjectEnum] where [Report Name] = " & DomainTreeHelpers.Quotes(strReportName)
+        Dim strQuery As String = "Select * from [" & strRes & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(strReportName)
         If (bTableOpen) Then
 
             If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then

@@ -17,14 +17,14 @@ Partial Friend Class PowerExportForm
         Dim objBaseNode As TreeNode = e.Node
 
         If objBaseNode.FirstNode.ImageKey = "torch" Then
-            My.Forms.MainForm.msg.Text = "Searching servers in " & Chr(39) & objBaseNode.Text & Chr(39) & _
+            My.Forms.MainForm.MessageLabel.Text = "Searching servers in " & Chr(39) & objBaseNode.Text & Chr(39) & _
                                 " domain..."
 
-            DomainTreeHelpers.FillTreeWithComputers(DetailTreeView, objBaseNode, False, "greencomputer", "", True)
+            DomainTreeHelpers.FillTreeWithComputersEX(DetailTreeView, objBaseNode, False, "greencomputer", "", True)
             ' Pumps pending messages so the status text and the filled tree paint before the text
             ' is cleared.
             Application.DoEvents()
-            My.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.MessageLabel.Text = ""
 
         End If
         Call SelectExistingInputs()
@@ -90,13 +90,13 @@ Partial Friend Class PowerExportForm
     End Sub
 #End Region
 
-    Private Sub HandleDomainTreeLoad(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdBrowseOfflineCacheFile.Click
+    Private Sub HandleDomainTreeLoad(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles OpenButton.Click
         ' The domain tree is refilled only in LoadFromAD mode; other modes leave the tree as it
         ' is.
         If ADConnectionManager.EnumerationMode = TreeIteratorOption.TreeIteratorOption_LoadFromAD Then
             Dim strDomain As String = "", blnRootNeedsConnect As Boolean = False
             ADConnectionManager.GetBindingOptions(strDomain, blnRootNeedsConnect, Nothing)
-            DomainTreeHelpers.FillTreeWithDomains(DetailTreeView, False, False, "computers", True)
+            DomainTreeHelpers.FillTreeWithDomainsEX(DetailTreeView, False, False, "computers", True)
         End If
     End Sub
 

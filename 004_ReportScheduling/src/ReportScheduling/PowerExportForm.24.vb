@@ -62,7 +62,7 @@ Partial Friend Class PowerExportForm
         End Try
 
     End Sub
-    Private Sub OnResetClick(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles ClearAccountsButton.Click
+    Private Sub OnResetClick(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles ApplyButton.Click
         Try
             If lvwSelectedAccounts.Items.Count > 0 Then
                 'KEY: to clear the items listview The selected accounts
@@ -87,7 +87,7 @@ Partial Friend Class PowerExportForm
         End Try
 
     End Sub
-    Private Sub OnShowProfileTip(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles ProfileInfoButton.Click
+    Private Sub OnShowProfileTip(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles CloseButton.Click
         DomainTreeHelpers.ShowTipForUserProfile(StatusToolTip, DomainComboBox, DomainComboBox)
     End Sub
 

@@ -9,7 +9,7 @@ Namespace ReportScheduling
 Partial Friend Class PowerExportForm
     Inherits System.Windows.Forms.Form
 
-    Private WithEvents mobjProcessingDialog As ImportProgressDialog
+    Private WithEvents mobjProcessingDialog As ProgressDialogController
 
     Public Property SelectedBuiltinReportName() As String
         Get
@@ -315,7 +315,7 @@ Partial Friend Class PowerExportForm
         End If
     End Sub
 
-    Private Sub SaveExportSettings(ByRef gTaskSettings As ReportSettings)
+    Private Sub SaveExportSettings(ByRef gTaskSettings As ExportSettings2)
         gTaskSettings.ExportReport = (ChkExport.CheckState = System.Windows.Forms.CheckState.Checked)
         gTaskSettings.PrintReport = (ChkPrint.CheckState = System.Windows.Forms.CheckState.Checked)
         gTaskSettings.ExportPath = txtExportPath.Text.Trim()
@@ -338,7 +338,7 @@ Partial Friend Class PowerExportForm
 
     End Sub
 
-    Private Sub LoadExportSettings(ByRef gTaskSettings As ReportSettings)
+    Private Sub LoadExportSettings(ByRef gTaskSettings As ExportSettings2)
         ' Setting these check states raises their CheckStateChanged handlers only when the value
         ' actually changes. Only those handlers enable or disable the dependent controls.
         ChkExport.CheckState = CType(IIf(gTaskSettings.ExportReport, System.Windows.Forms.CheckState.Checked, System.Windows.Forms.CheckState.Unchecked), System.Windows.Forms.CheckState)

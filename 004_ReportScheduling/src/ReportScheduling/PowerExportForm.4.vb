@@ -361,7 +361,7 @@ Partial Friend Class PowerExportForm
             IncludeDisabledCheckBox.Checked = My.Settings.ReuseEnumeration
             InitializeAccountListViews()
             ConfigureFolderListView(lvwFolders)
-            FillTreeWithDomains(DetailTreeView, False, False, "computers", False)
+            FillTreeWithDomainsEX(DetailTreeView, False, False, "computers", False)
         Else
             tvwReports.HideSelection = True
             cboReportCategory.Visible = False
@@ -385,7 +385,7 @@ Partial Friend Class PowerExportForm
         ' The Next handler runs as if clicked, only after every control and flag above has been
         ' prepared.
         OnNextButtonClick(cmdNext, New System.EventArgs())
-		My.Forms.MainForm.msg.Text = ""
+		My.Forms.MainForm.MessageLabel.Text = ""
 
 	End Sub
 

@@ -42,9 +42,9 @@ Partial Friend Class PowerExportForm
             If connected Then
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                     recordset = CreateObject("ADODB.Recordset")
-                    opened = DomainTreeHelpers.OpenRecordSet(recordset, "select Distinct [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address],[Mail Subject], [Mail Body], [SMTP Server], [Is Zip], [Display Name] from tblscheduledreports Where [TaskName] =  " & DomainTreeHelpers.Quotes(taskName), connection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
+                    opened = DomainTreeHelpers.OpenRecordSet(recordset, "select Distinct [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address],[Mail Subject], [Mail Body], [SMTP Server], [Is Zip], [Display Name] from tblscheduledreports Where [TaskName] =  " & mGlob.Quotes(taskName), connection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                    opened = DomainTreeHelpers.OpenRecordsetEx(connection, recordset, "select Distinct [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address],[Mail Subject], [Mail Body], [SMTP Server], [Is Zip], [Display Name] from [" & tablePrefix & "tblscheduledreports] Where [TaskName] =  " & DomainTreeHelpers.Quotes(taskName))
+                    opened = DomainTreeHelpers.OpenRecordsetEx(connection, recordset, "select Distinct [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address],[Mail Subject], [Mail Body], [SMTP Server], [Is Zip], [Display Name] from [" & tablePrefix & "tblscheduledreports] Where [TaskName] =  " & mGlob.Quotes(taskName))
                 End If
 
                 If opened Then
@@ -70,10 +70,10 @@ Partial Friend Class PowerExportForm
                         _reportSettings.DisplayName = recordset("Display Name").value
                         ' These DomainTreeHelpers fields are written only when a row is found.
                         ' Otherwise they keep whatever an earlier load left in them.
-                        DomainTreeHelpers.strfromaddress = recordset("From Address").value
-                        DomainTreeHelpers.strmailsubject = recordset("Mail Subject").value
-                        DomainTreeHelpers.strmailbody = recordset("Mail Body").value
-                        DomainTreeHelpers.strmailserver = recordset("SMTP Server").value
+                        mGlob.strfromaddress = recordset("From Address").value
+                        mGlob.strmailsubject = recordset("Mail Subject").value
+                        mGlob.strmailbody = recordset("Mail Body").value
+                        mGlob.strmailserver = recordset("SMTP Server").value
                     End If
 
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
@@ -126,7 +126,7 @@ Partial Friend Class PowerExportForm
                 ' Stops at the first tree node whose Name has no rows in tblSchedules under
                 ' [STab]. That node is selected so the user sees which item still needs a
                 ' schedule. If the recordset is not open, the node counts as having entries.
-                recordset = connection.Execute("Select count(*) as FldCount from [" & tablePrefix & "tblSchedules] where " & fieldName & " = " & DomainTreeHelpers.Quotes(tree.Nodes(index).Name))
+                recordset = connection.Execute("Select count(*) as FldCount from [" & tablePrefix & "tblSchedules] where " & fieldName & " = " & mGlob.Quotes(tree.Nodes(index).Name))
                 If recordset.state Then
                     If recordset("FldCount").Value = 0 Then
                         allFound = False

@@ -330,7 +330,7 @@ Partial Friend Class PowerExportForm
             ' A negative _customDataIndex means the task has no custom data.
             gTaskSettings.HasCustomData = _customDataIndex >= 0
             _scheduleSettings.m_strTaskParameters = Trim(TxtTaskName.Text)
-            My.Forms.MainForm.msg.Text = "Saving task details..."
+            My.Forms.MainForm.MessageLabel.Text = "Saving task details..."
             ' The schedule save result decides only TaskError and the success message. The
             ' database and tree saves below run either way.
             bTaskSaved = SaveTaskSchedule((gTaskSettings.Mode))
@@ -357,7 +357,7 @@ Partial Friend Class PowerExportForm
             gTaskSettings.HasReportRequiringUsersListSelection = False
 
             Call MoveDataForTaskEx("Source", gTaskSettings)
-            My.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.MessageLabel.Text = ""
 
             If bTaskSaved = True Then
                 Dim mgrTypeOfTask As String

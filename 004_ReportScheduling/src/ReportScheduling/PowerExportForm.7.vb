@@ -55,7 +55,7 @@ Partial Friend Class PowerExportForm
 			_scheduleSettings.m_strTaskName = Trim(TxtTaskName.Text)
 			gTaskSettings.TaskType = CType(IIf(_isStandardReport = True, DomainTreeHelpers.TaskType2.TaskTypeStandard, DomainTreeHelpers.TaskType2.TaskTypeBuiltin), DomainTreeHelpers.TaskType2)
 			_scheduleSettings.m_strTaskParameters = Trim(TxtTaskName.Text)
-			My.Forms.MainForm.msg.Text = "Saving task details..."
+			My.Forms.MainForm.MessageLabel.Text = "Saving task details..."
 
 			blnSaved = SaveTaskSchedule(gTaskSettings.Mode)
 			gTaskSettings.TaskError = Not blnSaved
@@ -88,7 +88,7 @@ Partial Friend Class PowerExportForm
 			MoveDataForTaskEx("Source", gTaskSettings)
 
 			''End Showing Message
-			My.Forms.MainForm.msg.Text = ""
+			My.Forms.MainForm.MessageLabel.Text = ""
 
 			''Now Process the task
 			If blnSaved Then
@@ -98,7 +98,7 @@ Partial Friend Class PowerExportForm
 				' as is.
 				If ADConnectionManager.BackEndDatabase = DBTypes.MDB Then
 					sTaskMode = "MDB"
-				ElseIf ADConnectionManager.BackEndDatabase = DBTypes.SQLServer Then
+				ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 					sTaskMode = "SQL"
 				End If
 
@@ -300,10 +300,10 @@ Partial Friend Class PowerExportForm
 		Dim bflg As Boolean = False
 		Dim sThab As String = String.Empty
 
-		If ADConnectionManager.BackEndDatabase = DBTypes.MDB Then
+		If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 			gdb = CreateObject("ADODB.Connection")
 			bflg = OpenConnection(gdb, GObj_DataHandler.DbName("Schedule"))
-		ElseIf ADConnectionManager.BackEndDatabase = DBTypes.SQLServer Then
+		ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 			bflg = OpenDBConnectionEx(gdb, GObj_DataHandler.SingleSQLDbName("Schedule"))
 			' Only SQL Server uses a table-name prefix; for MDB sThab stays empty.
 			sThab = GObj_DataHandler.GetTableResName("Schedule")
@@ -326,7 +326,7 @@ Partial Friend Class PowerExportForm
 			' Option 128 runs the insert without building a recordset.
 			Call cmd.Execute(, , CShort(128))
 
-			If ADConnectionManager.BackEndDatabase = DBTypes.MDB Then
+			If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 				CloseConnection(gdb)
 			Else
 				CloseDBConnectionEx(gdb)
@@ -335,7 +335,7 @@ Partial Friend Class PowerExportForm
 ' Reached after success and after any error via Resume, so the connection is closed here in both
 ' cases.
 Hex:
-		If ADConnectionManager.BackEndDatabase = DBTypes.MDB Then
+		If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 			CloseConnection(gdb)
 		Else
 			CloseDBConnectionEx(gdb)

@@ -40,19 +40,19 @@ Partial Friend Class PowerExportForm
         blnCon = False
         sTabResname = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = BackEnd.Access_2003 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             adoCon = CreateObject("ADODB.Connection")
             bln = OpenConnection(adoCon, GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = BackEnd.SQL_Server
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL
             bln = OpenDBConnectionEx(adoCon, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             sTabResname = GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
         If bln = True Then
-            If ADConnectionManager.BackEndDatabase = BackEnd.Access_2003 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 adoRs = CreateObject("ADODB.Recordset")
                 blnCon = OpenRecordSet(adoRs, "Select * from tblScheduledReports", adoCon, _
                                        DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = BackEnd.SQL_Server
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL
                 blnCon = OpenRecordsetEx(adoCon, adoRs, "Select * from [" & sTabResname & "tblScheduledReports]")
             End If
             If blnCon = True Then
@@ -66,13 +66,13 @@ Partial Friend Class PowerExportForm
                     ReportTreeNodeCheck(tvwReports, New TreeNodeMouseClickEventArgs(nodFound, MouseButtons.None, 0, 0, 0))
                     adoRs.MoveNext()
                 Loop
-                If ADConnectionManager.BackEndDatabase = BackEnd.Access_2003 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(adoRs, True)
                 Else
                     CloseRecordsetEx(adoRs)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackEnd.Access_2003 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(adoCon)
             Else
                 CloseDBConnectionEx(adoCon)
@@ -238,7 +238,7 @@ Partial Friend Class PowerExportForm
 
         sTabName = GetInternalTabNameFromDisplayTabName(sDisplayTabName)
 
-        If ADConnectionManager.BackEndDatabase = BackEnd.Access_2003 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             adoConnection = CreateObject("ADODB.Connection")
             sQuery = "Select * from tblSchedules where [STab] = " & Quotes(sTabName)
             blnOpen = OpenConnection(adoConnection, GObj_DataHandler.DbName("TempScheduleInfo"))
@@ -247,7 +247,7 @@ Partial Friend Class PowerExportForm
                 blnRs = OpenRecordSet(adoRecordset, sQuery, adoConnection, _
                                         DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = BackEnd.SQL_Server
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL
             sTabResName = String.Empty
             sTabResName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
             blnOpen = OpenDBConnectionEx(adoConnection, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
@@ -279,13 +279,13 @@ Partial Friend Class PowerExportForm
                     End If
                     adoRecordset.MoveNext()
                 Loop
-                If ADConnectionManager.BackEndDatabase = BackEnd.Access_2003 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(adoRecordset, True)
                 Else
                     CloseRecordsetEx(adoRecordset)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackEnd.Access_2003 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(adoConnection)
             Else
                 CloseDBConnectionEx(adoConnection)
@@ -383,7 +383,7 @@ err_trap:
 
         Call SetupGridColumns(dgd, False)
 
-        If ADConnectionManager.BackEndDatabase = BackEnd.Access_2003 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             adoConnection = CreateObject("ADODB.Connection")
             blnOpen = OpenConnection(adoConnection, GObj_DataHandler.DbName("TempScheduleInfo"))
             ' sDisplayTabName is used here as the STab value directly. No display-to-internal name
@@ -394,7 +394,7 @@ err_trap:
                 blnRs = OpenRecordSet(adoRecordset, sQuery, adoConnection, _
                                       DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = BackEnd.SQL_Server
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL
             blnOpen = OpenDBConnectionEx(adoConnection, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             sQuery = "Select * from [" & GObj_DataHandler.GetTableResName("TempScheduleInfo") & _
                            "tblSchedules] where [STab] = " & Quotes(sDisplayTabName)
@@ -417,13 +417,13 @@ err_trap:
                     dgd.Rows(dgd.RowCount - 1).Cells(0).Value = sCompName
                     adoRecordset.MoveNext()
                 Loop
-                If ADConnectionManager.BackEndDatabase = BackEnd.Access_2003 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(adoRecordset, True)
                 Else
                     CloseRecordsetEx(adoRecordset)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackEnd.Access_2003 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(adoConnection)
             Else
                 CloseDBConnectionEx(adoConnection)

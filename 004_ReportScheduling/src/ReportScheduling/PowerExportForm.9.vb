@@ -276,7 +276,7 @@ Partial Class PowerExportForm
     Private Sub WriteCriteriaRecords(ByRef DBConn As Object, ByRef RID As String, ByRef RST As Object, ByRef CriteriaAvailable1 As Boolean, ByRef TECC As String, ByVal TabPrefix As String, Optional ByRef RSTMultiDomName As Object = Nothing, Optional ByRef RSTMultiDomServ As Object = Nothing)
         On Error Resume Next
         Dim WCount1, WCount2, WCnt1, WCnt2 As Short
-        Dim WCritObj As New ReportSettings
+        Dim WCritObj As New ExportSettings2
 
         ' A closed connection returns before any write, and _pendingFolders is not updated either.
         If (DBConn.state = 0) Then Exit Sub

@@ -18,14 +18,13 @@ Partial Friend Class PowerExportForm
         End If
         MyBase.Dispose(Disposing)
     End Sub
-    Private _currentNode As ReportSettings = New ReportSettings()
-    Private _reportSettings As ReportSettings = New ReportSettings()
+    Private _currentNode As ExportSettings2 = New ExportSettings2()
+    Private _reportSettings As ExportSettings2 = New ExportSettings2()
     Private _additionalMailSettings As NTFSMANAGER.frmAdditionalMailSettings = New NTFSMANAGER.frmAdditionalMailSettings()
     Private _isConfirmed As Boolean = False
     Private _reportNames As Dictionary(Of String, String) = New Dictionary(Of String, String)()
     Private _criteriaValues As Dictionary(Of String, String) = New Dictionary(Of String, String)()
     Private _stepTitles As Dictionary(Of Integer, String) = New Dictionary(Of Integer, String)()
-    Private objStatusUpdater As Pelvera.Windows.Application.UI.ProcessStatusUpdater = New Pelvera.Windows.Application.UI.ProcessStatusUpdater(True)
     Private _progressValue As Integer = 0
     Private _isTaskSaved As Boolean = False
     Public WithEvents cboReports As System.Windows.Forms.ComboBox

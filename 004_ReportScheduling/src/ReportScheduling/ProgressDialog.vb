@@ -7,7 +7,7 @@ Friend Class ProgressDialog
 	'
 	'================================================================================
 
-	Public gProcessingInfo As ReportProgress				'the object containing infortaion regarding the processing request
+	Public gProcessingInfo As ProgressDialogController				'the object containing infortaion regarding the processing request
 	Private gbProcessingDone As Boolean						'a flag to indicate if the processing is done
 
 	'================================================================================

@@ -11,7 +11,7 @@ Friend Class ProgressDialogForm
     ''' Must be assigned before the form is shown; if it is Nothing, activation does nothing and the
     ''' job never starts.
     ''' </summary>
-    Public gProcessingInfo As ReportProgress
+    Public gProcessingInfo As ProgressDialogController
     Private mblnLocked As Boolean
 
 #End Region

@@ -141,22 +141,22 @@ ErrHandler:
 
         ' With any other back end the connection is never opened, and only the column count below
         ' is applied.
-        If ADConnectionManager.BackEndDatabase = ntBackEnd.ntMsAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' OPEN DB CONNECTION
             objConnection = CreateObject("ADODB.Connection")
             bReturnValue = OpenConnection(objConnection, DBConString)
-        ElseIf ADConnectionManager.BackEndDatabase = ntBackEnd.ntSqlServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             bReturnValue = OpenDBConnectionEx(objConnection, DBConString)
 
         End If
 
         If bReturnValue = True Then
             ' OPEN RECORDSET
-            If ADConnectionManager.BackEndDatabase = ntBackEnd.ntMsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rs = CreateObject("ADODB.Recordset")
 
                 blnRecExists = OpenRecordSet(rs, StrSelect, objConnection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = ntBackEnd.ntSqlServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnRecExists = OpenRecordsetEx(objConnection, rs, StrSelect)
             End If
 
@@ -217,7 +217,7 @@ ErrHandler:
                                         StrSelect = "Select * from [" & strResName & "tblDomainSummaryHostsList] where [Domain Name] = " & Quotes(sdomainName) & " and [TaskName]=" & Quotes(tstrTaskName)
                                     End If
 
-                                    If ADConnectionManager.BackEndDatabase = ntBackEnd.ntMsAccess Then
+                                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                         ' OPEN RECORDSET
                                         rsHosts = CreateObject("ADODB.Recordset")
 
@@ -242,7 +242,7 @@ ErrHandler:
                                             rsHosts.MoveNext()
                                         Loop
 
-                                        If ADConnectionManager.BackEndDatabase = ntBackEnd.ntMsAccess Then
+                                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                             Call CloseRecordset(rsHosts, True)
                                         Else
                                             CloseRecordsetEx(rsHosts)
@@ -266,7 +266,7 @@ ErrHandler:
                 Loop
 
                 ' CLOSE RECORDSET
-                If ADConnectionManager.BackEndDatabase = ntBackEnd.ntMsAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call CloseRecordset(rs, True)
                 Else
                     CloseRecordsetEx(rs)
@@ -274,7 +274,7 @@ ErrHandler:
             End If
 
             ' CLOSE DB CONNECTION
-            If ADConnectionManager.BackEndDatabase = ntBackEnd.ntMsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 CloseConnection(objConnection)
             Else
@@ -350,13 +350,13 @@ ErrHandler:
         End If
         ' Access keeps strResName empty, while on SQL Server table names get the prefix from
         ' GetTableResName. Scheduled reports read TempScheduleInfo and all others read Schedule.
-        If ADConnectionManager.BackEndDatabase = ntBackEnd.ntMsAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If gblnIsForSchdule = True Then
                 strDbName = GObj_DataHandler.DbName("TempScheduleInfo")
             Else
                 strDbName = GObj_DataHandler.DbName("Schedule")
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = ntBackEnd.ntSqlServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If gblnIsForSchdule = True Then
                 strDbName = GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")
                 strResName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
@@ -484,21 +484,21 @@ ErrHandler:
             strSelect = "Select [Account Name] from [" & strResName & "tblAccountsList] where [ReportID] = " & Quotes(tstrAppliedScanProfile)
         End If
 
-        If ADConnectionManager.BackEndDatabase = ntBackEnd.ntMsAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' OPEN DB CONNECTION
             objConnection = CreateObject("ADODB.Connection")
             bReturnValue = OpenConnection(objConnection, strConnection)
-        ElseIf ADConnectionManager.BackEndDatabase = ntBackEnd.ntSqlServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             bReturnValue = OpenDBConnectionEx(objConnection, strConnection)
         End If
 
         If bReturnValue = True Then
             ' OPEN RECORDSET
-            If ADConnectionManager.BackEndDatabase = ntBackEnd.ntMsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rs = CreateObject("ADODB.Recordset")
 
                 blnRecExists = OpenRecordSet(rs, strSelect, objConnection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = ntBackEnd.ntSqlServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnRecExists = OpenRecordsetEx(objConnection, rs, strSelect)
             End If
 
@@ -513,14 +513,14 @@ ErrHandler:
                 Loop
 
                 ' CLOSE RECORDSET
-                If ADConnectionManager.BackEndDatabase = ntBackEnd.ntMsAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call CloseRecordset(rs, True)
                 Else
                     CloseRecordsetEx(rs)
                 End If
             End If
             ' CLOSE DB CONNECTION
-            If ADConnectionManager.BackEndDatabase = ntBackEnd.ntMsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 CloseConnection(objConnection)
             Else
@@ -552,21 +552,21 @@ ErrHandler:
             strSelect = "Select [Folder Path],[Folder Level], [Include subFolders] from [" & strResName & "tblSharedFoldersList] where [ReportID] = " & Quotes(tstrAppliedScanProfile)
         End If
 
-        If ADConnectionManager.BackEndDatabase = ntBackEnd.ntMsAccess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' OPEN DB CONNECTION
             objConnection = CreateObject("ADODB.Connection")
             bReturnValue = OpenConnection(objConnection, strConnection)
-        ElseIf ADConnectionManager.BackEndDatabase = ntBackEnd.ntSqlServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             bReturnValue = OpenDBConnectionEx(objConnection, strConnection)
         End If
 
         If bReturnValue = True Then
             ' OPEN RECORDSET
-            If ADConnectionManager.BackEndDatabase = ntBackEnd.ntMsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rs = CreateObject("ADODB.Recordset")
 
                 blnRecExists = OpenRecordSet(rs, strSelect, objConnection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = ntBackEnd.ntSqlServer Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnRecExists = OpenRecordsetEx(objConnection, rs, strSelect)
             End If
 
@@ -597,14 +597,14 @@ ErrHandler:
                 Loop
 
                 ' CLOSE RECORDSET
-                If ADConnectionManager.BackEndDatabase = ntBackEnd.ntMsAccess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call CloseRecordset(rs, True)
                 Else
                     CloseRecordsetEx(rs)
                 End If
             End If
             ' CLOSE DB CONNECTION
-            If ADConnectionManager.BackEndDatabase = ntBackEnd.ntMsAccess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 CloseConnection(objConnection)
             Else

@@ -188,7 +188,7 @@ Partial Friend Class ResourcesForm
         ' silently disables its branch.
         Select Case MnuItem.Name
             Case "applyprofile"
-                lBln_Cancelled = InvokeScanProfileMgr(ReportConstants.DialogStyle.cResourceProfile, lenmScanProfile, cboScanProfiles, ScanProfileName, lstr_Profilename)
+                lBln_Cancelled = InvokeScanProfileMgr(NTFSManagerCommon.ScanProfileDialogStyleEnum.spDialogStyleApplyCancel, lenmScanProfile, cboScanProfiles, ScanProfileName, lstr_Profilename)
                 ' The profile is applied both when the dialog returns Apply and when the call
                 ' reports cancelled; the cancelled flag is passed on to ApplyScanProfileToTree.
                 If lenmScanProfile = NTFSManagerCommon.ScanProfileDialogResultEnum.spDialogResultApply Or lBln_Cancelled Then
@@ -253,9 +253,9 @@ Partial Friend Class ResourcesForm
 
         ' The database check depends on the backend. Any backend other than Jet or SQL Server gets
         ' no check.
-        If ADConnectionManager.BackEndDatabase = BackEndDB.cJetEngine Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             GObj_DataHandler.CheckDb(".")
-        ElseIf ADConnectionManager.BackEndDatabase = BackEndDB.cSQLServer Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             GObj_DataHandler.CheckSQLDBTables(".")
         End If
         imgResources = My.Forms.MainForm.ImgToolBar.Images.Item("resources")
@@ -269,7 +269,7 @@ Partial Friend Class ResourcesForm
         SetToolBarButtonsImage(Me.tbrTools, My.Forms.MainForm.img16by16)
 
         Grd1.ColumnCount = 0
-        FillTreeWithDomains(tvwEnterprise, False, True, "computers", False)
+        FillTreeWithDomainsEX(tvwEnterprise, False, True, "computers", False)
         ' This replaces the Now set at the start of Load with the time the tree was actually
         ' filled.
         GDt_TreeLastRefresh = TreeLastRefreshed()
@@ -293,7 +293,7 @@ Partial Friend Class ResourcesForm
         Me.Height = Me.Parent.DisplayRectangle.Height - Me.Parent.DisplayRectangle.Height / 3
         ' The add-domain strip is shown only when computers are enumerated through Active
         ' Directory Services.
-        If ADConnectionManager.EnumerationMode = EnumerationMode.cActiveDirectoryServices Then
+        If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
             Me.AddDomainButton.Visible = True
             Me.TreeStripPanel.Visible = True
         Else
@@ -375,17 +375,17 @@ Partial Friend Class ResourcesForm
 
         If Node.ImageKey = "net" Then
         ElseIf Node.FirstNode.ImageKey = "torch" Then
-            My.Forms.MainForm.msg.Text = "Searching servers in '" & Node.Text & "' domain..."
+            My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & Node.Text & "' domain..."
             ' Without a scan profile every computer in the domain is listed. With one, only that
             ' profile's computers are.
             If IsNothing(ScanProfileName) Then
-                FillTreeWithComputers(tvwEnterprise, Node, True, "greencomputer", "", True)
+                FillTreeWithComputersEX(tvwEnterprise, Node, True, "greencomputer", "", True)
             Else
                 LoadComputersForProfile(ScanProfileName, tvwEnterprise, Node, True, "greencomputer")
             End If
             ' This lets the "Searching" text paint before it is cleared on the next line.
             Application.DoEvents()
-            My.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.MessageLabel.Text = ""
         End If
     End Sub
 
@@ -604,7 +604,7 @@ ErrorHandler:
             ' The tree is refilled and its refresh time updated only when EnumerateDomainsInForest
             ' returns True.
             If ADConnectionManager.EnumerateDomainsInForest Then
-                FillTreeWithDomains(tvwEnterprise, False, True, "computers", False)
+                FillTreeWithDomainsEX(tvwEnterprise, False, True, "computers", False)
                 GDt_TreeLastRefresh = TreeLastRefreshed()
             End If
         Catch ex As Exception
@@ -619,7 +619,7 @@ ErrorHandler:
             If ADConnectionManager.EnumerateDomainsInForest Then
                 ' This differs from AddForestMenu_Click only in the second argument to
                 ' FillTreeWithDomains.
-                FillTreeWithDomains(tvwEnterprise, True, True, "computers", False)
+                FillTreeWithDomainsEX(tvwEnterprise, True, True, "computers", False)
                 GDt_TreeLastRefresh = TreeLastRefreshed()
             End If
 
@@ -641,7 +641,7 @@ ErrorHandler:
 
 
     Private Sub RefreshDomains_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
-        FillTreeWithDomains(tvwEnterprise, False, True, "computers", False)
+        FillTreeWithDomainsEX(tvwEnterprise, False, True, "computers", False)
         GDt_TreeLastRefresh = TreeLastRefreshed()
     End Sub
 
@@ -656,7 +656,7 @@ ErrorHandler:
         Try
             ' The button is hidden at load outside Active Directory Services mode; this check also
             ' covers any other route that reaches this handler.
-            If ADConnectionManager.EnumerationMode = EnumerationMode.cActiveDirectoryServices Then
+            If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
                 Dim DomainName As String = ""
                 Dim bUseCurrentCredential As Boolean
                 ADConnectionManager.GetBindingOptions(DomainName, bUseCurrentCredential, Nothing)

@@ -226,7 +226,7 @@ Friend Class ResourcesForm2
 
         Select Case mnuItem.Name
             Case "applyprofile"
-                Abln_Applyprofile = InvokeScanProfileMgr(ReportConstants.DialogStyle.eResourceMode, Ann_DialogResult, cboScanProfiles, ScanProfileName, AStr_ProfileName)
+                Abln_Applyprofile = InvokeScanProfileMgr(NTFSManagerCommon.ScanProfileDialogStyleEnum.spDialogStyleApplyCancel, Ann_DialogResult, cboScanProfiles, ScanProfileName, AStr_ProfileName)
                 ' Or evaluates both sides; the tree is updated when the dialog returned Apply or
                 ' the profile manager returned True.
                 If Ann_DialogResult = NTFSManagerCommon.ScanProfileDialogResultEnum.spDialogResultApply Or Abln_Applyprofile Then
@@ -321,7 +321,7 @@ Friend Class ResourcesForm2
         ' is loaded; SetContextMenuFor treats ColumnCount > 0 as a scanned resource.
         Grd1.ColumnCount = 0
 
-        Call FillTreeWithDomains(tvwEnterprise, False, True, "computers", False)
+        Call FillTreeWithDomainsEX(tvwEnterprise, False, True, "computers", False)
         GDt_TreeLastRefresh = TreeLastRefreshed
         ' Called directly because the first tab is already selected and raises no
         ' SelectedIndexChanged of its own, so its setup would otherwise not run.
@@ -439,13 +439,13 @@ Friend Class ResourcesForm2
         'If the server is already enumerated, then return
         If pnod_Node.FirstNode.ImageKey = "torch" Then 'The torch node is added as a dummy node to display + sign
 
-            MainForm.msg.Text = "Searching servers in '" + pnod_Node.Text + "' domain..."
+            MainForm.MessageLabel.Text = "Searching servers in '" + pnod_Node.Text + "' domain..."
 
             ' Nothing means no scan profile is applied; an empty string is not Nothing and takes
             ' the profile branch.
             If IsNothing(ScanProfileName) Then
 
-                FillTreeWithComputers(tvwEnterprise, pnod_Node, True, "greencomputer", "", True)
+                FillTreeWithComputersEX(tvwEnterprise, pnod_Node, True, "greencomputer", "", True)
 
             Else
 
@@ -456,7 +456,7 @@ Friend Class ResourcesForm2
             ' Lets pending messages run so the tree and the search text repaint before the text is
             ' cleared.
             Application.DoEvents()
-            MainForm.msg.Text = ""
+            MainForm.MessageLabel.Text = ""
         End If
     End Sub
 
@@ -681,7 +681,7 @@ RTVErrs:
     Private Sub tsbmnuAddForest_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
         Try
             If ADConnectionManager.EnumerateDomainsInForest = True Then
-                FillTreeWithDomains(tvwEnterprise, False, True, "computers", False)
+                FillTreeWithDomainsEX(tvwEnterprise, False, True, "computers", False)
 
                 GDt_TreeLastRefresh = TreeLastRefreshed
 
@@ -698,7 +698,7 @@ RTVErrs:
 
             If ADConnectionManager.EnumerateDomainsInForest = True Then
 
-                FillTreeWithDomains(tvwEnterprise, True, True, "computers", False)
+                FillTreeWithDomainsEX(tvwEnterprise, True, True, "computers", False)
                 GDt_TreeLastRefresh = TreeLastRefreshed
 
             End If
@@ -719,7 +719,7 @@ RTVErrs:
     End Sub
 
     Private Sub mnuRefreshDomains_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
-        FillTreeWithDomains(tvwEnterprise, False, True, "computers", False)
+        FillTreeWithDomainsEX(tvwEnterprise, False, True, "computers", False)
         GDt_TreeLastRefresh = TreeLastRefreshed
     End Sub
 

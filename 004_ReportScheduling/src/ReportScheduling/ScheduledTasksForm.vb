@@ -78,11 +78,11 @@ Partial Friend Class ScheduledTasksForm
         Else
             strTaskName = flxSchDetails.SelectedRows(0).Cells(0).Value
         End If
-        My.Forms.MainForm.msg.Text = "Loading details of " & Quotes(strTaskName) & "..."
+        My.Forms.MainForm.MessageLabel.Text = "Loading details of " & Quotes(strTaskName) & "..."
         ' Only non-standard tasks carry a report category. Standard tasks keep whatever category
         ' and flags are already held in the form fields.
         If tvwEnterprise.Nodes.Find(strTaskName, True)(0).Tag <> "S" Then
-            strDatabaseName = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase, GObj_DataHandler.DbName("Schedule"), GObj_DataHandler.SingleSQLDbName("Schedule"))
+            strDatabaseName = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Schedule"), GObj_DataHandler.SingleSQLDbName("Schedule"))
             Dim strTableName As String
             strTableName = GObj_DataHandler.GetTableResName("Schedule")
             DomainTreeHelpers.GetScheduledReportUserAndShareListSelectionProperties(strTaskName, strDatabaseName, strTableName, gScheduledReportCategory, Nothing, Nothing)
@@ -90,18 +90,18 @@ Partial Friend Class ScheduledTasksForm
             ' criteria. Permissions reports instead need the user/group and shared-folder
             ' selection flags.
             If gScheduledReportCategory = PowerExportForm.ReportCategory.BuiltinReportCategory_DOMAIN_USER_RESOURCE_REPORTS Then
-                strDatabaseName = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase, GObj_DataHandler.DbName("Schedule"), GObj_DataHandler.SingleSQLDbName("Schedule"))
+                strDatabaseName = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Schedule"), GObj_DataHandler.SingleSQLDbName("Schedule"))
                 gblnCriteriaRequired = TaskContainsCustomData(strTaskName, strDatabaseName, GObj_DataHandler.GetTableResName("Schedule"))
             Else
                 If gScheduledReportCategory = PowerExportForm.ReportCategory.BuiltinReportCategory_PERMISSIONS_REPORTS Then
-                    strDatabaseName = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase, GObj_DataHandler.DbName("Schedule"), GObj_DataHandler.SingleSQLDbName("Schedule"))
+                    strDatabaseName = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Schedule"), GObj_DataHandler.SingleSQLDbName("Schedule"))
                     Dim strReportTableName As String
                     strReportTableName = GObj_DataHandler.GetTableResName("Schedule")
                     DomainTreeHelpers.GetScheduledReportUserAndShareListSelectionProperties(strTaskName, strDatabaseName, strReportTableName, Nothing, mblnPermissionReportsRequireUsersAndGroupsSelection, mblnPermissionReportsRequireSharedFolderSelection)
                 End If
             End If
         End If
-        strDatabaseName = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase, GObj_DataHandler.DbName("Schedule"), GObj_DataHandler.SingleSQLDbName("Schedule"))
+        strDatabaseName = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Schedule"), GObj_DataHandler.SingleSQLDbName("Schedule"))
         ' The task's export format is written back through the ByRef argument into
         ' gTaskSettings.TaskExportFormat.
         GetExportFormatForTask(strTaskName, strDatabaseName, gTaskSettings.TaskExportFormat, GObj_DataHandler.GetTableResName("Schedule"))
@@ -144,7 +144,7 @@ Partial Friend Class ScheduledTasksForm
 ' Errors clear the status text left by the loading message and are logged. The dialog is not
 ' shown.
 Err_cmdeditserv:
-        My.Forms.MainForm.msg.Text = vbNullString
+        My.Forms.MainForm.MessageLabel.Text = vbNullString
         NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "frmSchedule", "cmdEditServ_Click")
     End Sub
 	
@@ -293,7 +293,7 @@ Err_activate:
                 With tvwEnterprise.SelectedNode
                     Dim curTreeviewText As String
                     curTreeviewText = .Text
-                    DomainTreeHelpers.GetScheduledReportUserAndShareListSelectionProperties(curTreeviewText, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase, GObj_DataHandler.DbName("Schedule"), GObj_DataHandler.SingleSQLDbName("Schedule")), GObj_DataHandler.GetTableResName("Schedule"), gScheduledReportCategory, mblnPermissionReportsRequireUsersAndGroupsSelection, mblnPermissionReportsRequireSharedFolderSelection)
+                    DomainTreeHelpers.GetScheduledReportUserAndShareListSelectionProperties(curTreeviewText, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Schedule"), GObj_DataHandler.SingleSQLDbName("Schedule")), GObj_DataHandler.GetTableResName("Schedule"), gScheduledReportCategory, mblnPermissionReportsRequireUsersAndGroupsSelection, mblnPermissionReportsRequireSharedFolderSelection)
                     .Text = curTreeviewText
                 End With
             Else 'if dealing with standard schedule, make sure we have no assumed value for each of these properties determined during a previous edit of a different schedule type
@@ -334,12 +334,12 @@ Err_activate:
             intExtra = 0
             ' The XML backend reads tblScheduledReports from its file. The SQL backend prefixes
             ' the table name with the Schedule resource name.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Task = CreateObject("ADODB.Connection")
                 rs = CreateObject("ADODB.Recordset")
                 OpenConnection(Task, GObj_DataHandler.DbName("Schedule"))
                 OpenRecordSet(rs, "Select [TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer],[Email],[To Address] from [tblScheduledReports] where taskname=" & Quotes(tvwEnterprise.SelectedNode.Text) & " order by [Report Name]", Task, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.SQLServerDatabase Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If OpenDBConnectionEx(Task, GObj_DataHandler.SingleSQLDbName("Schedule")) Then
                     strResName = GObj_DataHandler.GetTableResName("Schedule")
                     OpenRecordsetEx(Task, rs, "Select [TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer],[Email],[To Address] from [" & strResName & "tblScheduledReports] where taskname=" & Quotes(tvwEnterprise.SelectedNode.Text) & " order by [Report Name]")
@@ -425,11 +425,11 @@ Err_activate:
             LockWindowUpdate(0)
             Me.Cursor = Cursors.Default
             RptObj = Nothing
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseRecordset(rs, True)
                 CloseConnection(Task)
 
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.SQLServerDatabase Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseRecordsetEx(rs)
                 CloseDBConnectionEx(Task)
             End If
@@ -475,19 +475,19 @@ Err_activate:
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "frmSchedule", "FillTreeWithTasks - retrieve RunAs")
             Exit Sub
         End If
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Conn = CreateObject("ADODB.Connection")
             Rs = CreateObject("ADODB.Recordset")
             OpenConnection(Conn, GObj_DataHandler.DbName("Schedule"))
             OpenRecordSet(Rs, "Select * From tblScheduleMain", Conn, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.SQLServerDatabase Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If OpenDBConnectionEx(Conn, GObj_DataHandler.SingleSQLDbName("Schedule")) Then
                 strResName = GObj_DataHandler.GetTableResName("Schedule")
                 OpenRecordsetEx(Conn, Rs, "Select * From [" & strResName & "tblScheduleMain]")
             End If
         End If
 
-        My.Forms.MainForm.msg.Text = "Searcing for scheduled Jobs..."
+        My.Forms.MainForm.MessageLabel.Text = "Searcing for scheduled Jobs..."
         Do While Not Rs.EOF
             Err.Clear()
             blnFirstTime = False
@@ -531,7 +531,7 @@ Err_activate:
             Rs.MoveNext()
         Loop
 
-        My.Forms.MainForm.msg.Text = ""
+        My.Forms.MainForm.MessageLabel.Text = ""
         If flxSchDetails.RowCount >= 1 Then
             flxSchDetails.Rows(0).Selected = True
         End If
@@ -541,11 +541,11 @@ Err_activate:
         SetButtonState(flxSchDetails.RowCount = 0)
 
         Task = Nothing : Schedule = Nothing
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(Rs, True)
             CloseConnection(Conn)
 
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.SQLServerDatabase Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             CloseRecordsetEx(Rs)
             CloseDBConnectionEx(Conn)
         End If
@@ -581,19 +581,19 @@ Err_activate:
         tvwEnterprise.Nodes.Clear()
         ' The root is added with an empty key, which marks it as the all-tasks node.
         RootNode = tvwEnterprise.Nodes.Add("", "Scheduled Tasks", "tasks")
-		If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+		If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 			Conn = CreateObject("ADODB.Connection")
 			Rs = CreateObject("ADODB.Recordset")
 			OpenConnection(Conn, GObj_DataHandler.DbName("Schedule"))
 			OpenRecordSet(Rs, "Select * From tblScheduleMain", Conn, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.SQLServerDatabase Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If OpenDBConnectionEx(Conn, GObj_DataHandler.SingleSQLDbName("Schedule")) Then
                 strResName = GObj_DataHandler.GetTableResName("Schedule")
                 OpenRecordsetEx(Conn, Rs, "Select * From [" & strResName & "tblScheduleMain]")
             End If
         End If
 
-        My.Forms.MainForm.msg.Text = "Searcing for scheduled Jobs..."
+        My.Forms.MainForm.MessageLabel.Text = "Searcing for scheduled Jobs..."
         Do While Not Rs.EOF
             Err.Clear()
             ' A task stored in tblScheduleMain that the scheduler no longer has a job for is
@@ -602,11 +602,11 @@ Err_activate:
             ' get a tree node.
             Schedule = Task.Job(Rs("TaskName").value)
             If Err.Number Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Zap("tblScheduleMain", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & Quotes(Rs("TaskName")))
                     Zap("tblScheduledReports", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & Quotes(Rs("TaskName")))
                     Zap("tblSchedules", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & Quotes(Rs("TaskName").Value))
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.SQLServerDatabase Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ZapSQLTable("[InfotblScheduleMain]", "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & Quotes(Rs("TaskName")))
                     ZapSQLTable("[InfotblScheduledReports]", "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & Quotes(Rs("TaskName")))
                     ZapSQLTable("[InfotblSchedules]", "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & Quotes(Rs("TaskName").Value))
@@ -632,7 +632,7 @@ Err_activate:
         Task = Nothing
 
         LockWindowUpdate(0)
-        My.Forms.MainForm.msg.Text = ""
+        My.Forms.MainForm.MessageLabel.Text = ""
 	End Function
     
     ''' <summary>
@@ -655,7 +655,7 @@ Err_activate:
             End If
             Task = Nothing
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Zap("tblScheduleMain", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & Quotes(strTaskName))
                 Zap("tblSchedules", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName]=" & Quotes(strTaskName))
                 Zap("tblScheduledReports", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerInfo.src", True), "[TaskName] = " & Quotes(strTaskName))
@@ -831,7 +831,7 @@ ErrHandler:
         blnConnected = False
         Dim blnOpened As Boolean = False
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             PowerClus = CreateObject("ADODB.Connection")
             blnConnected = OpenConnection(PowerClus, strDbPathAndName)
         Else
@@ -839,7 +839,7 @@ ErrHandler:
         End If
 
         If blnConnected Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rsPower = CreateObject("ADODB.Recordset")
                 blnOpened = OpenRecordSet(rsPower, "Select [TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer] from [tblScheduledReports] where taskname=" & Quotes(strTaskName) & " order by [Report Name]", PowerClus, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             Else
@@ -853,13 +853,13 @@ ErrHandler:
                     If blnRetVal Then Exit Do
                     rsPower.MoveNext()
                 Loop
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(rsPower, True)
                 Else
                     CloseRecordsetEx(rsPower)
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(PowerClus)
             Else
                 CloseDBConnectionEx(PowerClus)
@@ -882,7 +882,7 @@ ErrHandler:
         blnConnected = False
         Dim blnOpened As Boolean = False
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             PowerClus = CreateObject("ADODB.Connection")
             blnConnected = OpenConnection(PowerClus, strDbPathAndName)
         Else
@@ -890,7 +890,7 @@ ErrHandler:
         End If
 
         If blnConnected Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rst = CreateObject("ADODB.Recordset")
                 blnOpened = OpenRecordSet(rst, "Select [Export Format] from [tblScheduledReports] where taskname=" & Quotes(strReportname), PowerClus, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             Else
@@ -899,13 +899,13 @@ ErrHandler:
 
             If blnOpened Then
                 strExportFormat = rst("Export Format").value
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(rst, True)
                 Else
                     CloseRecordsetEx(rst)
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(PowerClus)
             Else
                 CloseDBConnectionEx(PowerClus)
@@ -929,32 +929,32 @@ ErrHandler:
         strExportPath = Nothing
         Dim strResName As String = String.Empty
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Conn = CreateObject("ADODB.Connection")
             blnConnected = OpenConnection(Conn, GObj_DataHandler.DbName("Schedule"))
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.SQLServerDatabase Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnConnected = OpenDBConnectionEx(Conn, GObj_DataHandler.SingleSQLDbName("Schedule"))
             strResName = GObj_DataHandler.GetTableResName("Schedule")
         End If
 
         If blnConnected Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rst = CreateObject("ADODB.Recordset")
                 blnOpened = OpenRecordSet(rst, "Select distinct [Export Path] from tblScheduledReports Where TaskName = " & Quotes(strTaskName), Conn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.SQLServerDatabase Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnOpened = OpenRecordsetEx(Conn, rst, "Select distinct [Export Path] from [" & strResName & "tblScheduledReports] Where TaskName = " & Quotes(strTaskName))
             End If
             If blnOpened Then
                 If Not rst.EOF Then
                     strExportPath = rst("Export Path").value
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(rst, True)
                 Else
                     CloseRecordsetEx(rst)
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSMANAGER.BackEndDatabaseType.ADOXMLDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(Conn)
             Else
                 CloseDBConnectionEx(Conn)

@@ -122,13 +122,13 @@ Namespace ReportScheduling
                                     lstrProfileName = GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
                                     '--
                                     If Not (DomainTreeHelpers.GetScanProfileType(lstrProfileName, lobjProfileType)) Then
-                                        MsgBox("Unable to retrive profile type for " & DomainTreeHelpers.Quotes(lstrProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "NTFS Security Manager")
+                                        MsgBox("Unable to retrive profile type for " & mGlob.Quotes(lstrProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "NTFS Security Manager")
                                         Exit Sub
                                     End If
                                     '--
-                                    If ADConnectionManager.BackEndDatabase = eBackEndDatabase.ACCESS Then
+                                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                         Call ApplyScanProfileToSelectedReports(tvwApplyToReports, _hostInputOption, lstrProfileName, lobjProfileType)
-                                    ElseIf ADConnectionManager.BackEndDatabase = eBackEndDatabase.MSSQL Then
+                                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                                         Call ApplyScanProfileToSelectedReportsSql(tvwApplyToReports, _hostInputOption, lstrProfileName, lobjProfileType)
                                     End If
                                 End If
@@ -148,13 +148,13 @@ Namespace ReportScheduling
                                         lstrProfileName = GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
                                         '--
                                         If Not (DomainTreeHelpers.GetScanProfileType(lstrProfileName, lobjProfileType)) Then
-                                            MsgBox("Unable to retrive profile type for " & DomainTreeHelpers.Quotes(lstrProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "NTFS Security Manager")
+                                            MsgBox("Unable to retrive profile type for " & mGlob.Quotes(lstrProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "NTFS Security Manager")
                                             Exit Sub
                                         End If
                                         '--
-                                        If ADConnectionManager.BackEndDatabase = eBackEndDatabase.ACCESS Then
+                                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                             Call ApplyScanProfileToSelectedReports(tvwApplyToReports, _hostInputOption, lstrProfileName, lobjProfileType)
-                                        ElseIf ADConnectionManager.BackEndDatabase = eBackEndDatabase.MSSQL Then
+                                        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                                             Call ApplyScanProfileToSelectedReportsSql(tvwApplyToReports, _hostInputOption, lstrProfileName, lobjProfileType)
                                         End If
                                     End If
@@ -174,7 +174,7 @@ Namespace ReportScheduling
                                             lstrProfileName = GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
                                             '--
                                             If Not (DomainTreeHelpers.GetScanProfileType(lstrProfileName, lobjProfileType)) Then
-                                                MsgBox("Unable to retrive profile type for " & DomainTreeHelpers.Quotes(lstrProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "NTFS Security Manager")
+                                                MsgBox("Unable to retrive profile type for " & mGlob.Quotes(lstrProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "NTFS Security Manager")
                                                 Exit Sub
                                             End If
                                             '--
@@ -239,7 +239,7 @@ Namespace ReportScheduling
                                             lstrProfileName = GetItemString(cboScanProfiles, cboScanProfiles.SelectedIndex)
                                             '--
                                             If Not (DomainTreeHelpers.GetScanProfileType(lstrProfileName, lobjProfileType)) Then
-                                                MsgBox("Unable to retrive profile type for " & DomainTreeHelpers.Quotes(lstrProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "NTFS Security Manager")
+                                                MsgBox("Unable to retrive profile type for " & mGlob.Quotes(lstrProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "NTFS Security Manager")
                                                 Exit Sub
                                             End If
                                             '--

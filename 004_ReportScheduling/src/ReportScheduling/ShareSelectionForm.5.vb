@@ -115,7 +115,7 @@ Partial Friend Class ShareSelectionForm
         Else
             ''User is trying to expand the domain node under which computer objects are not available.
             If nodTemp.FirstNode.ImageKey = "torch" Then
-                My.Forms.MainForm.msg.Text = "Searching servers in '" & nodTemp.Text & "' domain..."
+                My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & nodTemp.Text & "' domain..."
                 'Fill in the servers ..
                 If _checkAllShares Then
                     DomainTreeHelpers.FillTreeWithComputersEXForShares(tvwEnterprise, nodTemp, False, "unchecked", "", True)
@@ -123,7 +123,7 @@ Partial Friend Class ShareSelectionForm
                     DomainTreeHelpers.FillTreeWithComputersEXForShares(tvwEnterprise, nodTemp, True, "greencomputer", "", True)
                 End If
                 Application.DoEvents()
-                My.Forms.MainForm.msg.Text = ""
+                My.Forms.MainForm.MessageLabel.Text = ""
                 ' Once the servers are loaded under a checked domain, its check state is inverted
                 ' and the click handler is replayed with no mouse button. _isApplying is cleared
                 ' first because OnNodeMouseClick exits while it is set.
@@ -139,22 +139,22 @@ Partial Friend Class ShareSelectionForm
             If (nodTemp.Tag = "server") And (nodTemp.FirstNode.Tag = "#SHARE#") Then
                 If (nodTemp.Nodes.ContainsKey("#SHARE#")) Then nodTemp.Nodes("#SHARE#").Remove()
                 If nodTemp.Nodes.ContainsKey("#USER_NAME#") Then nodTemp.Nodes("#USER_NAME#").Remove()
-                My.Forms.MainForm.msg.Text = "Searching shares inServers/Workstations '" & nodTemp.Text & "' ..."
+                My.Forms.MainForm.MessageLabel.Text = "Searching shares inServers/Workstations '" & nodTemp.Text & "' ..."
                 ' A server sits two levels below the node that gives the prefix. For example,
                 ' grandparent "CORP" and node "FS01" give "CORP\FS01".
                 ProcessManualUserServerInput((nodTemp.Parent.Parent.Text & "\" & nodTemp.Text), True, nodTemp, False)
                 Application.DoEvents()
-                My.Forms.MainForm.msg.Text = ""
+                My.Forms.MainForm.MessageLabel.Text = ""
             End If
             If nodTemp.Tag = "scanserver" Then
                 If (nodTemp.Nodes.ContainsKey("#SHARE#")) Then nodTemp.Nodes("#SHARE#").Remove()
                 If nodTemp.Nodes.ContainsKey("#USER_NAME#") Then nodTemp.Nodes("#USER_NAME#").Remove()
-                My.Forms.MainForm.msg.Text = "Searching shares inServers/Workstations '" & nodTemp.Text & "' ..."
+                My.Forms.MainForm.MessageLabel.Text = "Searching shares inServers/Workstations '" & nodTemp.Text & "' ..."
                 ' A scan server sits directly under its prefix node, so only the parent text is
                 ' used.
                 ProcessManualUserServerInput((nodTemp.Parent.Text & "\" & nodTemp.Text), False, nodTemp, True)
                 Application.DoEvents()
-                My.Forms.MainForm.msg.Text = ""
+                My.Forms.MainForm.MessageLabel.Text = ""
             End If
             ' Expanding a checked scan root enumerates the shares of every server beneath it.
             If (nodTemp.Tag = "rootscan") And (nodTemp.ImageKey = "checked1") Then
@@ -235,18 +235,18 @@ Partial Friend Class ShareSelectionForm
             If (nodTemp.Tag = "server") And (nodTemp.FirstNode.Tag = "#SHARE#") Then
                 If (nodTemp.Nodes.ContainsKey("#SHARE#")) Then nodTemp.Nodes("#SHARE#").Remove()
                 If nodTemp.Nodes.ContainsKey("#USER_NAME#") Then nodTemp.Nodes("#USER_NAME#").Remove()
-                My.Forms.MainForm.msg.Text = "Searching shares inServers/Workstations '" & nodTemp.Text & "' ..."
+                My.Forms.MainForm.MessageLabel.Text = "Searching shares inServers/Workstations '" & nodTemp.Text & "' ..."
                 ProcessManualUserServerInput((nodTemp.Parent.Parent.Text & "\" & nodTemp.Text), True, nodTemp, False)
                 Application.DoEvents()
-                My.Forms.MainForm.msg.Text = ""
+                My.Forms.MainForm.MessageLabel.Text = ""
             End If
             If (nodTemp.Tag = "scanserver") And (nodTemp.FirstNode.Tag = "#USER_NAME#") Then
                 If (nodTemp.Nodes.ContainsKey("#SHARE#")) Then nodTemp.Nodes("#SHARE#").Remove()
                 If nodTemp.Nodes.ContainsKey("#USER_NAME#") Then nodTemp.Nodes("#USER_NAME#").Remove()
-                My.Forms.MainForm.msg.Text = "Searching shares inServers/Workstations '" & nodTemp.Text & "' ..."
+                My.Forms.MainForm.MessageLabel.Text = "Searching shares inServers/Workstations '" & nodTemp.Text & "' ..."
                 ProcessManualUserServerInput((nodTemp.Parent.Text & "\" & nodTemp.Text), True, nodTemp, True)
                 Application.DoEvents()
-                My.Forms.MainForm.msg.Text = ""
+                My.Forms.MainForm.MessageLabel.Text = ""
             End If
         End If
         If (nodTemp.Tag = "rootscan") And (nodTemp.ImageKey = "checked1") Then

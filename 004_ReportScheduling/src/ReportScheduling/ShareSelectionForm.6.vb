@@ -33,7 +33,7 @@ Partial Class ShareSelectionForm
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
         DomainTreeHelpers.LockWindowUpdate(Handle.ToInt32)
 
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.GLBAccessType.MSAcess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             connection = CreateObject("ADODB.Connection")
             connected = DomainTreeHelpers.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
         Else
@@ -41,8 +41,8 @@ Partial Class ShareSelectionForm
             tablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
         If connected Then
-            sql = "Select * from [" & tablePrefix & "tblSchedules] where [STab] = " & DomainTreeHelpers.Quotes(viewName)
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.GLBAccessType.MSAcess Then
+            sql = "Select * from [" & tablePrefix & "tblSchedules] where [STab] = " & mGlob.Quotes(viewName)
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 schedules = CreateObject("ADODB.Recordset")
                 schedulesOpened = DomainTreeHelpers.OpenRecordSet(schedules, sql, connection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
             Else
@@ -62,11 +62,11 @@ Partial Class ShareSelectionForm
                                 Case DomainScanStatus.NotScan
                                     SelectNodeByText(schedules("Src Name").value, True)
                                 Case Else
-                                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.GLBAccessType.MSAcess Then
+                                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                         hosts = CreateObject("ADODB.Recordset")
-                                        hostsOpened = DomainTreeHelpers.OpenRecordSet(hosts, "Select [Domain Name], [Host Name] from tblDomainSummaryHostsList where [Domain Name] = " & DomainTreeHelpers.Quotes(schedules("Src Name").value), connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                                        hostsOpened = DomainTreeHelpers.OpenRecordSet(hosts, "Select [Domain Name], [Host Name] from tblDomainSummaryHostsList where [Domain Name] = " & mGlob.Quotes(schedules("Src Name").value), connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
                                     Else
-                                        hostsOpened = DomainTreeHelpers.OpenRecordsetEx(connection, hosts, "Select [Domain Name], [Host Name] from [" & tablePrefix & "tblDomainSummaryHostsList] where [Domain Name] = " & DomainTreeHelpers.Quotes(schedules("Src Name").value))
+                                        hostsOpened = DomainTreeHelpers.OpenRecordsetEx(connection, hosts, "Select [Domain Name], [Host Name] from [" & tablePrefix & "tblDomainSummaryHostsList] where [Domain Name] = " & mGlob.Quotes(schedules("Src Name").value))
                                     End If
 
                                     If hostsOpened Then
@@ -87,7 +87,7 @@ Partial Class ShareSelectionForm
                                             OnNodeMouseClick(tvwEnterprise, New TreeNodeMouseClickEventArgs(tvwEnterprise.Nodes.Find(nodeKey, True)(0), MouseButtons.None, 0, 0, 0))
                                             hosts.MoveNext()
                                         End While
-                                        If ADConnectionManager.BackEndDatabase = ADConnectionManager.GLBAccessType.MSAcess Then
+                                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                             DomainTreeHelpers.CloseRecordset(hosts, True)
                                         Else
                                             DomainTreeHelpers.CloseRecordsetEx(hosts)
@@ -136,7 +136,7 @@ Partial Class ShareSelectionForm
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
         DomainTreeHelpers.LockWindowUpdate(Handle.ToInt32)
 
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.GLBAccessType.MSAcess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             connection = CreateObject("ADODB.Connection")
             connected = DomainTreeHelpers.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
         Else
@@ -145,8 +145,8 @@ Partial Class ShareSelectionForm
         End If
         If connected Then
 
-            sql = "Select * from [" & tablePrefix & "tblSchedules] where [STab] = " & DomainTreeHelpers.Quotes(viewName)
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.GLBAccessType.MSAcess Then
+            sql = "Select * from [" & tablePrefix & "tblSchedules] where [STab] = " & mGlob.Quotes(viewName)
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 schedules = CreateObject("ADODB.Recordset")
                 opened = DomainTreeHelpers.OpenRecordSet(schedules, sql, connection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
             Else
@@ -176,13 +176,13 @@ Partial Class ShareSelectionForm
                         schedules.MoveNext()
                     End While
                 End If
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.GLBAccessType.MSAcess Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     DomainTreeHelpers.CloseRecordset(schedules, True)
                 Else
                     DomainTreeHelpers.CloseRecordsetEx(schedules)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.GLBAccessType.MSAcess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 DomainTreeHelpers.CloseConnection(connection)
             Else
                 DomainTreeHelpers.CloseDBConnectionEx(connection)
@@ -214,10 +214,10 @@ Partial Class ShareSelectionForm
         Dim tablePrefix As String = String.Empty
         ' Only the Access and SQL Server back ends open a connection. Any other value leaves
         ' connected False, and nothing is saved.
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.GLBAccessType.MSAcess Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             connection = CreateObject("ADODB.Connection")
             connected = DomainTreeHelpers.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.GLBAccessType.MSSql Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             connected = DomainTreeHelpers.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             tablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -230,13 +230,13 @@ Partial Class ShareSelectionForm
                 ' Deletes this report's rows for this object type before inserting, so saving
                 ' again replaces the host list instead of adding duplicates. 128 is ADO's
                 ' adExecuteNoRecords, because the delete returns no rows.
-                connection.Execute("Delete from [" & tablePrefix & "tblHostsListForObjectEnum] where [Report Name] = " & DomainTreeHelpers.Quotes(reportName) & " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(enumObjectType), , 128S)
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.GLBAccessType.MSAcess Then
+                connection.Execute("Delete from [" & tablePrefix & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportName) & " and [Enum Object Type] = " & mGlob.Quotes(enumObjectType), , 128S)
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     hosts = CreateObject("ADODB.Recordset")
                     ' The 1=2 filter returns no rows. The recordset is opened only to give AddNew
                     ' the table's columns.
                     opened = DomainTreeHelpers.OpenRecordSet(hosts, "Select * from tblHostsListForObjectEnum where 1=2", connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = ADConnectionManager.GLBAccessType.MSSql Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     opened = DomainTreeHelpers.OpenRecordsetEx(connection, hosts, "Select * from [" & tablePrefix & "tblHostsListForObjectEnum] where 1=2")
                 End If
                 If opened Then
@@ -253,14 +253,14 @@ Partial Class ShareSelectionForm
                         hosts("Enum Object Type") = enumObjectType
                         hosts.Update()
                     Next
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.GLBAccessType.MSAcess Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         DomainTreeHelpers.CloseRecordset(hosts, True)
                     Else
                         DomainTreeHelpers.CloseRecordsetEx(hosts)
                     End If
                 End If
             Next
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.GLBAccessType.MSAcess Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 DomainTreeHelpers.CloseConnection(connection)
             Else
                 DomainTreeHelpers.CloseDBConnectionEx(connection)

@@ -44,7 +44,7 @@ Partial Friend Class ShareSelectionForm
 		End If
 		
 		If blnConnected Then
-			strSqlQuery = "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName)
+			strSqlQuery = "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName)
 			If ADConnectionManager.BackEndDatabase = 0 Then
 				objRecordset = CreateObject("ADODB.Recordset")
 				blnRecordsetOpened = DomainTreeHelpers.OpenRecordSet(objRecordset, strSqlQuery, objConnection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
@@ -153,7 +153,7 @@ Partial Friend Class ShareSelectionForm
 		
 	End Sub
 	
-	Private Sub RefreshScanProfileTree(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles tsbmnuSelectSharesADSearchProfile.Click
+	Private Sub RefreshScanProfileTree(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles AddDomainsButton.Click
 		Dim strFirstServerName As String = ""
 		Dim blnConnect As Boolean = False
 		ADConnectionManager.GetBindingOptions(strFirstServerName, blnConnect, Nothing)
@@ -494,7 +494,7 @@ lhErr:
 				Else
 					strLocalServerName = Mid(strSelectedServer, 2)
 				End If
-				strSqlQuery = "Select * from [" & objResource & "tblStatus]" & "where [Src] = " & DomainTreeHelpers.Quotes("\\" & strLocalServerName) & "  And [ReportName] = " & DomainTreeHelpers.Quotes(strReportName)
+				strSqlQuery = "Select * from [" & objResource & "tblStatus]" & "where [Src] = " & mGlob.Quotes("\\" & strLocalServerName) & "  And [ReportName] = " & mGlob.Quotes(strReportName)
 				' Returns True as soon as one server has no status row for this report. An empty
 				' list returns False.
 				If DomainTreeHelpers.HasData(strSqlQuery, strDBName) = False Then

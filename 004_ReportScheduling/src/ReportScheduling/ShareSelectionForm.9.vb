@@ -130,10 +130,10 @@ Partial Friend Class ShareSelectionForm
                         If SubNode.Nodes.ContainsKey("#USER_NAME#") = True Then
                             SubNode.Nodes("#USER_NAME#").Remove()
                         End If
-                        MainForm.msg.Text = "Searching shares inServers/Workstations '" & SubNode.Text & "' ..."
+                        MainForm.MessageLabel.Text = "Searching shares inServers/Workstations '" & SubNode.Text & "' ..."
                         ProcessManualUserServerInput(SubNode.Parent.Text & "\" & SubNode.Text, False, SubNode, True)
                         System.Windows.Forms.Application.DoEvents()
-                        MainForm.msg.Text = ""
+                        MainForm.MessageLabel.Text = ""
                     End If
                     TraverseSubNodeAndEnumerateShares(SubNode)
                 Next
@@ -150,10 +150,10 @@ Partial Friend Class ShareSelectionForm
             If SubNode.Nodes.ContainsKey("#USER_NAME#") = True Then
                 SubNode.Nodes("#USER_NAME#").Remove()
             End If
-            MainForm.msg.Text = "Searching shares inServers/Workstations '" & SubNode.Text & "' ..."
+            MainForm.MessageLabel.Text = "Searching shares inServers/Workstations '" & SubNode.Text & "' ..."
             ProcessManualUserServerInput(SubNode.Parent.Text & "\" & SubNode.Text, False, SubNode, True)
             System.Windows.Forms.Application.DoEvents()
-            MainForm.msg.Text = ""
+            MainForm.MessageLabel.Text = ""
         End If
         If SubNode.Nodes.Count > 0 Then
             For Each tvn As TreeNode In SubNode.Nodes

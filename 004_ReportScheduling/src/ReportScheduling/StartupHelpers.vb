@@ -472,7 +472,7 @@ Cleanup:
         End If
 
         'Intialise time to scan tree to 'Now'
-        DomainTreeHelpers.TreeLastRefreshed = Now
+        mGlob.TreeLastRefreshed = Now
 
         'create the main information class to retrieve info from MDB datsource
         objArkInfo = CreateObject("NTFSManagerSupport.ARKInfo")
@@ -588,7 +588,7 @@ Cleanup:
         'Date Created: 20 Feb 2009
         '########################################################
         Dim DSConnection As New DataSet("CONNECTIONPROFILE")
-        Dim dr As Data.DataRow()
+        Dim dr As System.Data.DataRow()
 
 
         Try
@@ -616,7 +616,7 @@ Cleanup:
 
                 Dim BIsCredential As Boolean
                 Dim BLog As Boolean
-                Dim drRow As Data.DataRow
+                Dim drRow As System.Data.DataRow
                 For Each drRow In ADConnectionManager.ConnectionTable.Rows()
                     ' CBool of an empty or missing value throws. The loop stops there, and only
                     ' the earlier rows have had their status updated.
@@ -666,7 +666,7 @@ Cleanup:
         'Date Created: 20 Feb 2009
         '########################################################
         Dim DSConnection As New DataSet("FORESTPROFILE")
-        Dim dr As Data.DataRow()
+        Dim dr As System.Data.DataRow()
         
         Try
             If Not File.Exists(strFilePath) Then Exit Sub
@@ -689,7 +689,7 @@ Cleanup:
 
                 Dim BIsCredential As Boolean
                 Dim BLog As Boolean
-                Dim drRow As Data.DataRow
+                Dim drRow As System.Data.DataRow
                 ' Same rule as for domain connections: a row keeps its saved status only when it
                 ' both uses the logon context and has a saved credential.
                 For Each drRow In ADConnectionManager.ForestConnectionTable.Rows()
@@ -753,7 +753,7 @@ Cleanup:
                 dt = DSSQLServerSettingsInfo.Tables(0)
                 If dt Is Nothing Then Exit Sub
 
-                Dim drRow As Data.DataRow
+                Dim drRow As System.Data.DataRow
                 For Each drRow In dt.Rows()
                     ' Columns are read by position: 0 is the server name, 1 the user name, 2 the
                     ' authentication flag. With several rows, the last row wins.
@@ -781,7 +781,7 @@ Cleanup:
         Dim strDatabaseName As String = String.Empty
         Dim DSDatabaseInfo As New DataSet("DATABASEPROFILE")
        
-        Dim dr() As Data.DataRow
+        Dim dr() As System.Data.DataRow
 
         Try
             If Not File.Exists(FilePath) Then Return strDatabaseName
@@ -791,8 +791,8 @@ Cleanup:
 
             ' Only the first row with a non-empty DATABASE value is used. If no row matches, the
             ' ByRef arguments are left exactly as the caller passed them.
-            dr = DSDatabaseInfo.Tables("Database Details").Select("[DATABASE]<>" + DomainTreeHelpers.Quotes(""))
-            For Each drow As Data.DataRow In dr
+            dr = DSDatabaseInfo.Tables("Database Details").Select("[DATABASE]<>" + mGlob.Quotes(""))
+            For Each drow As System.Data.DataRow In dr
                 strDatabaseName = drow("DATABASE").ToString
                 ' Iswindows is a string converted implicitly to Boolean. "True" and "False"
                 ' convert; other text throws. The exception is logged, but the database name read
@@ -814,7 +814,7 @@ Cleanup:
         Dim DSDatabaseInfo As New DataSet("DATABASEPROFILE")
         
         Dim blnFound As Boolean = False
-        Dim dr() As Data.DataRow
+        Dim dr() As System.Data.DataRow
 
         Try
             If Not File.Exists(FilePath) Then Return blnFound
@@ -822,8 +822,8 @@ Cleanup:
             DSDatabaseInfo.ReadXml(FilePath)
             If DSDatabaseInfo.Tables.Count <= 0 Then Return blnFound
 
-            dr = DSDatabaseInfo.Tables("Database Details").Select("[DATABASE]<>" + DomainTreeHelpers.Quotes(""))
-            For Each drow As Data.DataRow In dr
+            dr = DSDatabaseInfo.Tables("Database Details").Select("[DATABASE]<>" + mGlob.Quotes(""))
+            For Each drow As System.Data.DataRow In dr
                 strDatabaseName = drow("DATABASE").ToString
                 ' CInt throws on a non-numeric or empty value. blnFound then stays False, and the
                 ' exception is logged.
@@ -845,7 +845,7 @@ Cleanup:
         Dim DSDatabaseInfo As New DataSet("DATABASEPROFILE")
         
         Dim blnfound As Boolean = False
-        Dim dr() As Data.DataRow
+        Dim dr() As System.Data.DataRow
 
         Try
             If Not File.Exists(FilePath) Then Return blnfound
@@ -853,8 +853,8 @@ Cleanup:
             DSDatabaseInfo.ReadXml(FilePath)
             If DSDatabaseInfo.Tables.Count <= 0 Then Return blnfound
 
-            dr = DSDatabaseInfo.Tables("Database Details").Select("[DATABASE]<>" + DomainTreeHelpers.Quotes(""))
-            For Each drow As Data.DataRow In dr
+            dr = DSDatabaseInfo.Tables("Database Details").Select("[DATABASE]<>" + mGlob.Quotes(""))
+            For Each drow As System.Data.DataRow In dr
                 strDatabaseName = drow("DATABASE").ToString
                 ' CInt throws on a non-numeric or empty value. blnfound then stays False, and the
                 ' exception is logged.
@@ -891,7 +891,7 @@ Cleanup:
         ' treated as a first-time load.
         If Not File.Exists(System.IO.Path.Combine(mGlob.CurrentPath("Settings", True), "DatabaseDetails.xml")) Then
             DomainTreeHelpers.CheckandCreateDatabaseSettings(System.IO.Path.Combine(mGlob.CurrentPath("Settings", True), "DatabaseDetails.xml"), "MDB", False, "", "", ADConnectionManager.EnumerationMode, 30, True)
-            DomainTreeHelpers.IsFirstTimeLoad = True
+            mGlob.IsFirstTimeLoad = True
         End If
         bIsMDB = False
         ' When the file is missing, empty or has no row with a non-empty DATABASE, FindDatabase
@@ -919,7 +919,7 @@ Cleanup:
                 ' A missing server name, user name or password forces the first-time load path,
                 ' even though a SQL back end is selected.
                 If System.String.IsNullOrEmpty(ADConnectionManager.SQLServerName) Or System.String.IsNullOrEmpty(ADConnectionManager.SQLServerUserName) Or System.String.IsNullOrEmpty(ADConnectionManager.SQLServerUserPassword) Then
-                    DomainTreeHelpers.IsFirstTimeLoad = True
+                    mGlob.IsFirstTimeLoad = True
                 End If
             End If
         End If
@@ -950,7 +950,7 @@ Cleanup:
 
 
         'Intialise time to scan tree to 'Now'
-        DomainTreeHelpers.TreeLastRefreshed = Now
+        mGlob.TreeLastRefreshed = Now
 
         'create the main information class to retrieve info from MDB datsource
         objArkInfo = CreateObject("NTFSManagerSupport.ARKInfo")

@@ -24,8 +24,8 @@ Partial Friend Class frmSplash
         lblProductName.Text = "NTFS Security Manager" & vbCrLf & "Version: 2.2"
         lblCopyright.Text = "Copyright © 2012-2013 Northwind Labs. All Rights Reserved." & vbCrLf & _
         "Email: support@northwindlabs.example   Web: www.northwindlabs.example"
-        Select Case NTFSManagerCommon.mGlob.gFennodexEvalType
-            Case NTFSManagerCommon.mGlob.FENNODEXEvalType.FENNODEX_FULL
+        Select Case NTFSManagerCommon.mGlob.gVssEvalType
+            Case NTFSManagerCommon.mGlob.VSSEvalType.VssEvalTypeFull
                 ' A full licence shows its description only when a display name exists; the
                 ' customer name is never shown for it.
                 If DomainTreeHelpers.ISEmpty(NTFSManagerCommon.mGlob.gstrLicenseDisplayName) = False Then
@@ -33,11 +33,11 @@ Partial Friend Class frmSplash
                 End If
             ' Value-based and permission-based licences share one layout: customer, display name
             ' in brackets, then description.
-            Case NTFSManagerCommon.mGlob.FENNODEXEvalType.FENNODEX_VAL_BASED, NTFSManagerCommon.mGlob.FENNODEXEvalType.FENNODEX_PERM_BASED
+            Case NTFSManagerCommon.mGlob.VSSEvalType.VssEvalTypeCorporate, NTFSManagerCommon.mGlob.VSSEvalType.VssEvalTypeConsulting
                 strMessage = "This product is licensed to: " & vbCrLf & NTFSManagerCommon.mGlob.gstrCustomerName & vbCrLf & "(" & NTFSManagerCommon.mGlob.gstrLicenseDisplayName & ")" & vbCrLf & NTFSManagerCommon.mGlob.gstrLicenseDescription
-            Case NTFSManagerCommon.mGlob.FENNODEXEvalType.FENNODEX_NFR
+            Case NTFSManagerCommon.mGlob.VSSEvalType.VssEvalTypeFullFeature
                 strMessage = NTFSManagerCommon.mGlob.gstrLicenseDescription & vbCrLf & "This NFR version is licensed to: " & vbCrLf & NTFSManagerCommon.mGlob.gstrCustomerName & vbCrLf & "(" & NTFSManagerCommon.mGlob.gstrLicenseDisplayName & ")"
-            Case NTFSManagerCommon.mGlob.FENNODEXEvalType.FENNODEX_TIME_BASED
+            Case NTFSManagerCommon.mGlob.VSSEvalType.VssEvalTypeEval
                 strMessage = NTFSManagerCommon.mGlob.gstrLicenseDescription & vbCrLf & "(" & NTFSManagerCommon.mGlob.gstrLicenseDisplayName & ")"
         End Select
         ' Always assigned, so the designer placeholder text never remains after Load.

@@ -44,5 +44,15 @@ Namespace My.Resources
                 resourceCulture = value
             End Set
         End Property
+
+        '''<summary>
+        '''  The about-box logo (ntfsmanagerabtlogo) MainForm hands to the about dialog.
+        '''</summary>
+        Friend ReadOnly Property ntfsmanagerabtlogo() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("ntfsmanagerabtlogo", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
     End Module
 End Namespace
