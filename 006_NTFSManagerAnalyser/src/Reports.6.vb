@@ -110,7 +110,7 @@ Partial Public Class Reports
 
                         ' Key layout is name|shareGroup|shareAccess|skip, with Booleans written as
                         ' True or False, for example "Shares|True|3|False". It must match the key
-                        ' rebuilt before ProcessLastLogTime.
+                        ' rebuilt before SetFolderPermissionReportStatus.
                         sTableInfo = tableList(lcVar) & "|" & bShareGroup & "|" & iShareAccess & "|" & bSkip
 
                         DatabaseModule.GetBuiltinReportStatus(sTableInfo, sReportID, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), sStatus, _dataHandler.Gstr_TableTimeStamp)

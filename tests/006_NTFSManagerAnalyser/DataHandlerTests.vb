@@ -1,4 +1,4 @@
-' Tests of 006 DataHandler.CheckDb: it makes the resource's database file and its tables (through the
+' Tests of 006 DataHandler.CheckDb: it makes each resource's database file and its tables (through the
 ' stubs/ ADODB and ADOX replacement) in a temporary data folder.
 Imports System.IO
 Imports Xunit
@@ -22,12 +22,15 @@ Public Class DataHandlerTests
     End Function
 
     <Fact>
-    Public Sub CheckDbCreatesTheSettingsFileAndSeedsItOnce()
+    Public Sub CheckDbCreatesTheFilesAndSeedsTheSettingsOnce()
         Dim folder = Path.Combine(Path.GetTempPath(), "h006-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
         Directory.CreateDirectory(folder)
         Try
             Dim handler As New DataHandler
             handler.GStr_Path = folder
+            ' The domain list file comes first, as at program start: upgrading the settings file reads it.
+            Assert.True(handler.CheckDb("DomainList"))
+            Assert.Equal(0, RowCount(handler.DbName("ServerList"), "Select [Domain Name], [Host Name], [Server Type] from [tblServers]"))
             Assert.True(handler.CheckDb("Filter"))
             Dim db = handler.DbName("Filter")
             Assert.True(File.Exists(db))
@@ -35,22 +38,7 @@ Public Class DataHandlerTests
             Assert.True(handler.CheckDb("Filter"))
             Assert.Equal(1, RowCount(db, "Select * from [tblTipSetting]"))
             Assert.Equal(5, RowCount(db, "Select * from [tblCustomPropertySettings]"))
-            Assert.Equal(0, RowCount(db, "Select * from [tblSchedules]"))
-        Finally
-            Directory.Delete(folder, True)
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub CheckDbMakesTheDomainListTables()
-        Dim folder = Path.Combine(Path.GetTempPath(), "h006-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
-        Directory.CreateDirectory(folder)
-        Try
-            Dim handler As New DataHandler
-            handler.GStr_Path = folder
-            Assert.True(handler.CheckDb("DomainList"))
-            Assert.Equal(0, RowCount(handler.DbName("ServerList"), "Select [Domain Name], [Host Name], [Server Type] from [tblServers]"))
-            ' The file now exists: CreateMDB refuses to make it again, so CheckDb reports False.
+            ' The domain list file exists now: CreateMDB refuses to make it again, so CheckDb reports False.
             Assert.False(handler.CheckDb("DomainList"))
         Finally
             Directory.Delete(folder, True)

@@ -14,8 +14,8 @@ Public Class ReportsTests
 
     <Fact>
     Public Sub EveryListedTitleIsTheNameOfItsReport()
-        For Each tab In {"Reports-Domains1", "Reports-Users and Groups1", "Reports-Shares and Resources", "Reports-Permissions"}
-            Dim r = NewReports(tab)
+        For Each tabName In {"Reports-Domains1", "Reports-Users and Groups1", "Reports-Shares and Resources", "Reports-Permissions"}
+            Dim r = NewReports(tabName)
             For Each entry In r.GetReportTitles
                 Dim parts = entry.Split(";"c)
                 Assert.Equal(parts(0), CStr(r.GetReportName(parts(1))))
