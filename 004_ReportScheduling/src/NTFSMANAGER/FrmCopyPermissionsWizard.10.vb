@@ -22,21 +22,21 @@ Partial Public Class FrmCopyPermissionsWizard
             ' BackEndDatabase 0 uses the DbName database and the unprefixed table. Any other value
             ' uses SingleSQLDbName and the PermissionManager-prefixed table.
             If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
-                DomainTreeHelpers.Zap("tblCopySearchReports", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(sTaskName))
+                mGlob.Zap("tblCopySearchReports", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(sTaskName))
                 objCon = CreateObject("ADODB.Connection")
-                bConnectionState = DomainTreeHelpers.OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                bConnectionState = mGlob.OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
             Else
-                DomainTreeHelpers.ZapSQLTable("[PermissionManagertblCopySearchReports]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(sTaskName))
-                bConnectionState = DomainTreeHelpers.OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                mGlob.ZapSQLTable("[PermissionManagertblCopySearchReports]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(sTaskName))
+                bConnectionState = mGlob.OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If bConnectionState = True Then
                 If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
                     objRS = CreateObject("ADODB.Recordset")
                     ' The 1=2 filter returns no rows, only the table's columns, so AddNew can
                     ' append to an empty recordset.
-                    bRSState = DomainTreeHelpers.OpenRecordSet(objRS, "Select * from [tblCopySearchReports] where 1=2", objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    bRSState = mGlob.OpenRecordSet(objRS, "Select * from [tblCopySearchReports] where 1=2", objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    bRSState = DomainTreeHelpers.OpenRecordsetEx(objCon, objRS, "Select * from [PermissionManagertblCopySearchReports] where 1=2")
+                    bRSState = mGlob.OpenRecordsetEx(objCon, objRS, "Select * from [PermissionManagertblCopySearchReports] where 1=2")
                 End If
                 If bRSState = True Then
                     Err.Clear()
@@ -56,15 +56,15 @@ Partial Public Class FrmCopyPermissionsWizard
                         objRS.Update()
                     End If
                     If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
-                        DomainTreeHelpers.CloseRecordset(objRS, True)
+                        mGlob.CloseRecordset(objRS, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(objRS)
+                        mGlob.CloseRecordsetEx(objRS)
                     End If
                 End If
                 If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
-                    DomainTreeHelpers.CloseConnection(objCon)
+                    mGlob.CloseConnection(objCon)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(objCon)
+                    mGlob.CloseDBConnectionEx(objCon)
                 End If
             End If
         Catch ex As Exception
@@ -87,12 +87,12 @@ Partial Public Class FrmCopyPermissionsWizard
         Try
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 objCon = CreateObject("ADODB.Connection")
-                bConnectionState = DomainTreeHelpers.OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                bConnectionState = mGlob.OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
 
                 If bConnectionState = True Then
 
                     objRecordset = CreateObject("ADODB.Recordset")
-                    objRecordset = objCon.Execute("Select count(*) as FldCount from [tblCopySearchReports] where [TaskName]=" & DomainTreeHelpers.Quotes(sTaskName))
+                    objRecordset = objCon.Execute("Select count(*) as FldCount from [tblCopySearchReports] where [TaskName]=" & mGlob.Quotes(sTaskName))
 
                     ' A nonzero state means the recordset is open. If it is not open, the result
                     ' stays False.
@@ -106,22 +106,22 @@ Partial Public Class FrmCopyPermissionsWizard
                 End If
 
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    DomainTreeHelpers.CloseRecordset(objRecordset, True)
+                    mGlob.CloseRecordset(objRecordset, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(objRecordset)
+                    mGlob.CloseRecordsetEx(objRecordset)
                 End If
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    DomainTreeHelpers.CloseConnection(objCon)
+                    mGlob.CloseConnection(objCon)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(objCon)
+                    mGlob.CloseDBConnectionEx(objCon)
                 End If
             Else
-                bConnectionState = DomainTreeHelpers.OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                bConnectionState = mGlob.OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 sArchDb = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
                 If bConnectionState = True Then
 
                     objRecordset = CreateObject("ADODB.Recordset")
-                    objRecordset = objCon.Execute("Select count(*) as FldCount from [" & sArchDb & "tblCopySearchReports] where [TaskName]=" & DomainTreeHelpers.Quotes(sTaskName))
+                    objRecordset = objCon.Execute("Select count(*) as FldCount from [" & sArchDb & "tblCopySearchReports] where [TaskName]=" & mGlob.Quotes(sTaskName))
 
                     If objRecordset.state Then
                         If objRecordset("FldCount").Value = 0 Then
@@ -132,14 +132,14 @@ Partial Public Class FrmCopyPermissionsWizard
                     End If
                 End If
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                    DomainTreeHelpers.CloseRecordset(objRecordset, True)
+                    mGlob.CloseRecordset(objRecordset, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(objRecordset)
+                    mGlob.CloseRecordsetEx(objRecordset)
                 End If
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                    DomainTreeHelpers.CloseConnection(objCon)
+                    mGlob.CloseConnection(objCon)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(objCon)
+                    mGlob.CloseDBConnectionEx(objCon)
                 End If
             End If
         Catch ex As Exception
@@ -253,7 +253,7 @@ Partial Public Class FrmCopyPermissionsWizard
         _permissionManagerInfo.CopyInheritance = IIf(GlobalGroupRadio.Checked = True, True, False)
         _permissionManagerInfo.RemoveInheritance = IIf(UserRadio.Checked = True, True, False)
         _permissionManagerInfo.RemoveChildExplicity = IIf(InheritPermissionsCheckBox.CheckState = CheckState.Checked, True, False)
-        DomainTreeHelpers.LockWindowUpdate(False)
+        mGlob.LockWindowUpdate(False)
         ' Set only after the info object is fully filled, so a caller that sees OK gets complete
         ' settings.
         DialogResult = Windows.Forms.DialogResult.OK
@@ -261,7 +261,7 @@ Partial Public Class FrmCopyPermissionsWizard
 ' restored.
 PrepareFolderPermissionsReport_Exit:
         Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
-        DomainTreeHelpers.LockWindowUpdate(False)
+        mGlob.LockWindowUpdate(False)
         Exit Sub
 PrepareFolderPermissionsReport_Error:
         WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmCopyPermissionWizard", "PrepareFolderPermissionsReport")

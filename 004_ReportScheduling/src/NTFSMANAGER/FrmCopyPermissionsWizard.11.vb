@@ -174,14 +174,14 @@ Err_GetFolderPermBuiltinReportLevelOptions:
 
             VerifyEnumeratedReport(strReportName)
             If Not _hasChanges Then
-                INITIALIZE_REPORT_PARAMETERS(SourcePermissionsList, strReportName, SearchCollection)
+                PopulateListView(SourcePermissionsList, strReportName, SearchCollection)
             End If
             TargetPermissionsList.Items.Clear()
             ' Host shares are enumerated a second time before the target list is built, so both
             ' lists are filled after a fresh enumeration.
             VerifyEnumeratedReport(strReportName)
             If Not _hasChanges Then
-                INITIALIZE_TARGET_REPORT_PARAMETERS(TargetPermissionsList, strReportName, SearchCollection)
+                PopulateListView1(TargetPermissionsList, strReportName, SearchCollection)
                 _hasChanges = True
                 SelectAllButton.Enabled = True
             End If
@@ -201,7 +201,7 @@ Err_GetFolderPermBuiltinReportLevelOptions:
             ' restored only after they are turned back on.
             ResultsList.CheckBoxes = False
             ResultsList.Columns.Clear()
-            InitializeCopyPermissionsSelection(ResultsList, PrimaryListView, SecondaryListView, strReportName)
+            PopulateListViewAccounts(ResultsList, PrimaryListView, SecondaryListView, strReportName)
             ResultsList.CheckBoxes = True
             LoadCopyAccountChecks(ResultsList, strReportName)
             InitializePermissionApplyRules(strReportName)

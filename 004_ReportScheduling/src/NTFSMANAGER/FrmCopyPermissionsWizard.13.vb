@@ -10,7 +10,6 @@ Partial Public Class FrmCopyPermissionsWizard
 #Region "Copy Permissions"
 
 #Region ":: Global variables"
-    Public WithEvents Rights As System.Windows.Forms.ListView
 #End Region
 
 #Region ":: Load / Save copy task"
@@ -29,26 +28,26 @@ Partial Public Class FrmCopyPermissionsWizard
         Cursor.Current = Cursors.WaitCursor
         ' Painting of the list is suspended while rows are checked and released with 0 at the end.
         ' Because errors resume at the next line, the release is still reached after a failure.
-        DomainTreeHelpers.LockWindowUpdate(accountList.Handle.ToInt32())
+        mGlob.LockWindowUpdate(accountList.Handle.ToInt32())
         _isUpdating = False
         ' Backend 0 uses locally created ADODB objects and unprefixed table names; backend 1 uses
         ' the Ex helpers and a table prefix. Any other value opens no connection and leaves the
         ' list unchanged.
         If ADConnectionManager.BackEndDatabase = 0 Then
             connection = CreateObject("ADODB.Connection")
-            isConnected = DomainTreeHelpers.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+            isConnected = mGlob.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            isConnected = DomainTreeHelpers.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+            isConnected = mGlob.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             tablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
         End If
         If isConnected Then
             If ADConnectionManager.BackEndDatabase = 0 Then
                 recordset = CreateObject("ADODB.Recordset")
-                sql = "Select * from [tblCopyAccountIndex] where [TaskName] = " & DomainTreeHelpers.Quotes(taskName)
-                isOpen = DomainTreeHelpers.OpenRecordSet(recordset, sql, connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                sql = "Select * from [tblCopyAccountIndex] where [TaskName] = " & mGlob.Quotes(taskName)
+                isOpen = mGlob.OpenRecordSet(recordset, sql, connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                sql = "Select * from [" & tablePrefix & "tblCopyAccountIndex] where [TaskName] = " & DomainTreeHelpers.Quotes(taskName)
-                isOpen = DomainTreeHelpers.OpenRecordsetEx(connection, recordset, sql)
+                sql = "Select * from [" & tablePrefix & "tblCopyAccountIndex] where [TaskName] = " & mGlob.Quotes(taskName)
+                isOpen = mGlob.OpenRecordsetEx(connection, recordset, sql)
             End If
             If isOpen Then
                 isEof = recordset.EOF
@@ -63,18 +62,18 @@ Partial Public Class FrmCopyPermissionsWizard
                     recordset.MoveNext()
                 Loop
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    DomainTreeHelpers.CloseRecordset(recordset, True)
+                    mGlob.CloseRecordset(recordset, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(recordset)
+                    mGlob.CloseRecordsetEx(recordset)
                 End If
             End If
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DomainTreeHelpers.CloseConnection(connection)
+                mGlob.CloseConnection(connection)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(connection)
+                mGlob.CloseDBConnectionEx(connection)
             End If
         End If
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         Cursor.Current = Cursors.Default
     End Sub
 
@@ -90,23 +89,23 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim sql As String
         Dim tablePrefix As String = String.Empty
         Cursor.Current = Cursors.WaitCursor
-        DomainTreeHelpers.LockWindowUpdate(shareList.Handle.ToInt32())
+        mGlob.LockWindowUpdate(shareList.Handle.ToInt32())
         _isUpdating = False
         If ADConnectionManager.BackEndDatabase = 0 Then
             connection = CreateObject("ADODB.Connection")
-            isConnected = DomainTreeHelpers.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+            isConnected = mGlob.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            isConnected = DomainTreeHelpers.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+            isConnected = mGlob.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             tablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
         End If
         If isConnected Then
             If ADConnectionManager.BackEndDatabase = 0 Then
                 recordset = CreateObject("ADODB.Recordset")
-                sql = "Select * from [tblCopyShareIndex] where [TaskName] = " & DomainTreeHelpers.Quotes(taskName)
-                isOpen = DomainTreeHelpers.OpenRecordSet(recordset, sql, connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                sql = "Select * from [tblCopyShareIndex] where [TaskName] = " & mGlob.Quotes(taskName)
+                isOpen = mGlob.OpenRecordSet(recordset, sql, connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                sql = "Select * from [" & tablePrefix & "tblCopyShareIndex] where [TaskName] = " & DomainTreeHelpers.Quotes(taskName)
-                isOpen = DomainTreeHelpers.OpenRecordsetEx(connection, recordset, sql)
+                sql = "Select * from [" & tablePrefix & "tblCopyShareIndex] where [TaskName] = " & mGlob.Quotes(taskName)
+                isOpen = mGlob.OpenRecordsetEx(connection, recordset, sql)
             End If
             If isOpen Then
                 isEof = recordset.EOF
@@ -119,18 +118,18 @@ Partial Public Class FrmCopyPermissionsWizard
                     recordset.MoveNext()
                 Loop
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    DomainTreeHelpers.CloseRecordset(recordset, True)
+                    mGlob.CloseRecordset(recordset, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(recordset)
+                    mGlob.CloseRecordsetEx(recordset)
                 End If
             End If
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DomainTreeHelpers.CloseConnection(connection)
+                mGlob.CloseConnection(connection)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(connection)
+                mGlob.CloseDBConnectionEx(connection)
             End If
         End If
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         Cursor.Current = Cursors.Default
     End Sub
 
@@ -145,21 +144,21 @@ Partial Public Class FrmCopyPermissionsWizard
         If ADConnectionManager.BackEndDatabase = 0 Then
             ' Rows already saved for this task are deleted first, so a save replaces the task's
             ' checked set rather than adding to it.
-            DomainTreeHelpers.Zap("tblCopyCheckedAccounts", dbName, "[TaskName] = " & DomainTreeHelpers.Quotes(taskName))
+            mGlob.Zap("tblCopyCheckedAccounts", dbName, "[TaskName] = " & mGlob.Quotes(taskName))
             connection = CreateObject("ADODB.Connection")
-            isConnected = DomainTreeHelpers.OpenConnection(connection, dbName)
+            isConnected = mGlob.OpenConnection(connection, dbName)
         Else
-            DomainTreeHelpers.ZapSQLTable("[PermissionManagertblCopyCheckedAccounts]", dbName, "[TaskName] = " & DomainTreeHelpers.Quotes(taskName))
-            isConnected = DomainTreeHelpers.OpenDBConnectionEx(connection, dbName)
+            mGlob.ZapSQLTable("[PermissionManagertblCopyCheckedAccounts]", dbName, "[TaskName] = " & mGlob.Quotes(taskName))
+            isConnected = mGlob.OpenDBConnectionEx(connection, dbName)
         End If
         If isConnected Then
             If ADConnectionManager.BackEndDatabase = 0 Then
                 recordset = CreateObject("ADODB.Recordset")
                 ' The "1=2" filter returns no rows; the recordset is opened only so new rows can
                 ' be appended with AddNew.
-                isOpen = DomainTreeHelpers.OpenRecordSet(recordset, "Select * from [tblCopyCheckedAccounts] where 1=2", connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                isOpen = mGlob.OpenRecordSet(recordset, "Select * from [tblCopyCheckedAccounts] where 1=2", connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             Else
-                isOpen = DomainTreeHelpers.OpenRecordsetEx(connection, recordset, "Select * from [PermissionManagertblCopyCheckedAccounts] where 1=2")
+                isOpen = mGlob.OpenRecordsetEx(connection, recordset, "Select * from [PermissionManagertblCopyCheckedAccounts] where 1=2")
             End If
             If isOpen Then
                 ' The flag and SID lists are read at the same index as permissionList, so all
@@ -170,7 +169,7 @@ Partial Public Class FrmCopyPermissionsWizard
                         recordset.AddNew()
                         ' A blank task name leaves the TaskName field unset, so that row cannot be
                         ' found by the delete above on a later save.
-                        If Not DomainTreeHelpers.ISEmpty(Trim(taskName)) Then
+                        If Not mGlob.ISEmpty(Trim(taskName)) Then
                             recordset("TaskName").Value = taskName
                         End If
                         recordset("Account Name").Value = permissionList.Items(itemIndex).Text
@@ -195,15 +194,15 @@ Partial Public Class FrmCopyPermissionsWizard
                 ' Recordset and connection are closed with the helpers that match how they were
                 ' opened.
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    DomainTreeHelpers.CloseRecordset(recordset, True)
+                    mGlob.CloseRecordset(recordset, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(recordset)
+                    mGlob.CloseRecordsetEx(recordset)
                 End If
             End If
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DomainTreeHelpers.CloseConnection(connection)
+                mGlob.CloseConnection(connection)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(connection)
+                mGlob.CloseDBConnectionEx(connection)
             End If
         End If
     End Sub

@@ -62,33 +62,5 @@ Partial Class FrmCopyPermissionsWizard
     Friend WithEvents ImportButton As System.Windows.Forms.Button
     Friend WithEvents RefreshButton As System.Windows.Forms.Button
     Friend WithEvents ResetButton2 As System.Windows.Forms.Button
-    Friend WithEvents AddSourceButton As System.Windows.Forms.Button
-    Friend WithEvents AddTargetButton As System.Windows.Forms.Button
-    Friend WithEvents PermissionsTabPage As System.Windows.Forms.TabPage
-    Friend WithEvents RulesTabPage As System.Windows.Forms.TabPage
-    Friend WithEvents TemplateTabPage As System.Windows.Forms.TabPage
-    Friend WithEvents TargetTabPage As System.Windows.Forms.TabPage
-    Friend WithEvents SourceTabPage As System.Windows.Forms.TabPage
-    Friend WithEvents CancelWizardButton As System.Windows.Forms.Button
-    Friend WithEvents SummaryTabPage As System.Windows.Forms.TabPage
-    Friend WithEvents browseSharesButton As System.Windows.Forms.Button
-    Friend WithEvents AddSourcePathInfoLabel As System.Windows.Forms.Label
-    Friend WithEvents ProfileInfoLabel As System.Windows.Forms.Label
-    Friend WithEvents ImportSourceInfoLabel As System.Windows.Forms.Label
-    Friend WithEvents ImportTargetInfoLabel As System.Windows.Forms.Label
-    Friend WithEvents TargetProfileInfoLabel As System.Windows.Forms.Label
-    Friend WithEvents AddTargetPathInfoLabel As System.Windows.Forms.Label
-    Friend WithEvents AddAssignmentInfoLabel As System.Windows.Forms.Label
-    Friend WithEvents ReplaceAssignmentInfoLabel As System.Windows.Forms.Label
-    Friend WithEvents RemoveAllAssignmentInfoLabel As System.Windows.Forms.Label
-    Friend WithEvents InheritDescendantsInfoLabel As System.Windows.Forms.Label
-    Friend WithEvents AllowInheritanceInfoLabel As System.Windows.Forms.Label
-    Friend WithEvents CopyInheritanceInfoLabel As System.Windows.Forms.Label
-    Friend WithEvents RemoveInheritanceInfoLabel As System.Windows.Forms.Label
-    Friend WithEvents ExportInfoLabel As System.Windows.Forms.Label
-    Friend WithEvents ExplicitOnlyHelp As System.Windows.Forms.Button
-    Friend WithEvents InheritedOnlyHelp As System.Windows.Forms.Button
-    Friend WithEvents AssignmentRuleHelp As System.Windows.Forms.Button
-    Friend WithEvents btnSelectShares As System.Windows.Forms.Button
 End Class
 End Namespace

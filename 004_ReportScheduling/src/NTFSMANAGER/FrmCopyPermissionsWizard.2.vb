@@ -264,9 +264,15 @@ Partial Public Class FrmCopyPermissionsWizard
     ''' Setting the caption back to "&amp;Next" matters because OnNextClick decides between
     ''' finishing and moving on by comparing the button text.
     ''' </summary>
-    Private Sub OnPreviousClick(sender As Object, e As EventArgs) Handles BackButton.Click
+    Private Sub OnPreviousClick(sender As Object, e As EventArgs) Handles HelpButton.Click
         goback()
         FinishButton.Text = "&Next"
+    End Sub
+    ' Written from its callers (the Finish branches of OnNextClick): Back and Cancel are disabled
+    ' while the report or the saved search is built, as the revoke wizard does with its buttons.
+    Private Sub Reset_CtrlStates()
+        HelpButton.Enabled = False
+        BackButton.Enabled = False
     End Sub
     Private Sub ShowTip(ByVal inToolTip As String, ByVal inCaption As String, ByRef inControl As System.Windows.Forms.IWin32Window, ByVal inX As Integer, ByVal inY As Integer, Optional ByRef inToolIcon As System.Windows.Forms.ToolTipIcon = System.Windows.Forms.ToolTipIcon.None)
 
@@ -339,7 +345,7 @@ Partial Public Class FrmCopyPermissionsWizard
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmCopyPermissionWizard", "save search")
         End Try
     End Sub
-    Private Sub OnAddClick(sender As Object, e As EventArgs) Handles AddSourceButton.Click
+    Private Sub OnAddClick(sender As Object, e As EventArgs) Handles BrowseButton2.Click
         On Error GoTo ErrHandler
 
         Dim strComputerName As String = String.Empty
@@ -375,11 +381,11 @@ Partial Public Class FrmCopyPermissionsWizard
 
             ' When not running the full version, an empty workgroup name or a failed domain lookup
             ' stops the add before the common check below.
-            If ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(strTempUNC, strComputerName) = True Then
+            If mGlob.GetComputerNameFromUncPath(strTempUNC, strComputerName) = True Then
 
-                If ReportScheduling.DomainTreeHelpers.GetComputerDomainName(strComputerName, , , True, Me.Handle.ToInt32, strComputerWorkgroupName, strComputerDomainName, arrError) = True Then
+                If mGlob.GetComputerDomainName(strComputerName, "", "", True, Me.Handle.ToInt32, strComputerWorkgroupName, strComputerDomainName, arrError) = True Then
 
-                    If ReportScheduling.DomainTreeHelpers.ISEmpty(strComputerWorkgroupName) = True Then
+                    If mGlob.ISEmpty(strComputerWorkgroupName) = True Then
                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                         GoTo GetOut
                     End If
@@ -402,11 +408,11 @@ Partial Public Class FrmCopyPermissionsWizard
         End If
         ' The workgroup and domain names filled in here decide which tag the list entry gets
         ' further down.
-        If ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(strTempUNC, strComputerName) = True Then
+        If mGlob.GetComputerNameFromUncPath(strTempUNC, strComputerName) = True Then
 
-            If ReportScheduling.DomainTreeHelpers.GetComputerDomainName(strComputerName, , , True, Me.Handle.ToInt32, strComputerWorkgroupName, strComputerDomainName, arrError) = True Then
+            If mGlob.GetComputerDomainName(strComputerName, "", "", True, Me.Handle.ToInt32, strComputerWorkgroupName, strComputerDomainName, arrError) = True Then
 
-                If ReportScheduling.DomainTreeHelpers.ISEmpty(strComputerWorkgroupName) = True Then
+                If mGlob.ISEmpty(strComputerWorkgroupName) = True Then
                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                     GoTo GetOut
                 End If
@@ -423,7 +429,7 @@ Partial Public Class FrmCopyPermissionsWizard
             End If
 
         End If
-        If ReportScheduling.DomainTreeHelpers.ISEmpty(strComputerWorkgroupName) = False And ReportScheduling.DomainTreeHelpers.ISEmpty(strComputerDomainName) = False Then
+        If mGlob.ISEmpty(strComputerWorkgroupName) = False And mGlob.ISEmpty(strComputerDomainName) = False Then
 
             Dim strMessage As String = String.Empty
             ' The tag is "D" followed by workgroup, a backslash and domain. For example, workgroup

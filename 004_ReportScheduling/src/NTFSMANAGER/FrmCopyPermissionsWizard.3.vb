@@ -8,7 +8,7 @@ Namespace NTFSMANAGER
         Public Const REPORT_ID As String = "Report255"
 
         'Adds the new Share/Folder or records to listview
-        Private Sub AddTargetClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddTargetButton.Click
+        Private Sub AddTargetClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles RemoveButton.Click
 
             ' Any runtime error, including reading CheckedItems(0) with no checked source, goes to
             ' ErrorHandler; the user sees no message and the typed path stays in the box.
@@ -56,9 +56,9 @@ Namespace NTFSMANAGER
             If NTFSManagerCommon.mGlob.GB_FullVersion = False Then
                 ' GetComputerNameFromUncPath fills computerName by reference; when it returns
                 ' False the domain lookup is skipped and domainName stays empty.
-                If ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(targetPath, computerName) Then
-                    If ReportScheduling.DomainTreeHelpers.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32, domainName, memberName, errorInfo) Then
-                        If ReportScheduling.DomainTreeHelpers.ISEmpty(domainName) Then
+                If mGlob.GetComputerNameFromUncPath(targetPath, computerName) Then
+                    If mGlob.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32, domainName, memberName, errorInfo) Then
+                        If mGlob.ISEmpty(domainName) Then
                             MsgBox("Unable to determine the domain to which the computer belongs.", CType(MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, MsgBoxStyle), "NTFS Security Manager")
                             Exit Sub
                         End If
@@ -76,9 +76,9 @@ Namespace NTFSMANAGER
             End If
 
             'Retrieve the computer name, domain name and share name from UNC path
-            If ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(targetPath, computerName) Then
-                If ReportScheduling.DomainTreeHelpers.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32, domainName, memberName, errorInfo) Then
-                    If ReportScheduling.DomainTreeHelpers.ISEmpty(domainName) Then
+            If mGlob.GetComputerNameFromUncPath(targetPath, computerName) Then
+                If mGlob.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32, domainName, memberName, errorInfo) Then
+                    If mGlob.ISEmpty(domainName) Then
                         MsgBox("Unable to determine the domain to which the computer belongs.", CType(MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, MsgBoxStyle), "NTFS Security Manager")
                         Exit Sub
                     End If
@@ -95,7 +95,7 @@ Namespace NTFSMANAGER
 
             ' Both names are needed for the image key, e.g. domain "CORP" and member "SRV01" give
             ' "DCORP\SRV01"; otherwise the item gets an empty image key.
-            If Not ReportScheduling.DomainTreeHelpers.ISEmpty(domainName) And Not ReportScheduling.DomainTreeHelpers.ISEmpty(memberName) Then
+            If Not mGlob.ISEmpty(domainName) And Not mGlob.ISEmpty(memberName) Then
                 Dim ACEpath1 As String
                 ACEpath1 = String.Empty
                 ACEpath1 = "D" & domainName & "\" & memberName
@@ -185,7 +185,7 @@ ErrorHandler:
 
         End Sub
 
-        Private Sub ValidateTargetList(ByVal sender As Object, ByVal e As System.EventArgs) Handles PermissionsTabPage.Enter
+        Private Sub ValidateTargetList(ByVal sender As Object, ByVal e As System.EventArgs) Handles StepThreePage.Enter
             Try
                 For Each item As ListViewItem In TargetPermissionsList.Items
                     ' Relies on ShowTargetStep having made sure exactly one source item is
@@ -214,7 +214,7 @@ ErrorHandler:
             End Try
         End Sub
 
-        Private Sub ShowApplyRulesStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles RulesTabPage.Enter
+        Private Sub ShowApplyRulesStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles StepFourPage.Enter
             Try
                 Dim count As Integer
                 count = ResultsList.CheckedItems.Count
@@ -234,7 +234,7 @@ ErrorHandler:
 
         End Sub
 
-        Private Sub ShowSaveTemplateStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles TemplateTabPage.Enter
+        Private Sub ShowSaveTemplateStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles StepFivePage.Enter
             Try
                 ' An inheritance rule is required only while ReplaceExistingCheckBox is checked.
                 If FolderRadio.Checked = False And CopyAllRadio.Checked = False And ShareRadio.Checked = False Then
@@ -370,7 +370,7 @@ ErrorHandler:
 
             End If
         End Sub
-        Private Sub ShowTargetStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles TargetTabPage.Enter
+        Private Sub ShowTargetStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles StepTwoPage.Enter
             Try
                 Dim count As Integer
                 count = SourcePermissionsList.Items.Count
@@ -415,7 +415,7 @@ ErrorHandler:
 
         End Sub
 
-        Private Sub ShowSourceStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles SourceTabPage.Enter
+        Private Sub ShowSourceStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles StepOnePage.Enter
 
             Try
                 ' The button reads Next on every step until the summary step sets Finish.
@@ -433,7 +433,7 @@ ErrorHandler:
         Private Sub MarkInitialInputGiven(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
             ' Applies only to this report and only when no saved search is being loaded.
             If _permissionManagerInfo.ReportKey = REPORT_ID And Not IsSearchLoaded Then
-                If Not ReportScheduling.DomainTreeHelpers.IsInputAlreadyGiven Then
+                If Not mGlob.IsInputAlreadyGiven Then
                     If Me.Visible = True Then
                         ' Errors in the checks below are ignored, e.g. when no tab is selected.
                         On Error Resume Next
@@ -441,7 +441,7 @@ ErrorHandler:
                         If MainTabs.SelectedTab.Text = "1" Then
                             Dim Obj As New Object()
                             If SourcePermissionsList.Items.Count = 0 Then
-                                ReportScheduling.DomainTreeHelpers.IsInputAlreadyGiven = True
+                                mGlob.IsInputAlreadyGiven = True
                             End If
                         End If
                     End If
@@ -451,7 +451,7 @@ ErrorHandler:
 
         Private Sub ResetInputGiven(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
             ' Resets the flag so the next opening of the wizard starts with no input recorded.
-            ReportScheduling.DomainTreeHelpers.IsInputAlreadyGiven = False
+            mGlob.IsInputAlreadyGiven = False
         End Sub
 
         Private Sub ConfirmClose(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -471,13 +471,13 @@ ErrorHandler:
         End Sub
 
         'Closing the copy permission wizard
-        Private Sub CancelWizard(ByVal sender As Object, ByVal e As System.EventArgs) Handles CancelWizardButton.Click
+        Private Sub CancelWizard(ByVal sender As Object, ByVal e As System.EventArgs) Handles BackButton.Click
             ' Set before Close so ConfirmClose shows its prompt.
             _permissionManagerInfo.IsDialogCancelled = True
             Me.Close()
         End Sub
 
-        Private Sub ShowSummaryStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles SummaryTabPage.Enter
+        Private Sub ShowSummaryStep(ByVal sender As Object, ByVal e As System.EventArgs) Handles ConfirmPage.Enter
             Try
                 ' A name is checked only for a new run, not for a loaded saved search; an empty
                 ' name skips the check since the template is optional.

@@ -5,13 +5,13 @@ Namespace NTFSMANAGER
 Partial Public Class FrmCopyPermissionsWizard
     Inherits System.Windows.Forms.Form
 
-    Private Sub RunShareSelection(ByVal sender As Object, ByVal e As EventArgs) Handles browseSharesButton.Click
+    Private Sub RunShareSelection(ByVal sender As Object, ByVal e As EventArgs) Handles CloseButton.Click
         ' A failing step is skipped and the next one runs, so the button state updates at the end
         ' still happen.
         On Error Resume Next
         Dim blnCollect As Boolean
         Dim dlgResult As DialogResult
-        DomainTreeHelpers.IsInputAlreadyGiven = True
+        mGlob.IsInputAlreadyGiven = True
         _isUpdating = False
         _searchInfo.IsPermissionsReport = True
         _searchInfo.ReportID = _permissionManagerInfo.ReportKey
@@ -401,9 +401,9 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim strResName As String = String.Empty
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objOLDB = CreateObject("ADODB.Connection")
-            blnOpenConnection = DomainTreeHelpers.OpenConnection(objOLDB, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+            blnOpenConnection = mGlob.OpenConnection(objOLDB, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            blnOpenConnection = DomainTreeHelpers.OpenDBConnectionEx(objOLDB, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+            blnOpenConnection = mGlob.OpenDBConnectionEx(objOLDB, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             ' SQL Server table names carry this resource prefix, while the Access query uses the
             ' bare table name.
             strResName = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
@@ -413,16 +413,16 @@ Partial Public Class FrmCopyPermissionsWizard
                 objRSDB = CreateObject("ADODB.Recordset")
                 ' The recordset is forward-only and read-only, so the rows can be read in a single
                 ' pass only.
-                blnOpenRecordset = DomainTreeHelpers.OpenRecordSet(objRSDB, "Select * from tblHostsListForObjectEnum where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName), objOLDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                blnOpenRecordset = mGlob.OpenRecordSet(objRSDB, "Select * from tblHostsListForObjectEnum where [TaskName] = " & mGlob.Quotes(strTaskName), objOLDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                blnOpenRecordset = DomainTreeHelpers.OpenRecordsetEx(objOLDB, objRSDB, "Select * from [" & strResName & "tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+                blnOpenRecordset = mGlob.OpenRecordsetEx(objOLDB, objRSDB, "Select * from [" & strResName & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName))
             End If
             If blnOpenRecordset Then
                 Dim strTempSharedFolder As String
                 Do Until objRSDB.eof
                     strTempSharedFolder = String.Empty
                     strTempSharedFolder = objRSDB("Host Name").value
-                    If Not DomainTreeHelpers.ISEmpty(strTempSharedFolder) Then
+                    If Not mGlob.ISEmpty(strTempSharedFolder) Then
                         ' List.Contains compares case-sensitively, so names differing only in case
                         ' are both kept.
                         If Not lstFile.Contains(strTempSharedFolder) Then lstFile.Add(strTempSharedFolder)
@@ -432,15 +432,15 @@ Partial Public Class FrmCopyPermissionsWizard
                 ' Each back end closes with its own helper, matching the one that opened the
                 ' recordset.
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseRecordset(objRSDB, True)
+                    mGlob.CloseRecordset(objRSDB, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(objRSDB)
+                    mGlob.CloseRecordsetEx(objRSDB)
                 End If
             End If
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                DomainTreeHelpers.CloseConnection(objOLDB)
+                mGlob.CloseConnection(objOLDB)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(objOLDB)
+                mGlob.CloseDBConnectionEx(objOLDB)
             End If
         End If
 

@@ -37,11 +37,11 @@ Partial Public Class FrmCopyPermissionsWizard
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
             oConn = CreateObject("ADODB.Connection")
-            blnStatus = DomainTreeHelpers.OpenConnection(oConn, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+            blnStatus = mGlob.OpenConnection(oConn, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
 
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
-            blnStatus = DomainTreeHelpers.OpenDBConnectionEx(oConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+            blnStatus = mGlob.OpenDBConnectionEx(oConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
 
         End If
 
@@ -52,22 +52,22 @@ Partial Public Class FrmCopyPermissionsWizard
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 'Delete the existing list of hosts for this particular Task
-                oConn.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strActual) & " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(ObjectEnumtype), , CShort(128))
+                oConn.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strActual) & " and [Enum Object Type] = " & mGlob.Quotes(ObjectEnumtype), , CShort(128))
 
                 oRs = CreateObject("ADODB.Recordset")
 
                 ' The "where 1=2" filter opens an empty recordset that still carries the table's
                 ' columns, so it serves only as a target for AddNew.
-                blnRes = DomainTreeHelpers.OpenRecordSet(oRs, "Select * from tblGrantHostsListForObjectEnum where 1=2", oConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                blnRes = mGlob.OpenRecordSet(oRs, "Select * from tblGrantHostsListForObjectEnum where 1=2", oConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 'Delete the existing list of hosts for this particular Task
-                oConn.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strActual) & " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(ObjectEnumtype), , CShort(128))
+                oConn.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strActual) & " and [Enum Object Type] = " & mGlob.Quotes(ObjectEnumtype), , CShort(128))
 
                 ' The single SQL database backend uses the same layout under a table name prefixed
                 ' with PermissionManager, and it is opened through the Ex helpers.
-                blnRes = DomainTreeHelpers.OpenRecordsetEx(oConn, oRs, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
+                blnRes = mGlob.OpenRecordsetEx(oConn, oRs, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
 
             End If
 
@@ -100,17 +100,17 @@ Partial Public Class FrmCopyPermissionsWizard
                 ' The close helpers must match the backend that opened the recordset and the
                 ' connection.
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseRecordset(oRs, True)
+                    mGlob.CloseRecordset(oRs, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(oRs)
+                    mGlob.CloseRecordsetEx(oRs)
                 End If
 
             End If
 
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                DomainTreeHelpers.CloseConnection(oConn)
+                mGlob.CloseConnection(oConn)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(oConn)
+                mGlob.CloseDBConnectionEx(oConn)
             End If
 
         End If
@@ -137,7 +137,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
 #Region " ToolTip "
 
-    Private Sub ShowAddSourcePathTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddSourcePathInfoLabel.Click
+    Private Sub ShowAddSourcePathTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddButton.Click
 
         Call ShowBalloonTip("Add  source shared folder/file UNC path to the list" & vbNewLine & _
                              "The share UNC path " & vbNewLine & _
@@ -165,13 +165,13 @@ Partial Public Class FrmCopyPermissionsWizard
 
     End Sub
 
-    Private Sub ShowProfileComboTip(ByVal sender As Object, ByVal e As EventArgs) Handles ProfileInfoLabel.Click
+    Private Sub ShowProfileComboTip(ByVal sender As Object, ByVal e As EventArgs) Handles ExportButton.Click
 
         Call DomainTreeHelpers.ShowTipForUserProfile(InfoToolTip, SourceDriveComboBox, SourceDriveComboBox)
 
     End Sub
 
-    Private Sub ShowImportSourceTip(ByVal sender As Object, ByVal e As EventArgs) Handles ImportSourceInfoLabel.Click
+    Private Sub ShowImportSourceTip(ByVal sender As Object, ByVal e As EventArgs) Handles RefreshButton.Click
 
         Call ShowBalloonTip("The file should contain the UNC sharepath" & vbNewLine & _
                              "in the format '\\ComputerName\SharedFolder' with each entry in a separate line." & vbNewLine & vbNewLine & _
@@ -181,7 +181,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
     End Sub
 
-    Private Sub ShowImportTargetTip(ByVal sender As Object, ByVal e As EventArgs) Handles ImportTargetInfoLabel.Click
+    Private Sub ShowImportTargetTip(ByVal sender As Object, ByVal e As EventArgs) Handles ResetButton2.Click
 
         Call ShowBalloonTip("The file should contain the UNC sharepath" & vbNewLine & _
                              "in the format '\\ComputerName\SharedFolder' with each entry in a separate line." & vbNewLine & vbNewLine & _
@@ -191,13 +191,13 @@ Partial Public Class FrmCopyPermissionsWizard
 
     End Sub
 
-    Private Sub ShowTargetProfileTip(ByVal sender As Object, ByVal e As EventArgs) Handles TargetProfileInfoLabel.Click
+    Private Sub ShowTargetProfileTip(ByVal sender As Object, ByVal e As EventArgs) Handles ImportButton.Click
 
         Call DomainTreeHelpers.ShowTipForUserProfile(InfoToolTip, TargetDriveComboBox, TargetDriveComboBox)
 
     End Sub
 
-    Private Sub ShowAddTargetPathTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddTargetPathInfoLabel.Click
+    Private Sub ShowAddTargetPathTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeleteButton.Click
 
         Call ShowBalloonTip("Add target shared folder/file UNC path to the list" & vbNewLine & _
                              "The share UNC path " & vbNewLine & _
@@ -208,7 +208,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
     End Sub
 
-    Private Sub ShowAddAssignmentTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddAssignmentInfoLabel.Click
+    Private Sub ShowAddAssignmentTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles RemoveButton2.Click
 
         Call ShowRuleBalloonTip("If a selected account already exists in the current list of explicitly assigned permissions, " & vbNewLine & _
                                  " this option will add the selected permissions to the existing list." & vbNewLine & _
@@ -235,7 +235,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
     End Sub
 
-    Private Sub ShowReplaceAssignmentTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ReplaceAssignmentInfoLabel.Click
+    Private Sub ShowReplaceAssignmentTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ClearButton.Click
 
         Call ShowRuleBalloonTip("If a selected account already exists in the current list of permissions, this option will replace all" & vbNewLine & _
                                  "explicitly assigned account permissions with the newly selected permissions for the account.", _
@@ -243,7 +243,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
     End Sub
 
-    Private Sub ShowRemoveAllAssignmentTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles RemoveAllAssignmentInfoLabel.Click
+    Private Sub ShowRemoveAllAssignmentTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles BackButton2.Click
 
         Call ShowRuleBalloonTip("This option will remove all existing accounts that have explicitly assigned permissions for the selected target shared folder(s)/file(s)" & vbNewLine & _
                                  "and replace them with the selected accounts and permissions. Note that this will not remove inherited permissions from parent folder." & vbNewLine & vbNewLine & _
@@ -252,28 +252,28 @@ Partial Public Class FrmCopyPermissionsWizard
 
     End Sub
 
-    Private Sub ShowInheritDescendantsTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles InheritDescendantsInfoLabel.Click
+    Private Sub ShowInheritDescendantsTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles CancelButton.Click
 
         Call ShowRuleBalloonTip("This option will remove explicitly defined permissions on all descendants of the target object " & vbNewLine & _
                                    "and replace them with inheritable permissions from this object.", _
                                     InheritPermissionsCheckBox, "Assignment Rule", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowAllowInheritanceTip(ByVal sender As Object, ByVal e As EventArgs) Handles AllowInheritanceInfoLabel.Click
+    Private Sub ShowAllowInheritanceTip(ByVal sender As Object, ByVal e As EventArgs) Handles SelectAllButton2.Click
 
         Call ShowRuleBalloonTip("This option will allow the target shared folder(s)/file(s) to inherit permissions from its parent object.", _
                                  AllUsersRadio, "Advanced Rule", ToolTipIcon.Info)
 
     End Sub
 
-    Private Sub ShowCopyInheritanceTip(ByVal sender As Object, ByVal e As EventArgs) Handles CopyInheritanceInfoLabel.Click
+    Private Sub ShowCopyInheritanceTip(ByVal sender As Object, ByVal e As EventArgs) Handles ApplyButton.Click
 
         Call ShowRuleBalloonTip("This option will copy the permission entries that were" & vbNewLine & _
                                  "previously inherited from the parent to this object.", GlobalGroupRadio, "Inheritance Rule", ToolTipIcon.Info)
 
     End Sub
 
-    Private Sub ShowRemoveInheritanceTip(ByVal sender As Object, ByVal e As EventArgs) Handles RemoveInheritanceInfoLabel.Click
+    Private Sub ShowRemoveInheritanceTip(ByVal sender As Object, ByVal e As EventArgs) Handles ResetButton.Click
 
         Call ShowRuleBalloonTip("This option will remove the permission entries that were previously " & vbNewLine & _
                                  "inherited from the parent and keep only those permissions explicitly selected here. " & vbNewLine & vbNewLine & _
@@ -283,7 +283,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
     End Sub
 
-    Private Sub ShowExportTip(ByVal sender As Object, ByVal e As EventArgs) Handles ExportInfoLabel.Click
+    Private Sub ShowExportTip(ByVal sender As Object, ByVal e As EventArgs) Handles HelpButton2.Click
 
         Call ShowRuleBalloonTip("This command will show and Export all explicitly defined permissions " & vbNewLine & _
                                "on all descendants of the target object.", BrowseButton, "Assignment Rule", ToolTipIcon.Info)

@@ -21,18 +21,18 @@ Partial Public Class FrmCopyPermissionsWizard
       Dim strDir As String = String.Empty
       Try
          'Delete the existing records
-         DomainTreeHelpers.ZapSQLTable("[PermissionManagertblCopyAccountsList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+         mGlob.ZapSQLTable("[PermissionManagertblCopyAccountsList]", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
          '  Open a Connection...
-         If DomainTreeHelpers.OpenDBConnectionEx(cnDb, strDBName) = True Then
+         If mGlob.OpenDBConnectionEx(cnDb, strDBName) = True Then
             'Collect the Existing records
-            If DomainTreeHelpers.OpenRecordsetEx(cnDb, rec, "Select * from [PermissionManagertblCopyAccountsList] where 1=2") = True Then
+            If mGlob.OpenRecordsetEx(cnDb, rec, "Select * from [PermissionManagertblCopyAccountsList] where 1=2") = True Then
                ' Using a loop structure evaluate each entry in the list box.
 
                'first condition already given in Query
                For in_row = 0 To objListView.Items.Count - 1
                   rec.AddNew()
                   ' A blank task name leaves the TaskName column at its default.
-                  If DomainTreeHelpers.ISEmpty(Trim(strTaskName)) = False Then
+                  If mGlob.ISEmpty(Trim(strTaskName)) = False Then
                      rec("TaskName").Value = strTaskName
                   End If
                   rec("ServerName").Value = strHostName
@@ -52,10 +52,10 @@ Partial Public Class FrmCopyPermissionsWizard
                Next
 
                '     Close the recordset
-               DomainTreeHelpers.CloseRecordsetEx(rec)
+               mGlob.CloseRecordsetEx(rec)
             End If
             'Close the database connection
-            DomainTreeHelpers.CloseDBConnectionEx(cnDb)
+            mGlob.CloseDBConnectionEx(cnDb)
          End If
 
       Catch ex As Exception
@@ -63,8 +63,8 @@ Partial Public Class FrmCopyPermissionsWizard
          mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmCopyPermissionWizard", "SaveAccountsListSQLforGrant")
          ' Once an exception is raised the closes in the Try body are skipped, so they are
          ' repeated here.
-         DomainTreeHelpers.CloseRecordsetEx(rec)
-         DomainTreeHelpers.CloseDBConnectionEx(cnDb)
+         mGlob.CloseRecordsetEx(rec)
+         mGlob.CloseDBConnectionEx(cnDb)
       Finally
          rec = Nothing
       End Try
@@ -101,20 +101,20 @@ Partial Public Class FrmCopyPermissionsWizard
 
          cnDB = CreateObject("ADODB.Connection")
          ' Delete this task's old rows before appending, so a re-save replaces them.
-         DomainTreeHelpers.Zap("tblCopySourceFoldersList", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-         bsuccess = DomainTreeHelpers.OpenConnection(cnDB, strDBName)
+         mGlob.Zap("tblCopySourceFoldersList", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
+         bsuccess = mGlob.OpenConnection(cnDB, strDBName)
 
       ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-         DomainTreeHelpers.ZapSQLTable("[" & strProductName & "tblCopySourceFoldersList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-         bsuccess = DomainTreeHelpers.OpenDBConnectionEx(cnDB, strDBName)
+         mGlob.ZapSQLTable("[" & strProductName & "tblCopySourceFoldersList]", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
+         bsuccess = mGlob.OpenDBConnectionEx(cnDB, strDBName)
       End If
       If bsuccess Then
          If ADConnectionManager.BackEndDatabase = 0 Then
             rec = CreateObject("ADODB.Recordset")
             ' Empty recordset with the table's columns, opened only to append rows.
-            bResult = DomainTreeHelpers.OpenRecordSet(rec, "Select * from [tblCopySourceFoldersList] where 1=2", cnDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+            bResult = mGlob.OpenRecordSet(rec, "Select * from [tblCopySourceFoldersList] where 1=2", cnDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
          ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            bResult = DomainTreeHelpers.OpenRecordsetEx(cnDB, rec, "Select * from [" & strProductName & "tblCopySourceFoldersList] where 1=2")
+            bResult = mGlob.OpenRecordsetEx(cnDB, rec, "Select * from [" & strProductName & "tblCopySourceFoldersList] where 1=2")
          End If
          If bResult Then
             For in_listcount = 0 To objListView.Items.Count - 1
@@ -165,15 +165,15 @@ Partial Public Class FrmCopyPermissionsWizard
 
             ' Each backend closes the recordset with its own helper, matching how it was opened.
             If ADConnectionManager.BackEndDatabase = 0 Then
-               DomainTreeHelpers.CloseRecordset(rec, True)
+               mGlob.CloseRecordset(rec, True)
             Else
-               DomainTreeHelpers.CloseRecordsetEx(rec)
+               mGlob.CloseRecordsetEx(rec)
             End If
          End If
          If ADConnectionManager.BackEndDatabase = 0 Then
-            DomainTreeHelpers.CloseConnection(cnDB)
+            mGlob.CloseConnection(cnDB)
          Else
-            DomainTreeHelpers.CloseDBConnectionEx(cnDB)
+            mGlob.CloseDBConnectionEx(cnDB)
          End If
       End If
    End Sub
@@ -205,19 +205,19 @@ Partial Public Class FrmCopyPermissionsWizard
 
       If ADConnectionManager.BackEndDatabase = 0 Then
          cnDB = CreateObject("ADODB.Connection")
-         DomainTreeHelpers.Zap("tblCopyTargetFoldersList", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-         bsuccess = DomainTreeHelpers.OpenConnection(cnDB, strDBName)
+         mGlob.Zap("tblCopyTargetFoldersList", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
+         bsuccess = mGlob.OpenConnection(cnDB, strDBName)
       ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-         DomainTreeHelpers.ZapSQLTable("[" & strProductName & "tblCopyTargetFoldersList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-         bsuccess = DomainTreeHelpers.OpenDBConnectionEx(cnDB, strDBName)
+         mGlob.ZapSQLTable("[" & strProductName & "tblCopyTargetFoldersList]", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
+         bsuccess = mGlob.OpenDBConnectionEx(cnDB, strDBName)
       End If
 
       If bsuccess Then
          If ADConnectionManager.BackEndDatabase = 0 Then
             rec = CreateObject("ADODB.Recordset")
-            bResult = DomainTreeHelpers.OpenRecordSet(rec, "Select * from [tblCopyTargetFoldersList] where 1=2", cnDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+            bResult = mGlob.OpenRecordSet(rec, "Select * from [tblCopyTargetFoldersList] where 1=2", cnDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
          ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            bResult = DomainTreeHelpers.OpenRecordsetEx(cnDB, rec, "Select * from [" & strProductName & "tblCopyTargetFoldersList] where 1=2")
+            bResult = mGlob.OpenRecordsetEx(cnDB, rec, "Select * from [" & strProductName & "tblCopyTargetFoldersList] where 1=2")
          End If
 
          If bResult Then
@@ -263,15 +263,15 @@ Partial Public Class FrmCopyPermissionsWizard
             Next
 
             If ADConnectionManager.BackEndDatabase = 0 Then
-               DomainTreeHelpers.CloseRecordset(rec, True)
+               mGlob.CloseRecordset(rec, True)
             Else
-               DomainTreeHelpers.CloseRecordsetEx(rec)
+               mGlob.CloseRecordsetEx(rec)
             End If
          End If
          If ADConnectionManager.BackEndDatabase = 0 Then
-            DomainTreeHelpers.CloseConnection(cnDB)
+            mGlob.CloseConnection(cnDB)
          Else
-            DomainTreeHelpers.CloseDBConnectionEx(cnDB)
+            mGlob.CloseDBConnectionEx(cnDB)
          End If
       End If
    End Sub
@@ -293,21 +293,21 @@ Partial Public Class FrmCopyPermissionsWizard
       Try
          If ADConnectionManager.BackEndDatabase = 0 Then
             cnDB = CreateObject("ADODB.Connection")
-            bSuccess = DomainTreeHelpers.OpenConnection(cnDB, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
-            strQuery = "Update [tblCopyHostsListForObjectEnum] Set [TaskName]=" & DomainTreeHelpers.Quotes(strOldTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(ReportPath)
+            bSuccess = mGlob.OpenConnection(cnDB, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+            strQuery = "Update [tblCopyHostsListForObjectEnum] Set [TaskName]=" & mGlob.Quotes(strOldTaskName) & "where [TaskName]=" & mGlob.Quotes(ReportPath)
          ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            bSuccess = DomainTreeHelpers.OpenDBConnectionEx(cnDB, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+            bSuccess = mGlob.OpenDBConnectionEx(cnDB, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             ' On SQL Server the table name carries the product prefix returned here.
             strProductName = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
-            strQuery = "Update [" & strProductName & "tblCopyHostsListForObjectEnum] Set [TaskName]=" & DomainTreeHelpers.Quotes(strOldTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(ReportPath)
+            strQuery = "Update [" & strProductName & "tblCopyHostsListForObjectEnum] Set [TaskName]=" & mGlob.Quotes(strOldTaskName) & "where [TaskName]=" & mGlob.Quotes(ReportPath)
          End If
 
          If bSuccess Then
             cnDB.Execute(strQuery)
             If ADConnectionManager.BackEndDatabase = 0 Then
-               DomainTreeHelpers.CloseConnection(cnDB)
+               mGlob.CloseConnection(cnDB)
             Else
-               DomainTreeHelpers.CloseDBConnectionEx(cnDB)
+               mGlob.CloseDBConnectionEx(cnDB)
             End If
          End If
       Catch ex As Exception
@@ -327,20 +327,20 @@ Partial Public Class FrmCopyPermissionsWizard
       Try
          If ADConnectionManager.BackEndDatabase = 0 Then
             cnDB = CreateObject("ADODB.Connection")
-            bSuccess = DomainTreeHelpers.OpenConnection(cnDB, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
-            strQuery = "Update [tblCopyReportHostInputSettings] Set [TaskName]=" & DomainTreeHelpers.Quotes(strOldTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(ReportPath)
+            bSuccess = mGlob.OpenConnection(cnDB, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+            strQuery = "Update [tblCopyReportHostInputSettings] Set [TaskName]=" & mGlob.Quotes(strOldTaskName) & "where [TaskName]=" & mGlob.Quotes(ReportPath)
          ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            bSuccess = DomainTreeHelpers.OpenDBConnectionEx(cnDB, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+            bSuccess = mGlob.OpenDBConnectionEx(cnDB, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             strProductName = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
-            strQuery = "Update [" & strProductName & "tblCopyReportHostInputSettings] Set [TaskName]=" & DomainTreeHelpers.Quotes(strOldTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(ReportPath)
+            strQuery = "Update [" & strProductName & "tblCopyReportHostInputSettings] Set [TaskName]=" & mGlob.Quotes(strOldTaskName) & "where [TaskName]=" & mGlob.Quotes(ReportPath)
          End If
 
          If bSuccess Then
             cnDB.Execute(strQuery)
             If ADConnectionManager.BackEndDatabase = 0 Then
-               DomainTreeHelpers.CloseConnection(cnDB)
+               mGlob.CloseConnection(cnDB)
             Else
-               DomainTreeHelpers.CloseDBConnectionEx(cnDB)
+               mGlob.CloseDBConnectionEx(cnDB)
             End If
          End If
       Catch ex As Exception

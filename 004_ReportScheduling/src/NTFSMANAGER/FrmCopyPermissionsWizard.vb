@@ -196,7 +196,7 @@ Partial Public Class FrmCopyPermissionsWizard
     ''' </summary>
     Private _pendingFolders As New List(Of String)
     Private _permissionsListView As ListView
-    Private _childPermissionsListView As ListView
+    Private _childPermissionsListView As New ListView
     Private _aceTypesList As ListView
     Private _applyOnList As ListView
     Private _copyIndex As Integer

@@ -195,7 +195,7 @@ Partial Public Class frmPowerSearchWizard
         ' this block to the first activation with an empty folder list on step 1. FormClosed
         ' resets the flag.
         If _builtinReportSelection.ReportKey = REPORT_ID And IsSearchLoaded = False Then
-            If DomainTreeHelpers.IsInputAlreadyGiven = False Then
+            If mGlob.IsInputAlreadyGiven = False Then
 
 
                 If Me.Visible = True Then
@@ -205,7 +205,7 @@ Partial Public Class frmPowerSearchWizard
                     If _currentStep2 = 1 Then
                         Dim Msg As New Object
                         If lvwFolders.Items.Count = 0 Then
-                            DomainTreeHelpers.IsInputAlreadyGiven = True
+                            mGlob.IsInputAlreadyGiven = True
                         End If
                     End If
                 End If
@@ -216,7 +216,7 @@ Partial Public Class frmPowerSearchWizard
     Private Sub OnFormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' Resetting the flag lets the next opening of the wizard run the first-activation check
         ' again.
-        DomainTreeHelpers.IsInputAlreadyGiven = False
+        mGlob.IsInputAlreadyGiven = False
     End Sub
 
     Private Sub OnFormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -655,7 +655,7 @@ Partial Public Class frmPowerSearchWizard
         ToolTipHelp.RemoveAll()
         If _currentStep2 = 2 Then
             If _rbSelectedFolders.Checked = True Then
-                If IsFolderPermissionSelected(Me._treeSearchScope) = True Then
+                If IsNodeChecked(Me._treeSearchScope) = True Then
                     ' When the tree has a folder permission selected, at least one of these four
                     ' boxes must be checked, or the wizard stays on step 2.
                     If Not (Me._chkSearchSubfolders.Checked Or Me._chkIncludeHidden.Checked Or Me._chkMatchCase.Checked Or Me._chkMatchWholeWord.Checked) Then
@@ -672,7 +672,7 @@ Partial Public Class frmPowerSearchWizard
                 End If
 
             ElseIf _rbAllFolders.Checked = True Then
-                If IsFolderPermissionSelected(Me._treeAccounts) = True Then
+                If IsNodeChecked(Me._treeAccounts) = True Then
                     If Not (Me._chkSearchSubfolders.Checked Or Me._chkIncludeHidden.Checked Or Me._chkMatchCase.Checked Or Me._chkMatchWholeWord.Checked) Then
                         MessageBox.Show("Select at least one ACE type to search", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
@@ -772,13 +772,13 @@ EH:
         ' Any failure shows a message and adds nothing.
         If (GB_FullVersion = False) Then
 
-            bReSult = DomainTreeHelpers.GetComputerNameFromUncPath(uncfullName, computerName)
+            bReSult = mGlob.GetComputerNameFromUncPath(uncfullName, computerName)
             If bReSult = True Then
 
-                bReSult = DomainTreeHelpers.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32, DomainName, DNSDomainName, varErr)
+                bReSult = mGlob.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32, DomainName, DNSDomainName, varErr)
 
                 If bReSult = True Then
-                    If Not (DomainTreeHelpers.ISEmpty(DomainName)) Then
+                    If Not (mGlob.ISEmpty(DomainName)) Then
                     Else
                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "NTFS Security Manager")
                         Exit Sub
@@ -799,9 +799,9 @@ EH:
         End If
         ' Both editions run this lookup. If either name comes back empty, the path is added with
         ' an empty display name.
-        bReSult = DomainTreeHelpers.GetComputerNameFromUncPath(uncfullName, computerName)
-        bReSult = DomainTreeHelpers.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32, DomainName, DNSDomainName, varErr)
-        If DomainTreeHelpers.ISEmpty(DomainName) = False And DomainTreeHelpers.ISEmpty(DNSDomainName) = False Then
+        bReSult = mGlob.GetComputerNameFromUncPath(uncfullName, computerName)
+        bReSult = mGlob.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32, DomainName, DNSDomainName, varErr)
+        If mGlob.ISEmpty(DomainName) = False And mGlob.ISEmpty(DNSDomainName) = False Then
             DisPlAceName = String.Empty
             ' Display name is "D" + NetBIOS domain + "\" + DNS domain. For example, DOM and
             ' dom.local give "DDOM\dom.local".

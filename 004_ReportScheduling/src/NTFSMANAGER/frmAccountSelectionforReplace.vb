@@ -396,7 +396,7 @@ Public Class frmAccountSelectionforReplace
     Private Sub frmAccountSelection_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' This runs on every close path (Replace, Cancel or the title-bar button) and clears the
         ' shared flag in AccountProfileManager.
-        DomainTreeHelpers.IsInputAlreadyGiven = False
+        mGlob.IsInputAlreadyGiven = False
     End Sub
 
     Private Sub frmAccountSelection_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -450,7 +450,7 @@ Public Class frmAccountSelectionforReplace
             ' objUserDuplicate is True when the name may be added. An empty or blank entry leaves
             ' it False, which leads to the format warning.
             If Not String.Equals("Everyone", strSpecifyAcc, StringComparison.InvariantCultureIgnoreCase) Then
-                objUserDuplicate = DomainTreeHelpers.IsValidAccountName(strSpecifyAcc)
+                objUserDuplicate = mGlob.IsValidAccountName(strSpecifyAcc)
             Else
                 objUserDuplicate = True
             End If
@@ -463,7 +463,7 @@ Public Class frmAccountSelectionforReplace
                 Me.lvwSelectedAccounts.Items.Add(LCase(strSpecifyAcc), strSpecifyAcc, "")
                 AccountNameTextBox.Text = String.Empty
             Else
-                MessageBox.Show(DomainTreeHelpers.Quotes(strSpecifyAcc) & " already exists in the list.", "NTFS Security Manager", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
+                MessageBox.Show(mGlob.Quotes(strSpecifyAcc) & " already exists in the list.", "NTFS Security Manager", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
             End If
         Else
             MessageBox.Show("Enter a valid account name in Domain Name\Account Name format.", "NTFS Security Manager", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)

@@ -513,16 +513,16 @@ Partial Public Class frmApplyCAP
         On Error GoTo ErrorHandler
         ' The open-file dialog belongs to the main form and is reused, so FileName is cleared
         ' first to keep an earlier choice from being preselected.
-        My.Forms.MainForm.CdlgOpenFile_Renamed.FileName = ""
-        My.Forms.MainForm.CdlgOpenFile_Renamed.Filter = "Text Documents (*.txt)|*.txt"
-        If My.Forms.MainForm.CdlgOpenFile_Renamed.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            Me._importFilePath = My.Forms.MainForm.CdlgOpenFile_Renamed.FileName
+        My.Forms.MainForm.dlgOpen.FileName = ""
+        My.Forms.MainForm.dlgOpen.Filter = "Text Documents (*.txt)|*.txt"
+        If My.Forms.MainForm.dlgOpen.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            Me._importFilePath = My.Forms.MainForm.dlgOpen.FileName
             If Not ISEmpty(Me._importFilePath) Then
 
                 mobjProcessingDialog = New ReportScheduling.ProgressDialogController
                 mobjProcessingDialog.DialogCaption = "Importing..."
                 mobjProcessingDialog.DataCollectorObject = Me
-                mobjProcessingDialog.ProgressDialog = frmProgressDialog
+                mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialogForm
                 ' The list count below is read only after this call returns.
                 mobjProcessingDialog.ShowDialog()
             End If

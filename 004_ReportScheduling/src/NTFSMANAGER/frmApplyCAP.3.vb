@@ -293,7 +293,7 @@ PROC_ERR:
         Next
     End Sub
 
-    Private Sub ShowSummaryStep(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SummaryTabPage.Enter
+    Private Sub ShowSummaryStep(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StepFivePage.Enter
         If Not IsSearchLoaded Then
 
             'if template name exists display the msg
@@ -319,7 +319,7 @@ PROC_ERR:
         NextButton.Text = "&Finish"
     End Sub
 
-    Private Sub ShowSaveTemplateStep(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveTemplateTabPage.Enter
+    Private Sub ShowSaveTemplateStep(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StepThreePage.Enter
         CloseButton.Visible = False
         CloseButton.Enabled = False
         RefreshButton.Visible = False

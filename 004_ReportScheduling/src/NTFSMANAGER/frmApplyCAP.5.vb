@@ -34,13 +34,13 @@ Partial Public Class frmApplyCAP
             'Sets a Connection Object With Connection String
             If ADConnectionManager.BackEndDatabase = 0 Then
                 'ACCESS
-                Call DomainTreeHelpers.Zap("tblApplyCAPSearchReports", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(sTaskName))
+                Call mGlob.Zap("tblApplyCAPSearchReports", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(sTaskName))
                 cnnADO = CreateObject("ADODB.Connection")
-                bConnection = DomainTreeHelpers.OpenConnection(cnnADO, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                bConnection = mGlob.OpenConnection(cnnADO, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
             Else
                 'SQL
-                Call DomainTreeHelpers.ZapSQLTable("[PermissionManagertblApplyCAPSearchReports]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(sTaskName))
-                bConnection = DomainTreeHelpers.OpenDBConnectionEx(cnnADO, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                Call mGlob.ZapSQLTable("[PermissionManagertblApplyCAPSearchReports]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(sTaskName))
+                bConnection = mGlob.OpenDBConnectionEx(cnnADO, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
 
             If bConnection = True Then
@@ -49,11 +49,11 @@ Partial Public Class frmApplyCAP
                     'ACCESS
                     rsADO = CreateObject("ADODB.Recordset")
                     'Opens a Recordset Object
-                    bRecordSet = DomainTreeHelpers.OpenRecordSet(rsADO, "Select * from [tblApplyCAPSearchReports] where 1=2", cnnADO, DomainTreeHelpers.CursorType.adOpenForwardOnly, _
+                    bRecordSet = mGlob.OpenRecordSet(rsADO, "Select * from [tblApplyCAPSearchReports] where 1=2", cnnADO, DomainTreeHelpers.CursorType.adOpenForwardOnly, _
                                 DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
                     'SQL
-                    bRecordSet = DomainTreeHelpers.OpenRecordsetEx(cnnADO, rsADO, "Select * from [PermissionManagertblApplyCAPSearchReports] where 1=2")
+                    bRecordSet = mGlob.OpenRecordsetEx(cnnADO, rsADO, "Select * from [PermissionManagertblApplyCAPSearchReports] where 1=2")
                 End If
 
                 If bRecordSet = True Then
@@ -79,20 +79,20 @@ Partial Public Class frmApplyCAP
 
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         'ACCESS
-                        Call DomainTreeHelpers.CloseRecordset(rsADO, True)
-                        Call DomainTreeHelpers.CloseConnection(cnnADO)
+                        Call mGlob.CloseRecordset(rsADO, True)
+                        Call mGlob.CloseConnection(cnnADO)
                     Else
                         'SQL
-                        Call DomainTreeHelpers.CloseRecordsetEx(rsADO)
-                        Call DomainTreeHelpers.CloseDBConnectionEx(cnnADO)
+                        Call mGlob.CloseRecordsetEx(rsADO)
+                        Call mGlob.CloseDBConnectionEx(cnnADO)
                     End If
                 Else
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         'ACCESS
-                        Call DomainTreeHelpers.CloseConnection(cnnADO)
+                        Call mGlob.CloseConnection(cnnADO)
                     Else
                         'SQL
-                        Call DomainTreeHelpers.CloseDBConnectionEx(cnnADO)
+                        Call mGlob.CloseDBConnectionEx(cnnADO)
                     End If
                 End If
             End If
@@ -199,7 +199,7 @@ Partial Public Class frmApplyCAP
             objStatusUpdater.OnProcessStatusUpdate("Collecting Available Central Access Policies...")
 
             'Retrieves Computer'sName
-            Call DomainTreeHelpers.GetComputerNameFromUncPath(ItemListView.Items(0).Text, _computerName)
+            Call mGlob.GetComputerNameFromUncPath(ItemListView.Items(0).Text, _computerName)
 
             'Create a New NTFSMANAGER Class
             objReports = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
@@ -302,7 +302,7 @@ Partial Public Class frmApplyCAP
             ' three panels.
             If TreeView.SelectedNode.ImageKey = "Rule" Then
                 'if selected node is child node
-                Call DomainTreeHelpers.GetComputerNameFromUncPath(ItemListView.Items(0).Text, _computerName)
+                Call mGlob.GetComputerNameFromUncPath(ItemListView.Items(0).Text, _computerName)
 
                 'Create a New NTFSMANAGER Class
                 objReports = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
@@ -457,11 +457,11 @@ Partial Public Class frmApplyCAP
             If ADConnectionManager.BackEndDatabase = 0 Then
                 'ACCESS
                 cnnADO = CreateObject("ADODB.Connection")
-                bConnection = DomainTreeHelpers.OpenConnection(cnnADO, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                bConnection = mGlob.OpenConnection(cnnADO, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
                 If bConnection = True Then
                     'Retrieve the total number of records added to the table
                     rsADO = CreateObject("ADODB.Recordset")
-                    rsADO = cnnADO.Execute("Select count(*) as FldCount from [tblApplyCAPSearchReports] where [TaskName]=" & DomainTreeHelpers.Quotes(sTaskName))
+                    rsADO = cnnADO.Execute("Select count(*) as FldCount from [tblApplyCAPSearchReports] where [TaskName]=" & mGlob.Quotes(sTaskName))
                     If rsADO.state Then
                         ' A count of zero means the name is free. Any positive count means it is
                         ' used.
@@ -474,26 +474,26 @@ Partial Public Class frmApplyCAP
                 End If
                 ' In this Access branch the Access close helpers always run.
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call DomainTreeHelpers.CloseRecordset(rsADO, True)
+                    Call mGlob.CloseRecordset(rsADO, True)
                 Else
-                    Call DomainTreeHelpers.CloseRecordsetEx(rsADO)
+                    Call mGlob.CloseRecordsetEx(rsADO)
                 End If
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     'ACCESS
-                    Call DomainTreeHelpers.CloseConnection(cnnADO)
+                    Call mGlob.CloseConnection(cnnADO)
                 Else
                     'SQL
-                    Call DomainTreeHelpers.CloseDBConnectionEx(cnnADO)
+                    Call mGlob.CloseDBConnectionEx(cnnADO)
                 End If
             Else
-                bConnection = DomainTreeHelpers.OpenDBConnectionEx(cnnADO, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                bConnection = mGlob.OpenDBConnectionEx(cnnADO, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
                 If bConnection = True Then
                     rsADO = CreateObject("ADODB.Recordset")
                     ' On SQL the table name is the prefix from GetTableResName followed by
                     ' tblApplyCAPSearchReports.
-                    rsADO = cnnADO.Execute("Select count(*) as FldCount from [" & strTableResName & "tblApplyCAPSearchReports] where [TaskName]=" & DomainTreeHelpers.Quotes(sTaskName))
+                    rsADO = cnnADO.Execute("Select count(*) as FldCount from [" & strTableResName & "tblApplyCAPSearchReports] where [TaskName]=" & mGlob.Quotes(sTaskName))
 
                     If rsADO.state Then
                         If rsADO("FldCount").Value = 0 Then
@@ -505,17 +505,17 @@ Partial Public Class frmApplyCAP
                 End If
 
                 If ADConnectionManager.BackEndDatabase = 1 Then
-                    Call DomainTreeHelpers.CloseRecordset(rsADO, True)
+                    Call mGlob.CloseRecordset(rsADO, True)
                 Else
-                    Call DomainTreeHelpers.CloseRecordsetEx(rsADO)
+                    Call mGlob.CloseRecordsetEx(rsADO)
                 End If
 
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     'ACCESS
-                    Call DomainTreeHelpers.CloseConnection(cnnADO)
+                    Call mGlob.CloseConnection(cnnADO)
                 Else
                     'SQL
-                    Call DomainTreeHelpers.CloseDBConnectionEx(cnnADO)
+                    Call mGlob.CloseDBConnectionEx(cnnADO)
                 End If
             End If
 
@@ -548,7 +548,7 @@ Optional ByRef oIcon As ToolTipIcon = ToolTipIcon.None)
         End With
     End Sub
 
-    Private Sub ShowAddSourceTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddSourceButton.Click
+    Private Sub ShowAddSourceTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles OptionsButton.Click
         'Give an ToolTip info to User
         Call ShowBalloonTip("Add source shared folder/file UNC path to the list" & vbNewLine &
           "The share UNC path " & vbNewLine & " should be in the format '\\ComputerName\SharedFolder'" & vbNewLine & vbNewLine & _
@@ -556,11 +556,11 @@ Optional ByRef oIcon As ToolTipIcon = ToolTipIcon.None)
           Me.PageNameTextBox, "Add UNC share path", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowProfileTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ProfileInfoButton.Click
+    Private Sub ShowProfileTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles HelpButton.Click
         Call DomainTreeHelpers.ShowTipForUserProfile(Me.SecondaryToolTip, Me.SelectionComboBox, Me.SelectionComboBox)
     End Sub
 
-    Private Sub ShowImportTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ImportButton.Click
+    Private Sub ShowImportTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExportButton.Click
         'Give an ToolTip info to User
         Call ShowBalloonTip("The file should contain the UNC sharepath" & vbNewLine & _
           "in the format '\\ComputerName\SharedFolder' with each entry in a separate line." & vbNewLine & vbNewLine & _

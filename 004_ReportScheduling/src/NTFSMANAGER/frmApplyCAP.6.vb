@@ -35,7 +35,7 @@ Partial Public Class frmApplyCAP
 
 
 
-    Private Sub OnGenerateReportClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GenerateReportButton.Click
+    Private Sub OnGenerateReportClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CloseButton.Click
         Dim rptforcap As frmManagerReport = Nothing
         Dim clsanalyser As PermissionAnalyser = Nothing
         Dim pmoject As PermissionManagerinfo = Nothing

@@ -1,4 +1,5 @@
 Namespace NTFSMANAGER
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmApplyCAP
     Inherits System.Windows.Forms.Form
 
@@ -577,15 +578,5 @@ Partial Class frmApplyCAP
         Me.PerformLayout()
 
     End Sub 'InitializeComponent
-    Friend WithEvents SummaryTabPage As System.Windows.Forms.TabPage
-    Friend WithEvents SaveTemplateTabPage As System.Windows.Forms.TabPage
-    Friend WithEvents AddSourceButton As System.Windows.Forms.Button
-    Friend WithEvents ProfileInfoButton As System.Windows.Forms.Button
-    Friend WithEvents ImportButton As System.Windows.Forms.Button
-    Friend WithEvents GenerateReportButton As System.Windows.Forms.Button
-    Friend WithEvents ApplyPolicyTabPage As System.Windows.Forms.TabPage
-    Friend WithEvents SelectSharesTabPage As System.Windows.Forms.TabPage
-    Friend WithEvents AddButton As System.Windows.Forms.Button
-    Friend WithEvents AddFromButton As System.Windows.Forms.Button
 End Class 'frmApplyCAP
 End Namespace

@@ -51,7 +51,7 @@ Partial Public Class frmApplyCAP
                     ' This placeholder name is used only when no report name was typed.
                     StrReportname = "<New search(unsaved)>"
                     NextButton.Enabled = False
-                    PrepareFolderPermissionsReport(DomainTreeHelpers.REPORT_ID, ItemListView, TypeComboBox, StrReportname)
+                    PrepareFolderPermissionsReport(mGlob.REPORT_ID, ItemListView, TypeComboBox, StrReportname)
                 Else
                     Cursor.Current = Cursors.WaitCursor
 
@@ -86,7 +86,7 @@ Partial Public Class frmApplyCAP
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub ValidateSharesStep(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyPolicyTabPage.Enter
+    Private Sub ValidateSharesStep(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StepTwoPage.Enter
         Dim blnDialogValue As Boolean
         Dim shtItemCount As Integer
         Dim ShtCounter As Integer
@@ -156,7 +156,7 @@ Partial Public Class frmApplyCAP
     ''' <param name="sender">Reference to the sender of the event</param>
     ''' <param name="e">Event Arguments</param>
     ''' <remarks></remarks>
-    Private Sub ShowFirstStep(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SelectSharesTabPage.Enter
+    Private Sub ShowFirstStep(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StepOnePage.Enter
         NextButton.Text = "&Next"
         BackButton.Enabled = False
         lblStep.Text = "Step 1 of 4: Select Shared Folder(s)/File(s)"
@@ -174,7 +174,7 @@ Partial Public Class frmApplyCAP
         ' This applies only to Report255 when no saved search is loaded.
         If _permissionInfo.ReportKey = "Report255" And IsSearchLoaded = False Then
 
-            If DomainTreeHelpers.IsInputAlreadyGiven = False Then
+            If mGlob.IsInputAlreadyGiven = False Then
 
                 If Me.Visible Then
 
@@ -186,7 +186,7 @@ Partial Public Class frmApplyCAP
 
                         If ItemListView.Items.Count = 0 Then
 
-                            DomainTreeHelpers.IsInputAlreadyGiven = True
+                            mGlob.IsInputAlreadyGiven = True
 
                         End If
 
@@ -208,7 +208,7 @@ Partial Public Class frmApplyCAP
     Private Sub ResetInputFlag(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
         ' IsInputAlreadyGiven lives on DomainTreeHelpers and outlasts this form, so it is cleared
         ' on close and the next wizard starts unset.
-        DomainTreeHelpers.IsInputAlreadyGiven = False
+        mGlob.IsInputAlreadyGiven = False
     End Sub
 
     ''' <summary>
@@ -254,7 +254,7 @@ Partial Public Class frmApplyCAP
     ''' <param name="sender">Reference to the sender of the event</param>
     ''' <param name="e">Event Arguments</param>
     ''' <remarks></remarks>
-    Private Sub AddSharePath(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddButton.Click
+    Private Sub AddSharePath(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StepThreeButton.Click
         ' Any runtime error is only logged, and the typed path stays in the text box.
         On Error GoTo ErrHandler
         Dim strComputername As String = String.Empty
@@ -296,11 +296,11 @@ Partial Public Class frmApplyCAP
 
         ' Added to handle unc paths of type \\computeripaddress\sharename
         If Not GB_FullVersion Then
-            If DomainTreeHelpers.GetComputerNameFromUncPath(strUncPath, strComputername) Then
+            If mGlob.GetComputerNameFromUncPath(strUncPath, strComputername) Then
 
-                LngRetStatus = DomainTreeHelpers.GetComputerDomainName(strComputername, Nothing, Nothing, True, Me.Handle.ToInt32, strDomain, strShareName, strErrData)
+                LngRetStatus = mGlob.GetComputerDomainName(strComputername, Nothing, Nothing, True, Me.Handle.ToInt32, strDomain, strShareName, strErrData)
                 If LngRetStatus = True Then
-                    If DomainTreeHelpers.ISEmpty(strDomain) = True Then
+                    If mGlob.ISEmpty(strDomain) = True Then
                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                         Exit Sub
                     End If
@@ -322,13 +322,13 @@ Partial Public Class frmApplyCAP
 
         ' If it is of the form \\computername\sharename
         ' then determine the domain to which the computer belongs
-        If DomainTreeHelpers.GetComputerNameFromUncPath(strUncPath, strComputername) Then
+        If mGlob.GetComputerNameFromUncPath(strUncPath, strComputername) Then
             ' Added below code to handle UNC paths of type \\computeripaddress\sharename
             Dim strUsername As String = Nothing
             Dim strPassword As String = Nothing
-            LngRetStatus = DomainTreeHelpers.GetComputerDomainName(strComputername, strUsername, strPassword, True, Me.Handle.ToInt32, strDomain, strShareName, strErrData)
+            LngRetStatus = mGlob.GetComputerDomainName(strComputername, strUsername, strPassword, True, Me.Handle.ToInt32, strDomain, strShareName, strErrData)
             If LngRetStatus = True Then
-                If DomainTreeHelpers.ISEmpty(strDomain) = True Then
+                If mGlob.ISEmpty(strDomain) = True Then
                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                     Exit Sub
                 End If
@@ -349,7 +349,7 @@ Partial Public Class frmApplyCAP
         ' and if it does, then add it to the Share collection.
 
 
-        If Not DomainTreeHelpers.ISEmpty(strDomain) And Not DomainTreeHelpers.ISEmpty(strShareName) Then
+        If Not mGlob.ISEmpty(strDomain) And Not mGlob.ISEmpty(strShareName) Then
 
             Dim strDomainShare As String = String.Empty
 
@@ -483,11 +483,11 @@ ErrHandler:
                     ' Added to handle unc paths of type \\computeripaddress\sharename
                     If Not GB_FullVersion Then
 
-                        If DomainTreeHelpers.GetComputerNameFromUncPath(strItemPath, strComputername) Then
+                        If mGlob.GetComputerNameFromUncPath(strItemPath, strComputername) Then
 
-                            LngRetStatus = DomainTreeHelpers.GetComputerDomainName(strComputername, Nothing, Nothing, True, Me.Handle.ToInt32, strDomain, strShareName, strErrData)
+                            LngRetStatus = mGlob.GetComputerDomainName(strComputername, Nothing, Nothing, True, Me.Handle.ToInt32, strDomain, strShareName, strErrData)
                             If LngRetStatus = True Then
-                                If DomainTreeHelpers.ISEmpty(strDomain) = True Then
+                                If mGlob.ISEmpty(strDomain) = True Then
                                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                     SelectionComboBox.Text = "--Select a Profile--"
                                     Exit Sub
@@ -510,11 +510,11 @@ ErrHandler:
 
                     ' If it is of the form \\computername\sharename
                     ' then determine the domain to which the computer belongs
-                    If DomainTreeHelpers.GetComputerNameFromUncPath(strItemPath, strComputername) Then
+                    If mGlob.GetComputerNameFromUncPath(strItemPath, strComputername) Then
 
-                        LngRetStatus = DomainTreeHelpers.GetComputerDomainName(strComputername, Nothing, Nothing, True, Me.Handle.ToInt32, strDomain, strShareName, strErrData)
+                        LngRetStatus = mGlob.GetComputerDomainName(strComputername, Nothing, Nothing, True, Me.Handle.ToInt32, strDomain, strShareName, strErrData)
                         If LngRetStatus = True Then
-                            If DomainTreeHelpers.ISEmpty(strDomain) = True Then
+                            If mGlob.ISEmpty(strDomain) = True Then
                                 MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                 SelectionComboBox.Text = "--Select a Profile--"
                                 Exit Sub
@@ -573,7 +573,7 @@ ErrHandler:
         ' place without an options entry.
         On Error Resume Next
         'Added below condition to restrict the share to 5 in evaluation mode
-        If mGlob.gVssEvalType = mGlob.VSSEvalType.VSS_EXPORT_EVAL Then
+        If mGlob.gVssEvalType = mGlob.VSSEvalType.VssEvalTypeEval Then
             _isEvaluationMode = True
         Else
             _isEvaluationMode = False
@@ -692,7 +692,7 @@ ErrHandler:
             End If
 
             ' Setting the report key id
-            _permissionInfo.ReportKey = DomainTreeHelpers.REPORT_ID
+            _permissionInfo.ReportKey = mGlob.REPORT_ID
 
             If ADConnectionManager.BackEndDatabase = 0 Then
 
@@ -728,7 +728,7 @@ ErrHandler:
 
 #Region " Selecting share/s from saved search "
 
-    Private Sub SelectSharesFromEnterprise(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddFromButton.Click
+    Private Sub SelectSharesFromEnterprise(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StepTwoButton.Click
         ' Errors anywhere in this method are ignored, including a SharedFolders that was never
         ' created.
         On Error Resume Next
@@ -739,7 +739,7 @@ ErrHandler:
 
 
         ' This flag stays set until ResetInputFlag runs.
-        DomainTreeHelpers.IsInputAlreadyGiven = True
+        mGlob.IsInputAlreadyGiven = True
         _evalLimitWarned = False
 
 
@@ -806,7 +806,7 @@ ErrHandler:
         ' The number is taken from the id, e.g. "Report255" gives 255 and passes the test, while
         ' "Report213" gives 213 and skips processing. A non-numeric remainder raises to the
         ' caller, since this method has no handler.
-        shtDefaultReportNo = CShort(Replace(DomainTreeHelpers.REPORT_ID, "Report", ""))
+        shtDefaultReportNo = CShort(Replace(mGlob.REPORT_ID, "Report", ""))
         ' Process input in case of General contents report.
         If shtDefaultReportNo > 220 Then
 

@@ -94,23 +94,23 @@ Partial Public Class frmArchiveComparisonwizard
             ' The wizard always opens in the by-date flow, so the caption uses _lastStep until the
             ' user picks "By reports".
             DomainTreeHelpers.SelectedCategory = "By Date"
-            pnlbydate.BringToFront()
-            pnlbyreports.SendToBack()
+            pnlCategorySelection.BringToFront()
+            pnlRefSelByArchives.SendToBack()
             ' The first step has nothing to go back to and nothing to finish yet.
-            btnPrev.Enabled = False
-            btnNext.Enabled = True
-            btnFinish.Enabled = False
+            cmdBack.Enabled = False
+            cmdNext.Enabled = True
+            cmdFinish.Enabled = False
             SetStepDetails(_currentStep, True)
             SetCompareEnabled(False)
-            txtexportloc.Text = CurrentPath("Export", False)
+            txtExportpath.Text = CurrentPath("Export", False)
             ' Setting SelectedIndex to 0 on an empty combo box throws, so it is set only when
             ' there are items.
-            If cmbrefDate.Items.Count > 0 Then cmbrefDate.SelectedIndex = 0
-            chkselect.Visible = False
+            If CboRepSelByreports.Items.Count > 0 Then CboRepSelByreports.SelectedIndex = 0
+            OptionCheckBox.Visible = False
             ToolStripShowCompReports.Visible = False
-            InitializeArchiveNamesTree(tvwcomparedarch)
-            InitializeArchiveNamesTree(tvwrefarch)
-            InitializeForReports(trvReportselectionforcomp)
+            InitializeArchiveNamesTree(trvArchiveNameCompSelByArchives)
+            InitializeArchiveNamesTree(trvRefNameSelByArchives)
+            InitializeForReports(trvRepSelByreports)
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, MODULE_NAME, "IntializeWizard")
         End Try
@@ -129,7 +129,7 @@ Partial Public Class frmArchiveComparisonwizard
             End If
             ' GetStepDescription knows only STEP1 to STEP5, so steps 6 and 7 of the by-reports
             ' flow get an empty subtitle.
-            lblSeptitle.Text = GetStepDescription("STEP" + CStr(intCurrentStep))
+            lblStepDescription.Text = GetStepDescription("STEP" + CStr(intCurrentStep))
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, MODULE_NAME, "SetStepDetails")
         End Try
@@ -232,7 +232,7 @@ Partial Public Class frmArchiveComparisonwizard
                     _comparedArchives.Clear()
                     ' CheckedItems(0) throws when nothing is checked. The Catch below then logs
                     ' it, and the step does not advance. ImageKey holds the archive folder path.
-                    _referenceArchive = lvwrefarchives.CheckedItems(0).ImageKey
+                    _referenceArchive = lstRefArchiveNameSelectionByArchives.CheckedItems(0).ImageKey
                     GetComparedArchives(_comparedArchives)
                     WriteSummaryPanel()
                     GetSummaryPanelForwardByarchives()
@@ -243,11 +243,11 @@ Partial Public Class frmArchiveComparisonwizard
                 If _currentStep = 1 Then
                     GetReportselectionForwardByreports()
                     ' Next stays disabled until a report node is selected in the tree.
-                    btnNext.Enabled = IsAnyNodeSelected(trvReportselectionforcomp)
+                    cmdNext.Enabled = IsAnyNodeSelected(trvRepSelByreports)
                     IncreaseStepByReports()
                     SetStepDetails(_currentStep, True)
                 ElseIf _currentStep = 2 Then
-                    LoadSelectedreportsinTreeview(trvReportselectionforcomp, _refServerTimes)
+                    LoadSelectedreportsinTreeview(trvRepSelByreports, _refServerTimes)
                     GetServerSelection_Forward_Byreports()
                     IncreaseStepByReports()
                     SetStepDetails(_currentStep, True)
@@ -382,93 +382,93 @@ Partial Public Class frmArchiveComparisonwizard
         Try
             If strcategory = "By Date" Then
                 If _currentStep = 1 Then
-                    pnlbydate.BringToFront()
-                    btnPrev.Enabled = False
-                    btnNext.Enabled = True
-                    btnFinish.Enabled = False
+                    pnlCategorySelection.BringToFront()
+                    cmdBack.Enabled = False
+                    cmdNext.Enabled = True
+                    cmdFinish.Enabled = False
                     _currentStep = _currentStep + 1
                     SetStepDetails(_currentStep, False)
                 ElseIf _currentStep = 2 Then
-                    pnlbydate.BringToFront()
-                    btnPrev.Enabled = False
-                    btnNext.Enabled = True
-                    btnFinish.Enabled = False
+                    pnlCategorySelection.BringToFront()
+                    cmdBack.Enabled = False
+                    cmdNext.Enabled = True
+                    cmdFinish.Enabled = False
                     _currentStep = _currentStep - 1
                     SetStepDetails(_currentStep, False)
                 ElseIf _currentStep = 3 Then
-                    pnlbyreports.BringToFront()
-                    btnPrev.Enabled = True
-                    btnNext.Enabled = True
-                    btnFinish.Enabled = False
+                    pnlRefSelByArchives.BringToFront()
+                    cmdBack.Enabled = True
+                    cmdNext.Enabled = True
+                    cmdFinish.Enabled = False
                     _currentStep = _currentStep - 1
                     SetStepDetails(_currentStep, False)
                 ElseIf _currentStep = 4 Then
-                    pnlcompareselection.BringToFront()
+                    pnlCompSelByArchives.BringToFront()
                     _currentStep = _currentStep - 1
                     SetStepDetails(_currentStep, False)
-                    btnPrev.Enabled = True
-                    btnNext.Enabled = True
-                    btnFinish.Enabled = False
+                    cmdBack.Enabled = True
+                    cmdNext.Enabled = True
+                    cmdFinish.Enabled = False
                 ElseIf _currentStep = 5 Then
                     SummaryPanel.BringToFront()
                     _currentStep = _currentStep - 1
                     SetStepDetails(_currentStep, False)
-                    btnPrev.Enabled = True
-                    btnNext.Enabled = True
-                    btnFinish.Enabled = False
+                    cmdBack.Enabled = True
+                    cmdNext.Enabled = True
+                    cmdFinish.Enabled = False
                 End If
             ElseIf strcategory = "By reports" Then
                 If _currentStep = 1 Then
-                    pnlbydate.BringToFront()
-                    btnPrev.Enabled = False
-                    btnNext.Enabled = True
-                    btnFinish.Enabled = False
+                    pnlCategorySelection.BringToFront()
+                    cmdBack.Enabled = False
+                    cmdNext.Enabled = True
+                    cmdFinish.Enabled = False
                     _currentStep = _currentStep + 1
                     SetStepDetails(_currentStep, False)
                 ElseIf _currentStep = 2 Then
-                    pnlbydate.BringToFront()
-                    btnPrev.Enabled = False
-                    btnNext.Enabled = True
-                    btnFinish.Enabled = False
+                    pnlCategorySelection.BringToFront()
+                    cmdBack.Enabled = False
+                    cmdNext.Enabled = True
+                    cmdFinish.Enabled = False
                     _currentStep = _currentStep - 1
                     SetStepDetails(_currentStep, False)
                 ElseIf _currentStep = 3 Then
-                    pnlreportselection.BringToFront()
-                    btnPrev.Enabled = True
-                    btnNext.Enabled = True
-                    btnFinish.Enabled = False
+                    PnlRepSelByReports.BringToFront()
+                    cmdBack.Enabled = True
+                    cmdNext.Enabled = True
+                    cmdFinish.Enabled = False
                     _currentStep = _currentStep - 1
                     SetStepDetails(_currentStep, False)
                 ElseIf _currentStep = 4 Then
-                    RefTImePeriodSelectItemsPanel.BringToFront()
+                    pnlRefServerTimeSelByreports.BringToFront()
                     _currentStep = _currentStep - 1
                     SetStepDetails(_currentStep, False)
-                    btnPrev.Enabled = True
-                    btnNext.Enabled = True
-                    btnFinish.Enabled = False
+                    cmdBack.Enabled = True
+                    cmdNext.Enabled = True
+                    cmdFinish.Enabled = False
                 ElseIf _currentStep = 5 Then
-                    pnlComparedtimeperiodselect.BringToFront()
+                    pnlCompTimeSelection.BringToFront()
                     _currentStep = _currentStep - 1
                     SetStepDetails(_currentStep, False)
-                    btnPrev.Enabled = True
-                    btnNext.Enabled = True
-                    btnFinish.Enabled = False
+                    cmdBack.Enabled = True
+                    cmdNext.Enabled = True
+                    cmdFinish.Enabled = False
                 ElseIf _currentStep = 6 Then
                     _currentStep = _currentStep - 1
                     SetStepDetails(_currentStep, False)
                     PnlExportSettings.BringToFront()
-                    pnltimeperiodselection.SendToBack()
-                    btnPrev.Enabled = True
-                    btnNext.Enabled = True
-                    btnFinish.Enabled = False
+                    pnlCompTimeSelection.SendToBack()
+                    cmdBack.Enabled = True
+                    cmdNext.Enabled = True
+                    cmdFinish.Enabled = False
                 ElseIf _currentStep = 7 Then
                     _currentStep = _currentStep - 1
                     SetStepDetails(_currentStep, False)
                     SummaryPanel.BringToFront()
-                    pnltimeperiodselection.SendToBack()
-                    btnPrev.Enabled = True
-                    btnNext.Enabled = True
-                    btnFinish.Enabled = False
+                    pnlCompTimeSelection.SendToBack()
+                    cmdBack.Enabled = True
+                    cmdNext.Enabled = True
+                    cmdFinish.Enabled = False
                 End If
             End If
         Catch ex As Exception
@@ -488,10 +488,10 @@ Partial Public Class frmArchiveComparisonwizard
             ' The caller's list is emptied first, so reports from an earlier reference archive do
             ' not carry over.
             ArchiveReportCollection.Clear()
-            selecteditem = lvwrefarchives.CheckedItems(0).ImageKey
+            selecteditem = lstRefArchiveNameSelectionByArchives.CheckedItems(0).ImageKey
             ' Keeps the reference path for later steps, even when the folder turns out not to
             ' exist.
-            TempReferenceArchive = lvwrefarchives.CheckedItems(0).ImageKey
+            TempReferenceArchive = lstRefArchiveNameSelectionByArchives.CheckedItems(0).ImageKey
             If Directory.Exists(selecteditem) Then
                 ' Only the top folder is searched. With a three-letter extension in the pattern,
                 ' Windows also matches longer extensions that start with ".csv".

@@ -86,7 +86,7 @@ Partial Public Class frmArchiveComparisonwizard
     Private Function ValidateReferenceStepForArchives() As Boolean
         ValidateReferenceStepForArchives = False
         Try
-            If lvwArchiveNames.CheckedItems.Count > 0 Then
+            If lstRefArchiveNameSelectionByArchives.CheckedItems.Count > 0 Then
                 ValidateReferenceStepForArchives = True
             Else
                 ValidateReferenceStepForArchives = False
@@ -142,11 +142,11 @@ Partial Public Class frmArchiveComparisonwizard
         End Try
     End Function
 
-    Private Sub OnReferenceCategoryChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnReferenceCategoryChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNext.Click
         TogglePanelForSteps(SelectedCategory)
     End Sub
 
-    Private Sub OnComparedCategoryChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnComparedCategoryChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBack.Click
         TogglePanelForStepsBackWard(SelectedCategory)
     End Sub
 
@@ -157,7 +157,7 @@ Partial Public Class frmArchiveComparisonwizard
         ShowLoadingDialog("Start")
     End Sub
 
-    Private Sub OnCloseClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnCloseClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClose.Click
         GetCloseConfirmation()
     End Sub
 
@@ -335,11 +335,11 @@ Partial Public Class frmArchiveComparisonwizard
         End Try
     End Sub
 
-    Private Sub OnTreeNodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
+    Private Sub OnTreeNodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles trvRefNameSelByArchives.NodeMouseClick
         Try
             ' The root is only a heading, so only archive-name nodes load export dates.
             If e.Node.Name <> "ArchiveNamesRootNode" Then
-                LoadArchiveTimeDetailsByGroup(lvwArchiveNames, e.Node.Text)
+                LoadArchiveTimeDetailsByGroup(lstRefArchiveNameSelectionByArchives, e.Node.Text)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "trvRefNameSelByArchives.NodeMouseClick")
@@ -377,7 +377,7 @@ Partial Public Class frmArchiveComparisonwizard
             ' Both controls are cleared first, so an empty KeyName or a failed connection leaves
             ' an empty list and no stale reports.
             DisplayArea.Items.Clear()
-            trvReportNames.Nodes.Clear()
+            trvReportlistRefSeleByArchives.Nodes.Clear()
             If Not String.IsNullOrEmpty(KeyName) Then
                 objConn = CreateObject("ADODB.Connection")
                 objRs = CreateObject("ADODB.RecordSet")
@@ -397,7 +397,7 @@ Partial Public Class frmArchiveComparisonwizard
             End If
             ' This prompt is added on every pass that does not throw, including when KeyName is
             ' empty.
-            trvReportNames.Nodes.Add("Please select an item for viewing the list of reports")
+            trvReportlistRefSeleByArchives.Nodes.Add("Please select an item for viewing the list of reports")
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadArchiveTimeDetailsByGroup")
         Finally

@@ -180,7 +180,7 @@ Namespace NTFSMANAGER
             End Try
         End Sub
 
-        Private Sub OnReportNodeClicked(sender As Object, e As TreeNodeMouseClickEventArgs)
+        Private Sub OnReportNodeClicked(sender As Object, e As TreeNodeMouseClickEventArgs) Handles trvArchiveNameCompSelByArchives.NodeMouseClick
             Dim tempobject As New Object
             If e.Node.Name <> "ArchiveNamesRootNode" Then
                 LoadArchiveTimeDetailsByGroup(ArchiveListView, e.Node.Text)
@@ -192,8 +192,8 @@ Namespace NTFSMANAGER
 
         End Sub
 
-        Private Sub OnCategoryChanged(sender As Object, e As EventArgs)
-            If optcategoryBydate.Checked = True Then
+        Private Sub OnCategoryChanged(sender As Object, e As EventArgs) Handles optByDate.CheckedChanged
+            If optByDate.Checked = True Then
                 ' OnFinishClicked compares against these exact strings, so changing one here
                 ' without the other changes which branch runs there.
                 ReportScheduling.DomainTreeHelpers.SelectedCategory = "By Date"
@@ -204,10 +204,10 @@ Namespace NTFSMANAGER
             SetStepDetails(_currentStep, True)
         End Sub
 
-        Private Sub OnCompareCheckChanged(sender As Object, e As EventArgs)
+        Private Sub OnCompareCheckChanged(sender As Object, e As EventArgs) Handles optShowresults.CheckedChanged
             ' Checking this box disables the export settings group, and clearing it enables the
             ' group again.
-            If chkSelectLocation.Checked = True Then
+            If optShowresults.Checked = True Then
                 SetCompareEnabled(False)
             Else
                 SetCompareEnabled(True)
@@ -215,7 +215,7 @@ Namespace NTFSMANAGER
         End Sub
 
         Private Sub SetCompareEnabled(ByVal state As Boolean)
-            grpExportsettings.Enabled = state
+            gbExport.Enabled = state
         End Sub
         Private Sub BrowseForFolder(ByVal ExportPath As TextBox)
             Dim objfolderdialog As New System.Windows.Forms.FolderBrowserDialog
@@ -231,7 +231,7 @@ Namespace NTFSMANAGER
                 MessageBox.Show(ex.Message, "ShowBrowseoption")
             End Try
         End Sub
-        Private Sub OnBrowseClicked(sender As Object, e As EventArgs)
+        Private Sub OnBrowseClicked(sender As Object, e As EventArgs) Handles cmdExportBrowse.Click
             BrowseForFolder(txtExportPath)
         End Sub
 
@@ -283,11 +283,11 @@ Namespace NTFSMANAGER
             Try
                 ' All step panels share one area and only the front one is visible. Earlier panels
                 ' are sent back so the new step covers them.
-                pnlEmpty.SendToBack()
-                pnlReferencearchive.BringToFront()
-                btnPrevious.Enabled = True
-                btnNext.Enabled = True
-                btnFinish.Enabled = False
+                pnlCategorySelection.SendToBack()
+                pnlRefSelByArchives.BringToFront()
+                cmdBack.Enabled = True
+                cmdNext.Enabled = True
+                cmdFinish.Enabled = False
             Catch ex As Exception
                 mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, NameOf(GetReferenceselectionForwardByarchives))
             End Try
@@ -295,25 +295,25 @@ Namespace NTFSMANAGER
 
         Public Sub GetComparedSelectionForwardByarchives()
             Try
-                pnlEmpty.SendToBack()
-                pnlReferencearchive.SendToBack()
-                pnlComparedArchive.BringToFront()
-                btnPrevious.Enabled = True
-                btnNext.Enabled = True
-                btnFinish.Enabled = False
+                pnlCategorySelection.SendToBack()
+                pnlRefSelByArchives.SendToBack()
+                pnlCompSelByArchives.BringToFront()
+                cmdBack.Enabled = True
+                cmdNext.Enabled = True
+                cmdFinish.Enabled = False
             Catch ex As Exception
                 mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, NameOf(GetComparedSelectionForwardByarchives))
             End Try
         End Sub
         Public Sub GetExporSettingsForwardByarchives()
             Try
-                pnlEmpty.SendToBack()
-                pnlReferencearchive.SendToBack()
-                pnlComparedArchive.SendToBack()
+                pnlCategorySelection.SendToBack()
+                pnlRefSelByArchives.SendToBack()
+                pnlCompSelByArchives.SendToBack()
                 pnlExportSettings.BringToFront()
-                btnPrevious.Enabled = True
-                btnNext.Enabled = True
-                btnFinish.Enabled = False
+                cmdBack.Enabled = True
+                cmdNext.Enabled = True
+                cmdFinish.Enabled = False
             Catch ex As Exception
                 mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, NameOf(GetExporSettingsForwardByarchives))
             End Try
@@ -321,106 +321,106 @@ Namespace NTFSMANAGER
 
         Public Sub GetSummaryPanelForwardByarchives()
             Try
-                pnlEmpty.SendToBack()
-                pnlReferencearchive.SendToBack()
-                pnlComparedArchive.SendToBack()
+                pnlCategorySelection.SendToBack()
+                pnlRefSelByArchives.SendToBack()
+                pnlCompSelByArchives.SendToBack()
                 pnlExportSettings.SendToBack()
-                pnlSummary.BringToFront()
-                btnPrevious.Enabled = True
+                SummaryPanel.BringToFront()
+                cmdBack.Enabled = True
                 ' Summary is the last step, so Next is off and only Finish can proceed.
-                btnNext.Enabled = False
-                btnFinish.Enabled = True
+                cmdNext.Enabled = False
+                cmdFinish.Enabled = True
             Catch ex As Exception
                 mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, NameOf(GetSummaryPanelForwardByarchives))
             End Try
         End Sub
         Public Sub GetReportselectionForwardByreports()
-            pnlEmpty.SendToBack()
-            pnlReportSelection.BringToFront()
-            btnPrevious.Enabled = True
-            btnNext.Enabled = False
-            btnFinish.Enabled = False
+            pnlCategorySelection.SendToBack()
+            PnlRepSelByReports.BringToFront()
+            cmdBack.Enabled = True
+            cmdNext.Enabled = False
+            cmdFinish.Enabled = False
         End Sub
 
         Public Sub GetServerSelection_Forward_Byreports()
-            pnlEmpty.SendToBack()
-            pnlReportSelection.SendToBack()
-            pnlSelectionOfSource.BringToFront()
-            SplitContainer2.Panel2Collapsed = False
+            pnlCategorySelection.SendToBack()
+            PnlRepSelByReports.SendToBack()
+            PnlServerSelByreports.BringToFront()
+            SpCon5ServerSelByreports.Panel2Collapsed = False
             ' Cleared before refilling so that going back and forward again does not add the
             ' domain names twice.
-            trvDomainNames.Nodes.Clear() 'clear old domainnames
+            trvSerSettingsByreports.Nodes.Clear() 'clear old domainnames
             UpdateTreeview()
             UpdateTreeview_Domains()
 
-            btnPrevious.Enabled = True
-            btnNext.Enabled = True
-            btnFinish.Enabled = False
+            cmdBack.Enabled = True
+            cmdNext.Enabled = True
+            cmdFinish.Enabled = False
         End Sub
 
         Public Sub GetExporSettings_Forward_Byreports()
-            pnlEmpty.SendToBack()
+            pnlCategorySelection.SendToBack()
             pnlExportSettings.BringToFront()
-            btnPrevious.Enabled = True
-            btnNext.Enabled = True
-            btnFinish.Enabled = False
+            cmdBack.Enabled = True
+            cmdNext.Enabled = True
+            cmdFinish.Enabled = False
         End Sub
         Public Sub GetReferenceServer_TimePeriods_byreports()
-            pnlEmpty.SendToBack()
-            pnlReportSelection.SendToBack()
-            pnlSelectionOfSource.SendToBack()
-            paneReferenceServer_day_month_year.BringToFront()
-            btnPrevious.Enabled = True
-            btnNext.Enabled = True
-            btnFinish.Enabled = True
+            pnlCategorySelection.SendToBack()
+            PnlRepSelByReports.SendToBack()
+            PnlServerSelByreports.SendToBack()
+            pnlRefServerTimeSelByreports.BringToFront()
+            cmdBack.Enabled = True
+            cmdNext.Enabled = True
+            cmdFinish.Enabled = True
         End Sub
         Public Sub GetComparedServer_TimePeriods_byreports()
-            pnlEmpty.SendToBack()
-            pnlReportSelection.SendToBack()
-            pnlSelectionOfSource.SendToBack()
-            paneReferenceServer_day_month_year.SendToBack()
-            paneComparedServer_day_month_year.BringToFront()
-            btnPrevious.Enabled = True
-            btnNext.Enabled = True
-            btnFinish.Enabled = True
+            pnlCategorySelection.SendToBack()
+            PnlRepSelByReports.SendToBack()
+            PnlServerSelByreports.SendToBack()
+            pnlRefServerTimeSelByreports.SendToBack()
+            pnlCompTimeSelection.BringToFront()
+            cmdBack.Enabled = True
+            cmdNext.Enabled = True
+            cmdFinish.Enabled = True
         End Sub
 
         Public Sub GetSummaryPanel_Forward_Byreports()
-            pnlEmpty.SendToBack()
+            pnlCategorySelection.SendToBack()
             pnlExportSettings.SendToBack()
-            pnlSummary.BringToFront()
-            btnPrevious.Enabled = True
-            btnNext.Enabled = False
-            btnFinish.Enabled = True
+            SummaryPanel.BringToFront()
+            cmdBack.Enabled = True
+            cmdNext.Enabled = False
+            cmdFinish.Enabled = True
         End Sub
         Public Function WriteSummaryPanel() As Boolean
             Dim count As Integer = 1
             Try
                 ' Cleared first so that returning to the summary does not append a second copy.
-                rchSummary.Clear()
-                ReportScheduling.DomainTreeHelpers.MakeUnderline("Summary" & vbCrLf, rchSummary)
-                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
+                SummaryRichTextBox.Clear()
+                ReportScheduling.DomainTreeHelpers.MakeUnderline("Summary" & vbCrLf, SummaryRichTextBox)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, SummaryRichTextBox)
 
-                ReportScheduling.DomainTreeHelpers.MakeBold("Selected category:" & Space(2) & ReportScheduling.DomainTreeHelpers.SelectedCategory & vbCrLf, rchSummary)
-                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold("Selected category:" & Space(2) & ReportScheduling.DomainTreeHelpers.SelectedCategory & vbCrLf, SummaryRichTextBox)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, SummaryRichTextBox)
                 'Make a line between subsections
-                ReportScheduling.DomainTreeHelpers.MakeBold("Reference archive" & vbCrLf, rchSummary)
-                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold("Reference archive" & vbCrLf, SummaryRichTextBox)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, SummaryRichTextBox)
                 'write reference archive name
-                ReportScheduling.DomainTreeHelpers.MakeNormal(ReportScheduling.DomainTreeHelpers.GetArchiveFormatDetails(_referenceArchive) & vbCrLf, rchSummary)
-                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeNormal(ReportScheduling.DomainTreeHelpers.GetArchiveFormatDetails(_referenceArchive) & vbCrLf, SummaryRichTextBox)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, SummaryRichTextBox)
 
                 'Make a line between subsections
-                ReportScheduling.DomainTreeHelpers.MakeBold("Compared archive(s)" & vbCrLf, rchSummary)
-                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold("Compared archive(s)" & vbCrLf, SummaryRichTextBox)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, SummaryRichTextBox)
 
 
                 For Each archivepath In _comparedArchives
                     ' Entries are numbered from 1 with a blank line after each, e.g. "1.
                     ' <details>", then "2. <details>".
-                    ReportScheduling.DomainTreeHelpers.MakeNormal(count & "." & Space(1) & ReportScheduling.DomainTreeHelpers.GetArchiveFormatDetails(archivepath) & vbCrLf, rchSummary)
+                    ReportScheduling.DomainTreeHelpers.MakeNormal(count & "." & Space(1) & ReportScheduling.DomainTreeHelpers.GetArchiveFormatDetails(archivepath) & vbCrLf, SummaryRichTextBox)
                     'Make a line between subsections
-                    ReportScheduling.DomainTreeHelpers.MakeNormal(vbCrLf, rchSummary)
+                    ReportScheduling.DomainTreeHelpers.MakeNormal(vbCrLf, SummaryRichTextBox)
                     count += 1
                 Next
 
@@ -432,28 +432,28 @@ Namespace NTFSMANAGER
         Public Function WriteSummaryPanel_Byreprots() As Boolean
             Dim count As Integer = 1
             Try
-                rchSummary.Clear()
-                ReportScheduling.DomainTreeHelpers.MakeUnderline("Summary" & vbCrLf, rchSummary)
-                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
+                SummaryRichTextBox.Clear()
+                ReportScheduling.DomainTreeHelpers.MakeUnderline("Summary" & vbCrLf, SummaryRichTextBox)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, SummaryRichTextBox)
 
-                ReportScheduling.DomainTreeHelpers.MakeBold("Selected category:" & Space(2) & ReportScheduling.DomainTreeHelpers.SelectedCategory & vbCrLf, rchSummary)
-                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold("Selected category:" & Space(2) & ReportScheduling.DomainTreeHelpers.SelectedCategory & vbCrLf, SummaryRichTextBox)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, SummaryRichTextBox)
                 'Make a line between subsections
-                ReportScheduling.DomainTreeHelpers.MakeBold("Reference archive" & vbCrLf, rchSummary)
-                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold("Reference archive" & vbCrLf, SummaryRichTextBox)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, SummaryRichTextBox)
                 'write reference archive name
-                ReportScheduling.DomainTreeHelpers.MakeNormal(ReportScheduling.DomainTreeHelpers.GetArchiveFormatDetails(_exportFormat) & vbCrLf, rchSummary)
-                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeNormal(ReportScheduling.DomainTreeHelpers.GetArchiveFormatDetails(_exportFormat) & vbCrLf, SummaryRichTextBox)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, SummaryRichTextBox)
 
                 'Make a line between subsections
-                ReportScheduling.DomainTreeHelpers.MakeBold("Compared archive(s)" & vbCrLf, rchSummary)
-                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, rchSummary)
+                ReportScheduling.DomainTreeHelpers.MakeBold("Compared archive(s)" & vbCrLf, SummaryRichTextBox)
+                ReportScheduling.DomainTreeHelpers.MakeBold(vbCrLf, SummaryRichTextBox)
 
 
                 For Each archivepath In _comparedReports
-                    ReportScheduling.DomainTreeHelpers.MakeNormal(count & "." & Space(1) & ReportScheduling.DomainTreeHelpers.GetArchiveFormatDetails(archivepath) & vbCrLf, rchSummary)
+                    ReportScheduling.DomainTreeHelpers.MakeNormal(count & "." & Space(1) & ReportScheduling.DomainTreeHelpers.GetArchiveFormatDetails(archivepath) & vbCrLf, SummaryRichTextBox)
                     'Make a line between subsections
-                    ReportScheduling.DomainTreeHelpers.MakeNormal(vbCrLf, rchSummary)
+                    ReportScheduling.DomainTreeHelpers.MakeNormal(vbCrLf, SummaryRichTextBox)
                     count += 1
                 Next
 
@@ -463,7 +463,7 @@ Namespace NTFSMANAGER
             End Try
         End Function
 
-        Private Sub OnFinishClicked(sender As Object, e As EventArgs)
+        Private Sub OnFinishClicked(sender As Object, e As EventArgs) Handles cmdFinish.Click
             'Prepare data for reporting
 
             Dim comparedata As New ComparisonInputs
@@ -492,7 +492,7 @@ Namespace NTFSMANAGER
             ' branch.
             If ReportScheduling.DomainTreeHelpers.SelectedCategory = "By Date" Then
                 'Start comparison
-                If optExportresult.Checked = True Then
+                If optExportresults.Checked = True Then
                     'Export result
                     StartExporting(comparedata)
                 Else
@@ -500,7 +500,7 @@ Namespace NTFSMANAGER
                 End If
             Else
                 'By reports
-                If optExportresult.Checked = True Then
+                If optExportresults.Checked = True Then
                     'Export result
                     StartExporting_ForReports(alldatainputs)
                 Else

@@ -24,8 +24,8 @@ Partial Public Class frmArchiveComparisonwizard
         ElseIf e.Item.Checked Or e.Item.Checked = False Then
             ShowFilteredReports(setters)
             GetRootCategories(setters, reportlist)
-            If Not trvArchiveReports.SelectedNode Is Nothing Then
-                LoadTreeViewItemsByCategory(reportlist, setters, trvArchiveReports.SelectedNode.Text, ReportTreeView)
+            If Not trvArchiveNameCompSelByArchives.SelectedNode Is Nothing Then
+                LoadTreeViewItemsByCategory(reportlist, setters, trvArchiveNameCompSelByArchives.SelectedNode.Text, ReportTreeView)
             Else
                 LoadTreeViewItemsByCategory(reportlist, setters, "Archive reports", ReportTreeView)
             End If
@@ -162,7 +162,7 @@ Partial Public Class frmArchiveComparisonwizard
         End Try
     End Sub
 
-    Private Sub OnArchiveSelectionChanged(sender As Object, e As System.Windows.Forms.ItemCheckedEventArgs)
+    Private Sub OnArchiveSelectionChanged(sender As Object, e As System.Windows.Forms.ItemCheckedEventArgs) Handles lstRefArchiveNameSelectionByArchives.ItemChecked
         Dim setters As New List(Of String)
         Dim reportlist As New List(Of String)
         Try
@@ -172,14 +172,14 @@ Partial Public Class frmArchiveComparisonwizard
                 ' Archives that contain any of these four categories get the category tree. All
                 ' others get the archive names tree.
                 If reportlist.Contains("Permission") Or reportlist.Contains("Domains") Or reportlist.Contains("Shares and Resources") Or reportlist.Contains("User and Groups") Then
-                    LoadTreeViewItemsByCategory(reportlist, setters, trvReportSelection.SelectedNode.Text, trvArchives)
+                    LoadTreeViewItemsByCategory(reportlist, setters, trvRefNameSelByArchives.SelectedNode.Text, trvReportlistRefSeleByArchives)
                 Else
-                    LoadArchiveNamesTree(reportlist, setters, trvReportSelection.SelectedNode.Text, trvArchives)
+                    LoadArchiveNamesTree(reportlist, setters, trvRefNameSelByArchives.SelectedNode.Text, trvReportlistRefSeleByArchives)
                 End If
 
-                CheckOnlyItem(lvRefArchives, e.Item)
+                CheckOnlyItem(lstRefArchiveNameSelectionByArchives, e.Item)
             End If
-            trvArchives.ExpandAll()
+            trvReportlistRefSeleByArchives.ExpandAll()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "lstRefArchiveNameSelectionByArchives")
         End Try
@@ -203,8 +203,8 @@ Partial Public Class frmArchiveComparisonwizard
         ItemToLoad = itemName
         Dim ctlAnalysis As New ProgressDialogForm
 
-        ctlAnalysis.ProgressbarObj.Style = ProgressBarStyle.Marquee
-        ctlAnalysis.AbortButtonObj.Visible = False
+        ctlAnalysis.ProgressControl.Style = ProgressBarStyle.Marquee
+        ctlAnalysis.CancelButton.Visible = False
 
         _progressWizard = New ReportScheduling.ProgressDialogController()
         _progressWizard.ProgressDialog = ctlAnalysis
@@ -278,11 +278,11 @@ Partial Public Class frmArchiveComparisonwizard
 
             strSource = "Archive.src"
 
-            If (DomainTreeHelpers.OpenConnection(cnn, NTFSManagerCommon.mGlob.CurrentPath(strSource, True))) Then
-                strsql = "Select distinct  [ReportName] from [tblArchiveHistory] where [ReportCategory]=" & DomainTreeHelpers.Quotes(cboReportCategory.SelectedItem.ToString())
+            If (mGlob.OpenConnection(cnn, NTFSManagerCommon.mGlob.CurrentPath(strSource, True))) Then
+                strsql = "Select distinct  [ReportName] from [tblArchiveHistory] where [ReportCategory]=" & mGlob.Quotes(CboRepSelByreports.SelectedItem.ToString())
                 ' The recordset is forward-only and read-only, so the rows are read in a single
                 ' pass.
-                If (DomainTreeHelpers.OpenRecordSet(objrs, strsql, cnn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)) Then
+                If (mGlob.OpenRecordSet(objrs, strsql, cnn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)) Then
 
                     While (Not objrs.eof)
                         ' ReportRootItems receives the distinct report names, and ReportNames
@@ -300,9 +300,9 @@ Partial Public Class frmArchiveComparisonwizard
                         objrs.MoveNext()
                     End While
                 End If
-                DomainTreeHelpers.CloseRecordset(objrs, True)
+                mGlob.CloseRecordset(objrs, True)
             End If
-            DomainTreeHelpers.CloseConnection(cnn)
+            mGlob.CloseConnection(cnn)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetArchiveReports")
         Finally
@@ -326,7 +326,7 @@ Partial Public Class frmArchiveComparisonwizard
             _dsArchiveReports.ReadXml(NTFSManagerCommon.mGlob.CurrentPath("NTFSAUDITOREXPORTSETTINGS.XML", True))
             ' Single quotes are doubled so the category can sit inside a DataTable.Select string
             ' literal.
-            Resultrows1 = _dsArchiveReports.Tables(0).Select("[ReportCategory]='" & cboReportCategory.SelectedItem.ToString().Replace("'", "''") & "'")
+            Resultrows1 = _dsArchiveReports.Tables(0).Select("[ReportCategory]='" & CboRepSelByreports.SelectedItem.ToString().Replace("'", "''") & "'")
 
             For Each resultrow In Resultrows1
                 _archivereportname = String.Empty
@@ -426,27 +426,27 @@ Partial Public Class frmArchiveComparisonwizard
     End Sub
 
     Private Sub ClearReportSelection(sender As Object, e As System.EventArgs)
-        InitializeForReports(trvArchiveNameSelection)
-        dgvReportSelection.Rows.Clear()
+        InitializeForReports(trvRepSelByreports)
+        dgServerSelByreports.Rows.Clear()
         ' Columns are removed as well as rows, so the next AddItemsToGridView call recreates them.
-        dgvReportSelection.Columns.Clear()
+        dgServerSelByreports.Columns.Clear()
     End Sub
 
-    Private Sub OnTreeViewAfterCheck(sender As Object, e As System.Windows.Forms.TreeViewEventArgs)
+    Private Sub OnTreeViewAfterCheck(sender As Object, e As System.Windows.Forms.TreeViewEventArgs) Handles trvRepSelByreports.AfterCheck
         ' Run is enabled when at least one root node or direct child is checked.
-        RunGroup.Enabled = IsAnyNodeSelected(trvArchiveNameSelection)
+        cmdNext.Enabled = IsAnyNodeSelected(trvRepSelByreports)
     End Sub
 
-    Private Sub OnTreeNodeMouseClick2(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
+    Private Sub OnTreeNodeMouseClick2(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles trvRepSelByreports.NodeMouseClick
         ' Only parent nodes are keyed "ArchiveNamesSubNodes" plus their text, so clicks on child
         ' nodes are ignored here.
         If e.Node.Name = "ArchiveNamesSubNodes" & e.Node.Text Then
             IsUserInput = True
 
             If (e.Node.Checked) Then
-                CheckChildNodes_ReportSelection(trvArchiveNameSelection, True, e.Node)
+                CheckChildNodes_ReportSelection(trvRepSelByreports, True, e.Node)
             ElseIf Not (e.Node.Checked) Then
-                CheckChildNodes_ReportSelection(trvArchiveNameSelection, False, e.Node)
+                CheckChildNodes_ReportSelection(trvRepSelByreports, False, e.Node)
             End If
 
         End If
@@ -494,7 +494,7 @@ Partial Public Class frmArchiveComparisonwizard
     End Function
 
     Private Sub CollapseSecondPanel(sender As Object, e As System.EventArgs)
-        ReportSplitContainer.Panel2Collapsed = True
+        spCon3ByArchives.Panel2Collapsed = True
     End Sub
 
     Public Sub LoadSelectedreportsinTreeview(ByVal trvReference As System.Windows.Forms.TreeView, ByRef selectedreports As List(Of String))
@@ -513,7 +513,7 @@ Partial Public Class frmArchiveComparisonwizard
 
                 Next
             Next
-            AddItemsToGridView(selectedreports, dgvReportSelection)
+            AddItemsToGridView(selectedreports, dgServerSelByreports)
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "LoadSelectedreportsinGridView")
@@ -523,8 +523,8 @@ Partial Public Class frmArchiveComparisonwizard
         Try
             ' The ReportName column is created even when itemlist is empty, because
             ' isItemPresentInGridView reads that column.
-            If dgvReportSelection.Columns.Contains("ReportName") = False Then
-                dgvReportSelection.Columns.Add("ReportName", "Report Name")
+            If dgServerSelByreports.Columns.Contains("ReportName") = False Then
+                dgServerSelByreports.Columns.Add("ReportName", "Report Name")
             End If
             If itemlist.Count > 0 Then
                 For Each item As String In itemlist
@@ -534,29 +534,29 @@ Partial Public Class frmArchiveComparisonwizard
                     ' Rows are added only for names not already in the grid, so repeated calls do
                     ' not duplicate reports.
                     If isItemPresentInGridView(item) = False Then
-                        dgvReportSelection.Rows.Add(str)
+                        dgServerSelByreports.Rows.Add(str)
                     End If
                     str = Nothing
 
                 Next
                 RemoveUnwnatedReports_GridView(itemlist)
-                If (cboReportCategory.SelectedItem = "Domain reports") Then
-                    If Not dgvReportSelection.Columns.Contains("Refdomain") Then
+                If (CboRepSelByreports.SelectedItem = "Domain reports") Then
+                    If Not dgServerSelByreports.Columns.Contains("Refdomain") Then
                         ' The reference column is inserted at index 1 before the compared column
                         ' goes to index 2, which keeps them in that order after ReportName.
                         AddTextColumn("Reference domain", "Refdomain", 1)
                     End If
 
-                    If Not dgvReportSelection.Columns.Contains("Compdomain") Then
+                    If Not dgServerSelByreports.Columns.Contains("Compdomain") Then
                         AddTextColumn("Compared domain(s)", "Compdomain", 2)
                     End If
-                ElseIf (cboReportCategory.SelectedItem = "Server reports") Then
-                    If Not dgvReportSelection.Columns.Contains("Refserver") Then
+                ElseIf (CboRepSelByreports.SelectedItem = "Server reports") Then
+                    If Not dgServerSelByreports.Columns.Contains("Refserver") Then
                         AddTextColumn("Reference Server", "Refserver", 1)
 
                     End If
 
-                    If Not dgvReportSelection.Columns.Contains("Compserver") Then
+                    If Not dgServerSelByreports.Columns.Contains("Compserver") Then
                         AddTextColumn("Compared Servers", "Compserver", 2)
                     End If
                 End If
@@ -571,7 +571,7 @@ Partial Public Class frmArchiveComparisonwizard
         Try
             ' This is a linear scan of the grid. Any exception is swallowed, and the item is then
             ' reported as absent.
-            For Each Row As DataGridViewRow In dgvReportSelection.Rows
+            For Each Row As DataGridViewRow In dgServerSelByreports.Rows
                 If Row.Cells("ReportName").Value = item Then
                     flag = True
                     Exit For

@@ -13,12 +13,12 @@ Partial Public Class frmArchiveComparisonwizard
     ''' </summary>
     Public Function RemoveUnwnatedReports_GridView(ByVal itemlist As List(Of String)) As Boolean
 
-        For index As Integer = ReportsGridView.Rows.Count - 1 To 0 Step -1
+        For index As Integer = dgServerSelByreports.Rows.Count - 1 To 0 Step -1
 
-            Dim dgviewrow As DataGridViewRow = ReportsGridView.Rows(index)
+            Dim dgviewrow As DataGridViewRow = dgServerSelByreports.Rows(index)
 
             If Not ISItemPresent_InList(dgviewrow.Cells.Item("ReportName").Value, itemlist) = True Then
-                ReportsGridView.Rows.Remove(dgviewrow)
+                dgServerSelByreports.Rows.Remove(dgviewrow)
             End If
         Next
     End Function
@@ -33,19 +33,19 @@ Partial Public Class frmArchiveComparisonwizard
         Dim Result As Boolean = True
 
         Try
-            For index As Integer = 0 To ReportsGridView.Rows.Count - 1
+            For index As Integer = 0 To dgServerSelByreports.Rows.Count - 1
 
-                If ReportTypeComboBox.SelectedItem = "Domain reports" Then
+                If CboRepSelByreports.SelectedItem = "Domain reports" Then
                     ' The match is exact, including the CRLF, so it must stay in step with the
                     ' placeholder text FillEmptyCellsWithAdd writes.
-                    If (ReportsGridView.Rows(index).Cells("Refdomain").Value = "Add" & Chr(13) & Chr(10)) Then
+                    If (dgServerSelByreports.Rows(index).Cells("Refdomain").Value = "Add" & Chr(13) & Chr(10)) Then
 
                         Result = False
                         Exit For
 
                     End If
 
-                    If (ReportsGridView.Rows(index).Cells("Compdomain").Value = "Add" & Chr(13) & Chr(10)) Then
+                    If (dgServerSelByreports.Rows(index).Cells("Compdomain").Value = "Add" & Chr(13) & Chr(10)) Then
 
                         Result = False
                         Exit For
@@ -54,14 +54,14 @@ Partial Public Class frmArchiveComparisonwizard
 
                 Else
 
-                    If (ReportsGridView.Rows(index).Cells("Refserver").Value = "Add" & Chr(13) & Chr(10)) Then
+                    If (dgServerSelByreports.Rows(index).Cells("Refserver").Value = "Add" & Chr(13) & Chr(10)) Then
 
                         Result = False
                         Exit For
 
                     End If
 
-                    If (ReportsGridView.Rows(index).Cells("Compserver").Value = "Add" & Chr(13) & Chr(10)) Then
+                    If (dgServerSelByreports.Rows(index).Cells("Compserver").Value = "Add" & Chr(13) & Chr(10)) Then
 
                         Result = False
                         Exit For
@@ -85,11 +85,11 @@ Partial Public Class frmArchiveComparisonwizard
     ''' </summary>
     Private Sub FillEmptyCellsWithAdd()
 
-        ReportsGridView.Columns.Item("ReportName").Width = 200
+        dgServerSelByreports.Columns.Item("ReportName").Width = 200
 
-        For Each objRow As DataGridViewRow In ReportsGridView.Rows
+        For Each objRow As DataGridViewRow In dgServerSelByreports.Rows
 
-            If ReportTypeComboBox.SelectedItem = "Domain reports" Then
+            If CboRepSelByreports.SelectedItem = "Domain reports" Then
                 If objRow.Cells.Item("Refdomain").Value = "" Then
                     ' The trailing CRLF gives the placeholder the same shape as a chosen value,
                     ' where every name ends with CRLF.
@@ -100,7 +100,7 @@ Partial Public Class frmArchiveComparisonwizard
                     objRow.Cells.Item("Compdomain").Value = "Add" & Chr(13) & Chr(10)
                 End If
             Else
-                If ReportTypeComboBox.SelectedItem = "Server reports" Then
+                If CboRepSelByreports.SelectedItem = "Server reports" Then
                     If objRow.Cells.Item("Refserver").Value = "" Then
                         objRow.Cells.Item("Refserver").Value = "Add" & Chr(13) & Chr(10)
                     End If
@@ -128,8 +128,8 @@ Partial Public Class frmArchiveComparisonwizard
             .Name = strName
         End With
 
-        If Not ReportsGridView.Columns.Contains(dgTextColumn) Then
-            ReportsGridView.Columns.Insert(index, dgTextColumn)
+        If Not dgServerSelByreports.Columns.Contains(dgTextColumn) Then
+            dgServerSelByreports.Columns.Insert(index, dgTextColumn)
         End If
 
     End Sub
@@ -157,7 +157,7 @@ Partial Public Class frmArchiveComparisonwizard
             .Name = strHeaderText
         End With
 
-        ReportsGridView.Columns.Add(ObjTextCol)
+        dgServerSelByreports.Columns.Add(ObjTextCol)
 
     End Sub
 
@@ -174,17 +174,17 @@ Partial Public Class frmArchiveComparisonwizard
             Exit Sub
         End If
 
-        If ReportsGridView.Columns.Item(e.ColumnIndex).Name = "Refserver" Then
+        If dgServerSelByreports.Columns.Item(e.ColumnIndex).Name = "Refserver" Then
 
             Dim dicServers As New Dictionary(Of String, String)
-            GetServersForSelectedReport(ReportsGridView.Rows.Item(e.RowIndex).Cells.Item("ReportName").Value, dicServers)
+            GetServersForSelectedReport(dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item("ReportName").Value, dicServers)
             objProgressDlg.IsReference = True
             objProgressDlg.AddNodesFromdictionary(dicServers)
             objProgressDlg.SelectAllButton.Visible = False
             objProgressDlg.ClearAllButton.Visible = False
             objProgressDlg.Text = "Select reference server"
-            If Not ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = "Add" Then
-                CheckPreviousItemsReference(ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value, objProgressDlg)
+            If Not dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = "Add" Then
+                CheckPreviousItemsReference(dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value, objProgressDlg)
             End If
             ' ShowDialog blocks until the dialog closes, so DialogResult is read only after the
             ' user has finished.
@@ -193,25 +193,25 @@ Partial Public Class frmArchiveComparisonwizard
             If objProgressDlg.DialogResult = Windows.Forms.DialogResult.OK Then
                 ' Only the first checked item is kept, so a reference cell holds a single name
                 ' plus CRLF.
-                ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = objProgressDlg.ServerListBox.CheckedItems.Item(0).ToString() & Chr(13) & Chr(10)
-                ReportsGridView.CommitEdit(Windows.Forms.DataGridViewDataErrorContexts.Commit)
+                dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = objProgressDlg.ServerListBox.CheckedItems.Item(0).ToString() & Chr(13) & Chr(10)
+                dgServerSelByreports.CommitEdit(Windows.Forms.DataGridViewDataErrorContexts.Commit)
 
             End If
 
-        ElseIf ReportsGridView.Columns.Item(e.ColumnIndex).Name = "Compserver" Then
+        ElseIf dgServerSelByreports.Columns.Item(e.ColumnIndex).Name = "Compserver" Then
 
             Dim dicServers As New Dictionary(Of String, String)
-            GetServersForSelectedReport(ReportsGridView.Rows.Item(e.RowIndex).Cells.Item("ReportName").Value, dicServers)
+            GetServersForSelectedReport(dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item("ReportName").Value, dicServers)
             objProgressDlg.IsReference = False
             objProgressDlg.AddNodesFromdictionary(dicServers)
             objProgressDlg.SelectAllButton.Visible = True
             objProgressDlg.ClearAllButton.Visible = True
             objProgressDlg.Text = "Select compared server(s)"
-            If Not ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = "Add" Then
+            If Not dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = "Add" Then
 
                 Dim comparedServerses As New List(Of String)
                 Dim selectedSrva As String = String.Empty
-                selectedSrva = ReportsGridView.Rows(e.RowIndex).Cells(e.ColumnIndex).Value
+                selectedSrva = dgServerSelByreports.Rows(e.RowIndex).Cells(e.ColumnIndex).Value
 
                 ' Compared cells hold names each followed by CRLF. "SRV1" & CRLF & "SRV2" & CRLF
                 ' splits into three pieces, and the empty last piece is dropped, leaving two
@@ -232,46 +232,46 @@ Partial Public Class frmArchiveComparisonwizard
                 Dim tempString As New StringBuilder
                 ' The cell is cleared and rebuilt from the checked items, so earlier choices are
                 ' not merged in. OK with nothing checked leaves the cell "", not the placeholder.
-                ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = ""
+                dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = ""
                 For Each tempItem As String In objProgressDlg.ServerListBox.CheckedItems
-                    ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value & tempItem & (Chr(13) & Chr(10))
+                    dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value & tempItem & (Chr(13) & Chr(10))
                 Next
 
             End If
 
-        ElseIf ReportsGridView.Columns.Item(e.ColumnIndex).Name = "Refdomain" Then
+        ElseIf dgServerSelByreports.Columns.Item(e.ColumnIndex).Name = "Refdomain" Then
 
             Dim domainList As New List(Of String)
-            GetDomians_ForSelectedReport(ReportsGridView.Rows.Item(e.RowIndex).Cells.Item("ReportName").Value, domainList)
+            GetDomians_ForSelectedReport(dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item("ReportName").Value, domainList)
             objProgressDlg.IsReference = True
             objProgressDlg.AddNodes(domainList)
             objProgressDlg.SelectAllButton.Visible = False
             objProgressDlg.ClearAllButton.Visible = False
             objProgressDlg.Text = "Select reference domain"
-            If Not ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = "" Then
-                CheckPreviousItemsReference(ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value, objProgressDlg)
+            If Not dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = "" Then
+                CheckPreviousItemsReference(dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value, objProgressDlg)
             End If
             objProgressDlg.ShowDialog()
 
             If objProgressDlg.DialogResult = Windows.Forms.DialogResult.OK Then
-                ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = objProgressDlg.ServerListBox.CheckedItems.Item(0).ToString() & Chr(13) & Chr(10)
-                ReportsGridView.CommitEdit(Windows.Forms.DataGridViewDataErrorContexts.Commit)
+                dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = objProgressDlg.ServerListBox.CheckedItems.Item(0).ToString() & Chr(13) & Chr(10)
+                dgServerSelByreports.CommitEdit(Windows.Forms.DataGridViewDataErrorContexts.Commit)
             End If
 
-        ElseIf ReportsGridView.Columns.Item(e.ColumnIndex).Name = "Compdomain" Then
+        ElseIf dgServerSelByreports.Columns.Item(e.ColumnIndex).Name = "Compdomain" Then
 
             Dim domainList As New List(Of String)
-            GetDomians_ForSelectedReport(ReportsGridView.Rows.Item(e.RowIndex).Cells.Item("ReportName").Value, domainList)
+            GetDomians_ForSelectedReport(dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item("ReportName").Value, domainList)
             objProgressDlg.IsReference = False
             objProgressDlg.AddNodes(domainList)
             objProgressDlg.SelectAllButton.Visible = True
             objProgressDlg.ClearAllButton.Visible = True
             objProgressDlg.Text = "Select compared domain(s)"
-            If Not ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = "Add" Then
+            If Not dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = "Add" Then
 
                 Dim comparedServerses As New List(Of String)
                 Dim selectedSrva As String = String.Empty
-                selectedSrva = ReportsGridView.Rows(e.RowIndex).Cells(e.ColumnIndex).Value
+                selectedSrva = dgServerSelByreports.Rows(e.RowIndex).Cells(e.ColumnIndex).Value
 
                 Dim srva() As String = Split(selectedSrva, Chr(13) & Chr(10))
                 For indexsv As Integer = 0 To srva.Length() - 1
@@ -288,9 +288,9 @@ Partial Public Class frmArchiveComparisonwizard
 
             If objProgressDlg.DialogResult = Windows.Forms.DialogResult.OK Then
                 Dim tempString As New StringBuilder
-                ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = ""
+                dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = ""
                 For Each tempItem As String In objProgressDlg.ServerListBox.CheckedItems
-                    ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value & tempItem & (Chr(13) & Chr(10))
+                    dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value = dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex).Value & tempItem & (Chr(13) & Chr(10))
                 Next
             End If
 
@@ -298,7 +298,7 @@ Partial Public Class frmArchiveComparisonwizard
 
         ' Both update methods add nodes without clearing, so the tree is cleared first. This runs
         ' after every click, including cancelled dialogs.
-        TreeView1.Nodes.Clear()
+        trvSerSettingsByreports.Nodes.Clear()
         UpdateTreeview()
         UpdateTreeview_Domains()
 
@@ -317,18 +317,18 @@ Partial Public Class frmArchiveComparisonwizard
             Exit Sub
         End If
 
-        If ReportsGridView.Columns.Item(e.ColumnIndex).Name = "Add reference Server" Then
+        If dgServerSelByreports.Columns.Item(e.ColumnIndex).Name = "Add reference Server" Then
 
             Dim dicServers As New Dictionary(Of String, String)
-            GetServersForSelectedReport(ReportsGridView.Rows.Item(e.RowIndex).Cells.Item("ReportName").Value, dicServers)
+            GetServersForSelectedReport(dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item("ReportName").Value, dicServers)
             objProgressDlg.IsReference = True
             objProgressDlg.AddNodesFromdictionary(dicServers)
             objProgressDlg.SelectAllButton.Visible = False
             objProgressDlg.ClearAllButton.Visible = False
             objProgressDlg.Text = "Select reference server"
 
-            If Not ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = "" Then
-                CheckPreviousItemsReference(ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value, objProgressDlg)
+            If Not dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = "" Then
+                CheckPreviousItemsReference(dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value, objProgressDlg)
             End If
 
             objProgressDlg.ShowDialog()
@@ -336,24 +336,24 @@ Partial Public Class frmArchiveComparisonwizard
             If objProgressDlg.DialogResult = Windows.Forms.DialogResult.OK Then
                 ' The chosen reference goes into the value cell left of the link, not the clicked
                 ' cell.
-                ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = objProgressDlg.ServerListBox.CheckedItems.Item(0).ToString() & Chr(13) & Chr(10)
-                ReportsGridView.CommitEdit(Windows.Forms.DataGridViewDataErrorContexts.Commit)
+                dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = objProgressDlg.ServerListBox.CheckedItems.Item(0).ToString() & Chr(13) & Chr(10)
+                dgServerSelByreports.CommitEdit(Windows.Forms.DataGridViewDataErrorContexts.Commit)
             End If
 
-        ElseIf ReportsGridView.Columns.Item(e.ColumnIndex).Name = "Add compared Servers" Then
+        ElseIf dgServerSelByreports.Columns.Item(e.ColumnIndex).Name = "Add compared Servers" Then
 
             Dim dicServers As New Dictionary(Of String, String)
-            GetServersForSelectedReport(ReportsGridView.Rows.Item(e.RowIndex).Cells.Item("ReportName").Value, dicServers)
+            GetServersForSelectedReport(dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item("ReportName").Value, dicServers)
             objProgressDlg.IsReference = False
             objProgressDlg.AddNodesFromdictionary(dicServers)
             objProgressDlg.SelectAllButton.Visible = True
             objProgressDlg.ClearAllButton.Visible = True
             objProgressDlg.Text = "Select compared server(s)"
 
-            If Not ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = "" Then
+            If Not dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = "" Then
                 Dim comparedServerses As New List(Of String)
                 Dim selectedSrva As String = String.Empty
-                selectedSrva = ReportsGridView.Rows(e.RowIndex).Cells(e.ColumnIndex - 1).Value
+                selectedSrva = dgServerSelByreports.Rows(e.RowIndex).Cells(e.ColumnIndex - 1).Value
 
                 Dim srva() As String = Split(selectedSrva, Chr(13) & Chr(10))
                 For indexsv As Integer = 0 To srva.Length() - 1
@@ -369,50 +369,50 @@ Partial Public Class frmArchiveComparisonwizard
 
             If objProgressDlg.DialogResult = Windows.Forms.DialogResult.OK Then
                 Dim tempString As New StringBuilder
-                ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = ""
+                dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = ""
                 For Each tempItem As String In objProgressDlg.ServerListBox.CheckedItems
                     ' Same rebuild as in the reference-click handler, but aimed at the value
                     ' column left of the link.
-                    ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value & tempItem & (Chr(13) & Chr(10))
+                    dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value & tempItem & (Chr(13) & Chr(10))
                 Next
             End If
 
-        ElseIf ReportsGridView.Columns.Item(e.ColumnIndex).Name = "Add reference domain" Then
+        ElseIf dgServerSelByreports.Columns.Item(e.ColumnIndex).Name = "Add reference domain" Then
 
             Dim domainList As New List(Of String)
-            GetDomians_ForSelectedReport(ReportsGridView.Rows.Item(e.RowIndex).Cells.Item("ReportName").Value, domainList)
+            GetDomians_ForSelectedReport(dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item("ReportName").Value, domainList)
             objProgressDlg.IsReference = True
             objProgressDlg.AddNodes(domainList)
             objProgressDlg.SelectAllButton.Visible = False
             objProgressDlg.ClearAllButton.Visible = False
             objProgressDlg.Text = "Select reference domain"
 
-            If Not ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = "" Then
-                CheckPreviousItemsReference(ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value, objProgressDlg)
+            If Not dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = "" Then
+                CheckPreviousItemsReference(dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value, objProgressDlg)
             End If
 
             objProgressDlg.ShowDialog()
 
             If objProgressDlg.DialogResult = Windows.Forms.DialogResult.OK Then
-                ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = objProgressDlg.ServerListBox.CheckedItems.Item(0).ToString() & Chr(13) & Chr(10)
-                ReportsGridView.CommitEdit(Windows.Forms.DataGridViewDataErrorContexts.Commit)
+                dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = objProgressDlg.ServerListBox.CheckedItems.Item(0).ToString() & Chr(13) & Chr(10)
+                dgServerSelByreports.CommitEdit(Windows.Forms.DataGridViewDataErrorContexts.Commit)
             End If
 
-        ElseIf ReportsGridView.Columns.Item(e.ColumnIndex).Name = "Add compared domain(s)" Then
+        ElseIf dgServerSelByreports.Columns.Item(e.ColumnIndex).Name = "Add compared domain(s)" Then
 
             Dim domainList As New List(Of String)
-            GetDomians_ForSelectedReport(ReportsGridView.Rows.Item(e.RowIndex).Cells.Item("ReportName").Value, domainList)
+            GetDomians_ForSelectedReport(dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item("ReportName").Value, domainList)
             objProgressDlg.IsReference = False
             objProgressDlg.AddNodes(domainList)
             objProgressDlg.SelectAllButton.Visible = True
             objProgressDlg.ClearAllButton.Visible = True
             objProgressDlg.Text = "Select compared domain(s)"
 
-            If Not ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = "" Then
+            If Not dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = "" Then
 
                 Dim comparedServerses As New List(Of String)
                 Dim selectedSrva As String = String.Empty
-                selectedSrva = ReportsGridView.Rows(e.RowIndex).Cells(e.ColumnIndex - 1).Value
+                selectedSrva = dgServerSelByreports.Rows(e.RowIndex).Cells(e.ColumnIndex - 1).Value
 
                 Dim srva() As String = Split(selectedSrva, Chr(13) & Chr(10))
                 For indexsv As Integer = 0 To srva.Length() - 1
@@ -429,14 +429,14 @@ Partial Public Class frmArchiveComparisonwizard
 
             If objProgressDlg.DialogResult = Windows.Forms.DialogResult.OK Then
                 Dim tempString As New StringBuilder
-                ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = ""
+                dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = ""
                 For Each tempItem As String In objProgressDlg.ServerListBox.CheckedItems
-                    ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = ReportsGridView.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value & tempItem & (Chr(13) & Chr(10))
+                    dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value = dgServerSelByreports.Rows.Item(e.RowIndex).Cells.Item(e.ColumnIndex - 1).Value & tempItem & (Chr(13) & Chr(10))
                 Next
             End If
         End If
 
-        TreeView1.Nodes.Clear()
+        trvSerSettingsByreports.Nodes.Clear()
         UpdateTreeview()
         UpdateTreeview_Domains()
 
@@ -450,11 +450,11 @@ Partial Public Class frmArchiveComparisonwizard
 
         Try
 
-            If ReportTypeComboBox.SelectedItem = "Server reports" Then
+            If CboRepSelByreports.SelectedItem = "Server reports" Then
 
-                SplitContainer1.Panel2Collapsed = False
+                SpCon5ServerSelByreports.Panel2Collapsed = False
 
-                For Each objRow As DataGridViewRow In ReportsGridView.Rows
+                For Each objRow As DataGridViewRow In dgServerSelByreports.Rows
 
                     Dim listofServers As New List(Of String)
 
@@ -476,14 +476,14 @@ Partial Public Class frmArchiveComparisonwizard
                     Next
 
                     ' The reference value is passed as stored, trailing CRLF included.
-                    AddNodes(TreeView1, objRow.Cells.Item("Refserver").Value, listofServers, objRow.Cells.Item("ReportName").Value)
+                    AddNodes(trvSerSettingsByreports, objRow.Cells.Item("Refserver").Value, listofServers, objRow.Cells.Item("ReportName").Value)
 
                 Next
 
-                TreeView1.ExpandAll()
+                trvSerSettingsByreports.ExpandAll()
                 ' With no rows the tree is empty and Nodes.Item(0) throws. The empty Catch
                 ' swallows that, so the tree stays expanded with no node selected.
-                TreeView1.SelectedNode = TreeView1.Nodes.Item(0)
+                trvSerSettingsByreports.SelectedNode = trvSerSettingsByreports.Nodes.Item(0)
 
             End If
 

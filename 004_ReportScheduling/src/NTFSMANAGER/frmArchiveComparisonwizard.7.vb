@@ -18,6 +18,9 @@ Imports ReportScheduling
 Namespace NTFSMANAGER
 Partial Public Class frmArchiveComparisonwizard
     Inherits System.Windows.Forms.Form
+    ' This piece names its grid, combo, split container and tree by obfuscated names that no designer
+    ' creates; they are declared here only, so its domain-report branches log an error and do nothing.
+    Private gfa As DataGridView, Sc7w3Z As ComboBox, cpy1I As SplitContainer, cdZ0uZ As TreeView
 
 
 
@@ -467,11 +470,11 @@ Partial Public Class frmArchiveComparisonwizard
             ApplicableDomainList.Clear()
             objconntoCopy = CreateObject("ADODB.Connection")
             objRsRecurse = CreateObject("ADODB.RecordSet")
-            If DomainTreeHelpers.OpenConnection(objconntoCopy, NTFSManagerCommon.mGlob.CurrentPath("Archive.src", True)) Then
+            If mGlob.OpenConnection(objconntoCopy, NTFSManagerCommon.mGlob.CurrentPath("Archive.src", True)) Then
                 ' DISTINCT already returns each source once; the Contains check below is
                 ' case-sensitive, so it only drops exact repeats.
-                strSQL = "Select distinct [Source Name] from [tblArchiveHistory] where [ReportName]=" & DomainTreeHelpers.Quotes(reportname)
-                If DomainTreeHelpers.OpenRecordSet(objRsRecurse, strSQL, objconntoCopy, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly) Then 'Query the database
+                strSQL = "Select distinct [Source Name] from [tblArchiveHistory] where [ReportName]=" & mGlob.Quotes(reportname)
+                If mGlob.OpenRecordSet(objRsRecurse, strSQL, objconntoCopy, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly) Then 'Query the database
                     Do While Not objRsRecurse.eof
                         If Not ApplicableDomainList.Contains(objRsRecurse("Source Name").Value) Then
                             ApplicableDomainList.Add(objRsRecurse("Source Name").Value)
@@ -479,9 +482,9 @@ Partial Public Class frmArchiveComparisonwizard
                         objRsRecurse.MoveNext
                     Loop
                 End If
-                Call DomainTreeHelpers.CloseRecordset(objRsRecurse, True)
+                Call mGlob.CloseRecordset(objRsRecurse, True)
             End If
-            Call DomainTreeHelpers.CloseConnection(objconntoCopy)
+            Call mGlob.CloseConnection(objconntoCopy)
         Catch ex As Exception
 
             ' In this Catch, Err.Number and Err.Description hold the details of the caught

@@ -7,26 +7,26 @@ Partial Public Class frmArchiveComparisonwizard
 
     Public Sub LoadReports_For_RefTimePeriodSelection()
         Try
-            If dgvSelectedReports.RowCount > 0 Then
+            If dgServerSelByreports.RowCount > 0 Then
                 ' Top-level nodes whose text is not in _refServerTimes are removed before the tree
                 ' is rebuilt from the grid.
                 CleanupReports_ForRefTimePeriodSelction(_refServerTimes)
-                If cmbReportType.SelectedItem = "Domain reports" Then
-                    For Each dataentry As DataGridViewRow In dgvSelectedReports.Rows
+                If CboRepSelByreports.SelectedItem = "Domain reports" Then
+                    For Each dataentry As DataGridViewRow In dgServerSelByreports.Rows
                         ' A missing cell value makes ToString throw. The outer Catch then ends the
                         ' whole load silently, leaving the tree partly built.
                         LoadItemsReferenceServerByreports(dataentry.Cells("ReportName").Value.ToString, dataentry.Cells("Refdomain").Value.ToString)
                     Next
                     ' RowCount > 0 means at least one report node was added, so Nodes(0) exists
                     ' here.
-                    TreeviewRefTimePeriod.SelectedNode = TreeviewRefTimePeriod.Nodes(0)
-                    TreeviewRefTimePeriod.ExpandAll()
-                ElseIf cmbReportType.SelectedItem = "Server reports" Then
-                    For Each dataentry As DataGridViewRow In dgvSelectedReports.Rows
+                    trvRefServerTimeSelByreports.SelectedNode = trvRefServerTimeSelByreports.Nodes(0)
+                    trvRefServerTimeSelByreports.ExpandAll()
+                ElseIf CboRepSelByreports.SelectedItem = "Server reports" Then
+                    For Each dataentry As DataGridViewRow In dgServerSelByreports.Rows
                         LoadItemsReferenceServerByreports(dataentry.Cells("ReportName").Value.ToString, dataentry.Cells("RefServer").Value.ToString)
                     Next
-                    TreeviewRefTimePeriod.SelectedNode = TreeviewRefTimePeriod.Nodes(0)
-                    TreeviewRefTimePeriod.ExpandAll()
+                    trvRefServerTimeSelByreports.SelectedNode = trvRefServerTimeSelByreports.Nodes(0)
+                    trvRefServerTimeSelByreports.ExpandAll()
                 End If
             End If
         Catch ex As Exception
@@ -35,10 +35,10 @@ Partial Public Class frmArchiveComparisonwizard
 
     Public Sub CleanupReports_ForRefTimePeriodSelction(ByVal itemlist As List(Of String))
         Try
-            If TreeviewRefTimePeriod.Nodes.Count > 0 Then
+            If trvRefServerTimeSelByreports.Nodes.Count > 0 Then
                 ' The nodes are copied to a list first so that removing them does not change the
                 ' collection being enumerated.
-                For Each e As TreeNode In TreeviewRefTimePeriod.Nodes.Cast(Of TreeNode)().ToList()
+                For Each e As TreeNode In trvRefServerTimeSelByreports.Nodes.Cast(Of TreeNode)().ToList()
                     If ISItemPresent_InList(e.Text, itemlist) = False Then
                         e.Remove()
                     End If
@@ -50,8 +50,8 @@ Partial Public Class frmArchiveComparisonwizard
 
     Public Sub CleanupReports_ForCompTimePeriodSelction(ByVal itemlist As List(Of String))
         Try
-            If TreeviewCompTimePeriod.Nodes.Count > 0 Then
-                For Each e As TreeNode In TreeviewCompTimePeriod.Nodes.Cast(Of TreeNode)().ToList()
+            If trvCompTimeSelection.Nodes.Count > 0 Then
+                For Each e As TreeNode In trvCompTimeSelection.Nodes.Cast(Of TreeNode)().ToList()
                     If ISItemPresent_InList(e.Text, itemlist) = False Then
                         e.Remove()
                     End If
@@ -65,16 +65,16 @@ Partial Public Class frmArchiveComparisonwizard
         Try
             ' The report node key is the prefix plus the report name, so repeated grid rows reuse
             ' one node.
-            If TreeviewRefTimePeriod.Nodes.ContainsKey("Reftimeperiodreport" & reportname) = False Then
-                TreeviewRefTimePeriod.Nodes.Add("Reftimeperiodreport" & reportname, reportname)
+            If trvRefServerTimeSelByreports.Nodes.ContainsKey("Reftimeperiodreport" & reportname) = False Then
+                trvRefServerTimeSelByreports.Nodes.Add("Reftimeperiodreport" & reportname, reportname)
             End If
 
             ' Each report keeps at most one reference server: a different server name clears the
             ' report's children first, dropping any period chosen under the old server. The same
             ' server is left untouched, so its selected period survives a reload.
-            If TreeviewRefTimePeriod.Nodes("Reftimeperiodreport" & reportname).Nodes.ContainsKey("Reftimeperiodserver" & servername) = False Then
-                TreeviewRefTimePeriod.Nodes("Reftimeperiodreport" & reportname).Nodes.Clear()
-                TreeviewRefTimePeriod.Nodes("Reftimeperiodreport" & reportname).Nodes.Add("Reftimeperiodserver" & servername, servername.Trim)
+            If trvRefServerTimeSelByreports.Nodes("Reftimeperiodreport" & reportname).Nodes.ContainsKey("Reftimeperiodserver" & servername) = False Then
+                trvRefServerTimeSelByreports.Nodes("Reftimeperiodreport" & reportname).Nodes.Clear()
+                trvRefServerTimeSelByreports.Nodes("Reftimeperiodreport" & reportname).Nodes.Add("Reftimeperiodserver" & servername, servername.Trim)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadItemsReferenceServerByreports")
@@ -83,14 +83,14 @@ Partial Public Class frmArchiveComparisonwizard
 
     Public Sub LoadItems_ComapredServer_byreports(ByVal reportname As String, ByVal serverlist As List(Of String))
         Try
-            If TreeviewCompTimePeriod.Nodes.ContainsKey("Comptimeperiodreport" & reportname) = False Then
-                TreeviewCompTimePeriod.Nodes.Add("Comptimeperiodreport" & reportname, reportname)
+            If trvCompTimeSelection.Nodes.ContainsKey("Comptimeperiodreport" & reportname) = False Then
+                trvCompTimeSelection.Nodes.Add("Comptimeperiodreport" & reportname, reportname)
             End If
             For Each servername As String In serverlist
                 ' Unlike the reference tree, compared servers accumulate and are never cleared
                 ' here.
-                If TreeviewCompTimePeriod.Nodes("Comptimeperiodreport" & reportname).Nodes.ContainsKey("Comptimeperiodserver" & servername) = False Then
-                    TreeviewCompTimePeriod.Nodes("Comptimeperiodreport" & reportname).Nodes.Add("Comptimeperiodserver" & servername, servername.Trim)
+                If trvCompTimeSelection.Nodes("Comptimeperiodreport" & reportname).Nodes.ContainsKey("Comptimeperiodserver" & servername) = False Then
+                    trvCompTimeSelection.Nodes("Comptimeperiodreport" & reportname).Nodes.Add("Comptimeperiodserver" & servername, servername.Trim)
                 End If
             Next
         Catch ex As Exception
@@ -103,50 +103,50 @@ Partial Public Class frmArchiveComparisonwizard
         End Try
     End Sub
 
-    Private Sub OnTreeViewAfterSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs)
+    Private Sub OnTreeViewAfterSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles trvRefServerTimeSelByreports.AfterSelect
         Try
             ' The node kind is recognised by comparing its key with prefix plus text. This works
             ' only while keys are built as prefix plus the displayed text.
             If e.Node.Name = "Reftimeperiodreport" & e.Node.Text Then
-                cmdRefDeleteTimePeriodList.Enabled = False
-                CmdRefDeleteserverTimeperiodList.Enabled = False
+                cmdRemoveRefServerTimeByreports.Enabled = False
+                cmdAddRefServerTimeByreports.Enabled = False
             ElseIf e.Node.Name = "RefTimePeriodSelected" & e.Node.Text Then
-                CmdRefDeleteserverTimeperiodList.Enabled = False
-                cmdRefDeleteTimePeriodList.Enabled = True
+                cmdAddRefServerTimeByreports.Enabled = False
+                cmdRemoveRefServerTimeByreports.Enabled = True
             ElseIf e.Node.Name = "Reftimeperiodserver" & e.Node.Text Then
-                cmdRefDeleteTimePeriodList.Enabled = False
-                CmdRefDeleteserverTimeperiodList.Enabled = True
+                cmdRemoveRefServerTimeByreports.Enabled = False
+                cmdAddRefServerTimeByreports.Enabled = True
             End If
         Catch ex As Exception
 
         End Try
     End Sub
 
-    Private Sub OnTreeNodeMouseClick3(ByVal sender As Object, ByVal e As TreeNodeMouseClickEventArgs)
+    Private Sub OnTreeNodeMouseClick3(ByVal sender As Object, ByVal e As TreeNodeMouseClickEventArgs) Handles trvRefServerTimeSelByreports.NodeMouseClick
         Try
             ' Any node that is not a report node, including a selected period node, enables the
             ' server delete button on mouse click.
             If e.Node.Name = "Reftimeperiodreport" & e.Node.Text Then
-                cmdRefDeleteTimePeriodList.Enabled = False
-                CmdRefDeleteserverTimeperiodList.Enabled = False
+                cmdRemoveRefServerTimeByreports.Enabled = False
+                cmdAddRefServerTimeByreports.Enabled = False
             Else
-                cmdRefDeleteTimePeriodList.Enabled = False
-                CmdRefDeleteserverTimeperiodList.Enabled = True
+                cmdRemoveRefServerTimeByreports.Enabled = False
+                cmdAddRefServerTimeByreports.Enabled = True
             End If
         Catch ex As Exception
         End Try
     End Sub
 
-    Private Sub OnSelectTimePeriodsClick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnSelectTimePeriodsClick(ByVal sender As Object, ByVal e As EventArgs) Handles cmdAddRefServerTimeByreports.Click
         Try
-            If cmbReportType.SelectedItem = "Domain reports" Then
+            If CboRepSelByreports.SelectedItem = "Domain reports" Then
                 objtimeperiodselection.TimeSelectionList.Items.Clear()
                 Dim templist As New List(Of String)
                 Dim timeperioddictionary As New Dictionary(Of String, String)
                 ' The selected node must be a server node with a parent report. Its lookup key is
                 ' server text, "-", then report text, matching [ServerReportName] in the archive
                 ' history.
-                timeperioddictionary = GetExportedTimeperiodsUsingDictionary(TreeviewRefTimePeriod.SelectedNode.Text & "-" & TreeviewRefTimePeriod.SelectedNode.Parent.Text, templist)
+                timeperioddictionary = GetExportedTimeperiodsUsingDictionary(trvRefServerTimeSelByreports.SelectedNode.Text & "-" & trvRefServerTimeSelByreports.SelectedNode.Parent.Text, templist)
                 For Each timeperiod As String In templist
                     objtimeperiodselection.TimeSelectionList.Items.Add(timeperiod)
                 Next
@@ -157,8 +157,8 @@ Partial Public Class frmArchiveComparisonwizard
                 ' This flag tells the ApplyToserver handler to spread a single reference period
                 ' and not a compared set.
                 objtimeperiodselection.IsReferenceTimePeriod = True
-                objtimeperiodselection.Text = TreeviewRefTimePeriod.SelectedNode.Parent.Text
-                objtimeperiodselection.PeriodLabel.Text = "Select time periods for" & Space(1) & TreeviewRefTimePeriod.SelectedNode.Text
+                objtimeperiodselection.Text = trvRefServerTimeSelByreports.SelectedNode.Parent.Text
+                objtimeperiodselection.PeriodLabel.Text = "Select time periods for" & Space(1) & trvRefServerTimeSelByreports.SelectedNode.Text
                 objtimeperiodselection.ShowDialog()
                 If objtimeperiodselection.DialogResult = DialogResult.OK Then
                     Dim temptag As String = String.Empty
@@ -166,20 +166,20 @@ Partial Public Class frmArchiveComparisonwizard
                     ' period. If the date is not in the dictionary, TryGetValue resets temptag to
                     ' Nothing before it is stored as the node Tag.
                     timeperioddictionary.TryGetValue(objtimeperiodselection.TimeSelectionList.CheckedItems(0).ToString, temptag)
-                    AddTimePeriodtoDomainReferenceTest(TreeviewRefTimePeriod.SelectedNode, objtimeperiodselection.TimeSelectionList.CheckedItems(0).ToString, temptag)
+                    AddTimePeriodtoDomainReferenceTest(trvRefServerTimeSelByreports.SelectedNode, objtimeperiodselection.TimeSelectionList.CheckedItems(0).ToString, temptag)
                 End If
-            ElseIf cmbReportType.SelectedItem = "Server reports" Then
+            ElseIf CboRepSelByreports.SelectedItem = "Server reports" Then
                 objtimeperiodselection.TimeSelectionList.Items.Clear()
                 Dim templist As New List(Of String)
-                templist = GetExportedTimeperiods(TreeviewRefTimePeriod.SelectedNode.Text & "-" & TreeviewRefTimePeriod.SelectedNode.Parent.Text)
+                templist = GetExportedTimeperiods(trvRefServerTimeSelByreports.SelectedNode.Text & "-" & trvRefServerTimeSelByreports.SelectedNode.Parent.Text)
                 For Each timeperiod As String In templist
                     objtimeperiodselection.TimeSelectionList.Items.Add(timeperiod)
                 Next
                 objtimeperiodselection.SelectAllButton.Visible = False
                 objtimeperiodselection.ClearAllButton.Visible = False
                 objtimeperiodselection.IsReferenceTimePeriod = True
-                objtimeperiodselection.Text = TreeviewRefTimePeriod.SelectedNode.Parent.Text
-                objtimeperiodselection.PeriodLabel.Text = "Select time periods for" & Space(1) & TreeviewRefTimePeriod.SelectedNode.Text
+                objtimeperiodselection.Text = trvRefServerTimeSelByreports.SelectedNode.Parent.Text
+                objtimeperiodselection.PeriodLabel.Text = "Select time periods for" & Space(1) & trvRefServerTimeSelByreports.SelectedNode.Text
                 objtimeperiodselection.ShowDialog()
                 If objtimeperiodselection.DialogResult = DialogResult.OK Then
                 End If
@@ -240,9 +240,9 @@ Partial Public Class frmArchiveComparisonwizard
             timeperiods.Clear()
             myconnection = CreateObject("ADODB.Connection")
             rs = CreateObject("ADODB.RecordSet")
-            If DomainTreeHelpers.OpenConnection(myconnection, CurrentPath("Archive.src", True)) = True Then
-                sql = "Select distinct [Exported Date] from [tblArchiveHistory] where [ServerReportName]=" & DomainTreeHelpers.Quotes(reportname)
-                If DomainTreeHelpers.OpenRecordSet(rs, sql, myconnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly) = True Then
+            If mGlob.OpenConnection(myconnection, CurrentPath("Archive.src", True)) = True Then
+                sql = "Select distinct [Exported Date] from [tblArchiveHistory] where [ServerReportName]=" & mGlob.Quotes(reportname)
+                If mGlob.OpenRecordSet(rs, sql, myconnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly) = True Then
                     Do While Not rs.eof
                         ' The value returned is an empty list when the connection or recordset
                         ' fails to open or an error is logged. Callers cannot tell this apart from
@@ -253,9 +253,9 @@ Partial Public Class frmArchiveComparisonwizard
                         rs.MoveNext()
                     Loop
                 End If
-                DomainTreeHelpers.CloseRecordset(rs, True)
+                mGlob.CloseRecordset(rs, True)
             End If
-            DomainTreeHelpers.CloseConnection(myconnection)
+            mGlob.CloseConnection(myconnection)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetExportedTimeperiods")
         Finally
@@ -278,12 +278,12 @@ Partial Public Class frmArchiveComparisonwizard
             timeperiods.Clear()
             myconnection = CreateObject("ADODB.Connection")
             rs = CreateObject("ADODB.RecordSet")
-            If DomainTreeHelpers.OpenConnection(myconnection, CurrentPath("Archive.src", True)) = True Then
+            If mGlob.OpenConnection(myconnection, CurrentPath("Archive.src", True)) = True Then
                 ' DISTINCT covers the path and date pair, so one date can arrive with several
                 ' paths. ContainsKey keeps the first path seen. For example, (pathA, d1) then
                 ' (pathB, d1) maps d1 to pathA.
-                sql = "Select distinct [ExportPath], [Exported Date] from [tblArchiveHistory] where [ServerReportName]=" & DomainTreeHelpers.Quotes(reportname)
-                If DomainTreeHelpers.OpenRecordSet(rs, sql, myconnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly) = True Then
+                sql = "Select distinct [ExportPath], [Exported Date] from [tblArchiveHistory] where [ServerReportName]=" & mGlob.Quotes(reportname)
+                If mGlob.OpenRecordSet(rs, sql, myconnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly) = True Then
                     Do While Not rs.eof
                         If Not timeperiods.ContainsKey(rs("Exported Date").Value) Then
                             timeperiods.Add(rs("Exported Date").Value, rs("ExportPath").Value)
@@ -297,9 +297,9 @@ Partial Public Class frmArchiveComparisonwizard
                         rs.MoveNext()
                     Loop
                 End If
-                DomainTreeHelpers.CloseRecordset(rs, True)
+                mGlob.CloseRecordset(rs, True)
             End If
-            DomainTreeHelpers.CloseConnection(myconnection)
+            mGlob.CloseConnection(myconnection)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetExportedTimeperiodsUsingDictionary")
         Finally
@@ -333,11 +333,11 @@ Partial Public Class frmArchiveComparisonwizard
         End Try
     End Sub
 
-    Private Sub OnRemoveSelectedNodeClick2(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnRemoveSelectedNodeClick2(ByVal sender As Object, ByVal e As EventArgs) Handles cmdRemoveRefServerTimeByreports.Click
         Try
             ' Removing a node also removes its whole subtree. With nothing selected, the call
             ' throws and the error is only logged.
-            TreeviewRefTimePeriod.SelectedNode.Remove()
+            trvRefServerTimeSelByreports.SelectedNode.Remove()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "cmdRemoveRefServerTimeByreports.Click")
         End Try
@@ -350,7 +350,7 @@ Partial Public Class frmArchiveComparisonwizard
     Public Sub ApplyTimePeriodAccrossDomains(ByVal itemtoapply As String)
         Dim reftodeleteReports As New List(Of String)
         Try
-            For Each refreportchild As TreeNode In TreeviewRefTimePeriod.Nodes
+            For Each refreportchild As TreeNode In trvRefServerTimeSelByreports.Nodes
                 If refreportchild.Name = "Reftimeperiodreport" & refreportchild.Text Then
                     Dim templist As New List(Of String)
                     Dim selectedreportname As String = String.Empty
@@ -370,7 +370,7 @@ Partial Public Class frmArchiveComparisonwizard
                 ' Reports lacking the period are shown to the user before the others are updated.
                 ' Their existing selections are left as they were.
                 DisplayNotApplicableReports(reftodeleteReports)
-                For Each rfcchildnode As TreeNode In TreeviewRefTimePeriod.Nodes
+                For Each rfcchildnode As TreeNode In trvRefServerTimeSelByreports.Nodes
                     If rfcchildnode.Name = "Reftimeperiodreport" & rfcchildnode.Text Then
                         ' These children are server nodes, so the period is added beneath each
                         ' server and not beneath the report.
@@ -382,7 +382,7 @@ Partial Public Class frmArchiveComparisonwizard
                     End If
                 Next
             Else
-                For Each rfcchildnode As TreeNode In TreeviewRefTimePeriod.Nodes
+                For Each rfcchildnode As TreeNode In trvRefServerTimeSelByreports.Nodes
                     If rfcchildnode.Name = "Reftimeperiodreport" & rfcchildnode.Text Then
                         For Each rfctimeperiods As TreeNode In rfcchildnode.Nodes
                             AddTimePeriodtoDomain_Reference(rfctimeperiods, itemtoapply)

@@ -22,19 +22,19 @@ Partial Public Class frmArchiveComparisonwizard
     ''' prefix + Text tells which kind of node was selected.
     ''' </summary>
     Private Sub OnCompTimeSelectionAfterSelect(ByVal sender As Object, _
-     ByVal e As System.Windows.Forms.TreeViewEventArgs)
+     ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles trvCompTimeSelection.AfterSelect
         Try
             ' Report nodes accept neither action. A time-period node can only be made the base,
             ' and a server or domain node can only receive time periods.
             If e.Node.Name = "Comptimeperiodreport" + e.Node.Text Then
-                cmdMakeAsBase.Enabled = False
-                cmdaddbasedtimeperiods.Enabled = False
+                cmdRemove.Enabled = False
+                cmdAddComparedTimeByreports.Enabled = False
             ElseIf e.Node.Name = "CompTimePeriodSelected" + e.Node.Text Then
-                cmdaddbasedtimeperiods.Enabled = False
-                cmdMakeAsBase.Enabled = True
+                cmdAddComparedTimeByreports.Enabled = False
+                cmdRemove.Enabled = True
             ElseIf e.Node.Name = "Comptimeperiodserver" + e.Node.Text Then
-                cmdMakeAsBase.Enabled = False
-                cmdaddbasedtimeperiods.Enabled = True
+                cmdRemove.Enabled = False
+                cmdAddComparedTimeByreports.Enabled = True
             End If
 
         Catch ex As Exception
@@ -43,16 +43,16 @@ Partial Public Class frmArchiveComparisonwizard
     End Sub
 
     Private Sub OnCompTimeSelectionNodeMouseClick(ByVal sender As Object, _
-ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
+ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles trvCompTimeSelection.NodeMouseClick
         Try
             ' Any node that is not a report node enables adding time periods, including
             ' time-period nodes, which AfterSelect treats differently.
             If e.Node.Name = "Comptimeperiodreport" + e.Node.Text Then
-                cmdMakeAsBase.Enabled = False
-                cmdaddbasedtimeperiods.Enabled = False
+                cmdRemove.Enabled = False
+                cmdAddComparedTimeByreports.Enabled = False
             Else
-                cmdMakeAsBase.Enabled = False
-                cmdaddbasedtimeperiods.Enabled = True
+                cmdRemove.Enabled = False
+                cmdAddComparedTimeByreports.Enabled = True
             End If
 
         Catch ex As Exception
@@ -67,13 +67,13 @@ ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
     ''' </summary>
     Public Sub LoadReportsForComparedTimePeriodSelection()
         Try
-            If dgrdreportCompareonTimeperiod.RowCount > 0 Then
+            If dgServerSelByreports.RowCount > 0 Then
                 ' Old nodes are cleared first so that reloading does not add the reports twice.
                 Call Me.CleanupReports_ForCompTimePeriodSelction(_refServerTimes)
                 ' The domain branch reads the "Compdomain" column and the server branch reads
                 ' "CompServer". Otherwise the two branches are the same.
-                If cmbReportSelection_forbaseonreports.SelectedItem = "Domain reports" Then
-                    For Each rw As DataGridViewRow In dgrdreportCompareonTimeperiod.Rows
+                If CboRepSelByreports.SelectedItem = "Domain reports" Then
+                    For Each rw As DataGridViewRow In dgServerSelByreports.Rows
                         Dim objservers_in_report As New List(Of String)
                         Dim servers As String = String.Empty
                         Dim splitservers() As String
@@ -101,7 +101,7 @@ ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
                     trvCompTimeSelection.SelectedNode = trvCompTimeSelection.Nodes.Item(0)
                     trvCompTimeSelection.ExpandAll()
                 Else
-                    For Each rw As DataGridViewRow In dgrdreportCompareonTimeperiod.Rows
+                    For Each rw As DataGridViewRow In dgServerSelByreports.Rows
                         Dim objservers_in_report As New List(Of String)
                         Dim servers As String = String.Empty
                         Dim splitservers() As String
@@ -137,11 +137,11 @@ ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
     ''' domain, then applies the checked periods to that node only.
     ''' </summary>
     Private Sub OnAddComparedTimeByReportsClick(ByVal sender As Object, _
-    ByVal e As System.EventArgs)
+    ByVal e As System.EventArgs) Handles cmdAddComparedTimeByreports.Click
         Try
 
             ' Both report kinds follow the same steps. Any other selection does nothing.
-            If cmbReportSelection_forbaseonreports.SelectedItem = "Domain reports" Then
+            If CboRepSelByreports.SelectedItem = "Domain reports" Then
 
                 ' The dialog form is reused, so earlier entries must be cleared before it is
                 ' filled.
@@ -171,7 +171,7 @@ ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
                     Next
                     Call AddTimePeriodtoDomainCompared(trvCompTimeSelection.SelectedNode, objlistTimeperiods_tobeApplied)
                 End If
-            ElseIf cmbReportSelection_forbaseonreports.SelectedItem = "Server reports" Then
+            ElseIf CboRepSelByreports.SelectedItem = "Server reports" Then
                 objtimeperiodselection.TimeSelectionList.Items.Clear()
                 Dim objlisttimeperiods As New List(Of String)
                 objlisttimeperiods = GetExportedTimeperiods(trvCompTimeSelection.SelectedNode.Text + "-" + trvCompTimeSelection.SelectedNode.Parent.Text)
@@ -211,9 +211,9 @@ ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
         ' exception is logged.
         Dim timeselectedall As Boolean = False
         Try
-            For Each refnode As TreeNode In trvRefereceTime.Nodes()
+            For Each refnode As TreeNode In trvRefServerTimeSelByreports.Nodes()
                 If refnode.Name = "Reftimeperiodreport" + refnode.Text Then
-                    For Each Subnode As TreeNode In trvRefereceTime.Nodes("Reftimeperiodreport" + refnode.Text).Nodes()
+                    For Each Subnode As TreeNode In trvRefServerTimeSelByreports.Nodes("Reftimeperiodreport" + refnode.Text).Nodes()
                         If Subnode.Nodes.Count > 0 Then
                             timeselectedall = True
 
@@ -258,7 +258,7 @@ ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
     ''' <summary>
     ''' Requires a selected node. With none, this throws, because there is no handler here.
     ''' </summary>
-    Private Sub OnRemoveSelectedNodeClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnRemoveSelectedNodeClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRemove.Click
         trvCompTimeSelection.SelectedNode.Remove()
     End Sub
 
@@ -370,40 +370,40 @@ ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
         End Try
     End Sub
 
-    Private Sub OnCollapseSecondPanelClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnCollapseSecondPanelClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TlbutHide.Click
         Try
             ' The show toolstrip is visible only while the panel is collapsed, so the user can
             ' always bring it back.
-            SplitContainerReports.Panel2Collapsed = True
-            toolstripShowReports.Visible = True
+            spCon3ByArchives.Panel2Collapsed = True
+            toolstripShowReport.Visible = True
         Catch ex As Exception
             Call mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "ToolStripButton3_Click")
         End Try
     End Sub
 
-    Private Sub OnExpandSecondPanelClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnExpandSecondPanelClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles toolstripShow.Click
         Try
-            SplitContainerReports.Panel2Collapsed = False
-            toolstripShowReports.Visible = False
+            spCon3ByArchives.Panel2Collapsed = False
+            toolstripShowReport.Visible = False
         Catch ex As Exception
             Call mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "toolstripShowReports_Click")
         End Try
     End Sub
 
-    Private Sub OnCollapseCompReportsPanelClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbHideCompReports.Click
+    Private Sub OnCollapseCompReportsPanelClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ActionButton.Click
         Try
             ' The same pairing as the reports panel: the show toolstrip appears only while this
             ' panel is collapsed.
-            SplitContainerCompReports.Panel2Collapsed = True
+            spcontComparebyArchiveSeleItems.Panel2Collapsed = True
             ToolStripShowCompReports.Visible = True
         Catch ex As Exception
             Call mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "ToolStripButton2_Click_2")
         End Try
     End Sub
 
-    Private Sub OnExpandCompReportsPanelClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbShowCompReports.Click
+    Private Sub OnExpandCompReportsPanelClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NextButton.Click
         Try
-            SplitContainerCompReports.Panel2Collapsed = False
+            spcontComparebyArchiveSeleItems.Panel2Collapsed = False
             ToolStripShowCompReports.Visible = False
         Catch ex As Exception
             Call mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "ToolStripButton3_Click_1")

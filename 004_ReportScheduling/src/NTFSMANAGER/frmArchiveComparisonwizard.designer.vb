@@ -1151,7 +1151,5 @@ Partial Class frmArchiveComparisonwizard
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents tsbHideCompReports As System.Windows.Forms.ToolStripButton
-    Friend WithEvents tsbShowCompReports As System.Windows.Forms.ToolStripButton
 End Class
 End Namespace

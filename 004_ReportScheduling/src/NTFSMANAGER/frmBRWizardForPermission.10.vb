@@ -214,7 +214,7 @@ Partial Public Class frmBRWizardForPermission
         End Try
     End Sub
 
-    Private Sub OnProfileTipRequested(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdShowTips.Click
+    Private Sub OnProfileTipRequested(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ExportButton.Click
         DomainTreeHelpers.ShowTipForUserProfile(StatusToolTip, AccountProfileComboBox, AccountProfileComboBox)
     End Sub
 

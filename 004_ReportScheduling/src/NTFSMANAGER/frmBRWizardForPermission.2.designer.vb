@@ -61,9 +61,6 @@ Partial Class frmBRWizardForPermission
     Friend WithEvents ServerRadioButton As System.Windows.Forms.RadioButton
     Friend WithEvents DescriptionLabel As System.Windows.Forms.Label
     Friend WithEvents StatusMessageLabel As System.Windows.Forms.Label
-    Friend WithEvents cmdShowTips As System.Windows.Forms.Button
     Friend WithEvents IvleU As System.Windows.Forms.Button
-    Friend WithEvents AccountHelpButton As System.Windows.Forms.Button
-    Friend WithEvents cmdLoadDomainAccounts As System.Windows.Forms.Button
 End Class
 End Namespace

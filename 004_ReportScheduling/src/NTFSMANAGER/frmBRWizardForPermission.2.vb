@@ -99,16 +99,16 @@ Partial Public Class frmBRWizardForPermission
         If Not _reportSelection.ReportKey = "Report222" And Not _reportSelection.ReportKey = "Report223" And Not _reportSelection.ReportKey = "Report224" And Not _reportSelection.ReportKey = "Report225" Then
             ' IsInputAlreadyGiven is shared state. Once it is set, this check is skipped on every
             ' later activation until the form closes.
-            If Not DomainTreeHelpers.IsInputAlreadyGiven Then
+            If Not mGlob.IsInputAlreadyGiven Then
                 If IsInputFromActionPane = True Then
                     If Me.Visible = True Then
                         ' Any error in the rest of this handler is ignored and the handler simply
                         ' ends.
                         On Error Resume Next
-                        If m_Step = 2 Then
+                        If _currentStep = 2 Then
                             Dim dc As New Object
                             If lvwFolders.Items.Count = 0 Then
-                                DomainTreeHelpers.IsInputAlreadyGiven = True
+                                mGlob.IsInputAlreadyGiven = True
                             End If
                         End If
                     End If
@@ -119,7 +119,7 @@ Partial Public Class frmBRWizardForPermission
     Private Sub ResetInputFlagOnClose(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' Clearing the shared flag here lets the next opening of the wizard run the Activated
         ' check again.
-        DomainTreeHelpers.IsInputAlreadyGiven = False
+        mGlob.IsInputAlreadyGiven = False
     End Sub
 
     Private Sub HandleFormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -130,9 +130,9 @@ Partial Public Class frmBRWizardForPermission
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         tvwBuiltinReport.ImageList = MainForm.ImgListTvw
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-            If ADConnectionManager.EnumerationMode = Environment.DomainEnumeration Then
-                DomainTreeHelpers.Zap("tblDomains", CurrentPath("NTFSManagerMain.lst", True), "")
-                DomainTreeHelpers.Zap("tblServers", CurrentPath("NTFSManagerMain.lst", True), "")
+            If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
+                mGlob.Zap("tblDomains", CurrentPath("NTFSManagerMain.lst", True), "")
+                mGlob.Zap("tblServers", CurrentPath("NTFSManagerMain.lst", True), "")
             End If
         End If
         _isSearching = False
@@ -140,9 +140,9 @@ Partial Public Class frmBRWizardForPermission
         _folderIndex = 0
         _sortColumn = 0
         _domainIndex = 0
-        ' m_Step and the default of 2 steps must be set before the banner is updated, because
-        ' UpdateBannerForStep reads m_Step.
-        m_Step = 1
+        ' _currentStep and the default of 2 steps must be set before the banner is updated, because
+        ' UpdateBannerForStep reads _currentStep.
+        _currentStep = 1
         _totalSteps = 2
         _isBuildingReport = False
 
@@ -175,11 +175,11 @@ Partial Public Class frmBRWizardForPermission
             Else
                 _totalSteps = 2
             End If
-            lblBanner.Text = "Step " & m_Step & " of " & _totalSteps
+            lblBanner.Text = "Step " & _currentStep & " of " & _totalSteps
             UpdateBannerForStep()
 
         Else
-            lblInfo.Text = "Step " & m_Step & " of " & _totalSteps
+            lblInfo.Text = "Step " & _currentStep & " of " & _totalSteps
             UpdateBannerForStep()
         End If
 
@@ -253,7 +253,7 @@ Partial Public Class frmBRWizardForPermission
         End If
 
         ' The Enumerate button is shown only in OU enumeration mode with the group option checked.
-        If ADConnectionManager.EnumerationMode = Environment.OUEnumeration And GroupRadioButton.Checked Then
+        If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory And GroupRadioButton.Checked Then
             EnumerateToolButton.Visible = True
         Else
             EnumerateToolButton.Visible = False
@@ -316,18 +316,18 @@ Partial Public Class frmBRWizardForPermission
 
         Dim itemp As Short
         Dim strreportkey As String
-        If m_Step > 1 Then
+        If _currentStep > 1 Then
             strreportkey = _reportSelection.ReportKey
             ' At step 1 itemp stays 0, so none of the range checks below match. Step 1 is handled
             ' on its own.
             itemp = Replace(strreportkey, "Report", "")
         End If
 
-        If m_Step = 1 Then
+        If _currentStep = 1 Then
 
             lblBanner.Text = ":  Select Report"
             TitleLabel.Text = "Select a report from the available Built-in Reports."
-        ElseIf m_Step = 2 Then
+        ElseIf _currentStep = 2 Then
             ' Keys 221 to 299 follow the account-first path. Keys 201 to 220 follow the share-list
             ' path. Any other key changes no text at steps 2 to 5, so the labels keep their
             ' previous text.
@@ -342,7 +342,7 @@ Partial Public Class frmBRWizardForPermission
 
                 End If
             End If
-        ElseIf m_Step = 3 Then
+        ElseIf _currentStep = 3 Then
 
             If itemp > 200 And itemp < 300 Then
                 If itemp > 220 Then
@@ -357,7 +357,7 @@ Partial Public Class frmBRWizardForPermission
 
                 End If
             End If
-        ElseIf m_Step = 4 Then
+        ElseIf _currentStep = 4 Then
             If itemp > 200 And itemp < 300 Then
                 If itemp > 220 Then
                     lblBanner.Text = ":  Select Shared Folder(s)"
@@ -366,7 +366,7 @@ Partial Public Class frmBRWizardForPermission
 
                 End If
             End If
-        ElseIf m_Step = 5 Then
+        ElseIf _currentStep = 5 Then
             If itemp > 200 And itemp < 300 Then
                 If itemp > 220 Then
                     lblBanner.Text = ":  Select Shared Folder(s)"
@@ -381,15 +381,15 @@ Partial Public Class frmBRWizardForPermission
     Private Sub UpdateStepPrompts()
         Dim itemp As Short
         Dim strreportkey As String
-        If m_Step > 1 Then
+        If _currentStep > 1 Then
             strreportkey = _reportSelection.ReportKey
             itemp = Replace(strreportkey, "Report", "")
         End If
 
-        If m_Step = 1 Then
+        If _currentStep = 1 Then
             lblBanner.Text = ":  Select Report"
             TitleLabel.Text = "Select a report from the available Built-in Reports."
-        ElseIf m_Step = 2 Then
+        ElseIf _currentStep = 2 Then
             ' Account-first reports use five prompts: server, accounts, servers for shares, then
             ' folders. Share-list reports use three: server, then folders.
             If itemp > 200 And itemp < 300 Then
@@ -402,7 +402,7 @@ Partial Public Class frmBRWizardForPermission
 
                 End If
             End If
-        ElseIf m_Step = 3 Then
+        ElseIf _currentStep = 3 Then
             If itemp > 200 And itemp < 300 Then
                 If itemp > 220 Then
                     lblBanner.Text = ":  Select User/Group Account(s)"
@@ -413,7 +413,7 @@ Partial Public Class frmBRWizardForPermission
 
                 End If
             End If
-        ElseIf m_Step = 4 Then
+        ElseIf _currentStep = 4 Then
             If itemp > 200 And itemp < 300 Then
                 If itemp > 220 Then
                     lblBanner.Text = ":  Select server(s) for Shared Folders-list"
@@ -421,7 +421,7 @@ Partial Public Class frmBRWizardForPermission
 
                 End If
             End If
-        ElseIf m_Step = 5 Then
+        ElseIf _currentStep = 5 Then
             If itemp > 200 And itemp < 300 Then
                 If itemp > 220 Then
                     lblBanner.Text = ":  Select Shared Folder(s)"
@@ -485,7 +485,7 @@ Partial Public Class frmBRWizardForPermission
 
     Private Sub ConfirmClose(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdClose.Click
         ' At step 1 nothing has been chosen yet, so the wizard closes without asking.
-        If m_Step < 2 Then
+        If _currentStep < 2 Then
             Me.Close()
         Else
             ' DefaultButton2 makes No the default answer, so pressing Enter keeps the wizard open.

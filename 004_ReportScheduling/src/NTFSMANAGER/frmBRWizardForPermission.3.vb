@@ -72,13 +72,13 @@ Partial Public Class frmBRWizardForPermission
 
                 ' Redraw stays suspended while the buttons are disabled and the panels hidden.
                 ' Passing 0 releases the lock.
-                ReportScheduling.DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32)
+                mGlob.LockWindowUpdate(Me.Handle.ToInt32)
                 Me.cmdOK.Enabled = False
                 Me.cmdClose.Enabled = False
                 Me.cmdCancel.Enabled = False
                 frFolders.Visible = False
                 frSelectAccounts.Visible = False
-                ReportScheduling.DomainTreeHelpers.LockWindowUpdate(0)
+                mGlob.LockWindowUpdate(0)
                 lngObjectType = CShort(Replace(_reportSelection.ReportKey, "Report", ""))
                 If lngObjectType > 200 And lngObjectType < 300 Then
                     ' Accounts are saved only for keys above 220, the same reports that showed the
@@ -318,10 +318,10 @@ Partial Public Class frmBRWizardForPermission
         ' found.
         If Not NTFSManagerCommon.mGlob.GB_FullVersion Then
 
-            If ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(strNewPath, strComputerName) = True Then
+            If mGlob.GetComputerNameFromUncPath(strNewPath, strComputerName) = True Then
 
-                If ReportScheduling.DomainTreeHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, domainname, domainDNS, test) Then
-                    If ReportScheduling.DomainTreeHelpers.ISEmpty(domainname) Then
+                If mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, domainname, domainDNS, test) Then
+                    If mGlob.ISEmpty(domainname) Then
                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
 
                         Exit Sub
@@ -340,12 +340,12 @@ Partial Public Class frmBRWizardForPermission
             End If
         End If
 
-        ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(strNewPath, strComputerName)
+        mGlob.GetComputerNameFromUncPath(strNewPath, strComputerName)
 
-        ReportScheduling.DomainTreeHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, domainname, domainDNS, test)
+        mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, domainname, domainDNS, test)
         ' The domain is stored only when both the NetBIOS and the DNS name were resolved.
         ' Otherwise it is stored empty.
-        If Not ReportScheduling.DomainTreeHelpers.ISEmpty(domainname) And Not ReportScheduling.DomainTreeHelpers.ISEmpty(domainDNS) Then
+        If Not mGlob.ISEmpty(domainname) And Not mGlob.ISEmpty(domainDNS) Then
             AddFolderItem(lvwFolders, strNewPath, _sharedFolderCollection, domainname)
         Else
             AddFolderItem(lvwFolders, strNewPath, _sharedFolderCollection, "")

@@ -49,13 +49,13 @@ Partial Public Class frmBRWizardForPermission
                 reportNumber = CShort(Replace(_reportSelection.ReportKey, "Report", ""))
                 ' Window redraw is frozen while the panels are hidden and unlocked with 0 right
                 ' after, so the user does not see the panels flicker.
-                DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32())
+                mGlob.LockWindowUpdate(Me.Handle.ToInt32())
                 cmdOK.Enabled = False
                 cmdClose.Enabled = False
                 cmdCancel.Enabled = False
                 frFolders.Visible = False
                 frSelectAccounts.Visible = False
-                DomainTreeHelpers.LockWindowUpdate(0)
+                mGlob.LockWindowUpdate(0)
                 reportNumber = CShort(Replace(_reportSelection.ReportKey, "Report", ""))
                 If reportNumber > 200 And reportNumber < 300 Then
                     If reportNumber > 220 Then
@@ -95,11 +95,11 @@ Partial Public Class frmBRWizardForPermission
                         ' And binds tighter than Or, so the tree is refilled when it is empty, or
                         ' on the initial load even if it already has nodes.
                         If tvwUserListServers.Nodes.Count = 0 Or tvwUserListServers.Nodes.Count <> 0 And _isInitialLoad Then
-                            DomainTreeHelpers.FillTreeWithDomains(tvwUserListServers, False, False, "computers", False)
+                            DomainTreeHelpers.FillTreeWithDomainsEX(tvwUserListServers, False, False, "computers", False)
                         End If
                     End If
                     If tvwSharedFolderListServers.Nodes.Count = 0 Or tvwSharedFolderListServers.Nodes.Count <> 0 And _isInitialLoad Then
-                        DomainTreeHelpers.FillTreeWithDomains(tvwSharedFolderListServers, False, False, "computers", False)
+                        DomainTreeHelpers.FillTreeWithDomainsEX(tvwSharedFolderListServers, False, False, "computers", False)
                     End If
                     ' Defaults are set only on the first pass, so going back to this step keeps
                     ' what the user chose. Checking the hide option here and setting
@@ -255,13 +255,13 @@ Partial Public Class frmBRWizardForPermission
         Dim domainName As String
         ' Deletes the report's earlier rows first, so saving again replaces the folder list
         ' instead of adding to it.
-        DomainTreeHelpers.Zap("tblSharedFoldersList", dbPath, "[ReportID] = " & DomainTreeHelpers.Quotes(reportId))
+        mGlob.Zap("tblSharedFoldersList", dbPath, "[ReportID] = " & mGlob.Quotes(reportId))
         connection = CreateObject("ADODB.Connection")
-        If DomainTreeHelpers.OpenConnection(connection, dbPath) Then
+        If mGlob.OpenConnection(connection, dbPath) Then
             recordset = CreateObject("ADODB.Recordset")
             ' The 1=2 filter opens an empty recordset with the table's columns, used only to
             ' append rows.
-            If DomainTreeHelpers.OpenRecordSet(recordset, "Select * from [tblSharedFoldersList] where 1=2", connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic) Then
+            If mGlob.OpenRecordSet(recordset, "Select * from [tblSharedFoldersList] where 1=2", connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic) Then
                 For index = 0 To lvw.Items.Count - 1
                     ' Err is cleared before each lookup so that Err.Number shows only whether the
                     ' path is a key in folderCollection. Listed folders with no entry there are
@@ -286,9 +286,9 @@ Partial Public Class frmBRWizardForPermission
                         recordset.Update()
                     End If
                 Next
-                DomainTreeHelpers.CloseRecordset(recordset, True)
+                mGlob.CloseRecordset(recordset, True)
             End If
-            DomainTreeHelpers.CloseConnection(connection)
+            mGlob.CloseConnection(connection)
         End If
     End Sub
 
@@ -317,7 +317,7 @@ Partial Public Class frmBRWizardForPermission
             _reportSelection.GroupsRequired = False
             _reportSelection.SharedFolderList = folders
             _reportSelection.IsDialogCancelled = False
-            DomainTreeHelpers.LockWindowUpdate(0)
+            mGlob.LockWindowUpdate(0)
             Close()
         Else
             MessageBox.Show("Select at least one shared Folder", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
@@ -327,7 +327,7 @@ L0:
             folders = Nothing
         End If
         Cursor.Current = Cursors.Default
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         Exit Sub
 L1:
         mGlob.WriteToLog(Err.Number, Err.Description, "frmARKBuiltinReport", "PrepareFolderPermissionsReport")
@@ -354,13 +354,13 @@ L1:
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     ' The status table depends on the backend: 0 uses tblStatus and 1 uses
                     ' BRtblStatus. Any other value leaves sql empty.
-                    sql = "Select * from tblStatus where [Src] = " & DomainTreeHelpers.Quotes("\\" & serverName) & "  And [ReportName] = " & DomainTreeHelpers.Quotes(reportName)
+                    sql = "Select * from tblStatus where [Src] = " & mGlob.Quotes("\\" & serverName) & "  And [ReportName] = " & mGlob.Quotes(reportName)
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                    sql = "Select * from [BRtblStatus] where [Src] = " & DomainTreeHelpers.Quotes("\\" & serverName) & "  And [ReportName] = " & DomainTreeHelpers.Quotes(reportName)
+                    sql = "Select * from [BRtblStatus] where [Src] = " & mGlob.Quotes("\\" & serverName) & "  And [ReportName] = " & mGlob.Quotes(reportName)
                 End If
                 ' Stops at the first server with no status row, because one missing server is
                 ' enough to require enumeration. An empty parent node returns False.
-                If Not DomainTreeHelpers.HasData(sql, dbPath) Then
+                If Not mGlob.HasData(sql, dbPath) Then
                     needed = True
                     Exit Do
                 End If
@@ -421,7 +421,7 @@ L1:
         End If
         ' Removes the trailing comma, so with all three boxes checked the filter reads
         ' 'User','<global text>','<local text>'. With none checked it stays empty.
-        If Not DomainTreeHelpers.ISEmpty(accountFilter) Then
+        If Not mGlob.ISEmpty(accountFilter) Then
             accountFilter = Strings.Left(accountFilter, Len(accountFilter) - 1)
         End If
         UpdateAccountButtons()

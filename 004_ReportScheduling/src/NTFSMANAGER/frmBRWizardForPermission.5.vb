@@ -118,7 +118,7 @@ Partial Public Class frmBRWizardForPermission
 
                ' Builds the IN list for the query, e.g. nodes "CORP\FS1" and "FS2" give entries
                ' for "\\FS1" and "\\FS2", each passed through Quotes and followed by a comma.
-               tmpUser = tmpUser & DomainTreeHelpers.Quotes("\\" & currDomainname) & ","
+               tmpUser = tmpUser & mGlob.Quotes("\\" & currDomainname) & ","
 
                tmpnode = tmpnode.NextNode
             Loop
@@ -133,11 +133,11 @@ Partial Public Class frmBRWizardForPermission
          tmpUser = "(" & Strings.Left(tmpUser, Len(tmpUser) - 1) & ")"
 
          conADO = CreateObject("ADODB.Connection")
-         If DomainTreeHelpers.OpenConnection(conADO, strComputerName) Then
+         If mGlob.OpenConnection(conADO, strComputerName) Then
 
             rstADO = CreateObject("ADODB.Recordset")
 
-            If DomainTreeHelpers.OpenRecordSet(rstADO, "Select * from [tblShares] where [ServerName] in " & tmpUser, conADO, CursorType.adOpenForwardOnly, LockType.adLockReadOnly) Then
+            If mGlob.OpenRecordSet(rstADO, "Select * from [tblShares] where [ServerName] in " & tmpUser, conADO, CursorType.adOpenForwardOnly, LockType.adLockReadOnly) Then
                Do Until rstADO.EOF
 
                   AddFolderItem(Me.lvwFolders, rstADO("Share Path").Value, _sharedFolderCollection, rstADO("DomainName").Value)
@@ -258,12 +258,12 @@ Partial Public Class frmBRWizardForPermission
       ' the first expand only.
       If node.FirstNode.ImageKey = "torch" Then
 
-         MainForm.msg.Text = "Searching servers in '" & node.Text & "' domain..."
+         MainForm.MessageLabel.Text = "Searching servers in '" & node.Text & "' domain..."
 
-         FillTreeWithComputers(tvwSharedFolderListServers, node, False, "unchecked", "", True)
+         FillTreeWithComputersEX(tvwSharedFolderListServers, node, False, "unchecked", "", True)
          ' Lets pending messages run while the status text is still shown.
          Application.DoEvents()
-         MainForm.msg.Text = ""
+         MainForm.MessageLabel.Text = ""
 
       End If
 
@@ -357,13 +357,13 @@ Partial Public Class frmBRWizardForPermission
 
       If node.FirstNode.ImageKey = "torch" Then
 
-         MainForm.msg.Text = "Searching servers in '" & node.Text & "' domain..."
+         MainForm.MessageLabel.Text = "Searching servers in '" & node.Text & "' domain..."
 
-         FillTreeWithComputers(tvwUserListServers, node, False, "greencomputer", "", True)
+         FillTreeWithComputersEX(tvwUserListServers, node, False, "greencomputer", "", True)
 
          Application.DoEvents()
 
-         MainForm.msg.Text = ""
+         MainForm.MessageLabel.Text = ""
 
       End If
 

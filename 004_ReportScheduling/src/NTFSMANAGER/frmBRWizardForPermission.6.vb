@@ -17,7 +17,7 @@ Partial Public Class frmBRWizardForPermission
 
     Private Sub BrowseImportFile(sender As Object, e As System.EventArgs) Handles cmdImportFolderUNCPathFromFile.Click
         On Error GoTo L0
-        With MainForm.CommonDialog
+        With MainForm.dlgOpen
             '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
             '~ SET VALUES REQUIRED FOR OPEN DIALOG BOX ~~~~~
             '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
@@ -37,7 +37,7 @@ Partial Public Class frmBRWizardForPermission
             mobjProcessingDialog = New ReportScheduling.ProgressDialogController
             mobjProcessingDialog.DialogCaption = "Importing..."
             mobjProcessingDialog.DataCollectorObject = Me
-            mobjProcessingDialog.ProgressDialog = frmProgressDialog
+            mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialogForm
             mobjProcessingDialog.ShowDialog()
 
         End If

@@ -371,7 +371,7 @@ Partial Public Class frmBRWizardForPermission
         cmdCancel.Enabled = If(lvwSelectedAccounts.Items.Count > 0, True, False)
     End Sub
 
-    Private Sub ShowAccountTooltip(sender As System.Object, e As System.EventArgs) Handles AccountHelpButton.Click
+    Private Sub ShowAccountTooltip(sender As System.Object, e As System.EventArgs) Handles RefreshButton.Click
         ShowBalloonTip("Enter user or group account names for which you" & vbNewLine & _
          "would like to view permissions on files/folders. " & vbNewLine & vbNewLine & "Example. " & vbNewLine & "For Builtin account, BUILTIN\Administrators" & vbNewLine & "For domain account, <Domain Name>\<account Name>" & vbNewLine & _
          "For Local account, <Server Name>\<Account name>", FileNameTextBox, "Specify User/Group Accounts", ToolTipIcon.Info)
@@ -563,7 +563,7 @@ Partial Public Class frmBRWizardForPermission
         Try
             ' The tree is refilled only if enumerating the domains in the forest succeeded.
             If ADConnectionManager.EnumerateDomainsInForest() = True Then
-                FillTreeWithDomains(tvwUserListServers, False, False, "computers", False)
+                FillTreeWithDomainsEX(tvwUserListServers, False, False, "computers", False)
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmBRWizardForPermission", "cmdAddDomain_Click")
@@ -575,7 +575,7 @@ Partial Public Class frmBRWizardForPermission
             Dim strNamingContext As String = ""
             Dim blnUseSSL As Boolean = False
             ADConnectionManager.GetBindingOptions(strNamingContext, blnUseSSL, Nothing)
-            FillTreeWithDomains(tvwUserListServers, False, False, "computers", True)
+            FillTreeWithDomainsEX(tvwUserListServers, False, False, "computers", True)
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmBRWizardForPermission", "tsAdd_Click")
         End Try

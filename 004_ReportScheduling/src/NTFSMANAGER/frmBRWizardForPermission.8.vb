@@ -241,7 +241,7 @@ Error_Handler:
 
     End Sub
 
-    Private Sub LoadDomainAccountsClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdLoadDomainAccounts.Click
+    Private Sub LoadDomainAccountsClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles RefreshButton2.Click
         Dim dlgDomainAccounts As NTFSManagerDomainScanner.frmAccLoadDlg
         Dim dlgresult As DialogResult
         dlgDomainAccounts = New NTFSManagerDomainScanner.frmAccLoadDlg

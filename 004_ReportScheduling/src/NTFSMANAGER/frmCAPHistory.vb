@@ -162,13 +162,19 @@ Public Class frmCAPHistory
             ' Width is five sixths of the main form, widened by the action pane minus the splitter
             ' and 3 px when tmrAction is enabled. Example: display 1200, pane 200, splitter 4
             ' gives 1000 + 200 - 4 - 3 = 1193. Height is two thirds of the display height.
-            Me.Width = (MainForm.DisplayRectangle.Width - MainForm.DisplayRectangle.Width / 6 + MainForm.fraActionPane.Width - MainForm.ActionSplitter.Width) - 3
+            Me.Width = (MainForm.DisplayRectangle.Width - MainForm.DisplayRectangle.Width / 6 + MainForm.fraActionPane.Width - MainForm.Splitter1.Width) - 3
         Else
             Me.Width = MainForm.DisplayRectangle.Width - MainForm.DisplayRectangle.Width / 6
         End If
         Me.Height = MainForm.DisplayRectangle.Height - MainForm.DisplayRectangle.Height / 3
         dgvReportViewer.Focus()
     End Sub
+
+    ' Written from its callers (missing): the start date the toolbar handlers begin from, today's date as
+    ' frmPermissionsChangeHistory starts its date pickers.
+    Private Function GetDate() As Date
+        Return Date.Now
+    End Function
 
     Private Sub tbrTools_ButtonClick(ByVal sender As Object, _
     ByVal e As System.EventArgs) Handles refreshex.Click, _
@@ -264,7 +270,7 @@ ErrHandler:
         If e.Button = Windows.Forms.MouseButtons.Right Then
             dgvReportViewer.Focus()
             SetMenuFor("Grid", 0, 0)
-            dgvReportViewer.ContextMenuStrip = MainForm.GridContextMenu
+            dgvReportViewer.ContextMenuStrip = MainForm.mnuContectMenu
             pos = New Point(e.X, e.Y)
             dgvReportViewer.ContextMenuStrip.Show(dgvReportViewer, pos)
             dgvReportViewer.ContextMenuStrip.Close()

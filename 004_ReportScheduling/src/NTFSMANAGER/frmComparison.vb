@@ -96,7 +96,7 @@ Public Class frmComparison
     Private Sub LoadthereporttData(sEventId As String, Optional bEnableProgressDisplay As Boolean = False)
         EventId = sEventId
         Dim objprogressDisplay As New ProgressDialogForm()
-        objprogressDisplay.pbCommonProgress.Visible = bEnableProgressDisplay
+        objprogressDisplay.ProgressControl.Visible = bEnableProgressDisplay
 
         ' Assigning the WithEvents field moves the onReportCollectionCanceled handler to the new
         ' dialog.
@@ -646,7 +646,7 @@ Public Class frmComparison
             lstPrimaryKeys.Clear()
             objconnection = CreateObject("ADODB.Connection")
             objrecordset = CreateObject("ADODB.Recordset")
-            If DomainTreeHelpers.OpenConnection(objconnection, NTFSManagerCommon.mGlob.CurrentPath("Archive.src", True)) Then
+            If mGlob.OpenConnection(objconnection, NTFSManagerCommon.mGlob.CurrentPath("Archive.src", True)) Then
                 strQuery = "Select * from [tblPrimaryKeyList] where [Report Name]=?"
                 objcommand = CreateObject("ADODB.Command")
                 objcommand.ActiveConnection = objconnection

@@ -263,7 +263,7 @@ Repeat3:
             Sid = e.IdentityReference
             Dim UncPath As String = SourcePermissionsList.CheckedItems(0).Text
             Dim ComputerName As String = ""
-            ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(UncPath, ComputerName)
+            mGlob.GetComputerNameFromUncPath(UncPath, ComputerName)
             ReportScheduling.DomainTreeHelpers.TranslateAccountSid(Sid, ComputerName, ObjSid, " ")
             ' An unresolved account gets its SID appended so that separate unknown accounts stay
             ' distinguishable in the list.
@@ -299,7 +299,7 @@ Repeat3:
             Sid = e.IdentityReference
             Dim UncPath As String = SourcePermissionsList.CheckedItems(0).Text
             Dim ComputerName As String = ""
-            ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(UncPath, ComputerName)
+            mGlob.GetComputerNameFromUncPath(UncPath, ComputerName)
             ReportScheduling.DomainTreeHelpers.TranslateAccountSid(Sid, ComputerName, ObjSid, " ")
             If ObjSid = "Unknown Account" Then
                 ObjSid = "Unknown Account(" + Sid.ToString + ")"
@@ -340,11 +340,11 @@ Repeat3:
         End Try
     End Function
 
-    Private Sub ShowExplicitOnlyTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExplicitOnlyHelp.Click
+    Private Sub ShowExplicitOnlyTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EditButton.Click
         ShowBalloonTip("This option will select only explicit permissions. It will exclude inherited permissions" + ControlChars.NewLine +
             "from the permissions/access control list of source share/folder." + ControlChars.NewLine, SubfoldersCheck, "Select explicit permissions only", ToolTipIcon.Info)
     End Sub
-    Private Sub ShowInheritedOnlyTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InheritedOnlyHelp.Click
+    Private Sub ShowInheritedOnlyTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewButton.Click
         ShowBalloonTip("This option will select only inherited permissions. It will exclude explicit permissions" + ControlChars.NewLine +
             "from the permissions/access control list of source share/folder." + ControlChars.NewLine, InheritCheck, "Select inherited permissions only", ToolTipIcon.Info)
     End Sub
@@ -393,7 +393,7 @@ Repeat3:
         End If
     End Sub
 
-    Private Sub ShowAssignmentRuleTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AssignmentRuleHelp.Click
+    Private Sub ShowAssignmentRuleTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
         ShowRuleBalloonTip("This option will copy permissions on subfolders and files that do not have inheritance set (non-inherited folders and files) with respect to the above options." + ControlChars.NewLine +
             "Note: If this option is checked, the subfolders and files must have the applicable rights for the owner or the currently logged on user to perform this operation.", AdvancedCheck, "Assignment Rule", ToolTipIcon.Info)
     End Sub

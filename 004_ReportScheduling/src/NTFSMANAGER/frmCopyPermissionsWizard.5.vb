@@ -149,7 +149,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
     End Sub
 
-    Private Sub OnSelectSharesClicked(sender As System.Object, e As System.EventArgs) Handles btnSelectShares.Click
+    Private Sub OnSelectSharesClicked(sender As System.Object, e As System.EventArgs) Handles ViewLogButton.Click
         ' Any error in this handler is skipped and the next statement runs, so a failed step can
         ' leave the search settings partly filled.
         On Error Resume Next
@@ -159,7 +159,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
         dlgResult = New DialogResult
 
-        DomainTreeHelpers.IsInputAlreadyGiven = True
+        mGlob.IsInputAlreadyGiven = True
 
         _isUpdating = False
 
@@ -249,18 +249,18 @@ Partial Public Class FrmCopyPermissionsWizard
     Private Sub OnImportClick(sender As System.Object, e As System.EventArgs) Handles PreviousButton.Click
         On Error GoTo Handler
 
-        My.Forms.MainForm.dlgOpenFile.FileName = ""
-        My.Forms.MainForm.dlgOpenFile.Filter = "Text Documents (*.txt)|*.txt"
+        My.Forms.MainForm.dlgOpen.FileName = ""
+        My.Forms.MainForm.dlgOpen.Filter = "Text Documents (*.txt)|*.txt"
 
-        If My.Forms.MainForm.dlgOpenFile.ShowDialog() = DialogResult.OK Then
-            _importFilePath = My.Forms.MainForm.dlgOpenFile.FileName
+        If My.Forms.MainForm.dlgOpen.ShowDialog() = DialogResult.OK Then
+            _importFilePath = My.Forms.MainForm.dlgOpen.FileName
 
 
             If Not ISEmpty(_importFilePath) Then
                 mobjProcessingDialog = New ReportScheduling.ProgressDialogController
                 mobjProcessingDialog.DialogCaption = "Importing..."
                 mobjProcessingDialog.DataCollectorObject = Me
-                mobjProcessingDialog.ProgressDialog = My.Forms.frmProgressDialog
+                mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialogForm
                 mobjProcessingDialog.ShowDialog()
             End If
         Else
@@ -460,18 +460,18 @@ ErrorHandler:
     Private Sub OnTargetImportClick(sender As System.Object, e As System.EventArgs) Handles RetryButton.Click
         On Error GoTo Handler
 
-        My.Forms.MainForm.dlgOpenFile.FileName = ""
-        My.Forms.MainForm.dlgOpenFile.Filter = "Text Documents (*.txt)|*.txt"
-        If My.Forms.MainForm.dlgOpenFile.ShowDialog() = DialogResult.OK Then
+        My.Forms.MainForm.dlgOpen.FileName = ""
+        My.Forms.MainForm.dlgOpen.Filter = "Text Documents (*.txt)|*.txt"
+        If My.Forms.MainForm.dlgOpen.ShowDialog() = DialogResult.OK Then
 
-            _importFilePath = My.Forms.MainForm.dlgOpenFile.FileName
+            _importFilePath = My.Forms.MainForm.dlgOpen.FileName
 
 
             If Not ISEmpty(_importFilePath) Then
                 mobjProcessingDialog = New ReportScheduling.ProgressDialogController
                 mobjProcessingDialog.DialogCaption = "Importing..."
                 mobjProcessingDialog.DataCollectorObject = Me
-                mobjProcessingDialog.ProgressDialog = My.Forms.frmProgressDialog
+                mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialogForm
                 mobjProcessingDialog.ShowDialog()
             End If
         Else

@@ -35,23 +35,23 @@ Partial Public Class FrmCopyPermissionsWizard
                 ' The delete runs before the connection is opened, so re-saving a task replaces
                 ' its row instead of adding a second one. The delete is not undone if the insert
                 ' below fails.
-                DomainTreeHelpers.Zap("tblCopySelectedApplyRules", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+                mGlob.Zap("tblCopySelectedApplyRules", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(strTaskName))
                 Cn = CreateObject("ADODB.Connection")
-                rc = DomainTreeHelpers.OpenConnection(Cn, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                rc = mGlob.OpenConnection(Cn, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
             Else
                 ' On SQL Server the same table carries the "PermissionManager" prefix and lives in
                 ' the single shared database.
-                DomainTreeHelpers.ZapSQLTable("[PermissionManagertblCopySelectedApplyRules]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-                rc = DomainTreeHelpers.OpenDBConnectionEx(Cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                mGlob.ZapSQLTable("[PermissionManagertblCopySelectedApplyRules]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(strTaskName))
+                rc = mGlob.OpenDBConnectionEx(Cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If rc Then
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then 'Backend Database Access
                     rs = CreateObject("ADODB.Recordset")
                     ' "where 1=2" matches no rows, so this opens an empty, updatable recordset
                     ' with the table's columns, used only to append the new row.
-                    Connect = DomainTreeHelpers.OpenRecordSet(rs, "Select * from [tblCopySelectedApplyRules] where 1=2", Cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    Connect = mGlob.OpenRecordSet(rs, "Select * from [tblCopySelectedApplyRules] where 1=2", Cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else 'Backend Database MS SQL Server
-                    Connect = DomainTreeHelpers.OpenRecordsetEx(Cn, rs, "Select * from [PermissionManagertblCopySelectedApplyRules] where 1=2")
+                    Connect = mGlob.OpenRecordsetEx(Cn, rs, "Select * from [PermissionManagertblCopySelectedApplyRules] where 1=2")
                 End If
                 If Connect Then
                     ' Each pair of flags maps to the column written below. For example,
@@ -85,15 +85,15 @@ Partial Public Class FrmCopyPermissionsWizard
                     ' The recordset is closed with the helper that matches the backend, and before
                     ' its connection is closed.
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        DomainTreeHelpers.CloseRecordset(rs, True)
+                        mGlob.CloseRecordset(rs, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(rs)
+                        mGlob.CloseRecordsetEx(rs)
                     End If
                 End If
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseConnection(Cn)
+                    mGlob.CloseConnection(Cn)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(Cn)
+                    mGlob.CloseDBConnectionEx(Cn)
                 End If
             End If
         Catch ex As Exception
@@ -118,8 +118,8 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim strProfileNew As String = String.Empty
         Dim lngFolderPathMode As Integer = 0
         Try
-            DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32)
-            DomainTreeHelpers.LockWindowUpdate(0)
+            mGlob.LockWindowUpdate(Me.Handle.ToInt32)
+            mGlob.LockWindowUpdate(0)
             ' A missing name falls back to one fixed placeholder, so every unnamed save writes
             ' under the same task key.
             strTaskName = strSearchReportName
@@ -138,14 +138,14 @@ Partial Public Class FrmCopyPermissionsWizard
                         StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager"))
 
 
-            SaveSourceCheckedIndices(SourcePermissionsList.CheckedIndices, REPORT_ID, strTaskName, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
+            SaveCheckedShare(SourcePermissionsList.CheckedIndices, REPORT_ID, strTaskName, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
                            StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager"))
 
-            SaveResultsCheckedIndices(ResultsList.CheckedIndices, REPORT_ID, strTaskName, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
+            SaveCheckedAccount(ResultsList.CheckedIndices, REPORT_ID, strTaskName, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
                            StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager"))
 
 
-            SavePropertyColumnWidth(ResultsList, PrimaryListView, SecondaryListView, strTaskName, REPORT_ID, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
+            SaveToDatabaseCopyAccountListView(ResultsList, PrimaryListView, SecondaryListView, strTaskName, REPORT_ID, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
                                     StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager"))
 
             SaveCheckedAccounts(ResultsList, PrimaryListView, SecondaryListView, strTaskName, REPORT_ID, SearchCollection, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
@@ -238,20 +238,20 @@ Partial Public Class FrmCopyPermissionsWizard
             ' backend value nothing is deleted or written.
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objCon = CreateObject("ADODB.Connection")
-                blnOpen = DomainTreeHelpers.OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                blnOpen = mGlob.OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                blnOpen = DomainTreeHelpers.OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                blnOpen = mGlob.OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If blnOpen Then
                 strAnalyserName = pstrTaskName
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ' Option 128 is ADO's adExecuteNoRecords, since the delete returns no rows.
-                    objCon.Execute("Delete from [tblCopyHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(pstrTaskName) & " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(pEnumObjType), , 128S)
+                    objCon.Execute("Delete from [tblCopyHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(pstrTaskName) & " and [Enum Object Type] = " & mGlob.Quotes(pEnumObjType), , 128S)
                     objRs = CreateObject("ADODB.Recordset")
-                    blnGetDbRs = DomainTreeHelpers.OpenRecordSet(objRs, "Select * from tblCopyHostsListForObjectEnum where 1=2", objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    blnGetDbRs = mGlob.OpenRecordSet(objRs, "Select * from tblCopyHostsListForObjectEnum where 1=2", objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                    objCon.Execute("Delete from [PermissionManagertblCopyHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(pstrTaskName) & " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(pEnumObjType), , 128S)
-                    blnGetDbRs = DomainTreeHelpers.OpenRecordsetEx(objCon, objRs, "Select * from [PermissionManagertblHostsListForObjectEnum] where 1=2")
+                    objCon.Execute("Delete from [PermissionManagertblCopyHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(pstrTaskName) & " and [Enum Object Type] = " & mGlob.Quotes(pEnumObjType), , 128S)
+                    blnGetDbRs = mGlob.OpenRecordsetEx(objCon, objRs, "Select * from [PermissionManagertblHostsListForObjectEnum] where 1=2")
                 End If
                 If blnGetDbRs Then
                     ' The host string is stored whole. Each row records the task name as both
@@ -270,15 +270,15 @@ Partial Public Class FrmCopyPermissionsWizard
                         objRs.Update()
                     Next
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        DomainTreeHelpers.CloseRecordset(objRs, True)
+                        mGlob.CloseRecordset(objRs, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(objRs)
+                        mGlob.CloseRecordsetEx(objRs)
                     End If
                 End If
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseConnection(objCon)
+                    mGlob.CloseConnection(objCon)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(objCon)
+                    mGlob.CloseDBConnectionEx(objCon)
                 End If
             End If
         Catch ex As Exception

@@ -30,18 +30,18 @@ Partial Public Class frmGrantPermissionWizard
 
                 ' The old rows for this task are deleted before the connection is opened. If the
                 ' open or the insert fails later, the task is left with no rows at all.
-                DomainTreeHelpers.Zap("tblGrantSelectedAceTypes", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
+                mGlob.Zap("tblGrantSelectedAceTypes", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(SearchTaskName))
 
                 cn = CreateObject("ADODB.Connection")
-                RetVal = DomainTreeHelpers.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                RetVal = mGlob.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
 
             Else
                 ' On SQL Server the table name carries the "PermissionManager" prefix and the
                 ' database comes from SingleSQLDbName. The Access path uses the bare table name in
                 ' the database from DbName.
-                DomainTreeHelpers.ZapSQLTable("[PermissionManagertblGrantSelectedAceTypes]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
+                mGlob.ZapSQLTable("[PermissionManagertblGrantSelectedAceTypes]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(SearchTaskName))
 
-                RetVal = DomainTreeHelpers.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                RetVal = mGlob.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
 
             If RetVal Then
@@ -51,9 +51,9 @@ Partial Public Class frmGrantPermissionWizard
                     rs = CreateObject("ADODB.Recordset")
                     ' "where 1=2" returns no rows. The recordset is opened only for its columns,
                     ' so AddNew can append to the table without reading existing data.
-                    RecordSet = DomainTreeHelpers.OpenRecordSet(rs, "Select * from [tblGrantSelectedAceTypes] where 1=2", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    RecordSet = mGlob.OpenRecordSet(rs, "Select * from [tblGrantSelectedAceTypes] where 1=2", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    RecordSet = DomainTreeHelpers.OpenRecordsetEx(cn, rs, "Select * from [PermissionManagertblGrantSelectedAceTypes] where 1=2")
+                    RecordSet = mGlob.OpenRecordsetEx(cn, rs, "Select * from [PermissionManagertblGrantSelectedAceTypes] where 1=2")
                 End If
 
                 If (RecordSet) Then
@@ -69,9 +69,9 @@ Partial Public Class frmGrantPermissionWizard
                         ' The close call must match the backend used to open. CloseRecordset with
                         ' True is used for Access and CloseRecordsetEx for SQL Server, just as
                         ' OpenRecordSet and OpenRecordsetEx were chosen above.
-                        Call DomainTreeHelpers.CloseRecordset(rs, True)
+                        Call mGlob.CloseRecordset(rs, True)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(rs)
+                        Call mGlob.CloseRecordsetEx(rs)
                     End If
 
                 End If
@@ -79,9 +79,9 @@ Partial Public Class frmGrantPermissionWizard
                 ' The connection is closed only when it opened. When RetVal is False, no recordset
                 ' or connection work happens after the delete.
                 If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                    DomainTreeHelpers.CloseConnection(cn)
+                    mGlob.CloseConnection(cn)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(cn)
+                    mGlob.CloseDBConnectionEx(cn)
                 End If
 
             End If
@@ -113,15 +113,15 @@ Partial Public Class frmGrantPermissionWizard
 
                 ' The delete runs even when BasicPermissions is empty, so clearing every basic
                 ' selection also clears the stored rows for the task.
-                DomainTreeHelpers.Zap("tblSelectedBasicPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
+                mGlob.Zap("tblSelectedBasicPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & mGlob.Quotes(SearchTaskName))
 
                 cn = CreateObject("ADODB.Connection")
-                RetVal = DomainTreeHelpers.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                RetVal = mGlob.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
 
             Else
-                DomainTreeHelpers.ZapSQLTable("[PowerSearchtblSelectedBasicPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
+                mGlob.ZapSQLTable("[PowerSearchtblSelectedBasicPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & mGlob.Quotes(SearchTaskName))
 
-                RetVal = DomainTreeHelpers.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                RetVal = mGlob.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
             If RetVal Then
@@ -131,9 +131,9 @@ Partial Public Class frmGrantPermissionWizard
                     rs = CreateObject("ADODB.Recordset")
                     ' For Access the recordset is opened forward-only with optimistic locking,
                     ' which is enough to append rows.
-                    RecordSet = DomainTreeHelpers.OpenRecordSet(rs, "Select * from [tblSelectedBasicPermissions] where 1=2", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    RecordSet = mGlob.OpenRecordSet(rs, "Select * from [tblSelectedBasicPermissions] where 1=2", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    RecordSet = DomainTreeHelpers.OpenRecordsetEx(cn, rs, "Select * from [PowerSearchtblSelectedBasicPermissions] where 1=2")
+                    RecordSet = mGlob.OpenRecordsetEx(cn, rs, "Select * from [PowerSearchtblSelectedBasicPermissions] where 1=2")
                 End If
 
                 If (RecordSet) Then
@@ -151,17 +151,17 @@ Partial Public Class frmGrantPermissionWizard
 
 
                     If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                        Call DomainTreeHelpers.CloseRecordset(rs, True)
+                        Call mGlob.CloseRecordset(rs, True)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(rs)
+                        Call mGlob.CloseRecordsetEx(rs)
                     End If
 
                 End If
 
                 If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                    DomainTreeHelpers.CloseConnection(cn)
+                    mGlob.CloseConnection(cn)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(cn)
+                    mGlob.CloseDBConnectionEx(cn)
                 End If
 
             End If
@@ -187,14 +187,14 @@ Partial Public Class frmGrantPermissionWizard
         Try
 
             If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                DomainTreeHelpers.Zap("tblSelectedAdvancedPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
+                mGlob.Zap("tblSelectedAdvancedPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & mGlob.Quotes(SearchTaskName))
 
                 cn = CreateObject("ADODB.Connection")
-                RetVal = DomainTreeHelpers.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                RetVal = mGlob.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
-                DomainTreeHelpers.ZapSQLTable("[PowerSearchtblSelectedAdvancedPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
+                mGlob.ZapSQLTable("[PowerSearchtblSelectedAdvancedPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & mGlob.Quotes(SearchTaskName))
 
-                RetVal = DomainTreeHelpers.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                RetVal = mGlob.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
             If RetVal Then
@@ -202,10 +202,10 @@ Partial Public Class frmGrantPermissionWizard
                 If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
                     rs = CreateObject("ADODB.Recordset")
-                    RecordSet = DomainTreeHelpers.OpenRecordSet(rs, "Select * from [tblSelectedAdvancedPermissions] where 1=2", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    RecordSet = mGlob.OpenRecordSet(rs, "Select * from [tblSelectedAdvancedPermissions] where 1=2", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
                 Else
-                    RecordSet = DomainTreeHelpers.OpenRecordsetEx(cn, rs, "Select * from [PowerSearchtblSelectedAdvancedPermissions] where 1=2")
+                    RecordSet = mGlob.OpenRecordsetEx(cn, rs, "Select * from [PowerSearchtblSelectedAdvancedPermissions] where 1=2")
                 End If
 
                 If (RecordSet) Then
@@ -220,17 +220,17 @@ Partial Public Class frmGrantPermissionWizard
                     Next
 
                     If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                        Call DomainTreeHelpers.CloseRecordset(rs, True)
+                        Call mGlob.CloseRecordset(rs, True)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(rs)
+                        Call mGlob.CloseRecordsetEx(rs)
                     End If
 
                 End If
 
                 If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                    DomainTreeHelpers.CloseConnection(cn)
+                    mGlob.CloseConnection(cn)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(cn)
+                    mGlob.CloseDBConnectionEx(cn)
                 End If
 
             End If
@@ -256,22 +256,22 @@ Partial Public Class frmGrantPermissionWizard
         Try
 
             If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                DomainTreeHelpers.Zap("tblSelectedCommonPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
+                mGlob.Zap("tblSelectedCommonPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & mGlob.Quotes(SearchTaskName))
 
                 cn = CreateObject("ADODB.Connection")
-                RetVal = DomainTreeHelpers.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                RetVal = mGlob.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
-                DomainTreeHelpers.ZapSQLTable("[PowerSearchtblSelectedCommonPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
+                mGlob.ZapSQLTable("[PowerSearchtblSelectedCommonPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & mGlob.Quotes(SearchTaskName))
 
-                RetVal = DomainTreeHelpers.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                RetVal = mGlob.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
             If RetVal Then
                 If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     rs = CreateObject("ADODB.Recordset")
-                    RecordSet = DomainTreeHelpers.OpenRecordSet(rs, "Select * from [tblSelectedCommonPermissions] where 1=2", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    RecordSet = mGlob.OpenRecordSet(rs, "Select * from [tblSelectedCommonPermissions] where 1=2", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    RecordSet = DomainTreeHelpers.OpenRecordsetEx(cn, rs, "Select * from [PowerSearchtblSelectedCommonPermissions] where 1=2")
+                    RecordSet = mGlob.OpenRecordsetEx(cn, rs, "Select * from [PowerSearchtblSelectedCommonPermissions] where 1=2")
                 End If
 
 
@@ -289,17 +289,17 @@ Partial Public Class frmGrantPermissionWizard
                     Next
 
                     If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                        Call DomainTreeHelpers.CloseRecordset(rs, True)
+                        Call mGlob.CloseRecordset(rs, True)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(rs)
+                        Call mGlob.CloseRecordsetEx(rs)
                     End If
 
                 End If
 
                 If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                    DomainTreeHelpers.CloseConnection(cn)
+                    mGlob.CloseConnection(cn)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(cn)
+                    mGlob.CloseDBConnectionEx(cn)
                 End If
 
             End If
@@ -326,15 +326,15 @@ Partial Public Class frmGrantPermissionWizard
         Try
 
             If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                DomainTreeHelpers.Zap("tblGrantSearchReports", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
+                mGlob.Zap("tblGrantSearchReports", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(SearchTaskName))
 
                 cn = CreateObject("ADODB.Connection")
-                RetVal = DomainTreeHelpers.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                RetVal = mGlob.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
 
             Else
-                DomainTreeHelpers.ZapSQLTable("[PermissionManagertblGrantSearchReports]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(SearchTaskName))
+                mGlob.ZapSQLTable("[PermissionManagertblGrantSearchReports]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(SearchTaskName))
 
-                RetVal = DomainTreeHelpers.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                RetVal = mGlob.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
 
 
@@ -342,9 +342,9 @@ Partial Public Class frmGrantPermissionWizard
 
                 If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     rs = CreateObject("ADODB.Recordset")
-                    RecordSet = DomainTreeHelpers.OpenRecordSet(rs, "Select * from [tblGrantSearchReports] where 1=2", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    RecordSet = mGlob.OpenRecordSet(rs, "Select * from [tblGrantSearchReports] where 1=2", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    RecordSet = DomainTreeHelpers.OpenRecordsetEx(cn, rs, "Select * from [PermissionManagertblGrantSearchReports] where 1=2")
+                    RecordSet = mGlob.OpenRecordsetEx(cn, rs, "Select * from [PermissionManagertblGrantSearchReports] where 1=2")
                 End If
 
 
@@ -368,17 +368,17 @@ Partial Public Class frmGrantPermissionWizard
                     End If
 
                     If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                        Call DomainTreeHelpers.CloseRecordset(rs, True)
+                        Call mGlob.CloseRecordset(rs, True)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(rs)
+                        Call mGlob.CloseRecordsetEx(rs)
                     End If
 
                 End If
 
                 If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                    DomainTreeHelpers.CloseConnection(cn)
+                    mGlob.CloseConnection(cn)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(cn)
+                    mGlob.CloseDBConnectionEx(cn)
                 End If
 
             End If
@@ -408,15 +408,15 @@ Partial Public Class frmGrantPermissionWizard
 
         ' Nothing is deleted or written when either the path or the report ID is empty. The task
         ' name itself is not checked.
-        If (Not DomainTreeHelpers.ISEmpty(strDBFullPath) And Not DomainTreeHelpers.ISEmpty(strReportID)) Then
+        If (Not mGlob.ISEmpty(strDBFullPath) And Not mGlob.ISEmpty(strReportID)) Then
 
             ' The delete runs before the connection opens, so a failed open still leaves the task
             ' with no options row.
-            Call DomainTreeHelpers.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+            Call mGlob.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
 
-            If DomainTreeHelpers.OpenDBConnectionEx(cn, strDBFullPath) Then
+            If mGlob.OpenDBConnectionEx(cn, strDBFullPath) Then
 
-                If (DomainTreeHelpers.OpenRecordsetEx(cn, rs, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE 1=2")) Then
+                If (mGlob.OpenRecordsetEx(cn, rs, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE 1=2")) Then
 
                     ' Each boolean becomes "Y" or "N". For example, blnHideIdenticalPermissions =
                     ' False writes "N" to "Hide Identical Permissions".
@@ -435,11 +435,11 @@ Partial Public Class frmGrantPermissionWizard
 
                     rs.Update()
 
-                    DomainTreeHelpers.CloseRecordsetEx(rs)
+                    mGlob.CloseRecordsetEx(rs)
 
                 End If
 
-                DomainTreeHelpers.CloseDBConnectionEx(cn)
+                mGlob.CloseDBConnectionEx(cn)
 
             End If
         End If
@@ -447,8 +447,8 @@ Partial Public Class frmGrantPermissionWizard
 L0:
         ' This also runs after a normal finish, so it only closes what is still assigned when
         ' control gets here.
-        If Not (rs Is Nothing) Then DomainTreeHelpers.CloseRecordsetEx(rs)
-        If Not (cn Is Nothing) Then DomainTreeHelpers.CloseDBConnectionEx(cn)
+        If Not (rs Is Nothing) Then mGlob.CloseRecordsetEx(rs)
+        If Not (cn Is Nothing) Then mGlob.CloseDBConnectionEx(cn)
         Exit Sub
 L1:
         Call NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveFolderPermBuiltinReportLevelOptionsSQLForSearch")

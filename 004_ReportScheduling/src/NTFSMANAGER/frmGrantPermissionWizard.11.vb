@@ -31,12 +31,12 @@ Partial Public Class frmGrantPermissionWizard
             ' The task's old rows are deleted before the connection opens, so saving replaces the
             ' list rather than adding to it. If the open fails afterwards, the task is left with
             ' no accounts.
-            DomainTreeHelpers.Zap("tblAccountsList", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+            mGlob.Zap("tblAccountsList", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
             objConnection = CreateObject("ADODB.Connection")
-            bResult = DomainTreeHelpers.OpenConnection(objConnection, strDBName)
+            bResult = mGlob.OpenConnection(objConnection, strDBName)
         Else
-            DomainTreeHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-            bResult = DomainTreeHelpers.OpenDBConnectionEx(objConnection, strDBName)
+            mGlob.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
+            bResult = mGlob.OpenDBConnectionEx(objConnection, strDBName)
         End If
         If (bResult = True) Then
             Dim blnOpenRecordset As Boolean = False
@@ -44,9 +44,9 @@ Partial Public Class frmGrantPermissionWizard
                 objRS = CreateObject("ADODB.Recordset")
                 ' The condition 1=2 matches no row, so the recordset holds only the table's
                 ' columns for AddNew and no existing rows are fetched.
-                blnOpenRecordset = DomainTreeHelpers.OpenRecordSet(objRS, "Select * from [tblAccountsList] where 1=2", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                blnOpenRecordset = mGlob.OpenRecordSet(objRS, "Select * from [tblAccountsList] where 1=2", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             Else
-                blnOpenRecordset = DomainTreeHelpers.OpenRecordsetEx(objConnection, objRS, "Select * from [PowerSearchtblAccountsList] where 1=2")
+                blnOpenRecordset = mGlob.OpenRecordsetEx(objConnection, objRS, "Select * from [PowerSearchtblAccountsList] where 1=2")
             End If
             If (blnOpenRecordset = True) Then
                 ' iCount is a Short, so the list can hold at most 32767 items. An empty list
@@ -56,7 +56,7 @@ Partial Public Class frmGrantPermissionWizard
                     objRS.AddNew()
                     ' A blank or whitespace-only task name leaves TaskName unassigned on the new
                     ' row.
-                    If Not (DomainTreeHelpers.ISEmpty(Trim$(strTaskName))) Then
+                    If Not (mGlob.ISEmpty(Trim$(strTaskName))) Then
                         objRS!TaskName.Value = strTaskName
                     End If
                     objRS!ServerName.Value = strHostName
@@ -67,30 +67,30 @@ Partial Public Class frmGrantPermissionWizard
                     objRS.Update()
                 Next
                 If (ADConnectionManager.BackEndDatabase = 0) Then
-                    DomainTreeHelpers.CloseRecordset(objRS, True)
+                    mGlob.CloseRecordset(objRS, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(objRS)
+                    mGlob.CloseRecordsetEx(objRS)
                 End If
 
             End If
             If (ADConnectionManager.BackEndDatabase = 0) Then
-                DomainTreeHelpers.CloseConnection(objConnection)
+                mGlob.CloseConnection(objConnection)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+                mGlob.CloseDBConnectionEx(objConnection)
             End If
         End If
 
         ' This runs on every path, including when the connection or recordset never opened.
         If (ADConnectionManager.BackEndDatabase = 0) Then
-            DomainTreeHelpers.CloseRecordset(objRS, True)
+            mGlob.CloseRecordset(objRS, True)
         Else
-            DomainTreeHelpers.CloseRecordsetEx(objRS)
+            mGlob.CloseRecordsetEx(objRS)
         End If
 
         If (ADConnectionManager.BackEndDatabase = 0) Then
-            DomainTreeHelpers.CloseConnection(objConnection)
+            mGlob.CloseConnection(objConnection)
         Else
-            DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+            mGlob.CloseDBConnectionEx(objConnection)
         End If
     End Sub
 
@@ -104,12 +104,12 @@ Partial Public Class frmGrantPermissionWizard
         Dim iCount As Short
         Dim strSQL As String = String.Empty
         Try
-            DomainTreeHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-            If (DomainTreeHelpers.OpenDBConnectionEx(objConnection, strDBName) = True) Then
-                If (DomainTreeHelpers.OpenRecordsetEx(objConnection, objRS, "Select * from [PowerSearchtblAccountsList] where 1=2") = True) Then
+            mGlob.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
+            If (mGlob.OpenDBConnectionEx(objConnection, strDBName) = True) Then
+                If (mGlob.OpenRecordsetEx(objConnection, objRS, "Select * from [PowerSearchtblAccountsList] where 1=2") = True) Then
                     For iCount = 0 To objListView.Items.Count - 1
                         objRS.AddNew()
-                        If Not (DomainTreeHelpers.ISEmpty(Trim$(strTaskName))) Then
+                        If Not (mGlob.ISEmpty(Trim$(strTaskName))) Then
                             objRS!TaskName.Value = strTaskName
                         End If
                         objRS!ServerName.Value = strHostName
@@ -117,16 +117,16 @@ Partial Public Class frmGrantPermissionWizard
                         objRS!ReportID.Value = strReportID
                         objRS.Update()
                     Next
-                    DomainTreeHelpers.CloseRecordsetEx(objRS)
+                    mGlob.CloseRecordsetEx(objRS)
                 End If
-                DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+                mGlob.CloseDBConnectionEx(objConnection)
             End If
         Catch ex As Exception
             ' The error is logged from Err, and both objects are closed here because the closes
             ' inside the Try are skipped once an exception is thrown.
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveAccountsListSQLSearch")
-            DomainTreeHelpers.CloseRecordsetEx(objRS)
-            DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+            mGlob.CloseRecordsetEx(objRS)
+            mGlob.CloseDBConnectionEx(objConnection)
         Finally
             objRS = Nothing
         End Try
@@ -147,12 +147,12 @@ Partial Public Class frmGrantPermissionWizard
         Dim objRS As Object = Nothing
         Dim objConnection As Object = Nothing
 
-        DomainTreeHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-        If (DomainTreeHelpers.OpenDBConnectionEx(objConnection, strDBName) = True) Then
-            If (DomainTreeHelpers.OpenRecordsetEx(objConnection, objRS, "Select * from [PowerSearchtblAccountsList] where 1=2") = True) Then
+        mGlob.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
+        If (mGlob.OpenDBConnectionEx(objConnection, strDBName) = True) Then
+            If (mGlob.OpenRecordsetEx(objConnection, objRS, "Select * from [PowerSearchtblAccountsList] where 1=2") = True) Then
                 For iCount = 0 To objListView.Items.Count - 1
                     objRS.AddNew()
-                    If Not (DomainTreeHelpers.ISEmpty(Trim$(strTaskName))) Then
+                    If Not (mGlob.ISEmpty(Trim$(strTaskName))) Then
                         objRS!TaskName.Value = strTaskName
                     End If
                     strServerName = String.Empty
@@ -170,9 +170,9 @@ Partial Public Class frmGrantPermissionWizard
                     objRS!ReportID.Value = strReportID
                     objRS.Update()
                 Next
-                DomainTreeHelpers.CloseRecordsetEx(objRS)
+                mGlob.CloseRecordsetEx(objRS)
             End If
-            DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+            mGlob.CloseDBConnectionEx(objConnection)
         End If
         objRS = Nothing
     End Sub
@@ -187,25 +187,25 @@ Partial Public Class frmGrantPermissionWizard
         Dim iCount As Short
         Dim bResult As Boolean = False
         If (ADConnectionManager.BackEndDatabase = 0) Then
-            DomainTreeHelpers.Zap("tblGrantAccountsList", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+            mGlob.Zap("tblGrantAccountsList", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
             objConnection = CreateObject("ADODB.Connection")
-            bResult = DomainTreeHelpers.OpenConnection(objConnection, strDBName)
+            bResult = mGlob.OpenConnection(objConnection, strDBName)
         Else
-            DomainTreeHelpers.ZapSQLTable("[PermissionManagertblGrantAccountsList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-            bResult = DomainTreeHelpers.OpenDBConnectionEx(objConnection, strDBName)
+            mGlob.ZapSQLTable("[PermissionManagertblGrantAccountsList]", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
+            bResult = mGlob.OpenDBConnectionEx(objConnection, strDBName)
         End If
         If (bResult = True) Then
             Dim blnOpenRecordset As Boolean = False
             If (ADConnectionManager.BackEndDatabase = 0) Then
                 objRS = CreateObject("ADODB.Recordset")
-                blnOpenRecordset = DomainTreeHelpers.OpenRecordSet(objRS, "Select * from [tblGrantAccountsList] where 1=2", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                blnOpenRecordset = mGlob.OpenRecordSet(objRS, "Select * from [tblGrantAccountsList] where 1=2", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             Else
-                blnOpenRecordset = DomainTreeHelpers.OpenRecordsetEx(objConnection, objRS, "Select * from [PermissionManagertblGrantAccountsList] where 1=2")
+                blnOpenRecordset = mGlob.OpenRecordsetEx(objConnection, objRS, "Select * from [PermissionManagertblGrantAccountsList] where 1=2")
             End If
             If (blnOpenRecordset = True) Then
                 For iCount = 0 To objListView.Items.Count - 1
                     objRS.AddNew()
-                    If Not (DomainTreeHelpers.ISEmpty(Trim$(strTaskName))) Then
+                    If Not (mGlob.ISEmpty(Trim$(strTaskName))) Then
                         objRS!TaskName.Value = strTaskName
                     End If
                     objRS!ServerName.Value = strHostName
@@ -214,26 +214,26 @@ Partial Public Class frmGrantPermissionWizard
                     objRS.Update()
                 Next
                 If (ADConnectionManager.BackEndDatabase = 0) Then
-                    DomainTreeHelpers.CloseRecordset(objRS, True)
+                    mGlob.CloseRecordset(objRS, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(objRS)
+                    mGlob.CloseRecordsetEx(objRS)
                 End If
             End If
             If (ADConnectionManager.BackEndDatabase = 0) Then
-                DomainTreeHelpers.CloseConnection(objConnection)
+                mGlob.CloseConnection(objConnection)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+                mGlob.CloseDBConnectionEx(objConnection)
             End If
         End If
         If (ADConnectionManager.BackEndDatabase = 0) Then
-            DomainTreeHelpers.CloseRecordset(objRS, True)
+            mGlob.CloseRecordset(objRS, True)
         Else
-            DomainTreeHelpers.CloseRecordsetEx(objRS)
+            mGlob.CloseRecordsetEx(objRS)
         End If
         If (ADConnectionManager.BackEndDatabase = 0) Then
-            DomainTreeHelpers.CloseConnection(objConnection)
+            mGlob.CloseConnection(objConnection)
         Else
-            DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+            mGlob.CloseDBConnectionEx(objConnection)
         End If
     End Sub
 
@@ -248,12 +248,12 @@ Partial Public Class frmGrantPermissionWizard
         Dim iCount As Short
         Dim strSQL As String = String.Empty
         Try
-            DomainTreeHelpers.ZapSQLTable("[PermissionManagertblGrantAccountsList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-            If (DomainTreeHelpers.OpenDBConnectionEx(objConnection, strDBName) = True) Then
-                If (DomainTreeHelpers.OpenRecordsetEx(objConnection, objRS, "Select * from [PermissionManagertblGrantAccountsList] where 1=2") = True) Then
+            mGlob.ZapSQLTable("[PermissionManagertblGrantAccountsList]", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
+            If (mGlob.OpenDBConnectionEx(objConnection, strDBName) = True) Then
+                If (mGlob.OpenRecordsetEx(objConnection, objRS, "Select * from [PermissionManagertblGrantAccountsList] where 1=2") = True) Then
                     For iCount = 0 To objListView.Items.Count - 1
                         objRS.AddNew()
-                        If Not (DomainTreeHelpers.ISEmpty(Trim$(strTaskName))) Then
+                        If Not (mGlob.ISEmpty(Trim$(strTaskName))) Then
                             objRS!TaskName.Value = strTaskName
                         End If
                         objRS!ServerName.Value = strHostName
@@ -263,14 +263,14 @@ Partial Public Class frmGrantPermissionWizard
                         ' in the table.
                         objRS.Update()
                     Next
-                    DomainTreeHelpers.CloseRecordsetEx(objRS)
+                    mGlob.CloseRecordsetEx(objRS)
                 End If
-                DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+                mGlob.CloseDBConnectionEx(objConnection)
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveAccountsListSQLforGrant")
-            DomainTreeHelpers.CloseRecordsetEx(objRS)
-            DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+            mGlob.CloseRecordsetEx(objRS)
+            mGlob.CloseDBConnectionEx(objConnection)
         Finally
             objRS = Nothing
         End Try
@@ -291,14 +291,14 @@ Partial Public Class frmGrantPermissionWizard
 
         ' This routine always uses the Access table and connection, whatever BackEndDatabase
         ' holds.
-        DomainTreeHelpers.Zap("tblGrantAccountsList", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+        mGlob.Zap("tblGrantAccountsList", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
         objConnection = CreateObject("ADODB.Connection")
-        If (DomainTreeHelpers.OpenConnection(objConnection, strDBName) = True) Then
+        If (mGlob.OpenConnection(objConnection, strDBName) = True) Then
             objRS = CreateObject("ADODB.Recordset")
-            If (DomainTreeHelpers.OpenRecordSet(objRS, "Select * from [tblGrantAccountsList] where 1=2", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic) = True) Then
+            If (mGlob.OpenRecordSet(objRS, "Select * from [tblGrantAccountsList] where 1=2", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic) = True) Then
                 For iCount = 0 To objListView.Items.Count - 1
                     objRS.AddNew()
-                    If Not (DomainTreeHelpers.ISEmpty(Trim$(strTaskName))) Then
+                    If Not (mGlob.ISEmpty(Trim$(strTaskName))) Then
                         objRS!TaskName.Value = strTaskName
                     End If
                     strServerName = String.Empty
@@ -316,9 +316,9 @@ Partial Public Class frmGrantPermissionWizard
                     objRS!ReportID.Value = strReportID
                     objRS.Update()
                 Next
-                DomainTreeHelpers.CloseRecordset(objRS, True)
+                mGlob.CloseRecordset(objRS, True)
             End If
-            DomainTreeHelpers.CloseConnection(objConnection)
+            mGlob.CloseConnection(objConnection)
         End If
     End Sub
 
@@ -335,12 +335,12 @@ Partial Public Class frmGrantPermissionWizard
         Dim objRS As Object = Nothing
         Dim objConnection As Object = Nothing
 
-        DomainTreeHelpers.ZapSQLTable("[PermissionManagertblGrantAccountsList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-        If (DomainTreeHelpers.OpenDBConnectionEx(objConnection, strDBName) = True) Then
-            If (DomainTreeHelpers.OpenRecordsetEx(objConnection, objRS, "Select * from [PermissionManagertblGrantAccountsList] where 1=2") = True) Then
+        mGlob.ZapSQLTable("[PermissionManagertblGrantAccountsList]", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
+        If (mGlob.OpenDBConnectionEx(objConnection, strDBName) = True) Then
+            If (mGlob.OpenRecordsetEx(objConnection, objRS, "Select * from [PermissionManagertblGrantAccountsList] where 1=2") = True) Then
                 For iCount = 0 To objListView.Items.Count - 1
                     objRS.AddNew()
-                    If Not (DomainTreeHelpers.ISEmpty(Trim$(strTaskName))) Then
+                    If Not (mGlob.ISEmpty(Trim$(strTaskName))) Then
                         objRS!TaskName.Value = strTaskName
                     End If
                     strServerName = String.Empty
@@ -357,9 +357,9 @@ Partial Public Class frmGrantPermissionWizard
                     objRS!ReportID.Value = strReportID
                     objRS.Update()
                 Next
-                DomainTreeHelpers.CloseRecordsetEx(objRS)
+                mGlob.CloseRecordsetEx(objRS)
             End If
-            DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+            mGlob.CloseDBConnectionEx(objConnection)
         End If
         objRS = Nothing
     End Sub

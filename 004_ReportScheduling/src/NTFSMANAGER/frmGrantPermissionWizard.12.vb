@@ -403,9 +403,9 @@ Partial Public Class frmGrantPermissionWizard
             ' nothing itself, but its subtree is still walked with the same counter.
             If objNode.Checked = True Then
                 iCount = iCount + 1
-                WalkNode1(objNode, iCount)
+                BasicenumChecked(objNode, iCount)
             Else
-                WalkNode2(objNode, iCount)
+                BasicenumChildNodesChecked(objNode, iCount)
             End If
             ' The count is checked after each root, so the walk stops at the first root that
             ' pushes it above one.

@@ -371,7 +371,7 @@ Partial Public Class frmGrantPermissionWizard
         ' An empty entry leaves blnIsValid False, so it gets the format message instead of being
         ' added.
         If Not String.IsNullOrEmpty(strValue) Then
-            blnIsValid = ReportScheduling.DomainTreeHelpers.IsValidAccountName(strValue)
+            blnIsValid = mGlob.IsValidAccountName(strValue)
         End If
 
         'Avoid Duplicate
@@ -387,7 +387,7 @@ Partial Public Class frmGrantPermissionWizard
                 _txtAccountSearch.Text = String.Empty
             Else
 
-                MessageBox.Show(ReportScheduling.DomainTreeHelpers.Quotes(strValue) & " already exists in the list.", "NTFS Security Manager", _
+                MessageBox.Show(mGlob.Quotes(strValue) & " already exists in the list.", "NTFS Security Manager", _
                         MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
             End If
@@ -604,9 +604,9 @@ Partial Public Class frmGrantPermissionWizard
 
         If ADConnectionManager.BackEndDatabase = 0 Then
             objConn = CreateObject("ADODB.Connection")
-            blnOpen = ReportScheduling.DomainTreeHelpers.OpenConnection(objConn, ServerName)
+            blnOpen = mGlob.OpenConnection(objConn, ServerName)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            blnOpen = ReportScheduling.DomainTreeHelpers.OpenDBConnectionEx(objConn, ServerName)
+            blnOpen = mGlob.OpenDBConnectionEx(objConn, ServerName)
         End If
 
         If blnOpen = True Then
@@ -616,14 +616,14 @@ Partial Public Class frmGrantPermissionWizard
                 objRS = CreateObject("ADODB.Recordset")
                 ' A forward-only, read-only recordset is enough because rows are read once, front
                 ' to back.
-                blnOpenRecordset = ReportScheduling.DomainTreeHelpers.OpenRecordSet(objRS, "Select * from [tblAccountsList] where [TaskName] = " & _
-                                            ReportScheduling.DomainTreeHelpers.Quotes(TaskName), objConn, _
+                blnOpenRecordset = mGlob.OpenRecordSet(objRS, "Select * from [tblAccountsList] where [TaskName] = " & _
+                                            mGlob.Quotes(TaskName), objConn, _
                                             ReportScheduling.DomainTreeHelpers.CursorType.adOpenForwardOnly, _
                                             ReportScheduling.DomainTreeHelpers.LockType.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
 
-                blnOpenRecordset = ReportScheduling.DomainTreeHelpers.OpenRecordsetEx(objConn, objRS, "Select * from [PowerSearchtblAccountsList] where [TaskName] = " & _
-                                            ReportScheduling.DomainTreeHelpers.Quotes(TaskName))
+                blnOpenRecordset = mGlob.OpenRecordsetEx(objConn, objRS, "Select * from [PowerSearchtblAccountsList] where [TaskName] = " & _
+                                            mGlob.Quotes(TaskName))
             End If
 
             If blnOpenRecordset = True Then
@@ -639,18 +639,18 @@ Partial Public Class frmGrantPermissionWizard
                 Loop
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    ReportScheduling.DomainTreeHelpers.CloseRecordset(objRS, True)
+                    mGlob.CloseRecordset(objRS, True)
                 Else
-                    ReportScheduling.DomainTreeHelpers.CloseRecordsetEx(objRS)
+                    mGlob.CloseRecordsetEx(objRS)
                 End If
             End If
 
             ' The connection is closed only when it opened, and the recordset only when it opened,
             ' each by the close call matching its backend.
             If ADConnectionManager.BackEndDatabase = 0 Then
-                ReportScheduling.DomainTreeHelpers.CloseConnection(objConn)
+                mGlob.CloseConnection(objConn)
             Else
-                ReportScheduling.DomainTreeHelpers.CloseDBConnectionEx(objConn)
+                mGlob.CloseDBConnectionEx(objConn)
             End If
 
 

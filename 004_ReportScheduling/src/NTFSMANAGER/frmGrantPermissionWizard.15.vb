@@ -197,7 +197,7 @@ Partial Public Class frmGrantPermissionWizard
 
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mobjConnection = CreateObject("ADODB.Connection")
-                mconflag = ReportScheduling.DomainTreeHelpers.OpenConnection(mobjConnection, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                mconflag = mGlob.OpenConnection(mobjConnection, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
 
                 If mconflag Then
 
@@ -217,18 +217,18 @@ Partial Public Class frmGrantPermissionWizard
                 End If
 
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    ReportScheduling.DomainTreeHelpers.CloseRecordset(mobjRs, True)
+                    mGlob.CloseRecordset(mobjRs, True)
                 Else
-                    ReportScheduling.DomainTreeHelpers.CloseRecordsetEx(mobjRs)
+                    mGlob.CloseRecordsetEx(mobjRs)
                 End If
 
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    ReportScheduling.DomainTreeHelpers.CloseConnection(mobjConnection)
+                    mGlob.CloseConnection(mobjConnection)
                 Else
-                    ReportScheduling.DomainTreeHelpers.CloseDBConnectionEx(mobjConnection)
+                    mGlob.CloseDBConnectionEx(mobjConnection)
                 End If
             Else
-                mconflag = ReportScheduling.DomainTreeHelpers.OpenDBConnectionEx(mobjConnection, ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                mconflag = mGlob.OpenDBConnectionEx(mobjConnection, ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 strTableResName = ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
                 If mconflag Then
                     mobjRs = CreateObject("ADODB.Recordset")
@@ -246,16 +246,16 @@ Partial Public Class frmGrantPermissionWizard
                 End If
 
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                    ReportScheduling.DomainTreeHelpers.CloseRecordset(mobjRs, True)
+                    mGlob.CloseRecordset(mobjRs, True)
                 Else
-                    ReportScheduling.DomainTreeHelpers.CloseRecordsetEx(mobjRs)
+                    mGlob.CloseRecordsetEx(mobjRs)
                 End If
 
 
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                    ReportScheduling.DomainTreeHelpers.CloseConnection(mobjConnection)
+                    mGlob.CloseConnection(mobjConnection)
                 Else
-                    ReportScheduling.DomainTreeHelpers.CloseDBConnectionEx(mobjConnection)
+                    mGlob.CloseDBConnectionEx(mobjConnection)
                 End If
             End If
 
@@ -370,7 +370,7 @@ Partial Public Class frmGrantPermissionWizard
         Else
             ''For SQLDB loading DC Accounts
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                If ReportScheduling.DomainTreeHelpers.OpenSQLConnection(sqlconnectionobject, "") Then
+                If mGlob.OpenSQLConnection(sqlconnectionobject, "") Then
                     mSQLDataAdapter = New SqlDataAdapter(strSQLResultset, sqlconnectionobject)
                     mSQLDataAdapter.SelectCommand.Parameters.AddWithValue("@ServerName", "\\" & strServerName)
                     mdataset = New DataSet
@@ -379,7 +379,7 @@ Partial Public Class frmGrantPermissionWizard
                     objgrdview.DataSource = mdataset.Tables("ResultTable")
                     mSQLDataAdapter = Nothing
                 End If
-                ReportScheduling.DomainTreeHelpers.CloseSQLConnection(sqlconnectionobject, False)
+                mGlob.CloseSQLConnection(sqlconnectionobject, False)
             End If
         End If
 
@@ -679,7 +679,7 @@ Partial Public Class frmGrantPermissionWizard
     End Sub
 #End Region
 
-    Private Sub OnLoadLocalAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles grf.Click
+    Private Sub OnLoadLocalAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _cmdSelectAll.Click
         Try
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "cmdLoadLocalAccounts_Click")

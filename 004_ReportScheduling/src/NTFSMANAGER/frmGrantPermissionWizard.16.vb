@@ -27,8 +27,8 @@ Namespace NTFSMANAGER
             If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 objConn = CreateObject("ADODB.Connection")
                 objRS = CreateObject("ADODB.Recordset")
-                If (DomainTreeHelpers.OpenConnection(objConn, strDBName) = True) Then
-                    If (DomainTreeHelpers.OpenRecordSet(objRS, strSql, objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockBatchOptimistic) = True) Then
+                If (mGlob.OpenConnection(objConn, strDBName) = True) Then
+                    If (mGlob.OpenRecordSet(objRS, strSql, objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockBatchOptimistic) = True) Then
                         Do While objRS.EOF = False
                             ' Cancelling stops between rows. Accounts already added stay in the
                             ' list.
@@ -49,12 +49,12 @@ Namespace NTFSMANAGER
                 End If
                 ' This close runs even when opening failed. In the EnumData branch the close runs
                 ' only after a successful open.
-                DomainTreeHelpers.CloseConnection(objConn)
+                mGlob.CloseConnection(objConn)
             ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 ' Unlike the CollectData branch, objConn and objRS are still Nothing when passed
                 ' to these helpers.
-                If (DomainTreeHelpers.OpenDBConnectionEx(objConn, strDBName) = True) Then
-                    If (DomainTreeHelpers.OpenRecordsetEx(objConn, objRS, strSql) = True) Then
+                If (mGlob.OpenDBConnectionEx(objConn, strDBName) = True) Then
+                    If (mGlob.OpenRecordsetEx(objConn, objRS, strSql) = True) Then
                         Do While objRS.EOF = False
                             If (Me._cancelRequested = True) Then
                                 Exit Do
@@ -66,7 +66,7 @@ Namespace NTFSMANAGER
                             objRS.MoveNext()
                         Loop
                     End If
-                    DomainTreeHelpers.CloseDBConnectionEx(objConn)
+                    mGlob.CloseDBConnectionEx(objConn)
                 End If
             End If
         End Sub
@@ -88,8 +88,8 @@ Namespace NTFSMANAGER
             If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 objConn = CreateObject("ADODB.Connection")
                 objRS = CreateObject("ADODB.Recordset")
-                If (DomainTreeHelpers.OpenConnection(objConn, strDBName) = True) Then
-                    If (DomainTreeHelpers.OpenRecordSet(objRS, strSql, objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockBatchOptimistic) = True) Then
+                If (mGlob.OpenConnection(objConn, strDBName) = True) Then
+                    If (mGlob.OpenRecordSet(objRS, strSql, objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockBatchOptimistic) = True) Then
                         Do While objRS.EOF = False
                             If (Me._cancelRequested = True) Then
                                 Exit Do
@@ -102,10 +102,10 @@ Namespace NTFSMANAGER
                         Loop
                     End If
                 End If
-                DomainTreeHelpers.CloseConnection(objConn)
+                mGlob.CloseConnection(objConn)
             ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
-                If (DomainTreeHelpers.OpenDBConnectionEx(objConn, strDBName) = True) Then
-                    If (DomainTreeHelpers.OpenRecordsetEx(objConn, objRS, strSql) = True) Then
+                If (mGlob.OpenDBConnectionEx(objConn, strDBName) = True) Then
+                    If (mGlob.OpenRecordsetEx(objConn, objRS, strSql) = True) Then
                         Do While objRS.EOF = False
                             If (Me._cancelRequested = True) Then
                                 Exit Do
@@ -117,7 +117,7 @@ Namespace NTFSMANAGER
                             objRS.MoveNext()
                         Loop
                     End If
-                    DomainTreeHelpers.CloseDBConnectionEx(objConn)
+                    mGlob.CloseDBConnectionEx(objConn)
                 End If
             End If
         End Sub
@@ -223,7 +223,7 @@ Namespace NTFSMANAGER
             End Try
         End Sub
 
-        Private Sub OnAddAccountClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAddNewAccount.Click
+        Private Sub OnAddAccountClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _cmdMoveUp.Click
             Dim bFlag As Boolean
             Dim strAccountName As String
             Dim strServerName As String = String.Empty
@@ -232,7 +232,7 @@ Namespace NTFSMANAGER
             If Not String.IsNullOrEmpty(strAccountName) Then
                 ' Everyone skips the Domain\Account format check, and the comparison ignores case.
                 If (Not String.Equals("Everyone", strAccountName, StringComparison.InvariantCultureIgnoreCase)) Then
-                    bFlag = DomainTreeHelpers.IsValidAccountName(strAccountName)
+                    bFlag = mGlob.IsValidAccountName(strAccountName)
                 Else
                     bFlag = True
                 End If
@@ -246,7 +246,7 @@ Namespace NTFSMANAGER
                     Me.lvwSelectedAccounts.Items.Add(strTmpName, strAccountName, "")
                     Me._txtAccountSearch.Text = String.Empty
                 Else
-                    MessageBox.Show(DomainTreeHelpers.Quotes(strAccountName) & " already exists in the list.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    MessageBox.Show(mGlob.Quotes(strAccountName) & " already exists in the list.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 End If
             Else
                 MessageBox.Show("Enter a valid account name in Domain Name\Account Name format.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -360,7 +360,7 @@ Namespace NTFSMANAGER
 #End Region
 
 
-        Private Sub OnSpecifyAccountsHelp(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBrowseAccounts.Click
+        Private Sub OnSpecifyAccountsHelp(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _cmdRemoveAccount.Click
             ShowToolTip("Enter user or group account names for which you" & vbCrLf & "would like to Grant permissions on files/folders. " + vbCrLf + vbCrLf + _
                                 "Example. " + vbCrLf + "For Builtin account, BUILTIN\Administrators" + vbCrLf + "For domain account, <Domain Name>\<account Name>" + vbCrLf + "For Local account, <Server Name>\<Account name>", Me._txtAccountSearch, "Specify User/Group Accounts", System.Windows.Forms.ToolTipIcon.Info)
         End Sub

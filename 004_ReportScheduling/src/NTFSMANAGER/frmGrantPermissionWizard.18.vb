@@ -18,7 +18,7 @@ Partial Public Class frmGrantPermissionWizard
         Try
             ' Re-evaluated on every call, so the cap follows the current value of
             ' gFennodexEvalType.
-            If gFennodexEvalType = FENNODEXEvalType.FENNODEXEvaluation Then
+            If gVssEvalType = VSSEvalType.VssEvalTypeEval Then
                 _isEvaluationVersion = True
             Else
                 _isEvaluationVersion = False
@@ -485,7 +485,7 @@ Partial Public Class frmGrantPermissionWizard
     ''' cmdCancel is enabled only while lvwFolders still holds items, so removing the last folder
     ''' disables it.
     ''' </summary>
-    Private Sub OnRemoveFolderClick(ByVal sender As Object, ByVal e As EventArgs) Handles lDg1YZ.Click
+    Private Sub OnRemoveFolderClick(ByVal sender As Object, ByVal e As EventArgs) Handles _cmdAddAccount.Click
         RemoveListItem(lvwFolders)
         cmdCancel.Enabled = lvwFolders.Items.Count > 0
     End Sub

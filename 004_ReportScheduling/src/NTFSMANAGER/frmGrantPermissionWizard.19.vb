@@ -60,7 +60,7 @@ Partial Public Class frmGrantPermissionWizard
 
 #Region "Events"
 
-    Private Sub ShowProfileComboTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles sbtnDetail.Click
+    Private Sub ShowProfileComboTip(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _cmdRefresh.Click
         DomainTreeHelpers.ShowTipForUserProfile(ToolTipInfo, _cboAccountType, _cboAccountType)
     End Sub
 
@@ -254,7 +254,7 @@ Partial Public Class frmGrantPermissionWizard
 
     End Sub
 
-    Private Sub ShowReplaceRuleTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnReplaceRuleHelp.Click
+    Private Sub ShowReplaceRuleTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles _cmdBack.Click
         ShowToolTip("This option will remove all existing accounts that have explicitly assigned permissions for the selected shared folder(s)/file(s)" & vbNewLine & _
                          "and replace them with the selected accounts and permissions. Note that this will not remove inherited permissions from parent folder." & vbNewLine & vbNewLine & _
                          "Caution: All existing account permissions will be cleaned up completely and the newly selected permissions will be applied.", _optReadOnly, _
@@ -281,32 +281,32 @@ Partial Public Class frmGrantPermissionWizard
         MyToolTip = Nothing
     End Sub
 
-    Private Sub ShowReplaceAccountTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnReplaceAccountHelp.Click
+    Private Sub ShowReplaceAccountTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles SecondaryButton.Click
         ShowToolTip("If a selected account already exists in the current list of permissions, this option will replace all" & vbNewLine & _
                          "explicitly assigned account permissions with the newly selected permissions for the account.", AllowRadioButton, _
                          "Assignment Rule", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowAddPermissionTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAddPermissionHelp.Click
+    Private Sub ShowAddPermissionTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles BrowseButton2.Click
         ShowToolTip("If a selected account already exists in the current list of explicitly assigned permissions, " & vbNewLine & _
                         " this option will add the selected permissions to the existing list." & vbNewLine & _
                         "Note:  This option will retain all existing account permissions.", DenyRadioButton2, _
                         "Assignment Rule", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowInheritRuleTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnInheritRuleHelp.Click
+    Private Sub ShowInheritRuleTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles _cmdHelp.Click
         ShowToolTip("This option will allow the shared folder(s)/file(s) to inherit permissions from its parent object.", _optFullControl, _
                          "Advanced Rule", ToolTipIcon.Info)
 
     End Sub
 
-    Private Sub ShowCopyInheritedTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCopyInheritedHelp.Click
+    Private Sub ShowCopyInheritedTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles RemoveButton2.Click
         ShowToolTip("This option will copy the permission entries that were" & vbNewLine & _
                 "previously inherited from the parent to this object.", ThisFolderRadioButton, _
                 "Inheritance Rule", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowRemoveInheritanceTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRemoveInheritanceHelp.Click
+    Private Sub ShowRemoveInheritanceTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddButton.Click
         ShowToolTip("This option will remove the permission entries that were previously " & vbNewLine & _
                "inherited from the parent and keep only those permissions explicitly defined/granted here. " & vbNewLine & vbNewLine & _
                "Caution: Removing permission inheritance from parent may break permissions/policies designed" & vbNewLine & _
@@ -315,21 +315,21 @@ Partial Public Class frmGrantPermissionWizard
                 "Inheritance Rule", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowReplaceDescendantsTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnReplaceDescendantsHelp.Click
+    Private Sub ShowReplaceDescendantsTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles _cmdFinish.Click
         ShowToolTip("This option will remove explicitly defined permissions on all descendants of this object " & vbNewLine & _
                          "and replace them with inheritable permissions from this object.", _chkInheritPermissions, _
                          "Assignment Rule", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowExportTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnExportHelp.Click
+    Private Sub ShowExportTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles _cmdNext.Click
         ShowToolTip("This command will show and Export all explicitly defined permissions " & vbNewLine & _
                          "on all descendants of this object.", _cmdApply, _
                          "Assignment Rule", ToolTipIcon.Info)
 
     End Sub
 
-    Private Sub ShowAddPathTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAddPathHelp.Click
-        ShowHelpInfo("Add shared folder/file UNC path to the list for which you" & vbNewLine & _
+    Private Sub ShowAddPathTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles _cmdPreview.Click
+        ShowToolTip("Add shared folder/file UNC path to the list for which you" & vbNewLine & _
              "would like to grant permissions. The share UNC path " & vbNewLine & _
              " should be in the format '\\ComputerName\SharedFolder'" & vbNewLine & vbNewLine & _
              "Example. " & vbNewLine & _
@@ -337,15 +337,15 @@ Partial Public Class frmGrantPermissionWizard
             "\\server02.example\test folder" & vbNewLine, txtFolderPath, "Add UNC share path", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowImportPathTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnImportPathHelp.Click
-        ShowHelpInfo("The file should contain the UNC sharepath" & vbNewLine & _
+    Private Sub ShowImportPathTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles _cmdReset.Click
+        ShowToolTip("The file should contain the UNC sharepath" & vbNewLine & _
             "in the format '\\ComputerName\SharedFolder' with each entry in a separate line." & vbNewLine & vbNewLine & _
                         "Example. " & vbNewLine & _
              "\\server02.example\sample folder" & vbNewLine & _
              "\\server01.example\test folder" & vbNewLine, cmdImportFolderUNCPathFromFile, "Import UNC sharepaths list", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowSavedProfileTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnProfileDetailHelp.Click
+    Private Sub ShowSavedProfileTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles _cmdSkip.Click
         DomainTreeHelpers.ShowTipForUserProfile(ToolTipInfo, SelectionComboBox, SelectionComboBox)
     End Sub
 
@@ -418,10 +418,10 @@ Partial Public Class frmGrantPermissionWizard
                     ' When GB_FullVersion is False this lookup runs as well as the one below, and
                     ' a failure in either ends the import.
                     If Not NTFSManagerCommon.mGlob.GB_FullVersion Then
-                        If DomainTreeHelpers.GetComputerNameFromUncPath(strComputerPath, strComputerName) Then
-                            If DomainTreeHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, _
+                        If mGlob.GetComputerNameFromUncPath(strComputerPath, strComputerName) Then
+                            If mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, _
                              sDomainName, sSid, aErr) Then
-                                If DomainTreeHelpers.ISEmpty(sDomainName) Then
+                                If mGlob.ISEmpty(sDomainName) Then
                                     MsgBox("Unable to determine the domain to which the computer belongs.", _
                                              MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                     SelectionComboBox.Text = "--Select a Profile--"
@@ -447,10 +447,10 @@ Partial Public Class frmGrantPermissionWizard
                     ' A domain lookup that fails or returns an empty name ends the import at this
                     ' entry. If no computer name can be taken from the path, the lookup is skipped
                     ' and the path can still be added.
-                    If DomainTreeHelpers.GetComputerNameFromUncPath(strComputerPath, strComputerName) Then
-                        If DomainTreeHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, _
+                    If mGlob.GetComputerNameFromUncPath(strComputerPath, strComputerName) Then
+                        If mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, _
                            sDomainName, sSid, aErr) Then
-                            If DomainTreeHelpers.ISEmpty(sDomainName) Then
+                            If mGlob.ISEmpty(sDomainName) Then
                                 MsgBox("Unable to determine the domain to which the computer belongs.", _
                                     MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                 SelectionComboBox.Text = "--Select a Profile--"

@@ -15,7 +15,7 @@ Partial Class frmGrantPermissionWizard
     Public WithEvents lvwFolders As System.Windows.Forms.ListView
     Public WithEvents Label1 As System.Windows.Forms.Label
     Public WithEvents lblBanner As System.Windows.Forms.Label
-    Friend WithEvents AddServerButton As System.Windows.Forms.Button
+    Friend WithEvents AddServer As System.Windows.Forms.Button
     Friend WithEvents HelpToolTip As System.Windows.Forms.ToolTip
     Friend WithEvents ErrorToolTip As System.Windows.Forms.ToolTip
     Friend WithEvents DetailsPanel As System.Windows.Forms.Panel
@@ -67,24 +67,5 @@ Partial Class frmGrantPermissionWizard
     Friend WithEvents _cmdReset As System.Windows.Forms.Button
     Friend WithEvents _cmdSkip As System.Windows.Forms.Button
     Public WithEvents Label3 As System.Windows.Forms.Label
-    Friend WithEvents grf As System.Windows.Forms.Button
-    Friend WithEvents cmdAddNewAccount As System.Windows.Forms.Button
-    Friend WithEvents cmdBrowseAccounts As System.Windows.Forms.Button
-    Friend WithEvents lDg1YZ As System.Windows.Forms.Button
-    Friend WithEvents sbtnDetail As System.Windows.Forms.Button
-    Friend WithEvents btnReplaceRuleHelp As System.Windows.Forms.Button
-    Friend WithEvents btnReplaceAccountHelp As System.Windows.Forms.Button
-    Friend WithEvents btnAddPermissionHelp As System.Windows.Forms.Button
-    Friend WithEvents btnInheritRuleHelp As System.Windows.Forms.Button
-    Friend WithEvents btnCopyInheritedHelp As System.Windows.Forms.Button
-    Friend WithEvents btnRemoveInheritanceHelp As System.Windows.Forms.Button
-    Friend WithEvents btnReplaceDescendantsHelp As System.Windows.Forms.Button
-    Friend WithEvents btnExportHelp As System.Windows.Forms.Button
-    Friend WithEvents btnAddPathHelp As System.Windows.Forms.Button
-    Friend WithEvents btnImportPathHelp As System.Windows.Forms.Button
-    Friend WithEvents btnProfileDetailHelp As System.Windows.Forms.Button
-    Friend WithEvents gsh As System.Windows.Forms.Button
-    Friend WithEvents cmdSharedFolder As System.Windows.Forms.Button
-    Friend WithEvents pnlWizardPage As System.Windows.Forms.Panel
 End Class
 End Namespace

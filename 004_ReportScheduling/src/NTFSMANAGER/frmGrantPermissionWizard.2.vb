@@ -147,7 +147,7 @@ Partial Public Class frmGrantPermissionWizard
                 cmdAddFolder.Enabled = False
                 SelectionComboBox.Enabled = False
                 _cmdAddAccount.Enabled = False
-                lblWk.Enabled = False
+                AddServer.Enabled = False
                 txtFolderPath.Enabled = False
                 cmdImportFolderUNCPathFromFile.Enabled = False
             End If
@@ -552,6 +552,10 @@ Partial Public Class frmGrantPermissionWizard
             PermissionInfo = Value
         End Set
     End Property
+
+    Private m_bln_IsInputFromActionPane As Boolean
+    Private m_bln_IsInputFromProgram As Boolean
+    Private mstrSearchStatusbarmsg As String
 
     Public Property IsInputFromActionPane() As Boolean
         Get

@@ -15,9 +15,9 @@ Partial Public Class frmGrantPermissionWizard
 
 #Region "Methods"
     ''' <summary>
-    ''' Runs on gsh.Click; the tip anchors to InheritCheckBox, the option it explains.
+    ''' Runs on BrowseFolderButton.Click; the tip anchors to InheritCheckBox, the option it explains.
     ''' </summary>
-    Private Sub ShowInheritanceTooltip(ByVal e As System.Object, ByVal m As System.EventArgs) Handles gsh.Click
+    Private Sub ShowInheritanceTooltip(ByVal e As System.Object, ByVal m As System.EventArgs) Handles BrowseFolderButton.Click
         ShowToolTip("This option will grant permissions on subfolders and files that do not have inheritance set (non-inherited folders and files) with respect to the above options." + vbNewLine + "Note: If this option is checked, the subfolders and files must have the applicable rights for the owner or the currently logged on user to perform this operation.", InheritCheckBox, "Assignment Rule", ToolTipIcon.Info)
     End Sub
 #End Region

@@ -206,14 +206,14 @@ Partial Public Class frmGrantPermissionWizard
             ' Step 3 needs a selected permission and an access control type. The summary shows
             ' _optSubfoldersOnly as Allow and _optThisFolderOnly as Deny. Checking an advanced
             ' permission also needs more checked nodes.
-            If GetSelectedPermissions(Me.FolderTreeView) = True Then
+            If AdvanAdvenumChecked(Me.FolderTreeView) = True Then
                 If _optSubfoldersOnly.Checked = False And _optThisFolderOnly.Checked = False Then
                     MessageBox.Show("Select at least one access control type", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End If
 
 
-                If IsAdvancedPermissionChecked(Me.FolderTreeView) Then
+                If CheckAdvCheckBoxesChecked(Me.FolderTreeView) Then
                     If HasMultipleCheckedNodes(Me.FolderTreeView) = False Then
                         MessageBox.Show("Select at least one advanced permission", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
@@ -344,10 +344,10 @@ err_trap:
         If mGlob.GB_FullVersion = False Then
 
 
-            If DomainTreeHelpers.GetComputerNameFromUncPath(strFolderPath, strComputerName) Then
-                If DomainTreeHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomain, strNTFSDomainName, oErrors) = True Then
+            If mGlob.GetComputerNameFromUncPath(strFolderPath, strComputerName) Then
+                If mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomain, strNTFSDomainName, oErrors) = True Then
 
-                    If DomainTreeHelpers.ISEmpty(strDomain) Then
+                    If mGlob.ISEmpty(strDomain) Then
                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
 
 
@@ -372,10 +372,10 @@ err_trap:
 
         ' A successful lookup with an empty domain aborts the add. A failed lookup shows the first
         ' entry of oErrors, which is 1-based, or a generic message.
-        If DomainTreeHelpers.GetComputerNameFromUncPath(strFolderPath, strComputerName) Then
-            If DomainTreeHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomain, strNTFSDomainName, oErrors) = True Then
+        If mGlob.GetComputerNameFromUncPath(strFolderPath, strComputerName) Then
+            If mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomain, strNTFSDomainName, oErrors) = True Then
 
-                If DomainTreeHelpers.ISEmpty(strDomain) Then
+                If mGlob.ISEmpty(strDomain) Then
                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
 
 
@@ -399,7 +399,7 @@ err_trap:
         ' With both names known, the key is "D" & domain & "\" & NTFS domain name. For example,
         ' "CORP" and "corp.local" give "DCORP\corp.local". Otherwise the key is empty. Either way,
         ' the path must exist as a folder or a file when it is added.
-        If DomainTreeHelpers.ISEmpty(strDomain) = False And DomainTreeHelpers.ISEmpty(strNTFSDomainName) = False Then
+        If mGlob.ISEmpty(strDomain) = False And mGlob.ISEmpty(strNTFSDomainName) = False Then
             Dim strDomainKey As String = String.Empty
             strDomainKey = "D" & strDomain & "\" & strNTFSDomainName
 
@@ -674,16 +674,16 @@ error_trap:
         Dim count As Int16
         Dim gcnSharedFolder As Object = Nothing
 
-        Call DomainTreeHelpers.Zap("tblSharedFoldersList", strDataFile, "[ReportID] = " & DomainTreeHelpers.Quotes(strReportId))
+        Call mGlob.Zap("tblSharedFoldersList", strDataFile, "[ReportID] = " & mGlob.Quotes(strReportId))
 
         gcnSharedFolder = CreateObject("ADODB.Connection")
-        If DomainTreeHelpers.OpenConnection(gcnSharedFolder, strDataFile) = True Then
+        If mGlob.OpenConnection(gcnSharedFolder, strDataFile) = True Then
 
             Dim grsSharedFolder As Object = Nothing
             grsSharedFolder = CreateObject("ADODB.Recordset")
             ' The "1=2" filter opens an empty recordset, so AddNew works without reading existing
             ' rows.
-            If DomainTreeHelpers.OpenRecordSet(grsSharedFolder, "Select * from [tblSharedFoldersList] where 1=2", gcnSharedFolder, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic) = True Then
+            If mGlob.OpenRecordSet(grsSharedFolder, "Select * from [tblSharedFoldersList] where 1=2", gcnSharedFolder, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic) = True Then
 
                 For count = 0 To pVal.Items.Count - 1
 
@@ -713,10 +713,10 @@ error_trap:
                 Next count
 
 
-                DomainTreeHelpers.CloseRecordset(grsSharedFolder, True)
+                mGlob.CloseRecordset(grsSharedFolder, True)
             End If
 
-            DomainTreeHelpers.CloseConnection(gcnSharedFolder)
+            mGlob.CloseConnection(gcnSharedFolder)
         End If
 
     End Sub

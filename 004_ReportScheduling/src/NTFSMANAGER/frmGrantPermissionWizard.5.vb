@@ -49,7 +49,7 @@ Partial Public Class frmGrantPermissionWizard
     Private Sub AddSharedFolderItem(ByRef objListView As ListView, ByRef strFolderPath As String, ByRef colFolders As Microsoft.VisualBasic.Collection, ByVal strImageKey As String)
         On Error Resume Next
         ' The evaluation flag is recomputed on every call.
-        If gFennodexEvalType = FENNODEXEvalType.Evaluation Then
+        If gVssEvalType = VSSEvalType.VssEvalTypeEval Then
             _isEvaluationVersion = True
         Else
             _isEvaluationVersion = False
@@ -145,10 +145,10 @@ Partial Public Class frmGrantPermissionWizard
     Private Sub OnDomainNodeSelected(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.TreeViewEventArgs)
         Dim objNode As TreeNode = eventArgs.Node
         If objNode.FirstNode.ImageKey = "torch" Then
-            MainForm.msg.Text = "Searching servers in '" & objNode.Text & "' domain..."
+            MainForm.MessageLabel.Text = "Searching servers in '" & objNode.Text & "' domain..."
             ' DoEvents lets the status text repaint before it is cleared.
             Application.DoEvents()
-            MainForm.msg.Text = ""
+            MainForm.MessageLabel.Text = ""
         End If
     End Sub
 
@@ -206,9 +206,9 @@ Partial Public Class frmGrantPermissionWizard
     Private Sub OnTreeNodeAfterSelect(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.TreeViewEventArgs)
         Dim objNode As TreeNode = eventArgs.Node
         If objNode.FirstNode.ImageKey = "torch" Then
-            MainForm.msg.Text = "Searching servers in '" & objNode.Text & "' domain..."
+            MainForm.MessageLabel.Text = "Searching servers in '" & objNode.Text & "' domain..."
             Application.DoEvents()
-            MainForm.msg.Text = ""
+            MainForm.MessageLabel.Text = ""
         End If
     End Sub
 
@@ -398,10 +398,10 @@ Partial Public Class frmGrantPermissionWizard
 
         On Error GoTo ErrorResume
 
-        MainForm.OpenFileDialog1.FileName = ""
-        MainForm.OpenFileDialog1.Filter = "Text Documents (*.txt)|*.txt"
-        If MainForm.OpenFileDialog1.ShowDialog() = DialogResult.OK Then
-            _importFilePath = MainForm.OpenFileDialog1.FileName
+        MainForm.dlgOpen.FileName = ""
+        MainForm.dlgOpen.Filter = "Text Documents (*.txt)|*.txt"
+        If MainForm.dlgOpen.ShowDialog() = DialogResult.OK Then
+            _importFilePath = MainForm.dlgOpen.FileName
 
 
             If ISEmpty(_importFilePath) Then
@@ -414,7 +414,7 @@ Partial Public Class frmGrantPermissionWizard
 
                 mobjProcessingDialog.DialogCaption = "Importing..."
                 mobjProcessingDialog.DataCollectorObject = Me
-                mobjProcessingDialog.ProgressDialog = frmProgressDialog
+                mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialogForm
 
                 mobjProcessingDialog.ShowDialog()
 

@@ -88,7 +88,7 @@ Partial Public Class frmGrantPermissionWizard
         If objLVWServers.Items.Count > 0 Then objLVWServers.Items(0).Selected = True
     End Sub
 
-    Private Sub OnSelectEnterpriseShares(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSharedFolder.Click
+    Private Sub OnSelectEnterpriseShares(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles AddServer.Click
         'Function Name      : OnSelectEnterpriseShares
         'Purpose            : It Will select shared folder from enterprise
         On Error Resume Next

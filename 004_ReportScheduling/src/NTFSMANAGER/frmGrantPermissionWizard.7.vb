@@ -31,7 +31,7 @@ Partial Public Class frmGrantPermissionWizard
         HelpToolTip.RemoveAll()
     End Sub
 
-    Private Sub OnEnterKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles pnlWizardPage.KeyDown
+    Private Sub OnEnterKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles _txtAccountSearch.KeyDown
 
         If (e.KeyValue = Keys.Enter) Then
         End If
@@ -42,7 +42,7 @@ Partial Public Class frmGrantPermissionWizard
     ''' </summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
-    Private Sub HideTooltipsOnMouseDown(sender As Object, e As MouseEventArgs) Handles pnlWizardPage.MouseDown
+    Private Sub HideTooltipsOnMouseDown(sender As Object, e As MouseEventArgs) Handles _txtAccountSearch.MouseDown
 
         HelpToolTip.RemoveAll()
 

@@ -204,11 +204,11 @@ Partial Public Class frmGrantPermissionWizard
             objConnection = CreateObject("ADODB.Connection")
             ' The task's existing rows are deleted before the connection is opened. If opening
             ' then fails, the old rows are already gone.
-            Call DomainTreeHelpers.Zap("tblGrantSharedFoldersList", strSearchDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-            blnOK = DomainTreeHelpers.OpenConnection(objConnection, strSearchDBFullPath)
+            Call mGlob.Zap("tblGrantSharedFoldersList", strSearchDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
+            blnOK = mGlob.OpenConnection(objConnection, strSearchDBFullPath)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            Call DomainTreeHelpers.ZapSQLTable("[" + PrefixforTableName + "tblGrantSharedFoldersList]", strSearchDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-            blnOK = DomainTreeHelpers.OpenDBConnectionEx(objConnection, strSearchDBFullPath)
+            Call mGlob.ZapSQLTable("[" + PrefixforTableName + "tblGrantSharedFoldersList]", strSearchDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
+            blnOK = mGlob.OpenDBConnectionEx(objConnection, strSearchDBFullPath)
         End If
 
         If blnOK = True Then
@@ -216,9 +216,9 @@ Partial Public Class frmGrantPermissionWizard
                 objRecordSet = CreateObject("ADODB.Recordset")
                 ' The "where 1=2" filter returns no rows. It opens the table's columns only, for
                 ' AddNew.
-                blnRecordSet = DomainTreeHelpers.OpenRecordSet(objRecordSet, "Select * from [tblGrantSharedFoldersList] where 1=2", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                blnRecordSet = mGlob.OpenRecordSet(objRecordSet, "Select * from [tblGrantSharedFoldersList] where 1=2", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                blnRecordSet = DomainTreeHelpers.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [" + PrefixforTableName + "tblGrantSharedFoldersList] where 1=2")
+                blnRecordSet = mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [" + PrefixforTableName + "tblGrantSharedFoldersList] where 1=2")
             End If
 
             If blnRecordSet = True Then
@@ -262,15 +262,15 @@ Partial Public Class frmGrantPermissionWizard
                     objRecordSet.Update()
                 Next
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call DomainTreeHelpers.CloseRecordset(objRecordSet, True)
+                    Call mGlob.CloseRecordset(objRecordSet, True)
                 Else
-                    Call DomainTreeHelpers.CloseRecordsetEx(objRecordSet)
+                    Call mGlob.CloseRecordsetEx(objRecordSet)
                 End If
             End If
             If ADConnectionManager.BackEndDatabase = 0 Then
-                Call DomainTreeHelpers.CloseConnection(objConnection)
+                Call mGlob.CloseConnection(objConnection)
             Else
-                Call DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+                Call mGlob.CloseDBConnectionEx(objConnection)
             End If
 
         End If
@@ -292,20 +292,20 @@ Partial Public Class frmGrantPermissionWizard
         Dim strIncludeFiles As String
 
         ' An empty database path or report ID exits before anything is deleted.
-        If DomainTreeHelpers.ISEmpty(strDBFullPath) Then Exit Sub
-        If DomainTreeHelpers.ISEmpty(strReportID) Then Exit Sub
+        If mGlob.ISEmpty(strDBFullPath) Then Exit Sub
+        If mGlob.ISEmpty(strReportID) Then Exit Sub
 
         If ADConnectionManager.BackEndDatabase = 0 Then
             ' The delete runs before the connection is opened. If opening fails, the task's
             ' previous options are removed and none are written.
-            Call DomainTreeHelpers.Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+            Call mGlob.Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
             objConn = CreateObject("ADODB.Connection")
-            blnOK = DomainTreeHelpers.OpenConnection(objConn, strDBFullPath)
+            blnOK = mGlob.OpenConnection(objConn, strDBFullPath)
         Else
             ' On the non-zero backend the table name uses the fixed "PowerSearch" prefix, not a
             ' caller-supplied one.
-            Call DomainTreeHelpers.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-            blnOK = DomainTreeHelpers.OpenDBConnectionEx(objConn, strDBFullPath)
+            Call mGlob.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
+            blnOK = mGlob.OpenDBConnectionEx(objConn, strDBFullPath)
         End If
 
         If blnOK = True Then
@@ -313,9 +313,9 @@ Partial Public Class frmGrantPermissionWizard
             If ADConnectionManager.BackEndDatabase = 0 Then
                 objRS = CreateObject("ADODB.Recordset")
                 ' The "WHERE 1=2" filter gives an empty recordset, used only for AddNew.
-                blnRSFlag = DomainTreeHelpers.OpenRecordSet(objRS, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE 1=2", objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                blnRSFlag = mGlob.OpenRecordSet(objRS, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE 1=2", objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             Else
-                blnRSFlag = DomainTreeHelpers.OpenRecordsetEx(objConn, objRS, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE 1=2")
+                blnRSFlag = mGlob.OpenRecordsetEx(objConn, objRS, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE 1=2")
             End If
 
             If blnRSFlag = True Then
@@ -332,16 +332,16 @@ Partial Public Class frmGrantPermissionWizard
                 objRS.Update()
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call DomainTreeHelpers.CloseRecordset(objRS, True)
+                    Call mGlob.CloseRecordset(objRS, True)
                 Else
-                    Call DomainTreeHelpers.CloseRecordsetEx(objRS)
+                    Call mGlob.CloseRecordsetEx(objRS)
                 End If
             End If
 
             If ADConnectionManager.BackEndDatabase = 0 Then
-                Call DomainTreeHelpers.CloseConnection(objConn)
+                Call mGlob.CloseConnection(objConn)
             Else
-                Call DomainTreeHelpers.CloseDBConnectionEx(objConn)
+                Call mGlob.CloseDBConnectionEx(objConn)
             End If
 
         End If
@@ -350,16 +350,16 @@ Partial Public Class frmGrantPermissionWizard
 LineExit:
         If objRS IsNot Nothing Then
             If ADConnectionManager.BackEndDatabase = 0 Then
-                Call DomainTreeHelpers.CloseRecordset(objRS, True)
+                Call mGlob.CloseRecordset(objRS, True)
             Else
-                Call DomainTreeHelpers.CloseRecordsetEx(objRS)
+                Call mGlob.CloseRecordsetEx(objRS)
             End If
         End If
         If objConn IsNot Nothing Then
             If ADConnectionManager.BackEndDatabase = 0 Then
-                Call DomainTreeHelpers.CloseConnection(objConn)
+                Call mGlob.CloseConnection(objConn)
             Else
-                Call DomainTreeHelpers.CloseDBConnectionEx(objConn)
+                Call mGlob.CloseDBConnectionEx(objConn)
             End If
         End If
 
@@ -388,14 +388,14 @@ ErrHandler:
         Try
             If ADConnectionManager.BackEndDatabase = 0 Then
                 objADOConnection = CreateObject("ADODB.Connection")
-                blnOK = DomainTreeHelpers.OpenConnection(objADOConnection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                blnOK = mGlob.OpenConnection(objADOConnection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
                 ' The Access table name has no prefix. The SQL Server name below is prefixed with
                 ' the resource name from GetTableResName.
-                strSQL = "Update [tblGrantHostsListForObjectEnum] Set [TaskName]=" + DomainTreeHelpers.Quotes(strTaskName) + "where [TaskName]=" + DomainTreeHelpers.Quotes(Me._currentDomain)
+                strSQL = "Update [tblGrantHostsListForObjectEnum] Set [TaskName]=" + mGlob.Quotes(strTaskName) + "where [TaskName]=" + mGlob.Quotes(Me._currentDomain)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                blnOK = DomainTreeHelpers.OpenDBConnectionEx(objADOConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                blnOK = mGlob.OpenDBConnectionEx(objADOConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 strTableName = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
-                strSQL = "Update [" + strTableName + "tblGrantHostsListForObjectEnum] Set [TaskName]=" + DomainTreeHelpers.Quotes(strTaskName) + "where [TaskName]=" + DomainTreeHelpers.Quotes(Me._currentDomain)
+                strSQL = "Update [" + strTableName + "tblGrantHostsListForObjectEnum] Set [TaskName]=" + mGlob.Quotes(strTaskName) + "where [TaskName]=" + mGlob.Quotes(Me._currentDomain)
             End If
 
             If blnOK Then
@@ -403,9 +403,9 @@ ErrHandler:
                 ' the statement changes nothing.
                 objADOConnection.Execute(strSQL)
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call DomainTreeHelpers.CloseConnection(objADOConnection)
+                    Call mGlob.CloseConnection(objADOConnection)
                 Else
-                    Call DomainTreeHelpers.CloseDBConnectionEx(objADOConnection)
+                    Call mGlob.CloseDBConnectionEx(objADOConnection)
                 End If
 
             End If

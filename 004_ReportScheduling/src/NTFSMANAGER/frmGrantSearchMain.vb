@@ -170,7 +170,7 @@ Public Class frmGrantSearchMain
         BRSelectionInfoObject.IsDialogCancelled = False
         BRSelectionInfoObject.SelectedAceTypes = SelectedAcetypes
         BRSelectionInfoObject.SelectedApplyonto = objstrApplyonto
-        BRSelectionInfoObject.ReportKey = DomainTreeHelpers.REPORT_ID
+        BRSelectionInfoObject.ReportKey = mGlob.REPORT_ID
         BRSelectionInfoObject.SearchReportName = SearchReportName
         BRSelectionInfoObject.SelectedAccounts = SelectedAccounts
         BRSelectionInfoObject.ResetAllPermissions = ResetAllPermissions
@@ -182,7 +182,7 @@ Public Class frmGrantSearchMain
         BRSelectionInfoObject.AllowInheritance = AllowInheritance
         BRSelectionInfoObject.CopyInheritance = CopyInheritance
         BRSelectionInfoObject.RemoveInheritance = RemoveInheritance
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
 
 ' Reached both on success and through Resume from ErrHandler, so the cursor is restored and window
 ' updates are unlocked on every path.
@@ -191,7 +191,7 @@ ExitFunc:
             objSearchItems = Nothing
         End If
         Cursor.Current = Cursors.Default
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         Exit Sub
 ErrHandler:
         Call NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "frmARKBuiltinReport", "PrepareFolderPermissionsReport")
@@ -216,7 +216,7 @@ ErrHandler:
             If Me.lstSavedReports.SelectedItems.Count > 0 Then
                 selectedReportName = Me.lstSavedReports.SelectedItems.Item(0).Text
                 ' Nothing is removed unless the user answers Yes.
-                Delresult = MessageBox.Show("Do you want to delete search " & DomainTreeHelpers.Quotes(selectedReportName) & "?", "NTFS Security Manager", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                Delresult = MessageBox.Show("Do you want to delete search " & mGlob.Quotes(selectedReportName) & "?", "NTFS Security Manager", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                 If Delresult = DialogResult.Yes Then
                     Call RemoveSearch(selectedReportName)
                 End If
@@ -244,9 +244,9 @@ ErrHandler:
                 ' name ends in this computer's name. Rows match on TaskName equal to the quoted
                 ' search name.
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    Call DomainTreeHelpers.Zap(strTablename, NTFSManagerCommon.mGlob.CurrentPath("PermissionManager.dat", True), "[TaskName]=" & DomainTreeHelpers.Quotes(SearchName))
+                    Call mGlob.Zap(strTablename, NTFSManagerCommon.mGlob.CurrentPath("PermissionManager.dat", True), "[TaskName]=" & mGlob.Quotes(SearchName))
                 Else
-                    Call DomainTreeHelpers.ZapSQLTable("PermissionManager" & strTablename, "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & DomainTreeHelpers.Quotes(SearchName))
+                    Call mGlob.ZapSQLTable("PermissionManager" & strTablename, "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & mGlob.Quotes(SearchName))
                 End If
 
             Next
@@ -272,7 +272,7 @@ ErrHandler:
                 ' MObjReportInfo must be set by the caller before Edit is clicked; if it is
                 ' Nothing, the exception is logged and the wizard never opens.
                 MObjReportInfo.IsSearchReport = True
-                MObjReportInfo.ReportKey = DomainTreeHelpers.REPORT_ID
+                MObjReportInfo.ReportKey = mGlob.REPORT_ID
 
                 objfrmGrantPermission.ManagerSelectionInfoObject = objReportInfo
                 objfrmGrantPermission.IsSearchLoaded = True

@@ -32,7 +32,7 @@ Public Class frmHistoryWindow
 
         Dim objProgressbar As New ProgressDialogForm()
         ' Marquee style because none of these operations reports a percentage.
-        objProgressbar.ProgressDialog.Style = ProgressBarStyle.Marquee
+        objProgressbar.ProgressControl.Style = ProgressBarStyle.Marquee
         objProgressbar.lblPercentage.Visible = False
         ' Each operation gets a new ReportProgress with Me as its data collector, replacing the
         ' instance created with the field.
@@ -203,7 +203,7 @@ Public Class frmHistoryWindow
                     ' ExportPath. If deleting the files or the folder throws, the handler below
                     ' logs it and the record stays in tblArchiveHistory. Directory.Delete without
                     ' the recursive flag throws when subfolders remain.
-                    DomainTreeHelpers.Zap("tblArchiveHistory", mGlob.CurrentPath("Archive.src", True), "ExportPath =" & DomainTreeHelpers.Quotes(path))
+                    mGlob.Zap("tblArchiveHistory", mGlob.CurrentPath("Archive.src", True), "ExportPath =" & mGlob.Quotes(path))
                 End If
             End If
 
@@ -313,7 +313,7 @@ Public Class frmHistoryWindow
     End Sub
     Public Sub ClearArchiveHistory()
         Try
-            DomainTreeHelpers.Zap("tblArchiveHistory", mGlob.CurrentPath("Archive.src", True), "")
+            mGlob.Zap("tblArchiveHistory", mGlob.CurrentPath("Archive.src", True), "")
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadArchiveHistory")
         End Try

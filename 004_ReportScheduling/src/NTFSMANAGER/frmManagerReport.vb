@@ -73,7 +73,7 @@ Public Class frmManagerReport
         Me.Text = "Permissions Manager Report"
         ' Runs after the window is closed, so the shared StopMerge flag is left False for whatever
         ' uses it next.
-        DomainTreeHelpers.StopMerge = False
+        mGlob.StopMerge = False
     End Sub
     Private Sub frmManagerReport_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Dim keycode As Short, Shift As Short
@@ -531,7 +531,7 @@ ErrHandler:
         If e.Button = MouseButtons.Right Then
             Grd1.Focus()
             Call SetMenuFor("Grid")
-            Grd1.ContextMenuStrip = My.Forms.MainForm.mnuMain
+            Grd1.ContextMenuStrip = My.Forms.MainForm.mnuContectMenu
             ' The main form's menu is reused as the grid's context menu after SetMenuFor switches
             ' it to the grid state.
             Grd1.ContextMenuStrip.Show(Grd1, New System.Drawing.Point(e.X, e.Y))

@@ -161,7 +161,7 @@ Public Class frmManagerReports
         DomainTreeHelpers.FormUnLoad()
         ' The shared StopMerge flag is cleared after unload, so the next report window starts with
         ' it False.
-        DomainTreeHelpers.StopMerge = False
+        mGlob.StopMerge = False
     End Sub
 
 #End Region
@@ -213,14 +213,14 @@ Public Class frmManagerReports
         ' Removes the designer placeholder columns Column1 and Column2 before any report fills the
         ' grid.
         Grd1.ColumnCount = 0
-        DomainTreeHelpers.GI_ActiveWindows += 1
+        mGlob.GI_ActiveWindows += 1
         ' Sets the cancelled indicator for this window at load.
         Call form_Resize(Me, New System.EventArgs())
         If My.Forms.MainForm.tmrAction.Enabled = True Then
             ' The form needs a parent at load. Width is five sixths of the parent's client width,
             ' widened by the action pane minus the splitter panel and 3 when tmrAction runs, e.g.
             ' 1200 - 200 = 1000. The fraction rounds on assignment, so 1000 - 1000 / 6 gives 833.
-            Me.Width = Me.Parent.DisplayRectangle.Width - (Me.Parent.DisplayRectangle.Width / 6) + My.Forms.MainForm.fraActionPane.Width - My.Forms.MainForm.pnlspMain.Width - 3
+            Me.Width = Me.Parent.DisplayRectangle.Width - (Me.Parent.DisplayRectangle.Width / 6) + My.Forms.MainForm.fraActionPane.Width - My.Forms.MainForm.Splitter1.Width - 3
         Else
             Me.Width = Me.Parent.DisplayRectangle.Width - (Me.Parent.DisplayRectangle.Width / 6)
         End If
@@ -329,7 +329,7 @@ Public Class frmManagerReports
         objPA.GrantReport()
         txtCurrentlyProcessedFolderName.Visible = False
         txtStatus.Text = "Loading data..."
-        Call DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32)
+        Call mGlob.LockWindowUpdate(Me.Handle.ToInt32)
         ' Back end 0 reads PowerSearch.dat in the program path and back end 1 reads a database
         ' named after this computer. Any other value leaves strQueryPath empty.
         If ADConnectionManager.BackEndDatabase = 0 Then
@@ -494,7 +494,7 @@ Public Class frmManagerReports
             ' Painting of the form stays locked while the grid fills. The one release is
             ' LockWindowUpdate(0) near the end of this method, which both branches reach, so it
             ' must stay after every fill.
-            Call DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32)
+            Call mGlob.LockWindowUpdate(Me.Handle.ToInt32)
 
             If ADConnectionManager.BackEndDatabase = 0 Then
                 strQueryPath = mGlob.CurrentPath("PowerSearch.dat", True)
@@ -524,7 +524,7 @@ Public Class frmManagerReports
             txtStatus.Visible = False
             txtCurrentlyProcessedFolderName.Visible = False
         Else
-            Call DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32)
+            Call mGlob.LockWindowUpdate(Me.Handle.ToInt32)
             objR.EnumMode = ADConnectionManager.EnumerationMode
 
             ' Domains and servers together come first, then domains alone, then servers alone.
@@ -614,7 +614,7 @@ Public Class frmManagerReports
         End If
 
         GeneratedLabel.Text = "Generated on: " & ReportDate
-        Call DomainTreeHelpers.LockWindowUpdate(0)
+        Call mGlob.LockWindowUpdate(0)
         objR = Nothing
         ' Only non-search permission reports, which take the domain and server path above, reset
         ' their stored scan profile and server settings after the run.
@@ -667,9 +667,9 @@ Public Class frmManagerReports
                     Dim ResultTable As New DataTable()
                     Call SavePermissionDataInTableForReportViwer(Grd1, ResultTable)
                     ' The two "Nothing" arguments are literal text, not null references.
-                    Call DomainTreeHelpers.ShowReportViewerForPermissionReports(Me, ResultTable, ReportViewAction.ShowExportDialog, strFieldDisplayName, "Nothing", "Nothing", ReportDate)
+                    Call DomainTreeHelpers.ShowReportViewerForPermissionReports(Me, ResultTable, ReportViewerShowTypeEnum.ShowExportDialog, strFieldDisplayName, "Nothing", "Nothing", ReportDate)
                 Else
-                    Call DomainTreeHelpers.ShowReportViewerEX(Me, strReportViewerSQLQuery, strReportDBName, ReportViewAction.ShowExportDialog, strFieldDisplayName, "Nothing", "Nothing", False, ReportDate)
+                    Call DomainTreeHelpers.ShowReportViewerEX(Me, strReportViewerSQLQuery, strReportDBName, ReportViewerShowTypeEnum.ShowExportDialog, strFieldDisplayName, "Nothing", "Nothing", False, ReportDate)
                 End If
 
             Case "preview"
@@ -682,9 +682,9 @@ Public Class frmManagerReports
                 If objSelectioninfo.IspermissionReport Then
                     Dim ResultTable1 As New DataTable()
                     Call SavePermissionDataInTableForReportViwer(Grd1, ResultTable1)
-                    Call DomainTreeHelpers.ShowReportViewerForPermissionReports(Me, ResultTable1, ReportViewAction.ShowReportViewWindow, strFieldDisplayName, "Nothing", "Nothing", ReportDate)
+                    Call DomainTreeHelpers.ShowReportViewerForPermissionReports(Me, ResultTable1, ReportViewerShowTypeEnum.ShowReportViewWindow, strFieldDisplayName, "Nothing", "Nothing", ReportDate)
                 Else
-                    Call DomainTreeHelpers.ShowReportViewerEX(Me, strReportViewerSQLQuery, strReportDBName, ReportViewAction.ShowReportViewWindow, strFieldDisplayName, "Nothing", "Nothing", False, ReportDate)
+                    Call DomainTreeHelpers.ShowReportViewerEX(Me, strReportViewerSQLQuery, strReportDBName, ReportViewerShowTypeEnum.ShowReportViewWindow, strFieldDisplayName, "Nothing", "Nothing", False, ReportDate)
                 End If
 
             Case "print"
@@ -821,7 +821,7 @@ MYERR:
 
             Call SetMenuFor("Grid", 0, 0)
 
-            Grd1.ContextMenuStrip = My.Forms.MainForm.GridContextMenu
+            Grd1.ContextMenuStrip = My.Forms.MainForm.mnuContectMenu
 
             Grd1.ContextMenuStrip.Show(Grd1, New Point(eventArgs.X, eventArgs.Y))
 

@@ -31,8 +31,8 @@ Public Class frmNewUserProfile
                         Exit Sub
                     End If
                 Else
-                    DomainTreeHelpers.ShowTip(HelpToolTip, "Please retype your user name in one of the following formats:" + vbCrLf + " domain\username (or workgroup\username or computername\username)", txtUserName, "Stored User Names and Passwords", ToolTipIcon.Info)
-                    DomainTreeHelpers.ShowTip(HelpToolTip, "Please retype your user name in one of the following formats:" + vbCrLf + " domain\username (or workgroup\username or computername\username)", txtUserName, "Stored User Names and Passwords", ToolTipIcon.Info)
+                    mGlob.ShowTip(HelpToolTip, "Please retype your user name in one of the following formats:" + vbCrLf + " domain\username (or workgroup\username or computername\username)", txtUserName, "Stored User Names and Passwords", ToolTipIcon.Info)
+                    mGlob.ShowTip(HelpToolTip, "Please retype your user name in one of the following formats:" + vbCrLf + " domain\username (or workgroup\username or computername\username)", txtUserName, "Stored User Names and Passwords", ToolTipIcon.Info)
                 End If
             End If
 
@@ -78,21 +78,21 @@ Public Class frmNewUserProfile
                         If String.Equals(txtPassword.Text.ToString, txtxConfirmPassword.Text.ToString) Then
                             IsValid = True
                         Else
-                            DomainTreeHelpers.ShowTip(HelpToolTip, "Password and confirm password must be same.", txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
-                            DomainTreeHelpers.ShowTip(HelpToolTip, "Password and confirm password must be same.", txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
+                            mGlob.ShowTip(HelpToolTip, "Password and confirm password must be same.", txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
+                            mGlob.ShowTip(HelpToolTip, "Password and confirm password must be same.", txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
                         End If
                     Else
-                        DomainTreeHelpers.ShowTip(HelpToolTip, "Enter password.", txtxConfirmPassword, "NTFS Security Manager", ToolTipIcon.Info)
-                        DomainTreeHelpers.ShowTip(HelpToolTip, "Enter password.", txtxConfirmPassword, "NTFS Security Manager", ToolTipIcon.Info)
+                        mGlob.ShowTip(HelpToolTip, "Enter password.", txtxConfirmPassword, "NTFS Security Manager", ToolTipIcon.Info)
+                        mGlob.ShowTip(HelpToolTip, "Enter password.", txtxConfirmPassword, "NTFS Security Manager", ToolTipIcon.Info)
                     End If
                 Else
-                    DomainTreeHelpers.ShowTip(HelpToolTip, "Enter password.", txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
-                    DomainTreeHelpers.ShowTip(HelpToolTip, "Enter password.", txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
+                    mGlob.ShowTip(HelpToolTip, "Enter password.", txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
+                    mGlob.ShowTip(HelpToolTip, "Enter password.", txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
                 End If
             Else
-                DomainTreeHelpers.ShowTip(HelpToolTip, "Please retype your user name in one of the following formats:" + vbCrLf + _
+                mGlob.ShowTip(HelpToolTip, "Please retype your user name in one of the following formats:" + vbCrLf + _
                                                        " domain\username (or workgroup\username or computername\username)", txtUserName, "NTFS Security Manager", ToolTipIcon.Info)
-                DomainTreeHelpers.ShowTip(HelpToolTip, "Please retype your user name in one of the following formats:" + vbCrLf + _
+                mGlob.ShowTip(HelpToolTip, "Please retype your user name in one of the following formats:" + vbCrLf + _
                                                        " domain\username (or workgroup\username or computername\username)", txtUserName, "NTFS Security Manager", ToolTipIcon.Info)
             End If
             Return IsValid

@@ -102,7 +102,7 @@ Public Class frmPermissionReports
             ' When the action pane timer is enabled, the width also adds the pane width and
             ' subtracts the collapsed label and 3. For example, a parent 1200 wide gives 1200 -
             ' 200 = 1000. Me.Parent must be set, or this line throws.
-            Me.Width = Me.Parent.DisplayRectangle.Width - (Me.Parent.DisplayRectangle.Width / 6) + MainForm.fraActionPane.Width - MainForm.lblCollapsed.Width - 3
+            Me.Width = Me.Parent.DisplayRectangle.Width - (Me.Parent.DisplayRectangle.Width / 6) + MainForm.fraActionPane.Width - MainForm.Splitter1.Width - 3
         Else
             Me.Width = Me.Parent.DisplayRectangle.Width - (Me.Parent.DisplayRectangle.Width / 6)
         End If
@@ -435,11 +435,11 @@ Public Class frmPermissionReports
                         Dim objResultTable As New DataTable
 
                         SavePermissionDataInTableForReportViwer(Me.Grd1, objResultTable)
-                        ShowReportViewerForPermissionReports(Me, objResultTable, ReportViewAction.ShowExportDialog, FieldDisplayName, "Nothing", "Nothing", ReportDate)
+                        ShowReportViewerForPermissionReports(Me, objResultTable, ReportViewerShowTypeEnum.ShowExportDialog, FieldDisplayName, "Nothing", "Nothing", ReportDate)
 
                     Else
 
-                        ShowReportViewerEX(Me, ReportViewerSQLQuery, ReportDBName, ReportViewAction.ShowExportDialog, FieldDisplayName, "Nothing", "Nothing", False, ReportDate)
+                        ShowReportViewerEX(Me, ReportViewerSQLQuery, ReportDBName, ReportViewerShowTypeEnum.ShowExportDialog, FieldDisplayName, "Nothing", "Nothing", False, ReportDate)
                     End If
 
                 Case preview.Name
@@ -453,12 +453,12 @@ Public Class frmPermissionReports
                         Dim objResultTable As New DataTable
 
                         SavePermissionDataInTableForReportViwer(Me.Grd1, objResultTable)
-                        ShowReportViewerForPermissionReports(Me, objResultTable, ReportViewAction.ShowReportViewWindow, FieldDisplayName, "Nothing", "Nothing", ReportDate)
+                        ShowReportViewerForPermissionReports(Me, objResultTable, ReportViewerShowTypeEnum.ShowReportViewWindow, FieldDisplayName, "Nothing", "Nothing", ReportDate)
 
                     Else
 
 
-                        ShowReportViewerEX(Me, ReportViewerSQLQuery, ReportDBName, ReportViewAction.ShowReportViewWindow, FieldDisplayName, "Nothing", "Nothing", False, ReportDate)
+                        ShowReportViewerEX(Me, ReportViewerSQLQuery, ReportDBName, ReportViewerShowTypeEnum.ShowReportViewWindow, FieldDisplayName, "Nothing", "Nothing", False, ReportDate)
                     End If
                 ' Print, filter and customize do nothing here, and their buttons are hidden in the
                 ' designer.
@@ -556,7 +556,7 @@ Public Class frmPermissionReports
         If e.Button = Windows.Forms.MouseButtons.Right Then
             Grd1.Focus()
             SetMenuFor("Grid", 0, 0)
-            Grd1.ContextMenuStrip = MainForm.ctxGrid
+            Grd1.ContextMenuStrip = MainForm.mnuContectMenu
             Grd1.ContextMenuStrip.Show(Grd1, New System.Drawing.Point(e.X, e.Y))
             Grd1.ContextMenuStrip.Close()
         End If

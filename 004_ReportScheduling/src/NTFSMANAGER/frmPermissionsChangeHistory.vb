@@ -160,7 +160,7 @@ Public Class frmPermissionsChangeHistory
             ' Width is five sixths of the main window plus the action pane, minus the splitter and
             ' 3 pixels. For example, a 1200 px display with a 250 px pane and a 5 px splitter
             ' gives 1000 + 250 - 5 - 3 = 1242.
-            Me.Width = CInt(MainForm.DisplayRectangle.Width - (MainForm.DisplayRectangle.Width / 6) + MainForm.fraActionPane.Width - MainForm.ActionPaneSplitter.Width - 3)
+            Me.Width = CInt(MainForm.DisplayRectangle.Width - (MainForm.DisplayRectangle.Width / 6) + MainForm.fraActionPane.Width - MainForm.Splitter1.Width - 3)
         Else
             Me.Width = CInt(MainForm.DisplayRectangle.Width - (MainForm.DisplayRectangle.Width / 6))
         End If
@@ -257,7 +257,7 @@ ErrHandler:
         If e.Button = System.Windows.Forms.MouseButtons.Right Then
             dgvReportViewer.Focus()
             SetMenuFor("Grid", 0, 0)
-            dgvReportViewer.ContextMenuStrip = MainForm.mnugrid
+            dgvReportViewer.ContextMenuStrip = MainForm.mnuContectMenu
             dgvReportViewer.ContextMenuStrip.Show(dgvReportViewer, New Point(e.X, e.Y))
             dgvReportViewer.ContextMenuStrip.Close()
         End If

@@ -249,11 +249,11 @@ Partial Public Class frmPermissionsModifier
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub OnAddDomainClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddDomainButton.Click
+    Private Sub OnAddDomainClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AuxiliaryButtonThree.Click
         Try
             ' Domains come from Active Directory only in DOMAIN_MODE. In other modes the user only
             ' gets a message.
-            If ADConnectionManager.EnumerationMode = EnumerationMode.DOMAIN_MODE Then
+            If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
 
                 Call ADConnectionManager.GetBindingOptions("", False, Nothing)
                 ' AllowDomainSelection picks the fill mode, "unchecked" or "computers", for both
@@ -317,7 +317,7 @@ Partial Public Class frmPermissionsModifier
             strnode = _fallbackFolderPath
             ' Reset on every click so the limit message shows again each time a click is blocked.
             _evalWarningShown = False
-            If gVssEvalType = VSSEvalType.FREEWare Then
+            If gVssEvalType = VSSEvalType.VssEvalTypeEval Then
                 _isLicensed = True
             Else
                 _isLicensed = False
@@ -331,7 +331,7 @@ Partial Public Class frmPermissionsModifier
                     Managerinfo.ReportCategory = "Permission Manager"
                     Managerinfo.IspermissionReport = True
                     Managerinfo.IsSearchReport = True
-                    DomainTreeHelpers.IsSearchReport = True
+                    mGlob.IsSearchReport = True
                     control = New frmGrantPermissionWizard
                 Else
                     Managerinfo = Nothing
@@ -397,7 +397,7 @@ Partial Public Class frmPermissionsModifier
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub OnRefreshDomainClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefreshDomainButton.Click
+    Private Sub OnRefreshDomainClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AuxiliaryButtonSix.Click
         Try
             FolderTree.Nodes.Clear()
             AuxiliaryButtonFive.Enabled = False
@@ -424,9 +424,9 @@ Partial Public Class frmPermissionsModifier
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub ReloadDomainTree(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddComputersButton.Click
+    Private Sub ReloadDomainTree(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolbarButtonTwo.Click
         Try
-            If ADConnectionManager.EnumerationMode = EnumerationMode.DOMAIN_MODE Then
+            If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
 
                 Call ADConnectionManager.GetBindingOptions("", False, Nothing)
                 ' Saved share profiles and local drives are loaded only when domain selection is
@@ -455,7 +455,7 @@ Partial Public Class frmPermissionsModifier
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub OnDomainRefreshButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DomainRefreshButton.Click
+    Private Sub OnDomainRefreshButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolbarButtonThree.Click
         Try
             FolderTree.Nodes.Clear()
             AuxiliaryButtonFive.Enabled = False
@@ -497,7 +497,7 @@ Partial Public Class frmPermissionsModifier
             SelectedAccount.Clear()
             _evalWarningShown = False
 
-            If gVssEvalType = VSSEvalType.FREEWare Then
+            If gVssEvalType = VSSEvalType.VssEvalTypeEval Then
                 _isLicensed = True
             Else
                 _isLicensed = False

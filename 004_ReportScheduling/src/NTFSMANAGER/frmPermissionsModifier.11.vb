@@ -122,7 +122,7 @@ Partial Public Class frmPermissionsModifier
         AddBasicAccount(sender, e)
     End Sub
 
-    Private Sub AddBasicAccount(ByVal sender As Object, ByVal e As EventArgs) Handles cmdAddBasicAccount.Click
+    Private Sub AddBasicAccount(ByVal sender As Object, ByVal e As EventArgs) Handles BrowseButton.Click
         Dim objAccountSelection As frmAccountSelection = Nothing
         Dim objPermissionMgr As NTFSManagerCommon.PermissionManagerinfo = Nothing
         Dim strSharePath As String = String.Empty
@@ -134,7 +134,7 @@ Partial Public Class frmPermissionsModifier
             objPermissionMgr.ReportCategory = "Permission Manager"
             objPermissionMgr.IspermissionReport = True
             objPermissionMgr.IsSearchReport = True
-            DomainTreeHelpers.IsSearchReport = True
+            mGlob.IsSearchReport = True
 
             strSharePath = _fallbackFolderPath
             objAccountSelection = New frmAccountSelection
@@ -143,7 +143,7 @@ Partial Public Class frmPermissionsModifier
             ' Because this flag is reset on every click, the limit message appears on every
             ' refused click, not just the first.
             _evalWarningShown = False
-            If NTFSManagerCommon.gVssEvalType = NTFSManagerCommon.VSSEvalType.MultiUsers Then
+            If NTFSManagerCommon.gVssEvalType = NTFSManagerCommon.VSSEvalType.VssEvalTypeEval Then
                 _isLicensed = True
             Else
                 _isLicensed = False

@@ -71,11 +71,6 @@ Partial Class frmPermissionsModifier
     Friend WithEvents SizeColumn As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents DateColumn As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents TypeColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents AddComputersButton As System.Windows.Forms.Button
-    Friend WithEvents DomainRefreshButton As System.Windows.Forms.Button
     Friend WithEvents tsbAddBasicAccount As System.Windows.Forms.ToolStripButton
-    Friend WithEvents cmdAddBasicAccount As System.Windows.Forms.Button
-    Friend WithEvents ApplyPermissionsButton As System.Windows.Forms.Button
-    Friend WithEvents ClearGrantsButton As System.Windows.Forms.Button
 End Class
 End Namespace

@@ -185,10 +185,10 @@ Partial Public Class frmPermissionsModifier
     ''' <remarks></remarks>
     Public Property lstindex() As List(Of Integer)
         Get
-            Return indexList
+            Return _indexList
         End Get
         Set(ByVal value As List(Of Integer))
-            indexList = value
+            _indexList = value
         End Set
     End Property
     ''' <summary>
@@ -293,7 +293,7 @@ Partial Public Class frmPermissionsModifier
 LetContinue:
         ' Both the normal path and the error path end here, so the window-update lock is released
         ' and the cursor is restored even if loading fails.
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         Cursor.Current = Cursors.Default
         Exit Sub
 
@@ -471,11 +471,11 @@ ErrHandler:
                 If RootNode.Nodes.ContainsKey("#FOLDER#") Then
                     RootNode.Nodes.Item("#FOLDER#").Remove()
                 End If
-                If DomainTreeHelpers.GetComputerNameFromUncPath(servernode, Servername) Then
+                If mGlob.GetComputerNameFromUncPath(servernode, Servername) Then
                     ' IntPtr.ToInt32 throws OverflowException if the handle value does not fit in
                     ' 32 bits. The Catch would then log that error.
-                    If DomainTreeHelpers.GetComputerDomainName(Servername, Nothing, Nothing, True, Me.Handle.ToInt32(), DomainName, SIDString, SIDtype) Then
-                        If Not DomainTreeHelpers.ISEmpty(DomainName) Then
+                    If mGlob.GetComputerDomainName(Servername, Nothing, Nothing, True, Me.Handle.ToInt32(), DomainName, SIDString, SIDtype) Then
+                        If Not mGlob.ISEmpty(DomainName) Then
 
                             ' Unlike the other branches, this one sets _folderPath but not
                             ' _fallbackFolderPath, which keeps the empty value from the reset at
@@ -500,10 +500,10 @@ ErrHandler:
                 ' The node must have at least three ancestors. For example, a great-grandparent
                 ' "CORP" and a parent "FS1" give "CORP\FS1".
                 ProcessshareinputandConnect(RootNode.Parent.Parent.Parent.Text + "\" + RootNode.Parent.Text, True, RootNode, True)
-                If DomainTreeHelpers.GetComputerNameFromUncPath(servernode, Servername) Then
+                If mGlob.GetComputerNameFromUncPath(servernode, Servername) Then
 
-                    If DomainTreeHelpers.GetComputerDomainName(Servername, Nothing, Nothing, True, Me.Handle.ToInt32(), DomainName, SIDString, SIDtype) Then
-                        If Not DomainTreeHelpers.ISEmpty(DomainName) Then
+                    If mGlob.GetComputerDomainName(Servername, Nothing, Nothing, True, Me.Handle.ToInt32(), DomainName, SIDString, SIDtype) Then
+                        If Not mGlob.ISEmpty(DomainName) Then
                             _folderPath = RootNode.Text
                             _fallbackFolderPath = _folderPath
                             Me.ShowProcessingDialog()

@@ -30,7 +30,7 @@ Partial Public Class frmPermissionsModifier
                 If Not blnIsRefresh Then
 
                     Dim statusReportTableName As String = "Reports-Enumeration-Shares"
-                    Dim databasename As String = IIf(ADConnectionManager.BackEndDatabase() = DatabaseType.Access, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))
+                    Dim databasename As String = IIf(ADConnectionManager.BackEndDatabase() = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))
                     If CheckReportStatus(strServerList, statusReportTableName, databasename, GObj_DataHandler.GetTableResName("Enumerator")) Then
                         CollectFolderInfoForServers(strServerList, False)
                     End If
@@ -67,7 +67,7 @@ Partial Public Class frmPermissionsModifier
                 If Not blnIsRefresh Then
 
                     Dim statusReportTableName As String = "Reports-Enumeration-Shares"
-                    Dim databasename As String = IIf(ADConnectionManager.BackEndDatabase() = DatabaseType.Access, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))
+                    Dim databasename As String = IIf(ADConnectionManager.BackEndDatabase() = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))
                     If CheckReportStatus(strServerList, statusReportTableName, databasename, GObj_DataHandler.GetTableResName("Enumerator")) Then
                         CollectFolderInfoForServers(strServerList, False)
                     End If
@@ -77,7 +77,7 @@ Partial Public Class frmPermissionsModifier
                 End If
 
 
-                Dim dbpath As String = IIf(ADConnectionManager.BackEndDatabase() = DatabaseType.Access, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))
+                Dim dbpath As String = IIf(ADConnectionManager.BackEndDatabase() = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))
                 LoadSharesToTreeView(strServerList, ReferenceNode, dbpath, GObj_DataHandler.GetTableResName("Enumerator"), True, ISProfile)
                 Cursor.Current = Cursors.Default
             End If
@@ -116,7 +116,7 @@ Partial Public Class frmPermissionsModifier
                 End If
 
                 colSharedFoldersInfo = New Microsoft.VisualBasic.Collection
-                If ADConnectionManager.BackEndDatabase() = DatabaseType.Access Then
+                If ADConnectionManager.BackEndDatabase() = mGlob.DatabaseOption.MDB Then
                     strracecondtion = CreateObject("ADODB.Connection")
                     If OpenConnection(strracecondtion, prDbPath) Then
                         rsracecondition = CreateObject("ADODB.Recordset")
@@ -188,7 +188,7 @@ Partial Public Class frmPermissionsModifier
         Dim Server As String = Mid(status_reportname, InStr(status_reportname, "-") + 1)
 
         If ComputerlistReport.Count > 0 Then
-            If ADConnectionManager.BackEndDatabase() = DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase() = mGlob.DatabaseOption.MDB Then
                 strTableResName = String.Empty
             End If
 
@@ -248,7 +248,7 @@ Partial Public Class frmPermissionsModifier
 
             Next
 
-            If ADConnectionManager.BackEndDatabase() = DatabaseType.Access Then
+            If ADConnectionManager.BackEndDatabase() = mGlob.DatabaseOption.MDB Then
 
                 GObj_DataHandler.CheckDb("Enumerator")
             ElseIf ADConnectionManager.BackEndDatabase() = DatabaseType.SQL Then

@@ -245,7 +245,7 @@ PermissionUpdation:
                ' ModifierReport runs only when both are non-blank. The branch for allow and deny
                ' together leaves _currentFolderPath empty, so that case writes no report.
                _currentFolderPath = String.Empty
-               OLDadvancedpermission = String.Empty
+               _popupFolderPath = String.Empty
                ModifierLog(Nothing, "New Values:", shareEnum.Shares(0).sharepath, selectedaccountname, BuildBasicPermissionText(), True, "This folder, Subfolders and files")
                BuildBasicPermissionText()
                If infotostore.IsErrorFreeStatus = True Then
@@ -258,14 +258,14 @@ PermissionUpdation:
                      finalstatus += errorText
                   Next
                End If
-               If (Not String.IsNullOrWhiteSpace(OLDadvancedpermission) And Not String.IsNullOrWhiteSpace(_currentFolderPath)) Then
-                  DomainTreeHelpers.ModifierReport("Update Basic Permission", shareEnum.Shares(0).sharepath, selectedaccountname, OLDadvancedpermission, True, _currentFolderPath, finalstatus, "This folder, subfolders and files")
+               If (Not String.IsNullOrWhiteSpace(_popupFolderPath) And Not String.IsNullOrWhiteSpace(_currentFolderPath)) Then
+                  DomainTreeHelpers.ModifierReport("Update Basic Permission", shareEnum.Shares(0).sharepath, selectedaccountname, _popupFolderPath, True, _currentFolderPath, finalstatus, "This folder, subfolders and files")
                End If
             Else
                ' This is the same reset as in the basic branch. AdvAllowDenyPermission sets the
                ' fields that are checked before ModifierReport.
                _currentFolderPath = String.Empty
-               OLDadvancedpermission = String.Empty
+               _popupFolderPath = String.Empty
                ModifierLog(Nothing, "New Values:", shareEnum.Shares(0).sharepath, selectedaccountname, AdvAllowDenyPermission, True, GetAppliesToText(shareEnum.Shares(0).sharepath, propagationflag, inheritanceflag))
                AdvAllowDenyPermission()
                If infotostore.IsErrorFreeStatus = True Then
@@ -278,8 +278,8 @@ PermissionUpdation:
                      finalstatus += errorText
                   Next
                End If
-               If (Not String.IsNullOrWhiteSpace(OLDadvancedpermission) And Not String.IsNullOrWhiteSpace(_currentFolderPath)) Then
-                  DomainTreeHelpers.ModifierReport("Update Advanced Permission", shareEnum.Shares(0).sharepath, selectedaccountname, OLDadvancedpermission, True, _currentFolderPath, finalstatus, GetAppliesToText(shareEnum.Shares(0).sharepath, propagationflag, inheritanceflag))
+               If (Not String.IsNullOrWhiteSpace(_popupFolderPath) And Not String.IsNullOrWhiteSpace(_currentFolderPath)) Then
+                  DomainTreeHelpers.ModifierReport("Update Advanced Permission", shareEnum.Shares(0).sharepath, selectedaccountname, _popupFolderPath, True, _currentFolderPath, finalstatus, GetAppliesToText(shareEnum.Shares(0).sharepath, propagationflag, inheritanceflag))
                End If
             End If
 
@@ -412,16 +412,16 @@ PermissionUpdation:
       Dim permission As String = String.Empty
       If (GetBasicAllowedRights And GetBasicDeniedRights) Then
          permission = "Allow permissions:" & GetBasicAllowedRights.ToString & "   Deny permissions:" & GetBasicDeniedRights.ToString
-         OLDadvancedpermission = permission
+         _popupFolderPath = permission
       ElseIf GetBasicAllowedRights Or GetBasicDeniedRights Then
          If GetBasicAllowedRights Then
             permission = "Allow permissions:" & GetBasicAllowedRights.ToString
             _currentFolderPath = "Allow"
-            OLDadvancedpermission = GetBasicAllowedRights.ToString
+            _popupFolderPath = GetBasicAllowedRights.ToString
          Else
             permission = "Deny permissions:" & GetBasicDeniedRights.ToString
             _currentFolderPath = "Deny"
-            OLDadvancedpermission = GetBasicDeniedRights.ToString
+            _popupFolderPath = GetBasicDeniedRights.ToString
          End If
       End If
       Return permission
@@ -435,16 +435,16 @@ PermissionUpdation:
       Dim permission As String = String.Empty
       If (GetAdvancedAllowedRights And GetAdvancedDeniedRights) Then
          permission = "Allow permissions:" & GetAdvancedAllowedRights.ToString & "   Deny permissions:" & GetAdvancedDeniedRights.ToString
-         OLDadvancedpermission = permission
+         _popupFolderPath = permission
       ElseIf GetAdvancedAllowedRights Or GetAdvancedDeniedRights Then
          If GetAdvancedAllowedRights Then
             permission = "Allow permissions:" & GetAdvancedAllowedRights.ToString
             _currentFolderPath = "Allow"
-            OLDadvancedpermission = GetAdvancedAllowedRights.ToString
+            _popupFolderPath = GetAdvancedAllowedRights.ToString
          Else
             permission = "Deny permissions:" & GetAdvancedDeniedRights.ToString
             _currentFolderPath = "Deny"
-            OLDadvancedpermission = GetAdvancedDeniedRights.ToString
+            _popupFolderPath = GetAdvancedDeniedRights.ToString
          End If
       End If
       Return permission

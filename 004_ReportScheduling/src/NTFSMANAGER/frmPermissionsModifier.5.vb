@@ -201,9 +201,9 @@ Partial Public Class frmPermissionsModifier
                 Exit Sub
             End If
         Else
-            ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(strUNCPath, HostName)
-            ReportScheduling.DomainTreeHelpers.GetComputerDomainName(HostName, False, strFolderName, True, Me.Handle.ToInt32(), DomainName, UserName, ADOconObject)
-            If ReportScheduling.DomainTreeHelpers.ISEmpty(DomainName) = False And ReportScheduling.DomainTreeHelpers.ISEmpty(UserName) = False Then
+            mGlob.GetComputerNameFromUncPath(strUNCPath, HostName)
+            mGlob.GetComputerDomainName(HostName, False, strFolderName, True, Me.Handle.ToInt32(), DomainName, UserName, ADOconObject)
+            If mGlob.ISEmpty(DomainName) = False And mGlob.ISEmpty(UserName) = False Then
 
 
                 ' Both existing folders and existing files are accepted; anything else shows an
@@ -326,7 +326,7 @@ err_cmdAddFolder_Click:
         mobjProcessingDialog = New ReportScheduling.ProgressDialogController
         mobjProcessingDialog.DialogCaption = "Enumerating..."
         mobjProcessingDialog.DataCollectorObject = Me
-        mobjProcessingDialog.ProgressDialog = My.Forms.frmStatusDialog
+        mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialogForm
         mobjProcessingDialog.ShowDialog()
     End Sub
 

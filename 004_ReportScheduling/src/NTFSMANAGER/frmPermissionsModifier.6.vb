@@ -79,12 +79,12 @@ Partial Public Class frmPermissionsModifier
                 ' Catch logs the error with the controls still disabled.
                 ProcessshareinputandConnect(tvwClickedNode.Parent.Parent.Parent.Text & "\" & tvwClickedNode.Parent.Text, True, tvwClickedNode, True)
                 'Get the Computername from share name
-                If DomainTreeHelpers.GetComputerNameFromUncPath(_currentUncPath, mstrComputerName) Then
+                If mGlob.GetComputerNameFromUncPath(_currentUncPath, mstrComputerName) Then
                     'Get the Computer domain of the selected item
-                    If DomainTreeHelpers.GetComputerDomainName(mstrComputerName, Nothing, Nothing, True, Handle.ToInt32, mstrDomainName, mstrUserName, lngReserved) Then
+                    If mGlob.GetComputerDomainName(mstrComputerName, Nothing, Nothing, True, Handle.ToInt32, mstrDomainName, mstrUserName, lngReserved) Then
                         ' An empty domain skips account loading, but execution still falls through
                         ' to the check handling below.
-                        If DomainTreeHelpers.ISEmpty(mstrDomainName) = False Then
+                        If mGlob.ISEmpty(mstrDomainName) = False Then
                             ' IsErrorFreeStatus is read only after "EnumerateAccounts" has run,
                             ' and the grids and ACL are filled only when it is true.
                             statusupdater.StartProcess(Nothing, "EnumerateAccounts", Nothing)
@@ -117,10 +117,10 @@ Partial Public Class frmPermissionsModifier
                 _currentUncPath = tvwClickedNode.Name
                 _fallbackFolderPath = _currentUncPath
                 'Get the Computername from selected file/folder name
-                If DomainTreeHelpers.GetComputerNameFromUncPath(_currentUncPath, mstrComputerName) Then
+                If mGlob.GetComputerNameFromUncPath(_currentUncPath, mstrComputerName) Then
                     'Get the Computer domain of the selected item
-                    If DomainTreeHelpers.GetComputerDomainName(mstrComputerName, Nothing, Nothing, True, Handle.ToInt32, mstrDomainName, mstrUserName, lngReserved) Then
-                        If DomainTreeHelpers.ISEmpty(mstrDomainName) = False Then
+                    If mGlob.GetComputerDomainName(mstrComputerName, Nothing, Nothing, True, Handle.ToInt32, mstrDomainName, mstrUserName, lngReserved) Then
+                        If mGlob.ISEmpty(mstrDomainName) = False Then
                             statusupdater.StartProcess(Nothing, "EnumerateAccounts", Nothing)
                             If IsErrorFreeStatus Then
                                 FillAccountGridWithDelegate(SecondaryGrid, ResultsGrid)
@@ -152,10 +152,10 @@ Partial Public Class frmPermissionsModifier
                 _currentUncPath = tvwClickedNode.Text
                 _fallbackFolderPath = _currentUncPath
                 'Get the Computername among selected node
-                If DomainTreeHelpers.GetComputerNameFromUncPath(_currentUncPath, mstrComputerName) Then
+                If mGlob.GetComputerNameFromUncPath(_currentUncPath, mstrComputerName) Then
                     'Get the Computer domain of the selected item
-                    If DomainTreeHelpers.GetComputerDomainName(mstrComputerName, Nothing, Nothing, True, Handle.ToInt32, mstrDomainName, mstrUserName, lngReserved) Then
-                        If DomainTreeHelpers.ISEmpty(mstrDomainName) = False Then
+                    If mGlob.GetComputerDomainName(mstrComputerName, Nothing, Nothing, True, Handle.ToInt32, mstrDomainName, mstrUserName, lngReserved) Then
+                        If mGlob.ISEmpty(mstrDomainName) = False Then
                             statusupdater.StartProcess(Nothing, "EnumerateAccounts", Nothing)
                             If IsErrorFreeStatus Then
                                 FillAccountGridWithDelegate(SecondaryGrid, ResultsGrid)
@@ -246,7 +246,7 @@ Partial Public Class frmPermissionsModifier
                             'If yes the selected node's child node that has the key "#USER_NAME#" will be removed
                             tvwClickedNode.Nodes("#USER_NAME#").Remove()
                         End If
-                        MainForm.msg.Text = "Searching shares inServers/Workstations '" & tvwClickedNode.Text & "' ..."
+                        MainForm.MessageLabel.Text = "Searching shares inServers/Workstations '" & tvwClickedNode.Text & "' ..."
                         ' For a "server" node the prefix is the grandparent's text; for
                         ' "scanserver" it is the parent's (see the "scanserver" branch below).
                         ' Each relies on its own tree depth.
@@ -254,7 +254,7 @@ Partial Public Class frmPermissionsModifier
                         ' Lets the status text paint before it is cleared. Other queued events,
                         ' including tree events, can also run during this call.
                         System.Windows.Forms.Application.DoEvents()
-                        MainForm.msg.Text = ""
+                        MainForm.MessageLabel.Text = ""
                     End If
                 End If
                 ' Reached for a "scanserver" node only when it is "checked1", per the enclosing
@@ -275,10 +275,10 @@ Partial Public Class frmPermissionsModifier
                                 'If yes the selected node's child node that has the key "#USER_NAME#" will be removed
                                 tvwClickedNode.Nodes("#USER_NAME#").Remove()
                             End If
-                            MainForm.msg.Text = "Searching shares inServers/Workstations '" & tvwClickedNode.Text & "' ..."
+                            MainForm.MessageLabel.Text = "Searching shares inServers/Workstations '" & tvwClickedNode.Text & "' ..."
                             ProcessManualUserServerInput(tvwClickedNode.Parent.Text & "\" & tvwClickedNode.Text, False, tvwClickedNode, True)
                             System.Windows.Forms.Application.DoEvents()
-                            MainForm.msg.Text = ""
+                            MainForm.MessageLabel.Text = ""
                         End If
                     End If
                 End If
@@ -415,7 +415,7 @@ Partial Public Class frmPermissionsModifier
         'Convert the keydata to short variable
         Dim bytShiftValue As Short = e.KeyData \ &H10000
         'Get the flag value from IgnoreKeyboardInputForNodeSelection by passing the keycode
-        _ignoreKeyboardInput = DomainTreeHelpers.IgnoreKeyboardInputForNodeSelection(bytKeyCode)
+        _ignoreKeyboardInput = mGlob.IgnoreKeyboardInputForNodeSelection(bytKeyCode)
         'If no equal to flase control is passed to the next statment
         If _ignoreKeyboardInput = False Then
             'Assign bytkeycode value to 0

@@ -53,9 +53,9 @@ Partial Public Class frmPermissionsModifier
 
                     ProcessshareinputandConnect(ActiveNode.Parent.Parent.Parent.Text & "\" & ActiveNode.Parent.Text, True, ActiveNode, True)
 
-                    If (DomainTreeHelpers.GetComputerNameFromUncPath(_currentUncPath, strservername) = True) Then
-                        If (DomainTreeHelpers.GetComputerDomainName(strservername, Nothing, Nothing, True, Me.Handle.ToInt32, strdefaultdomainname, strdistinguishedname, objAllTrusts) = True) Then
-                            If Not (DomainTreeHelpers.ISEmpty(strdefaultdomainname)) Then
+                    If (mGlob.GetComputerNameFromUncPath(_currentUncPath, strservername) = True) Then
+                        If (mGlob.GetComputerDomainName(strservername, Nothing, Nothing, True, Me.Handle.ToInt32, strdefaultdomainname, strdistinguishedname, objAllTrusts) = True) Then
+                            If Not (mGlob.ISEmpty(strdefaultdomainname)) Then
                                 ' The "EnumerateAccounts" name is matched in
                                 ' OnStatusProcessStarted, which reads _currentUncPath, so that
                                 ' field must be assigned before this call. IsErrorFreeStatus,
@@ -94,9 +94,9 @@ Partial Public Class frmPermissionsModifier
                     ' Folder, file and scan-share nodes carry their full path in Name (the node
                     ' key), not in Text.
                     _currentUncPath = ActiveNode.Name
-                    If (DomainTreeHelpers.GetComputerNameFromUncPath(_currentUncPath, strservername) = True) Then
-                        If (DomainTreeHelpers.GetComputerDomainName(strservername, Nothing, Nothing, True, Me.Handle.ToInt32, strdefaultdomainname, strdistinguishedname, objAllTrusts) = True) Then
-                            If Not (DomainTreeHelpers.ISEmpty(strdefaultdomainname)) Then
+                    If (mGlob.GetComputerNameFromUncPath(_currentUncPath, strservername) = True) Then
+                        If (mGlob.GetComputerDomainName(strservername, Nothing, Nothing, True, Me.Handle.ToInt32, strdefaultdomainname, strdistinguishedname, objAllTrusts) = True) Then
+                            If Not (mGlob.ISEmpty(strdefaultdomainname)) Then
                                 statusupdater.StartProcess(Nothing, "EnumerateAccounts", Nothing)
 
                                 If IsErrorFreeStatus = True Then
@@ -171,13 +171,13 @@ Partial Public Class frmPermissionsModifier
                             If (ActiveNode.Nodes.ContainsKey("#USER_NAME#")) Then
                                 ActiveNode.Nodes("#USER_NAME#").Remove()
                             End If
-                            My.Forms.MainForm.msg.Text = "Searching shares inServers/Workstations '" & ActiveNode.Text & "' ..."
+                            My.Forms.MainForm.MessageLabel.Text = "Searching shares inServers/Workstations '" & ActiveNode.Text & "' ..."
                             ' A "server" node sits one level deeper than a "scanserver" node, so
                             ' its domain text comes from the grandparent instead of the parent.
                             ProcessManualUserServerInput((ActiveNode.Parent.Parent.Text & "\" & ActiveNode.Text), False, ActiveNode, False)
                             ' Pending messages are processed before the status text is cleared.
                             Application.DoEvents()
-                            My.Forms.MainForm.msg.Text = ""
+                            My.Forms.MainForm.MessageLabel.Text = ""
                         End If
                     End If
                     If (ActiveNode.Tag = "scanserver") Then
@@ -192,10 +192,10 @@ Partial Public Class frmPermissionsModifier
                                 End If
 
 
-                                My.Forms.MainForm.msg.Text = "Searching shares inServers/Workstations '" & ActiveNode.Text & "' ..."
+                                My.Forms.MainForm.MessageLabel.Text = "Searching shares inServers/Workstations '" & ActiveNode.Text & "' ..."
                                 ProcessManualUserServerInput((ActiveNode.Parent.Text & "\" & ActiveNode.Text), False, ActiveNode, True)
                                 Application.DoEvents()
-                                My.Forms.MainForm.msg.Text = ""
+                                My.Forms.MainForm.MessageLabel.Text = ""
                             End If
                         End If
                     End If
@@ -317,10 +317,10 @@ Partial Public Class frmPermissionsModifier
         Dim errMessage As String = ""
 
         ' A path with no resolvable computer name produces no message at all.
-        If (DomainTreeHelpers.GetComputerNameFromUncPath(strpath, strservername) = True) Then
-            If (DomainTreeHelpers.GetComputerDomainName(strservername, Nothing, Nothing, True, Me.Handle.ToInt32, strdefaultdomainname, strdistinguishedname, objAllTrusts) = True) Then
+        If (mGlob.GetComputerNameFromUncPath(strpath, strservername) = True) Then
+            If (mGlob.GetComputerDomainName(strservername, Nothing, Nothing, True, Me.Handle.ToInt32, strdefaultdomainname, strdistinguishedname, objAllTrusts) = True) Then
 
-                If Not (DomainTreeHelpers.ISEmpty(strdefaultdomainname)) Then
+                If Not (mGlob.ISEmpty(strdefaultdomainname)) Then
 
                 Else
                     MsgBox("Unable to Enumerate the Share Directory list.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
@@ -477,13 +477,13 @@ Partial Public Class frmPermissionsModifier
     ''' </summary>
     Private Sub LoadAvailableDomains()
         Dim rptobjinfo As New SearchInfo
-        DomainTreeHelpers.IsInputAlreadyGiven = True
+        mGlob.IsInputAlreadyGiven = True
         rptobjinfo.IsPermissionsReport = True
-        rptobjinfo.ReportID = DomainTreeHelpers.REPORT_ID
+        rptobjinfo.ReportID = mGlob.REPORT_ID
         rptobjinfo.EnableApplyToOption = False
         rptobjinfo.OperationMode = True
         rptobjinfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
-        My.Forms.MainForm.msg.Text = "Loading available domains..."
+        My.Forms.MainForm.MessageLabel.Text = "Loading available domains..."
         If rptobjinfo.AllowDomainSelection = True Then
             DomainTreeHelpers.FillTreeWithScanProfileComputersWithDomains(FolderTree, rptobjinfo.LoadOnlyDomain, False, "unchecked", False, True)
             LoadSavedShareProfiles(FolderTree)

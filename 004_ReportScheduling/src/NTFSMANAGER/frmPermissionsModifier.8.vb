@@ -442,9 +442,9 @@ Partial Public Class frmPermissionsModifier
                 ' The computer name is taken from the UNC path and then resolved to a computer and
                 ' domain. The path is added only when both resolve; otherwise nothing is added and
                 ' no message is shown.
-                ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(folderPath, computerName)
-                ReportScheduling.DomainTreeHelpers.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32, resolvedComputer, resolvedDomain, domainEntry)
-                If Not ReportScheduling.DomainTreeHelpers.ISEmpty(resolvedComputer) And Not ReportScheduling.DomainTreeHelpers.ISEmpty(resolvedDomain) Then
+                mGlob.GetComputerNameFromUncPath(folderPath, computerName)
+                mGlob.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32, resolvedComputer, resolvedDomain, domainEntry)
+                If Not mGlob.ISEmpty(resolvedComputer) And Not mGlob.ISEmpty(resolvedDomain) Then
                     ' An existing file is accepted as well as a folder. Both are added to the
                     ' folder tree the same way.
                     If System.IO.Directory.Exists(folderPath) Then

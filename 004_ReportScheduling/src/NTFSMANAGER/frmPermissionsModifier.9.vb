@@ -49,18 +49,18 @@ Partial Public Class frmPermissionsModifier
 
     Private Sub BrowseImportFile(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' The file name is cleared so the dialog does not open prefilled with the previous choice.
-        My.Forms.MainForm.OpenFileDialog1.FileName = ""
-        My.Forms.MainForm.OpenFileDialog1.Filter = "Text Documents (*.txt)|*.txt"
-        If My.Forms.MainForm.OpenFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            _importFilePath = My.Forms.MainForm.OpenFileDialog1.FileName
+        My.Forms.MainForm.dlgOpen.FileName = ""
+        My.Forms.MainForm.dlgOpen.Filter = "Text Documents (*.txt)|*.txt"
+        If My.Forms.MainForm.dlgOpen.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            _importFilePath = My.Forms.MainForm.dlgOpen.FileName
         End If
-        If Not DomainTreeHelpers.ISEmpty(_importFilePath) Then
+        If Not mGlob.ISEmpty(_importFilePath) Then
             mobjupdateDialog = New ReportScheduling.ProgressDialogController
             mobjupdateDialog.DialogCaption = "Importing..."
             ' The ProcessingDialog is given this form as its data collector, and it shows modally
             ' until CloseDialog is called.
             mobjupdateDialog.DataCollectorObject = Me
-            mobjupdateDialog.ProgressDialog = My.Forms.frmProgressDialog
+            mobjupdateDialog.ProgressDialog = My.Forms.ProgressDialogForm
             mobjupdateDialog.ShowDialog()
         End If
 
@@ -103,7 +103,7 @@ Partial Public Class frmPermissionsModifier
         Dim strActualComputer As String = ""
 
         ' Ensure that user have specified flat file name.
-        If Not DomainTreeHelpers.ISEmpty(strFilePathName) Then
+        If Not mGlob.ISEmpty(strFilePathName) Then
 
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
@@ -143,13 +143,13 @@ Partial Public Class frmPermissionsModifier
                     Dim strErrorDesc As Object = Nothing
 
                     ' Call the subroutine to get the computer name from UNC path..
-                    DomainTreeHelpers.GetComputerNameFromUncPath(strUNCPath, strComputer)
+                    mGlob.GetComputerNameFromUncPath(strUNCPath, strComputer)
 
                     ' Call the subroutine to get the domain name and actual computer name from the computer name.
-                    DomainTreeHelpers.GetComputerDomainName(strComputer, Nothing, Nothing, True, Me.Handle.ToInt32, strActualComputer, strDomainName, strErrorDesc)
+                    mGlob.GetComputerDomainName(strComputer, Nothing, Nothing, True, Me.Handle.ToInt32, strActualComputer, strDomainName, strErrorDesc)
 
                     ' Add shared folders to the Folder list screen.
-                    If Not DomainTreeHelpers.ISEmpty(strActualComputer) And Not DomainTreeHelpers.ISEmpty(strDomainName) Then
+                    If Not mGlob.ISEmpty(strActualComputer) And Not mGlob.ISEmpty(strDomainName) Then
                         ' Ensure that UNC path has valid folder path.
                         If System.IO.Directory.Exists(strUNCPath) Then
                             ' Add UNC path to the folder tree view.
@@ -196,7 +196,7 @@ ErrorHandler:
         Resume ExitHandler
     End Function
 
-    Private Sub RemoveBasicAccount(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RemoveAccountButton.Click
+    Private Sub RemoveBasicAccount(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AuxiliaryButtonFour.Click
 
         Dim strUNCpath As String = ""
         Dim strSharedFolder As String = String.Empty
@@ -417,11 +417,11 @@ Line1:
         Return SelectedAccount
     End Function
 
-    Private Sub ForwardInheritanceClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyPermissionsButton.Click
+    Private Sub ForwardInheritanceClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AuxiliaryButtonTwo.Click
         UpdatePermissions(sender, e)
     End Sub
 
-    Private Sub ClearDetailRows(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearGrantsButton.Click
+    Private Sub ClearDetailRows(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AuxiliaryButtonOne.Click
         GrantsGrid.Rows.Clear()
     End Sub
 

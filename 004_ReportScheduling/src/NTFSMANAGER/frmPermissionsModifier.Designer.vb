@@ -108,6 +108,7 @@ Partial Class frmPermissionsModifier
         Me.HelpToolTip2 = New System.Windows.Forms.ToolTip(Me._components)
         Me.AddDomains = New System.Windows.Forms.ToolStripButton()
         Me.Refresh = New System.Windows.Forms.ToolStripButton()
+        Me.tsbAddBasicAccount = New System.Windows.Forms.ToolStripButton()
         Me.IconColumn = New System.Windows.Forms.DataGridViewImageColumn()
         Me.StatusIconColumn = New System.Windows.Forms.DataGridViewImageColumn()
         Me.PreviewColumn = New System.Windows.Forms.DataGridViewImageColumn()
@@ -243,7 +244,7 @@ Partial Class frmPermissionsModifier
         '
         Me.tbrTools.BackColor = System.Drawing.SystemColors.Control
         Me.tbrTools.CanOverflow = False
-        Me.tbrTools.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolbarButtonTwo, Me.ToolbarSeparator2, Me.ToolbarButtonThree})
+        Me.tbrTools.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolbarButtonTwo, Me.ToolbarSeparator2, Me.ToolbarButtonThree, Me.tsbAddBasicAccount})
         Me.tbrTools.Location = New System.Drawing.Point(0, 28)
         Me.tbrTools.Name = "tbrTools"
         Me.tbrTools.Size = New System.Drawing.Size(233, EvalRestrictionvalue)
@@ -271,6 +272,8 @@ Partial Class frmPermissionsModifier
         Me.ToolbarButtonThree.Size = New System.Drawing.Size(50, 22)
         Me.ToolbarButtonThree.Tag = "Refresh"
         Me.ToolbarButtonThree.Text = "Refresh"
+        Me.tsbAddBasicAccount.Name = "tsbAddBasicAccount"
+        Me.tsbAddBasicAccount.Text = "Add Account"
         '
         'btnRefreshDomain
         '

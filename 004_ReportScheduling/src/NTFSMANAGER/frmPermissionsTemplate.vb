@@ -200,7 +200,7 @@ Public Class frmPermissionsTemplate
         objsavedinformation.IsDialogCancelled = False
         objsavedinformation.SelectedAceTypes = strSelectedAceTypes
         objsavedinformation.SelectedApplyonto = strApplyonto
-        objsavedinformation.ReportKey = DomainTreeHelpers.REPORT_ID
+        objsavedinformation.ReportKey = mGlob.REPORT_ID
         objsavedinformation.SearchReportName = ReportName
         objsavedinformation.SelectedAccounts = lstCheckedAccounts
         objsavedinformation.ResetAllPermissions = blnresetposition
@@ -213,7 +213,7 @@ Public Class frmPermissionsTemplate
         objsavedinformation.CopyInheritance = blnCopyInheritance
         objsavedinformation.RemoveInheritance = blnRemoveInheritance
 
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
 ' Reached on success and, through Resume, after an error, so the cursor is always restored and the
 ' window update lock released.
 Exit_Handler:
@@ -221,7 +221,7 @@ Exit_Handler:
             arrItems = Nothing
         End If
         Windows.Forms.Cursor.Current = Cursors.Default
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         Exit Sub
 Err_Handler:
         Call WriteToLog(Err.Number, Err.Description, "frmARKBuiltinReport", "PrepareFolderPermissionsReport")
@@ -250,7 +250,7 @@ Err_Handler:
                 ' The placeholder row has no SubItems(2), but the buttons are disabled while it is
                 ' shown.
                 Reporttype = lstSavedReports.SelectedItems(0).SubItems(2).Text
-                ActionResult = (MessageBox.Show("Do you want to delete search " & DomainTreeHelpers.Quotes(SearchName) & "?", "NTFS Security Manager", MessageBoxButtons.YesNo, MessageBoxIcon.Question))
+                ActionResult = (MessageBox.Show("Do you want to delete search " & mGlob.Quotes(SearchName) & "?", "NTFS Security Manager", MessageBoxButtons.YesNo, MessageBoxIcon.Question))
 
                 If (ActionResult = DialogResult.Yes) Then
                     If String.Equals(Reporttype, "Grant", StringComparison.InvariantCultureIgnoreCase) Then
@@ -293,13 +293,13 @@ Err_Handler:
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ' Access store: rows whose TaskName matches are deleted from this table inside
                     ' PermissionManager.dat.
-                    DomainTreeHelpers.Zap(objTable, mGlob.CurrentPath("PermissionManager.dat", True), "[TaskName]=" & DomainTreeHelpers.Quotes(SearchName))
+                    mGlob.Zap(objTable, mGlob.CurrentPath("PermissionManager.dat", True), "[TaskName]=" & mGlob.Quotes(SearchName))
                 Else
                     ' SQL Server store: the table name gets a "PermissionManager" prefix and the
                     ' second argument is built from this computer's name. For example,
                     ' tblRevokeSearchReports on FS01 becomes
                     ' PermissionManagertblRevokeSearchReports with "NTFSSecurityManager-FS01".
-                    DomainTreeHelpers.ZapSQLTable("PermissionManager" & objTable, "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & DomainTreeHelpers.Quotes(SearchName))
+                    mGlob.ZapSQLTable("PermissionManager" & objTable, "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & mGlob.Quotes(SearchName))
                 End If
             Next
 
@@ -336,9 +336,9 @@ Err_Handler:
 
                 'Delete the search from each table(Shares, accounts, permissions ... )
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.Zap(objTable, mGlob.CurrentPath("PermissionManager.dat", True), "[TaskName]=" & DomainTreeHelpers.Quotes(SearchName))
+                    mGlob.Zap(objTable, mGlob.CurrentPath("PermissionManager.dat", True), "[TaskName]=" & mGlob.Quotes(SearchName))
                 Else
-                    DomainTreeHelpers.ZapSQLTable("PermissionManager" & objTable, "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & DomainTreeHelpers.Quotes(SearchName))
+                    mGlob.ZapSQLTable("PermissionManager" & objTable, "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & mGlob.Quotes(SearchName))
                 End If
             Next
 
@@ -424,9 +424,9 @@ Err_Handler:
 
         If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             objConnection = CreateObject("ADODB.Connection")
-            Isisexists = DomainTreeHelpers.OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("ViewReport"))
+            Isisexists = mGlob.OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("ViewReport"))
         ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
-            Isisexists = DomainTreeHelpers.OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("ViewReport"))
+            Isisexists = mGlob.OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("ViewReport"))
             StrResource = StartupHelpers.GObj_DataHandler.GetTableResName("ViewReport")
         End If
 
@@ -434,10 +434,10 @@ Err_Handler:
             If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 objRecordset = CreateObject("ADODB.Recordset")
                 strSQL = "Select * from [tblViewReport] Where TaskName like '<Copy Permissions>%' ORDER BY Date"
-                recordOpen = DomainTreeHelpers.OpenRecordSet(objRecordset, strSQL, objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                recordOpen = mGlob.OpenRecordSet(objRecordset, strSQL, objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 strSQL = "Select * from [" & StrResource & "tblViewReport] Where TaskName like '<Copy Permissions>%' ORDER BY Date"
-                recordOpen = DomainTreeHelpers.OpenRecordsetEx(objConnection, objRecordset, strSQL)
+                recordOpen = mGlob.OpenRecordsetEx(objConnection, objRecordset, strSQL)
             End If
             If recordOpen Then
                 While Not objRecordset.EOF
@@ -453,17 +453,17 @@ Err_Handler:
                 Return True
             Else
                 If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                    DomainTreeHelpers.CloseRecordset(objRecordset, True)
+                    mGlob.CloseRecordset(objRecordset, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(objRecordset)
+                    mGlob.CloseRecordsetEx(objRecordset)
                 End If
             End If
         End If
 
         If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-            DomainTreeHelpers.CloseConnection(objConnection)
+            mGlob.CloseConnection(objConnection)
         Else
-            DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+            mGlob.CloseDBConnectionEx(objConnection)
         End If
 
         Return ReportExists
@@ -512,7 +512,7 @@ Err_Handler:
             Dim frmrev As New frmRevokePermissionWizard
 
             MObjReportInfo.IsSearchReport = True
-            MObjReportInfo.ReportKey = DomainTreeHelpers.REPORT_ID
+            MObjReportInfo.ReportKey = mGlob.REPORT_ID
 
             frmrev.ManagerSelectionInfoObject = objselcinfo
             frmrev.IsSearchLoaded = True
@@ -581,7 +581,7 @@ Err_Handler:
             SearchName = lstSavedReports.SelectedItems(0).Text
             Dim frmgrant As New frmGrantPermissionWizard
             MObjReportInfo.IsSearchReport = True
-            MObjReportInfo.ReportKey = DomainTreeHelpers.REPORT_ID
+            MObjReportInfo.ReportKey = mGlob.REPORT_ID
             frmgrant.ManagerSelectionInfoObject = objselcinfo
             frmgrant.IsSearchLoaded = True
             frmgrant.SearchReportName = SearchName
@@ -636,11 +636,11 @@ Err_Handler:
         Dim errMessage As String = String.Empty
         Me.Cursor = Cursors.WaitCursor
         For Each strTargetFolderName As String In hostlist
-            If DomainTreeHelpers.GetComputerNameFromUncPath(strTargetFolderName, HostName) Then
+            If mGlob.GetComputerNameFromUncPath(strTargetFolderName, HostName) Then
                 Dim childDomain As String = String.Empty, trustingDomain As String = String.Empty
                 Dim unknownError As Object = vbNullString
-                If DomainTreeHelpers.GetComputerDomainName(HostName, Nothing, Nothing, True, Me.Handle.ToInt32, childDomain, trustingDomain, unknownError) Then
-                    If DomainTreeHelpers.ISEmpty(childDomain) Then
+                If mGlob.GetComputerDomainName(HostName, Nothing, Nothing, True, Me.Handle.ToInt32, childDomain, trustingDomain, unknownError) Then
+                    If mGlob.ISEmpty(childDomain) Then
                         MsgBox("Unable to determine the domain to which the computer belongs for the share " & strTargetFolderName, MsgBoxStyle.Exclamation, "NTFS Security Manager")
                     End If
                 Else
@@ -750,7 +750,7 @@ Err_Handler:
             Dim frmcap As New frmRevokeCAP
 
             MObjReportInfo.IsSearchReport = True
-            MObjReportInfo.ReportKey = DomainTreeHelpers.REPORT_ID
+            MObjReportInfo.ReportKey = mGlob.REPORT_ID
 
             frmcap.ManagerSelectionInfoObject = objselcinfocap
             frmcap.IsSearchLoaded = True
@@ -812,7 +812,7 @@ Err_Handler:
             SearchName = lstSavedReports.SelectedItems(0).Text
             Dim frmgrantcap As New frmApplyCAP
             MObjReportInfo.IsSearchReport = True
-            MObjReportInfo.ReportKey = DomainTreeHelpers.REPORT_ID
+            MObjReportInfo.ReportKey = mGlob.REPORT_ID
             frmgrantcap.ManagerSelectionInfoObject = objselcinfo
             frmgrantcap.IsSearchLoaded = True
             frmgrantcap.SearchReportName = SearchName
@@ -871,7 +871,7 @@ Err_Handler:
             SearchName = lstSavedReports.SelectedItems(0).Text
             Dim frmcopy As New FrmCopyPermissionsWizard
             MObjReportInfo.IsSearchReport = True
-            MObjReportInfo.ReportKey = DomainTreeHelpers.REPORT_ID
+            MObjReportInfo.ReportKey = mGlob.REPORT_ID
 
             frmcopy.ManagerSelectionInfoObject = objselcinfo
             frmcopy.IsSearchLoaded = True
@@ -946,9 +946,9 @@ Err_Handler:
 
                 'Delete the search from each table(Shares, accounts, permissions ... )
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.Zap(objTable, mGlob.CurrentPath("PermissionManager.dat", True), "[TaskName]=" & DomainTreeHelpers.Quotes(SearchName))
+                    mGlob.Zap(objTable, mGlob.CurrentPath("PermissionManager.dat", True), "[TaskName]=" & mGlob.Quotes(SearchName))
                 Else
-                    DomainTreeHelpers.ZapSQLTable("PermissionManager" & objTable, "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & DomainTreeHelpers.Quotes(SearchName))
+                    mGlob.ZapSQLTable("PermissionManager" & objTable, "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & mGlob.Quotes(SearchName))
                 End If
             Next
 

@@ -143,7 +143,7 @@ Public Class frmPowerSearchReports
             ' Width is the parent width less one sixth. With the action timer on, it is widened by
             ' the action pane width less the splitter width and 3. For example, a parent 1200 wide
             ' gives 1000 before that adjustment. Me.Parent must already be set, or this throws.
-            Me.Width = (Me.Parent.DisplayRectangle.Width - (Me.Parent.DisplayRectangle.Width / 6)) + MainForm.fraActionPane.Width - MainForm.splMain.Width - 3
+            Me.Width = (Me.Parent.DisplayRectangle.Width - (Me.Parent.DisplayRectangle.Width / 6)) + MainForm.fraActionPane.Width - MainForm.Splitter1.Width - 3
         Else
             Me.Width = (Me.Parent.DisplayRectangle.Width - (Me.Parent.DisplayRectangle.Width / 6))
         End If
@@ -591,9 +591,9 @@ Public Class frmPowerSearchReports
                     ' folder's query, so running it again would drop the earlier folders' rows.
                     SavePermissionDataInTableForReportViwer(Grd1, strData) 'Create table
 
-                    ShowReportViewerForPermissionReports(Me, strData, ReportViewAction.ShowExportDialog, Me.FieldDisplayName, , , ReportDate)
+                    ShowReportViewerForPermissionReports(Me, strData, ReportViewerShowTypeEnum.ShowExportDialog, Me.FieldDisplayName, , , ReportDate)
                 Else
-                    ShowReportViewerEX(Me, Me.ReportViewerSQLQuery, Me.ReportDBName, ReportViewAction.ShowExportDialog, Me.FieldDisplayName, , , , ReportDate)
+                    ShowReportViewerEX(Me, Me.ReportViewerSQLQuery, Me.ReportDBName, ReportViewerShowTypeEnum.ShowExportDialog, Me.FieldDisplayName, , , , ReportDate)
                 End If
 
             Case "preview"
@@ -608,9 +608,9 @@ Public Class frmPowerSearchReports
                     strData = New DataTable 'save the data in a table and pass the table to the report viewer
                     SavePermissionDataInTableForReportViwer(Grd1, strData) 'Create table
 
-                    ShowReportViewerForPermissionReports(Me, strData, ReportViewAction.ShowReportViewWindow, Me.FieldDisplayName, , , ReportDate)
+                    ShowReportViewerForPermissionReports(Me, strData, ReportViewerShowTypeEnum.ShowReportViewWindow, Me.FieldDisplayName, , , ReportDate)
                 Else
-                    ShowReportViewerEX(Me, Me.ReportViewerSQLQuery, Me.ReportDBName, ReportViewAction.ShowReportViewWindow, Me.FieldDisplayName, , , , ReportDate)
+                    ShowReportViewerEX(Me, Me.ReportViewerSQLQuery, Me.ReportDBName, ReportViewerShowTypeEnum.ShowReportViewWindow, Me.FieldDisplayName, , , , ReportDate)
                 End If
 
 
@@ -722,7 +722,7 @@ MyErrorHandler:
         If e.Button = Windows.Forms.MouseButtons.Right Then
             Grd1.Focus()
             Call SetMenuFor("Grid")
-            Grd1.ContextMenuStrip = MainForm.mnuPowerSearchGrid
+            Grd1.ContextMenuStrip = MainForm.mnuContectMenu
 
             Grd1.ContextMenuStrip.Show(Grd1, New Point(e.X, e.Y))
             Grd1.ContextMenuStrip.Close()

@@ -28,13 +28,13 @@ Partial Public Class frmPowerSearchWizard
         Try
 
             'Clear existing rows of the task
-            Call DomainTreeHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+            Call mGlob.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
 
             'Open Connection
-            If DomainTreeHelpers.OpenDBConnectionEx(objADOCmd, strDBName) = True Then
+            If mGlob.OpenDBConnectionEx(objADOCmd, strDBName) = True Then
 
                 'Open Recordset
-                If DomainTreeHelpers.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblAccountsList] where 1=2") = True Then
+                If mGlob.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblAccountsList] where 1=2") = True Then
 
                     For i = 0 To objListView.Items.Count - 1
 
@@ -44,7 +44,7 @@ Partial Public Class frmPowerSearchWizard
 
                         ' With a blank task name, TaskName keeps its column default, so those rows
                         ' are not matched by the task-scoped delete above.
-                        If DomainTreeHelpers.ISEmpty(Trim(strTaskName)) = False Then
+                        If mGlob.ISEmpty(Trim(strTaskName)) = False Then
                             objADORs("TaskName").Value = strTaskName
                         End If
 
@@ -58,11 +58,11 @@ Partial Public Class frmPowerSearchWizard
 
                     Next
 
-                    Call DomainTreeHelpers.CloseRecordsetEx(objADORs)
+                    Call mGlob.CloseRecordsetEx(objADORs)
 
                 End If
 
-                Call DomainTreeHelpers.CloseDBConnectionEx(objADOCmd)
+                Call mGlob.CloseDBConnectionEx(objADOCmd)
 
             End If
 
@@ -71,8 +71,8 @@ Partial Public Class frmPowerSearchWizard
             ' close helpers are called here because the failure may have happened with either one
             ' still open.
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "SaveAccountsListSQLSearch")
-            Call DomainTreeHelpers.CloseRecordsetEx(objADORs)
-            Call DomainTreeHelpers.CloseDBConnectionEx(objADOCmd)
+            Call mGlob.CloseRecordsetEx(objADORs)
+            Call mGlob.CloseDBConnectionEx(objADOCmd)
         Finally
             objADORs = Nothing
         End Try
@@ -94,19 +94,19 @@ Partial Public Class frmPowerSearchWizard
         Dim strHostName As String
 
         'Clear existing rows of the task
-        Call DomainTreeHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+        Call mGlob.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
 
         'Open Connection
-        If DomainTreeHelpers.OpenDBConnectionEx(objADOCmd, strDBName) = True Then
+        If mGlob.OpenDBConnectionEx(objADOCmd, strDBName) = True Then
 
             'Open Recordset
-            If DomainTreeHelpers.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblAccountsList] where 1=2") = True Then
+            If mGlob.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblAccountsList] where 1=2") = True Then
 
                 For i = 0 To objListView.Items.Count - 1
 
                     objADORs.AddNew()
 
-                    If DomainTreeHelpers.ISEmpty(Trim(strTaskName)) = False Then
+                    If mGlob.ISEmpty(Trim(strTaskName)) = False Then
                         objADORs("TaskName").Value = strTaskName
                     End If
 
@@ -133,11 +133,11 @@ Partial Public Class frmPowerSearchWizard
 
                 Next
 
-                Call DomainTreeHelpers.CloseRecordsetEx(objADORs)
+                Call mGlob.CloseRecordsetEx(objADORs)
 
             End If
 
-            Call DomainTreeHelpers.CloseDBConnectionEx(objADOCmd)
+            Call mGlob.CloseDBConnectionEx(objADOCmd)
 
         End If
 
@@ -178,9 +178,9 @@ Partial Public Class frmPowerSearchWizard
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 'Open Connection
                 objADOCmd = CreateObject("ADODB.Connection")
-                blnOpen = DomainTreeHelpers.OpenConnection(objADOCmd, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                blnOpen = mGlob.OpenConnection(objADOCmd, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                blnOpen = DomainTreeHelpers.OpenDBConnectionEx(objADOCmd, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                blnOpen = mGlob.OpenDBConnectionEx(objADOCmd, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
 
@@ -191,16 +191,16 @@ Partial Public Class frmPowerSearchWizard
                     ' The delete is limited to this task and object type, so rows of other object
                     ' types for the same task remain. Option 128 is adExecuteNoRecords, which
                     ' means no result set is built.
-                    objADOCmd.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName) & _
-                                           " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(strObjectType), , 128S)
+                    objADOCmd.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName) & _
+                                           " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , 128S)
                     objADORs = CreateObject("ADODB.Recordset")
-                    blnOpenRs = DomainTreeHelpers.OpenRecordSet(objADORs, "Select * from tblHostsListForObjectEnum where 1=2", objADOCmd, _
+                    blnOpenRs = mGlob.OpenRecordSet(objADORs, "Select * from tblHostsListForObjectEnum where 1=2", objADOCmd, _
                     DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                    objADOCmd.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName) & _
-                                      " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(strObjectType), , 128S)
-                    blnOpenRs = DomainTreeHelpers.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
+                    objADOCmd.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName) & _
+                                      " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , 128S)
+                    blnOpenRs = mGlob.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
                 End If
 
                 If blnOpenRs = True Then
@@ -228,17 +228,17 @@ Partial Public Class frmPowerSearchWizard
                     ' The recordset and connection have to be closed with the helper that matches
                     ' the back end that opened them.
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                        Call DomainTreeHelpers.CloseRecordset(objADORs, True)
+                        Call mGlob.CloseRecordset(objADORs, True)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(objADORs)
+                        Call mGlob.CloseRecordsetEx(objADORs)
                     End If
 
                 End If
 
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    Call DomainTreeHelpers.CloseConnection(objADOCmd)
+                    Call mGlob.CloseConnection(objADOCmd)
                 Else
-                    Call DomainTreeHelpers.CloseDBConnectionEx(objADOCmd)
+                    Call mGlob.CloseDBConnectionEx(objADOCmd)
                 End If
 
             End If
@@ -270,10 +270,10 @@ Partial Public Class frmPowerSearchWizard
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 'Open Connection
                 objADOCmd = CreateObject("ADODB.Connection")
-                blnOpen = DomainTreeHelpers.OpenConnection(objADOCmd, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                blnOpen = mGlob.OpenConnection(objADOCmd, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
 
             Else
-                blnOpen = DomainTreeHelpers.OpenDBConnectionEx(objADOCmd, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                blnOpen = mGlob.OpenDBConnectionEx(objADOCmd, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
             If blnOpen = True Then
@@ -284,15 +284,15 @@ Partial Public Class frmPowerSearchWizard
                 ' below are keyed on it. Here any non-zero BackEndDatabase takes the SQL Server
                 ' path, whereas the other methods require exactly 1.
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    objADOCmd.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName) & _
-                                           " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(strObjectType), , 128S)
+                    objADOCmd.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName) & _
+                                           " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , 128S)
                     objADORs = CreateObject("ADODB.Recordset")
-                    blnOpenRs = DomainTreeHelpers.OpenRecordSet(objADORs, "Select * from tblHostsListForObjectEnum where 1=2", objADOCmd, _
+                    blnOpenRs = mGlob.OpenRecordSet(objADORs, "Select * from tblHostsListForObjectEnum where 1=2", objADOCmd, _
                     DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    objADOCmd.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName) & _
-                                   " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(strObjectType), , 128S)
-                    blnOpenRs = DomainTreeHelpers.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
+                    objADOCmd.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName) & _
+                                   " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , 128S)
+                    blnOpenRs = mGlob.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
                 End If
 
 
@@ -312,17 +312,17 @@ Partial Public Class frmPowerSearchWizard
                     objADORs.Update()
 
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                        Call DomainTreeHelpers.CloseRecordset(objADORs, True)
+                        Call mGlob.CloseRecordset(objADORs, True)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(objADORs)
+                        Call mGlob.CloseRecordsetEx(objADORs)
                     End If
 
                 End If
 
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    Call DomainTreeHelpers.CloseConnection(objADOCmd)
+                    Call mGlob.CloseConnection(objADOCmd)
                 Else
-                    Call DomainTreeHelpers.CloseDBConnectionEx(objADOCmd)
+                    Call mGlob.CloseDBConnectionEx(objADOCmd)
                 End If
 
             End If
@@ -356,9 +356,9 @@ Partial Public Class frmPowerSearchWizard
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 'Open Connection
                 objADOCmd = CreateObject("ADODB.Connection")
-                blnOpen = DomainTreeHelpers.OpenConnection(objADOCmd, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                blnOpen = mGlob.OpenConnection(objADOCmd, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                blnOpen = DomainTreeHelpers.OpenDBConnectionEx(objADOCmd, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                blnOpen = mGlob.OpenDBConnectionEx(objADOCmd, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
             If blnOpen = True Then
@@ -369,19 +369,19 @@ Partial Public Class frmPowerSearchWizard
                 strTaskName = strReportName
 
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    objADOCmd.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strReportName) & _
-                                            " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(strObjectType), , 128S)
+                    objADOCmd.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strReportName) & _
+                                            " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , 128S)
 
                     objADORs = CreateObject("ADODB.Recordset")
-                    blnOpenRs = DomainTreeHelpers.OpenRecordSet(objADORs, "Select * from tblHostsListForObjectEnum where 1=2", objADOCmd, _
+                    blnOpenRs = mGlob.OpenRecordSet(objADORs, "Select * from tblHostsListForObjectEnum where 1=2", objADOCmd, _
                     DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
 
-                    objADOCmd.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strReportName) & _
-                                            " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(strObjectType), , 128S)
+                    objADOCmd.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strReportName) & _
+                                            " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , 128S)
 
-                    blnOpenRs = DomainTreeHelpers.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
+                    blnOpenRs = mGlob.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
 
                 End If
 
@@ -400,17 +400,17 @@ Partial Public Class frmPowerSearchWizard
                     objADORs.Update()
 
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                        Call DomainTreeHelpers.CloseRecordset(objADORs, True)
+                        Call mGlob.CloseRecordset(objADORs, True)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(objADORs)
+                        Call mGlob.CloseRecordsetEx(objADORs)
                     End If
 
                 End If
 
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    Call DomainTreeHelpers.CloseConnection(objADOCmd)
+                    Call mGlob.CloseConnection(objADOCmd)
                 Else
-                    Call DomainTreeHelpers.CloseDBConnectionEx(objADOCmd)
+                    Call mGlob.CloseDBConnectionEx(objADOCmd)
                 End If
 
                 ' This runs only when the connection opened, and after it has been closed. It
@@ -462,7 +462,7 @@ Partial Public Class frmPowerSearchWizard
                         ' are written.
                         If objStringCollection.Count > 0 Then
                             strObjectType = "Reports-Enumeration-UserGroups"
-                            AddProfileHostsForPermissionsReportsInDB(strReportName, strObjectType, objStringCollection, _cboFilter.SelectedItem.ToString)
+                            AddHostsForPermissionsReportsInDB(strObjectType, objStringCollection, strReportName, 2, _cboFilter.SelectedItem.ToString)
                         End If
 
                         blnReturn = True
@@ -477,7 +477,7 @@ Partial Public Class frmPowerSearchWizard
 
                 If objStringCollection.Count > 0 Then
                     strObjectType = "Reports-Enumeration-UserGroups"
-                    AddProfileHostsForPermissionsReportsInDB(strReportName, strObjectType, objStringCollection, _cboFilter.SelectedItem.ToString)
+                    AddHostsForPermissionsReportsInDB(strObjectType, objStringCollection, strReportName, 2, _cboFilter.SelectedItem.ToString)
                 End If
 
                 blnReturn = True

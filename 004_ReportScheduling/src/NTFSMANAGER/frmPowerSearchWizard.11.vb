@@ -24,22 +24,22 @@ Partial Public Class frmPowerSearchWizard
         Dim g_ADOConnForTree As Object = Nothing
 
         '' Delete the previously saved accounts list
-        Call DomainTreeHelpers.Zap("tblAccountsList", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+        Call mGlob.Zap("tblAccountsList", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
 
         ' Open database 
         g_ADOConnForTree = CreateObject("ADODB.Connection")
-        If DomainTreeHelpers.OpenConnection(g_ADOConnForTree, strDBName) = True Then
+        If mGlob.OpenConnection(g_ADOConnForTree, strDBName) = True Then
             g_ADOGenForTree = CreateObject("ADODB.Recordset")
             ' The 1=2 filter returns no rows. It opens an empty recordset carrying the table
             ' schema, so the loop can only AddNew.
-            If (DomainTreeHelpers.OpenRecordSet(g_ADOGenForTree, "Select * from [tblAccountsList] where 1=2", _
+            If (mGlob.OpenRecordSet(g_ADOGenForTree, "Select * from [tblAccountsList] where 1=2", _
                                  g_ADOConnForTree, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)) Then
 
                 For intIndex = 0 To objListView.Items.Count - 1
                     g_ADOGenForTree.AddNew()
                     ' TaskName is written only when it is not blank after trimming. Otherwise the
                     ' column keeps its default.
-                    If Not (DomainTreeHelpers.ISEmpty(Trim(strTaskName))) Then
+                    If Not (mGlob.ISEmpty(Trim(strTaskName))) Then
                         g_ADOGenForTree("TaskName").Value = strTaskName
                     End If
                     Dim strAccountName As String = String.Empty
@@ -56,9 +56,9 @@ Partial Public Class frmPowerSearchWizard
                     g_ADOGenForTree("ReportID").Value = strReportID
                     g_ADOGenForTree.Update()
                 Next intIndex
-                Call DomainTreeHelpers.CloseRecordset(g_ADOGenForTree, True)
+                Call mGlob.CloseRecordset(g_ADOGenForTree, True)
             End If
-            Call DomainTreeHelpers.CloseConnection(g_ADOConnForTree)
+            Call mGlob.CloseConnection(g_ADOConnForTree)
         End If
     End Sub
 
@@ -75,10 +75,10 @@ Partial Public Class frmPowerSearchWizard
         ' method returns without writing.
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             lConn = CreateObject("ADODB.Connection")
-            bOpen = DomainTreeHelpers.OpenConnection(lConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+            bOpen = mGlob.OpenConnection(lConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
         Else
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                bOpen = DomainTreeHelpers.OpenDBConnectionEx(lConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                bOpen = mGlob.OpenDBConnectionEx(lConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
         End If
         If bOpen = False Then Exit Sub
@@ -88,17 +88,17 @@ Partial Public Class frmPowerSearchWizard
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
             'Delete all previous entries with the same TASK and HostType 
-            lConn.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTask) &
-                          " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(objType), , CShort(128))
+            lConn.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTask) &
+                          " and [Enum Object Type] = " & mGlob.Quotes(objType), , CShort(128))
             lrsel = CreateObject("ADODB.Recordset")
-            bOpen = DomainTreeHelpers.OpenRecordSet(lrsel, "Select * from tblHostsListForObjectEnum where 1=2",
+            bOpen = mGlob.OpenRecordSet(lrsel, "Select * from tblHostsListForObjectEnum where 1=2",
                                 lConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             'Delete all previous entries with the same TASK and HostType 
-            lConn.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTask) &
-                          " and [Enum Object Type] = " & DomainTreeHelpers.Quotes(objType), , CShort(128))
-            bOpen = DomainTreeHelpers.OpenRecordsetEx(lConn, lrsel, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
+            lConn.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTask) &
+                          " and [Enum Object Type] = " & mGlob.Quotes(objType), , CShort(128))
+            bOpen = mGlob.OpenRecordsetEx(lConn, lrsel, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
         End If
 
         ' If the recordset failed to open, no rows are written, but the connection is still closed
@@ -119,15 +119,15 @@ Partial Public Class frmPowerSearchWizard
             Next
             ' The close routine must match the back end that opened the recordset and connection.
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                Call DomainTreeHelpers.CloseRecordset(lrsel, True)
+                Call mGlob.CloseRecordset(lrsel, True)
             Else
-                Call DomainTreeHelpers.CloseRecordsetEx(lrsel)
+                Call mGlob.CloseRecordsetEx(lrsel)
             End If
         End If
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-            Call DomainTreeHelpers.CloseConnection(lConn)
+            Call mGlob.CloseConnection(lConn)
         Else
-            Call DomainTreeHelpers.CloseDBConnectionEx(lConn)
+            Call mGlob.CloseDBConnectionEx(lConn)
         End If
     End Sub
     ''' <summary>
@@ -193,7 +193,7 @@ Partial Public Class frmPowerSearchWizard
             ' "Report" nodes never toggle from the keyboard.
             If Not _treeAccounts.SelectedNode.ImageKey = "Report" Then
                 '' Identify Backspace/Space Bar key and process it only if a valid key is pressed
-                _isInitialized = DomainTreeHelpers.IgnoreKeyboardInputForNodeSelection(intKeycode)
+                _isInitialized = mGlob.IgnoreKeyboardInputForNodeSelection(intKeycode)
 
                 ' Only a key not flagged by IgnoreKeyboardInputForNodeSelection is processed. A
                 ' True result is left in _isInitialized so the next NodeMouseClick skips once.
@@ -399,7 +399,7 @@ Partial Public Class frmPowerSearchWizard
         strAccountName = Trim(_txtAccountFilter.Text)
         ' A blank name leaves blnValid False, so it is reported as invalid.
         If Not String.IsNullOrEmpty(strAccountName) Then
-            blnValid = DomainTreeHelpers.IsValidAccountName(strAccountName)
+            blnValid = mGlob.IsValidAccountName(strAccountName)
         End If
 
         If blnValid = True Then ' If account name is valid
@@ -411,7 +411,7 @@ Partial Public Class frmPowerSearchWizard
                 ' for correction.
                 _txtAccountFilter.Text = String.Empty
             Else
-                MessageBox.Show(DomainTreeHelpers.Quotes(strAccountName) & " already exists in the list.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                MessageBox.Show(mGlob.Quotes(strAccountName) & " already exists in the list.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End If
         Else
             ' If account name is not valid, display an error message.

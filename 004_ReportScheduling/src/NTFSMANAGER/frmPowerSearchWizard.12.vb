@@ -60,17 +60,17 @@ Partial Public Class frmPowerSearchWizard
         ' Server helpers, whose table names carry the "PowerSearch" prefix.
         If ADConnectionManager.BackEndDatabase = 0 Then
             objConnection = CreateObject("ADODB.Connection")
-            blnResult = DomainTreeHelpers.OpenConnection(objConnection, DatabaseName)
+            blnResult = mGlob.OpenConnection(objConnection, DatabaseName)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            blnResult = DomainTreeHelpers.OpenDBConnectionEx(objConnection, DatabaseName)
+            blnResult = mGlob.OpenDBConnectionEx(objConnection, DatabaseName)
         End If
 
         If blnResult Then
             If ADConnectionManager.BackEndDatabase = 0 Then
                 objRecordset = CreateObject("ADODB.Recordset")
-                blnGotRecord = DomainTreeHelpers.OpenRecordSet(objRecordset, "Select * from [tblAccountsList] where [TaskName] = " + DomainTreeHelpers.Quotes(strReportName), objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                blnGotRecord = mGlob.OpenRecordSet(objRecordset, "Select * from [tblAccountsList] where [TaskName] = " + mGlob.Quotes(strReportName), objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                blnGotRecord = DomainTreeHelpers.OpenRecordsetEx(objConnection, objRecordset, "Select * from [PowerSearchtblAccountsList] where [TaskName] = " + DomainTreeHelpers.Quotes(strReportName))
+                blnGotRecord = mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [PowerSearchtblAccountsList] where [TaskName] = " + mGlob.Quotes(strReportName))
             End If
 
             If blnGotRecord = True Then
@@ -81,18 +81,18 @@ Partial Public Class frmPowerSearchWizard
                     objRecordset.MoveNext()
                 Loop
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    DomainTreeHelpers.CloseRecordset(objRecordset, True)
+                    mGlob.CloseRecordset(objRecordset, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(objRecordset)
+                    mGlob.CloseRecordsetEx(objRecordset)
                 End If
             End If
 
             ' The connection is closed only when it opened; the recordset is closed only when the
             ' query succeeded.
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DomainTreeHelpers.CloseConnection(objConnection)
+                mGlob.CloseConnection(objConnection)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+                mGlob.CloseDBConnectionEx(objConnection)
             End If
         End If
 
@@ -344,29 +344,29 @@ Partial Public Class frmPowerSearchWizard
         If ADConnectionManager.BackEndDatabase = 0 Then
             objConnection = CreateObject("ADODB.Connection")
             objRecordset = CreateObject("ADODB.Recordset")
-            If DomainTreeHelpers.OpenConnection(objConnection, strDBFullPath) = True Then
-                If DomainTreeHelpers.OpenRecordSet(objRecordset, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE [TaskName] = " + DomainTreeHelpers.Quotes(strReportID), objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly) = True Then
+            If mGlob.OpenConnection(objConnection, strDBFullPath) = True Then
+                If mGlob.OpenRecordSet(objRecordset, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE [TaskName] = " + mGlob.Quotes(strReportID), objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly) = True Then
                     If Not objRecordset.EOF Then
                         ' Only an exact "Y" counts as True; any other value gives False.
                         blnHideIdenticalPermissions = IIf(objRecordset("Hide Identical Permissions").Value = "Y", True, False)
                         blnIncludeFiles = IIf(objRecordset("Include Files").Value = "Y", True, False)
                         blnExactpermissions = IIf(objRecordset("Show Exact Permissions").Value = "Y", True, False)
                     End If
-                    DomainTreeHelpers.CloseRecordset(objRecordset, True)
+                    mGlob.CloseRecordset(objRecordset, True)
                 End If
-                DomainTreeHelpers.CloseConnection(objConnection)
+                mGlob.CloseConnection(objConnection)
             End If
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            If DomainTreeHelpers.OpenDBConnectionEx(objConnection, strDBFullPath) Then
-                If DomainTreeHelpers.OpenRecordsetEx(objConnection, objRecordset, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE [TaskName] = " + DomainTreeHelpers.Quotes(strReportID)) Then
+            If mGlob.OpenDBConnectionEx(objConnection, strDBFullPath) Then
+                If mGlob.OpenRecordsetEx(objConnection, objRecordset, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE [TaskName] = " + mGlob.Quotes(strReportID)) Then
                     If Not objRecordset.EOF Then
                         blnHideIdenticalPermissions = IIf(objRecordset("Hide Identical Permissions").Value = "Y", True, False)
                         blnIncludeFiles = IIf(objRecordset("Include Files").Value = "Y", True, False)
                         blnExactpermissions = IIf(objRecordset("Show Exact Permissions").Value = "Y", True, False)
                     End If
-                    DomainTreeHelpers.CloseRecordsetEx(objRecordset)
+                    mGlob.CloseRecordsetEx(objRecordset)
                 End If
-                DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+                mGlob.CloseDBConnectionEx(objConnection)
             End If
         End If
 Err_GetPermReportLevelOptions:
@@ -387,8 +387,8 @@ Err_GetPermReportLevelOptions:
             objRecordset = Nothing
         Else
             If ADConnectionManager.BackEndDatabase = 1 Then
-                DomainTreeHelpers.CloseRecordsetEx(objRecordset)
-                DomainTreeHelpers.CloseDBConnectionEx(sqlCon)
+                mGlob.CloseRecordsetEx(objRecordset)
+                mGlob.CloseDBConnectionEx(sqlCon)
                 objsqlCmd = Nothing
             End If
         End If

@@ -210,14 +210,14 @@ Partial Public Class frmPowerSearchWizard
         End Try
     End Sub
 
-    Private Sub OnLoadDomainAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles gzf.Click
+    Private Sub OnLoadDomainAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _cmdRemove.Click
         Try
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "cmdLoadDomainAccounts_Click")
         End Try
     End Sub
 
-    Private Sub OnLoadLocalAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles gzj.Click
+    Private Sub OnLoadLocalAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _cmdStartSearch.Click
         Try
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "cmdLoadLocalAccounts_Click")
@@ -239,18 +239,18 @@ Partial Public Class frmPowerSearchWizard
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' Server names are stored with a leading "\\", e.g. ServerName "FS01" matches rows
             ' where [ServerName] = '\\FS01'.
-            strSQL = String.Concat("Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= ", DomainTreeHelpers.Quotes("\\" & ServerName))
+            strSQL = String.Concat("Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= ", mGlob.Quotes("\\" & ServerName))
         ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             ' SQL Server needs the database-qualified name; the table carries the "Enumeration"
             ' prefix there, unlike the Access table.
-            strSQL = String.Concat("Select [Account Name],[Account Type],[ServerName] from [", strDBName, "].dbo.[EnumerationtblAllAccounts] where [ServerName]= ", DomainTreeHelpers.Quotes("\\" & ServerName))
+            strSQL = String.Concat("Select [Account Name],[Account Type],[ServerName] from [", strDBName, "].dbo.[EnumerationtblAllAccounts] where [ServerName]= ", mGlob.Quotes("\\" & ServerName))
         End If
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Conn = CreateObject("ADODB.Connection")
             RS = CreateObject("ADODB.Recordset")
-            If DomainTreeHelpers.OpenConnection(Conn, strDBName) = True Then
+            If mGlob.OpenConnection(Conn, strDBName) = True Then
                 ' The forward-only cursor allows one pass, which is all the loop needs.
-                If (DomainTreeHelpers.OpenRecordSet(RS, strSQL, Conn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockBatchOptimistic) = True) Then
+                If (mGlob.OpenRecordSet(RS, strSQL, Conn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockBatchOptimistic) = True) Then
                     While Not RS.EOF
                         ' Cancel is checked once per row. Rows added before the flag was set stay
                         ' in the list.
@@ -270,10 +270,10 @@ Partial Public Class frmPowerSearchWizard
             End If
             ' In the Access branch the connection is closed even when opening failed. In the SQL
             ' Server branch it is closed only after a successful open.
-            DomainTreeHelpers.CloseConnection(Conn)
+            mGlob.CloseConnection(Conn)
         ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            If DomainTreeHelpers.OpenDBConnectionEx(Conn, strDBName) = True Then
-                If (DomainTreeHelpers.OpenRecordsetEx(Conn, RS, strSQL) = True) Then
+            If mGlob.OpenDBConnectionEx(Conn, strDBName) = True Then
+                If (mGlob.OpenRecordsetEx(Conn, RS, strSQL) = True) Then
                     While Not RS.EOF
                         If _cancelRequested = True Then Exit While
                         Dim StrAccountName As String = RS("Account Name").Value.ToString
@@ -284,7 +284,7 @@ Partial Public Class frmPowerSearchWizard
                         RS.MoveNext()
                     End While
                 End If
-                DomainTreeHelpers.CloseDBConnectionEx(Conn)
+                mGlob.CloseDBConnectionEx(Conn)
             End If
         End If
     End Sub
@@ -297,16 +297,16 @@ Partial Public Class frmPowerSearchWizard
         RS = Nothing
 
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-            strSQL = String.Concat("Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = ", DomainTreeHelpers.Quotes("\\" & strServerName))
+            strSQL = String.Concat("Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = ", mGlob.Quotes("\\" & strServerName))
         ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            strSQL = String.Concat("Select [Account Name],[Account Type],[ServerName] from [", strDBName, "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = ", DomainTreeHelpers.Quotes("\\" & strServerName))
+            strSQL = String.Concat("Select [Account Name],[Account Type],[ServerName] from [", strDBName, "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = ", mGlob.Quotes("\\" & strServerName))
         End If
 
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Conn = CreateObject("ADODB.Connection")
             RS = CreateObject("ADODB.Recordset")
-            If DomainTreeHelpers.OpenConnection(Conn, strDBName) = True Then
-                If (DomainTreeHelpers.OpenRecordSet(RS, strSQL, Conn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockBatchOptimistic) = True) Then
+            If mGlob.OpenConnection(Conn, strDBName) = True Then
+                If (mGlob.OpenRecordSet(RS, strSQL, Conn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockBatchOptimistic) = True) Then
                     While Not RS.EOF
                         If _cancelRequested = True Then Exit While
                         Dim StrAccountName As String = RS("Account Name").value.ToString
@@ -318,10 +318,10 @@ Partial Public Class frmPowerSearchWizard
                     End While
                 End If
             End If
-            DomainTreeHelpers.CloseConnection(Conn)
+            mGlob.CloseConnection(Conn)
         ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            If DomainTreeHelpers.OpenDBConnectionEx(Conn, strDBName) = True Then
-                If (DomainTreeHelpers.OpenRecordsetEx(Conn, RS, strSQL) = True) Then
+            If mGlob.OpenDBConnectionEx(Conn, strDBName) = True Then
+                If (mGlob.OpenRecordsetEx(Conn, RS, strSQL) = True) Then
                     While Not RS.EOF
                         If _cancelRequested = True Then Exit While
                         Dim StrAccountName As String = RS("Account Name").Value.ToString
@@ -332,7 +332,7 @@ Partial Public Class frmPowerSearchWizard
                         RS.MoveNext()
                     End While
                 End If
-                DomainTreeHelpers.CloseDBConnectionEx(Conn)
+                mGlob.CloseDBConnectionEx(Conn)
             End If
         End If
     End Sub

@@ -93,7 +93,7 @@ Partial Public Class frmPowerSearchWizard
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "cmdRemoveAccounts.Click")
         End Try
     End Sub
-    Private Sub OnAddAccountClick(e As Object, m As EventArgs) Handles cmdAddAccounts.Click
+    Private Sub OnAddAccountClick(e As Object, m As EventArgs) Handles _cmdCreate.Click
         Dim strUserName As String = String.Empty
         Dim strDomainName As String = String.Empty
         Dim bFound As Boolean
@@ -103,7 +103,7 @@ Partial Public Class frmPowerSearchWizard
         strUserName = Trim(_txtAccountFilter.Text)
 
         If Not String.IsNullOrEmpty(strUserName) Then
-            bFound = DomainTreeHelpers.IsValidAccountName(strUserName)
+            bFound = mGlob.IsValidAccountName(strUserName)
         End If
 
         If bFound Then
@@ -114,7 +114,7 @@ Partial Public Class frmPowerSearchWizard
                 ' correction.
                 _txtAccountFilter.Text = String.Empty
             Else
-                MessageBox.Show(DomainTreeHelpers.Quotes(strUserName) + " already exists in the list.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(mGlob.Quotes(strUserName) + " already exists in the list.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
         Else
             MessageBox.Show("Enter a valid account name in Domain Name\Account Name format.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -152,7 +152,7 @@ Partial Public Class frmPowerSearchWizard
         End Try
     End Sub
 
-    Private Sub ShowAccountsToolTip(e As Object, m As EventArgs) Handles cmdAccountsHelp.Click
+    Private Sub ShowAccountsToolTip(e As Object, m As EventArgs) Handles _cmdReset.Click
 
         ShowTooltip("Enter user or group account names for which you" & vbCrLf & _
                             "would like to view permissions on files/folders. " & vbCrLf & _

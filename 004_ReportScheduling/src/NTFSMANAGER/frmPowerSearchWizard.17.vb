@@ -236,11 +236,11 @@ Partial Public Class frmPowerSearchWizard
         End Try
     End Sub
 
-    Private Sub ShowSelectedProfileTip(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSaveAccounts.Click
+    Private Sub ShowSelectedProfileTip(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _cmdPrint.Click
         DomainTreeHelpers.ShowTipForUserProfile(ToolTipGeneral, _cboFilter, _cboFilter)
     End Sub
 
-    Private Sub ShowSavedProfilesTip(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSaveFolders.Click
+    Private Sub ShowSavedProfilesTip(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _cmdHelp.Click
         DomainTreeHelpers.ShowTipForUserProfile(ToolTipGeneral, _cboFilter, _cboSortOrder)
     End Sub
 
@@ -299,9 +299,9 @@ Partial Public Class frmPowerSearchWizard
                     If DomainTreeHelpers.ListItemPresent(objListView, strFolderPath) Then
                     Else
                         If Not mGlob.GB_FullVersion Then
-                            If DomainTreeHelpers.GetComputerNameFromUncPath(strFolderPath, strComputerName) Then
-                                If DomainTreeHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomainName, strPDCName, objComputerDetails) Then
-                                    If DomainTreeHelpers.ISEmpty(strDomainName) Then
+                            If mGlob.GetComputerNameFromUncPath(strFolderPath, strComputerName) Then
+                                If mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomainName, strPDCName, objComputerDetails) Then
+                                    If mGlob.ISEmpty(strDomainName) Then
                                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                         _cboSortOrder.Text = "--Select a Profile--"
                                         Exit Sub
@@ -325,9 +325,9 @@ Partial Public Class frmPowerSearchWizard
                         ' profile combo and stops the loop, and shares added so far stay in the
                         ' list. If no computer name can be taken from the path, the domain check
                         ' is skipped and the share is still considered.
-                        If DomainTreeHelpers.GetComputerNameFromUncPath(strFolderPath, strComputerName) Then
-                            If DomainTreeHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomainName, strPDCName, objComputerDetails) Then
-                                If DomainTreeHelpers.ISEmpty(strDomainName) Then
+                        If mGlob.GetComputerNameFromUncPath(strFolderPath, strComputerName) Then
+                            If mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomainName, strPDCName, objComputerDetails) Then
+                                If mGlob.ISEmpty(strDomainName) Then
                                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                     _cboSortOrder.Text = "--Select a Profile--"
                                     Exit Sub

@@ -67,12 +67,5 @@ Partial Class frmPowerSearchWizard
     Public WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents _cboSortOrder As System.Windows.Forms.ComboBox
     Private WithEvents mobjProcessingDialog As ReportScheduling.ProgressDialogController
-    Friend WithEvents gzf As System.Windows.Forms.Button
-    Friend WithEvents gzj As System.Windows.Forms.Button
-    Friend WithEvents cmdAddAccounts As System.Windows.Forms.Button
-    Friend WithEvents cmdAccountsHelp As System.Windows.Forms.Button
-    Friend WithEvents cmdSaveAccounts As System.Windows.Forms.Button
-    Friend WithEvents cmdSaveFolders As System.Windows.Forms.Button
-    Friend WithEvents IvleU As System.Windows.Forms.Button
 End Class
 End Namespace

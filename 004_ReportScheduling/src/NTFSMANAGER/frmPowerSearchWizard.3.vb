@@ -121,13 +121,13 @@ Partial Class frmPowerSearchWizard
         Dim strFPath As String
         ' Old rows are deleted first so that unchecked folders disappear. If the connection then
         ' fails to open, the report is left with no rows.
-        DomainTreeHelpers.Zap("tblSharedFoldersList", strMDBPath, "[ReportID] = " & DomainTreeHelpers.Quotes(strReportId))
+        mGlob.Zap("tblSharedFoldersList", strMDBPath, "[ReportID] = " & mGlob.Quotes(strReportId))
         objConnection = CreateObject("ADODB.Connection")
-        If DomainTreeHelpers.OpenConnection(objConnection, strMDBPath) = True Then
+        If mGlob.OpenConnection(objConnection, strMDBPath) = True Then
             objRecordset = CreateObject("ADODB.Recordset")
             ' The "where 1=2" filter opens an empty recordset that only carries the table schema
             ' for AddNew.
-            If DomainTreeHelpers.OpenRecordSet(objRecordset, "Select * from [tblSharedFoldersList] where 1=2", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic) = True Then
+            If mGlob.OpenRecordSet(objRecordset, "Select * from [tblSharedFoldersList] where 1=2", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic) = True Then
                 For i = 0 To lvwFolders.Items.Count - 1
                     Err.Clear()
                     If lvwFolders.Items(i).Checked Then
@@ -153,9 +153,9 @@ Partial Class frmPowerSearchWizard
                         End If
                     End If
                 Next
-                Call DomainTreeHelpers.CloseRecordset(objRecordset, True)
+                Call mGlob.CloseRecordset(objRecordset, True)
             End If
-            Call DomainTreeHelpers.CloseConnection(objConnection)
+            Call mGlob.CloseConnection(objConnection)
         End If
     End Sub
 
@@ -232,7 +232,7 @@ Partial Class frmPowerSearchWizard
             _builtinReportSelection.InheritanceMode = InheritanceModeType.Both
         End If
 
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
 
 Exit_Handler:
@@ -243,7 +243,7 @@ Exit_Handler:
         End If
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         ' Repeated on the exit path so window updates are released even after an error.
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         Exit Sub
 Err_Handler:
         WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "PrepareFolderPermissionsReport")
@@ -274,9 +274,9 @@ Err_Handler:
 
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objCommand = CreateObject("ADODB.Connection")
-            blnConnectionOpened = DomainTreeHelpers.OpenConnection(objCommand, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+            blnConnectionOpened = mGlob.OpenConnection(objCommand, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            blnConnectionOpened = DomainTreeHelpers.OpenDBConnectionEx(objCommand, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+            blnConnectionOpened = mGlob.OpenDBConnectionEx(objCommand, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             ' Only SQL sets a table prefix. For Access it stays empty, so the queries below name
             ' the bare tables.
             strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
@@ -286,9 +286,9 @@ Err_Handler:
         If blnConnectionOpened Then
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objRecordset = CreateObject("ADODB.Recordset")
-                blnDataAvailable = DomainTreeHelpers.OpenRecordSet(objRecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName) & " And [Enum Object Type] = " & DomainTreeHelpers.Quotes(strEnumObjectType), objCommand, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                blnDataAvailable = mGlob.OpenRecordSet(objRecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName) & " And [Enum Object Type] = " & mGlob.Quotes(strEnumObjectType), objCommand, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                blnDataAvailable = DomainTreeHelpers.OpenRecordsetEx(objCommand, objRecordset, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName) & " And [Enum Object Type] = " & DomainTreeHelpers.Quotes(strEnumObjectType))
+                blnDataAvailable = mGlob.OpenRecordsetEx(objCommand, objRecordset, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName) & " And [Enum Object Type] = " & mGlob.Quotes(strEnumObjectType))
             End If
 
             If blnDataAvailable Then
@@ -299,7 +299,7 @@ Err_Handler:
                         strComputerName = Mid(strComputerName, InStr(strComputerName, "\") + 1)
                     End If
 
-                    If Not DomainTreeHelpers.HasData("Select * from [" & strTableResName & "tblStatus] where [Src] = " & DomainTreeHelpers.Quotes("\\" & strComputerName) & "  And [ReportName] = " & DomainTreeHelpers.Quotes(strTaskNameGetHostDetail), strReportName) Then
+                    If Not mGlob.HasData("Select * from [" & strTableResName & "tblStatus] where [Src] = " & mGlob.Quotes("\\" & strComputerName) & "  And [ReportName] = " & mGlob.Quotes(strTaskNameGetHostDetail), strReportName) Then
                         blnNotHostAvailable = True
 
                         ' Stops at the first host without status; later hosts are not checked.
@@ -309,16 +309,16 @@ Err_Handler:
                     objRecordset.MoveNext()
                 Loop
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseRecordset(objRecordset, True)
+                    mGlob.CloseRecordset(objRecordset, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(objRecordset)
+                    mGlob.CloseRecordsetEx(objRecordset)
                 End If
             End If
 
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                DomainTreeHelpers.CloseConnection(objCommand)
+                mGlob.CloseConnection(objCommand)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(objCommand)
+                mGlob.CloseDBConnectionEx(objCommand)
             End If
 
 
@@ -353,7 +353,7 @@ Err_Handler:
             strMemberType += "'Global Group',"
         End If
 
-        If Not DomainTreeHelpers.ISEmpty(strMemberType) Then
+        If Not mGlob.ISEmpty(strMemberType) Then
             ' Drops the trailing comma, e.g. User + Global Group → "'User','Global Group'". With
             ' nothing chosen the string stays empty.
             strMemberType = Microsoft.VisualBasic.Left(strMemberType, Len(strMemberType) - 1)
@@ -465,9 +465,9 @@ Err_Handler:
 
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
-            blnConnectionOpened = DomainTreeHelpers.OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+            blnConnectionOpened = mGlob.OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            blnConnectionOpened = DomainTreeHelpers.OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+            blnConnectionOpened = mGlob.OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
         End If
 
@@ -479,9 +479,9 @@ Err_Handler:
                 ' 3 is adUseClient. A client cursor makes RecordCount (used below) return the real
                 ' count instead of -1; the SQL branch asks for the same.
                 objRecordset.CursorLocation = 3
-                blnDataAvailable = DomainTreeHelpers.OpenRecordSet(objRecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName) & " And [Enum Object Type] = " & DomainTreeHelpers.Quotes("Reports-Enumeration-Shares"), objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                blnDataAvailable = mGlob.OpenRecordSet(objRecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName) & " And [Enum Object Type] = " & mGlob.Quotes("Reports-Enumeration-Shares"), objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                blnDataAvailable = DomainTreeHelpers.OpenRecordsetEx_WithLocation(objConnection, objRecordset, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName) & " And [Enum Object Type] = " & DomainTreeHelpers.Quotes("Reports-Enumeration-Shares"), DomainTreeHelpers.CursorLocation.adUseClient)
+                blnDataAvailable = DomainTreeHelpers.OpenRecordsetEx_WithLocation(objConnection, objRecordset, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName) & " And [Enum Object Type] = " & mGlob.Quotes("Reports-Enumeration-Shares"), DomainTreeHelpers.CursorLocation.adUseClient)
             End If
 
             If blnDataAvailable Then
@@ -523,16 +523,16 @@ Err_Handler:
                     objRecordset.MoveNext()
                 Loop
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseRecordset(objRecordset, True)
+                    mGlob.CloseRecordset(objRecordset, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(objRecordset)
+                    mGlob.CloseRecordsetEx(objRecordset)
                 End If
             End If
 
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                DomainTreeHelpers.CloseConnection(objConnection)
+                mGlob.CloseConnection(objConnection)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+                mGlob.CloseDBConnectionEx(objConnection)
             End If
         End If
 
@@ -547,5 +547,14 @@ Err_Handler:
         aryAllowedHosts = Nothing
 
     End Sub
+    ''' <summary>
+    ''' Inheritance mode stored with the search (written from its callers). The readers (BuiltinReports,
+    ''' Reports) take 0 = inherited and explicit rows, 1 = inherited rows only, 2 = explicit rows only.
+    ''' </summary>
+    Public Enum InheritanceModeType
+        InheritApply = 0
+        InheritOnly = 1
+        Both = 2
+    End Enum
 End Class
 End Namespace

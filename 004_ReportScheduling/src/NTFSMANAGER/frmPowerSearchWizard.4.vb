@@ -68,23 +68,23 @@ Partial Public Class frmPowerSearchWizard
         ' database entirely.
         Dim strServerList As String = PrepareSelectedServersList(sServerName)
 
-        If Not DomainTreeHelpers.ISEmpty(strServerList) Then
+        If Not mGlob.ISEmpty(strServerList) Then
             ' Backend 0 uses late-bound ADO objects created here; backend 1 lets the helpers open
             ' the connection; any other value leaves it unconnected.
             If ADConnectionManager.BackEndDatabase = 0 Then
                 objSharesConn = CreateObject("ADODB.Connection")
-                blnConnected = DomainTreeHelpers.OpenConnection(objSharesConn, sDBPath)
+                blnConnected = mGlob.OpenConnection(objSharesConn, sDBPath)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                blnConnected = DomainTreeHelpers.OpenDBConnectionEx(objSharesConn, sDBPath)
+                blnConnected = mGlob.OpenDBConnectionEx(objSharesConn, sDBPath)
             End If
 
             If blnConnected Then
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     objSharesRS = CreateObject("ADODB.Recordset")
-                    blnSharesExists = DomainTreeHelpers.OpenRecordSet(objSharesRS, "Select * from [tblShares] where [ServerName] in " & strServerList, objSharesConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                    blnSharesExists = mGlob.OpenRecordSet(objSharesRS, "Select * from [tblShares] where [ServerName] in " & strServerList, objSharesConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                     ' Backend 1 tables carry a name prefix.
-                    blnSharesExists = DomainTreeHelpers.OpenRecordsetEx(objSharesConn, objSharesRS, "Select * from [" & strTableName & "tblShares] where [ServerName] in " & strServerList)
+                    blnSharesExists = mGlob.OpenRecordsetEx(objSharesConn, objSharesRS, "Select * from [" & strTableName & "tblShares] where [ServerName] in " & strServerList)
                 End If
 
                 If blnSharesExists Then
@@ -96,16 +96,16 @@ Partial Public Class frmPowerSearchWizard
                     Loop
 
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        DomainTreeHelpers.CloseRecordset(objSharesRS, True)
+                        mGlob.CloseRecordset(objSharesRS, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(objSharesRS)
+                        mGlob.CloseRecordsetEx(objSharesRS)
                     End If
                 End If
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    DomainTreeHelpers.CloseConnection(objSharesConn)
+                    mGlob.CloseConnection(objSharesConn)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(objSharesConn)
+                    mGlob.CloseDBConnectionEx(objSharesConn)
                 End If
             End If
         End If
@@ -202,9 +202,9 @@ Partial Public Class frmPowerSearchWizard
         Dim tvwnode As System.Windows.Forms.TreeNode = e.Node
         ' The status text shows only while DoEvents lets the label repaint, then it is cleared.
         If tvwnode.FirstNode.ImageKey = "torch" Then
-            My.Forms.MainForm.msg.Text = "Searching servers in '" & tvwnode.Text & "' domain..."
+            My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & tvwnode.Text & "' domain..."
             System.Windows.Forms.Application.DoEvents()
-            My.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.MessageLabel.Text = ""
         End If
     End Sub
 
@@ -268,9 +268,9 @@ Partial Public Class frmPowerSearchWizard
     Private Sub OnTreeAfterSelectStatus(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
         Dim tvwnode As System.Windows.Forms.TreeNode = e.Node
         If tvwnode.FirstNode.ImageKey = "torch" Then
-            My.Forms.MainForm.msg.Text = "Searching servers in '" & tvwnode.Text & "' domain..."
+            My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & tvwnode.Text & "' domain..."
             System.Windows.Forms.Application.DoEvents()
-            My.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.MessageLabel.Text = ""
         End If
     End Sub
 
@@ -487,16 +487,16 @@ Partial Public Class frmPowerSearchWizard
         On Error GoTo errhandler
 
         ' Cleared so the previous file name is not offered again.
-        My.Forms.MainForm.CDial.FileName = ""
-        My.Forms.MainForm.CDial.Filter = "Text Documents (*.txt)|*.txt"
-        If My.Forms.MainForm.CDial.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            _importFilePath = My.Forms.MainForm.CDial.FileName
-            If Not DomainTreeHelpers.ISEmpty(_importFilePath) Then
+        My.Forms.MainForm.dlgOpen.FileName = ""
+        My.Forms.MainForm.dlgOpen.Filter = "Text Documents (*.txt)|*.txt"
+        If My.Forms.MainForm.dlgOpen.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            _importFilePath = My.Forms.MainForm.dlgOpen.FileName
+            If Not mGlob.ISEmpty(_importFilePath) Then
 
                 mobjProcessingDialog = New ReportScheduling.ProgressDialogController()
                 mobjProcessingDialog.DialogCaption = "Importing..."
                 mobjProcessingDialog.DataCollectorObject = Me
-                mobjProcessingDialog.ProgressDialog = frmProgressDialog
+                mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialogForm
                 ' ShowDialog blocks until the dialog closes; Prepare closes it through
                 ' CloseDialog.
                 mobjProcessingDialog.ShowDialog()
@@ -559,7 +559,7 @@ errhandler:
         Dim intFileNumber As Short
         Dim strData As String = ""
 
-        If Not DomainTreeHelpers.ISEmpty(strFilePathName) Then
+        If Not mGlob.ISEmpty(strFilePathName) Then
 
             Cursor.Current = Cursors.WaitCursor
 
@@ -586,13 +586,13 @@ errhandler:
                     Dim objADCon As Object = Nothing
 
                     'get the computer name from the UNC path
-                    DomainTreeHelpers.GetComputerNameFromUncPath(strData, strComputerName)
+                    mGlob.GetComputerNameFromUncPath(strData, strComputerName)
 
-                    Call DomainTreeHelpers.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strNetBIOSDoaminName, strDomainName, objADCon)
+                    Call mGlob.GetComputerDomainName(strComputerName, Nothing, Nothing, True, Me.Handle.ToInt32(), strNetBIOSDoaminName, strDomainName, objADCon)
 
                     ' Both domain names must be found; otherwise the folder is still added, with
                     ' an empty image key.
-                    If Not DomainTreeHelpers.ISEmpty(strNetBIOSDoaminName) And Not DomainTreeHelpers.ISEmpty(strDomainName) Then
+                    If Not mGlob.ISEmpty(strNetBIOSDoaminName) And Not mGlob.ISEmpty(strDomainName) Then
                         Dim strDomainData As String = String.Empty
 
                         ' Image key built from both names, e.g. NetBIOS "NB" and domain "nb.local"
@@ -654,9 +654,9 @@ errhandler:
 
         If ADConnectionManager.BackEndDatabase = 0 Then
             objConn = CreateObject("ADODB.Connection")
-            blnConnected = DomainTreeHelpers.OpenConnection(objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+            blnConnected = mGlob.OpenConnection(objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            blnConnected = DomainTreeHelpers.OpenDBConnectionEx(objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+            blnConnected = mGlob.OpenDBConnectionEx(objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             ' Backend 1 tables carry a name prefix.
             strTableName = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
         End If
@@ -665,16 +665,16 @@ errhandler:
             If ADConnectionManager.BackEndDatabase = 0 Then
                 objRS = CreateObject("ADODB.Recordset")
                 ' The task name goes through Quotes before it is placed in the query text.
-                blnRecordsExist = DomainTreeHelpers.OpenRecordSet(objRS, "Select * from tblHostsListForObjectEnum where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName), objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                blnRecordsExist = mGlob.OpenRecordSet(objRS, "Select * from tblHostsListForObjectEnum where [TaskName] = " & mGlob.Quotes(strTaskName), objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                blnRecordsExist = DomainTreeHelpers.OpenRecordsetEx(objConn, objRS, "Select * from [" & strTableName & "tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+                blnRecordsExist = mGlob.OpenRecordsetEx(objConn, objRS, "Select * from [" & strTableName & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName))
             End If
 
             If blnRecordsExist Then
                 Do While Not objRS.eof
                     Dim strHostName As String = String.Empty
                     strHostName = objRS("Host Name").value
-                    If Not DomainTreeHelpers.ISEmpty(strHostName) Then
+                    If Not mGlob.ISEmpty(strHostName) Then
                         ' Empty names and exact duplicates are skipped; Contains compares
                         ' case-sensitively.
                         If Not lstHostNames.Contains(strHostName) Then lstHostNames.Add(strHostName)
@@ -684,16 +684,16 @@ errhandler:
 
                 ' The recordset is closed before its connection.
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    DomainTreeHelpers.CloseRecordset(objRS, True)
+                    mGlob.CloseRecordset(objRS, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(objRS)
+                    mGlob.CloseRecordsetEx(objRS)
                 End If
             End If
 
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DomainTreeHelpers.CloseConnection(objConn)
+                mGlob.CloseConnection(objConn)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(objConn)
+                mGlob.CloseDBConnectionEx(objConn)
             End If
         End If
     End Sub

@@ -116,7 +116,7 @@ Partial Public Class frmPowerSearchWizard
 
     End Sub
 
-    Private Sub OnSelectEnterpriseSharesClick(sender As System.Object, e As System.EventArgs) Handles IvleU.Click
+    Private Sub OnSelectEnterpriseSharesClick(sender As System.Object, e As System.EventArgs) Handles AddServer.Click
         On Error Resume Next
 
         Dim boolAllSharesSelection As Boolean
@@ -132,9 +132,9 @@ Partial Public Class frmPowerSearchWizard
         ' These report keys enumerate users; every other key enumerates files.
         If _builtinReportSelection.ReportKey = "Report213" Or _builtinReportSelection.ReportKey = "Report222" Or _builtinReportSelection.ReportKey = "Report211" Or _
                         _builtinReportSelection.ReportKey = "Report213" Or _builtinReportSelection.ReportKey = "Report214" Then
-            _searchInfo.EnumObjectType = BuiltinReportTypes.reportUsers
+            _searchInfo.EnumObjectType = CStr(1)
         Else
-            _searchInfo.EnumObjectType = BuiltinReportTypes.reportFiles
+            _searchInfo.EnumObjectType = CStr(2)
         End If
         ShareSelectionForm.gobjReportInfo = _searchInfo
         RetVal = ShareSelectionForm.ShowDialog

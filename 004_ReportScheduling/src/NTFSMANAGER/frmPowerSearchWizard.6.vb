@@ -25,7 +25,7 @@ Partial Public Class frmPowerSearchWizard
         strName = Trim(_txtAccountFilter.Text)
 
         If Not String.IsNullOrEmpty(strName) Then
-            bln = DomainTreeHelpers.IsValidAccountName(strName)
+            bln = mGlob.IsValidAccountName(strName)
         End If
 
         If bln = True Then
@@ -36,7 +36,7 @@ Partial Public Class frmPowerSearchWizard
                 _txtAccountFilter.Text = String.Empty
 
             Else
-                MessageBox.Show(DomainTreeHelpers.Quotes(strName) + " already exists in the list.", _
+                MessageBox.Show(mGlob.Quotes(strName) + " already exists in the list.", _
                                 "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
         Else
@@ -173,10 +173,10 @@ Partial Public Class frmPowerSearchWizard
 
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConn = CreateObject("ADODB.Connection")
-                blnOpen = DomainTreeHelpers.OpenConnection(objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                blnOpen = mGlob.OpenConnection(objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
 
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                blnOpen = DomainTreeHelpers.OpenDBConnectionEx(objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                blnOpen = mGlob.OpenDBConnectionEx(objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 strResName = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
             End If
 
@@ -186,14 +186,14 @@ Partial Public Class frmPowerSearchWizard
                 'Get All the Found Host Name
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRs = CreateObject("ADODB.Recordset")
-                    blnRsOpen = DomainTreeHelpers.OpenRecordSet(objRs, "Select * from [tblHostsListForObjectEnum] where " & _
-                                               "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName), objConn, _
+                    blnRsOpen = mGlob.OpenRecordSet(objRs, "Select * from [tblHostsListForObjectEnum] where " & _
+                                               "[TaskName] = " & mGlob.Quotes(strTaskName), objConn, _
                                                DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
 
                 ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
-                    blnRsOpen = DomainTreeHelpers.OpenRecordsetEx(objConn, objRs, "Select * from [" & strResName & "tblHostsListForObjectEnum] where " & _
-                                                "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+                    blnRsOpen = mGlob.OpenRecordsetEx(objConn, objRs, "Select * from [" & strResName & "tblHostsListForObjectEnum] where " & _
+                                                "[TaskName] = " & mGlob.Quotes(strTaskName))
                 End If
 
                 If blnRsOpen Then
@@ -202,23 +202,23 @@ Partial Public Class frmPowerSearchWizard
                         If Not InStr(strHostName, "\") = 0 Then
                             strHostName = Mid(strHostName, InStr(strHostName, "\") + 1)
                         End If
-                        strServersList = strServersList & DomainTreeHelpers.Quotes("\\" & strHostName) & ","
+                        strServersList = strServersList & mGlob.Quotes("\\" & strHostName) & ","
                         objRs.MoveNext()
                     Loop
 
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         blnRes = True
-                        DomainTreeHelpers.CloseRecordset(objRs, blnRes)
+                        mGlob.CloseRecordset(objRs, blnRes)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(objRs)
+                        mGlob.CloseRecordsetEx(objRs)
                     End If
 
                 End If
 
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseConnection(objConn)
+                    mGlob.CloseConnection(objConn)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(objConn)
+                    mGlob.CloseDBConnectionEx(objConn)
                 End If
             End If
 
@@ -249,14 +249,14 @@ Partial Public Class frmPowerSearchWizard
         Dim strSQL As String
         blnHideIdenticalPermissions = False
 
-        If DomainTreeHelpers.ISEmpty(strReportID) = False Or DomainTreeHelpers.ISEmpty(strTaskName) = False Then
+        If mGlob.ISEmpty(strReportID) = False Or mGlob.ISEmpty(strTaskName) = False Then
 
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConn = CreateObject("ADODB.Connection")
-                blnFOpen = DomainTreeHelpers.OpenConnection(objConn, strDBFullPath)
+                blnFOpen = mGlob.OpenConnection(objConn, strDBFullPath)
                 strResName = ""
             Else
-                blnFOpen = DomainTreeHelpers.OpenDBConnectionEx(objConn, strDBFullPath)
+                blnFOpen = mGlob.OpenDBConnectionEx(objConn, strDBFullPath)
             End If
 
             If blnFOpen = True Then
@@ -264,15 +264,15 @@ Partial Public Class frmPowerSearchWizard
                 strWhereClause = Nothing
                 strSQL = "SELECT * FROM [" & strResName & "tblFolderPermReportLevelOptions] "
 
-                If Not DomainTreeHelpers.ISEmpty(strReportID) Then
-                    strWhereClause = "WHERE [ReportID] = " & DomainTreeHelpers.Quotes(strReportID)
+                If Not mGlob.ISEmpty(strReportID) Then
+                    strWhereClause = "WHERE [ReportID] = " & mGlob.Quotes(strReportID)
                 End If
 
-                If Not DomainTreeHelpers.ISEmpty(strTaskName) Then
-                    If Not DomainTreeHelpers.ISEmpty(strWhereClause) Then
-                        strWhereClause = strWhereClause & " AND [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName)
+                If Not mGlob.ISEmpty(strTaskName) Then
+                    If Not mGlob.ISEmpty(strWhereClause) Then
+                        strWhereClause = strWhereClause & " AND [TaskName] = " & mGlob.Quotes(strTaskName)
                     Else
-                        strWhereClause = " WHERE [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName)
+                        strWhereClause = " WHERE [TaskName] = " & mGlob.Quotes(strTaskName)
                     End If
                 End If
 
@@ -281,9 +281,9 @@ Partial Public Class frmPowerSearchWizard
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRs = CreateObject("ADODB.Recordset")
 
-                    blnOpen = DomainTreeHelpers.OpenRecordSet(objRs, strSQL, objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                    blnOpen = mGlob.OpenRecordSet(objRs, strSQL, objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
                 Else
-                    blnOpen = DomainTreeHelpers.OpenRecordsetEx(objConn, objRs, strSQL)
+                    blnOpen = mGlob.OpenRecordsetEx(objConn, objRs, strSQL)
                 End If
 
                 If blnOpen Then
@@ -291,16 +291,16 @@ Partial Public Class frmPowerSearchWizard
                         blnHideIdenticalPermissions = IIf(objRs("Hide Identical Permissions").Value = "Y", True, False)
                     End If
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        DomainTreeHelpers.CloseRecordset(objRs, True)
+                        mGlob.CloseRecordset(objRs, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(objRs)
+                        mGlob.CloseRecordsetEx(objRs)
                     End If
                 End If
 
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseConnection(objConn)
+                    mGlob.CloseConnection(objConn)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(objConn)
+                    mGlob.CloseDBConnectionEx(objConn)
                 End If
 
 
@@ -311,18 +311,18 @@ CloseHandler:
 
         If Not objRs Is Nothing Then
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                DomainTreeHelpers.CloseRecordset(objRs, True)
+                mGlob.CloseRecordset(objRs, True)
             Else
-                DomainTreeHelpers.CloseRecordsetEx(objRs)
+                mGlob.CloseRecordsetEx(objRs)
             End If
         End If
 
 
         If Not objConn Is Nothing Then
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                DomainTreeHelpers.CloseConnection(objConn)
+                mGlob.CloseConnection(objConn)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(objConn)
+                mGlob.CloseDBConnectionEx(objConn)
             End If
         End If
 

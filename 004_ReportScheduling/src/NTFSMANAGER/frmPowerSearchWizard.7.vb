@@ -44,9 +44,9 @@ Partial Public Class frmPowerSearchWizard
 
             End If
 
-            Call DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32())
+            Call mGlob.LockWindowUpdate(Me.Handle.ToInt32())
 
-            Call DomainTreeHelpers.LockWindowUpdate(0)
+            Call mGlob.LockWindowUpdate(0)
 
             'Save search
 
@@ -79,7 +79,7 @@ Partial Public Class frmPowerSearchWizard
                                     ' and the returned name are skipped, and _isDirty is not
                                     ' cleared.
                                     If Not (DomainTreeHelpers.GetScanProfileType(strProfileType, enmEnumType)) Then
-                                        MsgBox("Unable to retrive profile type for " + DomainTreeHelpers.Quotes(strProfileType) + ". The profile cannot be applied.", vbExclamation, "NTFS Security Manager")
+                                        MsgBox("Unable to retrive profile type for " + mGlob.Quotes(strProfileType) + ". The profile cannot be applied.", vbExclamation, "NTFS Security Manager")
                                         Exit Sub
                                     End If
 
@@ -284,11 +284,11 @@ Partial Public Class frmPowerSearchWizard
             objCon = CreateObject("ADODB.Connection")
             ' Existing rows for this task are removed first, so saving twice does not duplicate
             ' folders.
-            Call DomainTreeHelpers.Zap("tblSharedFoldersList", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strProfileName))
-            blnOpenConnection = DomainTreeHelpers.OpenConnection(objCon, strDBName)
+            Call mGlob.Zap("tblSharedFoldersList", strDBName, "[TaskName] = " & mGlob.Quotes(strProfileName))
+            blnOpenConnection = mGlob.OpenConnection(objCon, strDBName)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            Call DomainTreeHelpers.ZapSQLTable("[" & strTableRes & "tblSharedFoldersList" & "]", strDBName, "[TaskName] = " & DomainTreeHelpers.Quotes(strProfileName))
-            blnOpenConnection = DomainTreeHelpers.OpenDBConnectionEx(objCon, strDBName)
+            Call mGlob.ZapSQLTable("[" & strTableRes & "tblSharedFoldersList" & "]", strDBName, "[TaskName] = " & mGlob.Quotes(strProfileName))
+            blnOpenConnection = mGlob.OpenDBConnectionEx(objCon, strDBName)
         End If
 
         If blnOpenConnection = True Then
@@ -297,9 +297,9 @@ Partial Public Class frmPowerSearchWizard
                 objRST = CreateObject("ADODB.Recordset")
                 ' The 1=2 condition matches no rows, giving an empty recordset with the table's
                 ' columns that is used only to add rows.
-                blnOpenRecordSet = DomainTreeHelpers.OpenRecordSet(objRST, "Select * from [tblSharedFoldersList] where 1=2", objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                blnOpenRecordSet = mGlob.OpenRecordSet(objRST, "Select * from [tblSharedFoldersList] where 1=2", objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                blnOpenRecordSet = DomainTreeHelpers.OpenRecordsetEx(objCon, objRST, "Select * from [" & strTableRes & "tblSharedFoldersList] where 1=2")
+                blnOpenRecordSet = mGlob.OpenRecordsetEx(objCon, objRST, "Select * from [" & strTableRes & "tblSharedFoldersList] where 1=2")
             End If
 
             If blnOpenRecordSet = True Then
@@ -344,17 +344,17 @@ Partial Public Class frmPowerSearchWizard
                 ' Recordset and connection are closed through the helper that matches the back end
                 ' used to open them.
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call DomainTreeHelpers.CloseRecordset(objRST, True)
+                    Call mGlob.CloseRecordset(objRST, True)
                 Else
-                    Call DomainTreeHelpers.CloseRecordsetEx(objRST)
+                    Call mGlob.CloseRecordsetEx(objRST)
                 End If
 
             End If
 
             If ADConnectionManager.BackEndDatabase = 0 Then
-                Call DomainTreeHelpers.CloseConnection(objCon)
+                Call mGlob.CloseConnection(objCon)
             Else
-                Call DomainTreeHelpers.CloseDBConnectionEx(objCon)
+                Call mGlob.CloseDBConnectionEx(objCon)
             End If
         End If
 

@@ -26,28 +26,28 @@ Partial Public Class frmPowerSearchWizard
         Dim L_blnIncludeFiles As String
         Dim L_blnHideIdenticalPermissions As String
         On Error GoTo ErrHandler
-        If Not DomainTreeHelpers.ISEmpty(strDBFullPath) And Not DomainTreeHelpers.ISEmpty(strReportID) Then
+        If Not mGlob.ISEmpty(strDBFullPath) And Not mGlob.ISEmpty(strReportID) Then
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' The delete runs on its own before the connection is opened. If opening the
                 ' connection or the recordset fails afterwards, the old row is already gone and no
                 ' new row is written.
-                Call DomainTreeHelpers.Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+                Call mGlob.Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
                 L_objConn = CreateObject("ADODB.Connection")
-                L_blnOpen = DomainTreeHelpers.OpenConnection(L_objConn, strDBFullPath)
+                L_blnOpen = mGlob.OpenConnection(L_objConn, strDBFullPath)
             Else
                 ' Any backend other than Access takes this branch. It uses the
                 ' PowerSearch-prefixed table through the SQL helpers.
-                Call DomainTreeHelpers.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-                L_blnOpen = DomainTreeHelpers.OpenDBConnectionEx(L_objConn, strDBFullPath)
+                Call mGlob.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
+                L_blnOpen = mGlob.OpenDBConnectionEx(L_objConn, strDBFullPath)
             End If
             If L_blnOpen = True Then
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     L_objRS = CreateObject("ADODB.Recordset")
                     ' The condition 1=2 can never match, so the recordset opens empty but still
                     ' has the table's columns. It is used only so AddNew can insert the row.
-                    L_blnRSOpen = DomainTreeHelpers.OpenRecordSet(L_objRS, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE " & "1" & "=2", L_objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    L_blnRSOpen = mGlob.OpenRecordSet(L_objRS, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE " & "1" & "=2", L_objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    L_blnRSOpen = DomainTreeHelpers.OpenRecordsetEx(L_objConn, L_objRS, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE " & "1" & "=2")
+                    L_blnRSOpen = mGlob.OpenRecordsetEx(L_objConn, L_objRS, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE " & "1" & "=2")
                 End If
                 If L_blnRSOpen = True Then
                     ' Each flag is stored as the text "Y" or "N", not as a boolean. For example,
@@ -66,16 +66,16 @@ Partial Public Class frmPowerSearchWizard
                     ' second time. The close helpers must therefore accept an object that is
                     ' already closed. The same applies to the connection.
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        Call DomainTreeHelpers.CloseRecordset(L_objRS)
+                        Call mGlob.CloseRecordset(L_objRS)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(L_objRS)
+                        Call mGlob.CloseRecordsetEx(L_objRS)
                     End If
 
                 End If
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    Call DomainTreeHelpers.CloseConnection(L_objConn)
+                    Call mGlob.CloseConnection(L_objConn)
                 Else
-                    Call DomainTreeHelpers.CloseDBConnectionEx(L_objConn)
+                    Call mGlob.CloseDBConnectionEx(L_objConn)
                 End If
             End If
         End If
@@ -84,16 +84,16 @@ Partial Public Class frmPowerSearchWizard
 CleanUp:
         If L_objRS IsNot Nothing Then
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                Call DomainTreeHelpers.CloseRecordset(L_objRS)
+                Call mGlob.CloseRecordset(L_objRS)
             Else
-                Call DomainTreeHelpers.CloseRecordsetEx(L_objRS)
+                Call mGlob.CloseRecordsetEx(L_objRS)
             End If
         End If
         If L_objConn IsNot Nothing Then
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                Call DomainTreeHelpers.CloseConnection(L_objConn)
+                Call mGlob.CloseConnection(L_objConn)
             Else
-                Call DomainTreeHelpers.CloseDBConnectionEx(L_objConn)
+                Call mGlob.CloseDBConnectionEx(L_objConn)
             End If
         End If
         Exit Sub
@@ -120,21 +120,21 @@ ErrHandler:
         Try
             If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 L_objConn = CreateObject("ADODB.Connection")
-                L_blnOpen = DomainTreeHelpers.OpenConnection(L_objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-                L_StrQuery = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & DomainTreeHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(_lastDomainName)
+                L_blnOpen = mGlob.OpenConnection(L_objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                L_StrQuery = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & mGlob.Quotes(strNewTaskName) & "where [TaskName]=" & mGlob.Quotes(_lastDomainName)
             ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
-                L_blnOpen = DomainTreeHelpers.OpenDBConnectionEx(L_objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                L_blnOpen = mGlob.OpenDBConnectionEx(L_objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 L_strTableNameRes = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
                 ' On SingleTable, the table name is the text from GetTableResName placed directly
                 ' in front of "tblHostsListForObjectEnum" inside one pair of brackets.
-                L_StrQuery = "Update [" & L_strTableNameRes & "tblHostsListForObjectEnum] Set [TaskName]=" & DomainTreeHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(_lastDomainName)
+                L_StrQuery = "Update [" & L_strTableNameRes & "tblHostsListForObjectEnum] Set [TaskName]=" & mGlob.Quotes(strNewTaskName) & "where [TaskName]=" & mGlob.Quotes(_lastDomainName)
             End If
             If (L_blnOpen = True) Then
                 L_objConn.Execute(L_StrQuery)
                 If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                    Call DomainTreeHelpers.CloseConnection(L_objConn)
+                    Call mGlob.CloseConnection(L_objConn)
                 Else
-                    Call DomainTreeHelpers.CloseDBConnectionEx(L_objConn)
+                    Call mGlob.CloseDBConnectionEx(L_objConn)
                 End If
             End If
         Catch excp As Exception
@@ -156,18 +156,18 @@ ErrHandler:
         Try
             If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 L_objConn = CreateObject("ADODB.Connection")
-                L_blnOpen = DomainTreeHelpers.OpenConnection(L_objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                L_blnOpen = mGlob.OpenConnection(L_objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
-                L_blnOpen = DomainTreeHelpers.OpenDBConnectionEx(L_objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                L_blnOpen = mGlob.OpenDBConnectionEx(L_objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If (L_blnOpen = True) Then
                 Dim strQuery As String
-                strQuery = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & DomainTreeHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(_lastDomainName)
+                strQuery = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & mGlob.Quotes(strNewTaskName) & "where [TaskName]=" & mGlob.Quotes(_lastDomainName)
                 If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     L_objRS = CreateObject("ADODB.Recordset")
-                    L_blnRSOpen = DomainTreeHelpers.OpenRecordSet(L_objRS, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & DomainTreeHelpers.Quotes(_lastDomainName), L_objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    L_blnRSOpen = mGlob.OpenRecordSet(L_objRS, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & mGlob.Quotes(_lastDomainName), L_objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
-                    L_blnRSOpen = DomainTreeHelpers.OpenRecordsetEx(L_objConn, L_objRS, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & DomainTreeHelpers.Quotes(_lastDomainName))
+                    L_blnRSOpen = mGlob.OpenRecordsetEx(L_objConn, L_objRS, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & mGlob.Quotes(_lastDomainName))
                 End If
                 ' Each matching record is given the new name and saved before the cursor moves on.
                 ' If no record matches, EOF is already true and the loop body never runs.
@@ -178,15 +178,15 @@ ErrHandler:
                         L_objRS.MoveNext()
                     End While
                     If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                        Call DomainTreeHelpers.CloseRecordset(L_objRS)
+                        Call mGlob.CloseRecordset(L_objRS)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(L_objRS)
+                        Call mGlob.CloseRecordsetEx(L_objRS)
                     End If
                 End If
                 If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                    Call DomainTreeHelpers.CloseConnection(L_objConn)
+                    Call mGlob.CloseConnection(L_objConn)
                 Else
-                    Call DomainTreeHelpers.CloseDBConnectionEx(L_objConn)
+                    Call mGlob.CloseDBConnectionEx(L_objConn)
                 End If
             End If
         Catch excp As Exception
@@ -208,21 +208,21 @@ ErrHandler:
         Try
             If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 L_objConn = CreateObject("ADODB.Connection")
-                L_blnOpen = DomainTreeHelpers.OpenConnection(L_objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-                L_StrQuery = "Update [tblReportHostInputSettings] Set [TaskName]=" & DomainTreeHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(_lastDomainName)
+                L_blnOpen = mGlob.OpenConnection(L_objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                L_StrQuery = "Update [tblReportHostInputSettings] Set [TaskName]=" & mGlob.Quotes(strNewTaskName) & "where [TaskName]=" & mGlob.Quotes(_lastDomainName)
             ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
-                L_blnOpen = DomainTreeHelpers.OpenDBConnectionEx(L_objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                L_blnOpen = mGlob.OpenDBConnectionEx(L_objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 L_strTableNameRes = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
                 ' The SingleTable table name is built the same way as in ReplaceTaskNameOnServers:
                 ' the GetTableResName text comes straight before the base table name.
-                L_StrQuery = "Update [" & L_strTableNameRes & "tblReportHostInputSettings] Set [TaskName]=" & DomainTreeHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(_lastDomainName)
+                L_StrQuery = "Update [" & L_strTableNameRes & "tblReportHostInputSettings] Set [TaskName]=" & mGlob.Quotes(strNewTaskName) & "where [TaskName]=" & mGlob.Quotes(_lastDomainName)
             End If
             If (L_blnOpen = True) Then
                 L_objConn.Execute(L_StrQuery)
                 If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                    Call DomainTreeHelpers.CloseConnection(L_objConn)
+                    Call mGlob.CloseConnection(L_objConn)
                 Else
-                    Call DomainTreeHelpers.CloseDBConnectionEx(L_objConn)
+                    Call mGlob.CloseDBConnectionEx(L_objConn)
                 End If
             End If
         Catch excp As Exception
@@ -244,16 +244,16 @@ ErrHandler:
         Try
             If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 L_objConn = CreateObject("ADODB.Connection")
-                L_blnOpen = DomainTreeHelpers.OpenConnection(L_objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                L_blnOpen = mGlob.OpenConnection(L_objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
-                L_blnOpen = DomainTreeHelpers.OpenDBConnectionEx(L_objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                L_blnOpen = mGlob.OpenDBConnectionEx(L_objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If (L_blnOpen = True) Then
                 If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     L_objRS = CreateObject("ADODB.Recordset")
-                    L_blnRSOpen = DomainTreeHelpers.OpenRecordSet(L_objRS, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & DomainTreeHelpers.Quotes(_lastDomainName), L_objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    L_blnRSOpen = mGlob.OpenRecordSet(L_objRS, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & mGlob.Quotes(_lastDomainName), L_objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
-                    L_blnRSOpen = DomainTreeHelpers.OpenRecordsetEx(L_objConn, L_objRS, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & DomainTreeHelpers.Quotes(_lastDomainName))
+                    L_blnRSOpen = mGlob.OpenRecordsetEx(L_objConn, L_objRS, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & mGlob.Quotes(_lastDomainName))
                 End If
                 If (L_blnRSOpen = True) Then
                     While Not L_objRS.EOF
@@ -262,15 +262,15 @@ ErrHandler:
                         L_objRS.MoveNext()
                     End While
                     If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                        Call DomainTreeHelpers.CloseRecordset(L_objRS)
+                        Call mGlob.CloseRecordset(L_objRS)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(L_objRS)
+                        Call mGlob.CloseRecordsetEx(L_objRS)
                     End If
                 End If
                 If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                    Call DomainTreeHelpers.CloseConnection(L_objConn)
+                    Call mGlob.CloseConnection(L_objConn)
                 Else
-                    Call DomainTreeHelpers.CloseDBConnectionEx(L_objConn)
+                    Call mGlob.CloseDBConnectionEx(L_objConn)
                 End If
             End If
         Catch excp As Exception
@@ -293,23 +293,23 @@ ErrHandler:
         Try
             If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 'Delete existing entries for the given task name
-                Call DomainTreeHelpers.Zap("tblSelectedAceTypes", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+                Call mGlob.Zap("tblSelectedAceTypes", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & mGlob.Quotes(strTaskName))
                 L_objConn = CreateObject("ADODB.Connection")
-                L_blnOpen = DomainTreeHelpers.OpenConnection(L_objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                L_blnOpen = mGlob.OpenConnection(L_objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
                 ' Any backend other than Access takes this branch. It uses the
                 ' PowerSearch-prefixed table in the database named by SingleSQLDbName.
-                Call DomainTreeHelpers.ZapSQLTable("[PowerSearchtblSelectedAceTypes]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-                L_blnOpen = DomainTreeHelpers.OpenDBConnectionEx(L_objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                Call mGlob.ZapSQLTable("[PowerSearchtblSelectedAceTypes]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & mGlob.Quotes(strTaskName))
+                L_blnOpen = mGlob.OpenDBConnectionEx(L_objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If (L_blnOpen = True) Then
                 If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     L_objRS = CreateObject("ADODB.Recordset")
                     ' The condition 1=2 opens an empty recordset that has the table's columns. It
                     ' is used only for AddNew.
-                    L_blnRSOpen = DomainTreeHelpers.OpenRecordSet(L_objRS, "Select * from [tblSelectedAceTypes] where" & " 1" & "=2", L_objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    L_blnRSOpen = mGlob.OpenRecordSet(L_objRS, "Select * from [tblSelectedAceTypes] where" & " 1" & "=2", L_objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    L_blnRSOpen = DomainTreeHelpers.OpenRecordsetEx(L_objConn, L_objRS, "Select * from [PowerSearchtblSelectedAceTypes] where" & " 1" & "=2")
+                    L_blnRSOpen = mGlob.OpenRecordsetEx(L_objConn, L_objRS, "Select * from [PowerSearchtblSelectedAceTypes] where" & " 1" & "=2")
                 End If
                 If (L_blnRSOpen = True) Then
                     ' Each entry is written as its own AddNew/Update pair. If an error is raised
@@ -325,15 +325,15 @@ ErrHandler:
                         End If
                     Next
                     If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                        Call DomainTreeHelpers.CloseRecordset(L_objRS)
+                        Call mGlob.CloseRecordset(L_objRS)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(L_objRS)
+                        Call mGlob.CloseRecordsetEx(L_objRS)
                     End If
                 End If
                 If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                    Call DomainTreeHelpers.CloseConnection(L_objConn)
+                    Call mGlob.CloseConnection(L_objConn)
                 Else
-                    Call DomainTreeHelpers.CloseDBConnectionEx(L_objConn)
+                    Call mGlob.CloseDBConnectionEx(L_objConn)
                 End If
             End If
         Catch excp As Exception
@@ -355,23 +355,23 @@ ErrHandler:
         Try
             If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 'Delete existing entries for the given task name
-                Call DomainTreeHelpers.Zap("tblSelectedBasicPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+                Call mGlob.Zap("tblSelectedBasicPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & mGlob.Quotes(strTaskName))
                 L_objConn = CreateObject("ADODB.Connection")
-                L_blnOpen = DomainTreeHelpers.OpenConnection(L_objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                L_blnOpen = mGlob.OpenConnection(L_objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
                 ' Any backend other than Access takes this branch. It uses the
                 ' PowerSearch-prefixed table in the SingleSQLDbName database.
-                Call DomainTreeHelpers.ZapSQLTable("[PowerSearchtblSelectedBasicPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-                L_blnOpen = DomainTreeHelpers.OpenDBConnectionEx(L_objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                Call mGlob.ZapSQLTable("[PowerSearchtblSelectedBasicPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & mGlob.Quotes(strTaskName))
+                L_blnOpen = mGlob.OpenDBConnectionEx(L_objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If (L_blnOpen = True) Then
                 If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     L_objRS = CreateObject("ADODB.Recordset")
                     ' The condition 1=2 gives an empty recordset that has the table's columns,
                     ' ready for AddNew.
-                    L_blnRSOpen = DomainTreeHelpers.OpenRecordSet(L_objRS, "Select * from [tblSelectedBasicPermissions] where" & " 1" & "=2", L_objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    L_blnRSOpen = mGlob.OpenRecordSet(L_objRS, "Select * from [tblSelectedBasicPermissions] where" & " 1" & "=2", L_objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    L_blnRSOpen = DomainTreeHelpers.OpenRecordsetEx(L_objConn, L_objRS, "Select * from [PowerSearchtblSelectedBasicPermissions] where" & " 1" & "=2")
+                    L_blnRSOpen = mGlob.OpenRecordsetEx(L_objConn, L_objRS, "Select * from [PowerSearchtblSelectedBasicPermissions] where" & " 1" & "=2")
                 End If
                 If (L_blnRSOpen = True) Then
                     For Each Basicpermission In BasicPermissions
@@ -385,15 +385,15 @@ ErrHandler:
                         End If
                     Next
                     If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                        Call DomainTreeHelpers.CloseRecordset(L_objRS)
+                        Call mGlob.CloseRecordset(L_objRS)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(L_objRS)
+                        Call mGlob.CloseRecordsetEx(L_objRS)
                     End If
                 End If
                 If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                    Call DomainTreeHelpers.CloseConnection(L_objConn)
+                    Call mGlob.CloseConnection(L_objConn)
                 Else
-                    Call DomainTreeHelpers.CloseDBConnectionEx(L_objConn)
+                    Call mGlob.CloseDBConnectionEx(L_objConn)
                 End If
             End If
         Catch excp As Exception

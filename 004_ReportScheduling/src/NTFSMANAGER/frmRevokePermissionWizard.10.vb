@@ -24,26 +24,26 @@ Partial Public Class frmRevokePermissionWizard
                 ' Every row for this task is deleted before the new ones are written, so saving
                 ' the same task again replaces its permissions rather than adding to them. If the
                 ' list is empty, the task ends up with no rows.
-                DomainTreeHelpers.Zap("tblSelectedAdvancedPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), ("[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName)))
+                mGlob.Zap("tblSelectedAdvancedPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), ("[TaskName] = " & mGlob.Quotes(strTaskName)))
                 adoCon = CreateObject("ADODB.Connection")
-                blnConnection = DomainTreeHelpers.OpenConnection(adoCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                blnConnection = mGlob.OpenConnection(adoCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
                 ' SQL Server table names carry the database name as a prefix, for example
                 ' PowerSearchtblSelectedAdvancedPermissions in place of the Access name
                 ' tblSelectedAdvancedPermissions.
-                DomainTreeHelpers.ZapSQLTable("[PowerSearchtblSelectedAdvancedPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), ("[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName)))
+                mGlob.ZapSQLTable("[PowerSearchtblSelectedAdvancedPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), ("[TaskName] = " & mGlob.Quotes(strTaskName)))
                 ' On SQL Server no connection object is created here; adoCon is passed in as
                 ' Nothing.
-                blnConnection = DomainTreeHelpers.OpenDBConnectionEx(adoCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                blnConnection = mGlob.OpenDBConnectionEx(adoCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnConnection Then
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     adoRst = CreateObject("ADODB.Recordset")
                     ' The 1=2 filter opens an empty recordset that still has the table's columns,
                     ' so AddNew can be used without reading any existing rows.
-                    blnRecordset = DomainTreeHelpers.OpenRecordSet(adoRst, "Select * from [tblSelectedAdvancedPermissions] where 1=2", adoCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    blnRecordset = mGlob.OpenRecordSet(adoRst, "Select * from [tblSelectedAdvancedPermissions] where 1=2", adoCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    blnRecordset = DomainTreeHelpers.OpenRecordsetEx(adoCon, adoRst, "Select * from [PowerSearchtblSelectedAdvancedPermissions] where 1=2")
+                    blnRecordset = mGlob.OpenRecordsetEx(adoCon, adoRst, "Select * from [PowerSearchtblSelectedAdvancedPermissions] where 1=2")
                 End If
 
                 If blnRecordset Then
@@ -61,17 +61,17 @@ Partial Public Class frmRevokePermissionWizard
                     ' The close call has to match the back end that opened the recordset:
                     ' CloseRecordset for Access and CloseRecordsetEx for SQL Server.
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        DomainTreeHelpers.CloseRecordset(adoRst, True)
+                        mGlob.CloseRecordset(adoRst, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(adoRst)
+                        mGlob.CloseRecordsetEx(adoRst)
                     End If
                 End If
                 ' The connection is closed with the matching back-end call, whether or not the
                 ' recordset opened.
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseConnection(adoCon)
+                    mGlob.CloseConnection(adoCon)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(adoCon)
+                    mGlob.CloseDBConnectionEx(adoCon)
                 End If
 
             End If
@@ -92,19 +92,19 @@ Partial Public Class frmRevokePermissionWizard
 
         Try
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                DomainTreeHelpers.Zap("tblSelectedCommonPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), ("[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName)))
+                mGlob.Zap("tblSelectedCommonPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), ("[TaskName] = " & mGlob.Quotes(strTaskName)))
                 adoCon = CreateObject("ADODB.Connection")
-                blnConnection = DomainTreeHelpers.OpenConnection(adoCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                blnConnection = mGlob.OpenConnection(adoCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
-                DomainTreeHelpers.ZapSQLTable("[PowerSearchtblSelectedCommonPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), ("[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName)))
-                blnConnection = DomainTreeHelpers.OpenDBConnectionEx(adoCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                mGlob.ZapSQLTable("[PowerSearchtblSelectedCommonPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), ("[TaskName] = " & mGlob.Quotes(strTaskName)))
+                blnConnection = mGlob.OpenDBConnectionEx(adoCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnConnection Then
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     adoRst = CreateObject("ADODB.Recordset")
-                    blnRecordset = DomainTreeHelpers.OpenRecordSet(adoRst, "Select * from [tblSelectedCommonPermissions] where 1=2", adoCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    blnRecordset = mGlob.OpenRecordSet(adoRst, "Select * from [tblSelectedCommonPermissions] where 1=2", adoCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    blnRecordset = DomainTreeHelpers.OpenRecordsetEx(adoCon, adoRst, "Select * from [PowerSearchtblSelectedCommonPermissions] where 1=2")
+                    blnRecordset = mGlob.OpenRecordsetEx(adoCon, adoRst, "Select * from [PowerSearchtblSelectedCommonPermissions] where 1=2")
                 End If
                 If blnRecordset Then
 
@@ -118,15 +118,15 @@ Partial Public Class frmRevokePermissionWizard
                     Next
 
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        DomainTreeHelpers.CloseRecordset(adoRst, True)
+                        mGlob.CloseRecordset(adoRst, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(adoRst)
+                        mGlob.CloseRecordsetEx(adoRst)
                     End If
                 End If
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseConnection(adoCon)
+                    mGlob.CloseConnection(adoCon)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(adoCon)
+                    mGlob.CloseDBConnectionEx(adoCon)
                 End If
 
             End If
@@ -149,19 +149,19 @@ Partial Public Class frmRevokePermissionWizard
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' Report details go to the "Permission Manager" database, while the permission
                 ' lists go to "Power Search". Only one report row is kept per task.
-                DomainTreeHelpers.Zap("tblRevokeSearchReports", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), ("[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName)))
+                mGlob.Zap("tblRevokeSearchReports", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), ("[TaskName] = " & mGlob.Quotes(strTaskName)))
                 adoCon = CreateObject("ADODB.Connection")
-                blnConnection = DomainTreeHelpers.OpenConnection(adoCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                blnConnection = mGlob.OpenConnection(adoCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
             Else
-                DomainTreeHelpers.ZapSQLTable("[PermissionManagertblRevokeSearchReports]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), ("[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName)))
-                blnConnection = DomainTreeHelpers.OpenDBConnectionEx(adoCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                mGlob.ZapSQLTable("[PermissionManagertblRevokeSearchReports]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), ("[TaskName] = " & mGlob.Quotes(strTaskName)))
+                blnConnection = mGlob.OpenDBConnectionEx(adoCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If blnConnection Then
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     adoRst = CreateObject("ADODB.Recordset")
-                    blnRecordset = DomainTreeHelpers.OpenRecordSet(adoRst, "Select * from [tblRevokeSearchReports] where 1=2", adoCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    blnRecordset = mGlob.OpenRecordSet(adoRst, "Select * from [tblRevokeSearchReports] where 1=2", adoCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    blnRecordset = DomainTreeHelpers.OpenRecordsetEx(adoCon, adoRst, "Select * from [PermissionManagertblRevokeSearchReports] where 1=2")
+                    blnRecordset = mGlob.OpenRecordsetEx(adoCon, adoRst, "Select * from [PermissionManagertblRevokeSearchReports] where 1=2")
                 End If
 
                 If blnRecordset Then
@@ -182,15 +182,15 @@ Partial Public Class frmRevokePermissionWizard
                         adoRst.Update()
                     End If
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        DomainTreeHelpers.CloseRecordset(adoRst, True)
+                        mGlob.CloseRecordset(adoRst, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(adoRst)
+                        mGlob.CloseRecordsetEx(adoRst)
                     End If
                 End If
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseConnection(adoCon)
+                    mGlob.CloseConnection(adoCon)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(adoCon)
+                    mGlob.CloseDBConnectionEx(adoCon)
                 End If
             End If
 

@@ -373,7 +373,7 @@ Partial Public Class frmRevokePermissionWizard
 
                 ' The host input option is saved whenever the connection opened, even if the row
                 ' insert was skipped because the recordset failed to open.
-                Dim eReportType As HostInputOption2 = HostInputOption2.HostInputOptionFromNetwork
+                Dim eReportType As ReportHostInputOptionEnum = ReportHostInputOptionEnum.HostInputOptionFromNetwork
 
                 'Save the host input option
                 SavePermissionReportHostInputOption(strReportName, eReportType, Nothing, vbNullString, 0, True, strTaskName)

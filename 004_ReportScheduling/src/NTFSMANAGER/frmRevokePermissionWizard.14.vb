@@ -151,7 +151,7 @@ Partial Public Class frmRevokePermissionWizard
             If PermissionComboBox.Items.Count > 0 Then
                 PermissionComboBox.Text = strExistingSerNames
             End If
-            LoadReportIDs(strReportName)
+            SelectedUserEnumMode = GetPrincipalSelectionInputs(strReportName)
             GetSelectedRevokeOptions(strReportName, blnSelectAccounts,
                                      blnSelectUser, blnSelectLocalGroups,
                                   blnSelectGlobalGroups,

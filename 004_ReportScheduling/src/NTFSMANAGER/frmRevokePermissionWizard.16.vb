@@ -185,7 +185,7 @@ Partial Public Class frmRevokePermissionWizard
         End Try
     End Sub
 
-    Private Sub LoadDomainAccountsButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles loadDomainAccountsButton.Click
+    Private Sub LoadDomainAccountsButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddAccountButton.Click
         Try
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, _
@@ -195,7 +195,7 @@ Partial Public Class frmRevokePermissionWizard
         End Try
     End Sub
 
-    Private Sub LoadLocalAccountsButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles loadLocalAccountsButton.Click
+    Private Sub LoadLocalAccountsButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NextButton.Click
         Try
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, _
@@ -220,17 +220,17 @@ Partial Public Class frmRevokePermissionWizard
         objRecordset = Nothing
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' Server names are stored with a leading "\\", so "FS01" is matched as "\\FS01".
-            strQry = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & DomainTreeHelpers.Quotes("\\" & ServerName)
+            strQry = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & mGlob.Quotes("\\" & ServerName)
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             ' On SQL Server the table is qualified by strDBName, giving a three-part name.
-            strQry = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName]= " & DomainTreeHelpers.Quotes("\\" & ServerName)
+            strQry = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName]= " & mGlob.Quotes("\\" & ServerName)
         End If
         ' If the back end is neither type, the query stays empty and nothing is loaded.
         If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             objcnnMain = CreateObject("ADODB.Connection")
             objRecordset = CreateObject("ADODB.Recordset")
-            If DomainTreeHelpers.OpenConnection(objcnnMain, strDBName) Then
-                If DomainTreeHelpers.OpenRecordSet(objRecordset, strQry, objcnnMain, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockBatchOptimistic) Then
+            If mGlob.OpenConnection(objcnnMain, strDBName) Then
+                If mGlob.OpenRecordSet(objRecordset, strQry, objcnnMain, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockBatchOptimistic) Then
                     Dim strAccountName As String
                     While (Not objRecordset.EOF)
                         If _cancelRequested Then
@@ -250,10 +250,10 @@ Partial Public Class frmRevokePermissionWizard
             End If
             ' The Access path closes the connection even when opening failed. The SQL Server path
             ' below closes it only after a successful open.
-            DomainTreeHelpers.CloseConnection(objcnnMain)
+            mGlob.CloseConnection(objcnnMain)
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            If DomainTreeHelpers.OpenDBConnectionEx(objcnnMain, strDBName) Then
-                If DomainTreeHelpers.OpenRecordsetEx(objcnnMain, objRecordset, strQry) Then
+            If mGlob.OpenDBConnectionEx(objcnnMain, strDBName) Then
+                If mGlob.OpenRecordsetEx(objcnnMain, objRecordset, strQry) Then
                     Dim strAccountName As String
                     While (Not objRecordset.EOF)
                         If _cancelRequested Then
@@ -267,7 +267,7 @@ Partial Public Class frmRevokePermissionWizard
                         objRecordset.MoveNext()
                     End While
                 End If
-                DomainTreeHelpers.CloseDBConnectionEx(objcnnMain)
+                mGlob.CloseDBConnectionEx(objcnnMain)
             End If
         End If
     End Sub
@@ -284,15 +284,15 @@ Partial Public Class frmRevokePermissionWizard
         objRecordset = Nothing
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' Server names carry the same leading "\\" as in the workstation query.
-            strQry = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & DomainTreeHelpers.Quotes("\\" & strServerName)
+            strQry = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & mGlob.Quotes("\\" & strServerName)
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            strQry = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & DomainTreeHelpers.Quotes("\\" & strServerName)
+            strQry = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & mGlob.Quotes("\\" & strServerName)
         End If
         If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             objcnnMain = CreateObject("ADODB.Connection")
             objRecordset = CreateObject("ADODB.Recordset")
-            If DomainTreeHelpers.OpenConnection(objcnnMain, strDBName) Then
-                If DomainTreeHelpers.OpenRecordSet(objRecordset, strQry, objcnnMain, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockBatchOptimistic) Then
+            If mGlob.OpenConnection(objcnnMain, strDBName) Then
+                If mGlob.OpenRecordSet(objRecordset, strQry, objcnnMain, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockBatchOptimistic) Then
                     Dim strAccountName As String
                     While (Not objRecordset.EOF)
                         If _cancelRequested Then
@@ -308,10 +308,10 @@ Partial Public Class frmRevokePermissionWizard
                     End While
                 End If
             End If
-            DomainTreeHelpers.CloseConnection(objcnnMain)
+            mGlob.CloseConnection(objcnnMain)
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            If DomainTreeHelpers.OpenDBConnectionEx(objcnnMain, strDBName) Then
-                If DomainTreeHelpers.OpenRecordsetEx(objcnnMain, objRecordset, strQry) Then
+            If mGlob.OpenDBConnectionEx(objcnnMain, strDBName) Then
+                If mGlob.OpenRecordsetEx(objcnnMain, objRecordset, strQry) Then
                     Dim strAccountName As String
                     While (Not objRecordset.EOF)
                         If _cancelRequested Then
@@ -325,7 +325,7 @@ Partial Public Class frmRevokePermissionWizard
                         objRecordset.MoveNext()
                     End While
                 End If
-                DomainTreeHelpers.CloseDBConnectionEx(objcnnMain)
+                mGlob.CloseDBConnectionEx(objcnnMain)
             End If
         End If
     End Sub
@@ -387,7 +387,7 @@ Partial Public Class frmRevokePermissionWizard
     ''' <summary>
     ''' Removes the selected accounts and keeps a selection on a neighbouring row.
     ''' </summary>
-    Private Sub RemoveSelectedAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles removeAccountsButton.Click
+    Private Sub RemoveSelectedAccountsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BackButton.Click
         Dim litem As ListViewItem
         Dim lPrevIndex As Integer = 0
         Try

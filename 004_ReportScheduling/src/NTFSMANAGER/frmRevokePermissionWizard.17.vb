@@ -13,7 +13,7 @@ Partial Public Class frmRevokePermissionWizard
     ''' Adds the typed account to the selected list. "Everyone" is accepted in any letter case
     ''' without the Domain\Account check. Every other name must pass IsValidAccountName.
     ''' </summary>
-    Private Sub AddAccountClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles addUserAccountsButton.Click
+    Private Sub AddAccountClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BrowseButton2.Click
         Dim blnAdd As Boolean
         Dim strUNCAccountName As String
         Dim strAccountName As String = String.Empty
@@ -23,7 +23,7 @@ Partial Public Class frmRevokePermissionWizard
         ' Empty or blank input leaves blnAdd False and falls through to the format message below.
         If (Not String.IsNullOrEmpty(strUNCAccountName)) Then
             If Not String.Equals("Everyone", strUNCAccountName, StringComparison.InvariantCultureIgnoreCase) Then
-                blnAdd = DomainTreeHelpers.IsValidAccountName(strUNCAccountName)
+                blnAdd = mGlob.IsValidAccountName(strUNCAccountName)
             Else
                 blnAdd = True
             End If
@@ -37,7 +37,7 @@ Partial Public Class frmRevokePermissionWizard
                 ' stays there to be corrected.
                 AccountSearchTextBox.Text = String.Empty
             Else
-                MessageBox.Show(DomainTreeHelpers.Quotes(strUNCAccountName) & " already exists in the list.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(mGlob.Quotes(strUNCAccountName) & " already exists in the list.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
         Else
             MessageBox.Show("Enter a valid account name in Domain Name\Account Name format.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -84,7 +84,7 @@ Partial Public Class frmRevokePermissionWizard
     ''' Shows the account chooser modally and copies its chosen accounts only when it closes with
     ''' OK.
     ''' </summary>
-    Private Sub BrowseClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles browseButton.Click
+    Private Sub BrowseClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles RemoveFolderButton.Click
 
         Dim frmAccLoadObj As New NTFSManagerDomainScanner.frmAccLoadDlg
         Dim frmMyDialogRes As DialogResult
@@ -104,7 +104,7 @@ Partial Public Class frmRevokePermissionWizard
 
 #Region "Specify User or Group account For Revoke permissions -Tool Tips Added"
 
-    Private Sub ShowAccountTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles userAccountInfoButton.Click
+    Private Sub ShowAccountTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles RemoveAccountButton.Click
         ShowTooltip("Enter user or group account names for which you" & vbCrLf & _
                     "would like to Revoke permissions on files/folders. " & vbCrLf & vbCrLf & _
                     "Example. " & vbCrLf & _

@@ -68,19 +68,5 @@ Partial Class frmRevokePermissionWizard
     Friend WithEvents ViewButton As System.Windows.Forms.Button
     Friend WithEvents PreviewButton As System.Windows.Forms.Button
     Friend WithEvents FinishButton As System.Windows.Forms.Button
-    Friend WithEvents loadDomainAccountsButton As System.Windows.Forms.Button
-    Friend WithEvents loadLocalAccountsButton As System.Windows.Forms.Button
-    Friend WithEvents removeAccountsButton As System.Windows.Forms.Button
-    Friend WithEvents addUserAccountsButton As System.Windows.Forms.Button
-    Friend WithEvents browseButton As System.Windows.Forms.Button
-    Friend WithEvents userAccountInfoButton As System.Windows.Forms.Button
-    Friend WithEvents AccountProfileTipButton As System.Windows.Forms.Button
-    Friend WithEvents SavedProfileTipButton As System.Windows.Forms.Button
-    Friend WithEvents AddPathTipButton As System.Windows.Forms.Button
-    Friend WithEvents ImportTipButton As System.Windows.Forms.Button
-    Friend WithEvents ExportTipButton As System.Windows.Forms.Button
-    Friend WithEvents RevokePermissionsTipButton As System.Windows.Forms.Button
-    Friend WithEvents RevokeSelectedTipButton As System.Windows.Forms.Button
-    Friend WithEvents selectEnterpriseButton As System.Windows.Forms.Button
 End Class
 End Namespace

@@ -206,7 +206,7 @@ Partial Public Class frmRevokePermissionWizard
                     ' Activated fires every time the form regains focus, so this shared flag makes
                     ' the step 1 check run once per opening. OnFormClosed clears it for the next
                     ' opening.
-                    If Not ReportScheduling.DomainTreeHelpers.IsInputAlreadyGiven Then
+                    If Not mGlob.IsInputAlreadyGiven Then
                         If Me.Visible Then
                             On Error Resume Next
                             If _currentStep = 1 Then
@@ -215,7 +215,7 @@ Partial Public Class frmRevokePermissionWizard
                                 If lvwFolders.Items.Count = 0 Then
                                     ' The flag is set only when no folder has been entered yet at
                                     ' step 1.
-                                    ReportScheduling.DomainTreeHelpers.IsInputAlreadyGiven = True
+                                    mGlob.IsInputAlreadyGiven = True
                                 End If
 
                             End If
@@ -230,7 +230,7 @@ Partial Public Class frmRevokePermissionWizard
 
     Private Sub OnFormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' Reset here so the next wizard instance starts with the activation check armed again.
-        ReportScheduling.DomainTreeHelpers.IsInputAlreadyGiven = False
+        mGlob.IsInputAlreadyGiven = False
     End Sub
 
     ''' <summary>

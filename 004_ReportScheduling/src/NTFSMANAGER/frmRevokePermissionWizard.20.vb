@@ -153,7 +153,7 @@ Partial Public Class frmRevokePermissionWizard
 
     End Sub
 
-    Private Sub ShowProfileTip(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles AccountProfileTipButton.Click
+    Private Sub ShowProfileTip(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles DeselectAllButton.Click
         Call DomainTreeHelpers.ShowTipForUserProfile(HelpToolTip, AccountComboBox, AccountComboBox)
     End Sub
 
@@ -168,7 +168,7 @@ Partial Public Class frmRevokePermissionWizard
 
     End Sub
 
-    Private Sub ShowSavedProfileTip(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles SavedProfileTipButton.Click
+    Private Sub ShowSavedProfileTip(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles ApplyButton.Click
         Call DomainTreeHelpers.ShowTipForUserProfile(HelpToolTip, PermissionComboBox, PermissionComboBox)
     End Sub
 
@@ -255,9 +255,9 @@ Partial Public Class frmRevokePermissionWizard
 
                         If NTFSManagerCommon.mGlob.GB_FullVersion = False Then
 
-                            If DomainTreeHelpers.GetComputerNameFromUncPath(strUserName, Computer) = True Then
-                                If DomainTreeHelpers.GetComputerDomainName(Computer, , , True, Me.Handle.ToInt32(), strDomain, strDomainOrganizationalUnit, objError) Then
-                                    If DomainTreeHelpers.ISEmpty(strDomain) Then
+                            If mGlob.GetComputerNameFromUncPath(strUserName, Computer) = True Then
+                                If mGlob.GetComputerDomainName(Computer, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomain, strDomainOrganizationalUnit, objError) Then
+                                    If mGlob.ISEmpty(strDomain) Then
                                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                         PermissionComboBox.Text = "--Select a Profile--"
                                         Exit Sub
@@ -283,9 +283,9 @@ Partial Public Class frmRevokePermissionWizard
 
                         ' If no computer name can be taken from the path, the domain lookup is
                         ' skipped and the item goes on to the existence check.
-                        If DomainTreeHelpers.GetComputerNameFromUncPath(strUserName, Computer) Then
-                            If DomainTreeHelpers.GetComputerDomainName(Computer, , , True, Me.Handle.ToInt32(), strDomain, strDomainOrganizationalUnit, objError) Then
-                                If DomainTreeHelpers.ISEmpty(strDomain) Then
+                        If mGlob.GetComputerNameFromUncPath(strUserName, Computer) Then
+                            If mGlob.GetComputerDomainName(Computer, Nothing, Nothing, True, Me.Handle.ToInt32(), strDomain, strDomainOrganizationalUnit, objError) Then
+                                If mGlob.ISEmpty(strDomain) Then
                                     MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                     PermissionComboBox.Text = "--Select a Profile--"
                                     Exit Sub
@@ -331,7 +331,7 @@ Partial Public Class frmRevokePermissionWizard
 
     End Sub
 
-    Private Sub ShowAddPathTip(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles AddPathTipButton.Click
+    Private Sub ShowAddPathTip(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles PreviewButton.Click
         Call ShowHint("Add shared folder/file UNC path to the list for which you" _
                     & vbCrLf & "would like to grant permissions. The Share UNC path " _
                     & vbCrLf & " should be in the format '\\ComputerName\SharedFolder'" _
@@ -355,7 +355,7 @@ Partial Public Class frmRevokePermissionWizard
 
     End Sub
 
-    Private Sub ShowImportTip(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles ImportTipButton.Click
+    Private Sub ShowImportTip(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles ViewButton.Click
         Call ShowHint("The file should contain the UNC sharepath" _
                         & vbCrLf & "in the format '\\ComputerName\SharedFolder' with each entry in a separate line." _
                         & vbNewLine & vbNewLine & "Example. " _
@@ -364,7 +364,7 @@ Partial Public Class frmRevokePermissionWizard
                              "Import UNC sharepaths list", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowExportTip(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles ExportTipButton.Click
+    Private Sub ShowExportTip(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles FinishButton.Click
         Call ShowHint("This command will show and export the permissions of the selected accounts or" _
                         & vbCrLf & "all explicit accounts on the selected shared folder(s)/file(s).", _
                         HelpButton, "Export selected permissions", ToolTipIcon.Info)
@@ -414,13 +414,13 @@ Partial Public Class frmRevokePermissionWizard
 
     End Sub
 
-    Private Sub ShowRevokePermissionsTip(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles RevokePermissionsTipButton.Click
+    Private Sub ShowRevokePermissionsTip(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles RevokeAllButton.Click
         Call ShowTooltip("This option is useful, when you want to delete all explicitly assigned permissions and retain only inherited permissions from the parent." _
         & vbCrLf & "This is a cleanup option to remove explicit permissions that have accumulated over a period of time", _
         ApplyToFolderRadio, "Revoke permissions", ToolTipIcon.Info)
     End Sub
 
-    Private Sub ShowRevokeSelectedTip(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles RevokeSelectedTipButton.Click
+    Private Sub ShowRevokeSelectedTip(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles RevokeSelectedButton.Click
         Call ShowTooltip("This option will remove the selected accounts and their permissions" _
                         & vbCrLf & "In this option, you can selectively revoke a set of permissions granted to accounts", _
                         ApplyToFilesRadio, "Revoke Permissions", ToolTipIcon.Info)

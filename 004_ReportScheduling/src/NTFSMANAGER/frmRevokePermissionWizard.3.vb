@@ -136,9 +136,9 @@ ErrHandler:
         ' Outside the full version, the folder's computer must resolve to a domain. If it does
         ' not, the path is refused before the existence check.
         If mGlob.GB_FullVersion = False Then
-            If ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(sFolderPath, lComputerName) Then
-                If ReportScheduling.DomainTreeHelpers.GetComputerDomainName(lComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, SerStartName, VserAccountName, Privileges) Then
-                    If ReportScheduling.DomainTreeHelpers.ISEmpty(SerStartName) = True Then
+            If mGlob.GetComputerNameFromUncPath(sFolderPath, lComputerName) Then
+                If mGlob.GetComputerDomainName(lComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, SerStartName, VserAccountName, Privileges) Then
+                    If mGlob.ISEmpty(SerStartName) = True Then
                         MsgBox("Unable to determine the domain to which the computer belongs.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                         Exit Sub
                     End If
@@ -159,10 +159,10 @@ ErrHandler:
         End If
         ' This lookup runs in every edition, so SerStartName and VserAccountName are set here even
         ' when the check above was skipped.
-        ReportScheduling.DomainTreeHelpers.GetComputerNameFromUncPath(sFolderPath, lComputerName)
-        ReportScheduling.DomainTreeHelpers.GetComputerDomainName(lComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, SerStartName, VserAccountName, Privileges)
+        mGlob.GetComputerNameFromUncPath(sFolderPath, lComputerName)
+        mGlob.GetComputerDomainName(lComputerName, Nothing, Nothing, True, Me.Handle.ToInt32, SerStartName, VserAccountName, Privileges)
 
-        If Not ReportScheduling.DomainTreeHelpers.ISEmpty(SerStartName) And Not ReportScheduling.DomainTreeHelpers.ISEmpty(VserAccountName) Then
+        If Not mGlob.ISEmpty(SerStartName) And Not mGlob.ISEmpty(VserAccountName) Then
             Dim ServiceCapacity As String = String.Empty
             ' Built as "D" + SerStartName + "\" + VserAccountName, e.g. "A" and "B" give "DA\B".
             ' It is used only when both parts came back non-empty.
@@ -392,16 +392,16 @@ ErrHandler:
 
         ' Rows for this ReportID are deleted before any insert, so saving replaces the whole
         ' folder list. The delete runs even if the connection below fails to open.
-        ReportScheduling.DomainTreeHelpers.Zap("tblSharedFoldersList", SQLSRV_ES_Names, "[ReportID] = " & ReportScheduling.DomainTreeHelpers.Quotes(ReportID))
+        mGlob.Zap("tblSharedFoldersList", SQLSRV_ES_Names, "[ReportID] = " & mGlob.Quotes(ReportID))
         DbConnection = CreateObject("ADODB.Connection")
 
-        If ReportScheduling.DomainTreeHelpers.OpenConnection(DbConnection, SQLSRV_ES_Names) = True Then
+        If mGlob.OpenConnection(DbConnection, SQLSRV_ES_Names) = True Then
 
             DBRecordset = CreateObject("ADODB.Recordset")
 
             ' The condition 1=2 returns no rows. The recordset is opened only to get the table's
             ' columns for AddNew.
-            If ReportScheduling.DomainTreeHelpers.OpenRecordSet(DBRecordset, "Select * from [tblSharedFoldersList] where 1=2", DbConnection, ReportScheduling.DomainTreeHelpers.CursorType.adOpenForwardOnly, ReportScheduling.DomainTreeHelpers.LockType.adLockOptimistic) Then
+            If mGlob.OpenRecordSet(DBRecordset, "Select * from [tblSharedFoldersList] where 1=2", DbConnection, ReportScheduling.DomainTreeHelpers.CursorType.adOpenForwardOnly, ReportScheduling.DomainTreeHelpers.LockType.adLockOptimistic) Then
 
                 For index = 0 To pResultsListView.Items.Count - 1
                     ' Under On Error Resume Next, a path missing from FolderObjectDictionary makes
@@ -429,10 +429,10 @@ ErrHandler:
                     End If
 
                 Next
-                ReportScheduling.DomainTreeHelpers.CloseRecordset(DBRecordset, True)
+                mGlob.CloseRecordset(DBRecordset, True)
 
             End If
-            ReportScheduling.DomainTreeHelpers.CloseConnection(DbConnection)
+            mGlob.CloseConnection(DbConnection)
         End If
 
     End Sub
@@ -533,10 +533,10 @@ ErrHandler:
             End If
 
 
-            ReportScheduling.DomainTreeHelpers.LockWindowUpdate(0)
+            mGlob.LockWindowUpdate(0)
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Cursor.Current = Cursors.Default
-            ReportScheduling.DomainTreeHelpers.LockWindowUpdate(0)
+            mGlob.LockWindowUpdate(0)
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "PrepareFolderPermissionsReport")
@@ -562,9 +562,9 @@ ErrHandler:
 
         If ADConnectionManager.BackEndDatabase = 0 Then
             DbConnection = CreateObject("ADODB.Connection")
-            NoError = ReportScheduling.DomainTreeHelpers.OpenConnection(DbConnection, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+            NoError = mGlob.OpenConnection(DbConnection, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Power Search"))
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            NoError = ReportScheduling.DomainTreeHelpers.OpenDBConnectionEx(DbConnection, ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+            NoError = mGlob.OpenDBConnectionEx(DbConnection, ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             ' Only backend 1 prefixes table names. For backend 0 the prefix stays empty and plain
             ' table names are used.
             ReportResStatusTableName = ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
@@ -576,9 +576,9 @@ ErrHandler:
 
             If ADConnectionManager.BackEndDatabase = 0 Then
                 DbRecordset = CreateObject("ADODB.Recordset")
-                Resultflag = ReportScheduling.DomainTreeHelpers.OpenRecordSet(DbRecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & ReportScheduling.DomainTreeHelpers.Quotes(TaskName) & " And [Enum Object Type] = " & ReportScheduling.DomainTreeHelpers.Quotes(EnumObjectType), DbConnection, ReportScheduling.DomainTreeHelpers.CursorType.adOpenForwardOnly, ReportScheduling.DomainTreeHelpers.LockType.adLockReadOnly)
+                Resultflag = mGlob.OpenRecordSet(DbRecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(TaskName) & " And [Enum Object Type] = " & mGlob.Quotes(EnumObjectType), DbConnection, ReportScheduling.DomainTreeHelpers.CursorType.adOpenForwardOnly, ReportScheduling.DomainTreeHelpers.LockType.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                Resultflag = ReportScheduling.DomainTreeHelpers.OpenRecordsetEx(DbConnection, DbRecordset, "Select * from [" & ReportResStatusTableName & "tblHostsListForObjectEnum] where [TaskName] = " & ReportScheduling.DomainTreeHelpers.Quotes(TaskName) & " And [Enum Object Type] = " & ReportScheduling.DomainTreeHelpers.Quotes(EnumObjectType))
+                Resultflag = mGlob.OpenRecordsetEx(DbConnection, DbRecordset, "Select * from [" & ReportResStatusTableName & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(TaskName) & " And [Enum Object Type] = " & mGlob.Quotes(EnumObjectType))
             End If
 
             If Resultflag = True Then
@@ -591,7 +591,7 @@ ErrHandler:
                     End If
                     ' A host with no tblStatus row for this share name counts as pending, and one
                     ' such host is enough to return True.
-                    If ReportScheduling.DomainTreeHelpers.HasData("Select * from [" & ReportResStatusTableName & "tblStatus] where [Src] = " & ReportScheduling.DomainTreeHelpers.Quotes("\\" & HostName) & "  And [ReportName] = " & ReportScheduling.DomainTreeHelpers.Quotes(ShareFileName), SearchReportName) = False Then
+                    If mGlob.HasData("Select * from [" & ReportResStatusTableName & "tblStatus] where [Src] = " & mGlob.Quotes("\\" & HostName) & "  And [ReportName] = " & mGlob.Quotes(ShareFileName), SearchReportName) = False Then
                         Found = True
                         Exit Do
                     End If
@@ -599,16 +599,16 @@ ErrHandler:
                 Loop
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    ReportScheduling.DomainTreeHelpers.CloseRecordset(DbRecordset, True)
+                    mGlob.CloseRecordset(DbRecordset, True)
                 Else
-                    ReportScheduling.DomainTreeHelpers.CloseRecordsetEx(DbRecordset)
+                    mGlob.CloseRecordsetEx(DbRecordset)
                 End If
             End If
 
             If ADConnectionManager.BackEndDatabase = 0 Then
-                ReportScheduling.DomainTreeHelpers.CloseConnection(DbConnection)
+                mGlob.CloseConnection(DbConnection)
             Else
-                ReportScheduling.DomainTreeHelpers.CloseDBConnectionEx(DbConnection)
+                mGlob.CloseDBConnectionEx(DbConnection)
             End If
 
         End If

@@ -18,7 +18,7 @@ Partial Public Class frmRevokePermissionWizard
         If includeGlobalGroups Then
             accountTypes &= "'Global Group',"
         End If
-        If Not DomainTreeHelpers.ISEmpty(accountTypes) Then
+        If Not mGlob.ISEmpty(accountTypes) Then
             ' The trailing comma is removed: users and global groups give "'User','Global Group'".
             accountTypes = Strings.Left(accountTypes, Len(accountTypes) - 1)
         End If
@@ -95,9 +95,9 @@ Partial Public Class frmRevokePermissionWizard
         Dim fullHostName As String
         If ADConnectionManager.BackEndDatabase = 0 Then
             connection = CreateObject("ADODB.Connection")
-            isConnected = DomainTreeHelpers.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+            isConnected = mGlob.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            isConnected = DomainTreeHelpers.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+            isConnected = mGlob.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             tablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
         End If
         enumerator = New Enumerator()
@@ -108,9 +108,9 @@ Partial Public Class frmRevokePermissionWizard
                 ' which sizes the servers array below.
                 recordset.CursorLocation = 3
                 ' Only hosts stored for this task under the share enumeration type are read.
-                isRecordsetOpen = DomainTreeHelpers.OpenRecordSet(recordset, "Select * from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(taskName) & " And [Enum Object Type] = " & DomainTreeHelpers.Quotes("Reports-Enumeration-Shares"), connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                isRecordsetOpen = mGlob.OpenRecordSet(recordset, "Select * from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(taskName) & " And [Enum Object Type] = " & mGlob.Quotes("Reports-Enumeration-Shares"), connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                isRecordsetOpen = mGlob.OpenRecordsetExWithLocation(connection, recordset, "Select * from [" & tablePrefix & "tblRevokeHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(taskName) & " And [Enum Object Type] = " & DomainTreeHelpers.Quotes("Reports-Enumeration-Shares"), mGlob.CursorLocationEnum.adUseClient)
+                isRecordsetOpen = mGlob.OpenRecordsetExWithLocation(connection, recordset, "Select * from [" & tablePrefix & "tblRevokeHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(taskName) & " And [Enum Object Type] = " & mGlob.Quotes("Reports-Enumeration-Shares"), mGlob.CursorLocationEnum.adUseClient)
             End If
             If isRecordsetOpen Then
                 isEndOfRecords = CBool(recordset.EOF)
@@ -145,15 +145,15 @@ Partial Public Class frmRevokePermissionWizard
                     recordset.MoveNext()
                 Loop
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    DomainTreeHelpers.CloseRecordset(recordset, True)
+                    mGlob.CloseRecordset(recordset, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(recordset)
+                    mGlob.CloseRecordsetEx(recordset)
                 End If
             End If
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DomainTreeHelpers.CloseConnection(connection)
+                mGlob.CloseConnection(connection)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(connection)
+                mGlob.CloseDBConnectionEx(connection)
             End If
         End If
         ' isEndOfRecords is True only when the recordset opened and held no rows; in every other
@@ -173,19 +173,19 @@ Partial Public Class frmRevokePermissionWizard
         ' The returned text is appended directly after IN, so it must already be in the form an
         ' SQL IN clause expects.
         Dim serverList As String = PrepareSelectedServersListForShareEnum(selectedServers)
-        If Not DomainTreeHelpers.ISEmpty(serverList) Then
+        If Not mGlob.ISEmpty(serverList) Then
             If ADConnectionManager.BackEndDatabase = 0 Then
                 connection = CreateObject("ADODB.Connection")
-                isConnected = DomainTreeHelpers.OpenConnection(connection, databaseName)
+                isConnected = mGlob.OpenConnection(connection, databaseName)
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                isConnected = DomainTreeHelpers.OpenDBConnectionEx(connection, databaseName)
+                isConnected = mGlob.OpenDBConnectionEx(connection, databaseName)
             End If
             If isConnected Then
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     recordset = CreateObject("ADODB.Recordset")
-                    isRecordsetOpen = DomainTreeHelpers.OpenRecordSet(recordset, "Select * from [tblShares] where [ServerName] in " & serverList, connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                    isRecordsetOpen = mGlob.OpenRecordSet(recordset, "Select * from [tblShares] where [ServerName] in " & serverList, connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                    isRecordsetOpen = DomainTreeHelpers.OpenRecordsetEx(connection, recordset, "Select * from [" & tablePrefix & "tblShares] where [ServerName] in " & serverList)
+                    isRecordsetOpen = mGlob.OpenRecordsetEx(connection, recordset, "Select * from [" & tablePrefix & "tblShares] where [ServerName] in " & serverList)
                 End If
                 If isRecordsetOpen Then
                     Do While Not recordset.EOF
@@ -194,15 +194,15 @@ Partial Public Class frmRevokePermissionWizard
                         recordset.MoveNext()
                     Loop
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        DomainTreeHelpers.CloseRecordset(recordset, True)
+                        mGlob.CloseRecordset(recordset, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(recordset)
+                        mGlob.CloseRecordsetEx(recordset)
                     End If
                 End If
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    DomainTreeHelpers.CloseConnection(connection)
+                    mGlob.CloseConnection(connection)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(connection)
+                    mGlob.CloseDBConnectionEx(connection)
                 End If
             End If
         End If
@@ -320,10 +320,10 @@ Partial Public Class frmRevokePermissionWizard
         ' Assumes the node has at least one child; a first child with the "torch" image gets a
         ' status message.
         If node.FirstNode.ImageKey = "torch" Then
-            My.Forms.MainForm.msg.Text = "Searching servers in '" & node.Text & "' domain..."
+            My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & node.Text & "' domain..."
             ' DoEvents lets the status text paint before it is cleared.
             Application.DoEvents()
-            My.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.MessageLabel.Text = ""
         End If
     End Sub
 
@@ -376,9 +376,9 @@ Partial Public Class frmRevokePermissionWizard
     Private Sub OnTreeSelectShowSearchStatus(ByVal sender As Object, ByVal e As TreeViewEventArgs)
         Dim node As TreeNode = e.Node
         If node.FirstNode.ImageKey = "torch" Then
-            My.Forms.MainForm.msg.Text = "Searching servers in '" & node.Text & "' domain..."
+            My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & node.Text & "' domain..."
             Application.DoEvents()
-            My.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.MessageLabel.Text = ""
         End If
     End Sub
 
@@ -520,17 +520,17 @@ Partial Public Class frmRevokePermissionWizard
 
     Private Sub OnImportFolderFromFileClick(ByVal sender As Object, ByVal e As EventArgs) Handles cmdImportFolderUNCPathFromFile.Click
         On Error GoTo ErrorHandler
-        My.Forms.MainForm.dlgOpenFile.FileName = ""
-        My.Forms.MainForm.dlgOpenFile.Filter = "Text Documents (*.txt)|*.txt"
-        If My.Forms.MainForm.dlgOpenFile.ShowDialog() = DialogResult.OK Then
-            _importFilePath = My.Forms.MainForm.dlgOpenFile.FileName
-            If Not DomainTreeHelpers.ISEmpty(_importFilePath) Then
+        My.Forms.MainForm.dlgOpen.FileName = ""
+        My.Forms.MainForm.dlgOpen.Filter = "Text Documents (*.txt)|*.txt"
+        If My.Forms.MainForm.dlgOpen.ShowDialog() = DialogResult.OK Then
+            _importFilePath = My.Forms.MainForm.dlgOpen.FileName
+            If Not mGlob.ISEmpty(_importFilePath) Then
                 mobjProcessingDialog = New ReportScheduling.ProgressDialogController()
                 mobjProcessingDialog.DialogCaption = "Importing..."
                 ' The progress dialog receives this form as its data collector and runs modally
                 ' until the import ends.
                 mobjProcessingDialog.DataCollectorObject = Me
-                mobjProcessingDialog.ProgressDialog = My.Forms.frmProgressDialog
+                mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialogForm
                 mobjProcessingDialog.ShowDialog()
             End If
         Else

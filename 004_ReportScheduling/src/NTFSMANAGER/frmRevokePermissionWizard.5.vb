@@ -83,7 +83,7 @@ Namespace NTFSMANAGER
             Dim fileNumber As Short
             On Error GoTo L1
             Dim line As String = ""
-            If Not DomainTreeHelpers.ISEmpty(strFilePathName) Then
+            If Not mGlob.ISEmpty(strFilePathName) Then
                 Cursor.Current = Cursors.WaitCursor
                 ' fileNumber stays 0 when the path is empty, so the cleanup at L0 skips FileClose.
                 fileNumber = CShort(FreeFile())
@@ -114,13 +114,13 @@ Namespace NTFSMANAGER
                         domainName = String.Empty
                         flatName = String.Empty
                         domainInfo = Nothing
-                        DomainTreeHelpers.GetComputerNameFromUncPath(line, computerName)
-                        DomainTreeHelpers.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32(), domainName, flatName, domainInfo)
+                        mGlob.GetComputerNameFromUncPath(line, computerName)
+                        mGlob.GetComputerDomainName(computerName, Nothing, Nothing, True, Me.Handle.ToInt32(), domainName, flatName, domainInfo)
                         ' Both names are needed to build the domain entry. For domain
                         ' "corp.example.com" and flat name "CORP" the entry is
                         ' "Dcorp.example.com\CORP". If either is empty, the folder is added with
                         ' an empty entry.
-                        If Not DomainTreeHelpers.ISEmpty(domainName) And Not DomainTreeHelpers.ISEmpty(flatName) Then
+                        If Not mGlob.ISEmpty(domainName) And Not mGlob.ISEmpty(flatName) Then
                             domainEntry = String.Empty
                             domainEntry = "D" & domainName & "\" & flatName
                             ' Unreachable paths are skipped before isImported is set, so a file
@@ -172,23 +172,23 @@ L1:
             Dim hostName As String
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 connection = CreateObject("ADODB.Connection")
-                isConnected = DomainTreeHelpers.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                isConnected = mGlob.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                isConnected = DomainTreeHelpers.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                isConnected = mGlob.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 tablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
             End If
             If isConnected Then
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                     recordset = CreateObject("ADODB.Recordset")
-                    isOpened = DomainTreeHelpers.OpenRecordSet(recordset, "Select * from tblHostsListForObjectEnum where [TaskName] = " & DomainTreeHelpers.Quotes(taskName), connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                    isOpened = mGlob.OpenRecordSet(recordset, "Select * from tblHostsListForObjectEnum where [TaskName] = " & mGlob.Quotes(taskName), connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                    isOpened = DomainTreeHelpers.OpenRecordsetEx(connection, recordset, "Select * from [" & tablePrefix & "tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(taskName))
+                    isOpened = mGlob.OpenRecordsetEx(connection, recordset, "Select * from [" & tablePrefix & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(taskName))
                 End If
                 If isOpened Then
                     Do While Not recordset.eof
                         hostName = String.Empty
                         hostName = recordset("Host Name").value
-                        If Not DomainTreeHelpers.ISEmpty(hostName) Then
+                        If Not mGlob.ISEmpty(hostName) Then
                             If Not hostNames.Contains(hostName) Then hostNames.Add(hostName)
                         End If
                         recordset.MoveNext()
@@ -196,15 +196,15 @@ L1:
                     ' Recordset and connection must be closed by the helper that matches the
                     ' backend that opened them.
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                        DomainTreeHelpers.CloseRecordset(recordset, True)
+                        mGlob.CloseRecordset(recordset, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(recordset)
+                        mGlob.CloseRecordsetEx(recordset)
                     End If
                 End If
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    DomainTreeHelpers.CloseConnection(connection)
+                    mGlob.CloseConnection(connection)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(connection)
+                    mGlob.CloseDBConnectionEx(connection)
                 End If
             End If
         End Sub
@@ -233,8 +233,8 @@ L1:
                     Else
                         hostName = Mid(host, 2)
                     End If
-                    query = "Select * from [" & tablePrefix & "tblStatus]where [Src] = " & DomainTreeHelpers.Quotes("\\" & hostName) & "  And [ReportName] = " & DomainTreeHelpers.Quotes(reportName)
-                    If Not DomainTreeHelpers.HasData(query, databaseName) Then
+                    query = "Select * from [" & tablePrefix & "tblStatus]where [Src] = " & mGlob.Quotes("\\" & hostName) & "  And [ReportName] = " & mGlob.Quotes(reportName)
+                    If Not mGlob.HasData(query, databaseName) Then
                         isMissing = True
                         Exit For
                     End If
@@ -262,7 +262,7 @@ L1:
                         If InStr(serverName, "\") <> 0 Then
                             serverName = Mid(serverName, InStr(serverName, "\") + 1)
                         End If
-                        serverList = serverList & DomainTreeHelpers.Quotes("\\" & serverName) & ","
+                        serverList = serverList & mGlob.Quotes("\\" & serverName) & ","
                     Next
                 End If
             End If
@@ -272,27 +272,27 @@ L1:
                 serverList = "(" & Strings.Left(serverList, Len(serverList) - 1) & ")"
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                     connection = CreateObject("ADODB.Connection")
-                    If DomainTreeHelpers.OpenConnection(connection, databaseName) Then
+                    If mGlob.OpenConnection(connection, databaseName) Then
                         recordset = CreateObject("ADODB.Recordset")
-                        If DomainTreeHelpers.OpenRecordSet(recordset, "Select * from [tblShares] where [ServerName] in " & serverList, connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly) Then
+                        If mGlob.OpenRecordSet(recordset, "Select * from [tblShares] where [ServerName] in " & serverList, connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly) Then
                             Do While Not recordset.EOF
                                 AddFolderToList(lvwFolders, recordset("Share Path").Value, SelectedServers, recordset("DomainName").value)
                                 recordset.MoveNext()
                             Loop
-                            DomainTreeHelpers.CloseRecordset(recordset, True)
+                            mGlob.CloseRecordset(recordset, True)
                         End If
-                        DomainTreeHelpers.CloseConnection(connection)
+                        mGlob.CloseConnection(connection)
                     End If
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                    If DomainTreeHelpers.OpenDBConnectionEx(connection, databaseName) Then
-                        If DomainTreeHelpers.OpenRecordsetEx(connection, recordset, "Select * from [" & tablePrefix & "tblShares] where [ServerName] in " & serverList) Then
+                    If mGlob.OpenDBConnectionEx(connection, databaseName) Then
+                        If mGlob.OpenRecordsetEx(connection, recordset, "Select * from [" & tablePrefix & "tblShares] where [ServerName] in " & serverList) Then
                             Do While Not recordset.EOF
                                 AddFolderToList(lvwFolders, recordset("Share Path").Value, SelectedServers, recordset("DomainName").value)
                                 recordset.MoveNext()
                             Loop
-                            DomainTreeHelpers.CloseRecordsetEx(recordset)
+                            mGlob.CloseRecordsetEx(recordset)
                         End If
-                        DomainTreeHelpers.CloseDBConnectionEx(connection)
+                        mGlob.CloseDBConnectionEx(connection)
                     End If
                 End If
             End If
@@ -303,11 +303,11 @@ L1:
             End If
         End Sub
 
-        Private Sub OnSelectEnterpriseClick(ByVal sender As Object, ByVal e As EventArgs) Handles selectEnterpriseButton.Click
+        Private Sub OnSelectEnterpriseClick(ByVal sender As Object, ByVal e As EventArgs) Handles AddServer.Click
             On Error Resume Next
             Dim isFirstSelection As Boolean
             Dim result As DialogResult = Nothing
-            DomainTreeHelpers.IsInputAlreadyGiven = True
+            mGlob.IsInputAlreadyGiven = True
             _searchInfo.IsPermissionsReport = True
             _evaluationLimitShown = False
             _searchInfo.ReportID = _managerSelectionInfo.ReportKey
@@ -453,16 +453,16 @@ L1:
             Dim sqlAccountsAdapter, sqlDcAdapter As SqlDataAdapter
             Dim query As String = String.Empty
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                If DomainTreeHelpers.ISEmpty(strFilter) Then
-                    query = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " & DomainTreeHelpers.Quotes("\\" & ServerName)
+                If mGlob.ISEmpty(strFilter) Then
+                    query = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " & mGlob.Quotes("\\" & ServerName)
                 Else
-                    query = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " & DomainTreeHelpers.Quotes("\\" & ServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
+                    query = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " & mGlob.Quotes("\\" & ServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
                 End If
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                If DomainTreeHelpers.ISEmpty(strFilter) Then
-                    query = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] = " & DomainTreeHelpers.Quotes("\\" & ServerName)
+                If mGlob.ISEmpty(strFilter) Then
+                    query = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] = " & mGlob.Quotes("\\" & ServerName)
                 Else
-                    query = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] = " & DomainTreeHelpers.Quotes("\\" & ServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
+                    query = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] = " & mGlob.Quotes("\\" & ServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
                 End If
             End If
             oleConn = Nothing
@@ -487,7 +487,7 @@ L1:
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
                 ' The database is named in the query's three-part table name, so no database is
                 ' passed to the connection.
-                If DomainTreeHelpers.OpenSQLConnection(sqlConn, "") Then
+                If mGlob.OpenSQLConnection(sqlConn, "") Then
                     sqlAccountsAdapter = New SqlDataAdapter(query, sqlConn)
                     sqlDcAdapter = New SqlDataAdapter(dcQuery, sqlConn)
                     resultSet = New DataSet
@@ -496,7 +496,7 @@ L1:
                     objgrdview.DataSource = resultSet.Tables("ResultTable")
                     sqlAccountsAdapter = Nothing
                 End If
-                DomainTreeHelpers.CloseSQLConnection(sqlConn, False)
+                mGlob.CloseSQLConnection(sqlConn, False)
             End If
         End Sub
 

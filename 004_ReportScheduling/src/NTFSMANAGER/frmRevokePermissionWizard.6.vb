@@ -37,10 +37,10 @@ Partial Public Class frmRevokePermissionWizard
                         ' Src is stored with a leading "\\", so host "SRV01" is matched as
                         ' "\\SRV01".
                         strQuery = "Select * from [" & dbname & "tblStatus] where [Src] = " & _
-                        DomainTreeHelpers.Quotes("\\" & strServer) & "  And [ReportName] = " & DomainTreeHelpers.Quotes(strReportName)
+                        mGlob.Quotes("\\" & strServer) & "  And [ReportName] = " & mGlob.Quotes(strReportName)
                         ' No status row means this host has not yet been enumerated for this
                         ' report.
-                        If DomainTreeHelpers.HasData(strQuery, taskname) = False Then
+                        If mGlob.HasData(strQuery, taskname) = False Then
                             ScanHostsForReports = True
                             If String.IsNullOrEmpty(strServer) = False Then
                                 If arrhostList.Contains(strServer) = False Then
@@ -110,7 +110,7 @@ Partial Public Class frmRevokePermissionWizard
         If blnUserCheck = True Then strtemp = strtemp & "'User',"
         If blnLocalGroupCheck = True Then strtemp = strtemp & "'Local Group ',"
         If blnGlobalGroupCheck = True Then strtemp = strtemp & "'Global Group',"
-        If DomainTreeHelpers.ISEmpty(strtemp) = False Then
+        If mGlob.ISEmpty(strtemp) = False Then
             strtemp = Strings.Left(strtemp, Len(strtemp) - 1)
         End If
         ReservedHook()
@@ -133,7 +133,7 @@ Partial Public Class frmRevokePermissionWizard
             strServerNames = strServerNames & "'\\" & Replace(strServer, "'", "''") & "',"
         Next
         ' Drops the trailing comma left by the loop.
-        If DomainTreeHelpers.ISEmpty(strServerNames) = False Then
+        If mGlob.ISEmpty(strServerNames) = False Then
             strServerNames = Strings.Left(strServerNames, Len(strServerNames) - 1)
         End If
 
@@ -141,13 +141,13 @@ Partial Public Class frmRevokePermissionWizard
         If ADConnectionManager.BackEndDatabase = 0 Then
             ' strFilter goes into the query as it is, so it must already be a comma list of quoted
             ' literals, e.g. 'User','Global Group'. Without a filter the rows are not ordered.
-            If DomainTreeHelpers.ISEmpty(strFilter) = True Then
+            If mGlob.ISEmpty(strFilter) = True Then
                 wsSelectText = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in ( " & strServerNames & ")"
             Else
                 wsSelectText = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in (" & strServerNames & ")  And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            If DomainTreeHelpers.ISEmpty(strFilter) = True Then
+            If mGlob.ISEmpty(strFilter) = True Then
                 ' SQL Server reads EnumerationtblAllAccounts in strDBName through a three-part
                 ' name. Access reads tblAllAccounts in the database opened from strDBName.
                 wsSelectText = "Select distinct [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] in ( " & strServerNames & ")"
@@ -172,7 +172,7 @@ Partial Public Class frmRevokePermissionWizard
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
             ' The connection is opened with no database name. The database comes from the
             ' three-part table name in the query.
-            If DomainTreeHelpers.OpenSQLConnection(SqlDbCon, "") = True Then
+            If mGlob.OpenSQLConnection(SqlDbCon, "") = True Then
 
                 Dim sqlDataAdap As New SqlClient.SqlDataAdapter(wsSelectText, SqlDbCon)
                 Dim DatasetObj As New DataSet
@@ -181,7 +181,7 @@ Partial Public Class frmRevokePermissionWizard
                 objgrdview.DataSource = DatasetObj.Tables("ResultTable")
                 sqlDataAdap = Nothing
             End If
-            DomainTreeHelpers.CloseSQLConnection(SqlDbCon, False)
+            mGlob.CloseSQLConnection(SqlDbCon, False)
         End If
     End Sub
 
@@ -192,7 +192,7 @@ Partial Public Class frmRevokePermissionWizard
         Dim strFinalAccName As String = String.Empty
         strEnteredAccName = Trim(AccountSearchTextBox.Text)
         If Not String.IsNullOrEmpty(strEnteredAccName) Then
-            blnValidAccName = DomainTreeHelpers.IsValidAccountName(strEnteredAccName)
+            blnValidAccName = mGlob.IsValidAccountName(strEnteredAccName)
         End If
         If blnValidAccName = True Then
             If DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, strEnteredAccName) = False Then
@@ -200,7 +200,7 @@ Partial Public Class frmRevokePermissionWizard
                 lvwSelectedAccounts.Items.Add(LCase(strEnteredAccName), strEnteredAccName, "")
                 AccountSearchTextBox.Text = String.Empty
             Else
-                MessageBox.Show(DomainTreeHelpers.Quotes(strEnteredAccName) & " already exists in the list.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(mGlob.Quotes(strEnteredAccName) & " already exists in the list.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
         Else
             MessageBox.Show("Enter a valid account name in domain \account name format.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -318,9 +318,9 @@ Partial Public Class frmRevokePermissionWizard
         Try
             If ADConnectionManager.BackEndDatabase = 0 Then
                 objxADOCon = CreateObject("ADODB.Connection", "")
-                blnWorkObjectServer = DomainTreeHelpers.OpenConnection(objxADOCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                blnWorkObjectServer = mGlob.OpenConnection(objxADOCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                blnWorkObjectServer = DomainTreeHelpers.OpenDBConnectionEx(objxADOCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                blnWorkObjectServer = mGlob.OpenDBConnectionEx(objxADOCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 ' SQL Server table names carry the prefix from GetTableResName. Access names have
                 ' none.
                 strObjPrefix = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
@@ -329,9 +329,9 @@ Partial Public Class frmRevokePermissionWizard
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     objADOComRs = CreateObject("ADODB.Recordset", "")
-                    blnStatus = DomainTreeHelpers.OpenRecordSet(objADOComRs, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName), objxADOCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                    blnStatus = mGlob.OpenRecordSet(objADOComRs, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName), objxADOCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                    blnStatus = DomainTreeHelpers.OpenRecordsetEx(objxADOCon, objADOComRs, "Select * from [" & strObjPrefix & "tblHostsListForObjectEnum] where [TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+                    blnStatus = mGlob.OpenRecordsetEx(objxADOCon, objADOComRs, "Select * from [" & strObjPrefix & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName))
                 End If
                 If blnStatus = True Then
                     Do While Not objADOComRs.EOF
@@ -341,20 +341,20 @@ Partial Public Class frmRevokePermissionWizard
                             ' "\\SRV1".
                             strHostName = Mid(strHostName, InStr(strHostName, "\") + 1)
                         End If
-                        strServerNames = strServerNames & DomainTreeHelpers.Quotes("\\" & strHostName) & ","
+                        strServerNames = strServerNames & mGlob.Quotes("\\" & strHostName) & ","
                         objADOComRs.MoveNext()
 
                     Loop
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        DomainTreeHelpers.CloseRecordset(objADOComRs, True)
+                        mGlob.CloseRecordset(objADOComRs, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(objADOComRs)
+                        mGlob.CloseRecordsetEx(objADOComRs)
                     End If
                 End If
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    DomainTreeHelpers.CloseConnection(objxADOCon)
+                    mGlob.CloseConnection(objxADOCon)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(objxADOCon)
+                    mGlob.CloseDBConnectionEx(objxADOCon)
                 End If
             End If
             ' The trailing comma is removed and parentheses are added only when at least one host
@@ -390,15 +390,15 @@ Partial Public Class frmRevokePermissionWizard
         ' row matches, or an error occurs.
         blnHideIdenticalPermissions = False
         ' At least one of the report ID and the task name is needed to build a WHERE clause.
-        If DomainTreeHelpers.ISEmpty(strReportID) = False Or DomainTreeHelpers.ISEmpty(strTaskName) = False Then
+        If mGlob.ISEmpty(strReportID) = False Or mGlob.ISEmpty(strTaskName) = False Then
             If ADConnectionManager.BackEndDatabase = 0 Then
                 objADOCon = CreateObject("ADODB.Connection", "")
-                blnWorkObjectServer = DomainTreeHelpers.OpenConnection(objADOCon, strDBFullPath)
+                blnWorkObjectServer = mGlob.OpenConnection(objADOCon, strDBFullPath)
                 ' Access tables have no prefix, so any given prefix is ignored.
                 strResName = ""
 
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                blnWorkObjectServer = DomainTreeHelpers.OpenDBConnectionEx(objADOCon, strDBFullPath)
+                blnWorkObjectServer = mGlob.OpenDBConnectionEx(objADOCon, strDBFullPath)
             End If
             If (blnWorkObjectServer = True) Then
                 Dim strCommandText As String = Nothing
@@ -408,18 +408,18 @@ Partial Public Class frmRevokePermissionWizard
 
                 ' The WHERE clause uses whichever of the report ID and task name is given. With
                 ' both, they are joined by AND.
-                If DomainTreeHelpers.ISEmpty(strReportID) = False Then
+                If mGlob.ISEmpty(strReportID) = False Then
                     strCommandText = "WHERE [ReportID] = " & _
-                    DomainTreeHelpers.Quotes(strReportID)
+                    mGlob.Quotes(strReportID)
 
                 End If
-                If DomainTreeHelpers.ISEmpty(strTaskName) = False Then
-                    If DomainTreeHelpers.ISEmpty(strCommandText) = False Then
+                If mGlob.ISEmpty(strTaskName) = False Then
+                    If mGlob.ISEmpty(strCommandText) = False Then
                         strCommandText = strCommandText & " AND [TaskName] = " & _
-                        DomainTreeHelpers.Quotes(strTaskName)
+                        mGlob.Quotes(strTaskName)
                     Else
                         strCommandText = " WHERE [TaskName] = " & _
-                        DomainTreeHelpers.Quotes(strTaskName)
+                        mGlob.Quotes(strTaskName)
                     End If
                 End If
                 strfullTEXT = strfullTEXT & strCommandText
@@ -427,11 +427,11 @@ Partial Public Class frmRevokePermissionWizard
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     objADORs = CreateObject("ADODB.Recordset", "")
-                    blnStatus = DomainTreeHelpers.OpenRecordSet(objADORs, _
+                    blnStatus = mGlob.OpenRecordSet(objADORs, _
                         strfullTEXT, objADOCon, _
                         DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
                 Else
-                    blnStatus = DomainTreeHelpers.OpenRecordsetEx(objADOCon, _
+                    blnStatus = mGlob.OpenRecordsetEx(objADOCon, _
                         objADORs, strfullTEXT)
                 End If
 
@@ -442,17 +442,17 @@ Partial Public Class frmRevokePermissionWizard
                         blnHideIdenticalPermissions = IIf(objADORs("Hide Identical Permissions").Value = "Y", True, False)
                     End If
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        DomainTreeHelpers.CloseRecordset(objADORs, True)
+                        mGlob.CloseRecordset(objADORs, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(objADORs)
+                        mGlob.CloseRecordsetEx(objADORs)
 
                     End If
                 End If
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    DomainTreeHelpers.CloseConnection(objADOCon)
+                    mGlob.CloseConnection(objADOCon)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(objADOCon)
+                    mGlob.CloseDBConnectionEx(objADOCon)
                 End If
             End If
         End If
@@ -461,16 +461,16 @@ Partial Public Class frmRevokePermissionWizard
 L0:
         If objADORs IsNot Nothing Then
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DomainTreeHelpers.CloseRecordset(objADORs, True)
+                mGlob.CloseRecordset(objADORs, True)
             Else
-                DomainTreeHelpers.CloseRecordsetEx(objADORs)
+                mGlob.CloseRecordsetEx(objADORs)
             End If
         End If
         If objADOCon IsNot Nothing Then
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DomainTreeHelpers.CloseConnection(objADOCon)
+                mGlob.CloseConnection(objADOCon)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(objADOCon)
+                mGlob.CloseDBConnectionEx(objADOCon)
             End If
         End If
         Exit Sub

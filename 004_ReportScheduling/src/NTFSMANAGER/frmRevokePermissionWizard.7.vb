@@ -82,8 +82,8 @@ Partial Public Class frmRevokePermissionWizard
                             ' WorkGroup and ADEnum both end by saving the account list for a scan
                             ' profile. SelectedAccounts saves the list against the account string
                             ' instead.
-                            If item = EnumerationSelection.WorkGroup Or item = EnumerationSelection.ADEnum Then
-                                If item = EnumerationSelection.ADEnum Then
+                            If item = UserEnumMode.UserGroupProfile Or item = UserEnumMode.ComputerProfile Then
+                                If item = UserEnumMode.ComputerProfile Then
                                     Dim strProfileName As String = String.Empty
 
                                     SelectedUserEnumMode.TryGetValue(item, strProfileName)
@@ -134,7 +134,7 @@ Partial Public Class frmRevokePermissionWizard
                                     End If
                                 End If
 
-                                If item = EnumerationSelection.WorkGroup Then
+                                If item = UserEnumMode.UserGroupProfile Then
                                     Dim strGrpName As String = String.Empty
                                     SelectedUserEnumMode.TryGetValue(item, strGrpName)
                                     AddAccountProfileToDBUserEnumeration(strSearchName, "Reports-Enumeration-UserGroups", strGrpName)
@@ -150,7 +150,7 @@ Partial Public Class frmRevokePermissionWizard
                                     SaveAccountsListForScanProfileSQLRevoke(lvwSelectedAccounts, strSearchName, REPORT_ID, "NTFSSecurityManager-" + My.Computer.Name)
                                 End If
 
-                            ElseIf item = EnumerationSelection.SelectedAccounts Then
+                            ElseIf item = UserEnumMode.Server Then
 
                                 Dim strAccounts As String = String.Empty
                                 SelectedUserEnumMode.TryGetValue(item, strAccounts)

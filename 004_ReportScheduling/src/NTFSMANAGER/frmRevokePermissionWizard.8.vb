@@ -51,11 +51,11 @@ Partial Public Class frmRevokePermissionWizard
         ' the task has no saved folders at all.
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             conDB = CreateObject("ADODB.Connection")
-            DomainTreeHelpers.Zap("tblRevokeSharedFoldersList", strDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-            blnConnectionResult = DomainTreeHelpers.OpenConnection(conDB, strDBFullPath)
+            mGlob.Zap("tblRevokeSharedFoldersList", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
+            blnConnectionResult = mGlob.OpenConnection(conDB, strDBFullPath)
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            DomainTreeHelpers.ZapSQLTable("[" & strResName & "tblRevokeSharedFoldersList]", strDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-            blnConnectionResult = DomainTreeHelpers.OpenDBConnectionEx(conDB, strDBFullPath)
+            mGlob.ZapSQLTable("[" & strResName & "tblRevokeSharedFoldersList]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
+            blnConnectionResult = mGlob.OpenDBConnectionEx(conDB, strDBFullPath)
         End If
 
         If blnConnectionResult = True Then
@@ -63,9 +63,9 @@ Partial Public Class frmRevokePermissionWizard
                 rsDB = CreateObject("ADODB.Recordset")
                 ' "where 1=2" matches no rows. It opens an empty updatable recordset that supplies
                 ' the field layout for AddNew without reading existing data.
-                blnFolderRecordOpen = DomainTreeHelpers.OpenRecordSet(rsDB, "Select * from [tblRevokeSharedFoldersList] where 1=2", conDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                blnFolderRecordOpen = mGlob.OpenRecordSet(rsDB, "Select * from [tblRevokeSharedFoldersList] where 1=2", conDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                blnFolderRecordOpen = DomainTreeHelpers.OpenRecordsetEx(conDB, rsDB, "Select * from [" & strResName & "tblRevokeSharedFoldersList] where 1=2")
+                blnFolderRecordOpen = mGlob.OpenRecordsetEx(conDB, rsDB, "Select * from [" & strResName & "tblRevokeSharedFoldersList] where 1=2")
             End If
             If blnFolderRecordOpen = True Then
                 For intCount = 0 To lvwServers.Items.Count - 1
@@ -113,15 +113,15 @@ Partial Public Class frmRevokePermissionWizard
                 ' The recordset and the connection are closed with the helper that matches the
                 ' backend that opened them.
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseRecordset(rsDB, True)
+                    mGlob.CloseRecordset(rsDB, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(rsDB)
+                    mGlob.CloseRecordsetEx(rsDB)
                 End If
             End If
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                DomainTreeHelpers.CloseConnection(conDB)
+                mGlob.CloseConnection(conDB)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(conDB)
+                mGlob.CloseDBConnectionEx(conDB)
             End If
         End If
     End Sub
@@ -140,23 +140,23 @@ Partial Public Class frmRevokePermissionWizard
         Dim strHideIdenticalPermissions As String
         Dim strIncludeFiles As String
         Dim strExactPermissions As String
-        If DomainTreeHelpers.ISEmpty(strDBFullPath) = False And DomainTreeHelpers.ISEmpty(strReportID) = False Then
+        If mGlob.ISEmpty(strDBFullPath) = False And mGlob.ISEmpty(strReportID) = False Then
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' The task's old options row is deleted first, so only one row per task remains
                 ' after the insert.
-                DomainTreeHelpers.Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
+                mGlob.Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
                 conDB = CreateObject("ADODB.Connection")
-                blnConnection = DomainTreeHelpers.OpenConnection(conDB, strDBFullPath)
+                blnConnection = mGlob.OpenConnection(conDB, strDBFullPath)
             Else
-                DomainTreeHelpers.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & DomainTreeHelpers.Quotes(strTaskName))
-                blnConnection = DomainTreeHelpers.OpenDBConnectionEx(conDB, strDBFullPath)
+                mGlob.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
+                blnConnection = mGlob.OpenDBConnectionEx(conDB, strDBFullPath)
             End If
             If blnConnection = True Then
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     rsDB = CreateObject("ADODB.Recordset")
-                    blnRecordsetOpen = DomainTreeHelpers.OpenRecordSet(rsDB, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE 1=2", conDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    blnRecordsetOpen = mGlob.OpenRecordSet(rsDB, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE 1=2", conDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    blnRecordsetOpen = DomainTreeHelpers.OpenRecordsetEx(conDB, rsDB, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE 1=2")
+                    blnRecordsetOpen = mGlob.OpenRecordsetEx(conDB, rsDB, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE 1=2")
                 End If
                 If blnRecordsetOpen = True Then
                     ' The flags are stored as the text "Y" or "N", not as booleans.
@@ -171,15 +171,15 @@ Partial Public Class frmRevokePermissionWizard
                     rsDB.Fields("Show Exact Permissions").Value = strExactPermissions
                     rsDB.Update()
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        DomainTreeHelpers.CloseRecordset(rsDB, True)
+                        mGlob.CloseRecordset(rsDB, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(rsDB)
+                        mGlob.CloseRecordsetEx(rsDB)
                     End If
                 End If
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseConnection(conDB)
+                    mGlob.CloseConnection(conDB)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(conDB)
+                    mGlob.CloseDBConnectionEx(conDB)
                 End If
             End If
         End If
@@ -189,16 +189,16 @@ FuncExit:
 
         If rsDB Is Nothing = False Then
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                DomainTreeHelpers.CloseRecordset(rsDB, True)
+                mGlob.CloseRecordset(rsDB, True)
             Else
-                DomainTreeHelpers.CloseRecordsetEx(rsDB)
+                mGlob.CloseRecordsetEx(rsDB)
             End If
         End If
         If conDB Is Nothing = False Then
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                DomainTreeHelpers.CloseConnection(conDB)
+                mGlob.CloseConnection(conDB)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(conDB)
+                mGlob.CloseDBConnectionEx(conDB)
             End If
         End If
         Exit Sub
@@ -225,20 +225,20 @@ Err:
                 dbCon = CreateObject("ADODB.Connection")
                 ' Access opens the database file named by DbName. SQL Server uses SingleSQLDbName
                 ' and prefixes the table with GetTableResName.
-                blnConnection = DomainTreeHelpers.OpenConnection(dbCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
-                strSQL = "Update [tblRevokeHostsListForObjectEnum] Set [TaskName]=" & DomainTreeHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(_currentStatus)
+                blnConnection = mGlob.OpenConnection(dbCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                strSQL = "Update [tblRevokeHostsListForObjectEnum] Set [TaskName]=" & mGlob.Quotes(strNewTaskName) & "where [TaskName]=" & mGlob.Quotes(_currentStatus)
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                blnConnection = DomainTreeHelpers.OpenDBConnectionEx(dbCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                blnConnection = mGlob.OpenDBConnectionEx(dbCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 strResName = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
-                strSQL = "Update [" & strResName & "tblRevokeHostsListForObjectEnum] Set [TaskName]=" & DomainTreeHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(_currentStatus)
+                strSQL = "Update [" & strResName & "tblRevokeHostsListForObjectEnum] Set [TaskName]=" & mGlob.Quotes(strNewTaskName) & "where [TaskName]=" & mGlob.Quotes(_currentStatus)
             End If
             ' If the connection cannot be opened, nothing is renamed and nothing is logged.
             If blnConnection = True Then
                 dbCon.Execute(strSQL)
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseConnection(dbCon)
+                    mGlob.CloseConnection(dbCon)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(dbCon)
+                    mGlob.CloseDBConnectionEx(dbCon)
                 End If
             End If
         Catch ex As Exception
@@ -261,20 +261,20 @@ Err:
         Try
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 dbCon = CreateObject("ADODB.Connection")
-                blnConnection = DomainTreeHelpers.OpenConnection(dbCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                blnConnection = mGlob.OpenConnection(dbCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                    blnConnection = DomainTreeHelpers.OpenDBConnectionEx(dbCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                    blnConnection = mGlob.OpenDBConnectionEx(dbCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 End If
             End If
             If blnConnection = True Then
-                strSQL = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & DomainTreeHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(_currentStatus)
+                strSQL = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & mGlob.Quotes(strNewTaskName) & "where [TaskName]=" & mGlob.Quotes(_currentStatus)
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     rsDB = CreateObject("ADODB.Recordset")
-                    blnRecordsetOpen = DomainTreeHelpers.OpenRecordSet(rsDB, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & DomainTreeHelpers.Quotes(_currentStatus), dbCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    blnRecordsetOpen = mGlob.OpenRecordSet(rsDB, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & mGlob.Quotes(_currentStatus), dbCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                        blnRecordsetOpen = DomainTreeHelpers.OpenRecordsetEx(dbCon, rsDB, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & DomainTreeHelpers.Quotes(_currentStatus))
+                        blnRecordsetOpen = mGlob.OpenRecordsetEx(dbCon, rsDB, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & mGlob.Quotes(_currentStatus))
                     End If
                 End If
                 If blnRecordsetOpen = True Then
@@ -286,15 +286,15 @@ Err:
                         rsDB.MoveNext()
                     End While
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        DomainTreeHelpers.CloseRecordset(rsDB, True)
+                        mGlob.CloseRecordset(rsDB, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(rsDB)
+                        mGlob.CloseRecordsetEx(rsDB)
                     End If
                 End If
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseConnection(dbCon)
+                    mGlob.CloseConnection(dbCon)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(dbCon)
+                    mGlob.CloseDBConnectionEx(dbCon)
                 End If
             End If
         Catch ex As Exception
@@ -317,22 +317,22 @@ Err:
         Try
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 dbCon = CreateObject("ADODB.Connection")
-                blnConnection = DomainTreeHelpers.OpenConnection(dbCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
-                strSQL = "Update [tblRevokeReportHostInputSettings] Set [TaskName]=" & DomainTreeHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(_currentStatus)
+                blnConnection = mGlob.OpenConnection(dbCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                strSQL = "Update [tblRevokeReportHostInputSettings] Set [TaskName]=" & mGlob.Quotes(strNewTaskName) & "where [TaskName]=" & mGlob.Quotes(_currentStatus)
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' On SQL Server the table is prefixed with the resource name returned for
                 ' "Permission Manager".
-                blnConnection = DomainTreeHelpers.OpenDBConnectionEx(dbCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                blnConnection = mGlob.OpenDBConnectionEx(dbCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 strResName = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
-                strSQL = "Update [" & strResName & "tblRevokeReportHostInputSettings] Set [TaskName]=" & DomainTreeHelpers.Quotes(strNewTaskName) & "where [TaskName]=" & DomainTreeHelpers.Quotes(_currentStatus)
+                strSQL = "Update [" & strResName & "tblRevokeReportHostInputSettings] Set [TaskName]=" & mGlob.Quotes(strNewTaskName) & "where [TaskName]=" & mGlob.Quotes(_currentStatus)
             End If
             ' If the connection cannot be opened, nothing is renamed and nothing is logged.
             If blnConnection = True Then
                 dbCon.Execute(strSQL)
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseConnection(dbCon)
+                    mGlob.CloseConnection(dbCon)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(dbCon)
+                    mGlob.CloseDBConnectionEx(dbCon)
                 End If
             End If
         Catch ex As Exception
@@ -352,19 +352,19 @@ Err:
         Try
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 dbCon = CreateObject("ADODB.Connection")
-                blnConnection = DomainTreeHelpers.OpenConnection(dbCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                blnConnection = mGlob.OpenConnection(dbCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                    blnConnection = DomainTreeHelpers.OpenDBConnectionEx(dbCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                    blnConnection = mGlob.OpenDBConnectionEx(dbCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 End If
             End If
             If blnConnection = True Then
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     rsDB = CreateObject("ADODB.Recordset")
-                    blnRecordsetOpen = DomainTreeHelpers.OpenRecordSet(rsDB, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & DomainTreeHelpers.Quotes(_currentStatus), dbCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    blnRecordsetOpen = mGlob.OpenRecordSet(rsDB, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & mGlob.Quotes(_currentStatus), dbCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                        blnRecordsetOpen = DomainTreeHelpers.OpenRecordsetEx(dbCon, rsDB, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & DomainTreeHelpers.Quotes(_currentStatus))
+                        blnRecordsetOpen = mGlob.OpenRecordsetEx(dbCon, rsDB, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & mGlob.Quotes(_currentStatus))
                     End If
                 End If
                 If blnRecordsetOpen = True Then
@@ -375,15 +375,15 @@ Err:
                         rsDB.MoveNext()
                     End While
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        DomainTreeHelpers.CloseRecordset(rsDB, True)
+                        mGlob.CloseRecordset(rsDB, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(rsDB)
+                        mGlob.CloseRecordsetEx(rsDB)
                     End If
                 End If
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseConnection(dbCon)
+                    mGlob.CloseConnection(dbCon)
                 Else
-                    DomainTreeHelpers.CloseDBConnectionEx(dbCon)
+                    mGlob.CloseDBConnectionEx(dbCon)
                 End If
             End If
         Catch ex As Exception

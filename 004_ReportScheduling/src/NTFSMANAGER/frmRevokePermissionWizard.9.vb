@@ -25,16 +25,16 @@ Partial Public Class frmRevokePermissionWizard
                 ' Deleting the task's rows first turns each save into a replace. Without it,
                 ' saving the same task twice would add a second row. The delete runs before the
                 ' connection below is opened and is not part of the insert that follows.
-                DomainTreeHelpers.Zap("tblGrantSelectedApplyRules", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(TaskName))
+                mGlob.Zap("tblGrantSelectedApplyRules", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(TaskName))
                 ' Only the Access branch creates the connection object here. The server branch
                 ' passes pConnection to OpenDBConnectionEx while it is still Nothing.
                 pConnection = CreateObject("ADODB.Connection")
-                blnSuccessful = DomainTreeHelpers.OpenConnection(pConnection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                blnSuccessful = mGlob.OpenConnection(pConnection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
             Else
                 ' On the server, each table name carries its module as a prefix, PermissionManager
                 ' here. The database comes from SingleSQLDbName rather than DbName.
-                DomainTreeHelpers.ZapSQLTable("[PermissionManagertblGrantSelectedApplyRules]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(TaskName))
-                blnSuccessful = DomainTreeHelpers.OpenDBConnectionEx(pConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                mGlob.ZapSQLTable("[PermissionManagertblGrantSelectedApplyRules]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(TaskName))
+                blnSuccessful = mGlob.OpenDBConnectionEx(pConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If blnSuccessful Then
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
@@ -43,9 +43,9 @@ Partial Public Class frmRevokePermissionWizard
                     ' table's columns. That is enough for AddNew and avoids reading existing data.
                     ' Optimistic locking is needed because a read-only lock would reject AddNew
                     ' and Update.
-                    oResult = DomainTreeHelpers.OpenRecordSet(pRecordsetAccount, "Select * from [tblGrantSelectedApplyRules] where 1=2", pConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    oResult = mGlob.OpenRecordSet(pRecordsetAccount, "Select * from [tblGrantSelectedApplyRules] where 1=2", pConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    oResult = DomainTreeHelpers.OpenRecordsetEx(pConnection, pRecordsetAccount, "Select * from [PermissionManagertblGrantSelectedApplyRules] where 1=2")
+                    oResult = mGlob.OpenRecordsetEx(pConnection, pRecordsetAccount, "Select * from [PermissionManagertblGrantSelectedApplyRules] where 1=2")
                 End If
                 If oResult Then
                     ' Flags are stored as the text "Y" or "N", not as booleans, so anything that
@@ -67,15 +67,15 @@ Partial Public Class frmRevokePermissionWizard
                     ' The recordset is closed before its connection. Each branch closes with the
                     ' helpers that match the ones it opened with.
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        Call DomainTreeHelpers.CloseRecordset(pRecordsetAccount, True)
+                        Call mGlob.CloseRecordset(pRecordsetAccount, True)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(pRecordsetAccount)
+                        Call mGlob.CloseRecordsetEx(pRecordsetAccount)
                     End If
                 End If
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    Call DomainTreeHelpers.CloseConnection(pConnection)
+                    Call mGlob.CloseConnection(pConnection)
                 Else
-                    Call DomainTreeHelpers.CloseDBConnectionEx(pConnection)
+                    Call mGlob.CloseDBConnectionEx(pConnection)
                 End If
             End If
         Catch ex As Exception
@@ -97,19 +97,19 @@ Partial Public Class frmRevokePermissionWizard
         strMode = String.Empty
         Try
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                DomainTreeHelpers.Zap("tblGrantSelectedApplyontoOption", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(TaskName))
+                mGlob.Zap("tblGrantSelectedApplyontoOption", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(TaskName))
                 pConnection = CreateObject("ADODB.Connection")
-                blnSuccessful = DomainTreeHelpers.OpenConnection(pConnection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                blnSuccessful = mGlob.OpenConnection(pConnection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
             Else
-                DomainTreeHelpers.ZapSQLTable("[PermissionManagertblGrantSelectedApplyontoOption]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(TaskName))
-                blnSuccessful = DomainTreeHelpers.OpenDBConnectionEx(pConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                mGlob.ZapSQLTable("[PermissionManagertblGrantSelectedApplyontoOption]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(TaskName))
+                blnSuccessful = mGlob.OpenDBConnectionEx(pConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If blnSuccessful Then
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     pRecordsetAccount = CreateObject("ADODB.Recordset")
-                    oResult = DomainTreeHelpers.OpenRecordSet(pRecordsetAccount, "Select * from [tblGrantSelectedApplyontoOption] where 1=2", pConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    oResult = mGlob.OpenRecordSet(pRecordsetAccount, "Select * from [tblGrantSelectedApplyontoOption] where 1=2", pConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    oResult = DomainTreeHelpers.OpenRecordsetEx(pConnection, pRecordsetAccount, "Select * from [PermissionManagertblGrantSelectedApplyontoOption] where 1=2")
+                    oResult = mGlob.OpenRecordsetEx(pConnection, pRecordsetAccount, "Select * from [PermissionManagertblGrantSelectedApplyontoOption] where 1=2")
                 End If
                 If oResult Then
                     ' IIf evaluates both arguments and returns Object. Both arguments are
@@ -124,15 +124,15 @@ Partial Public Class frmRevokePermissionWizard
                         pRecordsetAccount.Update()
                     End If
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        Call DomainTreeHelpers.CloseRecordset(pRecordsetAccount, True)
+                        Call mGlob.CloseRecordset(pRecordsetAccount, True)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(pRecordsetAccount)
+                        Call mGlob.CloseRecordsetEx(pRecordsetAccount)
                     End If
                 End If
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    Call DomainTreeHelpers.CloseConnection(pConnection)
+                    Call mGlob.CloseConnection(pConnection)
                 Else
-                    Call DomainTreeHelpers.CloseDBConnectionEx(pConnection)
+                    Call mGlob.CloseDBConnectionEx(pConnection)
                 End If
             End If
         Catch ex As Exception
@@ -153,19 +153,19 @@ Partial Public Class frmRevokePermissionWizard
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' The delete targets the Power Search table, so it is only these basic-permission
                 ' rows that are replaced.
-                DomainTreeHelpers.Zap("tblSelectedBasicPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(TaskName))
+                mGlob.Zap("tblSelectedBasicPermissions", StartupHelpers.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & mGlob.Quotes(TaskName))
                 pConnection = CreateObject("ADODB.Connection")
-                blnSuccessful = DomainTreeHelpers.OpenConnection(pConnection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                blnSuccessful = mGlob.OpenConnection(pConnection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
-                DomainTreeHelpers.ZapSQLTable("[PowerSearchtblSelectedBasicPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & DomainTreeHelpers.Quotes(TaskName))
-                blnSuccessful = DomainTreeHelpers.OpenDBConnectionEx(pConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                mGlob.ZapSQLTable("[PowerSearchtblSelectedBasicPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"), "[TaskName] = " & mGlob.Quotes(TaskName))
+                blnSuccessful = mGlob.OpenDBConnectionEx(pConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnSuccessful Then
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     pRecordsetAccount = CreateObject("ADODB.Recordset")
-                    oResult = DomainTreeHelpers.OpenRecordSet(pRecordsetAccount, "Select * from [tblSelectedBasicPermissions] where 1=2", pConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    oResult = mGlob.OpenRecordSet(pRecordsetAccount, "Select * from [tblSelectedBasicPermissions] where 1=2", pConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    oResult = DomainTreeHelpers.OpenRecordsetEx(pConnection, pRecordsetAccount, "Select * from [PowerSearchtblSelectedBasicPermissions] where 1=2")
+                    oResult = mGlob.OpenRecordsetEx(pConnection, pRecordsetAccount, "Select * from [PowerSearchtblSelectedBasicPermissions] where 1=2")
                 End If
                 If oResult Then
 
@@ -181,15 +181,15 @@ Partial Public Class frmRevokePermissionWizard
                         End If
                     Next
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        Call DomainTreeHelpers.CloseRecordset(pRecordsetAccount, True)
+                        Call mGlob.CloseRecordset(pRecordsetAccount, True)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(pRecordsetAccount)
+                        Call mGlob.CloseRecordsetEx(pRecordsetAccount)
                     End If
                 End If
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    Call DomainTreeHelpers.CloseConnection(pConnection)
+                    Call mGlob.CloseConnection(pConnection)
                 Else
-                    Call DomainTreeHelpers.CloseDBConnectionEx(pConnection)
+                    Call mGlob.CloseDBConnectionEx(pConnection)
                 End If
             End If
         Catch ex As Exception
@@ -208,19 +208,19 @@ Partial Public Class frmRevokePermissionWizard
         Dim blnSuccessful As Boolean = False
         Try
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                DomainTreeHelpers.Zap("tblRevokeSelectedPermissions", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(TaskName))
+                mGlob.Zap("tblRevokeSelectedPermissions", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(TaskName))
                 pConnection = CreateObject("ADODB.Connection")
-                blnSuccessful = DomainTreeHelpers.OpenConnection(pConnection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                blnSuccessful = mGlob.OpenConnection(pConnection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
             Else
-                DomainTreeHelpers.ZapSQLTable("[PermissionManagertblRevokeSelectedPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(TaskName))
-                blnSuccessful = DomainTreeHelpers.OpenDBConnectionEx(pConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                mGlob.ZapSQLTable("[PermissionManagertblRevokeSelectedPermissions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(TaskName))
+                blnSuccessful = mGlob.OpenDBConnectionEx(pConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If blnSuccessful Then
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     pRecordsetAccount = CreateObject("ADODB.Recordset")
-                    oResult = DomainTreeHelpers.OpenRecordSet(pRecordsetAccount, "Select * from [tblRevokeSelectedPermissions] where 1=2", pConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    oResult = mGlob.OpenRecordSet(pRecordsetAccount, "Select * from [tblRevokeSelectedPermissions] where 1=2", pConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    oResult = DomainTreeHelpers.OpenRecordsetEx(pConnection, pRecordsetAccount, "Select * from [PermissionManagertblRevokeSelectedPermissions] where 1=2")
+                    oResult = mGlob.OpenRecordsetEx(pConnection, pRecordsetAccount, "Select * from [PermissionManagertblRevokeSelectedPermissions] where 1=2")
                 End If
                 If oResult Then
 
@@ -235,15 +235,15 @@ Partial Public Class frmRevokePermissionWizard
                         End If
                     Next
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        Call DomainTreeHelpers.CloseRecordset(pRecordsetAccount, True)
+                        Call mGlob.CloseRecordset(pRecordsetAccount, True)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(pRecordsetAccount)
+                        Call mGlob.CloseRecordsetEx(pRecordsetAccount)
                     End If
                 End If
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    Call DomainTreeHelpers.CloseConnection(pConnection)
+                    Call mGlob.CloseConnection(pConnection)
                 Else
-                    Call DomainTreeHelpers.CloseDBConnectionEx(pConnection)
+                    Call mGlob.CloseDBConnectionEx(pConnection)
                 End If
             End If
         Catch ex As Exception
@@ -271,19 +271,19 @@ Partial Public Class frmRevokePermissionWizard
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' The whole option row for the task is deleted and rewritten, so each saved flag
                 ' comes only from this call's arguments.
-                DomainTreeHelpers.Zap("tblRevokeoptions", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(TaskName))
+                mGlob.Zap("tblRevokeoptions", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(TaskName))
                 pConnection = CreateObject("ADODB.Connection")
-                blnSuccessful = DomainTreeHelpers.OpenConnection(pConnection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                blnSuccessful = mGlob.OpenConnection(pConnection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
             Else
-                DomainTreeHelpers.ZapSQLTable("[PermissionManagertblRevokeoptions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(TaskName))
-                blnSuccessful = DomainTreeHelpers.OpenDBConnectionEx(pConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                mGlob.ZapSQLTable("[PermissionManagertblRevokeoptions]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(TaskName))
+                blnSuccessful = mGlob.OpenDBConnectionEx(pConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If blnSuccessful Then
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     pRecordsetAccount = CreateObject("ADODB.Recordset")
-                    oResult = DomainTreeHelpers.OpenRecordSet(pRecordsetAccount, "Select * from [tblRevokeoptions] where 1=2", pConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    oResult = mGlob.OpenRecordSet(pRecordsetAccount, "Select * from [tblRevokeoptions] where 1=2", pConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    oResult = DomainTreeHelpers.OpenRecordsetEx(pConnection, pRecordsetAccount, "Select * from [PermissionManagertblRevokeoptions] where 1=2")
+                    oResult = mGlob.OpenRecordsetEx(pConnection, pRecordsetAccount, "Select * from [PermissionManagertblRevokeoptions] where 1=2")
                 End If
                 If oResult Then
                     strRevokeSelectedAccount = IIf(RevokeSelectedAccount, "Y", "N")
@@ -307,15 +307,15 @@ Partial Public Class frmRevokePermissionWizard
                         pRecordsetAccount.Update()
                     End If
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        Call DomainTreeHelpers.CloseRecordset(pRecordsetAccount, True)
+                        Call mGlob.CloseRecordset(pRecordsetAccount, True)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(pRecordsetAccount)
+                        Call mGlob.CloseRecordsetEx(pRecordsetAccount)
                     End If
                 End If
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    Call DomainTreeHelpers.CloseConnection(pConnection)
+                    Call mGlob.CloseConnection(pConnection)
                 Else
-                    Call DomainTreeHelpers.CloseDBConnectionEx(pConnection)
+                    Call mGlob.CloseDBConnectionEx(pConnection)
                 End If
             End If
         Catch ex As Exception
@@ -336,19 +336,19 @@ Partial Public Class frmRevokePermissionWizard
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' The delete is keyed only on TaskName, so two tasks with the same name share and
                 ' overwrite each other's rows.
-                DomainTreeHelpers.Zap("tblRevokeSelectedAceTypes", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(TaskName))
+                mGlob.Zap("tblRevokeSelectedAceTypes", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(TaskName))
                 pConnection = CreateObject("ADODB.Connection")
-                blnSuccessful = DomainTreeHelpers.OpenConnection(pConnection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                blnSuccessful = mGlob.OpenConnection(pConnection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
             Else
-                DomainTreeHelpers.ZapSQLTable("[PermissionManagertblRevokeSelectedAceTypes]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & DomainTreeHelpers.Quotes(TaskName))
-                blnSuccessful = DomainTreeHelpers.OpenDBConnectionEx(pConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
+                mGlob.ZapSQLTable("[PermissionManagertblRevokeSelectedAceTypes]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(TaskName))
+                blnSuccessful = mGlob.OpenDBConnectionEx(pConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If blnSuccessful Then
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     pRecordsetAccount = CreateObject("ADODB.Recordset")
-                    oResult = DomainTreeHelpers.OpenRecordSet(pRecordsetAccount, "Select * from [tblRevokeSelectedAceTypes] where 1=2", pConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    oResult = mGlob.OpenRecordSet(pRecordsetAccount, "Select * from [tblRevokeSelectedAceTypes] where 1=2", pConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    oResult = DomainTreeHelpers.OpenRecordsetEx(pConnection, pRecordsetAccount, "Select * from [PermissionManagertblRevokeSelectedAceTypes] where 1=2")
+                    oResult = mGlob.OpenRecordsetEx(pConnection, pRecordsetAccount, "Select * from [PermissionManagertblRevokeSelectedAceTypes] where 1=2")
                 End If
                 If oResult Then
 
@@ -364,15 +364,15 @@ Partial Public Class frmRevokePermissionWizard
                         End If
                     Next
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        Call DomainTreeHelpers.CloseRecordset(pRecordsetAccount, True)
+                        Call mGlob.CloseRecordset(pRecordsetAccount, True)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(pRecordsetAccount)
+                        Call mGlob.CloseRecordsetEx(pRecordsetAccount)
                     End If
                 End If
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    Call DomainTreeHelpers.CloseConnection(pConnection)
+                    Call mGlob.CloseConnection(pConnection)
                 Else
-                    Call DomainTreeHelpers.CloseDBConnectionEx(pConnection)
+                    Call mGlob.CloseDBConnectionEx(pConnection)
                 End If
             End If
         Catch ex As Exception

@@ -232,14 +232,14 @@ Partial Public Class frmSearchMain
         objRptPowerSearch.IsDialogCancelled = False
         objRptPowerSearch.SelectedAceTypes = objListAceType
         objRptPowerSearch.BasicPermissions = objBasicPermissionls
-        objRptPowerSearch.ReportKey = DomainTreeHelpers.REPORT_ID
+        objRptPowerSearch.ReportKey = mGlob.REPORT_ID
         objRptPowerSearch.AdvancedPermissions = objAdvPermissionls
         objRptPowerSearch.CommonPermissions = objCommonPermissionls
         objRptPowerSearch.SearchReportName = strReportname
         objRptPowerSearch.IncludeFiles = blnIncludeFiles
         objRptPowerSearch.ExactPermissions = blnExactpermissions
         objRptPowerSearch.InheritanceMode = intInheritanceMode
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         ' Closing here does not end the caller; cmdGenerate_Click and cmdEdit_Click still set the
         ' category flags and DialogResult after this returns.
         Me.Close()
@@ -251,7 +251,7 @@ EXIT_HANDLER:
             Erase arrSFName
         End If
         System.Windows.Forms.Cursor.Current = Cursors.Default
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         Exit Sub
 ERROR_HANDLER:
         NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, _
@@ -309,9 +309,9 @@ ERROR_HANDLER:
             CnLocal = CreateObject("ADODB.Connection")
             objRstAdvOptions = CreateObject("ADODB.Recordset")
 
-            If DomainTreeHelpers.OpenConnection(CnLocal, strDBFullPath) Then
-                If DomainTreeHelpers.OpenRecordSet(objRstAdvOptions, _
-                "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE [TaskName] = " & DomainTreeHelpers.Quotes(strReportID), _
+            If mGlob.OpenConnection(CnLocal, strDBFullPath) Then
+                If mGlob.OpenRecordSet(objRstAdvOptions, _
+                "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE [TaskName] = " & mGlob.Quotes(strReportID), _
                 CnLocal, _
                 DomainTreeHelpers.CursorType.adOpenForwardOnly, _
                 DomainTreeHelpers.LockType.adLockReadOnly) Then
@@ -321,21 +321,21 @@ ERROR_HANDLER:
                         blnIncludeFiles = IIf(objRstAdvOptions("Include Files").Value = "Y", True, False)
                         blnExactpermissions = IIf(objRstAdvOptions("Show Exact Permissions").Value = "Y", True, False)
                     End If
-                    DomainTreeHelpers.CloseRecordset(objRstAdvOptions, True)
+                    mGlob.CloseRecordset(objRstAdvOptions, True)
                 End If
-                DomainTreeHelpers.CloseConnection(CnLocal)
+                mGlob.CloseConnection(CnLocal)
             End If
 
         ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
             'SQL   ****************************************
             'Use strDBFullPath to connect with Single Database
-            If DomainTreeHelpers.OpenDBConnectionEx(CnLocal, strDBFullPath) Then
+            If mGlob.OpenDBConnectionEx(CnLocal, strDBFullPath) Then
 
-                If DomainTreeHelpers.OpenRecordsetEx(CnLocal, _
+                If mGlob.OpenRecordsetEx(CnLocal, _
                                                                                        objRstAdvOptions, _
                                                                                        "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE " & _
                                                                                        "[TaskName] = " & _
-                                                                                       DomainTreeHelpers.Quotes(strReportID)) Then
+                                                                                       mGlob.Quotes(strReportID)) Then
 
                     If Not objRstAdvOptions.EOF Then
                         blnHideIdenticalPermissions = IIf((objRstAdvOptions("Hide Identical Permissions").Value = "Y"), True, False)
@@ -343,10 +343,10 @@ ERROR_HANDLER:
                         blnExactpermissions = IIf((objRstAdvOptions("Show Exact Permissions").Value = "Y"), True, False)
 
                     End If
-                    DomainTreeHelpers.CloseRecordsetEx(objRstAdvOptions)
+                    mGlob.CloseRecordsetEx(objRstAdvOptions)
 
                 End If
-                DomainTreeHelpers.CloseDBConnectionEx(CnLocal)
+                mGlob.CloseDBConnectionEx(CnLocal)
             End If
         End If
 
@@ -375,7 +375,7 @@ ExitHandler:
             If lstSavedReports.SelectedItems.Count > 0 Then
                 strSearchName = lstSavedReports.SelectedItems.Item(0).Text
                 response = MessageBox.Show("Do you want to delete " & _
-                DomainTreeHelpers.Quotes(strSearchName) & "?", "NTFS Security Manager", _
+                mGlob.Quotes(strSearchName) & "?", "NTFS Security Manager", _
                         MessageBoxButtons.YesNo, _
                         MessageBoxIcon.Question)
                 ' Only an explicit Yes deletes; No or closing the box leaves the search untouched.
@@ -407,15 +407,15 @@ ExitHandler:
 
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                     Dim strTableName As String = objDataEnumerate
-                    DomainTreeHelpers.Zap(strTableName, _
+                    mGlob.Zap(strTableName, _
                     NTFSManagerCommon.mGlob.CurrentPath("PowerSearch.dat", True), _
-                    "[TaskName]=" & DomainTreeHelpers.Quotes(SearchName))
+                    "[TaskName]=" & mGlob.Quotes(SearchName))
                 Else
                     ' The SQL database name is built from the computer name, for example
                     ' "NTFSSecurityManager-PC01".
-                    DomainTreeHelpers.ZapSQLTable(TableName, _
+                    mGlob.ZapSQLTable(TableName, _
                      "NTFSSecurityManager-" & My.Computer.Name, _
-                       "[TaskName]=" & DomainTreeHelpers.Quotes(SearchName))
+                       "[TaskName]=" & mGlob.Quotes(SearchName))
                 End If
             Next
             ' Reloading after the deletes keeps the list and the button states in step with the
@@ -443,7 +443,7 @@ ExitHandler:
                 strFoldername = lstSavedReports.SelectedItems.Item(0).Text
                 winEditReport = New frmPowerSearchWizard
                 MObjReportInfo.IsSearchReport = True
-                MObjReportInfo.ReportKey = DomainTreeHelpers.REPORT_ID
+                MObjReportInfo.ReportKey = mGlob.REPORT_ID
 
                 ' The wizard fills this separate object, not MObjReportInfo; its IsDialogCancelled
                 ' flag is checked after the dialog closes.

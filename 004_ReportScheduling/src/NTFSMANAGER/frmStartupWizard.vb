@@ -347,7 +347,7 @@ Partial Public Class frmStartupWizard
 
         'Update the View menu
 
-        My.Forms.MainForm.mnuStartupWizard.Checked = False
+        My.Forms.MainForm.tsmnuShowWizard.Checked = False
     End Sub
 
     ''' <summary>
@@ -364,7 +364,7 @@ Partial Public Class frmStartupWizard
         ' NumericUpDown range of 1 to 100, which the Value setter rejects.
         Try
 
-            My.Forms.MainForm.mnuStartupWizard.Checked = True
+            My.Forms.MainForm.tsmnuShowWizard.Checked = True
 
             ' Get the configuration settings
             LastlogonDaysNumeric.Value = ADConnectionManager.LastlogonFilterDate
@@ -407,7 +407,7 @@ Partial Public Class frmStartupWizard
 
             SqlServerNameTextBox.Text = ADConnectionManager.SQLServerName
 
-            If ADConnectionManager.CurrentAuthMode <> AuthType.AuthTypeWindows Then
+            If ADConnectionManager.CurrentAuthMode <> DomainTreeHelpers.AuthenticationMode.WindowsAuthentication Then
                 SqlAuthRadio.Checked = True
                 SqlUserNameComboBox.Text = ADConnectionManager.SQLServerUserName
             Else
@@ -520,9 +520,9 @@ Partial Public Class frmStartupWizard
                     "Select an option for storing the application data either in MS Access or SQL server. If you choose SQL server, enter a SQL server running SQL Server 2005 / 2008 (Enterprise / Standard / Express) edition and the user credential having sufficient privileges to connect, create and delete database in the specified SQL server."
                 If ADConnectionManager.BackEndDatabase = 1 Then
                     SqlDatabaseRadio.Checked = True
-                    If ADConnectionManager.CurrentAuthMode = AuthType.AuthTypeWindows Then
+                    If ADConnectionManager.CurrentAuthMode = DomainTreeHelpers.AuthenticationMode.WindowsAuthentication Then
                         WindowsAuthRadio.Checked = True
-                    ElseIf ADConnectionManager.CurrentAuthMode = AuthType.AuthTypeSQLServer Then
+                    ElseIf ADConnectionManager.CurrentAuthMode = DomainTreeHelpers.AuthenticationMode.SQLAuthentication Then
                         SqlAuthRadio.Checked = True
                         LoadUserCreatedProfiles(SqlUserNameComboBox, ADConnectionManager.SQLServerUserName)
                     End If
@@ -733,7 +733,7 @@ Partial Public Class frmStartupWizard
 
             dsExportSettings.ReadXml(FilePath)
             If dsExportSettings.Tables.Count <= 0 Then Exit Try
-            FindRows = dsExportSettings.Tables("Profile Details").Select("[Profile Name]=" & DomainTreeHelpers.Quotes(ProfileName))
+            FindRows = dsExportSettings.Tables("Profile Details").Select("[Profile Name]=" & mGlob.Quotes(ProfileName))
             ' With duplicate names, only the first matching row's description is returned.
             For Each ProfileRow In FindRows
                 strDescription = ProfileRow("Description").ToString
@@ -762,7 +762,7 @@ Partial Public Class frmStartupWizard
 
             dsExportSettings.ReadXml(FilePath)
             If dsExportSettings.Tables.Count <= 0 Then Exit Try
-            FindRows = dsExportSettings.Tables("Profile Details").Select("[Profile Name]=" & DomainTreeHelpers.Quotes(ProfileName))
+            FindRows = dsExportSettings.Tables("Profile Details").Select("[Profile Name]=" & mGlob.Quotes(ProfileName))
             ' The loop walks the array returned by Select, not the live Rows collection, so
             ' removing rows inside the loop does not disturb it. Every row with the name is
             ' removed.
@@ -1041,7 +1041,7 @@ Partial Public Class frmStartupWizard
                                     ' computer named PC01 it is "NTFSSecurityManager-PC01". The
                                     ' third argument is 1 here for SQL login and 0 below for
                                     ' Windows login.
-                                    If DomainTreeHelpers.CheckSQLExistence(strSQLServerName, "NTFSSecurityManager-" & My.Computer.Name, 1, strUSerName, strPassword) Then
+                                    If mGlob.CheckSQLExistence(strSQLServerName, "NTFSSecurityManager-" & My.Computer.Name, 1, strUSerName, strPassword) Then
                                         DomainTreeHelpers.CheckandCreateDatabaseSettings(strFilePath, "SQL", IsWindowsAuthentication, strSQLServerName, strUSerName, ADConnectionManager.EnumerationMode, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate)
                                         ' The password is stored in the profile store first and
                                         ' then read back, so ADConnectionManager holds whatever
@@ -1050,31 +1050,31 @@ Partial Public Class frmStartupWizard
                                         ADConnectionManager.SQLServerName = strSQLServerName
                                         ADConnectionManager.SQLServerUserName = strUSerName
                                         ADConnectionManager.SQLServerUserPassword = ProfileManagment.GetPasswordForProfile(strUSerName)
-                                        ADConnectionManager.CurrentAuthMode = AuthType.AuthTypeSQLServer
+                                        ADConnectionManager.CurrentAuthMode = DomainTreeHelpers.AuthenticationMode.SQLAuthentication
                                         ADConnectionManager.BackEndDatabase = 1
                                         blnIsSQLCreate = True
                                     End If
                                 Else
-                                    DomainTreeHelpers.ShowTip(HelpToolTip, "For SQL authentication, password should not be empty.", SqlPasswordTextBox, "Invalid", ToolTipIcon.Warning)
+                                    mGlob.ShowTip(HelpToolTip, "For SQL authentication, password should not be empty.", SqlPasswordTextBox, "Invalid", ToolTipIcon.Warning)
                                 End If
                             Else
-                                DomainTreeHelpers.ShowTip(HelpToolTip, "Enter user name.", SqlUserNameComboBox, "Invalid", ToolTipIcon.Warning)
+                                mGlob.ShowTip(HelpToolTip, "Enter user name.", SqlUserNameComboBox, "Invalid", ToolTipIcon.Warning)
                             End If
                         Else
                             IsWindowsAuthentication = True
 
                             ' With Windows authentication, the user name and password are passed
                             ' through but not required to be filled in.
-                            If DomainTreeHelpers.CheckSQLExistence(strSQLServerName, "NTFSSecurityManager-" & My.Computer.Name, 0, strUSerName, strPassword) Then
+                            If mGlob.CheckSQLExistence(strSQLServerName, "NTFSSecurityManager-" & My.Computer.Name, 0, strUSerName, strPassword) Then
                                 DomainTreeHelpers.CheckandCreateDatabaseSettings(strFilePath, "SQL", IsWindowsAuthentication, strSQLServerName, strUSerName, ADConnectionManager.EnumerationMode, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate)
-                                ADConnectionManager.CurrentAuthMode = AuthType.AuthTypeWindows
+                                ADConnectionManager.CurrentAuthMode = DomainTreeHelpers.AuthenticationMode.WindowsAuthentication
                                 ADConnectionManager.BackEndDatabase = 1
                                 blnIsSQLCreate = True
 
                             End If
                         End If
                     Else
-                        DomainTreeHelpers.ShowTip(HelpToolTip, "Enter SQL server name.", SqlServerNameTextBox, "Invalid", ToolTipIcon.Warning)
+                        mGlob.ShowTip(HelpToolTip, "Enter SQL server name.", SqlServerNameTextBox, "Invalid", ToolTipIcon.Warning)
                     End If
                 Else
                     ' MDB 
@@ -1186,7 +1186,7 @@ Partial Public Class frmStartupWizard
                 ' The saved auth mode is restored only when the stored backend is already SQL. A
                 ' first switch from Access leaves the radios as they were.
                 If ADConnectionManager.BackEndDatabase = 1 Then
-                    If ADConnectionManager.CurrentAuthMode <> AuthType.AuthTypeWindows Then
+                    If ADConnectionManager.CurrentAuthMode <> DomainTreeHelpers.AuthenticationMode.WindowsAuthentication Then
                         SqlAuthRadio.Checked = True
                         SqlUserNameComboBox.Text = ADConnectionManager.SQLServerUserName
                     Else
@@ -1543,9 +1543,9 @@ Partial Public Class frmStartupWizard
                 strUSerName = SqlUserNameComboBox.Text.Trim
                 strPassword = SqlPasswordTextBox.Text.Trim
                 If WindowsAuthRadio.Checked Then
-                    ADConnectionManager.CurrentAuthMode = AuthType.AuthTypeWindows
+                    ADConnectionManager.CurrentAuthMode = DomainTreeHelpers.AuthenticationMode.WindowsAuthentication
                 Else
-                    ADConnectionManager.CurrentAuthMode = AuthType.AuthTypeSQLServer
+                    ADConnectionManager.CurrentAuthMode = DomainTreeHelpers.AuthenticationMode.SQLAuthentication
                 End If
 
                 strAutoAuditorSettings = "Settings"
@@ -1565,14 +1565,14 @@ Partial Public Class frmStartupWizard
             DomainTreeHelpers.SetEnumerationSetting()
             mGlob.CheckEval(False)
             'Evaluation part:
-            If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.FENNODEX_LIMITEDEVAL Then
+            If mGlob.gVssEvalType = mGlob.VSSEvalType.VssEvalTypeEval Then
                 DomainTreeHelpers.GetAppEvalComputerListCount(NTFSManagerCommon.giAppEvaluationComputerCount)
             End If
 
             ' The result is False only when an exception was logged before this line.
             bResult = True
 
-            If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.FENNODEX_LIMITEDEVAL Then
+            If mGlob.gVssEvalType = mGlob.VSSEvalType.VssEvalTypeEval Then
                 bResult = True
 
             End If
@@ -1605,9 +1605,9 @@ Partial Public Class frmStartupWizard
                 strUSerName = SqlUserNameComboBox.Text.Trim
                 strPassword = SqlPasswordTextBox.Text.Trim
                 If WindowsAuthRadio.Checked Then
-                    ADConnectionManager.CurrentAuthMode = AuthType.AuthTypeWindows
+                    ADConnectionManager.CurrentAuthMode = DomainTreeHelpers.AuthenticationMode.WindowsAuthentication
                 Else
-                    ADConnectionManager.CurrentAuthMode = AuthType.AuthTypeSQLServer
+                    ADConnectionManager.CurrentAuthMode = DomainTreeHelpers.AuthenticationMode.SQLAuthentication
                 End If
 
                 strAutoAuditorSettings = "Settings"

@@ -75,7 +75,7 @@ Public Class frmUserListServerSelection
             If Me.tvwUserListServers.Nodes.Count = 0 Or (Me.tvwUserListServers.Nodes.Count <> 0) Then
                 ' The domain tree is filled before the saved selection is restored, because
                 ' ScrollToServerNode searches its nodes.
-                Call DomainTreeHelpers.FillTreeWithDomains(Me.tvwUserListServers, False, False, "computers", False)
+                Call DomainTreeHelpers.FillTreeWithDomainsEX(Me.tvwUserListServers, False, False, "computers", False)
             End If
 
             ' The checkboxes keep their checked defaults unless the caller passed a saved
@@ -200,11 +200,11 @@ Public Class frmUserListServerSelection
         Dim Node1 As System.Windows.Forms.TreeNode = eventArgs.Node
         ' Computers are fetched only while the first child carries the "torch" image key.
         If Node1.FirstNode.ImageKey = "torch" Then
-            My.Forms.MainForm.msg.Text = "Searching servers in '" & Node1.Text & "' domain..."
+            My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & Node1.Text & "' domain..."
             Call DomainTreeHelpers.FillTreeWithComputers_OnlyWORKSTATIONS(tvwUserListServers, Node1, False, "greencomputer", "", True)
             ' Lets the status text repaint before it is cleared.
             System.Windows.Forms.Application.DoEvents()
-            My.Forms.MainForm.msg.Text = ""
+            My.Forms.MainForm.MessageLabel.Text = ""
         End If
 
     End Sub
@@ -417,7 +417,7 @@ Public Class frmUserListServerSelection
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         ' Window redraw stays frozen while nodes are expanded and selected; it must be released
         ' before leaving.
-        Call DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32)
+        Call mGlob.LockWindowUpdate(Me.Handle.ToInt32)
         is_fillItemsInProgress = False
 
         If preLastSelectedNode IsNot Nothing Then
@@ -430,7 +430,7 @@ Public Class frmUserListServerSelection
         ' plain name as key, so both keys must exist in the tree.
         pTree.Nodes.Find(Trim("D" & pMatchText), True)(0).Checked = IIf(tvwUserListServers.Nodes.Find(Trim("D" & pMatchText), True)(0).IsSelected, False, True)
         tvwUserListServers_NodeMouseClick(tvwUserListServers, New System.Windows.Forms.TreeNodeMouseClickEventArgs(tvwUserListServers.Nodes.Find(Trim(pMatchText), True)(0), System.Windows.Forms.MouseButtons.None, 0, 0, 0))
-        Call DomainTreeHelpers.LockWindowUpdate(0)
+        Call mGlob.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
     End Sub

@@ -51,7 +51,7 @@ Friend Class AboutForm
 
 	Private Sub cmdLicAgreement_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdLicAgreement.Click
 		' Shown modally, so the About dialog waits until the agreement is closed.
-		My.Forms.frmLicense.ShowDialog()
+		Call (New Licensing2.LicenseManager).ShowRegistrationForm(Me, False, My.Resources.ntfsmanagerabtlogo, mGlob.ProgramFilePath("", False), mGlob.CommonApplicationPath)
 	End Sub
 
 	Private Sub cmdActivate_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdActivate.Click
@@ -75,12 +75,12 @@ Friend Class AboutForm
 		' This sets the default link before any license branch runs, so Purchase always has a
 		' target.
 		cmdPurchase.Tag = "http://www.pelvera.com"
-		cmdLicAgreement.Enabled = (Len(Dir(DomainTreeHelpers.ProgramFilePath("License.txt", True))) > 0)
+		cmdLicAgreement.Enabled = (Len(Dir(mGlob.ProgramFilePath("License.txt", True))) > 0)
 		lblProductName.Text = "NTFS Security Manager" & vbCrLf & "Version: 2.2"
 		lblCopyright.Text = "Copyright © 2012-2013 Pelvera Software Systems Private Limited. All Rights Reserved."
 		lblCopyright.Text = "Copyright © 2012-2013 Pelvera Software Systems Private Limited. All Rights Reserved." & vbCrLf & "Email: support@pelvera.com   Web: www.pelvera.com"
 		
-		Me.txtProgramFolder.Text = DomainTreeHelpers.ProgramFilePath("", True)
+		Me.txtProgramFolder.Text = mGlob.ProgramFilePath("", True)
 		Me.txtApplicationFolder.Text = NTFSManagerCommon.mGlob.RetrieveDataFromInstallState("ProgramData")
 		
 		' Any other style keeps the designer caption "Close" and font. The style is read only
@@ -114,7 +114,7 @@ Friend Class AboutForm
 		
 		' The branch order matters. A blank license type wins over any eval type, and the expired
 		' check comes before commercial, so an expired flag hides commercial details.
-		If DomainTreeHelpers.ISEmpty(Trim(NTFSManagerCommon.mGlob.gstrLicenseType)) Then
+		If mGlob.ISEmpty(Trim(NTFSManagerCommon.mGlob.gstrLicenseType)) Then
 			
 			lstrInfo = "Unable to retrieve license information from the license files." & vbCrLf & vbCrLf & "Please uninstall and reinstall the application or contact technical support at support@pelvera.com with the product name and version for more information."
 			Call AppendTextToRichTextBox(txtLicenseInfo, lstrInfo)
@@ -197,7 +197,7 @@ Friend Class AboutForm
 		txtLicenseInfo.SelectionStart = 0
 		' Checked again after activation. The button is enabled only when License.txt is found,
 		' since Dir returns an empty string when nothing matches.
-		cmdLicAgreement.Enabled = (Len(Dir(DomainTreeHelpers.ProgramFilePath("License.txt", True))) > 0)
+		cmdLicAgreement.Enabled = (Len(Dir(mGlob.ProgramFilePath("License.txt", True))) > 0)
 	End Sub
 	
 	Private Sub SetTextColor(ByRef objRichTextBox As Object, ByRef colorTemp As System.Drawing.Color)

@@ -30,7 +30,7 @@ Partial Class AccountSelectionForm
         Me.txtStatus = New System.Windows.Forms.TextBox
         Me.lblStatus = New System.Windows.Forms.Label
         Me.frSettings = New System.Windows.Forms.Panel
-        Me.ResultsGrid = New System.Windows.Forms.DataGridView
+        Me.Grd1 = New System.Windows.Forms.DataGridView
         Me.TextColumn = New System.Windows.Forms.DataGridViewTextBoxColumn
         Me.FolderTextColumn = New System.Windows.Forms.DataGridViewTextBoxColumn
         Me.frInput = New System.Windows.Forms.Panel
@@ -103,7 +103,7 @@ Partial Class AccountSelectionForm
         Me.frFolders.SuspendLayout()
         Me.frStatus.SuspendLayout()
         Me.frSettings.SuspendLayout()
-        CType(Me.ResultsGrid, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.Grd1, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.frInput.SuspendLayout()
         Me.frGroupsList.SuspendLayout()
         Me.Frame_2.SuspendLayout()
@@ -464,7 +464,7 @@ Partial Class AccountSelectionForm
         'frSettings
         '
         Me.frSettings.BackColor = System.Drawing.SystemColors.Control
-        Me.frSettings.Controls.Add(Me.ResultsGrid)
+        Me.frSettings.Controls.Add(Me.Grd1)
         Me.frSettings.Cursor = System.Windows.Forms.Cursors.Default
         Me.frSettings.Font = New System.Drawing.Font("Arial", 8, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.frSettings.ForeColor = System.Drawing.SystemColors.ControlText
@@ -475,18 +475,18 @@ Partial Class AccountSelectionForm
         Me.frSettings.TabIndex = 6
         Me.frSettings.Text = "Report "
         '
-        'ResultsGrid
+        'Grd1
         '
-        Me.ResultsGrid.AllowUserToAddRows = False
-        Me.ResultsGrid.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
-        Me.ResultsGrid.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
-        Me.ResultsGrid.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.TextColumn, Me.FolderTextColumn})
-        Me.ResultsGrid.Location = New System.Drawing.Point(0, 2)
-        Me.ResultsGrid.Name = "Grd1"
-        Me.ResultsGrid.ReadOnly = True
-        Me.ResultsGrid.RowHeadersVisible = False
-        Me.ResultsGrid.Size = New System.Drawing.Size(557, 381)
-        Me.ResultsGrid.TabIndex = 23
+        Me.Grd1.AllowUserToAddRows = False
+        Me.Grd1.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
+        Me.Grd1.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        Me.Grd1.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.TextColumn, Me.FolderTextColumn})
+        Me.Grd1.Location = New System.Drawing.Point(0, 2)
+        Me.Grd1.Name = "Grd1"
+        Me.Grd1.ReadOnly = True
+        Me.Grd1.RowHeadersVisible = False
+        Me.Grd1.Size = New System.Drawing.Size(557, 381)
+        Me.Grd1.TabIndex = 23
         '
         'TextColumn
         '
@@ -1513,7 +1513,7 @@ Partial Class AccountSelectionForm
         Me.frStatus.ResumeLayout(False)
         Me.frStatus.PerformLayout()
         Me.frSettings.ResumeLayout(False)
-        CType(Me.ResultsGrid, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.Grd1, System.ComponentModel.ISupportInitialize).EndInit()
         Me.frInput.ResumeLayout(False)
         Me.frInput.PerformLayout()
         Me.frGroupsList.ResumeLayout(False)

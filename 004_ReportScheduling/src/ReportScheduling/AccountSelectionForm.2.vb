@@ -4,7 +4,7 @@ Namespace ReportScheduling
 Partial Class AccountSelectionForm
     Inherits System.Windows.Forms.Form
 
-    Public WithEvents ResultsGrid As System.Windows.Forms.DataGridView
+    Public WithEvents Grd1 As System.Windows.Forms.DataGridView
 
     Friend WithEvents TextColumn As System.Windows.Forms.DataGridViewTextBoxColumn
 
@@ -782,7 +782,7 @@ errHandler:
         cmdRefresh.Visible = False
         ' On Error Resume Next stays in effect for the rest of this procedure.
         On Error Resume Next
-        Me.ResultsGrid.ColumnCount = 1
+        Me.Grd1.ColumnCount = 1
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 

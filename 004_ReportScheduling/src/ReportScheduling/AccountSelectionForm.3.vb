@@ -17,7 +17,7 @@ Partial Friend Class AccountSelectionForm
 		System.Windows.Forms.Application.DoEvents()
 		' The form is hidden and repainted before redraw is locked, so it disappears first.
 		' LockWindowUpdate(0) releases the lock once cleanup ends.
-		DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32())
+		mGlob.LockWindowUpdate(Me.Handle.ToInt32())
 
 		Kill(StartupHelpers.GObj_DataHandler.DbName("Reports"))
 		' Dir with these attributes also matches read-only, hidden and system files. An empty
@@ -26,7 +26,7 @@ Partial Friend Class AccountSelectionForm
 		ClearCollection(_folderOptions)
 		System.Windows.Forms.Application.DoEvents()
 		Cursor.Current = System.Windows.Forms.Cursors.Default
-		DomainTreeHelpers.LockWindowUpdate(0) 'enable updates
+		mGlob.LockWindowUpdate(0) 'enable updates
 		Exit Sub
 ErrHandler:
 		' Any error jumps here and skips the remaining steps, including restoring the cursor and

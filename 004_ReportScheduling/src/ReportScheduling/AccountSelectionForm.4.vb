@@ -211,12 +211,12 @@ Partial Friend Class AccountSelectionForm
         lObj_Recordset = CreateObject("ADODB.Recordset")
 
         'Opens the Database
-        DomainTreeHelpers.OpenConnection(LVar_String, StartupHelpers.GObj_DataHandler.DbName("Schedule"))
+        mGlob.OpenConnection(LVar_String, StartupHelpers.GObj_DataHandler.DbName("Schedule"))
 
         lObj_Recordset.CursorLocation = 3 'adUseClient
 
         ' Loads only rows for this report that are not tied to a task.
-        DomainTreeHelpers.OpenRecordSet(lObj_Recordset, "Select * from tbltCustomList where [ReportID] = " & mGlob.Quotes(tvwInput.SelectedNode.Name) & " and  [TaskName] is null", LVar_String, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
+        mGlob.OpenRecordSet(lObj_Recordset, "Select * from tbltCustomList where [ReportID] = " & mGlob.Quotes(tvwInput.SelectedNode.Name) & " and  [TaskName] is null", LVar_String, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
 
         'Loads all the Accounts
         While Not lObj_Recordset.EOF
@@ -225,8 +225,8 @@ Partial Friend Class AccountSelectionForm
             lObj_Recordset.MoveNext()
         End While
 
-        DomainTreeHelpers.CloseRecordset(lObj_Recordset, True)
-        DomainTreeHelpers.CloseConnection(LVar_String)
+        mGlob.CloseRecordset(lObj_Recordset, True)
+        mGlob.CloseConnection(LVar_String)
 
         ' Throws if neither source produced a node.
         tvwAccounts.Nodes(0).Checked = True

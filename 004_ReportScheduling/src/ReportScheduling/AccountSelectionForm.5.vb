@@ -77,7 +77,7 @@ Partial Friend Class AccountSelectionForm
 
             ' Stops redrawing while the panels are switched, so they do not flicker; the call with
             ' 0 must always follow, or the form stays frozen.
-            DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32)
+            mGlob.LockWindowUpdate(Me.Handle.ToInt32)
 
             frStatus.Visible = True
             frGroupsList.Visible = False
@@ -93,7 +93,7 @@ Partial Friend Class AccountSelectionForm
             cmdExport.Visible = False
             cmdPreview.Visible = False
             cmdRefresh.Visible = False
-            DomainTreeHelpers.LockWindowUpdate(0)
+            mGlob.LockWindowUpdate(0)
 
             mSelectedSubReportID = CShort(Replace(tvwInput.SelectedNode.Name, "Report", ""))
             If mSelectedSubReportID > 200 And mSelectedSubReportID < 300 Then
@@ -126,7 +126,7 @@ Partial Friend Class AccountSelectionForm
                 ' Rows with no TaskName are the unscheduled configurations; they are cleared so
                 ' only the current one is kept.
                 If mOptionSelected = "Selected" Then
-                    DomainTreeHelpers.Zap("tblReportConfig", StartupHelpers.GObj_DataHandler.DbName("Reports"), "[TaskName] is null")
+                    mGlob.Zap("tblReportConfig", StartupHelpers.GObj_DataHandler.DbName("Reports"), "[TaskName] is null")
                     Call SaveReportConfig(tvwInput.SelectedNode.Name, mSelectedSubReportID < 300, Nothing)
                 End If
 
@@ -143,7 +143,7 @@ Partial Friend Class AccountSelectionForm
 
             ' The grid is shown only when it has rows; otherwise the description panel shows the
             ' empty result.
-            If ResultsGrid.RowCount >= 1 Then
+            If Grd1.RowCount >= 1 Then
                 frSettings.Visible = True
             Else
                 FraDescription.Visible = True
@@ -155,9 +155,9 @@ Partial Friend Class AccountSelectionForm
 
             ' Export, preview and refresh act on the grid rows, so they are enabled only when
             ' there is at least one.
-            cmdExport.Enabled = (ResultsGrid.RowCount >= 1)
-            cmdPreview.Enabled = (ResultsGrid.RowCount >= 1)
-            cmdRefresh.Enabled = (ResultsGrid.RowCount >= 1)
+            cmdExport.Enabled = (Grd1.RowCount >= 1)
+            cmdPreview.Enabled = (Grd1.RowCount >= 1)
+            cmdRefresh.Enabled = (Grd1.RowCount >= 1)
 
             cmdOK.Enabled = True
             cmdClose.Enabled = True

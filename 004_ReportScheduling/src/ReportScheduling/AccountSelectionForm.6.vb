@@ -27,7 +27,7 @@ Partial Friend Class AccountSelectionForm
 
         ' This stops the window from repainting while the trees are read and data is collected.
         ' LockWindowUpdate(0) near the end releases it.
-        Call DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32)
+        Call mGlob.LockWindowUpdate(Me.Handle.ToInt32)
 
         If optDomServers2.Checked = True Then
 
@@ -41,7 +41,7 @@ Partial Friend Class AccountSelectionForm
             ReDim arrPath(_columnWidth)
             ReDim arrPath2(_domainCheckedCount)
             arrPath(_columnWidth - 1) = Msg
-            Call DomainTreeHelpers.Zap("tblReportConfig", StartupHelpers.GObj_DataHandler.DbName("Reports"), "[TaskName] is null")
+            Call mGlob.Zap("tblReportConfig", StartupHelpers.GObj_DataHandler.DbName("Reports"), "[TaskName] is null")
             ' Node names have the form "Report" plus a number. For example, "Report250" gives 250,
             ' and the flag passed is then True.
             intCount = CShort(Replace(tvwInput.SelectedNode.Name, "Report", ""))
@@ -102,7 +102,7 @@ Partial Friend Class AccountSelectionForm
 
             Loop
 
-            Call DomainTreeHelpers.Zap("tblReportConfig", StartupHelpers.GObj_DataHandler.DbName("Reports"), "TaskName is null")
+            Call mGlob.Zap("tblReportConfig", StartupHelpers.GObj_DataHandler.DbName("Reports"), "TaskName is null")
             intCount = CShort(Replace(tvwInput.SelectedNode.Name, "Report", ""))
             ' The configuration is saved only when at least one domain exists.
             If _domainCheckedCount > 0 Then
@@ -194,7 +194,7 @@ Partial Friend Class AccountSelectionForm
 
         Array.Clear(arrPath, 0, arrPath.Length)
         Array.Clear(arrPath2, 0, arrPath2.Length)
-        Call DomainTreeHelpers.LockWindowUpdate(0)
+        Call mGlob.LockWindowUpdate(0)
 
 
     End Sub

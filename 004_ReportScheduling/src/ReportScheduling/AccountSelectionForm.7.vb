@@ -25,13 +25,13 @@ Partial Friend Class AccountSelectionForm
 
         ' If the Reports database cannot be opened, nothing is written and no error reaches the
         ' caller.
-        If DomainTreeHelpers.OpenConnection(ObjConn, StartupHelpers.GObj_DataHandler.DbName("Reports")) = True Then
+        If mGlob.OpenConnection(ObjConn, StartupHelpers.GObj_DataHandler.DbName("Reports")) = True Then
             'Start writing
             ObjRS = CreateObject("ADODB.Recordset")
             ' All rows are added to this one table, and nothing is deleted here. A row's kind is
             ' shown by which column is filled (Name, Detail or Detail1), and ReportID ties the
             ' rows to one report.
-            DomainTreeHelpers.OpenRecordSet(ObjRS, "select * from tblReportConfig", ObjConn, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
+            mGlob.OpenRecordSet(ObjRS, "select * from tblReportConfig", ObjConn, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
 
             ' When bSave is False, only the domain and server rows below are written.
             If bSave Then
@@ -117,8 +117,8 @@ Partial Friend Class AccountSelectionForm
             End If
 
             bState = True
-            DomainTreeHelpers.CloseRecordset(ObjRS, bState)
-            DomainTreeHelpers.CloseConnection(ObjConn)
+            mGlob.CloseRecordset(ObjRS, bState)
+            mGlob.CloseConnection(ObjConn)
         End If
     End Sub
 
@@ -160,7 +160,7 @@ Partial Friend Class AccountSelectionForm
         strDbNAme = mGlob.CurrentPath("NTFSManagerMain.lst", True)
         ' When the server list has no rows for this domain, it is filled from the domain before
         ' the DC lookup, so the first call for a domain can be slow.
-        If DomainTreeHelpers.HasData(rst, strDbNAme) = False Then
+        If mGlob.HasData(rst, strDbNAme) = False Then
             rstObj = CreateObject("NTFSManagerSupport.ARKInfo")
             rstObj.ErrorLogFileName = mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
             rstObj.GetComputersInDomain(strDomainName, mGlob.CurrentPath("NTFSManagerMain.lst", True))
@@ -170,11 +170,11 @@ Partial Friend Class AccountSelectionForm
         ObjConn = CreateObject("ADODB.Connection")
         ObjRS = CreateObject("ADODB.Recordset")
         'open connection
-        If DomainTreeHelpers.OpenConnection(ObjConn, StartupHelpers.GObj_DataHandler.DbName("ServerList")) = True Then
+        If mGlob.OpenConnection(ObjConn, StartupHelpers.GObj_DataHandler.DbName("ServerList")) = True Then
             'reason: server name is referring to the domain name this is making errors when displaying net use shares so getting the dcname only
             ObjRS.CursorLocation = 3
             'open record set
-            If DomainTreeHelpers.OpenRecordSet(ObjRS, "Select * from tblServers where [Domain Name]=" & "'" + Replace(strDomainName, "'", "''") + "' and [Server Type] = 'DC'", ObjConn, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic) = True Then
+            If mGlob.OpenRecordSet(ObjRS, "Select * from tblServers where [Domain Name]=" & "'" + Replace(strDomainName, "'", "''") + "' and [Server Type] = 'DC'", ObjConn, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic) = True Then
                 If (Not ObjRS.EOF) Then
                     ' Only the first DC row is used. The function returns "" if no DC is found or
                     ' the connection fails.
@@ -185,10 +185,10 @@ Partial Friend Class AccountSelectionForm
 
                 Dim bState As Boolean
                 bState = True
-                DomainTreeHelpers.CloseRecordset(ObjRS, bState)
+                mGlob.CloseRecordset(ObjRS, bState)
             End If
 
-            DomainTreeHelpers.CloseConnection(ObjConn)
+            mGlob.CloseConnection(ObjConn)
         End If
 
     End Function
@@ -315,7 +315,7 @@ Partial Friend Class AccountSelectionForm
             strSelectedUsrGrps = strSelectedUsrGrps & "'" & chkLocalGroup.Text & "',"
         End If
 
-        If DomainTreeHelpers.ISEmpty(strSelectedUsrGrps) = False Then
+        If mGlob.ISEmpty(strSelectedUsrGrps) = False Then
             ' The trailing comma is removed, so "'User'," becomes "'User'". When both User and the
             ' local group are checked, the result is "'User','" & chkLocalGroup.Text & "'".
             strSelectedUsrGrps = Strings.Left(strSelectedUsrGrps, Len(strSelectedUsrGrps) - 1)
@@ -452,10 +452,10 @@ Partial Friend Class AccountSelectionForm
             ObjConn = CreateObject("ADODB.Connection")
 
             'open connection
-            If DomainTreeHelpers.OpenConnection(ObjConn, DomName) Then
+            If mGlob.OpenConnection(ObjConn, DomName) Then
                 ObjRS = CreateObject("ADODB.Recordset")
                 'open record set
-                If DomainTreeHelpers.OpenRecordSet(ObjRS, "Select * from [tblShares] where [ServerName] in " & strCompareClause, ObjConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly) Then
+                If mGlob.OpenRecordSet(ObjRS, "Select * from [tblShares] where [ServerName] in " & strCompareClause, ObjConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly) Then
 
                     Do While Not ObjRS.EOF
                         AddFolderToList(lvwFolders, ObjRS("Share Path").Value, _folderOptions)
@@ -464,9 +464,9 @@ Partial Friend Class AccountSelectionForm
 
                     Dim bState As Boolean
                     bState = True
-                    DomainTreeHelpers.CloseRecordset(ObjRS, bState)
+                    mGlob.CloseRecordset(ObjRS, bState)
                 End If
-                DomainTreeHelpers.CloseConnection(ObjConn)
+                mGlob.CloseConnection(ObjConn)
             End If
         End If
 

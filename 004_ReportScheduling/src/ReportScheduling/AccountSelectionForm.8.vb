@@ -306,9 +306,9 @@ L0:
 		On Error GoTo ErrHandler
 		
 		' Clears the previous file name so the dialog does not preselect it.
-		My.Forms.MainForm.dlgCommon.FileName = ""
-		If My.Forms.MainForm.dlgCommon.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-			_currentFolder = My.Forms.MainForm.dlgCommon.FileName
+		My.Forms.MainForm.dlgOpen.FileName = ""
+		If My.Forms.MainForm.dlgOpen.ShowDialog = System.Windows.Forms.DialogResult.OK Then
+			_currentFolder = My.Forms.MainForm.dlgOpen.FileName
 		End If
 		
 		If Not ISEmpty(_currentFolder) Then
@@ -317,7 +317,7 @@ L0:
 			mobjProcessingDialog.DialogCaption = "Importing..."
 			mobjProcessingDialog.DataCollectorObject = Me
 			
-			mobjProcessingDialog.ProgressDialog = My.Forms.frmProgressDialog
+			mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialogForm
 			mobjProcessingDialog.ShowDialog()
 		End If
 		Exit Sub
@@ -399,7 +399,7 @@ L0:
 		Resume ExitRoutine
 	End Function
 	
-	Private Sub MergeSelectedRowsOnPaint(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles ResultsGrid.CellPainting
+	Private Sub MergeSelectedRowsOnPaint(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles Grd1.CellPainting
 		
 		MergeSelectedRow(eventSender, 0, eventArgs)
 		

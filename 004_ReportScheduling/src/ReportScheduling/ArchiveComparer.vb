@@ -888,8 +888,8 @@ Module ArchiveComparer
         Dim stringvalue As String
         Dim bresult As Boolean = False
         Dim cntbackgroup As Boolean
-        Dim cntrowscount As Long
-        Dim cnom As Long
+        Dim cntrowscount As Integer
+        Dim cnom As Integer
         Dim cntcoloum As Long
         Dim cnts As Long
         Try

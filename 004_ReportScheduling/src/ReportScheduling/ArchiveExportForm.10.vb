@@ -145,7 +145,7 @@ Partial Friend Class ArchiveExportForm
             lblSelected.Text = lblSelected.Text & ", starting " & FormatDateTime(objSch.m_strStartDate, DateFormat.GeneralDate)
         End If
         If objSch.m_blnEndDate = True Then
-            If Not DomainTreeHelpers.ISEmpty(objSch.m_strEndDate) Then
+            If Not mGlob.ISEmpty(objSch.m_strEndDate) Then
                 lblSelected.Text = lblSelected.Text & " and ending " & FormatDateTime(objSch.m_strEndDate, DateFormat.GeneralDate)
             End If
         End If
@@ -286,10 +286,10 @@ Partial Friend Class ArchiveExportForm
         strCSVreportid = Microsoft.VisualBasic.Left(strCSVreportid, Len(strCSVreportid) - 1)
         arrRec = CreateObject("ADODB.Connection")
         ' The connection is closed only when it opened. If opening fails, no rows are deleted.
-        If DomainTreeHelpers.OpenConnection(arrRec, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
+        If mGlob.OpenConnection(arrRec, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
             ' With a task name, only that task's rows are pruned. With an empty name, every row
             ' whose report is not in the list is deleted, across all tasks.
-            If Not DomainTreeHelpers.ISEmpty(strTN) Then
+            If Not mGlob.ISEmpty(strTN) Then
                 ' 128 is the ADO adExecuteNoRecords option, so no recordset is returned for these
                 ' deletes.
                 arrRec.Execute("Delete from tblScheduledReports where [TaskName] = " & mGlob.Quotes(strTN) & " and  [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
@@ -304,7 +304,7 @@ Partial Friend Class ArchiveExportForm
             ' p_bSI chooses which pair of tables is pruned: the domain scan tables or the two
             ' criteria tables.
             If p_bSI Then
-                If Not DomainTreeHelpers.ISEmpty(strTN) Then
+                If Not mGlob.ISEmpty(strTN) Then
                     arrRec.Execute("Delete from tblDomainScanOption where [TaskName] = " & mGlob.Quotes(strTN) & " and [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
                     arrRec.Execute("Delete from tblDomainSummaryHostsList where [TaskName] = " & mGlob.Quotes(strTN) & " and [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
                 Else
@@ -312,7 +312,7 @@ Partial Friend Class ArchiveExportForm
                     arrRec.Execute("Delete from tblDomainSummaryHostsList where [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
                 End If
             Else
-                If Not DomainTreeHelpers.ISEmpty(strTN) Then
+                If Not mGlob.ISEmpty(strTN) Then
                     arrRec.Execute("Delete from tblCriteria1 where [TaskName] = " & mGlob.Quotes(strTN) & " and [ReportID] not in (" & strCSVreportid & ")", , CShort(128))
                     arrRec.Execute("Delete from tblCriteria2 where [TaskName] = " & mGlob.Quotes(strTN) & " and [ReportID] not in (" & strCSVreportid & ")", , CShort(128))
                 Else
@@ -320,7 +320,7 @@ Partial Friend Class ArchiveExportForm
                     arrRec.Execute("Delete from tblCriteria2 where [ReportID] not in (" & strCSVreportid & ")", , CShort(128))
                 End If
             End If
-            DomainTreeHelpers.CloseConnection(arrRec)
+            mGlob.CloseConnection(arrRec)
         End If
         arrRec = Nothing
 

@@ -32,11 +32,11 @@ Partial Friend Class ArchiveExportForm
         statusReportName = Mid(objectType, InStr(objectType, "-") + 1)
 
         VarDbObj = CreateObject("ADODB.Connection")
-        isOpen = DomainTreeHelpers.OpenConnection(VarDbObj, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+        isOpen = mGlob.OpenConnection(VarDbObj, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 
         If isOpen = True Then
             VarSelRS = CreateObject("ADODB.Recordset")
-            isOpen = DomainTreeHelpers.OpenRecordSet(VarSelRS, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportName) & " And [Enum Object Type] = " & mGlob.Quotes(objectType), VarDbObj, _
+            isOpen = mGlob.OpenRecordSet(VarSelRS, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportName) & " And [Enum Object Type] = " & mGlob.Quotes(objectType), VarDbObj, _
                                       mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
 
             If isOpen = True Then
@@ -55,7 +55,7 @@ Partial Friend Class ArchiveExportForm
 
                     ' Hosts come from the temp schedule database, but status rows are looked up in
                     ' the database at dbPath.
-                    isOpen = DomainTreeHelpers.HasData(statusQuery, dbPath)
+                    isOpen = mGlob.HasData(statusQuery, dbPath)
 
                     ' The first host without a status row decides the result, so the remaining
                     ' hosts are skipped; the jump still lands before the recordset is closed.
@@ -70,10 +70,10 @@ NextPart:
                 ' isOpen held the last HasData result (False after the jump), so it is reset to
                 ' pass True to CloseRecordset whichever way the loop ended.
                 isOpen = True
-                DomainTreeHelpers.CloseRecordset(VarSelRS, isOpen)
+                mGlob.CloseRecordset(VarSelRS, isOpen)
             End If
 
-            DomainTreeHelpers.CloseConnection(VarDbObj)
+            mGlob.CloseConnection(VarDbObj)
         End If
 
         ' Also False when the connection or recordset cannot be opened or the report has no hosts.
@@ -103,7 +103,7 @@ NextPart:
         hosts = Nothing
 
         VarDbObj = CreateObject("ADODB.Connection")
-        isOpen = DomainTreeHelpers.OpenConnection(VarDbObj, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+        isOpen = mGlob.OpenConnection(VarDbObj, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 
         If isOpen = True Then
             VarSelRS = CreateObject("ADODB.Recordset")
@@ -111,7 +111,7 @@ NextPart:
             ' forward-only server cursor can report -1.
             VarSelRS.CursorLocation = 3 ' adUseClient
 
-            isOpen = DomainTreeHelpers.OpenRecordSet(VarSelRS, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportName) & " And [Enum Object Type] = " & mGlob.Quotes(objectType), VarDbObj, _
+            isOpen = mGlob.OpenRecordSet(VarSelRS, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportName) & " And [Enum Object Type] = " & mGlob.Quotes(objectType), VarDbObj, _
                                         mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
 
             If isOpen = True Then
@@ -150,10 +150,10 @@ NextPart:
                 Loop
 
                 isOpen = True
-                DomainTreeHelpers.CloseRecordset(VarSelRS, isOpen)
+                mGlob.CloseRecordset(VarSelRS, isOpen)
             End If
 
-            DomainTreeHelpers.CloseConnection(VarDbObj)
+            mGlob.CloseConnection(VarDbObj)
         End If
 
         ' Enumeration runs only after the recordset and connection are closed, with hosts in
@@ -202,17 +202,17 @@ NextPart:
         End If
 
         ' With no box checked the list stays empty and is passed on empty.
-        If DomainTreeHelpers.ISEmpty(accountTypes) = False Then
+        If mGlob.ISEmpty(accountTypes) = False Then
             accountTypes = Strings.Left(accountTypes, Len(accountTypes) - 1)
         End If
 
         VarDbObj = CreateObject("ADODB.Connection")
 
-        If DomainTreeHelpers.OpenConnection(VarDbObj, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
+        If mGlob.OpenConnection(VarDbObj, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
             VarSelRS = CreateObject("ADODB.Recordset")
             ' The host list here is always the user-and-group enumeration type, whatever object
             ' type was collected elsewhere.
-            If DomainTreeHelpers.OpenRecordSet(VarSelRS, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportId) & " And [Enum Object Type] = " & mGlob.Quotes("Reports-Enumeration-UserGroups"), VarDbObj, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) Then
+            If mGlob.OpenRecordSet(VarSelRS, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportId) & " And [Enum Object Type] = " & mGlob.Quotes("Reports-Enumeration-UserGroups"), VarDbObj, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) Then
                 Do While VarSelRS.EOF = False
                     hostName = VarSelRS("Host Name").Value
 
@@ -225,9 +225,9 @@ NextPart:
 
                     VarSelRS.MoveNext()
                 Loop
-                DomainTreeHelpers.CloseRecordset(VarSelRS, True)
+                mGlob.CloseRecordset(VarSelRS, True)
             End If
-            DomainTreeHelpers.CloseConnection(VarDbObj)
+            mGlob.CloseConnection(VarDbObj)
         End If
 
         UpdateButtonStates()
@@ -254,9 +254,9 @@ NextPart:
 
         VarDbObj = CreateObject("ADODB.Connection")
 
-        If DomainTreeHelpers.OpenConnection(VarDbObj, dbPath) = True Then
+        If mGlob.OpenConnection(VarDbObj, dbPath) = True Then
             VarSelRS = CreateObject("ADODB.Recordset")
-            If DomainTreeHelpers.OpenRecordSet(VarSelRS, "Select * from [tblAccountsList] where [ReportID] = " & mGlob.Quotes(reportId), VarDbObj, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) = True Then
+            If mGlob.OpenRecordSet(VarSelRS, "Select * from [tblAccountsList] where [ReportID] = " & mGlob.Quotes(reportId), VarDbObj, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) = True Then
                 Do While VarSelRS.EOF = False
                     ' The key is the lower-cased name and the visible text keeps the stored case.
                     accountsList.Items.Add(LCase(VarSelRS("Account Name").Value), VarSelRS("Account Name").Value, "")
@@ -264,9 +264,9 @@ NextPart:
                     VarSelRS.MoveNext()
                 Loop
 
-                DomainTreeHelpers.CloseRecordset(VarSelRS, True)
+                mGlob.CloseRecordset(VarSelRS, True)
             End If
-            DomainTreeHelpers.CloseConnection(VarDbObj)
+            mGlob.CloseConnection(VarDbObj)
         End If
 
         ' The remove button follows the list count, since an empty list has nothing to remove.
@@ -299,11 +299,11 @@ NextPart:
 
         VarDbObj = CreateObject("ADODB.Connection")
 
-        If DomainTreeHelpers.OpenConnection(VarDbObj, dbPath) = True Then
+        If mGlob.OpenConnection(VarDbObj, dbPath) = True Then
             VarSelRs = CreateObject("ADODB.Recordset")
             ' No object type filter here, so every host row of the report is used, and the host
             ' name is passed as stored, including any part before a backslash.
-            If DomainTreeHelpers.OpenRecordSet(VarSelRs, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportId), VarDbObj, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) = True Then
+            If mGlob.OpenRecordSet(VarSelRs, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportId), VarDbObj, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) = True Then
                 Do While VarSelRs.EOF = False
                     hostName = VarSelRs("Host Name").Value
 
@@ -312,9 +312,9 @@ NextPart:
 
                     VarSelRs.MoveNext()
                 Loop
-                DomainTreeHelpers.CloseRecordset(VarSelRs, True)
+                mGlob.CloseRecordset(VarSelRs, True)
             End If
-            DomainTreeHelpers.CloseConnection(VarDbObj)
+            mGlob.CloseConnection(VarDbObj)
         End If
 
     End Sub
@@ -500,7 +500,7 @@ NextPart:
                 ' The database row is deleted before the list item, because the name is read from
                 ' the selection that removing the item would change; only the first selected item
                 ' is removed per click.
-                DomainTreeHelpers.Zap("tblAccountsList", StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), "[ReportID] = " & mGlob.Quotes(tvwReports.SelectedNode.Name) & " And [Account Name] = " & mGlob.Quotes(lvwSelectedAccounts.SelectedItems(0).Text))
+                mGlob.Zap("tblAccountsList", StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), "[ReportID] = " & mGlob.Quotes(tvwReports.SelectedNode.Name) & " And [Account Name] = " & mGlob.Quotes(lvwSelectedAccounts.SelectedItems(0).Text))
                 RemoveListItemAt(lvwSelectedAccounts, lvwSelectedAccounts.SelectedItems(0).Index)
 
                 If lvwSelectedAccounts.Items.Count > 0 Then
@@ -599,9 +599,9 @@ NextPart:
         ' Outside the full version a folder is added only if its computer's domain resolves and is
         ' in the evaluation list; a failed lookup blocks the add.
         If GB_FullVersion = False Then
-            If DomainTreeHelpers.GetComputerNameFromUncPath(folderPath, computerName) = True Then
-                If DomainTreeHelpers.GetComputerDomainName(computerName, Nothing, Nothing, True, Handle.ToInt32, domainName, domainComputerName, errorInfo) = True Then
-                    If DomainTreeHelpers.ISEmpty(domainName) = False Then
+            If mGlob.GetComputerNameFromUncPath(folderPath, computerName) = True Then
+                If mGlob.GetComputerDomainName(computerName, Nothing, Nothing, True, Handle.ToInt32, domainName, domainComputerName, errorInfo) = True Then
+                    If mGlob.ISEmpty(domainName) = False Then
                         If DomainTreeHelpers.LookupEvaluationDomainList(domainName, NTFSManagerCommon.gvarAppEvaluationDomainList) = False Then
                             DomainTreeHelpers.ShowAppEvalDomainRestrictionMessage()
                             Exit Sub
@@ -627,10 +627,10 @@ NextPart:
 
         ' Repeated for every version to build the folder key; both return values are ignored here,
         ' so a failed lookup leaves the names empty and the folder is added with an empty key.
-        DomainTreeHelpers.GetComputerNameFromUncPath(folderPath, computerName)
-        DomainTreeHelpers.GetComputerDomainName(computerName, Nothing, Nothing, True, Handle.ToInt32, domainName, domainComputerName, errorInfo)
+        mGlob.GetComputerNameFromUncPath(folderPath, computerName)
+        mGlob.GetComputerDomainName(computerName, Nothing, Nothing, True, Handle.ToInt32, domainName, domainComputerName, errorInfo)
 
-        If DomainTreeHelpers.ISEmpty(domainName) = False And DomainTreeHelpers.ISEmpty(domainComputerName) = False Then
+        If mGlob.ISEmpty(domainName) = False And mGlob.ISEmpty(domainComputerName) = False Then
             Dim folderKey As String = String.Empty
             ' E.g. domain "EXAMPLE" and computer "SRV01" give the key "DEXAMPLE\SRV01".
             folderKey = "D" & domainName & "\" & domainComputerName

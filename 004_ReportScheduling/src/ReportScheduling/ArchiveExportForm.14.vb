@@ -182,13 +182,13 @@ Partial Friend Class ArchiveExportForm
 
         connection = CreateObject("ADODB.Connection")
 
-        If DomainTreeHelpers.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
+        If mGlob.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
             recordset = CreateObject("ADODB.Recordset")
 
             ' 3 is adUseClient; a client-side cursor makes RecordCount known before the loop, and
             ' the ReDim of hostNames below sizes the array from it.
             recordset.CursorLocation = 3
-            If DomainTreeHelpers.OpenRecordSet(recordset, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportName) & " And [Enum Object Type] = " & mGlob.Quotes("Reports-Enumeration-Shares"), connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) Then
+            If mGlob.OpenRecordSet(recordset, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportName) & " And [Enum Object Type] = " & mGlob.Quotes("Reports-Enumeration-Shares"), connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) Then
 
                 isEmptyResult = recordset.EOF
                 If Not isEmptyResult Then
@@ -227,9 +227,9 @@ Partial Friend Class ArchiveExportForm
 
                     recordset.MoveNext()
                 Loop
-                DomainTreeHelpers.CloseRecordset(recordset, True)
+                mGlob.CloseRecordset(recordset, True)
             End If
-            DomainTreeHelpers.CloseConnection(connection)
+            mGlob.CloseConnection(connection)
         End If
 
         If isEmptyResult = False Then
@@ -252,11 +252,11 @@ Partial Friend Class ArchiveExportForm
         serverFilter = BuildServerFilter(reportName)
         ' An empty filter means no host rows were read, and the query is skipped because an empty
         ' "in" list cannot be built.
-        If Not DomainTreeHelpers.ISEmpty(serverFilter) Then
+        If Not mGlob.ISEmpty(serverFilter) Then
             connection = CreateObject("ADODB.Connection")
-            If DomainTreeHelpers.OpenConnection(connection, databasePath) Then
+            If mGlob.OpenConnection(connection, databasePath) Then
                 recordset = CreateObject("ADODB.Recordset")
-                If DomainTreeHelpers.OpenRecordSet(recordset, "Select * from [tblShares] where [ServerName] in " & serverFilter, connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) Then
+                If mGlob.OpenRecordSet(recordset, "Select * from [tblShares] where [ServerName] in " & serverFilter, connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) Then
                     Do Until recordset.EOF
                         ' Share paths are lower-cased here, so list text, list keys and collection
                         ' keys all use one case.
@@ -264,9 +264,9 @@ Partial Friend Class ArchiveExportForm
                         AddFolderItem(lvwFolders, sharePath, folderCollection, recordset("DomainName").value)
                         recordset.MoveNext()
                     Loop
-                    DomainTreeHelpers.CloseRecordset(recordset, True)
+                    mGlob.CloseRecordset(recordset, True)
                 End If
-                DomainTreeHelpers.CloseConnection(connection)
+                mGlob.CloseConnection(connection)
             End If
         End If
 
@@ -289,11 +289,11 @@ Partial Friend Class ArchiveExportForm
         recordset = Nothing
         connection = CreateObject("ADODB.Connection")
 
-        If DomainTreeHelpers.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
+        If mGlob.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
             recordset = CreateObject("ADODB.Recordset")
             ' Unlike LoadReportFolders, this query does not filter on [Enum Object Type], so every
             ' host row for the report is included.
-            If DomainTreeHelpers.OpenRecordSet(recordset, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportName), connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) Then
+            If mGlob.OpenRecordSet(recordset, "Select * from [tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportName), connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) Then
                 Do Until recordset.EOF
                     hostName = CStr(recordset("Host Name").Value)
                     If Not InStr(hostName, "\") = 0 Then
@@ -304,9 +304,9 @@ Partial Friend Class ArchiveExportForm
                     serverList = serverList & mGlob.Quotes("\\" & hostName) & ","
                     recordset.MoveNext()
                 Loop
-                DomainTreeHelpers.CloseRecordset(recordset, True)
+                mGlob.CloseRecordset(recordset, True)
             End If
-            DomainTreeHelpers.CloseConnection(connection)
+            mGlob.CloseConnection(connection)
         End If
         hasServers = Not Len(serverList) = 0
 
@@ -442,14 +442,14 @@ Partial Friend Class ArchiveExportForm
 
         ' Existing rows for this report are deleted before the checked folders are written, so a
         ' save replaces the stored list rather than adding to it.
-        DomainTreeHelpers.Zap("tblSharedFoldersList", databasePath, "[ReportID] = " & mGlob.Quotes(reportId))
+        mGlob.Zap("tblSharedFoldersList", databasePath, "[ReportID] = " & mGlob.Quotes(reportId))
 
-        If DomainTreeHelpers.OpenConnection(connection, databasePath) Then
+        If mGlob.OpenConnection(connection, databasePath) Then
             recordset = CreateObject("ADODB.Recordset")
 
             ' The condition matches no row; the recordset is opened only so AddNew can append to
             ' the table.
-            If DomainTreeHelpers.OpenRecordSet(recordset, "Select * from [tblSharedFoldersList] where 1=2", connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic) Then
+            If mGlob.OpenRecordSet(recordset, "Select * from [tblSharedFoldersList] where 1=2", connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic) Then
                 Dim folderPath As String
                 Dim serverName As String
                 For itemIndex = 0 To folderList.Items.Count - 1
@@ -477,9 +477,9 @@ Partial Friend Class ArchiveExportForm
                         recordset.Update()
                     End If
                 Next
-                DomainTreeHelpers.CloseRecordset(recordset, True)
+                mGlob.CloseRecordset(recordset, True)
             End If
-            DomainTreeHelpers.CloseConnection(connection)
+            mGlob.CloseConnection(connection)
         End If
 
     End Sub

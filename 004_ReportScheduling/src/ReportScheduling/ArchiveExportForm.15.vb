@@ -55,11 +55,11 @@ Partial Friend Class ArchiveExportForm
 
         On Error GoTo EventErrHandler
 
-        My.Forms.MainForm.dlgCommonDialog.FileName = ""
-        My.Forms.MainForm.dlgCommonDialog.Filter = "Text Documents (*.txt)|*.txt"
+        My.Forms.MainForm.dlgOpen.FileName = ""
+        My.Forms.MainForm.dlgOpen.Filter = "Text Documents (*.txt)|*.txt"
 
-        If My.Forms.MainForm.dlgCommonDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
-            _currentFolderPath = My.Forms.MainForm.dlgCommonDialog.FileName
+        If My.Forms.MainForm.dlgOpen.ShowDialog = Windows.Forms.DialogResult.OK Then
+            _currentFolderPath = My.Forms.MainForm.dlgOpen.FileName
         End If
 
         ' The field holds the last chosen file and stays Nothing only until a file has been picked
@@ -68,7 +68,7 @@ Partial Friend Class ArchiveExportForm
             mobjProcessingDialog = New ProgressDialogController
             mobjProcessingDialog.DialogCaption = "Importing..."
             mobjProcessingDialog.DataCollectorObject = Me
-            mobjProcessingDialog.ProgressDialog = My.Forms.frmProgressDialog
+            mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialogForm
             mobjProcessingDialog.ShowDialog()
         End If
         Exit Sub

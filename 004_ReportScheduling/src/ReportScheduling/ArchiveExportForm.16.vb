@@ -46,13 +46,13 @@ Partial Friend Class ArchiveExportForm
                 ' Success is set first and then withdrawn when no usable address was produced.
                 ValidateFromAddress = True
                 If String.IsNullOrEmpty(strFromAddress) Then
-                    DomainTreeHelpers.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", fromTB, "E-mail", ToolTipIcon.Info)
-                    DomainTreeHelpers.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", fromTB, "E-mail", ToolTipIcon.Info)
+                    mGlob.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", fromTB, "E-mail", ToolTipIcon.Info)
+                    mGlob.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", fromTB, "E-mail", ToolTipIcon.Info)
                     ValidateFromAddress = False
                 End If
             Else
-                DomainTreeHelpers.ShowTip(ToolTip1, "Enter a value for From address.", fromTB, "E-mail", ToolTipIcon.Info)
-                DomainTreeHelpers.ShowTip(ToolTip1, "Enter a value for From address.", fromTB, "E-mail", ToolTipIcon.Info)
+                mGlob.ShowTip(ToolTip1, "Enter a value for From address.", fromTB, "E-mail", ToolTipIcon.Info)
+                mGlob.ShowTip(ToolTip1, "Enter a value for From address.", fromTB, "E-mail", ToolTipIcon.Info)
                 ValidateFromAddress = False
             End If
         Catch ex As Exception
@@ -94,13 +94,13 @@ Partial Friend Class ArchiveExportForm
 
                 ValidateFromAddressRich = True
                 If String.IsNullOrEmpty(strFromAddress) Then
-                    DomainTreeHelpers.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", fromTB, "E-mail", ToolTipIcon.Info)
-                    DomainTreeHelpers.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", fromTB, "E-mail", ToolTipIcon.Info)
+                    mGlob.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", fromTB, "E-mail", ToolTipIcon.Info)
+                    mGlob.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", fromTB, "E-mail", ToolTipIcon.Info)
                     ValidateFromAddressRich = False
                 End If
             Else
-                DomainTreeHelpers.ShowTip(ToolTip1, "Enter a value for From address.", fromTB, "E-mail", ToolTipIcon.Info)
-                DomainTreeHelpers.ShowTip(ToolTip1, "Enter a value for From address.", fromTB, "E-mail", ToolTipIcon.Info)
+                mGlob.ShowTip(ToolTip1, "Enter a value for From address.", fromTB, "E-mail", ToolTipIcon.Info)
+                mGlob.ShowTip(ToolTip1, "Enter a value for From address.", fromTB, "E-mail", ToolTipIcon.Info)
                 ValidateFromAddressRich = False
             End If
         Catch ex As Exception
@@ -379,7 +379,7 @@ Partial Friend Class ArchiveExportForm
 
         ' If the connection cannot be opened, nothing is stored and no error is reported to the
         ' caller.
-        If DomainTreeHelpers.OpenConnection(conTempScheduleInfo, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
+        If mGlob.OpenConnection(conTempScheduleInfo, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
             ReportName = ReportName
             ' Rows for this report and object type are deleted first, so repeated calls replace
             ' the host list instead of adding to it. The ADO option 128 (adExecuteNoRecords) means
@@ -388,7 +388,7 @@ Partial Friend Class ArchiveExportForm
             rsTemp = CreateObject("ADODB.Recordset")
             ' The "1=2" condition opens an empty recordset only for its columns, so AddNew can
             ' append rows without loading the existing ones.
-            If DomainTreeHelpers.OpenRecordSet(rsTemp, "Select * from tblHostsListForObjectEnum where 1=2", conTempScheduleInfo, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic) = True Then
+            If mGlob.OpenRecordSet(rsTemp, "Select * from tblHostsListForObjectEnum where 1=2", conTempScheduleInfo, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic) = True Then
                 For Each Servername In Servernames
                     CompName = Nothing
                     HostName = Servername
@@ -405,9 +405,9 @@ Partial Friend Class ArchiveExportForm
                         .Update()
                     End With
                 Next
-                DomainTreeHelpers.CloseRecordset(rsTemp, True)
+                mGlob.CloseRecordset(rsTemp, True)
             End If
-            DomainTreeHelpers.CloseConnection(conTempScheduleInfo)
+            mGlob.CloseConnection(conTempScheduleInfo)
         End If
 
     End Sub
@@ -434,7 +434,7 @@ Partial Friend Class ArchiveExportForm
                         ' Status rows store the source with a leading "\\", so the bare computer
                         ' name is prefixed to match.
                         strSql = "Select * from tblStatus where [Src] = " & mGlob.Quotes("\\" & strCompName) & "  And [ReportName] = " & mGlob.Quotes(strReportName)
-                        If DomainTreeHelpers.HasData(strSql, sDBName) = False Then
+                        If mGlob.HasData(strSql, sDBName) = False Then
                             If Not String.IsNullOrEmpty(strCompName) Then
                                 ' HostNameList is appended to and never cleared here. Entries
                                 ' already present are not added twice.
@@ -537,7 +537,7 @@ Partial Friend Class ArchiveExportForm
             strCondition = strCondition & "'" & chkLocalGroup.Text & "',"
         End If
 
-        If Not DomainTreeHelpers.ISEmpty(strCondition) Then
+        If Not mGlob.ISEmpty(strCondition) Then
             ' The trailing comma is dropped. For example, "'User','X'," becomes "'User','X'". When
             ' nothing is checked, the condition stays empty and no type filter is applied.
             strCondition = VB.Left(strCondition, Len(strCondition) - 1)
@@ -576,12 +576,12 @@ Partial Friend Class ArchiveExportForm
             ' literal, so "SRV'1" becomes '\\SRV''1'.
             strServerNameFilter = strServerNameFilter + "'\\" & Replace(Servername, "'", "''") + "',"
         Next
-        If Not DomainTreeHelpers.ISEmpty(strServerNameFilter) Then
+        If Not mGlob.ISEmpty(strServerNameFilter) Then
             strServerNameFilter = VB.Left(strServerNameFilter, Len(strServerNameFilter) - 1)
         End If
 
         ' Without a type filter, all account types are listed and no sort order is requested.
-        If DomainTreeHelpers.ISEmpty(strFilter) Then
+        If mGlob.ISEmpty(strFilter) Then
             strSQL = "Select distinct [Account Name],[Account Type] from [tblAllAccounts] where [ServerName] in ( " & strServerNameFilter & ")"
         Else
             ' DISTINCT on name and type means an account found on several servers appears once per

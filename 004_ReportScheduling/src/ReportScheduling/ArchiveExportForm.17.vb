@@ -46,14 +46,14 @@ Partial Friend Class ArchiveExportForm
 
         strSQL = "Select distinct * from tblHostsListForObjectEnum where [Report Name] = " & mGlob.Quotes(strReportName) & " And [Enum Object Type] = " & mGlob.Quotes(strEnumObjectType)
 
-        bResult = DomainTreeHelpers.OpenConnection(adoConn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+        bResult = mGlob.OpenConnection(adoConn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
         If bResult = True Then
 
 
             'create a recordset object
             adoRs = CreateObject("ADODB.Recordset")
 
-            bResult = DomainTreeHelpers.OpenRecordSet(adoRs, strSQL, adoConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
+            bResult = mGlob.OpenRecordSet(adoRs, strSQL, adoConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
 
             If bResult = True Then
 
@@ -91,14 +91,14 @@ Partial Friend Class ArchiveExportForm
 
                 End While
 
-                DomainTreeHelpers.CloseRecordset(adoRs, True)
+                mGlob.CloseRecordset(adoRs, True)
 
 
             End If
-            DomainTreeHelpers.CloseConnection(adoConn)
+            mGlob.CloseConnection(adoConn)
         End If
 
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
 
         ' This runs on every path, so the wait cursor is restored even when the database could not
         ' be opened.

@@ -105,7 +105,7 @@ Partial Class ArchiveExportForm
             UpdateActionLabel()
             UpdateDescriptionLabel()
             LoadReportTree(sSql, True, "unchecked")
-            If Not DomainTreeHelpers.ISEmpty(SelectedBuiltinReportName) Then
+            If Not mGlob.ISEmpty(SelectedBuiltinReportName) Then
                 ' Searches every tree level for a node whose key equals the stored report name.
                 Dim node = tvwReports.Nodes.Find(SelectedBuiltinReportName, True)(0)
                 tvwReports.SelectedNode = node
@@ -130,10 +130,10 @@ Partial Class ArchiveExportForm
             hWnd = tvwReports.Handle
             ' Drawing of the tree is suspended while it is cleared and refilled to avoid flicker;
             ' passing 0 releases the lock.
-            DomainTreeHelpers.LockWindowUpdate(hWnd.ToInt32)
+            mGlob.LockWindowUpdate(hWnd.ToInt32)
             tvwReports.Nodes.Clear()
             tvwReports.Nodes.Add("No report category selected")
-            DomainTreeHelpers.LockWindowUpdate(0)
+            mGlob.LockWindowUpdate(0)
         End If
         ' A category change always leaves Back disabled and then re-evaluates Next.
         cmdBack.Enabled = False

@@ -210,7 +210,7 @@ Partial Friend Class ArchiveExportForm
                 ' The connection is created late bound. It is closed only inside the branch where
                 ' opening succeeded.
                 ReportID = CreateObject("ADODB.Connection")
-                If DomainTreeHelpers.OpenConnection(ReportID, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
+                If mGlob.OpenConnection(ReportID, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
 
                     Dim strReportName As String = _currentCriteria.ReportName
                     NewReport = New NTFSManagerAnalyser.Reports
@@ -245,7 +245,7 @@ Partial Friend Class ArchiveExportForm
                     CriteriaType1 = Nothing
                     CriteriaType2 = Nothing
                     CustomGroupsArr = Nothing
-                    DomainTreeHelpers.CloseConnection(ReportID)
+                    mGlob.CloseConnection(ReportID)
                     NewReport = Nothing
                     ' Replaying a node click with MouseButtons.None reloads the report's displayed
                     ' criteria from the saved values.

@@ -6,6 +6,40 @@ Namespace ReportScheduling
 Partial Friend Class ArchiveExportForm
 	Inherits System.Windows.Forms.Form
 
+	''' <summary>
+	''' Next (Load also calls it once to show step 1): the first click leaves the "OK" caption for
+	''' the wizard captions, then _currentStep moves on by one (not past _selectedReportIndex once
+	''' the report kind has set it) and the step is shown, through GoToNextStep2 for the permissions
+	''' category (item data 2) and GoToNextStep for the others.
+	''' </summary>
+	Private Sub cmdNext_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdNext.Click
+		If cmdNext.Text = "OK" Then
+			cmdNext.Text = "&Next>"
+			cmdBack.Visible = True
+			cmdClose.Text = "C&lose"
+		End If
+		If _selectedReportIndex = 0 Or _currentStep < _selectedReportIndex Then _currentStep = _currentStep + 1
+		If _currentStep > 1 Then cmdBack.Enabled = True
+		ShowCurrentStep()
+	End Sub
+
+	''' <summary>
+	''' Back: one step down (never below step 1), the Next caption back, and that step shown again.
+	''' </summary>
+	Private Sub cmdBack_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdBack.Click
+		If _currentStep > 1 Then _currentStep = _currentStep - 1
+		cmdNext.Text = "&Next>"
+		ShowCurrentStep()
+	End Sub
+
+	Private Sub ShowCurrentStep()
+		If cboReportCategory.SelectedIndex >= 0 AndAlso VB6.Support.GetItemData(cboReportCategory, cboReportCategory.SelectedIndex) = 2 Then
+			GoToNextStep2()
+		Else
+			GoToNextStep()
+		End If
+	End Sub
+
 	Private Sub GoToNextStep2()
 		Dim isStandardTask As Boolean
 		Dim saved As Boolean
@@ -22,7 +56,7 @@ Partial Friend Class ArchiveExportForm
 		_isFolderListLoaded = False
 		' Repainting is frozen while panels are swapped. It is released at the end of both the
 		' Finish and the step branches.
-		DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32())
+		mGlob.LockWindowUpdate(Me.Handle.ToInt32())
 		UpdateActionLabel2()
 		UpdateDescriptionLabel2()
 		' Every panel is hidden first, so only the panel opened by the current step is visible.
@@ -89,7 +123,7 @@ Partial Friend Class ArchiveExportForm
 					MsgBox(mGlob.Quotes(Trim(TxtTaskName.Text)) & " has been updated.", MsgBoxStyle.Information, "NTFS Security Manager")
 				End If
 			End If
-			DomainTreeHelpers.LockWindowUpdate(0)
+			mGlob.LockWindowUpdate(0)
 			' Set before Close so the flag is already true while the form closes.
 			_isFinishAllowed = True
 			Close()
@@ -299,7 +333,7 @@ Partial Friend Class ArchiveExportForm
 				_isFinishAllowed = False
 			End If
 			System.Windows.Forms.Cursor.Current = Cursors.Default
-			DomainTreeHelpers.LockWindowUpdate(0)
+			mGlob.LockWindowUpdate(0)
 		End If
 	End Sub
 

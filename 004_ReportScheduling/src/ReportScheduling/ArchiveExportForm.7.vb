@@ -266,9 +266,9 @@ Partial Friend Class ArchiveExportForm
         ' Option 0 lists the hosts from tblSchedules and option 1 shows the applied scan profile
         ' line. Any other value leaves the grid as it was.
         If intInputOption = 0 Then
-            If HostType = ReportHostType.ReportHostTypeDomain Then
+            If HostType = NTFSManagerCommon.ReportHostTypeEnum.ReportHostTypeDomain Then
                 PopulateDomainGrid(grdHostGrid, lstrInternalTabName, IsBuiltInHost)
-            ElseIf HostType = ReportHostType.ReportHostTypeComputer Then
+            ElseIf HostType = NTFSManagerCommon.ReportHostTypeEnum.ReportHostTypeComputer Then
                 PopulateServerGrid(grdHostGrid, lstrInternalTabName, IsBuiltInHost)
             End If
         ElseIf intInputOption = 1 Then
@@ -433,10 +433,10 @@ ErrorHandler:
             ' Name. The server tree uses Name in both cases.
             If _isStandardReport Then
                 InternalTabName = item.Text
-                LoadSelectedHosts(grdDomains, InternalTabName, _isStandardReport, ReportHostType.ReportHostTypeDomain)
+                LoadSelectedHosts(grdDomains, InternalTabName, _isStandardReport, NTFSManagerCommon.ReportHostTypeEnum.ReportHostTypeDomain)
             Else
                 InternalTabName = item.Name
-                LoadSelectedHosts(grdDomains, InternalTabName, _isStandardReport, ReportHostType.ReportHostTypeDomain)
+                LoadSelectedHosts(grdDomains, InternalTabName, _isStandardReport, NTFSManagerCommon.ReportHostTypeEnum.ReportHostTypeDomain)
             End If
         End If
     End Sub
@@ -463,10 +463,10 @@ ErrorHandler:
         If Not _isDirty Then
             If _isStandardReport Then
                 InternalTabName = item.Name
-                LoadSelectedHosts(grdServers, InternalTabName, _isStandardReport, ReportHostType.ReportHostTypeComputer)
+                LoadSelectedHosts(grdServers, InternalTabName, _isStandardReport, NTFSManagerCommon.ReportHostTypeEnum.ReportHostTypeComputer)
             Else
                 InternalTabName = item.Name
-                LoadSelectedHosts(grdServers, InternalTabName, _isStandardReport, ReportHostType.ReportHostTypeComputer)
+                LoadSelectedHosts(grdServers, InternalTabName, _isStandardReport, NTFSManagerCommon.ReportHostTypeEnum.ReportHostTypeComputer)
             End If
         End If
     End Sub

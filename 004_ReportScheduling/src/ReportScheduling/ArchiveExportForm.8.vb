@@ -26,7 +26,7 @@ Partial Friend Class ArchiveExportForm
         If tvwReports.SelectedNode Is Nothing Then Exit Sub
 		' Report nodes are not toggled from the keyboard.
 		If Not (tvwReports.SelectedNode.ImageKey = "Report") Then
-			_isNavigating = DomainTreeHelpers.IgnoreKeyboardInputForNodeSelection(KeyCode)
+			_isNavigating = mGlob.IgnoreKeyboardInputForNodeSelection(KeyCode)
 			If Not _isNavigating Then
 				KeyCode = 0
 				'Current Node set as SelectedNode
@@ -144,7 +144,7 @@ Partial Friend Class ArchiveExportForm
 		Dim sDescriptionCriteria As String
 		Dim sReportName As String
 		' If the scheduling database cannot be opened, nothing is saved.
-		If Not DomainTreeHelpers.OpenConnection(oConnection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then Exit Sub
+		If Not mGlob.OpenConnection(oConnection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then Exit Sub
 		Rpts = New NTFSManagerAnalyser.Reports
 		Rpts.GObj_DataHandler = StartupHelpers.GObj_DataHandler
 		' Only the direct children of the given node are treated as reports.
@@ -159,7 +159,7 @@ Partial Friend Class ArchiveExportForm
 			If iLenOfReportName < 300 Then
 				'1. Checking if any previous data have settings or not
 				StartupHelpers.GObj_DataHandler.GStr_Tab = "Reports-" & sReportName
-				bHasData = DomainTreeHelpers.HasData("Select * from [tblCriteria1] where [ReportID] = " & mGlob.Quotes(sReportName), StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+				bHasData = mGlob.HasData("Select * from [tblCriteria1] where [ReportID] = " & mGlob.Quotes(sReportName), StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 				' A report counts as new when tblCriteria1 holds no rows for it.
 				bIsNewReport = Not bHasData
 				If Not bHasData Then
@@ -195,7 +195,7 @@ Partial Friend Class ArchiveExportForm
 				End If
 			End If
 		Next TopLevelIndex
-		DomainTreeHelpers.CloseConnection(oConnection)
+		mGlob.CloseConnection(oConnection)
 		Rpts = Nothing
         oDescriptionCriteria1 = Nothing
         oDescriptionCriteria2 = Nothing
@@ -232,7 +232,7 @@ Partial Friend Class ArchiveExportForm
 			oConnection.Execute("Delete from tblCriteria2 where [ReportID] = " & mGlob.Quotes(sReportName), , 128)
 		End If
         Dim sCriteria1 As String = "Select [Criteria1] from tblCriteria1 where ReportID = " & mGlob.Quotes(sReportName)
-		If Not DomainTreeHelpers.HasData(sCriteria1, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
+		If Not mGlob.HasData(sCriteria1, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
 			For iIndex = 0 To lCriteria1UpperBound
                 oConnection.Execute("Insert into tblCriteria1 ([ReportID], [Criteria1]) values(" & mGlob.Quotes(sReportName) & "," & mGlob.Quotes(oCriteria1(iIndex)) & ")", , 128)
 			Next iIndex
@@ -242,7 +242,7 @@ Partial Friend Class ArchiveExportForm
 			' Criteria2 is written only when its first element is non-empty.
 			If oCriteria2(0) <> "" Then
                 sCriteria1 = "Select [Criteria2] from tblCriteria2 where ReportID = " & mGlob.Quotes(sReportName)
-                If Not DomainTreeHelpers.HasData(sCriteria1, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
+                If Not mGlob.HasData(sCriteria1, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
                     For iIndex = 0 To lCriteria2UpperBound
                         oConnection.Execute("Insert into tblCriteria2 ([ReportID],[Criteria2]) values(" & mGlob.Quotes(sReportName) & "," & mGlob.Quotes(oCriteria2(iIndex)) & ")", , 128)
                     Next iIndex

@@ -12,7 +12,7 @@ Partial Friend Class ArchiveExportForm
         Dim vstrMails As List(Of String)
 
         cnn = CreateObject("ADODB.Connection")
-        If Not DomainTreeHelpers.OpenConnection(cnn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
+        If Not mGlob.OpenConnection(cnn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
             Exit Sub
         End If
 
@@ -20,15 +20,15 @@ Partial Friend Class ArchiveExportForm
 
         ' The condition is never true, so this opens an empty recordset that only supplies the
         ' table's columns for AddNew.
-        If Not DomainTreeHelpers.OpenRecordSet(rs, "Select * from tblScheduledReports where 1=2", cnn, mGlob.CursorTypeEnum.adOpenDynamic, mGlob.LockTypeEnum.adLockPessimistic) Then
-            DomainTreeHelpers.CloseConnection(cnn)
+        If Not mGlob.OpenRecordSet(rs, "Select * from tblScheduledReports where 1=2", cnn, mGlob.CursorTypeEnum.adOpenDynamic, mGlob.LockTypeEnum.adLockPessimistic) Then
+            mGlob.CloseConnection(cnn)
             Exit Sub
         End If
 
         ' On create, a row of defaults is written only if no row with this report name exists yet.
         ' A duplicate name leaves the existing row untouched.
         If m_flgIsCreate Then
-            If Not DomainTreeHelpers.HasData("Select [Report Name] from tblScheduledReports where [Report Name] = " & mGlob.Quotes(strTaskName), StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
+            If Not mGlob.HasData("Select [Report Name] from tblScheduledReports where [Report Name] = " & mGlob.Quotes(strTaskName), StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")) Then
                 rs.AddNew()
                 rs("Report Name") = strTaskName
                 rs("Export") = "Y"
@@ -104,8 +104,8 @@ Partial Friend Class ArchiveExportForm
             _availableItems.IsDirty = False
         End If
 
-        DomainTreeHelpers.CloseRecordset(rs, True)
-        DomainTreeHelpers.CloseConnection(cnn)
+        mGlob.CloseRecordset(rs, True)
+        mGlob.CloseConnection(cnn)
 
     End Sub
 

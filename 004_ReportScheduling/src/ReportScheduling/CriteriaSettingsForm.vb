@@ -94,17 +94,17 @@ Friend Class CriteriaSettingsForm
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 obj = CreateObject("ADODB.Connection")
                 rs = CreateObject("ADODB.Recordset")
-                booOpen = DomainTreeHelpers.OpenConnection(obj, GObj_DataHandler.DbName("TempScheduleInfo"))
+                booOpen = mGlob.OpenConnection(obj, GObj_DataHandler.DbName("TempScheduleInfo"))
                 If booOpen = True Then
-                    booRet = DomainTreeHelpers.OpenRecordSet(rs, "Select * from tbltCustomList where ReportID = " & mGlob.Quotes(pstrTitle), obj, _
+                    booRet = mGlob.OpenRecordSet(rs, "Select * from tbltCustomList where ReportID = " & mGlob.Quotes(pstrTitle), obj, _
                             DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
                 End If
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
-                booOpen = DomainTreeHelpers.OpenDBConnectionEx(obj, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+                booOpen = mGlob.OpenDBConnectionEx(obj, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                 strCriteria1ResName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
                 If booOpen = True Then
-                    booRet = DomainTreeHelpers.OpenRecordsetEx(obj, rs, "Select * from [" & strCriteria1ResName & "tbltCustomList] " & _
+                    booRet = mGlob.OpenRecordsetEx(obj, rs, "Select * from [" & strCriteria1ResName & "tbltCustomList] " & _
                         "where ReportID = " & mGlob.Quotes(pstrTitle))
                 End If
             End If
@@ -116,22 +116,22 @@ Friend Class CriteriaSettingsForm
                         strFileName = LCase(rs("NodeText").Value)
                         ' Rows with empty NodeText are skipped. The tag kept on each node is what
                         ' SaveCriteriaSettings writes out and what cmdRemove requires.
-                        If DomainTreeHelpers.ISEmpty(CStr(rs("NodeText").Value)) = False Then
+                        If mGlob.ISEmpty(CStr(rs("NodeText").Value)) = False Then
                             nd = tvwCriteria.Nodes.Add(strFileName, CStr(rs("NodeText").Value))
                             nd.Tag = rs("NodeTag").Value
                         End If
                         rs.MoveNext()
                     Loop
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        DomainTreeHelpers.CloseRecordset(rs, True)
+                        mGlob.CloseRecordset(rs, True)
                     ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                        DomainTreeHelpers.CloseRecordsetEx(rs)
+                        mGlob.CloseRecordsetEx(rs)
                     End If
                 End If
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseConnection(obj)
+                    mGlob.CloseConnection(obj)
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                    DomainTreeHelpers.CloseDBConnectionEx(obj)
+                    mGlob.CloseDBConnectionEx(obj)
                 End If
             End If
 
@@ -226,12 +226,12 @@ Friend Class CriteriaSettingsForm
 
         ' When there is nothing to save, CustomGroupsList and Criteria2 keep their previous values
         ' rather than being cleared.
-        If DomainTreeHelpers.ISEmpty(strFileFullName) = False Then
+        If mGlob.ISEmpty(strFileFullName) = False Then
             strFileFullName = Microsoft.VisualBasic.Left(strFileFullName, Len(strFileFullName) - 1)
             gReportSettings.CustomGroupsList = strFileFullName
         End If
 
-        If DomainTreeHelpers.ISEmpty(strCriteria2) = False Then
+        If mGlob.ISEmpty(strCriteria2) = False Then
             strCriteria2 = Microsoft.VisualBasic.Left(strCriteria2, Len(strCriteria2) - 1)
             gReportSettings.Criteria2 = strCriteria2
         End If
@@ -326,9 +326,9 @@ Friend Class CriteriaSettingsForm
         ' The lowercased node key is matched against lcase(NodeText) and lcase(Criteria2). The
         ' entry is removed from both the custom list table and the saved Criteria2 table for this
         ' report.
-        DomainTreeHelpers.Zap("tbltCustomList", GObj_DataHandler.DbName("TempScheduleInfo"),
+        mGlob.Zap("tbltCustomList", GObj_DataHandler.DbName("TempScheduleInfo"),
                "ReportID = " & mGlob.Quotes(reportid) & " and lcase(NodeText) = " & mGlob.Quotes(strKey))
-        DomainTreeHelpers.Zap("tblCriteria2", GObj_DataHandler.DbName("TempScheduleInfo"),
+        mGlob.Zap("tblCriteria2", GObj_DataHandler.DbName("TempScheduleInfo"),
                "ReportID = " & mGlob.Quotes(reportid) & " and lcase(Criteria2) = " & mGlob.Quotes(strKey))
         tvwAccounts.SelectedNode = tvwAccounts.Nodes(nextKey)
 

@@ -68,7 +68,7 @@ Friend Class DomainSelectionForm
         Dim varLocalNameSpace As String
         If NTFSManagerCommon.giAppEvaluationDomainCount < 1 Then
             varLocalNameSpace = Trim(cboDomain.Text)
-            If Not DomainTreeHelpers.ISEmpty(varLocalNameSpace) Then
+            If Not mGlob.ISEmpty(varLocalNameSpace) Then
                 If Not DomainTreeHelpers.LookupEvaluationDomainList(varLocalNameSpace, NTFSManagerCommon.gvarAppEvaluationDomainList) Then
                     ' DefaultButton2 makes "No" the default, so pressing Enter does not commit the
                     ' one-time domain choice.
@@ -94,13 +94,13 @@ Friend Class DomainSelectionForm
     Private Sub cmdRefreshDomains_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdRefreshDomains.Click
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32())
+        mGlob.LockWindowUpdate(Me.Handle.ToInt32())
         ' Refetches the domain list into the database first; LoadAllDomains then reads it back.
         ' The target is the MDB file path for an MDB back end, otherwise a per-computer database
         ' name.
         DomainTreeHelpers.GetDomainList(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)), True)
         LoadAllDomains(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)))
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
 
@@ -111,13 +111,13 @@ Friend Class DomainSelectionForm
 			mblnFormLoading = True
 			' Paints the form before window updates are locked for the slow load.
 			Me.Refresh()
-			DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32())
+			mGlob.LockWindowUpdate(Me.Handle.ToInt32())
 			LoadAllDomains(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)))
 		End If
 		ButtonToggle()
 ' Reached on success and after errors, so the window lock and wait cursor are always released.
 ExitSub:
-		DomainTreeHelpers.LockWindowUpdate(0)
+		mGlob.LockWindowUpdate(0)
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 		Exit Sub
 ErrHandler: 
@@ -160,24 +160,24 @@ ErrHandler:
 		If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             cn = CreateObject("ADODB.Connection")
             rs = CreateObject("ADODB.Recordset")
-            lRetValue = DomainTreeHelpers.OpenConnection(cn, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True))
+            lRetValue = mGlob.OpenConnection(cn, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True))
             If lRetValue Then
-                If NTFSManagerCommon.ADConnectionManager.EnumerationMode = pEnum.adLDifDomain Then
-                    lRetResult = DomainTreeHelpers.OpenRecordSet(rs, "Select * from [tblDomains]", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                If NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
+                    lRetResult = mGlob.OpenRecordSet(rs, "Select * from [tblDomains]", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
                 Else
-                    lRetResult = DomainTreeHelpers.OpenRecordSet(rs, "Select * from [tblADDomains]", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                    lRetResult = mGlob.OpenRecordSet(rs, "Select * from [tblADDomains]", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
                 End If
             End If
         Else
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
-                lRetValue = DomainTreeHelpers.OpenDBConnectionEx(cn, "NTFSSecurityManager-" & My.Computer.Name)
+                lRetValue = mGlob.OpenDBConnectionEx(cn, "NTFSSecurityManager-" & My.Computer.Name)
 
                 If lRetValue Then
-                    If NTFSManagerCommon.ADConnectionManager.EnumerationMode = pEnum.adLDifDomain Then
-                        lRetResult = DomainTreeHelpers.OpenRecordsetEx(cn, rs, "Select * from [" & VTableName & "tblDomains]")
+                    If NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
+                        lRetResult = mGlob.OpenRecordsetEx(cn, rs, "Select * from [" & VTableName & "tblDomains]")
                     Else
-                        lRetResult = DomainTreeHelpers.OpenRecordsetEx(cn, rs, "Select * from [" & VTableName & "tblADDomains]")
+                        lRetResult = mGlob.OpenRecordsetEx(cn, rs, "Select * from [" & VTableName & "tblADDomains]")
                     End If
                 End If
             End If
@@ -212,8 +212,8 @@ LoadDomainErr:
             cboDomain.SelectedIndex = 0 'Select the first item
         End If
 
-        Call DomainTreeHelpers.CloseRecordset(rs, True)
-        Call DomainTreeHelpers.CloseConnection(cn)
+        Call mGlob.CloseRecordset(rs, True)
+        Call mGlob.CloseConnection(cn)
 
         Exit Sub
 ErrHandler:

@@ -112,7 +112,7 @@ Friend Class DomainSelectionForm2
 	Private Sub cmdRefreshDomains_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdRefreshDomains.Click
 		
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32)
+        mGlob.LockWindowUpdate(Me.Handle.ToInt32)
 		' IIf evaluates both branches, so both the list-file path and the connection name are
 		' built every time. Access uses the .lst file path. Otherwise the name is
 		' "NTFSSecurityManager-" followed by the computer name.
@@ -120,7 +120,7 @@ Friend Class DomainSelectionForm2
 		LoadAllDomains(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name))
 		
         ' Passing 0 releases the lock taken above. Drawing stays frozen until this call.
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 		
 	End Sub
@@ -141,7 +141,7 @@ Friend Class DomainSelectionForm2
             mActivated = True
             ' This paints the form before LockWindowUpdate freezes drawing for the fill.
             Me.Refresh()
-            DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32)
+            mGlob.LockWindowUpdate(Me.Handle.ToInt32)
 
             DomainTreeHelpers.FillTreeWithDomainsEX(Me.DomainTree, False, False, "computers", False)
         End If
@@ -152,7 +152,7 @@ Friend Class DomainSelectionForm2
 ' Both the normal path and the error path end here, so the window-update lock and the wait cursor
 ' are always released.
 frmAppEvalDomainSelectionForm_Activate_Exit:
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 		
 		Exit Sub
@@ -209,26 +209,26 @@ frmAppEvalDomainSelectionForm_Activate_Err:
 			dbDomains = CreateObject("ADODB.Connection", "")
 			rsDomains = CreateObject("ADODB.Recordset", "")
 			
-			DomnCreated = DomainTreeHelpers.OpenConnection(dbDomains, mGlob.CurrentPath("NTFSManagerMain.lst", True))
+			DomnCreated = mGlob.OpenConnection(dbDomains, mGlob.CurrentPath("NTFSManagerMain.lst", True))
 			
 			If DomnCreated = True Then
-				' The enumeration mode picks the table: tblDomains for ADPropertiesMode, otherwise
+				' The enumeration mode picks the table: tblDomains for BrowserService, otherwise
 				' tblADDomains.
-				If (ADConnectionManager.EnumerationMode = ADPropertiesMode) Then
-					RecOpen = DomainTreeHelpers.OpenRecordSet(rsDomains, "Select * from [tblDomains]", dbDomains, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+				If (ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService) Then
+					RecOpen = mGlob.OpenRecordSet(rsDomains, "Select * from [tblDomains]", dbDomains, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
 				Else
-					RecOpen = DomainTreeHelpers.OpenRecordSet(rsDomains, "Select * from [tblADDomains]", dbDomains, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+					RecOpen = mGlob.OpenRecordSet(rsDomains, "Select * from [tblADDomains]", dbDomains, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
 				End If
 				
 			End If
 		Else
 			If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
-				DomnCreated = DomainTreeHelpers.OpenDBConnectionEx(dbDomains, "NTFSSecurityManager-" & My.Computer.Name)
+				DomnCreated = mGlob.OpenDBConnectionEx(dbDomains, "NTFSSecurityManager-" & My.Computer.Name)
 				If DomnCreated = True Then
-					If (ADConnectionManager.EnumerationMode = ADPropertiesMode) Then
-						RecOpen = DomainTreeHelpers.OpenRecordsetEx(dbDomains, rsDomains, "Select * from [" & StrMDom & "tblDomains]")
+					If (ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService) Then
+						RecOpen = mGlob.OpenRecordsetEx(dbDomains, rsDomains, "Select * from [" & StrMDom & "tblDomains]")
 					Else
-						RecOpen = DomainTreeHelpers.OpenRecordsetEx(dbDomains, rsDomains, "Select * from [" & StrMDom & "tblADDomains]")
+						RecOpen = mGlob.OpenRecordsetEx(dbDomains, rsDomains, "Select * from [" & StrMDom & "tblADDomains]")
 					End If
 				End If
 			End If
@@ -242,8 +242,8 @@ frmAppEvalDomainSelectionForm_Activate_Err:
 ' This also runs after an error, so the recordset and the connection are closed on every path.
 LoadAllDomains_Exit:
         'Close our connection
-        DomainTreeHelpers.CloseRecordset(rsDomains, True)
-        DomainTreeHelpers.CloseConnection(dbDomains)
+        mGlob.CloseRecordset(rsDomains, True)
+        mGlob.CloseConnection(dbDomains)
         
         Exit Sub
 
@@ -368,7 +368,7 @@ LoadAllDomains_Err:
         Dim Shift As Short = eventArgs.KeyData \ &H10000
 
         'Ignore Keyboard Input
-        mRightClick = DomainTreeHelpers.IgnoreKeyboardInputForNodeSelection(KeyCode)
+        mRightClick = mGlob.IgnoreKeyboardInputForNodeSelection(KeyCode)
 
         ' Keys that IgnoreKeyboardInputForNodeSelection reports as True leave the check state
         ' alone.

@@ -3,12 +3,6 @@ Namespace ReportScheduling
 Partial Module DomainTreeHelpers
 
     ''' <summary>
-    ''' This ID is also classed as a folders report by GetPermReportObjectTypeForID, besides the
-    ''' fixed IDs listed there.
-    ''' </summary>
-    Public REPORT_ID As String
-
-    ''' <summary>
     ''' Finds the category of a scheduled task's report, and whether that report needs a user list
     ''' or a share list. Each optional output is written only when the caller passes a value that is
     ''' not Nothing, so pass a placeholder to get a result back.

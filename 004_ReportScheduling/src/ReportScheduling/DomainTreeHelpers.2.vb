@@ -250,20 +250,5 @@ L1:
         Resume L0
     End Function
 
-    Public Function ProgramFilePath(ByRef AStr_FileName As String, Optional ByVal IncludeBackSlash As Boolean = True) As String
-        If IncludeBackSlash = True Then
-            ' A backslash is inserted only when StartupPath lacks one, e.g. C:\App + x.lst gives
-            ' C:\App\x.lst.
-            ProgramFilePath = Application.StartupPath & IIf(Not (Right(Application.StartupPath, 1) = "\"), "\", "") & AStr_FileName
-        Else
-            ' The name is appended directly, so the caller must supply any separator.
-            ProgramFilePath = Application.StartupPath & AStr_FileName
-        End If
-    End Function
-
-    Public Function Nvl(ByVal AData As Object, Optional ByRef AStr_Default As String = "") As Object
-        ' Only DBNull is replaced by the default. Nothing and other values are returned unchanged.
-        If IsDBNull(AData) Then Nvl = AStr_Default Else Nvl = AData
-    End Function
 End Module
 End Namespace

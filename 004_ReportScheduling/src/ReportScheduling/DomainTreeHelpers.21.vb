@@ -312,45 +312,6 @@ CommitError:
 
     End Function
 
-    '~~> Function to Get Computer Name From UNC Path if given in the application
-    Public Function GetComputerNameFromUncPath(ByVal strUncpath As String, ByRef strComputerName As String) As Boolean
-        On Error GoTo CommitError
-
-        Dim intLenofCompName As Int16
-
-        '~~> Function returns starting position of required string within UNC path in order to
-        ' take the computer name string
-        intLenofCompName = InStr(3, strUncpath, "\")
-        ' A path with no backslash after the server part, such as "\\SRV01", returns False and
-        ' leaves strComputerName unchanged.
-        If intLenofCompName > 0 Then
-
-            '~~> Function returns computer name from UNC path
-            strComputerName = Mid(strUncpath, 3, intLenofCompName - 3)
-            GetComputerNameFromUncPath = True
-
-        End If
-
-CommitExit:
-        Exit Function
-
-CommitError:
-        WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetComputerNameFromUncPath")
-        GetComputerNameFromUncPath = False
-        Resume CommitExit
-
-    End Function
-
-    Public Function ISEmpty(ByVal strName As String) As Boolean
-        ' Trim turns Nothing into "", so Nothing, "" and all-whitespace strings all count as
-        ' empty.
-        If Trim(strName) = "" Then
-            ISEmpty = True
-        Else
-            ISEmpty = False
-        End If
-    End Function
-
     ' Function to encode string to desired format 
     ' and return the string according to given encode type
     Private Function ConvertTextCase(ByVal Str As String, ByVal EncodeType As NTFSManagerCommon.ConversionEnum) As String

@@ -191,7 +191,7 @@ Partial Module DomainTreeHelpers
         Dim adr_Row As DataRow
         Dim objUserMsg As Object = Nothing
 
-        Dim pbForm As FennodexProgressControl = Nothing
+        Dim pbForm As NTFSMANAGER.VssProgressControl = Nothing
         Dim aarr_Str() As String = Nothing
         Dim aobj_Cell As DataGridView
         Dim loadUser As Boolean = False
@@ -209,7 +209,7 @@ Partial Module DomainTreeHelpers
             MainForm.ShowPbar()
             If ads_DataSet.Tables("ResultTable").Rows.Count > 0 Then
                 MainForm.MessageLabel.Text = "Displaying details"
-                pbForm = New FennodexProgressControl
+                pbForm = New NTFSMANAGER.VssProgressControl
                 pbForm.Initialize()
                 pbForm.Maximum = ads_DataSet.Tables("ResultTable").Rows.Count
             End If

@@ -386,44 +386,6 @@ L1:
         Resume L0
     End Function
 
-    Public Function IsValidAccountName(ByVal strAccountName As String) As Boolean
-        Try
-            Dim strDomain As String, strUser As String, idxBackSlash As Short
-            IsValidAccountName = False
-            strAccountName = Trim(strAccountName)
-            ' Trim turns Nothing into an empty string, so a null name reaches the empty check
-            ' below instead of failing here. The index is a Short, so a backslash beyond position
-            ' 32767 overflows, is logged, and the result is False.
-            idxBackSlash = strAccountName.IndexOf("\")
-
-            If Not String.IsNullOrEmpty(strAccountName) AndAlso idxBackSlash > 0 AndAlso idxBackSlash <> strAccountName.Length - 1 Then
-                strDomain = strAccountName.Substring(0, idxBackSlash)
-                strUser = strAccountName.Substring(idxBackSlash + 1)
-                If Not strDomain.EndsWith(Space(1)) AndAlso Not strUser.StartsWith(Space(1)) Then
-                    strUser = Trim(strDomain) & "\" & Trim(strUser)
-                    ' IndexOf and LastIndexOf agree only when there is exactly one backslash, so
-                    ' "A\B\C" is rejected.
-                    If strUser.IndexOf("\") = strUser.LastIndexOf("\") Then
-                        If strUser.Substring(strUser.IndexOf("\") + 1) <> "." Then
-                            If Not HasInvalidAccountNameChars(strUser) Then
-                                ' Mid and InStr are 1-based. This compares the part before the
-                                ' backslash with the part after it, so "SRV01\SRV01" is rejected.
-                                If Mid(strUser, 1, InStr(1, strUser, "\") - 1) <> Mid(strUser, InStrRev(strUser, "\") + 1) Then
-                                    IsValidAccountName = True
-                                End If
-                            End If
-                        End If
-                    End If
-                End If
-            End If
-        Catch ex As Exception
-            NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "IsValidAccountName")
-            IsValidAccountName = False
-        Finally
-
-        End Try
-    End Function
-
     '--------------------------------------------------------------------------------
     '   Function name   :   ShowAccountProfileMgr
     '   Purpose         :   Show account profile manager form - saving and editing 

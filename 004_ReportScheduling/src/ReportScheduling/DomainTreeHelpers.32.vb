@@ -227,7 +227,7 @@ ErrGetRecordCount:
     Public Sub SearchData(ByVal SearchKey As String, ByVal dgGrid As DataGridView)
         Try
 
-            Dim objSearch As New NTFSMANAGER.FindData
+            Dim objSearch As New NTFSManagerDomainScanner.FindData
 
             ' An empty key does nothing, and any existing highlighting stays.
             If Not String.IsNullOrEmpty(SearchKey) Then

@@ -155,13 +155,13 @@ Partial Module DomainTreeHelpers
                 End If
 
                 If NTFSManagerCommon.ADConnectionManager.EnumerationMode = 0 Then
-                    If Not My.Forms.frmConfigurationSettings Is Nothing Then
-                        My.Forms.frmConfigurationSettings.optManualEnum.Checked = True
+                    If Not My.Forms.frmStartupWizard Is Nothing Then
+                        My.Forms.frmStartupWizard.NetBrowserRadio.Checked = True
                     End If
 
                 ElseIf NTFSManagerCommon.ADConnectionManager.EnumerationMode = 1 Then
-                    If Not My.Forms.frmConfigurationSettings Is Nothing Then
-                        My.Forms.frmConfigurationSettings.optAutoEnum.Checked = True
+                    If Not My.Forms.frmStartupWizard Is Nothing Then
+                        My.Forms.frmStartupWizard.AdRadio.Checked = True
                     End If
 
                 End If
@@ -181,13 +181,13 @@ Partial Module DomainTreeHelpers
 
                 If NTFSManagerCommon.ADConnectionManager.EnumerationMode = 0 Then
 
-                    If Not My.Forms.frmConfigurationSettings Is Nothing Then
-                        My.Forms.frmConfigurationSettings.optManualEnum.Checked = True
+                    If Not My.Forms.frmStartupWizard Is Nothing Then
+                        My.Forms.frmStartupWizard.NetBrowserRadio.Checked = True
                     End If
                 ElseIf NTFSManagerCommon.ADConnectionManager.EnumerationMode = 1 Then
 
-                    If Not My.Forms.frmConfigurationSettings Is Nothing Then
-                        My.Forms.frmConfigurationSettings.optAutoEnum.Checked = True
+                    If Not My.Forms.frmStartupWizard Is Nothing Then
+                        My.Forms.frmStartupWizard.AdRadio.Checked = True
                     End If
                 End If
 
@@ -198,114 +198,6 @@ Partial Module DomainTreeHelpers
 
 
     End Sub
-    ''' <summary>
-    ''' This only tests that the server accepts a login to master. With iAuthMode 0 the configured
-    ''' server name is used and strServerName is ignored. Any other iAuthMode leaves the connection
-    ''' string empty, so the open fails.
-    ''' </summary>
-    Public Function CheckSQLExistence(ByVal strServerName As String, ByVal DatabaseName As String, Optional ByVal iAuthMode As Integer = 0, Optional ByVal strUserName As String = Nothing, Optional ByVal strPassword As String = Nothing) As Boolean
-        Dim strConnString As String = String.Empty
-        Dim strCompareQuery As String = String.Empty
-        CheckSQLExistence = False
-        Dim cn = Nothing
-        Try
-            cn = CreateObject("ADODB.Connection")
-            If iAuthMode = 1 Then
-
-                cn.ConnectionString = "Provider=sqloledb;Data Source=" & strServerName & ";Initial Catalog=Master;" & "User ID=" & strUserName & ";Password=" & strPassword
-            ElseIf iAuthMode = 0 Then
-                cn.ConnectionString = "Provider=sqloledb;Data Source=" & NTFSManagerCommon.ADConnectionManager.SQLServerName & ";Initial Catalog=Master " & """;Integrated Security=SSPI"
-            End If
-            cn.open()
-            CheckSQLExistence = True
-        Catch ex As Exception
-            Dim intErrorNumber As Integer
-            Dim strDescription As String
-            intErrorNumber = Err.Number
-            strDescription = Err.Description
-            CheckSQLExistence = False
-            NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "CheckSQLExistence")
-            ' Failures are shown to the user as well as logged, so call this from the UI thread.
-            Windows.Forms.MessageBox.Show("Error occured while opening connection " & vbCrLf & intErrorNumber & vbCrLf & strDescription, NTFS_AUDITOR, Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
-        End Try
-    End Function
-
-    ''' <summary>
-    ''' Returns False without touching objConnectionObject unless the back end is SQL Server. The
-    ''' caller owns the opened connection and should release it with CloseSQLConnection.
-    ''' </summary>
-    Public Function OpenSQLConnection(ByRef objConnectionObject As SqlConnection, Optional ByVal strDatabaseName As String = "Master") As Boolean
-
-        OpenSQLConnection = False
-        Dim strConnString As String = String.Empty
-
-        Try
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
-                ' If the auth mode is neither of these, the connection string stays empty and Open
-                ' throws. That is logged and returns False.
-                If (NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = AuthenticationMode.SQLAuthentication) Then
-                    strConnString = "Data Source=" & NTFSManagerCommon.ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDatabaseName & ";User ID=" & NTFSManagerCommon.ADConnectionManager.SQLServerUserName & ";Password=" & NTFSManagerCommon.ADConnectionManager.SQLServerUserPassword
-                ElseIf (NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = AuthenticationMode.WindowsAuthentication) Then
-                    strConnString = "Data Source=" & NTFSManagerCommon.ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDatabaseName & ";Integrated Security=SSPI"
-                End If
-                objConnectionObject = New SqlConnection(strConnString)
-                objConnectionObject.Open()
-                OpenSQLConnection = True
-            End If
-        Catch ex As Exception
-            NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "OpenSQLConnection")
-            OpenSQLConnection = False
-        Finally
-
-
-        End Try
-    End Function
-
-    ''' <summary>
-    ''' Returns True only when this call closed an open connection. Nothing or an already closed
-    ''' connection gives False.
-    ''' </summary>
-    Public Function CloseSQLConnection(ByRef objConnectionObject As SqlConnection, Optional ByVal SetNothing As Boolean = False) As Boolean
-
-        CloseSQLConnection = False
-        Try
-
-            If Not (objConnectionObject Is Nothing) Then
-                If (objConnectionObject.State = ConnectionState.Open) Then
-                    objConnectionObject.Close()
-                    CloseSQLConnection = True
-                End If
-            End If
-        Catch ex As Exception
-            NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "CloseSQLConnection")
-            CloseSQLConnection = False
-        Finally
-            ' The caller's reference is cleared even if Close threw.
-            If SetNothing = True Then
-                objConnectionObject = Nothing
-            End If
-        End Try
-    End Function
-    ''' <summary>
-    ''' astrCondition is appended after " Where " as given and must not include the keyword itself.
-    ''' An empty condition deletes every row. Returns False if the connection cannot be opened or
-    ''' the delete fails.
-    ''' </summary>
-    Public Function ZapSQLTable(ByVal Astr_TableName As String, ByVal Astr_DbName As String, Optional ByVal astrCondition As String = "") As Boolean
-
-        Dim cn = Nothing
-        Dim strQuery As String = String.Empty
-        Try
-            If OpenDBConnectionEx(cn, Astr_DbName) Then
-                ' 128 is ADO's adExecuteNoRecords option, so no recordset is built for the delete.
-                cn.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , CShort(128))
-                ZapSQLTable = True
-            End If
-            CloseDBConnectionEx(cn)
-        Catch ex As Exception
-            NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "ZapSQLTable")
-        End Try
-    End Function
 
 
 #End Region

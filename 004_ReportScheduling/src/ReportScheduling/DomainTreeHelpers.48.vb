@@ -11,7 +11,6 @@ Partial Module DomainTreeHelpers
 #Region "other 2006- 07Global declarations"
 #Region "DLL's"
 
-    Public Declare Function LockWindowUpdate Lib "user32" (ByVal hwndLock As Integer) As Integer
 #End Region
 
 #Region "Getting the Computers In a Domain"

@@ -257,14 +257,14 @@ Namespace ReportScheduling
             Try
                 ' Opening only when not already visible avoids calling ShowDialog on a form that
                 ' is already shown, which throws.
-                If Not My.Forms.frmConfigurationSettings.Visible Then
+                If Not My.Forms.frmStartupWizard.Visible Then
                     ' Always opens the dialog at the enumeration node.
-                    My.Forms.frmConfigurationSettings.ToSelectNodeTag = "enumeration"
-                    My.Forms.frmConfigurationSettings.ShowDialog()
+                    My.Forms.frmStartupWizard.ToSelectNodeTag = "enumeration"
+                    My.Forms.frmStartupWizard.ShowDialog()
                     ' Setting a My.Forms default instance to Nothing disposes it. The next access
                     ' therefore builds a fresh form, and the ToSelectNodeTag set above starts
                     ' clean.
-                    My.Forms.frmConfigurationSettings = Nothing
+                    My.Forms.frmStartupWizard = Nothing
                 End If
             Catch ex As Exception
                 mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "ShowEnumerationSettings")
@@ -273,10 +273,10 @@ Namespace ReportScheduling
 
         Public Sub ShowDatabaseSettings(ByVal strNodeName As String)
             Try
-                If Not My.Forms.frmConfigurationSettings.Visible Then
-                    My.Forms.frmConfigurationSettings.ToSelectNodeTag = strNodeName
-                    My.Forms.frmConfigurationSettings.ShowDialog()
-                    My.Forms.frmConfigurationSettings = Nothing
+                If Not My.Forms.frmStartupWizard.Visible Then
+                    My.Forms.frmStartupWizard.ToSelectNodeTag = strNodeName
+                    My.Forms.frmStartupWizard.ShowDialog()
+                    My.Forms.frmStartupWizard = Nothing
                 End If
             Catch ex As Exception
                 mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "ShowDatabaseSettings")

@@ -68,7 +68,7 @@ Partial Module DomainTreeHelpers
                 ' Rows are matched on [Domain Name] with the quoted domain name, so only this
                 ' domain's entries are affected.
                 Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(strdomainName))
-                AddNodesForShares(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
                 ' If the domain node is marked as an error, its first child becomes the "nothing
                 ' found" entry. That child must exist here, or FirstNode is Nothing.
                 If ANodeDomain.ImageKey = "domainerror" Then
@@ -164,10 +164,10 @@ Partial Module DomainTreeHelpers
                 ADConnectionManager.IsLocalBinding = IsLocalMachineBinding
                 ADConnectionManager.ShowStatusEnumeration("enumerateex", ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, ADConnectionManager.IsLocalBinding, ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
                 ' This variant adds share nodes here instead of a folder listing.
-                AddNodesForShares(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
             Else
                 Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(strdomainName))
-                AddNodesForShares(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
                 If ANodeDomain.ImageKey = "domainerror" Then
                     ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                     ANodeDomain.ImageKey = "domainerror"
@@ -176,7 +176,7 @@ Partial Module DomainTreeHelpers
                 End If
             End If
         Else
-            AddNodesForShares(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+            AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
             If ANodeDomain.ImageKey = "domainerror" Then
                 ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                 ANodeDomain.ImageKey = "domainerror"

@@ -18,23 +18,6 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 Namespace ReportScheduling
     Partial Friend Module DomainTreeHelpers
         Public Const RES_DB As String = "Resource"
-        Public Function Zap(ByVal Astr_TableName As String, ByVal Astr_DbName As String, Optional ByVal astrCondition As String = "") As Boolean
-
-            On Error GoTo ErrHand
-            Dim lObj_Connection
-            lObj_Connection = CreateObject("ADODB.Connection")
-            OpenConnection(lObj_Connection, Astr_DbName)
-
-            ' astrCondition is inserted as is after Where; an empty condition deletes every row of
-            ' the table. adExecuteNoRecords tells ADO no rowset is returned.
-            lObj_Connection.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , adExecuteNoRecords)
-            CloseConnection(lObj_Connection)
-            Return True
-
-' Any failure from opening through executing ends here and reports False.
-ErrHand:
-            Return False
-        End Function
         Public Function Pad(ByVal aInfo As Object, ByVal aiResultWidth As Short, Optional ByVal astrAddCharacter As String = " ") As String
             Dim i As Short
             Dim astrStr As String
@@ -228,8 +211,8 @@ ErrHand:
                 lfrm_Parent.MnuPopupFilter.Visible = False
                 lfrm_Parent.MnuPopupFilter.Enabled = False
                 lfrm_Parent.MnuPopupSep3.Visible = False
-                lfrm_Parent.tlsMain.Items.Item("tsbmnuAddForest").Visible = True
-                lfrm_Parent.tlsMain.Items.Item("tsbmnuChangeForest").Visible = True
+                lfrm_Parent.TbrMain.Items.Item("tsbmnuAddForest").Visible = True
+                lfrm_Parent.TbrMain.Items.Item("tsbmnuChangeForest").Visible = True
                 lfrm_Parent.MnuPopupCustomize.Visible = False
                 lfrm_Parent.MnuPopupCustomize.Enabled = False
                 lfrm_Parent.MnuPopupFilter.Visible = False
@@ -247,8 +230,8 @@ ErrHand:
                 ' The menus are only adjusted for enumeration mode 1; in other modes they keep the
                 ' values set above.
                 If NTFSManagerCommon.ADConnectionManager.EnumerationMode = 1 Then
-                    lfrm_Parent.tlsMain.Items.Item("tsbmnuAddForest").Visible = True
-                    lfrm_Parent.tlsMain.Items.Item("tsbmnuChangeForest").Visible = True
+                    lfrm_Parent.TbrMain.Items.Item("tsbmnuAddForest").Visible = True
+                    lfrm_Parent.TbrMain.Items.Item("tsbmnuChangeForest").Visible = True
 
                     lfrm_Parent.MnuPopupCustomize.Visible = False
                     lfrm_Parent.MnuPopupCustomize.Enabled = False

@@ -1,8 +1,6 @@
 Namespace ReportScheduling
     Partial Module DomainTreeHelpers
 
-        Public GI_ActiveWindows As Short
-
 
         ''' <summary>
         ''' Refills the form's tree only when it is older than the module-wide TreeLastRefreshed

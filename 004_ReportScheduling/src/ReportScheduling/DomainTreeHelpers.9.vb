@@ -597,22 +597,5 @@ ErrHandler:
 
     End Function
 
-    Public Function IgnoreKeyboardInputForNodeSelection(ByRef KeyCode As Short) As Boolean
-        Dim LInt_Allowed As Integer = 0
-
-        ' 13 and 32 are the Windows key codes for Enter and Space. Every other key returns True,
-        ' meaning it should be ignored.
-        Select Case KeyCode
-            Case 13, 32
-                LInt_Allowed = 1
-        End Select
-
-        If LInt_Allowed <> 0 Then
-            IgnoreKeyboardInputForNodeSelection = False
-        Else
-            IgnoreKeyboardInputForNodeSelection = True
-        End If
-    End Function
-
 End Module
 End Namespace

@@ -142,21 +142,6 @@ Partial Module DomainTreeHelpers
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "StoreConfigSettings")
         End Try
     End Sub
-    Public Sub ShowTip(ByVal infotip As ToolTip, ByVal msg As String, ByVal wnd As IWin32Window, ByVal title As String, ByVal icon As ToolTipIcon)
-        Try
-            With infotip
-                .OwnerDraw = False
-                .ToolTipIcon = icon
-                .ToolTipTitle = title
-                .ShowAlways = False
-                .IsBalloon = False
-                .BackColor = Color.AliceBlue
-                .Show(msg, wnd)
-            End With
-        Catch ex As Exception
-            WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "ShowTip")
-        End Try
-    End Sub
     Public Sub ShowTipTest(ByVal infotip As ToolTip, ByVal msg As String, ByVal wnd As IWin32Window, ByVal title As String, ByVal icon As ToolTipIcon, ByVal xpoint As Integer, ByVal ypoint As Integer)
 
         Dim ad As Integer = wnd.Handle

@@ -223,7 +223,7 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
         End If
 
         'Set the connectors for the tree
-        SetImages(Me, My.Forms.MainForm.iml16by16BMP)
+        SetImages(Me, My.Forms.MainForm.ImageList16x16Bmp)
 
         SetToolBarButtonsImage(tbrTools, My.Forms.MainForm.img16by16)
 
@@ -247,8 +247,8 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
         If My.Forms.MainForm.tmrAction.Enabled Then
             ' Width is five sixths of the MDI client area, adjusted by the action pane when its
             ' timer runs. For example, a client area 1200 wide gives 1200 - 200 = 1000, plus
-            ' fraActionPane.Width - hjj.Width - 3 when tmrAction is enabled.
-            Me.Width = Me.Parent.DisplayRectangle.Width - (Me.Parent.DisplayRectangle.Width / 6) + My.Forms.MainForm.fraActionPane.Width - My.Forms.MainForm.hjj.Width - 3
+            ' fraActionPane.Width - tbAction.Width - 3 when tmrAction is enabled.
+            Me.Width = Me.Parent.DisplayRectangle.Width - (Me.Parent.DisplayRectangle.Width / 6) + My.Forms.MainForm.fraActionPane.Width - My.Forms.MainForm.tbAction.Width - 3
         Else
             Me.Width = Me.Parent.DisplayRectangle.Width - Me.Parent.DisplayRectangle.Width / 6
         End If

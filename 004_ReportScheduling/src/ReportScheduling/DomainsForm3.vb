@@ -202,7 +202,7 @@ Partial Friend Class DomainsForm3
             Me.Tag = Me.Tag & "T"
         End If
 
-        SetImages(Me, My.Forms.MainForm.iml16by16BMP)
+        SetImages(Me, My.Forms.MainForm.ImageList16x16Bmp)
 
         SetToolBarButtonsImage(tbrTools, My.Forms.MainForm.img16by16)
 
@@ -224,7 +224,7 @@ Partial Friend Class DomainsForm3
             ' Width is the MDI area less a sixth, plus the action pane while its timer runs.
             ' Example: a width of 1200 gives 1200 - 200 = 1000, and a width of 1000 gives 833.33,
             ' rounded to 833 on assignment.
-            Me.Width = (Me.Parent.DisplayRectangle.Width - (Me.Parent.DisplayRectangle.Width / 6)) + (My.Forms.MainForm.fraActionPane.Width) - My.Forms.MainForm.hjj.Width - 3
+            Me.Width = (Me.Parent.DisplayRectangle.Width - (Me.Parent.DisplayRectangle.Width / 6)) + (My.Forms.MainForm.fraActionPane.Width) - My.Forms.MainForm.tbAction.Width - 3
         Else
             Me.Width = (Me.Parent.DisplayRectangle.Width - (Me.Parent.DisplayRectangle.Width / 6))
         End If

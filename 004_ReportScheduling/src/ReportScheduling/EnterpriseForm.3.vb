@@ -248,21 +248,21 @@ Partial Friend Class EnterpriseForm
 
         If ADConnectionManager.BackEndDatabase = 0 Then
             objJetConDBase = CreateObject("ADODB.Connection")
-            blnIsDBConnectOpen = DomainTreeHelpers.OpenConnection(objJetConDBase, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            blnIsDBConnectOpen = mGlob.OpenConnection(objJetConDBase, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
             If blnIsDBConnectOpen Then
                 objDBRecordset = CreateObject("ADODB.Recordset")
                 ' The "where 1=2" filter returns no rows. The recordset is opened only to get the
                 ' table's columns for AddNew.
-                blnIsTablePopulated = DomainTreeHelpers.OpenRecordSet(objDBRecordset, "Select * from tblDomainSummaryHostsList where 1=2", objJetConDBase, _
+                blnIsTablePopulated = mGlob.OpenRecordSet(objDBRecordset, "Select * from tblDomainSummaryHostsList where 1=2", objJetConDBase, _
                                                     DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             End If
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            blnIsDBConnectOpen = DomainTreeHelpers.OpenDBConnectionEx(objJetConDBase, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+            blnIsDBConnectOpen = mGlob.OpenDBConnectionEx(objJetConDBase, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             ' The SQL Server back end prefixes the table with this resource name. On the Jet path
             ' the prefix stays empty, so the later delete uses the bare table name.
             strDatabaseObject = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
             If blnIsDBConnectOpen Then
-                blnIsTablePopulated = DomainTreeHelpers.OpenRecordsetEx(objJetConDBase, objDBRecordset, "Select * from [" & _
+                blnIsTablePopulated = mGlob.OpenRecordsetEx(objJetConDBase, objDBRecordset, "Select * from [" & _
                                                       strDatabaseObject & "tblDomainSummaryHostsList] " & _
                                                       "where 1=2")
             End If
@@ -287,15 +287,15 @@ Partial Friend Class EnterpriseForm
                 Loop
                 ' The recordset is closed by the helper that matches the back end that opened it.
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    DomainTreeHelpers.CloseRecordset(objDBRecordset, True)
+                    mGlob.CloseRecordset(objDBRecordset, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(objDBRecordset)
+                    mGlob.CloseRecordsetEx(objDBRecordset)
                 End If
             End If
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DomainTreeHelpers.CloseConnection(objJetConDBase)
+                mGlob.CloseConnection(objJetConDBase)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(objJetConDBase)
+                mGlob.CloseDBConnectionEx(objJetConDBase)
             End If
         End If
     End Sub
@@ -310,17 +310,17 @@ Partial Friend Class EnterpriseForm
 
         If ADConnectionManager.BackEndDatabase = 0 Then
             objJetConDBase = CreateObject("ADODB.Connection")
-            blnIsDBConnectOpen = DomainTreeHelpers.OpenConnection(objJetConDBase, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            blnIsDBConnectOpen = mGlob.OpenConnection(objJetConDBase, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
             If blnIsDBConnectOpen Then
                 objDBRecordset = CreateObject("ADODB.Recordset")
-                blnIsTablePopulated = DomainTreeHelpers.OpenRecordSet(objDBRecordset, "Select * from tblDomainSummaryHostsList where 1=2", objJetConDBase, _
+                blnIsTablePopulated = mGlob.OpenRecordSet(objDBRecordset, "Select * from tblDomainSummaryHostsList where 1=2", objJetConDBase, _
                                                     DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             End If
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            blnIsDBConnectOpen = DomainTreeHelpers.OpenDBConnectionEx(objJetConDBase, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+            blnIsDBConnectOpen = mGlob.OpenDBConnectionEx(objJetConDBase, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strDatabaseObject = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
             If blnIsDBConnectOpen Then
-                blnIsTablePopulated = DomainTreeHelpers.OpenRecordsetEx(objJetConDBase, objDBRecordset, "Select * from [" & _
+                blnIsTablePopulated = mGlob.OpenRecordsetEx(objJetConDBase, objDBRecordset, "Select * from [" & _
                                                       strDatabaseObject & "tblDomainSummaryHostsList] " & _
                                                       "where 1=2")
             End If
@@ -339,15 +339,15 @@ Partial Friend Class EnterpriseForm
                     byvar_objHostsList.RemoveAt(0)
                 Loop
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    DomainTreeHelpers.CloseRecordset(objDBRecordset, True)
+                    mGlob.CloseRecordset(objDBRecordset, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(objDBRecordset)
+                    mGlob.CloseRecordsetEx(objDBRecordset)
                 End If
             End If
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DomainTreeHelpers.CloseConnection(objJetConDBase)
+                mGlob.CloseConnection(objJetConDBase)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(objJetConDBase)
+                mGlob.CloseDBConnectionEx(objJetConDBase)
             End If
         End If
     End Sub

@@ -41,9 +41,9 @@ Partial Friend Class EnterpriseForm
         ' name the bare table.
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConn = CreateObject("ADODB.Connection")
-            bolRetVal = DomainTreeHelpers.OpenConnection(objConn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            bolRetVal = mGlob.OpenConnection(objConn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            bolRetVal = DomainTreeHelpers.OpenDBConnectionEx(objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+            bolRetVal = mGlob.OpenDBConnectionEx(objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strTablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
 
@@ -77,9 +77,9 @@ Partial Friend Class EnterpriseForm
                     objRecordSet = CreateObject("ADODB.Recordset")
                     ' "where 1=2" returns no rows. The recordset is opened only to get the table's
                     ' columns for AddNew.
-                    bolRetVal = DomainTreeHelpers.OpenRecordSet(objRecordSet, "Select * from tblSchedules where 1=2", objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    bolRetVal = mGlob.OpenRecordSet(objRecordSet, "Select * from tblSchedules where 1=2", objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                    bolRetVal = DomainTreeHelpers.OpenRecordsetEx(objConn, objRecordSet, "Select * from [" & strTablePrefix & "tblSchedules] where 1=2")
+                    bolRetVal = mGlob.OpenRecordsetEx(objConn, objRecordSet, "Select * from [" & strTablePrefix & "tblSchedules] where 1=2")
                 End If
 
                 If bolRetVal Then
@@ -97,7 +97,7 @@ Partial Friend Class EnterpriseForm
                         If bolIsDomain Then
                             ' Skips blank names and the placeholder node, comparing without regard
                             ' to case.
-                            If Not (DomainTreeHelpers.ISEmpty(strTextTemp)) And Not (strTextTemp.ToLower = "No Servers/Workstations found".ToLower) Then
+                            If Not (mGlob.ISEmpty(strTextTemp)) And Not (strTextTemp.ToLower = "No Servers/Workstations found".ToLower) Then
                                 objRecordSet.AddNew()
 
                                 If pbolItemSelected Then
@@ -125,17 +125,17 @@ Partial Friend Class EnterpriseForm
                         ' bolIsDomainReport is not read again after the trust check, so reusing it
                         ' here does not change which tabs were written.
                         bolIsDomainReport = True
-                        DomainTreeHelpers.CloseRecordset(objRecordSet, bolIsDomainReport)
+                        mGlob.CloseRecordset(objRecordSet, bolIsDomainReport)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(objRecordSet)
+                        mGlob.CloseRecordsetEx(objRecordSet)
                     End If
                 End If
             Next
 
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                DomainTreeHelpers.CloseConnection(objConn)
+                mGlob.CloseConnection(objConn)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(objConn)
+                mGlob.CloseDBConnectionEx(objConn)
             End If
 
         End If
@@ -163,9 +163,9 @@ Partial Friend Class EnterpriseForm
 
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConn = CreateObject("ADODB.Connection")
-            bolRetVal = DomainTreeHelpers.OpenConnection(objConn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            bolRetVal = mGlob.OpenConnection(objConn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            bolRetVal = DomainTreeHelpers.OpenDBConnectionEx(objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+            bolRetVal = mGlob.OpenDBConnectionEx(objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strTablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
 
@@ -184,9 +184,9 @@ Partial Friend Class EnterpriseForm
 
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRecordSet = CreateObject("ADODB.Recordset")
-                    bolRetVal = DomainTreeHelpers.OpenRecordSet(objRecordSet, "Select * from tblSchedules where 1=2", objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    bolRetVal = mGlob.OpenRecordSet(objRecordSet, "Select * from tblSchedules where 1=2", objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                    bolRetVal = DomainTreeHelpers.OpenRecordsetEx(objConn, objRecordSet, "Select * from [" & strTablePrefix & "tblSchedules] where 1=2")
+                    bolRetVal = mGlob.OpenRecordsetEx(objConn, objRecordSet, "Select * from [" & strTablePrefix & "tblSchedules] where 1=2")
                 End If
 
                 If bolRetVal Then
@@ -199,7 +199,7 @@ Partial Friend Class EnterpriseForm
                         strTextTemp = Mid(strDestNodeName, InStr(strDestNodeName, "\") + 1)
 
                         ' Tests the full node name, not the part after "\".
-                        If Not (DomainTreeHelpers.ISEmpty(strDestNodeName)) And Not (strDestNodeName.ToLower = "No Servers/Workstations found".ToLower) Then
+                        If Not (mGlob.ISEmpty(strDestNodeName)) And Not (strDestNodeName.ToLower = "No Servers/Workstations found".ToLower) Then
                             objRecordSet.AddNew()
 
                             If pbolItemSelected Then
@@ -221,9 +221,9 @@ Partial Friend Class EnterpriseForm
 
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         bolIsDomain = True
-                        DomainTreeHelpers.CloseRecordset(objRecordSet, bolIsDomain)
+                        mGlob.CloseRecordset(objRecordSet, bolIsDomain)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(objRecordSet)
+                        mGlob.CloseRecordsetEx(objRecordSet)
                     End If
 
                 End If
@@ -231,9 +231,9 @@ Partial Friend Class EnterpriseForm
             Next
 
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                DomainTreeHelpers.CloseConnection(objConn)
+                mGlob.CloseConnection(objConn)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(objConn)
+                mGlob.CloseDBConnectionEx(objConn)
             End If
 
         End If
@@ -342,7 +342,7 @@ Partial Friend Class EnterpriseForm
                         My.Forms.MainForm.MessageLabel.Text = "Loading selected servers..."
                         ' Permissions reports load no saved servers into the tree.
                         If Not (Me.gobjReportInfo.IsPermissionsReport) Then
-                            Me.LoadServerReportsFromDBIntoTreeView(Me.tvwEnterprise, strReportName, Me.gobjReportInfo.IsStandardReport)
+                            Me.LoadScheduledHosts(Me.tvwEnterprise, strReportName, False)
                         End If
                     End If
                 End If
@@ -364,7 +364,7 @@ Partial Friend Class EnterpriseForm
 ' Reached both on success and from ErrHnd, so LockWindowUpdate(0) and the cursor reset run on
 ' every exit.
 ExitHandler:
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
         Exit Sub

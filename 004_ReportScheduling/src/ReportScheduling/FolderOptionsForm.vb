@@ -117,7 +117,7 @@ Friend Class FolderOptionsForm
         Dim lvwItemFolder As System.Windows.Forms.ListViewItem
         Dim SharedFoldername As String
         ' Stops repainting of the source list while rows change; released by the call with 0.
-        DomainTreeHelpers.LockWindowUpdate(SourceListView.Handle.ToInt32)
+        mGlob.LockWindowUpdate(SourceListView.Handle.ToInt32)
 
         For Index = 0 To TargetListView.Items.Count - 1
             SharedFoldername = TargetListView.Items.Item(Index).Name
@@ -129,7 +129,7 @@ Friend Class FolderOptionsForm
             End If
         Next Index
         'allow windows to continue repainting
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
     End Sub
 
     Private Sub ApplyToSharedFolder(ByRef lvwItem As System.Windows.Forms.ListViewItem, ByRef SharedFolderName As String, ByRef IncludeSubFolders As Boolean, ByRef SubFolderLevel As Short, ByRef SharedFolderListCollection As Microsoft.VisualBasic.Collection)

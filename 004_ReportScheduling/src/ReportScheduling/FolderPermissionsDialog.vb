@@ -227,13 +227,13 @@ Friend Class FolderPermissionsDialog
 
             Me.Text = c_FILES
             Me.lblHideIdenticalPerm.Text = "&Do not display files that have the same permissions as the parent folder"
-            Dim bmpSL As Bitmap = CType(My.Forms.MainForm.iml16by16BMP.Images("files"), System.Drawing.Bitmap)
+            Dim bmpSL As Bitmap = CType(My.Forms.MainForm.ImageList16x16Bmp.Images("files"), System.Drawing.Bitmap)
             Me.Icon = System.Drawing.Icon.FromHandle(bmpSL.GetHicon())
         ElseIf mObjectType = NTFSManagerCommon.ObjectTypeEnum.ObjectTypeFolders Then
 
             Me.Text = c_FOLDERS
             Me.lblHideIdenticalPerm.Text = "&Do not display folders that have the same permissions as the parent folder"
-            Dim bmpSL As Bitmap = CType(My.Forms.MainForm.iml16by16BMP.Images("folders"), System.Drawing.Bitmap)
+            Dim bmpSL As Bitmap = CType(My.Forms.MainForm.ImageList16x16Bmp.Images("folders"), System.Drawing.Bitmap)
             Me.Icon = System.Drawing.Icon.FromHandle(bmpSL.GetHicon())
         End If
 
@@ -335,7 +335,7 @@ Friend Class FolderPermissionsDialog
         Me.Enabled = False
         ' Window redraw is held while the tree is filled and released by LockWindowUpdate(0)
         ' below; the form is disabled for the same span.
-        DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32())
+        mGlob.LockWindowUpdate(Me.Handle.ToInt32())
 
         Dim strSQLcheckComp As String = String.Empty
         Dim strUserName As String, strPassword As String
@@ -357,7 +357,7 @@ Friend Class FolderPermissionsDialog
 
             ' The computer is queried for its shares only when the shares table has no rows for
             ' this host; otherwise the stored rows are listed as they are.
-            If Not DomainTreeHelpers.HasData(strSQLcheckComp, CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Resources"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")))) Then
+            If Not mGlob.HasData(strSQLcheckComp, CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Resources"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")))) Then
                 ctlTree.Nodes.Clear()
 
                 oComputer = CreateObject("NTFSManagerSupport.ARKInfo")
@@ -395,10 +395,10 @@ Friend Class FolderPermissionsDialog
                 oComputer.GetSharesInComputer(sHostName, strUserName, strPassword, StartupHelpers.GObj_DataHandler.DbName("Resources"))
 
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                    DomainTreeHelpers.CloseRecordsetEx(rsShares)
-                    DomainTreeHelpers.CloseRecordsetEx(rsStatus)
-                    DomainTreeHelpers.CloseRecordsetEx(rsErrorInfo)
-                    DomainTreeHelpers.CloseDBConnectionEx(rsSQLConnct)
+                    mGlob.CloseRecordsetEx(rsShares)
+                    mGlob.CloseRecordsetEx(rsStatus)
+                    mGlob.CloseRecordsetEx(rsErrorInfo)
+                    mGlob.CloseDBConnectionEx(rsSQLConnct)
                 End If
                 oComputer = Nothing
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
@@ -411,13 +411,13 @@ Friend Class FolderPermissionsDialog
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 cnt = CreateObject("ADODB.Connection")
                 cnt2 = CreateObject("ADODB.Recordset")
-                DomainTreeHelpers.OpenConnection(cnt, StartupHelpers.GObj_DataHandler.DbName("Resources"))
-                DomainTreeHelpers.OpenRecordSet(cnt2, "Select * from tblShares where [Host Name] = " & mGlob.Quotes("\\" & sHostName) & " order by [Shares Name]", cnt, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
+                mGlob.OpenConnection(cnt, StartupHelpers.GObj_DataHandler.DbName("Resources"))
+                mGlob.OpenRecordSet(cnt2, "Select * from tblShares where [Host Name] = " & mGlob.Quotes("\\" & sHostName) & " order by [Shares Name]", cnt, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
 
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
 
-                If DomainTreeHelpers.OpenDBConnectionEx(cnt, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")) Then
-                    DomainTreeHelpers.OpenRecordsetEx(cnt, cnt2, "Select * from [" & StartupHelpers.GObj_DataHandler.GetTableResName("Resources") & "tblShares] where [Host Name] = " & mGlob.Quotes("\\" & sHostName) & " order by [Shares Name]")
+                If mGlob.OpenDBConnectionEx(cnt, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")) Then
+                    mGlob.OpenRecordsetEx(cnt, cnt2, "Select * from [" & StartupHelpers.GObj_DataHandler.GetTableResName("Resources") & "tblShares] where [Host Name] = " & mGlob.Quotes("\\" & sHostName) & " order by [Shares Name]")
                 End If
 
             End If
@@ -431,16 +431,16 @@ Friend Class FolderPermissionsDialog
             Loop
 
 
-            DomainTreeHelpers.LockWindowUpdate(0)
+            mGlob.LockWindowUpdate(0)
 
             Me.Enabled = True
 
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                DomainTreeHelpers.CloseRecordset(cnt2, True)
-                DomainTreeHelpers.CloseConnection(cnt)
+                mGlob.CloseRecordset(cnt2, True)
+                mGlob.CloseConnection(cnt)
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                DomainTreeHelpers.CloseRecordsetEx(cnt2)
-                DomainTreeHelpers.CloseDBConnectionEx(cnt)
+                mGlob.CloseRecordsetEx(cnt2)
+                mGlob.CloseDBConnectionEx(cnt)
             End If
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, ModuleName, "FillTreeWithShares")

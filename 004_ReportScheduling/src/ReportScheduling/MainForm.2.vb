@@ -26,7 +26,7 @@ Partial Class MainForm
         ' The active child's window stops redrawing while the export is prepared. The release at
         ' the end of the method is the only unlock, so every branch must fall through to it rather
         ' than exit early.
-        DomainTreeHelpers.LockWindowUpdate(CObj(ActiveMdiChild).Handle.ToInt32)
+        mGlob.LockWindowUpdate(CObj(ActiveMdiChild).Handle.ToInt32)
         ' The export path is chosen by the child form's Name, so renaming one of these forms sends
         ' it to the last branch.
         If ActiveMdiChild.Name = "frmBuiltinReport" Or ActiveMdiChild.Name = "frmPowerSearchReports" Then
@@ -72,7 +72,7 @@ Partial Class MainForm
             CObj(ActiveMdiChild).tvwEnterprise = Trv
             DomainTreeHelpers.ShowReportViewerEX(ActiveMdiChild, CObj(ActiveMdiChild).ReportViewerSQLQuery, CObj(ActiveMdiChild).ReportDBName, NTFSManagerCommon.ReportViewerShowTypeEnum.ShowExportDialog, "", Dm_Host, Dm_Domain, False, Nothing)
         End If
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
     End Sub
     Public Sub MnuToolFilter_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuToolFilter.Click
         Dim CN As New FilterForm
@@ -106,7 +106,7 @@ Partial Class MainForm
         ' With no child open, the tree item is hidden and the open-window count is reset to zero.
         If ActiveMdiChild Is Nothing Then  ' If last window closed from a child window
             MnuViewTree.Visible = False
-            DomainTreeHelpers.GI_ActiveWindows = 0
+            mGlob.GI_ActiveWindows = 0
         Else
             If MnuViewTree.Checked Then
                 MnuViewTree.Checked = False

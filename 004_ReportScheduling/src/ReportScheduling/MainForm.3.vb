@@ -13,9 +13,9 @@ Partial Friend Class MainForm
 	Public WithEvents TvwActionStandard As System.Windows.Forms.TreeView
 	Public WithEvents tmrAction As System.Windows.Forms.Timer
 	Public WithEvents cmdFind As System.Windows.Forms.Button
-	Private WithEvents Splitter1 As System.Windows.Forms.Splitter
+	Friend WithEvents Splitter1 As System.Windows.Forms.Splitter
 	
-	Public Sub ActivateMDIForm()
+	Public Sub ActivateMDIForm() Handles MyBase.Activated
 		If Not ActiveMdiChild Is Nothing Then SetActiveWindow()
 		
 		' Activation can fire many times; the licence check and about dialog run only on the
@@ -68,36 +68,36 @@ Partial Friend Class MainForm
 				
 				' Locking and then passing 0 releases the window-update lock so the form repaints;
 				' any lock taken here must end with that 0 call.
-				DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32)
-				DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32)
-				DomainTreeHelpers.LockWindowUpdate(0)
+				mGlob.LockWindowUpdate(Me.Handle.ToInt32)
+				mGlob.LockWindowUpdate(Me.Handle.ToInt32)
+				mGlob.LockWindowUpdate(0)
 			Else
 				Me.Close()
 			End If
 		End If
 	End Sub
 	
-	Private Sub HandleReportRefresh(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub HandleReportRefresh(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuPopupRefresh.Click
 		MnuReportRefresh_Click(MnuReportRefresh, New System.EventArgs())
 	End Sub
 	
-	Public Sub MnuPopupCustomize_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Public Sub MnuPopupCustomize_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuPopupCustomize.Click
 		MnuToolCustomize_Click(MnuToolCustomize, New System.EventArgs())
 	End Sub
 	
-	Public Sub MnuPopupExport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Public Sub MnuPopupExport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuPopupExport.Click
 		MnuToolExport_Click(MnuToolExport, New System.EventArgs())
 	End Sub
 	
-	Public Sub MnuPopupFilter_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Public Sub MnuPopupFilter_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuPopupFilter.Click
 		MnuToolFilter_Click(MnuToolFilter, New System.EventArgs())
 	End Sub
 	
-	Public Sub MnuPopupPowerExport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Public Sub MnuPopupPowerExport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuPopupPowerExport.Click
 		My.Forms.ScheduledTasksForm.ShowDialog()
 	End Sub
 	
-	Public Sub MnuPopupPreview_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Public Sub MnuPopupPreview_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuPopupPreview.Click
 		mnuReportPrint_Click(MnuReportPrint, New System.EventArgs())
 	End Sub
 	
@@ -110,7 +110,7 @@ Partial Friend Class MainForm
 	''' Opening from 0 runs 0, 10, … 240, 250, so it stops at 250, not 243. Closing lands exactly on
 	''' 0 only when the width is a multiple of 10.
 	''' </summary>
-	Private Sub SlideActionPane(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub SlideActionPane(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles tmrAction.Tick
 		If _isAutoHide Then
 			If _isActionPaneVisible Then
 				If fraActionPane.Width < 243 Then
@@ -132,7 +132,7 @@ Partial Friend Class MainForm
 		End If
 	End Sub
 	
-	Private Sub ToggleActionPaneVisibility(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub ToggleActionPaneVisibility(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuActionPane.Click
 		If mnuActionPane.Checked = True Then
 			Splitter1.Visible = True
 			' The strip is shown only in auto-hide mode.
@@ -147,7 +147,7 @@ Partial Friend Class MainForm
 	Private Sub DoNothing(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
 	End Sub
 	
-	Private Sub cmdAutoHide_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub cmdAutoHide_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles pbAutoHide.Click
 		If _isAutoHide Then
 			_isAutoHide = False
 			pbAutoHide.Image = pbHideOFF.Image
@@ -162,7 +162,7 @@ Partial Friend Class MainForm
 		DomainTreeHelpers.SetAutoHideModeSetting(_isAutoHide)
 	End Sub
 	
-	Private Sub LoadActionPaneSettings(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub LoadActionPaneSettings(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 		Dim strActionPaneStyle As String = String.Empty
 		Dim strDT As String = ""
 		Dim strActionPaneVisible As String = ""
@@ -180,14 +180,14 @@ Partial Friend Class MainForm
 		My.Forms.frmAlertMSG = Nothing
 	End Sub
 	
-	Private Sub ShowActionPaneBorder(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ShowActionPaneBorder(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbClose.MouseEnter, pbAutoHide.MouseEnter
 		sender.BackColor = System.Drawing.SystemColors.ActiveBorder
 		sender.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
 		' Stops any slide in progress while the border is shown.
 		tmrAction.Stop()
 	End Sub
 	
-	Private Sub HideActionPaneBorder(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub HideActionPaneBorder(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbClose.MouseLeave, pbAutoHide.MouseLeave
 		sender.BackColor = System.Drawing.SystemColors.Control
 		sender.BorderStyle = System.Windows.Forms.BorderStyle.None
 	End Sub
@@ -196,7 +196,7 @@ Partial Friend Class MainForm
 	''' Each call reverses the slide direction and restarts the timer; outside auto-hide mode the
 	''' pane never slides.
 	''' </summary>
-	Private Sub StartPaneAnimation(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub StartPaneAnimation(ByVal sender As Object, ByVal e As System.EventArgs) Handles tlpShowActionFrame.Click
 		If _isAutoHide Then
 			If _isActionPaneVisible Then
 				_isActionPaneVisible = False
@@ -208,7 +208,7 @@ Partial Friend Class MainForm
 		End If
 	End Sub
 	
-	Private Sub HandleNewReportsClick(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub HandleNewReportsClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuNewReports.Click
 		' Collapses the pane before the new report dialog opens.
 		_isActionPaneVisible = False
 		tmrAction.Start()
@@ -219,7 +219,7 @@ Partial Friend Class MainForm
 		If Not TvwActionStandard.SelectedNode Is Nothing Then RunSelectedAction(cmdOpen, New System.EventArgs())
 	End Sub
 	
-	Private Sub OnActionTreeKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+	Private Sub OnActionTreeKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TvwActionStandard.KeyDown
 		If e.KeyData = Keys.Enter Then
 			' Enter is passed on as a left click on the selected node, so keys and mouse run the
 			' same path; with no selection the null check there stops it.
@@ -227,12 +227,12 @@ Partial Friend Class MainForm
 		End If
 	End Sub
 	
-	Private Sub OnActionNodeClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
+	Private Sub OnActionNodeClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles TvwActionStandard.NodeMouseDoubleClick
 		TvwActionStandard.SelectedNode = e.Node
 		If Not TvwActionStandard.SelectedNode Is Nothing Then RunSelectedAction(cmdOpen, New System.EventArgs())
 	End Sub
 	
-	Private Sub RunSelectedAction(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub RunSelectedAction(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOpen.Click
 		If TvwActionStandard.SelectedNode Is Nothing Then Exit Sub
 		
 		_currentFilter = System.String.Empty
@@ -265,7 +265,7 @@ Partial Friend Class MainForm
 		Else
 			
 			Dim frmDirPermissionCreateSinglePermissionObj As Object
-			Dim frmDirPermissionCreateObj As frmBuiltinReport
+			Dim frmDirPermissionCreateObj As frmPermissionReports
 			
 			frmDirPermissionCreateSinglePermissionObj = Nothing
 			
@@ -292,7 +292,7 @@ Partial Friend Class MainForm
 				frmDirPermissionCreateSinglePermissionObj.ShowDialog()
 				frmDirPermissionCreateSinglePermissionObj = Nothing
 				If objclsBuiltinReportSelectionInfo.IsDialogCancelled = False Then
-					frmDirPermissionCreateObj = New frmBuiltinReport
+					frmDirPermissionCreateObj = New frmPermissionReports
 					frmDirPermissionCreateObj.BRSelectionInfoObject = objclsBuiltinReportSelectionInfo
 					' The report is shown and brought to front before Collect runs, so the window
 					' is visible while it gathers data.
@@ -309,7 +309,7 @@ Partial Friend Class MainForm
 				frmDirPermissionCreateSinglePermissionObj.ShowDialog()
 				frmDirPermissionCreateSinglePermissionObj = Nothing
 				If objclsBuiltinReportSelectionInfo.IsDialogCancelled = False Then
-					frmDirPermissionCreateObj = New frmBuiltinReport
+					frmDirPermissionCreateObj = New frmPermissionReports
 					frmDirPermissionCreateObj.BRSelectionInfoObject = objclsBuiltinReportSelectionInfo
 					frmDirPermissionCreateObj.MdiParent = Me
 					frmDirPermissionCreateObj.Show()
@@ -325,7 +325,7 @@ Partial Friend Class MainForm
 		End If
 	End Sub
 	
-	Private Sub ShowActionContextMenu(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+	Private Sub ShowActionContextMenu(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
 		Dim intLoopCount As Integer
 		
 		If e.Button = System.Windows.Forms.MouseButtons.Right Then
@@ -350,7 +350,7 @@ Partial Friend Class MainForm
 		End If
 	End Sub
 	
-	Private Sub HighlightClickedNode(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
+	Private Sub HighlightClickedNode(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles TvwActionStandard.NodeMouseClick
 		TvwActionStandard.SelectedNode = e.Node
 		RunTreeAction(TvwActionStandard, "Color")
 	End Sub
@@ -399,7 +399,7 @@ Partial Friend Class MainForm
 		strReportCategories = Nothing
 	End Sub
 	
-	Private Sub OnActionNodeActivated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub OnActionNodeActivated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmnuActionOpen.Click
 		If Not TvwActionStandard.SelectedNode Is Nothing Then RunSelectedAction(cmdOpen, New System.EventArgs())
 	End Sub
 	
@@ -407,11 +407,11 @@ Partial Friend Class MainForm
 		LoadActionPaneSettings(Me, New System.EventArgs())
 	End Sub
 	
-	Private Sub OnAutoHideToggleClicked(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub OnAutoHideToggleClicked(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmnuActionAutoHide.Click
 		cmdAutoHide_Click(pbAutoHide, New System.EventArgs())
 	End Sub
 	
-	Private Sub OnAutoHideMenuOpening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+	Private Sub OnAutoHideMenuOpening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles CMenuForActonPane.Opening
 		If _isAutoHide = True Then
 			cmnuActionAutoHide.Checked = True
 		Else
@@ -421,7 +421,7 @@ Partial Friend Class MainForm
 	
 	Private Sub OpenBuiltinReport(ByVal sender As Object, ByVal e As System.EventArgs)
 		Dim objclsBuiltinReportSelectionInfo As BuiltinReportSelectionInfo
-		Dim frmBuiltinReportObj As frmBuiltinReport = Nothing
+		Dim frmBuiltinReportObj As frmPermissionReports = Nothing
 		Dim objDirectoryPermissionCreateSingleObj As Object = Nothing
 		
 		objclsBuiltinReportSelectionInfo = Nothing
@@ -451,7 +451,7 @@ Partial Friend Class MainForm
 		objDirectoryPermissionCreateSingleObj = Nothing
 		
 		If objclsBuiltinReportSelectionInfo.IsDialogCancelled = False Then
-			frmBuiltinReportObj = New frmBuiltinReport
+			frmBuiltinReportObj = New frmPermissionReports
 			frmBuiltinReportObj.BRSelectionInfoObject = objclsBuiltinReportSelectionInfo
 			frmBuiltinReportObj.MdiParent = Me
 			frmBuiltinReportObj.Show()
@@ -464,7 +464,7 @@ Partial Friend Class MainForm
 		objDirectoryPermissionCreateSingleObj = Nothing
 	End Sub
 	
-	Private Sub OnBuiltinReportClicked(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub OnBuiltinReportClicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuBuiltinPermission.Click, mnuBuiltinResource.Click
 		OpenBuiltinReport(sender, e)
 	End Sub
 	
@@ -497,7 +497,7 @@ Partial Friend Class MainForm
 		My.Forms.PowerExportForm = Nothing
 	End Sub
 	
-	Private Sub OpenScanProfileManager(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub OpenScanProfileManager(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ScanProfileManager111.Click
 		Dim intretval As Boolean
 		Dim enmProgressResult As NTFSManagerCommon.ScanProfileDialogResultEnum
 		Dim strJobPermaLink As String = ""
@@ -510,10 +510,10 @@ Partial Friend Class MainForm
 		intretval = DomainTreeHelpers.InvokeScanProfileMgr(intProfileType, enmProgressResult, objDomainsToScan, strAtoPMode, strAtoPTaskName)
 	End Sub
 	
-	Private Sub FindInActionTree(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub FindInActionTree(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdFind.Click
 		TvwActionStandard.SelectedNode = Nothing
 		
-		If DomainTreeHelpers.ISEmpty(txtFind.Text) Then Exit Sub
+		If mGlob.ISEmpty(txtFind.Text) Then Exit Sub
 		
 		' Tag "Find" starts a new search; any other value continues through _foundNodes.
 		If cmdFind.Tag = "Find" Then

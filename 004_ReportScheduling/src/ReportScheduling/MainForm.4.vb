@@ -89,7 +89,7 @@ Partial Friend Class MainForm
     ''' Lets Enter in the search box run the same search as the Find command. Other keys pass
     ''' through untouched.
     ''' </summary>
-    Private Sub OnEnterKeyPressed(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub OnEnterKeyPressed(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtFind.KeyPress
 
         ' ChrW(13) is the carriage return sent by the Enter key.
         If e.KeyChar = ChrW(13) Then
@@ -98,7 +98,7 @@ Partial Friend Class MainForm
 
     End Sub
 
-    Private Sub OnFindClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnFindClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtFind.TextChanged
         cmdFind.Tag = "Find"
 
         ' Resets every node to default colors, so earlier search highlighting is cleared before
@@ -110,7 +110,7 @@ Partial Friend Class MainForm
     ''' Builds a new built-in archive task from the menu item's Tag and shows the archive export
     ''' dialog for it.
     ''' </summary>
-    Private Sub OpenBuiltinArchiveExport(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OpenBuiltinArchiveExport(ByVal sender As Object, ByVal e As System.EventArgs) Handles ARKHIVEPermissionMenuItem1.Click, ARKHIVEResourcesMenuItem2.Click, ARKHIVEUsergroupsMenuItem3.Click, ARKHIVEDomainsMenuItem4.Click
 
         Me.Refresh()
 
@@ -153,7 +153,7 @@ Partial Friend Class MainForm
     ''' <summary>
     ''' Same flow as the built-in export, but with the standard task type and no report category.
     ''' </summary>
-    Private Sub OpenStandardArchiveExport(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OpenStandardArchiveExport(ByVal sender As Object, ByVal e As System.EventArgs) Handles ARKHiveStandardReportsMenuItem1.Click
 
         Try
 
@@ -179,7 +179,7 @@ Partial Friend Class MainForm
 
     End Sub
 
-    Private Sub OpenArchiveComparisonWizard(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OpenArchiveComparisonWizard(ByVal sender As Object, ByVal e As System.EventArgs) Handles CompareToolStripMenuItem.Click
         Dim objfrmArchiveComparisonwizard As frmArchiveComparisonwizard = Nothing
         objfrmArchiveComparisonwizard = New frmArchiveComparisonwizard
         objfrmArchiveComparisonwizard.ShowDialog()
@@ -190,7 +190,7 @@ Partial Friend Class MainForm
 
     End Sub
 
-    Private Sub OpenHistoryWindow(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OpenHistoryWindow(ByVal sender As Object, ByVal e As System.EventArgs) Handles HistoryToolStripMenuItem.Click
         Dim objfrmHistory As New frmHistoryWindow
         objfrmHistory.MdiParent = Me
         objfrmHistory.Show()
@@ -204,9 +204,9 @@ Partial Friend Class MainForm
 
     End Sub
 
-    Private Sub OpenConfigurationSettings(ByVal sender As Object, ByVal e As System.EventArgs)
-        My.Forms.frmConfigurationSettings.ShowDialog()
-        My.Forms.frmConfigurationSettings = Nothing
+    Private Sub OpenConfigurationSettings(ByVal sender As Object, ByVal e As System.EventArgs) Handles ConfigurationSettingsToolStripMenuItem.Click
+        My.Forms.frmStartupWizard.ShowDialog()
+        My.Forms.frmStartupWizard = Nothing
     End Sub
 
     ''' <summary>
@@ -232,7 +232,7 @@ Partial Friend Class MainForm
                 objrepselectionInfo.ReportCategory = "Power Search"
                 objrepselectionInfo.IspermissionReport = True
                 objrepselectionInfo.IsSearchReport = True
-                DomainTreeHelpers.IsSearchReport = True
+                mGlob.IsSearchReport = True
                 ' The report window is modeless: Show returns at once, and the window stays open
                 ' after this handler exits.
                 objreportresult = New frmPowerSearchReports
@@ -258,14 +258,14 @@ Partial Friend Class MainForm
 
     End Sub
 
-    Private Sub OpenScanProfileManager2(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OpenScanProfileManager2(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem1.Click
         Dim blnResult As Boolean
         Dim dlgResult As NTFSManagerCommon.ScanProfileDialogResultEnum
 
         blnResult = DomainTreeHelpers.InvokeScanProfileMgr(CType(2, NTFSManagerCommon.ScanProfileDialogStyleEnum), dlgResult, Nothing, "IsMissing", "IsMissing")
     End Sub
 
-    Private Sub OpenScanProfilesMenu(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OpenScanProfilesMenu(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem2.Click
         Dim dlgResult As NTFSManagerCommon.ScanProfileDialogResultEnum
 
         On Error GoTo ErrorHandler
@@ -279,7 +279,7 @@ ErrorHandler:
         Call WriteToLog(Err.Number, Err.Description, "mdiARK", "MnuToolScanProfiles_Click")
     End Sub
 
-    Private Sub OpenUserProfiles(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OpenUserProfiles(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem4.Click
         Try
 
             Dim objScanProfile As New UserProfile
@@ -292,7 +292,7 @@ ErrorHandler:
         End Try
     End Sub
 
-    Private Sub OpenUserProfilesMenu(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OpenUserProfilesMenu(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem3.Click
 
         Try
             Dim objScanProfile As New UserProfile
@@ -306,7 +306,7 @@ ErrorHandler:
 
     End Sub
 
-    Private Sub OpenNewSearch(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OpenNewSearch(ByVal sender As Object, ByVal e As System.EventArgs) Handles NewSearchToolStripMenuItem.Click
 
         Dim objsearchform As frmPowerSearchWizard = Nothing
         Dim objreportresult As frmPowerSearchReports = Nothing
@@ -324,7 +324,7 @@ ErrorHandler:
                     objrepselectionInfo.ReportCategory = "Power Search"
                     objrepselectionInfo.IspermissionReport = True
                     objrepselectionInfo.IsSearchReport = True
-                    DomainTreeHelpers.IsSearchReport = True
+                    mGlob.IsSearchReport = True
                     objsearchform = New frmPowerSearchWizard
                 Case Else
                     objrepselectionInfo = Nothing
@@ -365,7 +365,7 @@ ErrorHandler:
     ''' Like RunPowerSearchFromSearchMain, except that a Yes result from the dialog also opens the
     ''' report.
     ''' </summary>
-    Private Sub RunSearchAndShowReports(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub RunSearchAndShowReports(ByVal sender As Object, ByVal e As System.EventArgs) Handles SavedSearchesToolStripMenuItem.Click
 
         Dim objsearchform As frmSearchMain = Nothing
         Dim objreportresult As frmPowerSearchReports = Nothing
@@ -383,7 +383,7 @@ ErrorHandler:
                 objrepselectionInfo.ReportCategory = "Power Search"
                 objrepselectionInfo.IspermissionReport = True
                 objrepselectionInfo.IsSearchReport = True
-                DomainTreeHelpers.IsSearchReport = True
+                mGlob.IsSearchReport = True
                 objreportresult = New frmPowerSearchReports
                 objreportresult.BRSelectionInfoObject = objrepselectionInfo
                 objreportresult.MdiParent = Me
@@ -463,7 +463,7 @@ ErrorHandler:
         End Try
     End Sub
 
-    Private Sub OpenConfigurationWizard(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OpenConfigurationWizard(ByVal sender As Object, ByVal e As System.EventArgs) Handles ConfigurationWizardToolStripMenuItem.Click
         Try
 
             Dim objfrmStartupWizard As New frmStartupWizard(True)
@@ -521,7 +521,7 @@ ErrorHandler:
                 objPermissioninfo.ReportCategory = "Permission Manager"
                 objPermissioninfo.IspermissionReport = True
                 objPermissioninfo.IsSearchReport = True
-                DomainTreeHelpers.IsSearchReport = True
+                mGlob.IsSearchReport = True
                 objPermissioninfo = Nothing
                 objreportresult = Nothing
             End If
@@ -536,14 +536,14 @@ ErrorHandler:
     End Sub
 
     Private Sub RunRevokeSearch(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim objRevokesearchform As frmRevokeSearchMain = Nothing
+        Dim objRevokesearchform As frmPermissionsTemplate = Nothing
         Dim objreportresult As frmPowerSearchReports = Nothing
         Dim objPermissioninfo As New PermissionManagerinfo
         Dim dlgResult As New Windows.Forms.DialogResult
 
         Try
 
-            objRevokesearchform = New frmRevokeSearchMain
+            objRevokesearchform = New frmPermissionsTemplate
             objRevokesearchform.MObjReportInfo = objPermissioninfo
             dlgResult = objRevokesearchform.ShowDialog()
             objRevokesearchform = Nothing
@@ -553,7 +553,7 @@ ErrorHandler:
                 objPermissioninfo.ReportCategory = "Permission Manager"
                 objPermissioninfo.IspermissionReport = True
                 objPermissioninfo.IsSearchReport = True
-                DomainTreeHelpers.IsSearchReport = True
+                mGlob.IsSearchReport = True
                 objPermissioninfo = Nothing
                 objreportresult = Nothing
             End If
@@ -570,7 +570,7 @@ ErrorHandler:
 
     End Sub
 
-    Private Sub OpenShareProfiles(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OpenShareProfiles(ByVal sender As Object, ByVal e As System.EventArgs) Handles SharesToolStripMenuItem.Click
 
         Try
 
@@ -584,7 +584,7 @@ ErrorHandler:
         End Try
     End Sub
 
-    Private Sub OpenShareProfilesMenu(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OpenShareProfilesMenu(ByVal sender As Object, ByVal e As System.EventArgs) Handles SharesToolStripMenuItem1.Click
 
         Try
 
@@ -603,7 +603,7 @@ ErrorHandler:
     ''' Runs the grant wizard. If it is accepted, it applies the grant rules, then logs, reports
     ''' status, stores the report and shows the details.
     ''' </summary>
-    Private Sub RunGrantWizard(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub RunGrantWizard(ByVal sender As Object, ByVal e As System.EventArgs) Handles GrantPermissions.Click
 
         Dim objsearchform As frmGrantPermissionWizard = Nothing
         Dim objPermissionInfo As PermissionManagerinfo = Nothing
@@ -621,7 +621,7 @@ ErrorHandler:
                     objPermissionInfo.ReportCategory = "Grant Permissions"
                     objPermissionInfo.IspermissionReport = True
                     objPermissionInfo.IsSearchReport = True
-                    DomainTreeHelpers.IsSearchReport = True
+                    mGlob.IsSearchReport = True
                     objsearchform = New frmGrantPermissionWizard
                 Case Else
                     objPermissionInfo = Nothing
@@ -668,7 +668,7 @@ ErrorHandler:
     ''' Runs the revoke wizard. If it is accepted, it applies the revoke rules, then logs, reports
     ''' status, stores the report and shows the details.
     ''' </summary>
-    Private Sub RunRevokeWizard(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub RunRevokeWizard(ByVal sender As Object, ByVal e As System.EventArgs) Handles RevokePermissions.Click
 
         Dim objsearchform As frmRevokePermissionWizard = Nothing
         Dim objPermissioninfo As PermissionManagerinfo = Nothing
@@ -684,7 +684,7 @@ ErrorHandler:
                     objPermissioninfo.ReportCategory = "Revoke Permissions"
                     objPermissioninfo.IspermissionReport = True
                     objPermissioninfo.IsSearchReport = True
-                    DomainTreeHelpers.IsSearchReport = True
+                    mGlob.IsSearchReport = True
                     objsearchform = New frmRevokePermissionWizard
                 Case Else
                     objPermissioninfo = Nothing

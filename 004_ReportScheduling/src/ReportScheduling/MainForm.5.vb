@@ -26,7 +26,7 @@ Partial Friend Class MainForm
     ''' Opens the permission editor as a non-modal MDI child. Show returns at once, so clearing the
     ''' local reference afterwards does not close the form.
     ''' </summary>
-    Private Sub OnPermissionModifierClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnPermissionModifierClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ModifyPermissions.Click
         Dim myPermissionsModifier As frmPermissionsModifier = Nothing
         Dim objDialogSelection As DialogResult = New DialogResult
 
@@ -46,7 +46,7 @@ Partial Friend Class MainForm
     ''' The template dialog fills infoobject in place. OK and Yes are both accepted as confirmation;
     ''' any other result leaves the report flags unset.
     ''' </summary>
-    Private Sub OnSavedRevokePermissionClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnSavedRevokePermissionClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles SavedTemplates.Click
 
         Dim objDialogSelection As DialogResult = New DialogResult
         Dim myPermissionsTemplate As frmPermissionsTemplate = Nothing
@@ -65,7 +65,7 @@ Partial Friend Class MainForm
                 infoobject.IspermissionReport = True
                 infoobject.IsSearchReport = True
 
-                DomainTreeHelpers.IsSearchReport = True
+                mGlob.IsSearchReport = True
                 infoobject = Nothing
                 PowerSearchobject = Nothing
             End If
@@ -81,7 +81,7 @@ Partial Friend Class MainForm
     ''' Runs the copy-permissions wizard, then the analysis, the log entry and the reports for one
     ''' copy run. In the evaluation edition each run counts against the ten-run quota.
     ''' </summary>
-    Private Sub OnCopyPermissionsClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnCopyPermissionsClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles CopyPermissions.Click
         'For Evaluation Period.....
         Dim Infoobject As PermissionManagerinfo = Nothing
         Dim myCopypermissions As FrmCopyPermissionsWizard = Nothing
@@ -116,7 +116,7 @@ Partial Friend Class MainForm
                 Infoobject.ReportCategory = "Copy Permissions"
                 Infoobject.IspermissionReport = True
                 Infoobject.IsSearchReport = True
-                DomainTreeHelpers.IsSearchReport = True
+                mGlob.IsSearchReport = True
                 myCopypermissions = New FrmCopyPermissionsWizard
             Else
                 Infoobject = Nothing
@@ -193,9 +193,9 @@ Partial Friend Class MainForm
         Select Case ADConnectionManager.BackEndDatabase
             Case mGlob.DatabaseOption.MDB
                 dbViewrpt = CreateObject("ADODB.Connection")
-                bIsDbConnected = DomainTreeHelpers.OpenConnection(dbViewrpt, StartupHelpers.GObj_DataHandler.DbName("ViewReport"))
+                bIsDbConnected = mGlob.OpenConnection(dbViewrpt, StartupHelpers.GObj_DataHandler.DbName("ViewReport"))
             Case mGlob.DatabaseOption.SQL
-                bIsDbConnected = DomainTreeHelpers.OpenDBConnectionEx(dbViewrpt, StartupHelpers.GObj_DataHandler.SingleSQLDbName("ViewReport"))
+                bIsDbConnected = mGlob.OpenDBConnectionEx(dbViewrpt, StartupHelpers.GObj_DataHandler.SingleSQLDbName("ViewReport"))
                 strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("ViewReport")
         End Select
 
@@ -207,10 +207,10 @@ Partial Friend Class MainForm
                     ' "<Copy Permissions>" as OnCopyPermissionsClick passes to
                     ' AddCopyPermisssionReport. A different task text would not be counted.
                     strSql = "Select * from [tblViewReport] Where TaskName like '<Copy Permissions>%' ORDER BY Date"
-                    blnIsRecordResult = DomainTreeHelpers.OpenRecordSet(rst, strSql, dbViewrpt, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                    blnIsRecordResult = mGlob.OpenRecordSet(rst, strSql, dbViewrpt, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
                 Case mGlob.DatabaseOption.SQL
                     strSql = "Select * from [" & strTableResName & "tblViewReport] Where TaskName like '<Copy Permissions>%' ORDER BY Date"
-                    blnIsRecordResult = DomainTreeHelpers.OpenRecordsetEx(dbViewrpt, rst, strSql)
+                    blnIsRecordResult = mGlob.OpenRecordsetEx(dbViewrpt, rst, strSql)
             End Select
 
             If blnIsRecordResult Then
@@ -231,17 +231,17 @@ Partial Friend Class MainForm
             Else
                 Select Case ADConnectionManager.BackEndDatabase
                     Case mGlob.DatabaseOption.MDB
-                        Call DomainTreeHelpers.CloseRecordset(rst, True)
+                        Call mGlob.CloseRecordset(rst, True)
                     Case Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(rst)
+                        Call mGlob.CloseRecordsetEx(rst)
                 End Select
             End If
         End If
         Select Case ADConnectionManager.BackEndDatabase
             Case mGlob.DatabaseOption.MDB
-                Call DomainTreeHelpers.CloseConnection(dbViewrpt)
+                Call mGlob.CloseConnection(dbViewrpt)
             Case Else
-                Call DomainTreeHelpers.CloseDBConnectionEx(dbViewrpt)
+                Call mGlob.CloseDBConnectionEx(dbViewrpt)
         End Select
         Exit Function
 
@@ -251,7 +251,7 @@ Partial Friend Class MainForm
     ''' Applies a central access policy. The wizard, the analysis and the reporting follow the same
     ''' steps as the copy run, with "ApplyCAP" rules.
     ''' </summary>
-    Private Sub OnApplyCapClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnApplyCapClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyCAPToolStripMenuItem.Click
         Dim Infoobject As PermissionManagerinfo = Nothing
         Dim myApplyCap As frmApplyCAP = Nothing
         Dim myPermissionAnalyser As PermissionAnalyser = Nothing
@@ -271,7 +271,7 @@ Partial Friend Class MainForm
                         Infoobject.ReportCategory = "Apply CAP"
                         Infoobject.IspermissionReport = True
                         Infoobject.IsSearchReport = True
-                        DomainTreeHelpers.IsSearchReport = True
+                        mGlob.IsSearchReport = True
                         myApplyCap = New frmApplyCAP
                     Else
                         MsgBox("The DAC feature can run on either Windows 8 or Windows Sever 2012 computer only.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
@@ -323,7 +323,7 @@ Partial Friend Class MainForm
     ''' Revokes a central access policy with "RevokeCAPRules". The version gate and the order of
     ''' steps are the same as in OnApplyCapClick.
     ''' </summary>
-    Private Sub OnRevokeCapClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnRevokeCapClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RevokeCAPToolStripMenuItem.Click
         Dim Infoobject As PermissionManagerinfo = Nothing
         Dim myRevokeCap As frmRevokeCAP = Nothing
         Dim myPermissionAnalyser As PermissionAnalyser = Nothing
@@ -341,7 +341,7 @@ Partial Friend Class MainForm
                         Infoobject.ReportCategory = "Revoke CAP"
                         Infoobject.IspermissionReport = True
                         Infoobject.IsSearchReport = True
-                        DomainTreeHelpers.IsSearchReport = True
+                        mGlob.IsSearchReport = True
                         myRevokeCap = New frmRevokeCAP
                     Else
                         MsgBox("The DAC feature can run on either Windows 8 or Windows Sever 2012 computer only.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
@@ -389,7 +389,7 @@ Partial Friend Class MainForm
     ''' <summary>
     ''' Opens the change history as a non-modal MDI child and loads it at once.
     ''' </summary>
-    Private Sub OnPermissionHistoryClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnPermissionHistoryClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles PermissionsToolStripMenuItem.Click
         Dim Pchr As frmPermissionsChangeHistory = Nothing
         Try
             Pchr = New frmPermissionsChangeHistory
@@ -409,7 +409,7 @@ Partial Friend Class MainForm
     ''' <summary>
     ''' Same pattern as the permission history, for central access policy changes.
     ''' </summary>
-    Private Sub OnCapHistoryClick(sender As Object, e As System.EventArgs)
+    Private Sub OnCapHistoryClick(sender As Object, e As System.EventArgs) Handles CentralPolicyToolStripMenuItem.Click
         Dim CPchr As frmCAPHistory = Nothing
         Try
             CPchr = New frmCAPHistory

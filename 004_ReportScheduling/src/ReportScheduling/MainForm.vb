@@ -180,7 +180,7 @@ ErrHandler:
         End Try
     End Sub
 
-    Public Sub MnuHelpReadMe_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub MnuHelpReadMe_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuHelpReadMe.Click
         frmReadMe.ShowDialog()
         ' Assigning Nothing to the default form instance disposes it, so the next open builds a
         ' new form.
@@ -197,7 +197,7 @@ ErrHandler:
 #Region "Menu Options"
 
     Public Sub MnuNewDomains_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuNewDomains.Click
-        Dim ldmanscan As New DomainsForm
+        Dim ldmanscan As New DomainsForm2
         Refresh()
         ' _currentFilter is used once, as the tab to open on. It is then cleared so the next
         ' window opens on its default tab.
@@ -230,7 +230,7 @@ ErrHandler:
         Me.Close()
     End Sub
 
-    Public Sub mnuReportPreview_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuReportPrint.Click
+    Public Sub mnuReportPreview_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
 
 
     End Sub
@@ -310,7 +310,7 @@ ErrHandler:
     ''' Toolbar items are routed by their Tag, not their name. An item whose Tag matches no case
     ''' does nothing.
     ''' </summary>
-    Private Sub OnToolItemClick(ByVal e As Object, ByVal m As EventArgs) Handles compare.Click, customreport.Click, favorites.Click, _
+    Private Sub OnToolItemClick(ByVal e As Object, ByVal m As EventArgs) Handles compare.Click, customreport.Click, favorites.Click, ArchiveSchedulesToolStripMenuItem.Click, _
                                                                         customize.Click, filter.Click, preview.Click, print.Click, export.Click, schedule.Click, exportplus.Click, printplus.Click
         Dim fs As ToolStripItem = CType(e, ToolStripItem)
 

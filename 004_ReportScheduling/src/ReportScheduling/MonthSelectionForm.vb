@@ -102,7 +102,7 @@ Friend Class MonthSelectionForm
 		m_varMonthCollection = DomainTreeHelpers.GetMonthNames()
 		
 		' An empty stored list means every month is selected.
-		If DomainTreeHelpers.ISEmpty(Trim(m_TaskMonthsSel.m_varMonthsSel)) Then
+		If mGlob.ISEmpty(Trim(m_TaskMonthsSel.m_varMonthsSel)) Then
 			SelectAllMonth()
 			Exit Sub
 		End If

@@ -32,9 +32,9 @@ Partial Friend Class ShareSelectionForm
         ' deleted or saved.
         If ADConnectionManager.BackEndDatabase = 0 Then
             ADOConnLocal = CreateObject("ADODB.Connection")
-            LocalSaveOK = DomainTreeHelpers.OpenConnection(ADOConnLocal, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            LocalSaveOK = mGlob.OpenConnection(ADOConnLocal, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            LocalSaveOK = DomainTreeHelpers.OpenDBConnectionEx(ADOConnLocal, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+            LocalSaveOK = mGlob.OpenDBConnectionEx(ADOConnLocal, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             SQLTBN = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
 
@@ -65,9 +65,9 @@ Partial Friend Class ShareSelectionForm
                     ADORsForData = CreateObject("ADODB.Recordset")
                     ' The 1=2 filter opens an empty recordset that carries only the table layout
                     ' for AddNew, without reading any existing rows.
-                    RecordsetOK = DomainTreeHelpers.OpenRecordSet(ADORsForData, "Select * from tblSchedules where 1=2", ADOConnLocal, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    RecordsetOK = mGlob.OpenRecordSet(ADORsForData, "Select * from tblSchedules where 1=2", ADOConnLocal, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                    RecordsetOK = DomainTreeHelpers.OpenRecordsetEx(ADOConnLocal, ADORsForData, "Select * from [" & SQLTBN & "tblSchedules] where 1=2")
+                    RecordsetOK = mGlob.OpenRecordsetEx(ADOConnLocal, ADORsForData, "Select * from [" & SQLTBN & "tblSchedules] where 1=2")
                 End If
 
                 If RecordsetOK Then
@@ -87,7 +87,7 @@ Partial Friend Class ShareSelectionForm
                         If TabSaveOK Then
                             ' Empty names and the "nothing found" placeholder node are skipped,
                             ' compared without case.
-                            If Not DomainTreeHelpers.ISEmpty(SrcName) And Not (SrcName.ToLower() = "No Servers/Workstations found".ToLower()) Then
+                            If Not mGlob.ISEmpty(SrcName) And Not (SrcName.ToLower() = "No Servers/Workstations found".ToLower()) Then
                                 ADORsForData.AddNew()
                                 ' A host-input save stores the level from the tab and the input
                                 ' option. Otherwise the row is saved as a selected report host.
@@ -113,18 +113,18 @@ Partial Friend Class ShareSelectionForm
                     ' The recordset is closed once per tab, and the connection is closed only
                     ' after all tabs are done.
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        DomainTreeHelpers.CloseRecordset(ADORsForData, True)
+                        mGlob.CloseRecordset(ADORsForData, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(ADORsForData)
+                        mGlob.CloseRecordsetEx(ADORsForData)
                     End If
                 End If
 
             Next
 
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DomainTreeHelpers.CloseConnection(ADOConnLocal)
+                mGlob.CloseConnection(ADOConnLocal)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(ADOConnLocal)
+                mGlob.CloseDBConnectionEx(ADOConnLocal)
             End If
         End If
 
@@ -147,9 +147,9 @@ Partial Friend Class ShareSelectionForm
 
         If ADConnectionManager.BackEndDatabase = 0 Then
             ADOConnLocal = CreateObject("ADODB.Connection")
-            LocalSaveOK = DomainTreeHelpers.OpenConnection(ADOConnLocal, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            LocalSaveOK = mGlob.OpenConnection(ADOConnLocal, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            LocalSaveOK = DomainTreeHelpers.OpenDBConnectionEx(ADOConnLocal, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+            LocalSaveOK = mGlob.OpenDBConnectionEx(ADOConnLocal, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             SQLTBN = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
 
@@ -163,9 +163,9 @@ Partial Friend Class ShareSelectionForm
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     ADORsForData = CreateObject("ADODB.Recordset")
-                    RecordsetOK = DomainTreeHelpers.OpenRecordSet(ADORsForData, "Select * from tblSchedules where 1=2", ADOConnLocal, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    RecordsetOK = mGlob.OpenRecordSet(ADORsForData, "Select * from tblSchedules where 1=2", ADOConnLocal, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                    RecordsetOK = DomainTreeHelpers.OpenRecordsetEx(ADOConnLocal, ADORsForData, "Select * from [" & SQLTBN & "tblSchedules] where 1=2")
+                    RecordsetOK = mGlob.OpenRecordsetEx(ADOConnLocal, ADORsForData, "Select * from [" & SQLTBN & "tblSchedules] where 1=2")
                 End If
 
                 If RecordsetOK Then
@@ -173,7 +173,7 @@ Partial Friend Class ShareSelectionForm
                     For ChildCount = 0 To CType(HostTree.Nodes.Count - 1, Int16)
                         SrcName = HostTree.Nodes(ChildCount).Name
 
-                        If Not DomainTreeHelpers.ISEmpty(SrcName) And Not (SrcName.ToLower() = "No Servers/Workstations found".ToLower()) Then
+                        If Not mGlob.ISEmpty(SrcName) And Not (SrcName.ToLower() = "No Servers/Workstations found".ToLower()) Then
                             ADORsForData.AddNew()
                             If SaveHostInput Then
                                 ADORsForData("Src Name") = SrcName
@@ -192,18 +192,18 @@ Partial Friend Class ShareSelectionForm
                     Next
 
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        DomainTreeHelpers.CloseRecordset(ADORsForData, True)
+                        mGlob.CloseRecordset(ADORsForData, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(ADORsForData)
+                        mGlob.CloseRecordsetEx(ADORsForData)
                     End If
                 End If
 
             Next
 
             If ADConnectionManager.BackEndDatabase = 0 Then
-                DomainTreeHelpers.CloseConnection(ADOConnLocal)
+                mGlob.CloseConnection(ADOConnLocal)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(ADOConnLocal)
+                mGlob.CloseDBConnectionEx(ADOConnLocal)
             End If
         End If
 
@@ -332,7 +332,7 @@ Partial Friend Class ShareSelectionForm
                     Else
                         My.Forms.MainForm.MessageLabel.Text = "Loading selected servers..."
                         If gobjReportInfo.IsPermissionsReport = False Then
-                            LoadSelectedServers(tvwEnterprise, ScanProfileName, gobjReportInfo.IsStandardReport)
+                            RestoreScheduledHostSelection(tvwEnterprise, ScanProfileName, gobjReportInfo.IsStandardReport)
                         Else
 
                         End If
@@ -361,7 +361,7 @@ ErrHandler:
         ' Resume clears the error after logging, so the failure does not leave this handler.
         Resume ExitProc
 ExitProc:
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
 

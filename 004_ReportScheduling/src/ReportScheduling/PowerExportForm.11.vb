@@ -151,7 +151,7 @@ Partial Friend Class PowerExportForm
         End If
         ' The end date is shown only when ending is enabled and a date is present.
         If objSchedule.m_blnEndDate Then
-            If Not DomainTreeHelpers.ISEmpty(objSchedule.m_strEndDate) Then
+            If Not mGlob.ISEmpty(objSchedule.m_strEndDate) Then
                 lblSelected.Text = lblSelected.Text & " and ending " & FormatDateTime(objSchedule.m_strEndDate, DateFormat.GeneralDate)
             End If
         End If

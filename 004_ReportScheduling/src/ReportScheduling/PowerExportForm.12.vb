@@ -26,17 +26,17 @@ Private Sub DeleteStaleScheduleRows(ByRef txtCtrl As Object, ByRef SaveSearch As
 
     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
         cn = CreateObject("ADODB.Connection")
-        blnissave = DomainTreeHelpers.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+        blnissave = mGlob.OpenConnection(cn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 
     ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-        blnissave = DomainTreeHelpers.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+        blnissave = mGlob.OpenDBConnectionEx(cn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
         ' Only SQL Server gets a table-name prefix; on Access strlSQL stays empty, so the
         ' bracketed names are bare.
         strlSQL = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
     End If
     ' If the connection did not open, nothing is deleted and no error is raised.
     If blnissave = True Then
-        If DomainTreeHelpers.ISEmpty(TaskName) = False Then
+        If mGlob.ISEmpty(TaskName) = False Then
             ' 128 is ADO's adExecuteNoRecords, so no recordset is built for these deletes.
             cn.Execute("Delete from [" & strlSQL & "tblScheduledReports] where [TaskName] = " _
                   & mGlob.Quotes(TaskName) & " and  [Report Name] not in (" & strReportList & ")", , 128S)
@@ -49,7 +49,7 @@ Private Sub DeleteStaleScheduleRows(ByRef txtCtrl As Object, ByRef SaveSearch As
         ' SaveSearch chooses the scan-option and host-list tables. Otherwise the criteria tables
         ' are cleared, and they match on ReportID rather than Report Name.
         If SaveSearch Then
-            If DomainTreeHelpers.ISEmpty(TaskName) = False Then
+            If mGlob.ISEmpty(TaskName) = False Then
 
                 cn.Execute("Delete from [" & strlSQL & "tblDomainScanOption] where [TaskName] = " _
                   & mGlob.Quotes(TaskName) & " and [Report Name] not in (" & strReportList & ")", , 128S)
@@ -64,7 +64,7 @@ Private Sub DeleteStaleScheduleRows(ByRef txtCtrl As Object, ByRef SaveSearch As
 
             End If
         Else
-            If DomainTreeHelpers.ISEmpty(TaskName) = False Then
+            If mGlob.ISEmpty(TaskName) = False Then
                 cn.Execute("Delete from [" & strlSQL & "tblCriteria1] where [TaskName] = " _
                          & mGlob.Quotes(TaskName) & " and [ReportID] not in (" & strReportList & ")", , 128S)
                 cn.Execute("Delete from [" & strlSQL & "tblCriteria2] where [TaskName] = " _
@@ -75,9 +75,9 @@ Private Sub DeleteStaleScheduleRows(ByRef txtCtrl As Object, ByRef SaveSearch As
             End If
         End If
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-            DomainTreeHelpers.CloseConnection(cn)
+            mGlob.CloseConnection(cn)
         Else
-            Call DomainTreeHelpers.CloseDBConnectionEx(cn)
+            Call mGlob.CloseDBConnectionEx(cn)
         End If
     End If
     cn = Nothing

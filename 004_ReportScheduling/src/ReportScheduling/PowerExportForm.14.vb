@@ -35,15 +35,15 @@ Partial Friend Class PowerExportForm
 
         ' Window redraw for the list stays frozen until the LockWindowUpdate(0) call near the end.
         ' On Error Resume Next lets every path reach that release, so it must stay the last step.
-        DomainTreeHelpers.LockWindowUpdate(CType(objListView.Handle, System.IntPtr).ToInt32)
+        mGlob.LockWindowUpdate(CType(objListView.Handle, System.IntPtr).ToInt32)
 
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
             objCon = CreateObject("ADODB.Connection")
-            blnOK = DomainTreeHelpers.OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            blnOK = mGlob.OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
-            blnOK = DomainTreeHelpers.OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+            blnOK = mGlob.OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strTableName2 = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
 
@@ -57,10 +57,10 @@ Partial Friend Class PowerExportForm
 
                 objRstItems = CreateObject("ADODB.Recordset")
                 blnRecOpen =
-                    DomainTreeHelpers.OpenRecordSet(objRstItems, strSql, objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                    mGlob.OpenRecordSet(objRstItems, strSql, objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
-                blnRecOpen = DomainTreeHelpers.OpenRecordsetEx(objCon, objRstItems, strSql)
+                blnRecOpen = mGlob.OpenRecordsetEx(objCon, objRstItems, strSql)
             End If
 
             If blnRecOpen Then
@@ -160,23 +160,23 @@ Partial Friend Class PowerExportForm
                 ' opened them.
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
-                    DomainTreeHelpers.CloseRecordset(objRstItems)
+                    mGlob.CloseRecordset(objRstItems)
                 Else
 
-                    DomainTreeHelpers.CloseRecordsetEx(objRstItems)
+                    mGlob.CloseRecordsetEx(objRstItems)
                 End If
             End If
 
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
-                DomainTreeHelpers.CloseConnection(objCon)
+                mGlob.CloseConnection(objCon)
             Else
 
-                DomainTreeHelpers.CloseDBConnectionEx(objCon)
+                mGlob.CloseDBConnectionEx(objCon)
             End If
         End If
 
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = Cursors.Default
     End Sub
 
@@ -232,12 +232,12 @@ Partial Friend Class PowerExportForm
 
         ' The Permission category lists every report name of that category as a root. Any other
         ' category shows a single root: the last selected report, or else GetReportCategory().
-        If defaultCategoryID = DataHandler.Report_Categories.Permission Then
+        If defaultCategoryID = ReportCategory.BuiltinReportCategory_PERMISSIONS_REPORTS Then
 
             arrReports = objReportsXMLHandler.GetReportCategoryNamesForID(defaultCategoryID)
         Else
 
-            If DomainTreeHelpers.ISEmpty(Me._lastSelectedReport) = False Then
+            If mGlob.ISEmpty(Me._lastSelectedReport) = False Then
 
                 ReDim arrReports(0)
                 arrReports(0) = Me._lastSelectedReport
@@ -297,7 +297,7 @@ Partial Friend Class PowerExportForm
             Me.tvwReports.Refresh()
             ' For Permission, the first root is selected and passed to the same handler as a user
             ' click. The synthetic args carry no button, zero clicks and position 0,0.
-            If (defaultCategoryID = DataHandler.Report_Categories.Permission) Then
+            If (defaultCategoryID = ReportCategory.BuiltinReportCategory_PERMISSIONS_REPORTS) Then
 
                 tvwReports.SelectedNode = tvwReports.Nodes(0)
                 ReportTreeNodeCheck(tvwReports, New System.Windows.Forms.TreeNodeMouseClickEventArgs(tvwReports.SelectedNode, System.Windows.Forms.MouseButtons.None, 0, 0, 0))
@@ -478,17 +478,17 @@ Partial Friend Class PowerExportForm
         Dim strTableName2 As String = String.Empty
 
 		System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-		DomainTreeHelpers.LockWindowUpdate(objListView.Handle.ToInt32)
+		mGlob.LockWindowUpdate(objListView.Handle.ToInt32)
 		' Cleared first, so the control stays empty when no rows match.
 		objListView.Text = String.Empty
 		blnOK = False
 		
 		If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 			objCon = CreateObject("ADODB.Connection")
-			blnOK = DomainTreeHelpers.OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+			blnOK = mGlob.OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 		ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
-            blnOK = DomainTreeHelpers.OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+            blnOK = mGlob.OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strTableName2 = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
 
@@ -502,10 +502,10 @@ Partial Friend Class PowerExportForm
 
                 objRstItems = CreateObject("ADODB.Recordset")
                 blnRecOpen =
-                    DomainTreeHelpers.OpenRecordSet(objRstItems, strSql, objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                    mGlob.OpenRecordSet(objRstItems, strSql, objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
-                blnRecOpen = DomainTreeHelpers.OpenRecordsetEx(objCon, objRstItems, strSql)
+                blnRecOpen = mGlob.OpenRecordsetEx(objCon, objRstItems, strSql)
             End If
 
             If blnRecOpen Then
@@ -530,23 +530,23 @@ Partial Friend Class PowerExportForm
 
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
-                    DomainTreeHelpers.CloseRecordset(objRstItems)
+                    mGlob.CloseRecordset(objRstItems)
                 Else
 
-                    DomainTreeHelpers.CloseRecordsetEx(objRstItems)
+                    mGlob.CloseRecordsetEx(objRstItems)
                 End If
             End If
 
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
-                DomainTreeHelpers.CloseConnection(objCon)
+                mGlob.CloseConnection(objCon)
             Else
 
-                DomainTreeHelpers.CloseDBConnectionEx(objCon)
+                mGlob.CloseDBConnectionEx(objCon)
             End If
         End If
 
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = Cursors.Default
 
     End Sub

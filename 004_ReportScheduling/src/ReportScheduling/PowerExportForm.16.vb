@@ -85,7 +85,7 @@ Partial Friend Class PowerExportForm
 				If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 					Zap("tblAccountsList", StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), "[ReportID] = " & Quotes(tvwReports.SelectedNode.Name) & " And [Account Name] = " & Quotes(lvwSelectedAccounts.SelectedItems(0).Text))
 				Else
-					If ADConnectionManager.BackEndDatabase = eDBMode.SQLDB Then
+					If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 						ZapSQLTable("[" & StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo") & "tblAccountsList]", StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"), "[ReportID] = " & Quotes(tvwReports.SelectedNode.Name) & " And [Account Name] = " & Quotes(lvwSelectedAccounts.SelectedItems(0).Text))
 					End If
 				End If
@@ -406,7 +406,7 @@ L0:
 					objEnumerator.GObj_DataHandler = StartupHelpers.GObj_DataHandler
 					If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 						StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-					ElseIf ADConnectionManager.BackEndDatabase = eDBMode.SQLDB Then 
+					ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then 
 						StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
 					End If
 					' The client-side cursor makes RecordCount a real row count; a forward-only

@@ -377,18 +377,18 @@ Partial Friend Class PowerExportForm
 
         On Error GoTo ErrorHandler
 
-        My.Forms.MainForm.dlgComDlg.FileName = ""
-        My.Forms.MainForm.dlgComDlg.Filter = "Text Documents (*.txt)|*.txt"
+        My.Forms.MainForm.dlgOpen.FileName = ""
+        My.Forms.MainForm.dlgOpen.Filter = "Text Documents (*.txt)|*.txt"
 
-        If My.Forms.MainForm.dlgComDlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            _exportFolder = My.Forms.MainForm.dlgComDlg.FileName
+        If My.Forms.MainForm.dlgOpen.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            _exportFolder = My.Forms.MainForm.dlgOpen.FileName
         End If
 
         If IsNothing(_exportFolder) = False Then
             mobjProcessingDialog = New ProgressDialogController
             mobjProcessingDialog.DialogCaption = "Importing..."
             mobjProcessingDialog.DataCollectorObject = Me
-            mobjProcessingDialog.ProgressDialog = My.Forms.frmProgressDialog
+            mobjProcessingDialog.ProgressDialog = My.Forms.ProgressDialogForm
             mobjProcessingDialog.ShowDialog()
         End If
 

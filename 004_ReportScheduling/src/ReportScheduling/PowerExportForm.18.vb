@@ -26,11 +26,11 @@ Partial Friend Class PowerExportForm
 
             Case (mGlob.DatabaseOption.MDB)
                 dbconn = CreateObject("ADODB.Connection")
-                res = DomainTreeHelpers.OpenConnection(dbconn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+                res = mGlob.OpenConnection(dbconn, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 
             Case (mGlob.DatabaseOption.SQL)
 
-                res = DomainTreeHelpers.OpenDBConnectionEx(dbconn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+                res = mGlob.OpenDBConnectionEx(dbconn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                 appname = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
 
         End Select
@@ -39,11 +39,11 @@ Partial Friend Class PowerExportForm
             Select Case (ADConnectionManager.BackEndDatabase)
                 Case (mGlob.DatabaseOption.MDB)
                     rs = CreateObject("ADODB.Recordset")
-                    isADmangercore = DomainTreeHelpers.OpenRecordSet(rs, "Select * from [tblScheduledReports]", dbconn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                    isADmangercore = mGlob.OpenRecordSet(rs, "Select * from [tblScheduledReports]", dbconn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
                 Case (mGlob.DatabaseOption.SQL)
                     ' On SQL Server the table name carries the prefix from GetTableResName, so the
                     ' query reads "[" & prefix & "tblScheduledReports]".
-                    isADmangercore = DomainTreeHelpers.OpenRecordsetEx(dbconn, rs, "Select * from [" & appname & "tblScheduledReports]")
+                    isADmangercore = mGlob.OpenRecordsetEx(dbconn, rs, "Select * from [" & appname & "tblScheduledReports]")
             End Select
             If (isADmangercore = True) Then
                 Do Until (rs.EOF)
@@ -73,18 +73,18 @@ Partial Friend Class PowerExportForm
                 Select Case (ADConnectionManager.BackEndDatabase)
 
                     Case (mGlob.DatabaseOption.MDB)
-                        DomainTreeHelpers.CloseRecordset(rs, True)
+                        mGlob.CloseRecordset(rs, True)
                     Case (mGlob.DatabaseOption.SQL)
-                        DomainTreeHelpers.CloseRecordsetEx(rs)
+                        mGlob.CloseRecordsetEx(rs)
                 End Select
             End If
 
             Select Case (ADConnectionManager.BackEndDatabase)
 
                 Case (mGlob.DatabaseOption.MDB)
-                    DomainTreeHelpers.CloseConnection(dbconn)
+                    mGlob.CloseConnection(dbconn)
                 Case (mGlob.DatabaseOption.SQL)
-                    DomainTreeHelpers.CloseDBConnectionEx(dbconn)
+                    mGlob.CloseDBConnectionEx(dbconn)
             End Select
         End If
     End Function
@@ -345,14 +345,14 @@ Partial Friend Class PowerExportForm
 
                 res = True
                 If String.IsNullOrEmpty(email) Then
-                    DomainTreeHelpers.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", tobeChecked, "E-mail", ToolTipIcon.Info)
-                    DomainTreeHelpers.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", tobeChecked, "E-mail", ToolTipIcon.Info)
+                    mGlob.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", tobeChecked, "E-mail", ToolTipIcon.Info)
+                    mGlob.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", tobeChecked, "E-mail", ToolTipIcon.Info)
                     res = False
                 End If
 
             Else
-                DomainTreeHelpers.ShowTip(ToolTip1, "Enter a value for From address.", tobeChecked, "E-mail", ToolTipIcon.Info)
-                DomainTreeHelpers.ShowTip(ToolTip1, "Enter a value for From address.", tobeChecked, "E-mail", ToolTipIcon.Info)
+                mGlob.ShowTip(ToolTip1, "Enter a value for From address.", tobeChecked, "E-mail", ToolTipIcon.Info)
+                mGlob.ShowTip(ToolTip1, "Enter a value for From address.", tobeChecked, "E-mail", ToolTipIcon.Info)
                 res = False
             End If
 
@@ -394,14 +394,14 @@ Partial Friend Class PowerExportForm
 
                 res = True
                 If String.IsNullOrEmpty(email) Then
-                    DomainTreeHelpers.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", tobeChecked, "E-mail", ToolTipIcon.Info)
-                    DomainTreeHelpers.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", tobeChecked, "E-mail", ToolTipIcon.Info)
+                    mGlob.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", tobeChecked, "E-mail", ToolTipIcon.Info)
+                    mGlob.ShowTip(ToolTip1, "Enter a valid From address in someone@example.com format.", tobeChecked, "E-mail", ToolTipIcon.Info)
                     res = False
                 End If
 
             Else
-                DomainTreeHelpers.ShowTip(ToolTip1, "Enter a value for From address.", tobeChecked, "E-mail", ToolTipIcon.Info)
-                DomainTreeHelpers.ShowTip(ToolTip1, "Enter a value for From address.", tobeChecked, "E-mail", ToolTipIcon.Info)
+                mGlob.ShowTip(ToolTip1, "Enter a value for From address.", tobeChecked, "E-mail", ToolTipIcon.Info)
+                mGlob.ShowTip(ToolTip1, "Enter a value for From address.", tobeChecked, "E-mail", ToolTipIcon.Info)
                 res = False
             End If
 

@@ -154,9 +154,9 @@ Partial Friend Class PowerExportForm
         Dim strTableResName As String = String.Empty
         If ADConnectionManager.BackEndDatabase = 0 Then
             cnScannedItems = CreateObject("ADODB.Connection")
-            Ret = DomainTreeHelpers.OpenConnection(cnScannedItems, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            Ret = mGlob.OpenConnection(cnScannedItems, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            Ret = DomainTreeHelpers.OpenDBConnectionEx(cnScannedItems, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+            Ret = mGlob.OpenDBConnectionEx(cnScannedItems, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
         '------------------------------------------------------------------------------------------------------
@@ -171,10 +171,10 @@ Partial Friend Class PowerExportForm
                 tScannedItems = CreateObject("ADODB.Recordset")
                 ' "where 1=2" returns no rows; the empty recordset is only used to add new rows
                 ' with the table's columns.
-                myAconnection = DomainTreeHelpers.OpenRecordSet(tScannedItems, "Select * from tblHostsListForObjectEnum where 1=2", cnScannedItems, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                myAconnection = mGlob.OpenRecordSet(tScannedItems, "Select * from tblHostsListForObjectEnum where 1=2", cnScannedItems, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                myAconnection = DomainTreeHelpers.OpenRecordsetEx(cnScannedItems, tScannedItems, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2")
+                myAconnection = mGlob.OpenRecordsetEx(cnScannedItems, tScannedItems, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2")
 
             End If
 
@@ -194,9 +194,9 @@ Partial Friend Class PowerExportForm
                 Next
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call DomainTreeHelpers.CloseRecordset(tScannedItems, True)
+                    Call mGlob.CloseRecordset(tScannedItems, True)
                 Else
-                    Call DomainTreeHelpers.CloseRecordsetEx(tScannedItems)
+                    Call mGlob.CloseRecordsetEx(tScannedItems)
                 End If
 
             End If
@@ -204,9 +204,9 @@ Partial Friend Class PowerExportForm
             ' The connection is closed only when it was opened, because this block is inside the
             ' Ret check.
             If ADConnectionManager.BackEndDatabase = 0 Then
-                Call DomainTreeHelpers.CloseConnection(cnScannedItems)
+                Call mGlob.CloseConnection(cnScannedItems)
             Else
-                Call DomainTreeHelpers.CloseDBConnectionEx(cnScannedItems)
+                Call mGlob.CloseDBConnectionEx(cnScannedItems)
             End If
         End If
 
@@ -233,7 +233,7 @@ Partial Friend Class PowerExportForm
                         ' tblStatus keeps sources in UNC form, so host "SRV01" is matched as
                         ' "\\SRV01".
                         strQuery = "Select * from [" & strTableResName & "tblStatus] where [Src] = " & mGlob.Quotes("\\" & strHost) & "  And [ReportName] = " & mGlob.Quotes(strReportName)
-                        If Not DomainTreeHelpers.HasData(strQuery, strDBName) Then
+                        If Not mGlob.HasData(strQuery, strDBName) Then
                             If Not String.IsNullOrEmpty(strHost) Then
                                 If Not lstMissingHosts.Contains(strHost) Then lstMissingHosts.Add(strHost)
                             End If
@@ -323,7 +323,7 @@ Partial Friend Class PowerExportForm
         If chkLocalGroup.CheckState = CheckState.Checked Then
             strAccountTypes = strAccountTypes & "'" & chkLocalGroup.Text & "',"
         End If
-        If Not DomainTreeHelpers.ISEmpty(strAccountTypes) Then
+        If Not mGlob.ISEmpty(strAccountTypes) Then
             ' Drops the trailing comma. For example, with only User checked, "'User'," becomes
             ' "'User'".
             strAccountTypes = Strings.Left(strAccountTypes, Len(strAccountTypes) - 1)
@@ -353,12 +353,12 @@ Partial Friend Class PowerExportForm
             ' example, SRV1 and O'HARA become '\\SRV1','\\O''HARA'.
             StrComputerNames = StrComputerNames & "'" & "\\" & Replace(NodeObj, "'", "''") & "',"
         Next
-        If Not DomainTreeHelpers.ISEmpty(StrComputerNames) Then
+        If Not mGlob.ISEmpty(StrComputerNames) Then
             StrComputerNames = Strings.Left(StrComputerNames, Len(StrComputerNames) - 1)
         End If
 
         If ADConnectionManager.BackEndDatabase = 0 Then
-            If DomainTreeHelpers.ISEmpty(strFilter) Then
+            If mGlob.ISEmpty(strFilter) Then
                 ' Rows are sorted by account name only when a type filter is applied.
                 strQuery = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in ( " & StrComputerNames & ")"
 
@@ -368,7 +368,7 @@ Partial Friend Class PowerExportForm
 
         Else
 
-            If DomainTreeHelpers.ISEmpty(strFilter) Then
+            If mGlob.ISEmpty(strFilter) Then
                 ' The SQL backend reads EnumerationtblAllAccounts from the database named in
                 ' strDBName instead of tblAllAccounts.
                 strQuery = "Select distinct [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] in ( " & StrComputerNames & ")"
@@ -399,13 +399,13 @@ Partial Friend Class PowerExportForm
             cnsqlDb = New SqlConnection
             mycmdDataAdapter = Nothing
             objgrdview.DataSource = Nothing
-            If DomainTreeHelpers.OpenSQLConnection(cnsqlDb, strDBName) Then
+            If mGlob.OpenSQLConnection(cnsqlDb, strDBName) Then
                 mycmdDataAdapter = New SqlClient.SqlDataAdapter(strQuery, cnsqlDb)
                 mySqlDataSet = New DataSet()
                 mycmdDataAdapter.Fill(mySqlDataSet, "ResultTable")
                 objgrdview.DataSource = mySqlDataSet.Tables("ResultTable")
             End If
-            DomainTreeHelpers.CloseSQLConnection(cnsqlDb, False)
+            mGlob.CloseSQLConnection(cnsqlDb, False)
         End If
     End Sub
 
@@ -428,9 +428,9 @@ Partial Friend Class PowerExportForm
             Cursor.Current = Cursors.WaitCursor
             If ADConnectionManager.BackEndDatabase = 0 Then
                 cnADO = CreateObject("ADODB.Connection")
-                blnConnAD = DomainTreeHelpers.OpenConnection(cnADO, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+                blnConnAD = mGlob.OpenConnection(cnADO, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
             ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                blnConnAD = DomainTreeHelpers.OpenDBConnectionEx(cnADO, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+                blnConnAD = mGlob.OpenDBConnectionEx(cnADO, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                 strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
             End If
 
@@ -438,9 +438,9 @@ Partial Friend Class PowerExportForm
             If blnConnAD Then
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     rsTempSchedInfo = CreateObject("ADODB.Recordset")
-                    blnRec = DomainTreeHelpers.OpenRecordSet(rsTempSchedInfo, StrProfileQuery, cnADO, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                    blnRec = mGlob.OpenRecordSet(rsTempSchedInfo, StrProfileQuery, cnADO, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                    blnRec = DomainTreeHelpers.OpenRecordsetEx(cnADO, rsTempSchedInfo, StrProfileQuery)
+                    blnRec = mGlob.OpenRecordsetEx(cnADO, rsTempSchedInfo, StrProfileQuery)
                 End If
                 If blnRec = True Then
                     blnRet = rsTempSchedInfo.EOF
@@ -460,22 +460,22 @@ Partial Friend Class PowerExportForm
                     Loop
 
                     If ADConnectionManager.BackEndDatabase = 0 Then
-                        Call DomainTreeHelpers.CloseRecordset(rsTempSchedInfo, True)
+                        Call mGlob.CloseRecordset(rsTempSchedInfo, True)
                     Else
-                        Call DomainTreeHelpers.CloseRecordsetEx(rsTempSchedInfo)
+                        Call mGlob.CloseRecordsetEx(rsTempSchedInfo)
                     End If
 
                 End If
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call DomainTreeHelpers.CloseConnection(cnADO)
+                    Call mGlob.CloseConnection(cnADO)
                 Else
-                    Call DomainTreeHelpers.CloseDBConnectionEx(cnADO)
+                    Call mGlob.CloseDBConnectionEx(cnADO)
                 End If
             End If
 
             ' Passing 0 releases any window-update lock that is held.
-            DomainTreeHelpers.LockWindowUpdate(0)
+            mGlob.LockWindowUpdate(0)
             Cursor.Current = Cursors.Default
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerExport", "LoadSelectedProfileForObjectEnum")
@@ -501,7 +501,7 @@ Partial Friend Class PowerExportForm
 
         If Not String.IsNullOrEmpty(strAccount) Then
 
-            bIsValidAccount = DomainTreeHelpers.IsValidAccountName(strAccount)
+            bIsValidAccount = mGlob.IsValidAccountName(strAccount)
         End If
 
 

@@ -340,7 +340,7 @@ Partial Friend Class PowerExportForm
     End Function
 
     Private Sub cmdBrowse_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdBrowse.Click
-        Dim frmAccLdDlg As NTFSMANAGER.frmAccLoadDlg = New NTFSMANAGER.frmAccLoadDlg
+        Dim frmAccLdDlg As NTFSManagerDomainScanner.frmAccLoadDlg = New NTFSManagerDomainScanner.frmAccLoadDlg
         Dim cmdValue As DialogResult = New DialogResult
 
         Try

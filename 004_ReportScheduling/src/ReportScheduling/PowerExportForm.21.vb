@@ -36,8 +36,8 @@ Partial Friend Class PowerExportForm
 
             objConn = CreateObject("ADODB.Connection")
             objRs = CreateObject("ADODB.Recordset")
-            If DomainTreeHelpers.OpenConnection(objConn, strDBName) Then
-                If DomainTreeHelpers.OpenRecordSet(objRs, strQuery, objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockBatchOptimistic) Then
+            If mGlob.OpenConnection(objConn, strDBName) Then
+                If mGlob.OpenRecordSet(objRs, strQuery, objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockBatchOptimistic) Then
                     Do While Not objRs.EOF
                         ' Once the task is saved, filling stops partway through the rows; the
                         ' connection below is still closed.
@@ -57,12 +57,12 @@ Partial Friend Class PowerExportForm
             End If
             ' This is called whether or not the open succeeded; in the SQL Server branch the close
             ' runs only after a successful open.
-            DomainTreeHelpers.CloseConnection(objConn)
+            mGlob.CloseConnection(objConn)
 
         ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
 
-            If DomainTreeHelpers.OpenDBConnectionEx(objConn, strDBName) Then
-                If DomainTreeHelpers.OpenRecordsetEx(objConn, objRs, strQuery) Then
+            If mGlob.OpenDBConnectionEx(objConn, strDBName) Then
+                If mGlob.OpenRecordsetEx(objConn, objRs, strQuery) Then
                     Do While Not objRs.EOF
                         If _isTaskSaved Then Exit Do
                         If Not DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, objRs("Account Name").value.ToString) Then
@@ -72,7 +72,7 @@ Partial Friend Class PowerExportForm
                         objRs.MoveNext()
                     Loop
                 End If
-                DomainTreeHelpers.CloseDBConnectionEx(objConn)
+                mGlob.CloseDBConnectionEx(objConn)
             End If
 
         End If
@@ -120,8 +120,8 @@ Partial Friend Class PowerExportForm
 
             objConn = CreateObject("ADODB.Connection")
             objRs = CreateObject("ADODB.Recordset")
-            If DomainTreeHelpers.OpenConnection(objConn, strDBName) Then
-                If DomainTreeHelpers.OpenRecordSet(objRs, strQuery, objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockBatchOptimistic) Then
+            If mGlob.OpenConnection(objConn, strDBName) Then
+                If mGlob.OpenRecordSet(objRs, strQuery, objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockBatchOptimistic) Then
                     Do While Not objRs.EOF
                         If _isTaskSaved Then Exit Do
                         If Not DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, objRs("Account Name").value.ToString) Then
@@ -132,12 +132,12 @@ Partial Friend Class PowerExportForm
                     Loop
                 End If
             End If
-            DomainTreeHelpers.CloseConnection(objConn)
+            mGlob.CloseConnection(objConn)
 
         ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
 
-            If DomainTreeHelpers.OpenDBConnectionEx(objConn, strDBName) Then
-                If DomainTreeHelpers.OpenRecordsetEx(objConn, objRs, strQuery) Then
+            If mGlob.OpenDBConnectionEx(objConn, strDBName) Then
+                If mGlob.OpenRecordsetEx(objConn, objRs, strQuery) Then
                     Do While Not objRs.EOF
                         If _isTaskSaved Then Exit Do
                         If Not DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, objRs("Account Name").value.ToString) Then
@@ -147,7 +147,7 @@ Partial Friend Class PowerExportForm
                         objRs.MoveNext()
                     Loop
                 End If
-                DomainTreeHelpers.CloseDBConnectionEx(objConn)
+                mGlob.CloseDBConnectionEx(objConn)
             End If
 
         End If
@@ -218,13 +218,13 @@ Partial Friend Class PowerExportForm
         If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
 
             objROMDB = CreateObject("ADODB.Connection")
-            bTableOpen = DomainTreeHelpers.OpenConnection(objROMDB, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            bTableOpen = mGlob.OpenConnection(objROMDB, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 
         ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
 
             ' For SQL Server, strRes is a prefix placed before the table name. For the local store
             ' it stays empty and the bare table name is used.
-            bTableOpen = DomainTreeHelpers.OpenDBConnectionEx(objROMDB, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+            bTableOpen = mGlob.OpenDBConnectionEx(objROMDB, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strRes = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
 
         End If
@@ -250,11 +250,11 @@ Partial Friend Class PowerExportForm
                     objRs = CreateObject("ADODB.Recordset")
                     ' "1=2" opens the table with its columns but no rows, so AddNew can append
                     ' without reading existing data.
-                    bRecordSetOpen = DomainTreeHelpers.OpenRecordSet(objRs, "Select * from tblHostsListForObjectEnum where 1=2", objROMDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    bRecordSetOpen = mGlob.OpenRecordSet(objRs, "Select * from tblHostsListForObjectEnum where 1=2", objROMDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
                 ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
 
-                    bRecordSetOpen = DomainTreeHelpers.OpenRecordsetEx(objROMDB, objRs, "Select * from [" & strRes & "tblHostsListForObjectEnum] where 1=2")
+                    bRecordSetOpen = mGlob.OpenRecordsetEx(objROMDB, objRs, "Select * from [" & strRes & "tblHostsListForObjectEnum] where 1=2")
 
                 End If
 
@@ -274,11 +274,11 @@ Partial Friend Class PowerExportForm
                     objRs.Update()
                     If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
 
-                        DomainTreeHelpers.CloseRecordset(objRs, True)
+                        mGlob.CloseRecordset(objRs, True)
 
                     Else
 
-                        DomainTreeHelpers.CloseRecordsetEx(objRs)
+                        mGlob.CloseRecordsetEx(objRs)
 
                     End If
 
@@ -295,11 +295,11 @@ Partial Friend Class PowerExportForm
                 If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
 
                     objRs = CreateObject("ADODB.Recordset")
-                    bRecordSetOpen = DomainTreeHelpers.OpenRecordSet(objRs, "Select * from tblHostsListForObjectEnum where 1=2", objROMDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    bRecordSetOpen = mGlob.OpenRecordSet(objRs, "Select * from tblHostsListForObjectEnum where 1=2", objROMDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
                 ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
 
-                    bRecordSetOpen = DomainTreeHelpers.OpenRecordsetEx(objROMDB, objRs, "Select * from [" & strRes & "tblHostsListForObjectEnum] where 1=2")
+                    bRecordSetOpen = mGlob.OpenRecordsetEx(objROMDB, objRs, "Select * from [" & strRes & "tblHostsListForObjectEnum] where 1=2")
                 End If
 
                 If bRecordSetOpen Then
@@ -314,11 +314,11 @@ Partial Friend Class PowerExportForm
                     objRs.Update()
                     If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
 
-                        DomainTreeHelpers.CloseRecordset(objRs, True)
+                        mGlob.CloseRecordset(objRs, True)
 
                     Else
 
-                        DomainTreeHelpers.CloseRecordsetEx(objRs)
+                        mGlob.CloseRecordsetEx(objRs)
 
                     End If
                 End If
@@ -326,11 +326,11 @@ Partial Friend Class PowerExportForm
 
             If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
 
-                DomainTreeHelpers.CloseConnection(objROMDB)
+                mGlob.CloseConnection(objROMDB)
 
             Else
 
-                DomainTreeHelpers.CloseDBConnectionEx(objROMDB)
+                mGlob.CloseDBConnectionEx(objROMDB)
 
             End If
 
@@ -359,11 +359,11 @@ Partial Friend Class PowerExportForm
         If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
 
             objROMDB = CreateObject("ADODB.Connection")
-            bTableOpen = DomainTreeHelpers.OpenConnection(objROMDB, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            bTableOpen = mGlob.OpenConnection(objROMDB, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 
         ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
 
-            bTableOpen = DomainTreeHelpers.OpenDBConnectionEx(objROMDB, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+            bTableOpen = mGlob.OpenDBConnectionEx(objROMDB, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strRes = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
 
         End If
@@ -376,11 +376,11 @@ Partial Friend Class PowerExportForm
             If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
 
                 objRs = CreateObject("ADODB.Recordset")
-                bRecordsetOpen = DomainTreeHelpers.OpenRecordSet(objRs, strQuery, objROMDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                bRecordsetOpen = mGlob.OpenRecordSet(objRs, strQuery, objROMDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
 
             ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
 
-                bRecordsetOpen = DomainTreeHelpers.OpenRecordsetEx(objROMDB, objRs, strQuery)
+                bRecordsetOpen = mGlob.OpenRecordsetEx(objROMDB, objRs, strQuery)
 
             End If
 
@@ -416,28 +416,28 @@ Partial Friend Class PowerExportForm
 
                 If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
 
-                    DomainTreeHelpers.CloseRecordset(objRs, True)
+                    mGlob.CloseRecordset(objRs, True)
 
                 Else
 
-                    DomainTreeHelpers.CloseRecordsetEx(objRs)
+                    mGlob.CloseRecordsetEx(objRs)
 
                 End If
             End If
 
             If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
 
-                DomainTreeHelpers.CloseConnection(objROMDB)
+                mGlob.CloseConnection(objROMDB)
 
             Else
 
-                DomainTreeHelpers.CloseDBConnectionEx(objROMDB)
+                mGlob.CloseDBConnectionEx(objROMDB)
 
             End If
         End If
 
         ' Passing 0 releases any window that was locked from redrawing.
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         Cursor.Current = Cursors.Default
     End Sub
 

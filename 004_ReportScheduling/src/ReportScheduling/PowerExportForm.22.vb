@@ -93,7 +93,7 @@ Partial Friend Class PowerExportForm
     Private Sub HandleDomainTreeLoad(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles OpenButton.Click
         ' The domain tree is refilled only in LoadFromAD mode; other modes leave the tree as it
         ' is.
-        If ADConnectionManager.EnumerationMode = TreeIteratorOption.TreeIteratorOption_LoadFromAD Then
+        If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
             Dim strDomain As String = "", blnRootNeedsConnect As Boolean = False
             ADConnectionManager.GetBindingOptions(strDomain, blnRootNeedsConnect, Nothing)
             DomainTreeHelpers.FillTreeWithDomainsEX(DetailTreeView, False, False, "computers", True)

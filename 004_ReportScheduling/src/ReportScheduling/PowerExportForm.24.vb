@@ -14,6 +14,20 @@ Partial Friend Class PowerExportForm
         BuiltinReportCategory_DOMAIN_USER_RESOURCE_REPORTS = 1
         BuiltinReportCategory_PERMISSIONS_REPORTS = 2
     End Enum
+    ''' <summary>
+    ''' The task schedule type codes kept in TaskSchedule.m_lScheduleType (the numbers
+    ''' ArchiveExportForm writes and DomainTreeHelpers' task scheduler code reads).
+    ''' </summary>
+    Private Enum CScheduleType As Integer
+        CScheduleType_Daily = 0
+        CScheduleType_Weekly = 1
+        CScheduleType_Monthly = 2
+        CScheduleType_MonthlyDOW = 3
+        CScheduleType_Once = 4
+        CScheduleType_OnStartUp = 5
+        CScheduleType_OnLogon = 6
+        CScheduleType_OnIdle = 7
+    End Enum
 
 #Region "Menu handlers for save and load MRU"
     Private Sub OnSavedUserProfileChanged(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles DomainComboBox.SelectedIndexChanged
@@ -79,7 +93,7 @@ Partial Friend Class PowerExportForm
                     ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called
                     ' whatever the back end is; only the chosen result is passed on. This also
                     ' needs a selected report node, or the call throws into the Catch.
-                    DomainTreeHelpers.LoadAccountsListForScanProfilePowerExport(lvwSelectedAccounts, Trim(Me.TxtTaskName.Text), tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseType.MSAccess, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo"))
+                    DomainTreeHelpers.LoadAccountsListForScanProfilePowerExport(lvwSelectedAccounts, Trim(Me.TxtTaskName.Text), tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo"))
                 End If
             End If
         Catch ex As Exception

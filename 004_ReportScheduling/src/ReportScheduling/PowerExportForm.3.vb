@@ -350,11 +350,11 @@ Partial Friend Class PowerExportForm
             NotesTextBox.Text = gTaskSettings.DisplayName
             ReportTypeComboBox.SelectedItem = gTaskSettings.EmailFormat
             ShowDetailsCheckBox.CheckState = CType(IIf(gTaskSettings.ISZIP, System.Windows.Forms.CheckState.Checked, System.Windows.Forms.CheckState.Unchecked), System.Windows.Forms.CheckState)
-            _additionalMailSettings.mailsmtpserver.Text = gTaskSettings.SMTPServer
-            _additionalMailSettings.mailfromaddress.Text = gTaskSettings.FromAddress
-            _additionalMailSettings.mailtxtsubject.Text = gTaskSettings.MailSubject
-            _additionalMailSettings.textemailid.Text = NotesTextBox.Text.Trim
-            _additionalMailSettings.mailbody.Text = gTaskSettings.MailBody
+            _additionalMailSettings.SmtpServerTextBox.Text = gTaskSettings.SMTPServer
+            _additionalMailSettings.FromTextBox.Text = gTaskSettings.FromAddress
+            _additionalMailSettings.SubjectTextBox.Text = gTaskSettings.MailSubject
+            _additionalMailSettings.ToTextBox.Text = NotesTextBox.Text.Trim
+            _additionalMailSettings.MailBodyBox.Text = gTaskSettings.MailBody
         End If
         txtExportPath.Text = gTaskSettings.ExportPath
 

@@ -33,18 +33,18 @@ Partial Friend Class PowerExportForm
             ' any other value, connected stays False and nothing is read.
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 connection = CreateObject("ADODB.Connection")
-                connected = DomainTreeHelpers.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+                connected = mGlob.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                connected = DomainTreeHelpers.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+                connected = mGlob.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                 tablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
             End If
 
             If connected Then
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                     recordset = CreateObject("ADODB.Recordset")
-                    opened = DomainTreeHelpers.OpenRecordSet(recordset, "select Distinct [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address],[Mail Subject], [Mail Body], [SMTP Server], [Is Zip], [Display Name] from tblscheduledreports Where [TaskName] =  " & mGlob.Quotes(taskName), connection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
+                    opened = mGlob.OpenRecordSet(recordset, "select Distinct [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address],[Mail Subject], [Mail Body], [SMTP Server], [Is Zip], [Display Name] from tblscheduledreports Where [TaskName] =  " & mGlob.Quotes(taskName), connection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                    opened = DomainTreeHelpers.OpenRecordsetEx(connection, recordset, "select Distinct [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address],[Mail Subject], [Mail Body], [SMTP Server], [Is Zip], [Display Name] from [" & tablePrefix & "tblscheduledreports] Where [TaskName] =  " & mGlob.Quotes(taskName))
+                    opened = mGlob.OpenRecordsetEx(connection, recordset, "select Distinct [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address],[Mail Subject], [Mail Body], [SMTP Server], [Is Zip], [Display Name] from [" & tablePrefix & "tblscheduledreports] Where [TaskName] =  " & mGlob.Quotes(taskName))
                 End If
 
                 If opened Then
@@ -58,7 +58,7 @@ Partial Friend Class PowerExportForm
                         _reportSettings.ExportFormat = recordset("Export Format").Value
                         ' Printer goes through Nvl with "" as the fallback. The other text columns
                         ' are assigned directly from the field value.
-                        _reportSettings.PrinterName = DomainTreeHelpers.Nvl(recordset("Printer").Value, "")
+                        _reportSettings.PrinterName = mGlob.Nvl(recordset("Printer").Value, "")
                         _reportSettings.EmailReport = (recordset("Email").Value = "Y")
                         _reportSettings.EmailFormat = recordset("Email Format").value
                         _reportSettings.SentAddress = recordset("To Address").value
@@ -77,18 +77,18 @@ Partial Friend Class PowerExportForm
                     End If
 
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                        DomainTreeHelpers.CloseRecordset(recordset, True)
+                        mGlob.CloseRecordset(recordset, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(recordset)
+                        mGlob.CloseRecordsetEx(recordset)
                     End If
                 End If
             End If
 
             ' Runs whenever the name is not blank, even if the open above failed.
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                DomainTreeHelpers.CloseConnection(connection)
+                mGlob.CloseConnection(connection)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(connection)
+                mGlob.CloseDBConnectionEx(connection)
             End If
         End If
     End Sub
@@ -112,12 +112,12 @@ Partial Friend Class PowerExportForm
 
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
             connection = CreateObject("ADODB.Connection")
-            connected = DomainTreeHelpers.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            connected = mGlob.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
             ' This Recordset is replaced by the result of connection.Execute on each pass of the
             ' loop.
             recordset = CreateObject("ADODB.Recordset")
         ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-            connected = DomainTreeHelpers.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+            connected = mGlob.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             tablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
 
@@ -139,9 +139,9 @@ Partial Friend Class PowerExportForm
             ' The connection is closed only when it was opened, and the close call must match the
             ' backend that opened it.
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                DomainTreeHelpers.CloseConnection(connection)
+                mGlob.CloseConnection(connection)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(connection)
+                mGlob.CloseDBConnectionEx(connection)
             End If
         End If
 
@@ -338,7 +338,7 @@ Partial Friend Class PowerExportForm
 
             ElseIf category = ReportCategory.BuiltinReportCategory_PERMISSIONS_REPORTS Then
 
-                NavigateToServerStep()
+                NavigateToStep()
 
             End If
         End If

@@ -252,7 +252,7 @@ Partial Friend Class PowerExportForm
             ElseIf eScrId = ReportCategory.BuiltinReportCategory_PERMISSIONS_REPORTS Then
                 tvwReports.ImageList = ImgListTvw
                 tvwReports.CheckBoxes = False
-                ShowPermissionsStep()
+                NavigateToStep()
             Else
                 ' For an unknown category, show the prompt and select combo item 1 for domain user
                 ' resource tasks, or item 2 otherwise. The combo must hold at least three items.

@@ -96,7 +96,7 @@ Partial Friend Class PowerExportForm
 				Dim sTaskMode As String = String.Empty
 				' sTaskMode stays empty for any other backend and is written to the schedules file
 				' as is.
-				If ADConnectionManager.BackEndDatabase = DBTypes.MDB Then
+				If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 					sTaskMode = "MDB"
 				ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 					sTaskMode = "SQL"

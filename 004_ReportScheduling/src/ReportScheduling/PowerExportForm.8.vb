@@ -321,14 +321,14 @@ Partial Friend Class PowerExportForm
         ' HostList fills one row per scheduled host. FileName shows a single profile row. Any
         ' other value leaves the grid as SetupGridColumns last left it, or untouched.
         Select Case iHostInputType
-            Case HostInputType.HostList
+            Case NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork
                 If eHostType = NTFSManagerCommon.ReportHostTypeEnum.ReportHostTypeDomain Then
                     Call LoadDomainScanRows(dgd, sInternalTabName, blnisScheduleEnabled)
                 ElseIf eHostType = NTFSManagerCommon.ReportHostTypeEnum.ReportHostTypeComputer Then
                     Call LoadServerRows(dgd, sInternalTabName, blnisScheduleEnabled)
                 End If
 
-            Case HostInputType.FileName
+            Case NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile
                 ' sTableQualifier is shown as it stands after GetReportHostInputOption has run.
                 Call AddAppliedProfileRow(dgd, sInternalTabName, blnisScheduleEnabled, sTableQualifier, eHostInputType)
 

@@ -83,7 +83,7 @@ Friend Class ProgressDialog
 
 		sCaption = gProcessingInfo.DialogCaption
 		' An empty caption keeps the designer default.
-		If DomainTreeHelpers.ISEmpty(sCaption) = False Then Me.Text = sCaption
+		If mGlob.ISEmpty(sCaption) = False Then Me.Text = sCaption
 
 		' Text is written to these hidden boxes and copied to the labels in their TextChanged
 		' handlers.

@@ -482,5 +482,20 @@ ErrorHandler:
     Private Sub ProgressDialogController_onReportCollectionCanceled() Handles Me.onReportCollectionCanceled
         mblnCancelButtonClicked = True
     End Sub
+
+    ' The change-history windows' steps (written from their callers in frmCAPHistory and
+    ' frmPermissionsChangeHistory): the overall line while collecting and binding, the item line per
+    ' record.
+    Public Sub StatusForPermissionChangeReport()
+        SetReportDescription("Collecting change history. Please wait...")
+    End Sub
+
+    Public Sub CurrentlyProcessingForChangeReport(ByVal strItem As String)
+        SetReportItemDescription(strItem)
+    End Sub
+
+    Public Sub LoadChangeHistory()
+        SetReportDescription("Loading change history...")
+    End Sub
 End Class
 End Namespace

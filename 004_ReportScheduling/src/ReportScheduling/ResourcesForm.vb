@@ -265,14 +265,14 @@ Partial Friend Class ResourcesForm
         ' and is not extended again on a later load.
         If InStr(Me.Tag, "T") = 0 Then Me.Tag = Me.Tag & "T"
 
-        SetImages(Me, My.Forms.MainForm.iml16by16BMP)
+        SetImages(Me, My.Forms.MainForm.ImageList16x16Bmp)
         SetToolBarButtonsImage(Me.tbrTools, My.Forms.MainForm.img16by16)
 
         Grd1.ColumnCount = 0
         FillTreeWithDomainsEX(tvwEnterprise, False, True, "computers", False)
         ' This replaces the Now set at the start of Load with the time the tree was actually
         ' filled.
-        GDt_TreeLastRefresh = TreeLastRefreshed()
+        GDt_TreeLastRefresh = TreeLastRefreshed
         ' Changing SelectedIndex fires the handler, but the initial tab does not, so it is called
         ' once by hand to populate the first view.
         tabMode_SelectedIndexChanged(tabMode, New System.EventArgs())
@@ -286,7 +286,7 @@ Partial Friend Class ResourcesForm
         If (My.Forms.MainForm.tmrAction.Enabled = True) Then
             ' Example: a 1200-pixel-wide parent gives 1200 - 200 = 1000 before the action-pane
             ' terms are added. The height below gives 900 - 300 = 600 for a 900-pixel parent.
-            Me.Width = Me.Parent.DisplayRectangle.Width - Me.Parent.DisplayRectangle.Width / 6 + (My.Forms.MainForm.fraActionPane.Width) - (My.Forms.MainForm.hjj.Width) - 3
+            Me.Width = Me.Parent.DisplayRectangle.Width - Me.Parent.DisplayRectangle.Width / 6 + (My.Forms.MainForm.fraActionPane.Width) - (My.Forms.MainForm.tbAction.Width) - 3
         Else
             Me.Width = Me.Parent.DisplayRectangle.Width - Me.Parent.DisplayRectangle.Width / 6
         End If
@@ -605,7 +605,7 @@ ErrorHandler:
             ' returns True.
             If ADConnectionManager.EnumerateDomainsInForest Then
                 FillTreeWithDomainsEX(tvwEnterprise, False, True, "computers", False)
-                GDt_TreeLastRefresh = TreeLastRefreshed()
+                GDt_TreeLastRefresh = TreeLastRefreshed
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, mCstrResourceFormName, "tsbmnuAddForest_Click")
@@ -620,7 +620,7 @@ ErrorHandler:
                 ' This differs from AddForestMenu_Click only in the second argument to
                 ' FillTreeWithDomains.
                 FillTreeWithDomainsEX(tvwEnterprise, True, True, "computers", False)
-                GDt_TreeLastRefresh = TreeLastRefreshed()
+                GDt_TreeLastRefresh = TreeLastRefreshed
             End If
 
 
@@ -642,7 +642,7 @@ ErrorHandler:
 
     Private Sub RefreshDomains_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
         FillTreeWithDomainsEX(tvwEnterprise, False, True, "computers", False)
-        GDt_TreeLastRefresh = TreeLastRefreshed()
+        GDt_TreeLastRefresh = TreeLastRefreshed
     End Sub
 
     Private Sub RefreshTree_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)

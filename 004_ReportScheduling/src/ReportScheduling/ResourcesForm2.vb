@@ -314,7 +314,7 @@ Friend Class ResourcesForm2
         If (InStr(Me.Tag, "T")) = 0 Then
             Me.Tag = Me.Tag & "T"
         End If
-        Call SetImages(Me, MainForm.iml16by16BMP)
+        Call SetImages(Me, MainForm.ImageList16x16Bmp)
         Call SetToolBarButtonsImage(tbrTools, MainForm.img16by16)
 
         ' Removes the two placeholder columns from the designer, so ColumnCount stays 0 until data
@@ -343,7 +343,7 @@ Friend Class ResourcesForm2
             ' Me.Parent is the MDI client area, because MdiParent is set in the constructor.
             ' Division is floating point: a 1000-pixel-wide area with the action timer off gives
             ' 1000 - 166.67 = 833.33, stored as 833.
-            Me.Width = Me.Parent.DisplayRectangle.Width - Me.Parent.DisplayRectangle.Width / 6 + MainForm.fraActionPane.Width - MainForm.hjj.Width - 3
+            Me.Width = Me.Parent.DisplayRectangle.Width - Me.Parent.DisplayRectangle.Width / 6 + MainForm.fraActionPane.Width - MainForm.tbAction.Width - 3
         Else : Me.Width = Me.Parent.DisplayRectangle.Width - Me.Parent.DisplayRectangle.Width / 6
         End If
 
@@ -733,7 +733,7 @@ RTVErrs:
         Try
             ' Binding options apply only in Active Directory mode; other modes get a message and
             ' no refresh.
-            If ADConnectionManager.EnumerationMode = DomainEnumerationMode.eActiveDirectory Then
+            If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
                 Dim Str_UserPwd As String
                 Str_UserPwd = ""
                 ADConnectionManager.GetBindingOptions(Str_UserPwd, False, Nothing)

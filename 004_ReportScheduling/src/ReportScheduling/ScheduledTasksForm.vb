@@ -45,7 +45,7 @@ Partial Friend Class ScheduledTasksForm
                 strTaskName = flxSchDetails.SelectedRows(0).Cells(0).Value
             End If
         End If
-        If DomainTreeHelpers.ISEmpty(strTaskName) = False Then
+        If mGlob.ISEmpty(strTaskName) = False Then
             ' DefaultButton2 makes No the default, so pressing Enter does not delete.
             If MsgBox("Are you sure you want to delete the task '" & strTaskName & "'?", MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, "NTFS Security Manager") = MsgBoxResult.No Then Exit Sub
             DeleteScheduledTask(strTaskName)

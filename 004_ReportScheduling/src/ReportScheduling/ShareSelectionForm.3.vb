@@ -179,17 +179,17 @@ Partial Friend Class ShareSelectionForm
         ' nothing. The table prefix is only set for backend 1.
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
             lobjConnection = CreateObject("ADODB.Connection")
-            lblnConnected = DomainTreeHelpers.OpenConnection(lobjConnection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            lblnConnected = mGlob.OpenConnection(lobjConnection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
             If lblnConnected Then
                 lobjRecordset = CreateObject("ADODB.Recordset")
                 ' "where 1=2" opens an empty recordset with the table's columns, used only to add
                 ' rows.
-                lblnRecordsetOpened = DomainTreeHelpers.OpenRecordSet(lobjRecordset, "Select * from tblDomainSummaryHostsList where 1=2", lobjConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                lblnRecordsetOpened = mGlob.OpenRecordSet(lobjRecordset, "Select * from tblDomainSummaryHostsList where 1=2", lobjConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             End If
         ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-            lblnConnected = DomainTreeHelpers.OpenDBConnectionEx(lobjConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+            lblnConnected = mGlob.OpenDBConnectionEx(lobjConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             lstrTablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
-            If lblnConnected Then lblnRecordsetOpened = DomainTreeHelpers.OpenRecordsetEx(lobjConnection, lobjRecordset, "Select * from [" & lstrTablePrefix & "tblDomainSummaryHostsList] where 1=2")
+            If lblnConnected Then lblnRecordsetOpened = mGlob.OpenRecordsetEx(lobjConnection, lobjRecordset, "Select * from [" & lstrTablePrefix & "tblDomainSummaryHostsList] where 1=2")
         End If
         If lblnConnected Then
             ' A Nothing name binds as an empty string for the delete.
@@ -217,15 +217,15 @@ Partial Friend Class ShareSelectionForm
                     pcolHosts.Remove(1)
                 End While
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    DomainTreeHelpers.CloseRecordset(lobjRecordset, True)
+                    mGlob.CloseRecordset(lobjRecordset, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(lobjRecordset)
+                    mGlob.CloseRecordsetEx(lobjRecordset)
                 End If
             End If
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                DomainTreeHelpers.CloseConnection(lobjConnection)
+                mGlob.CloseConnection(lobjConnection)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(lobjConnection)
+                mGlob.CloseDBConnectionEx(lobjConnection)
             End If
         End If
     End Sub

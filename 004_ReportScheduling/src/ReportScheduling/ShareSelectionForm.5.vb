@@ -170,7 +170,7 @@ Partial Friend Class ShareSelectionForm
         ' Shift+Ctrl is &H30000 and gives 3.
         Dim Shift As Short = eventArgs.KeyData \ &H10000
         'Check for Treeview Search...
-        _isApplying = DomainTreeHelpers.IgnoreKeyboardInputForNodeSelection(Keycode)
+        _isApplying = mGlob.IgnoreKeyboardInputForNodeSelection(Keycode)
         If _isApplying = True Then
             Exit Sub
         End If

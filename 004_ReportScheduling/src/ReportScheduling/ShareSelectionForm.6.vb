@@ -31,22 +31,22 @@ Partial Class ShareSelectionForm
         Dim tablePrefix As String = String.Empty
 
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        DomainTreeHelpers.LockWindowUpdate(Handle.ToInt32)
+        mGlob.LockWindowUpdate(Handle.ToInt32)
 
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             connection = CreateObject("ADODB.Connection")
-            connected = DomainTreeHelpers.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            connected = mGlob.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
         Else
-            connected = DomainTreeHelpers.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+            connected = mGlob.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             tablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
         If connected Then
             sql = "Select * from [" & tablePrefix & "tblSchedules] where [STab] = " & mGlob.Quotes(viewName)
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 schedules = CreateObject("ADODB.Recordset")
-                schedulesOpened = DomainTreeHelpers.OpenRecordSet(schedules, sql, connection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
+                schedulesOpened = mGlob.OpenRecordSet(schedules, sql, connection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
             Else
-                schedulesOpened = DomainTreeHelpers.OpenRecordsetEx(connection, schedules, sql)
+                schedulesOpened = mGlob.OpenRecordsetEx(connection, schedules, sql)
             End If
             If schedulesOpened Then
                 _isApplying = False
@@ -59,14 +59,14 @@ Partial Class ShareSelectionForm
                             ' instead.
                             scanOption = DomainTreeHelpers.GetDomainScanOption(schedules("Src Name").value, viewName, "", True)
                             Select Case scanOption
-                                Case DomainScanStatus.NotScan
+                                Case NTFSManagerCommon.ScanOptionEnum.SCAN_OPTION_ALL
                                     SelectNodeByText(schedules("Src Name").value, True)
                                 Case Else
                                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                         hosts = CreateObject("ADODB.Recordset")
-                                        hostsOpened = DomainTreeHelpers.OpenRecordSet(hosts, "Select [Domain Name], [Host Name] from tblDomainSummaryHostsList where [Domain Name] = " & mGlob.Quotes(schedules("Src Name").value), connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                                        hostsOpened = mGlob.OpenRecordSet(hosts, "Select [Domain Name], [Host Name] from tblDomainSummaryHostsList where [Domain Name] = " & mGlob.Quotes(schedules("Src Name").value), connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
                                     Else
-                                        hostsOpened = DomainTreeHelpers.OpenRecordsetEx(connection, hosts, "Select [Domain Name], [Host Name] from [" & tablePrefix & "tblDomainSummaryHostsList] where [Domain Name] = " & mGlob.Quotes(schedules("Src Name").value))
+                                        hostsOpened = mGlob.OpenRecordsetEx(connection, hosts, "Select [Domain Name], [Host Name] from [" & tablePrefix & "tblDomainSummaryHostsList] where [Domain Name] = " & mGlob.Quotes(schedules("Src Name").value))
                                     End If
 
                                     If hostsOpened Then
@@ -88,9 +88,9 @@ Partial Class ShareSelectionForm
                                             hosts.MoveNext()
                                         End While
                                         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                                            DomainTreeHelpers.CloseRecordset(hosts, True)
+                                            mGlob.CloseRecordset(hosts, True)
                                         Else
-                                            DomainTreeHelpers.CloseRecordsetEx(hosts)
+                                            mGlob.CloseRecordsetEx(hosts)
                                         End If
                                     End If
                             End Select
@@ -105,12 +105,12 @@ Partial Class ShareSelectionForm
                         End While
                     End If
                 End If
-                DomainTreeHelpers.CloseRecordset(schedules, True)
+                mGlob.CloseRecordset(schedules, True)
             End If
-            DomainTreeHelpers.CloseConnection(connection)
+            mGlob.CloseConnection(connection)
         End If
 
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         Windows.Forms.Cursor.Current = Cursors.Default
 
     End Sub
@@ -134,13 +134,13 @@ Partial Class ShareSelectionForm
         Dim sql As String
         Dim tablePrefix As String = String.Empty
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        DomainTreeHelpers.LockWindowUpdate(Handle.ToInt32)
+        mGlob.LockWindowUpdate(Handle.ToInt32)
 
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             connection = CreateObject("ADODB.Connection")
-            connected = DomainTreeHelpers.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            connected = mGlob.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
         Else
-            connected = DomainTreeHelpers.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+            connected = mGlob.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             tablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
         If connected Then
@@ -148,9 +148,9 @@ Partial Class ShareSelectionForm
             sql = "Select * from [" & tablePrefix & "tblSchedules] where [STab] = " & mGlob.Quotes(viewName)
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 schedules = CreateObject("ADODB.Recordset")
-                opened = DomainTreeHelpers.OpenRecordSet(schedules, sql, connection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
+                opened = mGlob.OpenRecordSet(schedules, sql, connection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
             Else
-                opened = DomainTreeHelpers.OpenRecordsetEx(connection, schedules, sql)
+                opened = mGlob.OpenRecordsetEx(connection, schedules, sql)
             End If
 
             If opened Then
@@ -177,19 +177,19 @@ Partial Class ShareSelectionForm
                     End While
                 End If
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    DomainTreeHelpers.CloseRecordset(schedules, True)
+                    mGlob.CloseRecordset(schedules, True)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(schedules)
+                    mGlob.CloseRecordsetEx(schedules)
                 End If
             End If
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                DomainTreeHelpers.CloseConnection(connection)
+                mGlob.CloseConnection(connection)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(connection)
+                mGlob.CloseDBConnectionEx(connection)
             End If
         End If
 
-        DomainTreeHelpers.LockWindowUpdate(0)
+        mGlob.LockWindowUpdate(0)
         Windows.Forms.Cursor.Current = Cursors.Default
 
     End Sub
@@ -216,9 +216,9 @@ Partial Class ShareSelectionForm
         ' connected False, and nothing is saved.
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             connection = CreateObject("ADODB.Connection")
-            connected = DomainTreeHelpers.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            connected = mGlob.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            connected = DomainTreeHelpers.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+            connected = mGlob.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             tablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
 
@@ -235,9 +235,9 @@ Partial Class ShareSelectionForm
                     hosts = CreateObject("ADODB.Recordset")
                     ' The 1=2 filter returns no rows. The recordset is opened only to give AddNew
                     ' the table's columns.
-                    opened = DomainTreeHelpers.OpenRecordSet(hosts, "Select * from tblHostsListForObjectEnum where 1=2", connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                    opened = mGlob.OpenRecordSet(hosts, "Select * from tblHostsListForObjectEnum where 1=2", connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                    opened = DomainTreeHelpers.OpenRecordsetEx(connection, hosts, "Select * from [" & tablePrefix & "tblHostsListForObjectEnum] where 1=2")
+                    opened = mGlob.OpenRecordsetEx(connection, hosts, "Select * from [" & tablePrefix & "tblHostsListForObjectEnum] where 1=2")
                 End If
                 If opened Then
                     ' Every host node is written under every report node, so all reports share one
@@ -254,16 +254,16 @@ Partial Class ShareSelectionForm
                         hosts.Update()
                     Next
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        DomainTreeHelpers.CloseRecordset(hosts, True)
+                        mGlob.CloseRecordset(hosts, True)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(hosts)
+                        mGlob.CloseRecordsetEx(hosts)
                     End If
                 End If
             Next
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                DomainTreeHelpers.CloseConnection(connection)
+                mGlob.CloseConnection(connection)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(connection)
+                mGlob.CloseDBConnectionEx(connection)
             End If
             ' Runs once, after the loop, with the name of the last report node. If reportTree has
             ' no nodes, the name is String.Empty.

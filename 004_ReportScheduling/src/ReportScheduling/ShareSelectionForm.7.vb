@@ -25,9 +25,9 @@ Partial Friend Class ShareSelectionForm
         ' blnConnection False, and the method does nothing.
         If (ADConnectionManager.BackEndDatabase = 0) Then
             rsReport = CreateObject("ADODB.Connection")
-            blnConnection = DomainTreeHelpers.OpenConnection(rsReport, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            blnConnection = mGlob.OpenConnection(rsReport, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
         ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
-            blnConnection = DomainTreeHelpers.OpenDBConnectionEx(rsReport, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+            blnConnection = mGlob.OpenDBConnectionEx(rsReport, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
         If (blnConnection = True) Then
@@ -46,10 +46,10 @@ Partial Friend Class ShareSelectionForm
                     ' carries the table's columns, used only to AddNew rows. On this path
                     ' strTableResName is empty, so the table name has no prefix.
                     blnOpenRecordset = _
-                        DomainTreeHelpers.OpenRecordSet(adRecordSet, "Select * from tblHostsListForObjectEnum where 1=2", _
+                        mGlob.OpenRecordSet(adRecordSet, "Select * from tblHostsListForObjectEnum where 1=2", _
                                        rsReport, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
-                    blnOpenRecordset = DomainTreeHelpers.OpenRecordsetEx(rsReport, adRecordSet, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2")
+                    blnOpenRecordset = mGlob.OpenRecordsetEx(rsReport, adRecordSet, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2")
                 End If
                 ' If the recordset fails to open, the delete above has already run, so this node
                 ' is left with no hosts for this list type.
@@ -67,16 +67,16 @@ Partial Friend Class ShareSelectionForm
                     Next
                     If (ADConnectionManager.BackEndDatabase = 0) Then
                         blnCloseRecordset = True
-                        DomainTreeHelpers.CloseRecordset(adRecordSet, blnCloseRecordset)
+                        mGlob.CloseRecordset(adRecordSet, blnCloseRecordset)
                     Else
-                        DomainTreeHelpers.CloseRecordsetEx(adRecordSet)
+                        mGlob.CloseRecordsetEx(adRecordSet)
                     End If
                 End If
             Next iNodeCount
             If (ADConnectionManager.BackEndDatabase = 0) Then
-                DomainTreeHelpers.CloseConnection(rsReport)
+                mGlob.CloseConnection(rsReport)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(rsReport)
+                mGlob.CloseDBConnectionEx(rsReport)
             End If
         End If
     End Sub
@@ -152,16 +152,16 @@ ErrHandler:
             ' Search reports are stored in the Power Search database and all other reports in
             ' Reports.
             If gobjReportInfo.IsSearchReport = False Then
-                blnConnection = DomainTreeHelpers.OpenConnection(rsReport, StartupHelpers.GObj_DataHandler.DbName("Reports"))
+                blnConnection = mGlob.OpenConnection(rsReport, StartupHelpers.GObj_DataHandler.DbName("Reports"))
             Else
-                blnConnection = DomainTreeHelpers.OpenConnection(rsReport, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                blnConnection = mGlob.OpenConnection(rsReport, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             End If
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
             If gobjReportInfo.IsSearchReport = False Then
-                blnConnection = DomainTreeHelpers.OpenDBConnectionEx(rsReport, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Reports"))
+                blnConnection = mGlob.OpenDBConnectionEx(rsReport, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Reports"))
                 strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("Reports")
             Else
-                blnConnection = DomainTreeHelpers.OpenDBConnectionEx(rsReport, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                blnConnection = mGlob.OpenDBConnectionEx(rsReport, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
             End If
         End If
@@ -179,10 +179,10 @@ ErrHandler:
             End If
             If (ADConnectionManager.BackEndDatabase = 0) Then
                 adRecordSet = CreateObject("ADODB.Recordset")
-                blnOpenRecordset = DomainTreeHelpers.OpenRecordSet(adRecordSet, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2", _
+                blnOpenRecordset = mGlob.OpenRecordSet(adRecordSet, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2", _
                                    rsReport, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
-                blnOpenRecordset = DomainTreeHelpers.OpenRecordsetEx(rsReport, adRecordSet, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2")
+                blnOpenRecordset = mGlob.OpenRecordsetEx(rsReport, adRecordSet, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2")
             End If
             If (blnOpenRecordset = True) Then
                 For iNodeCount = 0 To pobjnode.Nodes.Count - 1
@@ -201,15 +201,15 @@ ErrHandler:
                 Next iNodeCount
                 If (ADConnectionManager.BackEndDatabase = 0) Then
                     blnCloseRecordset = True
-                    DomainTreeHelpers.CloseRecordset(adRecordSet, blnCloseRecordset)
+                    mGlob.CloseRecordset(adRecordSet, blnCloseRecordset)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(adRecordSet)
+                    mGlob.CloseRecordsetEx(adRecordSet)
                 End If
             End If
             If (ADConnectionManager.BackEndDatabase = 0) Then
-                DomainTreeHelpers.CloseConnection(rsReport)
+                mGlob.CloseConnection(rsReport)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(rsReport)
+                mGlob.CloseDBConnectionEx(rsReport)
             End If
             ' Runs only when the connection opened, after it is closed. It marks the report's
             ' hosts as coming from the network even when no rows were written.
@@ -237,16 +237,16 @@ ErrHandler:
         If (ADConnectionManager.BackEndDatabase = 0) Then
             rsReport = CreateObject("ADODB.Connection")
             If gobjReportInfo.IsSearchReport = False Then
-                blnConnection = DomainTreeHelpers.OpenConnection(rsReport, StartupHelpers.GObj_DataHandler.DbName("Reports"))
+                blnConnection = mGlob.OpenConnection(rsReport, StartupHelpers.GObj_DataHandler.DbName("Reports"))
             Else
-                blnConnection = DomainTreeHelpers.OpenConnection(rsReport, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                blnConnection = mGlob.OpenConnection(rsReport, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             End If
         ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
             If gobjReportInfo.IsSearchReport = False Then
-                blnConnection = DomainTreeHelpers.OpenDBConnectionEx(rsReport, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Reports"))
+                blnConnection = mGlob.OpenDBConnectionEx(rsReport, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Reports"))
                 strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("Reports")
             Else
-                blnConnection = DomainTreeHelpers.OpenDBConnectionEx(rsReport, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+                blnConnection = mGlob.OpenDBConnectionEx(rsReport, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
             End If
         End If
@@ -261,10 +261,10 @@ ErrHandler:
             End If
             If (ADConnectionManager.BackEndDatabase = 0) Then
                 adRecordSet = CreateObject("ADODB.Recordset")
-                blnOpenRecordset = DomainTreeHelpers.OpenRecordSet(adRecordSet, "Select * from tblHostsListForObjectEnum where 1=2", _
+                blnOpenRecordset = mGlob.OpenRecordSet(adRecordSet, "Select * from tblHostsListForObjectEnum where 1=2", _
                                    rsReport, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
-                blnOpenRecordset = DomainTreeHelpers.OpenRecordsetEx(rsReport, adRecordSet, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2")
+                blnOpenRecordset = mGlob.OpenRecordsetEx(rsReport, adRecordSet, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2")
             End If
             If (blnOpenRecordset = True) Then
                 For Each strSelectedName As String In pobjSelectedReportNameList
@@ -283,15 +283,15 @@ ErrHandler:
                 Next
                 If (ADConnectionManager.BackEndDatabase = 0) Then
                     blnCloseRecordset = True
-                    DomainTreeHelpers.CloseRecordset(adRecordSet, blnCloseRecordset)
+                    mGlob.CloseRecordset(adRecordSet, blnCloseRecordset)
                 Else
-                    DomainTreeHelpers.CloseRecordsetEx(adRecordSet)
+                    mGlob.CloseRecordsetEx(adRecordSet)
                 End If
             End If
             If (ADConnectionManager.BackEndDatabase = 0) Then
-                DomainTreeHelpers.CloseConnection(rsReport)
+                mGlob.CloseConnection(rsReport)
             Else
-                DomainTreeHelpers.CloseDBConnectionEx(rsReport)
+                mGlob.CloseDBConnectionEx(rsReport)
             End If
         End If
     End Sub
@@ -313,7 +313,7 @@ ErrHandler:
         Dim strTabName As String
         Dim strTableResName As String = String.Empty
         Dim strLevel As String
-        If DomainTreeHelpers.OpenDBConnectionEx(rsReport, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")) Then
+        If mGlob.OpenDBConnectionEx(rsReport, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")) Then
             strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
             For iNodeCount = 0 To pobjnode.Nodes.Count - 1
                 ' Deleting by STab before inserting keeps one schedule row per tab.
@@ -323,7 +323,7 @@ ErrHandler:
                 ' This is set for each tab before the row is inserted, and it still applies if the
                 ' recordset then fails to open.
                 DomainTreeHelpers.SetReportHostInputOption(strTabName, Nothing, True, penmHostInputOption, pstrSrcName, penmComputerListType)
-                If DomainTreeHelpers.OpenRecordsetEx(rsReport, adRecordSet, "SELECT * FROM [" & strTableResName & "tblSchedules] WHERE 1=2") Then
+                If mGlob.OpenRecordsetEx(rsReport, adRecordSet, "SELECT * FROM [" & strTableResName & "tblSchedules] WHERE 1=2") Then
                     adRecordSet.AddNew()
                     adRecordSet("Src Name") = pstrSrcName
                     ' RLevel is the text before the first hyphen, so "Share-Weekly" gives "Share".
@@ -344,8 +344,8 @@ ErrHandler:
             Next iNodeCount
         End If
 ReturnResult:
-        DomainTreeHelpers.CloseDBConnectionEx(adRecordSet)
-        DomainTreeHelpers.CloseDBConnectionEx(rsReport)
+        mGlob.CloseDBConnectionEx(adRecordSet)
+        mGlob.CloseDBConnectionEx(rsReport)
         Exit Sub
 ErrHandler:
         WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmEnterpriseWithShare", "ApplyScanProfileToSelectedReportsSQL")

@@ -31,15 +31,15 @@ Partial Friend Class ShareSelectionForm
 		Dim strHostName As String
 		' Window redraw stays locked while rows toggle nodes. Because errors resume, execution
 		' always reaches the unlock near the end, even when a row fails.
-		DomainTreeHelpers.LockWindowUpdate(Me.Handle.ToInt32)
+		mGlob.LockWindowUpdate(Me.Handle.ToInt32)
 		
 		' BackEndDatabase 0 uses an ADO connection with no table prefix. Any other value uses the
 		' SQL path, where every table name gets the resource prefix.
 		If ADConnectionManager.BackEndDatabase = 0 Then
 			objConnection = CreateObject("ADODB.Connection")
-			blnConnected = DomainTreeHelpers.OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+			blnConnected = mGlob.OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
 		Else
-			blnConnected = DomainTreeHelpers.OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
+			blnConnected = mGlob.OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
 			strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
 		End If
 		
@@ -47,9 +47,9 @@ Partial Friend Class ShareSelectionForm
 			strSqlQuery = "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName)
 			If ADConnectionManager.BackEndDatabase = 0 Then
 				objRecordset = CreateObject("ADODB.Recordset")
-				blnRecordsetOpened = DomainTreeHelpers.OpenRecordSet(objRecordset, strSqlQuery, objConnection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
+				blnRecordsetOpened = mGlob.OpenRecordSet(objRecordset, strSqlQuery, objConnection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
 			Else
-				blnRecordsetOpened = DomainTreeHelpers.OpenRecordsetEx(objConnection, objRecordset, strSqlQuery)
+				blnRecordsetOpened = mGlob.OpenRecordsetEx(objConnection, objRecordset, strSqlQuery)
 			End If
 			
 			If blnRecordsetOpened Then
@@ -84,20 +84,20 @@ Partial Friend Class ShareSelectionForm
 				End If
 				
 				If ADConnectionManager.BackEndDatabase = 0 Then
-					DomainTreeHelpers.CloseRecordset(objRecordset, True)
+					mGlob.CloseRecordset(objRecordset, True)
 				Else
-					DomainTreeHelpers.CloseRecordsetEx(objRecordset)
+					mGlob.CloseRecordsetEx(objRecordset)
 				End If
 			End If
 			
 			If ADConnectionManager.BackEndDatabase = 0 Then
-				DomainTreeHelpers.CloseConnection(objConnection)
+				mGlob.CloseConnection(objConnection)
 			Else
-				DomainTreeHelpers.CloseDBConnectionEx(objConnection)
+				mGlob.CloseDBConnectionEx(objConnection)
 			End If
 		End If
 		
-		DomainTreeHelpers.LockWindowUpdate(0)
+		mGlob.LockWindowUpdate(0)
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 	End Sub
 	
@@ -445,7 +445,7 @@ lhErr:
 		End If
 		' REPORT_ID such as "Report221" gives 221. Only IDs above 220 do anything. CShort throws
 		' if the rest is not a number within Short range.
-		Dim intReportID As Short = CShort(Replace(DomainTreeHelpers.REPORT_ID, "Report", ""))
+		Dim intReportID As Short = CShort(Replace(mGlob.REPORT_ID, "Report", ""))
 		
 		If intReportID > 220 Then
 			objServerList = New List(Of String)
@@ -497,7 +497,7 @@ lhErr:
 				strSqlQuery = "Select * from [" & objResource & "tblStatus]" & "where [Src] = " & mGlob.Quotes("\\" & strLocalServerName) & "  And [ReportName] = " & mGlob.Quotes(strReportName)
 				' Returns True as soon as one server has no status row for this report. An empty
 				' list returns False.
-				If DomainTreeHelpers.HasData(strSqlQuery, strDBName) = False Then
+				If mGlob.HasData(strSqlQuery, strDBName) = False Then
 					blnIsServerEnumerated = True
 					Exit For
 				End If

@@ -84,7 +84,7 @@ Partial Friend Class ShareSelectionForm
             If Not Len(strServerList) = 0 Then
                 If strServerList.EndsWith(",") Then strServerList = strServerList.Remove(Len(strServerList) - 1, 1)
                 colSharedFoldersInfo = New Collection
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.CompanyName.eBackEndDatabase.Access_Database Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     cnMainConnection = CreateObject("ADODB.Connection")
                     If OpenConnection(cnMainConnection, db_Filename) Then
                         rsRecorset = CreateObject("ADODB.Recordset")
@@ -97,7 +97,7 @@ Partial Friend Class ShareSelectionForm
                         End If
                         CloseConnection(cnMainConnection)
                     End If
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.CompanyName.eBackEndDatabase.Microsoft_SqlServer_Database Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                     If OpenDBConnectionEx(cnMainConnection, db_Filename) Then
 

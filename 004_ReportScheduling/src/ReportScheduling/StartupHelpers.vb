@@ -355,9 +355,9 @@ Cleanup:
         System.Windows.Forms.Application.DoEvents()
 
         'open the connection we created
-        If DomainTreeHelpers.OpenConnection(TestDBCon, mGlob.CurrentPath("Test.mdb", True)) <> True Then
+        If mGlob.OpenConnection(TestDBCon, mGlob.CurrentPath("Test.mdb", True)) <> True Then
             MsgBox("Unable to open the test database." & vbCrLf & vbCrLf & Err.Description, MsgBoxStyle.Critical)
-            DomainTreeHelpers.CloseConnection(TestDBCon)
+            mGlob.CloseConnection(TestDBCon)
             Kill(mGlob.CurrentPath("test.mdb", True))
             End
         End If
@@ -368,7 +368,7 @@ Cleanup:
         TestDBCon.Execute("Create table [test table] ([field one] text(12), [field two] integer, [field three] logical, [field four] Memo)")
         If Err.Number <> 0 Then
             MsgBox("Unable to create table." & vbCrLf & vbCrLf & Err.Description, MsgBoxStyle.Critical)
-            DomainTreeHelpers.CloseConnection(TestDBCon)
+            mGlob.CloseConnection(TestDBCon)
             Kill(mGlob.CurrentPath("test.mdb", True))
             End
         End If
@@ -379,13 +379,13 @@ Cleanup:
         TestDBCon.Execute("insert into [test table] values ('one', 2, true,'Test')")
         If Err.Number <> 0 Then
             MsgBox("Unable to insert data.", MsgBoxStyle.Critical)
-            DomainTreeHelpers.CloseConnection(TestDBCon)
+            mGlob.CloseConnection(TestDBCon)
             Kill(mGlob.CurrentPath("test.mdb", True))
             End
         End If
 
         'close the connection and delete the test database
-        DomainTreeHelpers.CloseConnection(TestDBCon)
+        mGlob.CloseConnection(TestDBCon)
         Kill(mGlob.CurrentPath("test.mdb", True))
 
         Err.Clear()		 'clean up our errors
@@ -455,10 +455,10 @@ Cleanup:
         frmSplash.Refresh()
 
         'Clear the Treeview List and retrieve again
-        DomainTreeHelpers.Zap("tblDomains", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
-        DomainTreeHelpers.Zap("tblServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
-        DomainTreeHelpers.Zap("tblADDomains", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
-        DomainTreeHelpers.Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
+        mGlob.Zap("tblDomains", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
+        mGlob.Zap("tblServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
+        mGlob.Zap("tblADDomains", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
+        mGlob.Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
 
         If ADConnectionManager.BackEndDatabase = 1 Then
             If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
@@ -501,8 +501,8 @@ Cleanup:
 
 
         If ADConnectionManager.BackEndDatabase = 0 Then
-            DomainTreeHelpers.CloseRecordsetEx(rs)
-            DomainTreeHelpers.CloseDBConnectionEx(ConSQL)
+            mGlob.CloseRecordsetEx(rs)
+            mGlob.CloseDBConnectionEx(ConSQL)
         End If
 
         objArkInfo = Nothing
@@ -532,10 +532,10 @@ Cleanup:
             If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                 ' The SQL copies of the tree tables are emptied after the local databases have
                 ' been checked.
-                DomainTreeHelpers.ZapSQLTable("[MainDBtblDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
-                DomainTreeHelpers.ZapSQLTable("[MainDBtblServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
-                DomainTreeHelpers.ZapSQLTable("[MainDBtblADDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
-                DomainTreeHelpers.ZapSQLTable("[MainDBtblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
+                mGlob.ZapSQLTable("[MainDBtblDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
+                mGlob.ZapSQLTable("[MainDBtblServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
+                mGlob.ZapSQLTable("[MainDBtblADDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
+                mGlob.ZapSQLTable("[MainDBtblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
             End If
         End If
     End Sub
@@ -932,10 +932,10 @@ Cleanup:
         GObj_DataHandler = New NTFSManagerAnalyser.DataHandler
 
         'Clear the Treeview List and retrieve again
-        DomainTreeHelpers.Zap("tblDomains", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
-        DomainTreeHelpers.Zap("tblServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
-        DomainTreeHelpers.Zap("tblADDomains", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
-        DomainTreeHelpers.Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
+        mGlob.Zap("tblDomains", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
+        mGlob.Zap("tblServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
+        mGlob.Zap("tblADDomains", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
+        mGlob.Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
 
         If ADConnectionManager.BackEndDatabase = 1 Then
             If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
@@ -978,8 +978,8 @@ Cleanup:
         End If
 
         If ADConnectionManager.BackEndDatabase = 0 Then
-            DomainTreeHelpers.CloseRecordsetEx(rs)
-            DomainTreeHelpers.CloseDBConnectionEx(ConSQL)
+            mGlob.CloseRecordsetEx(rs)
+            mGlob.CloseDBConnectionEx(ConSQL)
         End If
 
         objArkInfo = Nothing
@@ -1008,10 +1008,10 @@ Cleanup:
 
         If ADConnectionManager.BackEndDatabase = 1 Then
             If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
-                DomainTreeHelpers.ZapSQLTable("[MainDBtblDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
-                DomainTreeHelpers.ZapSQLTable("[MainDBtblServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
-                DomainTreeHelpers.ZapSQLTable("[MainDBtblADDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
-                DomainTreeHelpers.ZapSQLTable("[MainDBtblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
+                mGlob.ZapSQLTable("[MainDBtblDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
+                mGlob.ZapSQLTable("[MainDBtblServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
+                mGlob.ZapSQLTable("[MainDBtblADDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
+                mGlob.ZapSQLTable("[MainDBtblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
             End If
         End If
         ' Connection profiles are read last, after all local and SQL tables have been checked and

@@ -10,7 +10,7 @@ Namespace ReportScheduling
 Friend Class StartupTipsForm
     
     Private Sub cmdClose_Click(ByVal eventSender As System.Object, ByVal eventargs As System.EventArgs) Handles cmdClose.Click
-		DomainTreeHelpers.LockWindowUpdate(0)
+		mGlob.LockWindowUpdate(0)
 		Me.Close()
 	End Sub
 	

@@ -28,7 +28,7 @@ Partial Friend Class frmSplash
             Case NTFSManagerCommon.mGlob.VSSEvalType.VssEvalTypeFull
                 ' A full licence shows its description only when a display name exists; the
                 ' customer name is never shown for it.
-                If DomainTreeHelpers.ISEmpty(NTFSManagerCommon.mGlob.gstrLicenseDisplayName) = False Then
+                If mGlob.ISEmpty(NTFSManagerCommon.mGlob.gstrLicenseDisplayName) = False Then
                     strMessage = NTFSManagerCommon.mGlob.gstrLicenseDescription & vbCrLf & "(" & NTFSManagerCommon.mGlob.gstrLicenseDisplayName & ")"
                 End If
             ' Value-based and permission-based licences share one layout: customer, display name
