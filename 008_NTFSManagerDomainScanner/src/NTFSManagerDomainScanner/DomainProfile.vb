@@ -531,7 +531,7 @@ Public Class DomainProfile
         Else
             ' A new database gets both tables at once. An existing database goes to the Else
             ' branch, which adds the tables if the header table is missing.
-            If CheckSQLExistence(strDatabaseName, m_strLogFilePathName) = False Then
+            If ShareSelection.ScanUtilities.CheckSQLExistence(strDatabaseName, m_strLogFilePathName) = False Then
                 If CreateSQLDatabase(strDatabaseName, m_strLogFilePathName) Then
                     If mGlob.OpenDBConnectionEx(objConnection, strDatabaseName) Then
 
@@ -827,7 +827,7 @@ ErrTrap:
             End If
         Else
             ' Only the database is checked here, not the profile tables inside it.
-            If CheckSQLExistence(strDatabasePath, m_strLogFilePathName) = False Then
+            If ShareSelection.ScanUtilities.CheckSQLExistence(strDatabasePath, m_strLogFilePathName) = False Then
                 blnExists = False
             Else
                 blnExists = True

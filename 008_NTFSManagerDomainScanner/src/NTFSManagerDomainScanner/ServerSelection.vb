@@ -621,7 +621,7 @@ ErrorHandler:
 
             strComputerListTableName = "[tblServers]"
         Else
-            Loaddefaultrecords = CheckSQLExistence("NTFSSecurityManager-" + My.Computer.Name, UserProfInfoObject.ErrorLogFileName)
+            Loaddefaultrecords = ShareSelection.ScanUtilities.CheckSQLExistence("NTFSSecurityManager-" + My.Computer.Name, UserProfInfoObject.ErrorLogFileName)
 
 
             strComputerListTableName = "[SCPRCOMPtblServers]"

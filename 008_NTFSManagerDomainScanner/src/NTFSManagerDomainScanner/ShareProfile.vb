@@ -224,7 +224,7 @@ Public Class ShareProfile
                     bstatus = True
                 End If
             Else
-                If CheckSQLExistence(strdbPath, ErrorLogFileName) = False Then
+                If ShareSelection.ScanUtilities.CheckSQLExistence(strdbPath, ErrorLogFileName) = False Then
                     If CreateSQLDatabase(strdbPath, ErrorLogFileName) Then
                         If OpenDBConnectionEx(db, strdbPath) Then
                             db.Execute("Create table [SCPRSHAREtblShareSavedProfileDetails] ([Profile Name] nvarchar(150), [Share Path] nvarchar(255), [Domain Name] nvarchar(255))")
@@ -289,7 +289,7 @@ Public Class ShareProfile
                     End If
                 End If
             Else
-                If CheckSQLExistence(strdbPath, ErrorLogFileName) = False Then
+                If ShareSelection.ScanUtilities.CheckSQLExistence(strdbPath, ErrorLogFileName) = False Then
                     If CreateSQLDatabase(strdbPath, ErrorLogFileName) Then
                         If OpenDBConnectionEx(db, strdbPath) Then
                             db.execute("Create Table [EnumerationtblAllAccounts] ([DomainName] nvarchar(255),[ServerName] nvarchar(255), [Account Name] nvarchar(255), [Account Type] nvarchar(25),[Account SID] nvarchar(255))", , adExecuteNoRecords)
@@ -358,7 +358,7 @@ Public Class ShareProfile
         On Error GoTo ErrHandler
 
         status = False
-        objScanHelper = CreateObject("NTFSSecurityAuditorDomainScannerHelper.ScanProfileHelper")
+        objScanHelper = CreateObject("NTFSManagerDomainScannerHelper.ScanProfileHelper")
 
         If ISEmpty(ErrorLogFileName) = False Then
             objScanHelper.ErrorLogFileName = ErrorLogFileName
@@ -391,7 +391,7 @@ ErrHandler:
         If Not IsNothing(strComputerNames) Then strComputerNames = Nothing
 
         status = False
-        objScanHelper = CreateObject("NTFSSecurityAuditorDomainScannerHelper.ScanProfileHelper")
+        objScanHelper = CreateObject("NTFSManagerDomainScannerHelper.ScanProfileHelper")
 
         If ISEmpty(ErrorLogFileName) = False Then
             objScanHelper.ErrorLogFileName = ErrorLogFileName

@@ -130,7 +130,7 @@ Public Class UserProfile
             ' EnumerateDomain.
             mobjUserProfileInfo.ProfileObject = Me
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.DBOptions.MSAccessDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 ' Here the Access file is found under AppPath, but InitializeUserProfileDB creates
                 ' it via CurrentPath. Both must resolve to the same folder, or the file created is
                 ' not the one opened.
@@ -185,7 +185,7 @@ Public Class UserProfile
         Dim blnFileExist1 As Boolean = False
 
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.DBOptions.MSAccessDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 tempStr = ENTERPRISE_USER_PROFILE_DATABASE
                 ' Dir returns an empty string when nothing matches. The attribute mask lets a
                 ' read-only, hidden or system file still count as present.
@@ -204,7 +204,7 @@ Public Class UserProfile
                 ' IIf evaluates both branches, so CurrentPath is called here even on the SQL
                 ' Server path.
                 bln = CreateSavedProfilesDatabase(
-                        IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.DBOptions.MSAccessDatabase,
+                        IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB,
                         NTFSManagerCommon.mGlob.CurrentPath(ENTERPRISE_USER_PROFILE_DATABASE, True), "NTFSSecurityManager-" & My.Computer.Name))
                 If Not bln Then
                     ScanUtilities.WriteToLogFile(mErrorLogFileName, Err.Number, pUNABLE_TO_CREATE_PROFILE_DB, MODULE_NAME, "InitializeUserProfileDB", String.Empty)
@@ -213,7 +213,7 @@ Public Class UserProfile
                 bln = True
             End If
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.DBOptions.MSAccessDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 tempStr = ENTERPRISE_ENUMERATOR
                 If (Len(Dir(NTFSManagerCommon.mGlob.CurrentPath(tempStr, True), vbReadOnly Or vbHidden Or vbSystem)) = 0) Then
                     blnFileExist1 = False
@@ -230,7 +230,7 @@ Public Class UserProfile
 
                 ' Builds the enumeration store with its five tables, not the two-table host list.
                 bln = CreateHostListDatabase_(
-                            IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.DBOptions.MSAccessDatabase,
+                            IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB,
                             NTFSManagerCommon.mGlob.CurrentPath(ENTERPRISE_ENUMERATOR, True), "NTFSSecurityManager-" & My.Computer.Name))
                 If Not bln Then
                     ScanUtilities.WriteToLogFile(mErrorLogFileName, Err.Number, pUNABLE_TO_CREATE_PROFILE_DB, MODULE_NAME, "InitializeUserProfileDB", String.Empty)
@@ -259,7 +259,7 @@ Public Class UserProfile
         Dim strError As String
         Try
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.DBOptions.MSAccessDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 ' This mask omits vbSystem, unlike the check in InitializeUserProfileDB. A file
                 ' with only the system attribute set is treated as absent here.
                 If (Len(Dir(strDBName, vbReadOnly Or vbHidden)) = 0) Then
@@ -316,7 +316,7 @@ Public Class UserProfile
         Finally
             ' Closes the connection with the helper that matches the backend that opened it.
             If Not IsNothing(objConnection) Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.DBOptions.MSAccessDatabase Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     NTFSManagerCommon.mGlob.CloseConnection(objConnection)
                 Else
                     NTFSManagerCommon.mGlob.CloseDBConnectionEx(objConnection)
@@ -340,7 +340,7 @@ Public Class UserProfile
         Dim intErrno As Integer
         Dim strError As String
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.DBOptions.MSAccessDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 If (Len(Dir(strDBName, vbReadOnly Or vbHidden)) = 0) Then
                     If ScanUtilities.CreateMDB(strDBName, mErrorLogFileName) Then
                         'open connection to the new database and add tables
@@ -387,7 +387,7 @@ Public Class UserProfile
             blnFuncResult = False
         Finally
             If Not IsNothing(objConnection) Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.DBOptions.MSAccessDatabase Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     NTFSManagerCommon.mGlob.CloseConnection(objConnection)
                 Else
                     NTFSManagerCommon.mGlob.CloseDBConnectionEx(objConnection)
@@ -409,7 +409,7 @@ Public Class UserProfile
         Dim intErrno As Integer
         Dim strError As String
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.DBOptions.MSAccessDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 If (Len(Dir(strDBName, vbReadOnly Or vbHidden)) = 0) Then
                     If ScanUtilities.CreateMDB(strDBName, mErrorLogFileName) Then
                         'open connection to the new database and add tables
@@ -503,7 +503,7 @@ Public Class UserProfile
             blnFuncResult = False
         Finally
             If Not IsNothing(objConnection) Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.DBOptions.MSAccessDatabase Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     NTFSManagerCommon.mGlob.CloseConnection(objConnection)
                 Else
                     NTFSManagerCommon.mGlob.CloseDBConnectionEx(objConnection)
@@ -615,7 +615,7 @@ ErrLabel:
             mobjUserProfileInfo.ErrorLogFileName = ErrorLogFileName
             mobjUserProfileInfo.ProductVersion = "2.0"
             mobjUserProfileInfo.ProfileObject = Me
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.DBOptions.MSAccessDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mobjUserProfileInfo.DatabasePath = System.IO.Path.Combine(
                     AppPath, ENTERPRISE_USER_PROFILE_DATABASE)
             Else
@@ -648,7 +648,7 @@ ErrLabel:
             mobjUserProfileInfo.ProductVersion = "2.0"
             mobjUserProfileInfo.ProfileObject = Me
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.DBOptions.MSAccessDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mobjUserProfileInfo.DatabasePath = System.IO.Path.Combine(
                     AppPath, ENTERPRISE_USER_PROFILE_DATABASE)
             Else
@@ -681,7 +681,7 @@ ErrLabel:
             mobjUserProfileInfo.ErrorLogFileName = ErrorLogFileName
             mobjUserProfileInfo.ProductVersion = "2.0"
             mobjUserProfileInfo.ProfileObject = Me
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.DBOptions.MSAccessDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mobjUserProfileInfo.DatabasePath = System.IO.Path.Combine(
                     AppPath, ENTERPRISE_USER_PROFILE_DATABASE)
             Else
@@ -719,7 +719,7 @@ ErrLabel:
             mobjUserProfileInfo.ErrorLogFileName = ErrorLogFileName
             mobjUserProfileInfo.ProductVersion = "2.0"
             mobjUserProfileInfo.ProfileObject = Me
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.DBOptions.MSAccessDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mobjUserProfileInfo.DatabasePath = System.IO.Path.Combine(
                     AppPath, ENTERPRISE_USER_PROFILE_DATABASE)
             Else

@@ -199,14 +199,14 @@ Namespace NTFSManagerDomainScanner
             ' Access uses OpenConnection and CloseConnection with unprefixed table names; any
             ' other backend uses the Ex helpers and tables with the SCPRUSER prefix. Every open
             ' and close in this file follows the same split.
-            If (ADConnectionManager.BackEndDatabase = DatabaseType.Access2007) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 blnSave = NTFSManagerCommon.mGlob.OpenConnection(objConnection, strDatabasePath)
             Else
                 blnSave = NTFSManagerCommon.mGlob.OpenDBConnectionEx(objConnection, strDatabasePath)
             End If
             If blnSave Then
 
-                If (ADConnectionManager.BackEndDatabase = DatabaseType.Access2007) Then
+                If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                     ' Existing rows for this profile name are deleted first, so finishing under a
                     ' name already in use replaces that profile instead of adding to it. Detail
                     ' rows go before profile rows, and this must run before any insert in
@@ -219,7 +219,7 @@ Namespace NTFSManagerDomainScanner
                 End If
 
             End If
-            If (ADConnectionManager.BackEndDatabase = DatabaseType.Access2007) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 NTFSManagerCommon.mGlob.CloseConnection(objConnection)
             Else
                 NTFSManagerCommon.mGlob.CloseDBConnectionEx(objConnection)
@@ -232,7 +232,7 @@ Namespace NTFSManagerDomainScanner
             Dim blnOpenDB As Boolean
             Dim objConnection As Object = Nothing
             blnOpenDB = False
-            If (ADConnectionManager.BackEndDatabase = DatabaseType.Access2007) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 blnOpenDB = NTFSManagerCommon.mGlob.OpenConnection(objConnection, strDatabasePath)
             Else
                 blnOpenDB = NTFSManagerCommon.mGlob.OpenDBConnectionEx(objConnection, strDatabasePath)
@@ -240,7 +240,7 @@ Namespace NTFSManagerDomainScanner
             If blnOpenDB Then
                 objConnection.Execute(strQuery, , CShort(128))
             End If
-            If (ADConnectionManager.BackEndDatabase = DatabaseType.Access2007) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 NTFSManagerCommon.mGlob.CloseConnection(objConnection)
             Else
                 NTFSManagerCommon.mGlob.CloseDBConnectionEx(objConnection)
@@ -263,7 +263,7 @@ Namespace NTFSManagerDomainScanner
             blnSaved = False
             blnOpenDB = False
             Dim blnRecordset As Boolean = False
-            If (ADConnectionManager.BackEndDatabase = DatabaseType.Access2007) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 blnOpenDB = NTFSManagerCommon.mGlob.OpenConnection(objconnection, objUserProfileInfo.DatabasePath)
             Else
                 blnOpenDB = NTFSManagerCommon.mGlob.OpenDBConnectionEx(objconnection, objUserProfileInfo.DatabasePath)
@@ -271,7 +271,7 @@ Namespace NTFSManagerDomainScanner
             If blnOpenDB Then
 
 
-                If (ADConnectionManager.BackEndDatabase = DatabaseType.Access2007) Then
+                If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                     ' The WHERE 1=2 filter returns no rows; the recordset is opened only to get
                     ' the table's columns for AddNew, without reading existing data.
                     blnRecordset = NTFSManagerCommon.mGlob.OpenRecordSet(objRecordset, _
@@ -307,7 +307,7 @@ Namespace NTFSManagerDomainScanner
                 End If
             End If
 
-            If (ADConnectionManager.BackEndDatabase = DatabaseType.Access2007) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 NTFSManagerCommon.mGlob.CloseConnection(objconnection)
             Else
                 NTFSManagerCommon.mGlob.CloseDBConnectionEx(objconnection)
@@ -318,14 +318,14 @@ Namespace NTFSManagerDomainScanner
 ExitFunction:
             SaveProfileInDB = blnSaved
             If objRecordset IsNot Nothing Then
-                If (ADConnectionManager.BackEndDatabase = DatabaseType.Access2007) Then
+                If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                     NTFSManagerCommon.mGlob.CloseRecordset(objRecordset, True)
                 Else
                     NTFSManagerCommon.mGlob.CloseRecordsetEx(objRecordset)
                 End If
             End If
             If objconnection IsNot Nothing Then
-                If (ADConnectionManager.BackEndDatabase = DatabaseType.Access2007) Then
+                If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                     NTFSManagerCommon.mGlob.CloseConnection(objconnection)
                 Else
                     NTFSManagerCommon.mGlob.CloseDBConnectionEx(objconnection)
@@ -362,7 +362,7 @@ ErrorHandler:
             blnSaved = False
             blnOpenDB = False
             Dim blnRecordset As Boolean = False
-            If (ADConnectionManager.BackEndDatabase = DatabaseType.Access2007) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 blnOpenDB = NTFSManagerCommon.mGlob.OpenConnection(objconnection, Me.objUserProfInfoObject.DatabasePath)
             Else
                 blnOpenDB = NTFSManagerCommon.mGlob.OpenDBConnectionEx(objconnection, Me.objUserProfInfoObject.DatabasePath)
@@ -370,7 +370,7 @@ ErrorHandler:
             If blnOpenDB Then
 
 
-                If (ADConnectionManager.BackEndDatabase = DatabaseType.Access2007) Then
+                If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                     blnRecordset = NTFSManagerCommon.mGlob.OpenRecordSet(objRecordset, _
                     "SELECT * FROM [tblUserSavedProfileDetails] WHERE 1=2", _
                     objconnection, 0, 3)
@@ -430,7 +430,7 @@ ErrorHandler:
                 End If
             End If
 
-            If (ADConnectionManager.BackEndDatabase = DatabaseType.Access2007) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 NTFSManagerCommon.mGlob.CloseConnection(objconnection)
             Else
                 NTFSManagerCommon.mGlob.CloseDBConnectionEx(objconnection)
@@ -439,14 +439,14 @@ ErrorHandler:
 ExitFunction:
             SaveUserName = blnSaved
             If objRecordset IsNot Nothing Then
-                If (ADConnectionManager.BackEndDatabase = DatabaseType.Access2007) Then
+                If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                     NTFSManagerCommon.mGlob.CloseRecordset(objRecordset, True)
                 Else
                     NTFSManagerCommon.mGlob.CloseRecordsetEx(objRecordset)
                 End If
             End If
             If objconnection IsNot Nothing Then
-                If (ADConnectionManager.BackEndDatabase = DatabaseType.Access2007) Then
+                If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                     NTFSManagerCommon.mGlob.CloseConnection(objconnection)
                 Else
                     NTFSManagerCommon.mGlob.CloseDBConnectionEx(objconnection)

@@ -409,7 +409,7 @@ ErrHandler:
             objSearchInfo.ReportName = "Report277"
             objSearchInfo.HostSelectionDescriptionType = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
             objSearchInfo.IsSearchReport = True
-            objSearchInfo.EnumObjectType = CStr(NTFSManagerCommon.mGlob.EnumerationObjectType.DirectoryType)
+            objSearchInfo.EnumObjectType = CStr(2)
             Dim objSelectADObjects As ComputerTreeForm = New ComputerTreeForm
             objSelectADObjects.gobjReportInfo = objSearchInfo
 

@@ -260,14 +260,14 @@ Partial Friend Class BrowseComputersForm
             System.Windows.Forms.Application.DoEvents()
             ' DoEvents lets pending messages be handled before redraw is frozen; every lock must
             ' be followed by LockWindowUpdate(0).
-            LockWindowUpdate(Me.Handle.ToInt32)
+            NTFSManagerCommon.mGlob.LockWindowUpdate(Me.Handle.ToInt32)
 
             If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService) Then
                 LoadComputersToTree(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" & System.Environment.MachineName)), pNode, UserFinderObject, tvwEnterprise, mErrorLogFileName, "SCPRCOMP")
             Else
                 LoadComputersToTreeForAD(pNode, tvwEnterprise, mErrorLogFileName, "SCPRCOMP")
             End If
-            LockWindowUpdate(0)
+            NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         End If
 
 	End Sub
@@ -282,7 +282,7 @@ Partial Friend Class BrowseComputersForm
         If tvwEnterprise.SelectedNode IsNot Nothing Then
             ' When this returns False the key is treated as a click on the selected node, so tick
             ' propagation runs for keyboard toggles too.
-            MousePressedOnCheckBox = IgnoreKeyboardInputForNodeSelection(KeyCode)
+            MousePressedOnCheckBox = NTFSManagerCommon.mGlob.IgnoreKeyboardInputForNodeSelection(KeyCode)
             If MousePressedOnCheckBox = False Then
                 KeyCode = 0
                 tvwEnterprise_NodeMouseClick(tvwEnterprise, New System.Windows.Forms.TreeNodeMouseClickEventArgs(tvwEnterprise.SelectedNode, System.Windows.Forms.MouseButtons.None, 0, 0, 0))
@@ -382,7 +382,7 @@ Done:
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 		Exit Sub
 ErrOut:
-		If Not ISEmpty(mErrorLogFileName) Then
+		If Not NTFSManagerCommon.mGlob.ISEmpty(mErrorLogFileName) Then
 			WriteToLogFile(mErrorLogFileName, Err.Number, Err.Description, ModuleName, "TransferSelectedServers", Nothing)
 		End If
 		Resume Done
@@ -405,7 +405,7 @@ ErrOut:
 		iterator = Nothing
 
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        LockWindowUpdate(Me.Handle.ToInt32)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(Me.Handle.ToInt32)
         ObjectTree.Nodes.Clear()
         ObjectTree.ImageList = Me.img16by16
         DomainNode = ObjectTree.Nodes.Add("", "Enterprise", "net", "net")
@@ -431,7 +431,7 @@ ErrOut:
 ' Reached on success and, through Resume Done, after an error, so the window is always unlocked
 ' and the cursor restored.
 Done:
-        LockWindowUpdate(0)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(0)
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
 		If Not IsNothing(sVar) Then
@@ -440,7 +440,7 @@ Done:
 
 		Exit Sub
 ErrOut:
-		If Not ISEmpty(mErrorLogFileName) Then
+		If Not NTFSManagerCommon.mGlob.ISEmpty(mErrorLogFileName) Then
 			WriteToLogFile(mErrorLogFileName, Err.Number, Err.Description, ModuleName, "LoadDomainsToTree", Nothing)
 		End If
 		Resume Done
@@ -481,7 +481,7 @@ ErrOut:
                 LoadDomainsToTreeForAD(tvwEnterprise)
             End If
         Catch mErrorMessage
-            If (ISEmpty(mErrorLogFileName) = False) Then
+            If (NTFSManagerCommon.mGlob.ISEmpty(mErrorLogFileName) = False) Then
                 ' Logged under the button's designer name, cmdNewDirectoryContext.
                 WriteToLogFile(mErrorLogFileName, Err.Number, Err.Description, ModuleName, "cmdNewDirectoryContext_Click", Nothing)
             End If
@@ -501,7 +501,7 @@ ErrOut:
         mIterator = Nothing
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        LockWindowUpdate(Me.Handle.ToInt32)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(Me.Handle.ToInt32)
         ObjectTree.Nodes.Clear()
         ObjectTree.ImageList = Me.img16by16
         DomainNode = ObjectTree.Nodes.Add("", "Enterprise", "net", "net")
@@ -518,11 +518,11 @@ ErrOut:
 ' Reached on success and, through Resume Done, after an error, so the window is always unlocked
 ' and the cursor restored.
 Done:
-        LockWindowUpdate(0)
+        NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Exit Sub
 ErrorOcurred:
-        If (ISEmpty(mErrorLogFileName) = False) Then
+        If (NTFSManagerCommon.mGlob.ISEmpty(mErrorLogFileName) = False) Then
             WriteToLogFile(mErrorLogFileName, Err.Number, Err.Description, ModuleName, "LoadDomainsToTreeForAD", Nothing)
         End If
         Resume Done

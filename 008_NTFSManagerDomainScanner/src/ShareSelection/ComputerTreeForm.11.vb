@@ -26,7 +26,7 @@ Partial Friend Class ComputerTreeForm
         NTFSManagerCommon.mGlob.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
 
         ''Enabling the ##processing## variable to avoid further process during enumeration
-        mGlob.Processing() = True
+        mGlob.Processing = True
 
         If ADConnectionManager.EnumerationMode = 0 Then
             ''with silent server enumeration
@@ -154,7 +154,7 @@ Partial Friend Class ComputerTreeForm
 
             ' For Jet, the ADODB objects are created late-bound and opened on the local list file.
             ' Otherwise the connection is opened by a name that ends in this computer's name.
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.aaDatabase.Jet Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                 cCon_Main = CreateObject("ADODB.Connection")
                 rs_ = CreateObject("ADODB.Recordset")
@@ -168,7 +168,7 @@ Partial Friend Class ComputerTreeForm
 
             If TD Then
 
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.aaDatabase.Jet Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     ' Each single quote is doubled so the domain name stays inside the SQL string
                     ' literal. For example, a'b becomes 'a''b'.
                     bIsToBeEnumerated = mGlob.OpenRecordSet(rs_, _
@@ -358,14 +358,14 @@ Partial Friend Class ComputerTreeForm
 
                 ' The recordset is closed only when the connection opened. The connection close
                 ' below runs in both cases.
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.aaDatabase.Jet Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(rs_, True)
                 Else
                     mGlob.CloseRecordsetEx(rs_)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.aaDatabase.Jet Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(cCon_Main)
             Else
                 mGlob.CloseDBConnectionEx(cCon_Main)

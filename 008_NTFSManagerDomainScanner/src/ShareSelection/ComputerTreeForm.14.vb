@@ -23,7 +23,7 @@ Partial Friend Class ComputerTreeForm
         blnIsConnectionOpen = False
         blnIsRecordSetOpen = False
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             ' Scheduled runs read and write the TempScheduleInfo database, and everything else
             ' uses Schedule. GetReportHostInputOption must choose the same way to find this row.
             If blnFromSchedule = True Then
@@ -50,7 +50,7 @@ Partial Friend Class ComputerTreeForm
             strSQL = strSQL & " And [TaskName] = " & NTFSManagerCommon.mGlob.Quotes(strTaskName)
         End If
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             'Start a ADO connection in access
             lngReturnValue = CreateObject("ADODB.Connection")
             blnIsConnectionOpen = NTFSManagerCommon.mGlob.OpenConnection(lngReturnValue, strDBName)
@@ -85,13 +85,13 @@ Partial Friend Class ComputerTreeForm
                 RecordSetObject("Profile Name") = strProfileName
                 RecordSetObject("Profile Type") = ProfileType
                 RecordSetObject.Update()
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     NTFSManagerCommon.mGlob.CloseRecordset(RecordSetObject, True)
                 Else
                     NTFSManagerCommon.mGlob.CloseRecordsetEx(RecordSetObject)
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 NTFSManagerCommon.mGlob.CloseConnection(lngReturnValue)
             Else
                 NTFSManagerCommon.mGlob.CloseDBConnectionEx(lngReturnValue)
@@ -100,12 +100,12 @@ Partial Friend Class ComputerTreeForm
 ' Reached both after the normal path and through Resume after an error. On the error path, this is
 ' the only place the recordset and connection are closed.
 LABEL:
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             NTFSManagerCommon.mGlob.CloseRecordset(RecordSetObject, True)
         Else
             NTFSManagerCommon.mGlob.CloseRecordsetEx(RecordSetObject)
         End If
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             NTFSManagerCommon.mGlob.CloseConnection(lngReturnValue)
         Else
             NTFSManagerCommon.mGlob.CloseDBConnectionEx(lngReturnValue)
@@ -123,7 +123,7 @@ GTRERR:
         Dim strDBName As String
         Dim strDBResName As String = String.Empty
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             If IsSearchReport = False Then
                 strDBName = _dataHandler.DbName("Reports")
             Else
@@ -152,7 +152,7 @@ GTRERR:
 
         ' Matching rows are always cleared. A row is written back only for SelectedHostList, so
         ' every other option is stored as the absence of a row.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             NTFSManagerCommon.mGlob.Zap(strTableName, strDBName, strCriteria)
         Else
             NTFSManagerCommon.mGlob.ZapSQLTable(strTableName, strDBName, strCriteria)
@@ -181,7 +181,7 @@ GTRERR:
 
         ' Always writes to the Reports database, whatever database
         ' SavePermissionReportHostInputOption cleared.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             strDBName = _dataHandler.DbName("Reports")
         Else
             strDBName = _dataHandler.SingleSQLDbName("Reports")
@@ -192,7 +192,7 @@ GTRERR:
 
         strSQL = "Delete from " & strTableName & " WHERE [Report Name] = " & NTFSManagerCommon.mGlob.Quotes(strReportName)
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             'Start a ADO connection in access
             lngReturnValue = CreateObject("ADODB.Connection")
             blnIsConnectionOpen = NTFSManagerCommon.mGlob.OpenConnection(lngReturnValue, strDBName)
@@ -205,7 +205,7 @@ GTRERR:
             ' Deletes by report name only, so at most one row per report remains after the insert.
             lngReturnValue.Execute(strSQL, , CShort(128))
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 RecordSetObject = CreateObject("ADODB.Recordset")
                 blnIsRecordSetOpen = NTFSManagerCommon.mGlob.OpenRecordSet(RecordSetObject, "SELECT * FROM " & strTableName & " WHERE 1=2", lngReturnValue, NTFSManagerCommon.mGlob.CursorTypeEnum.adOpenForwardOnly, NTFSManagerCommon.mGlob.LockTypeEnum.adLockOptimistic)
             Else
@@ -220,27 +220,27 @@ GTRERR:
                 RecordSetObject("Profile Type") = ProfileType
                 RecordSetObject.Update()
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     NTFSManagerCommon.mGlob.CloseRecordset(RecordSetObject, True)
                 Else
                     NTFSManagerCommon.mGlob.CloseRecordsetEx(RecordSetObject)
                 End If
             End If
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 NTFSManagerCommon.mGlob.CloseConnection(lngReturnValue)
             Else
                 NTFSManagerCommon.mGlob.CloseDBConnectionEx(lngReturnValue)
             End If
         End If
 LABEL:
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             NTFSManagerCommon.mGlob.CloseRecordset(RecordSetObject, True)
         Else
             NTFSManagerCommon.mGlob.CloseRecordsetEx(RecordSetObject)
         End If
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             NTFSManagerCommon.mGlob.CloseConnection(lngReturnValue)
         Else
             NTFSManagerCommon.mGlob.CloseDBConnectionEx(lngReturnValue)
@@ -440,7 +440,7 @@ GTRERR:
         'Force the Default Profile Type to 0
         ProfileType = 0
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             If blnFromSchedule = True Then
                 strDBName = _dataHandler.DbName("TempScheduleInfo")
             Else
@@ -464,7 +464,7 @@ GTRERR:
             strCriteria = strCriteria & " And [TaskName] = " & NTFSManagerCommon.mGlob.Quotes(strTaskName)
         End If
 
-        If ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             'Start a ADO connection in access
             lngReturnValue = CreateObject("ADODB.Connection")
             blnIsConnectionOpen = mGlob.OpenConnection(lngReturnValue, strDBName)
@@ -496,13 +496,13 @@ GTRERR:
                     ProfileType = RecordSetObject("Profile Type").Value
                 End If
 
-                If ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(RecordSetObject, True)
                 Else
                     mGlob.CloseRecordsetEx(RecordSetObject)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(lngReturnValue)
             Else
                 mGlob.CloseDBConnectionEx(lngReturnValue)
@@ -512,12 +512,12 @@ LABEL:
         ' Assigned at LABEL so the error path also returns whatever option was read before the
         ' failure.
         GetReportHostInputOption = HostInputOption
-        If ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             mGlob.CloseRecordset(RecordSetObject, True)
         Else
             mGlob.CloseRecordsetEx(RecordSetObject)
         End If
-        If ADConnectionManager.BackEndDatabase = BackEndDatabase.AccessDatabase Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             mGlob.CloseConnection(lngReturnValue)
         Else
             mGlob.CloseDBConnectionEx(lngReturnValue)

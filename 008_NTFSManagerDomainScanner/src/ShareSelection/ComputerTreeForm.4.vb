@@ -109,9 +109,9 @@ Partial Friend Class ComputerTreeForm
                         End If
                         ' The back end decides which apply routine runs. Any back-end value other
                         ' than these two applies nothing.
-                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.BackEndDatabaseEnum.ActiveDirectory Then
+                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                             Call ApplyScanProfileToSelectedReports(tvwApplyToReports, _hostInputOption, SelectedProfileName, SelectedProfileType)
-                        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.BackEndDatabaseEnum.SqlServer Then
+                        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                             Call ApplyScanProfileToSelectedReportsSql(tvwApplyToReports, _hostInputOption, SelectedProfileName, SelectedProfileType)
                         End If
                     End If
@@ -131,9 +131,9 @@ Partial Friend Class ComputerTreeForm
                                 MsgBox("Unable to retrive profile type for " & NTFSManagerCommon.mGlob.Quotes(SelectedProfileName) & ". The profile cannot be applied.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                 Exit Sub
                             End If
-                            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.BackEndDatabaseEnum.ActiveDirectory Then
+                            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                                 Call ApplyScanProfileToSelectedReports(tvwApplyToReports, _hostInputOption, SelectedProfileName, SelectedProfileType)
-                            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.ADConnectionManager.BackEndDatabaseEnum.SqlServer Then
+                            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                                 Call ApplyScanProfileToSelectedReportsSql(tvwApplyToReports, _hostInputOption, SelectedProfileName, SelectedProfileType)
                             End If
                         End If

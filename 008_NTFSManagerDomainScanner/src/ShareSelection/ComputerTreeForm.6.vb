@@ -68,7 +68,7 @@ Partial Friend Class ComputerTreeForm
 
         ' The add toolbar is shown only in LDAP enumeration mode with the host-tree option chosen.
         ' The same rule is repeated on every option change.
-        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.ADConnectionManager.EnumerateADObjects.LDAP And optScanOption0.Checked() Then
+        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory And optScanOption0.Checked() Then
             addstrip.Visible = True
         Else
             addstrip.Visible = False
@@ -113,7 +113,7 @@ Partial Friend Class ComputerTreeForm
 
         ' This runs for both CheckedChanged events of a switch, so the toolbar settles on the
         ' final state.
-        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.ADConnectionManager.EnumerateADObjects.LDAP And optScanOption0.Checked() Then
+        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory And optScanOption0.Checked() Then
             addstrip.Visible = True
         Else
             addstrip.Visible = False

@@ -56,7 +56,7 @@ Friend Class DomainDataManager
 
         ' Access uses the plain table name. SQL Server uses the same table with the "SCPRCOMP"
         ' prefix.
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             strTableName = "[tblServers]"
         Else
             strTableName = "[SCPRCOMPtblServers]"
@@ -88,7 +88,7 @@ ErrOut:
 
         ' The open, close and recordset helpers must match the back end. Access uses the local Jet
         ' helpers, and SQL Server uses the Ex variants.
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             blnResult = OpenConnection(objConnection, strDatabase)
         Else
             blnResult = OpenDBConnectionEx(objConnection, strDatabase)
@@ -104,14 +104,14 @@ ErrOut:
                     If Not objRecordSet.EOF Then
                         RecordCount = objRecordSet("Field1").Value
                     End If
-                    If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objRecordSet)
                     Else
                         CloseRecordsetEx(objRecordSet)
                     End If
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)
@@ -123,7 +123,7 @@ ErrOut:
 ExitHere:
         GetRecordCount = RecordCount
         If objConnection IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseRecordset(objRecordSet)
             Else
                 CloseRecordsetEx(objRecordSet)
@@ -131,7 +131,7 @@ ExitHere:
         End If
 
         If objConnection IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)
@@ -257,7 +257,7 @@ ErrOut:
         objConnection = Nothing
         blnResult = False
 
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             If OpenConnection(objConnection, strDatabaseName) Then
                 ' An empty strCondition deletes every row of the table. 128 is ADO's
                 ' adExecuteNoRecords, so Execute returns no recordset.
@@ -272,7 +272,7 @@ ErrOut:
         End If
 ExitHere:
         If Not (objConnection Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)
@@ -305,7 +305,7 @@ ErrOut:
         If ADConnectionManager.GetBindingOptions(strLocalValues, blnLocalBinding) Then
             ADConnectionManager.ServerEnumUserName = String.Empty
             ADConnectionManager.ServerEnumPassword = String.Empty
-            blnResult = ADConnectionManager.GetBindingCredentials(strLocalValues, ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, ADConnectionManager.IsLocalBinding)
+            ADConnectionManager.GetBindingCredentials(strLocalValues, ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, ADConnectionManager.IsLocalBinding)
             EnumerateComputerListAD(ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, ADConnectionManager.IsLocalBinding, strLocalValues)
         Else
             ' When no binding options exist for the domain, its stored servers are removed instead
@@ -327,7 +327,7 @@ ErrOut:
         Dim strQuery As String
         Dim objRecordSet As Object
         Dim txtExclude As String
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.SQLServer Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
             strDefaultData = "MainDB"
         End If
         ' Single quotes in the domain name are doubled to keep the SQL string literal intact. On
@@ -336,7 +336,7 @@ ErrOut:
         ' The directory is enumerated and saved only when the table holds no rows for this domain.
         ' The second argument is the Hosts.lst path for Access, and otherwise a name built from
         ' this computer's name.
-        If Not mGlob.HasData(strQuery, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access, mGlob.CurrentPath("Hosts.lst"), "NTFSSecurityManager-" & My.Computer.Name)) Then
+        If Not mGlob.HasData(strQuery, IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath("Hosts.lst"), "NTFSSecurityManager-" & My.Computer.Name)) Then
             oitems = ADConnectionManager.EnumerateComputersTreeNode(strDomainName, UserName, Password, LocalBinding)
             ADConnectionManager.SaveADComputerListToDBforScanprofile(strDomainName, oitems)
         End If
@@ -356,7 +356,7 @@ Errout:
         strTableName = String.Empty
         strCondition = "[Domain Name]=" & Quotes(strDomainName)
         blnResult = True
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.SQLServer Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
             strTableName = "SCPRCOMP"
         End If
         intResult = GetRecordCount("[" & strTableName & "tblServers]", strDatabaseName, strCondition)
@@ -403,13 +403,13 @@ ErrOut:
         blnResult = False
         If Not IsNothing(varComputerList) Then
             Windows.Forms.Cursor.Current = Cursors.WaitCursor
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 blnResult1 = OpenConnection(objConnection, strDatbaseName)
             Else
                 blnResult1 = OpenDBConnectionEx(objConnection, strDatbaseName)
             End If
             If blnResult1 Then
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     ' "WHERE 1=2" opens an empty recordset that still carries the table's columns.
                     ' This lets AddNew append rows without reading the rows already stored.
                     blnResult2 = OpenRecordSet(objRecordset, "SELECT * FROM [tblServers] WHERE 1=2", objConnection, ScanProfileConstants.CursorType.adOpenForwardOnly, ScanProfileConstants.LockType.adLockOptimistic)
@@ -435,14 +435,14 @@ ErrOut:
 ExitHere:
         SaveComputerList = blnResult
         If objRecordset IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseRecordset(objRecordset)
             Else
                 CloseRecordsetEx(objRecordset)
             End If
         End If
         If objConnection IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)
@@ -472,7 +472,7 @@ ErrOut:
         strTableName = String.Empty
         blnResult = True
 
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             strTableName = "[tblDomains]"
         Else
             strTableName = "[SCPRCOMPtblDomains]"
@@ -513,13 +513,13 @@ ErrOut:
         blnResult = False
         If Not IsNothing(varDomainList) Then
             Windows.Forms.Cursor.Current = Cursors.WaitCursor
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 blnResult1 = OpenConnection(objConnection, strDatbaseName)
             Else
                 blnResult1 = OpenDBConnectionEx(objConnection, strDatbaseName)
             End If
             If blnResult1 Then
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     blnResult2 = OpenRecordSet(objRecordset, "SELECT * FROM [tblDomains] WHERE 1=2", objConnection, ScanProfileConstants.CursorType.adOpenForwardOnly, ScanProfileConstants.LockType.adLockOptimistic)
                 Else
                     blnResult2 = OpenRecordsetEx(objConnection, objRecordset, "SELECT * FROM [SCPRCOMPtblDomains] WHERE 1=2")
@@ -538,7 +538,7 @@ ErrOut:
 ExitHere:
         SaveDomainList = blnResult
         If objRecordset IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseRecordset(objRecordset)
             Else
                 CloseRecordsetEx(objRecordset)
@@ -546,7 +546,7 @@ ExitHere:
         End If
 
         If objConnection IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)
@@ -661,7 +661,7 @@ ErrOut:
         varComputerList = Nothing
         inComputersFound = Nothing
         strTableName = String.Empty
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             strTableName = "[tblServers]"
         Else
             strTableName = "[SCPRCOMPtblServers]"
@@ -705,7 +705,7 @@ ErrOut:
         strTableName = String.Empty
         blnResult1 = True
 
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.DependencyType.Access Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             strTableName = "[tblDomains]"
         End If
 

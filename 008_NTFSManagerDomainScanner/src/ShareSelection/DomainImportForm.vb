@@ -56,7 +56,7 @@ Friend Class DomainImportForm
 
             ' Stops the window from repainting while rows are added. ExitHere always releases the
             ' lock, including after an error.
-            Call LockWindowUpdate(Me.Handle.ToInt32())
+            Call NTFSManagerCommon.mGlob.LockWindowUpdate(Me.Handle.ToInt32())
 
 
             If m_ImportDataSource = ScanProfileConstants.ImportDataSource.ImportDataFromDatabase Then
@@ -66,11 +66,11 @@ Friend Class DomainImportForm
         End If
 
 ExitHere:
-        Call LockWindowUpdate(0)
+        Call NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         Exit Sub
 
 ErrorHandler:
-        If Not ISEmpty(m_ErrorLogFileName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(m_ErrorLogFileName) Then
             Call WriteToLogFile(m_ErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "Form_Activate", Nothing)
         End If
         Resume ExitHere
@@ -150,7 +150,7 @@ ExitHere:
 
 ' Rows added before the error stay in the list; the cursor is still reset at ExitHere.
 ErrorHandler:
-        If Not ISEmpty(m_ErrorLogFileName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(m_ErrorLogFileName) Then
             Call WriteToLogFile(m_ErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "LoadImportedEntries", Nothing)
         End If
         Resume ExitHere

@@ -54,7 +54,7 @@ Form_Exit:
 Form_Error:
         ' Errors are logged only when a log file name was given; otherwise they are dropped
         ' silently.
-        If Not ISEmpty(m_strErrorLogFileName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(m_strErrorLogFileName) Then
             WriteToLogFile(m_strErrorLogFileName, Err.Number, Err.Description, sMODULE_NAME, sPROCEDURE_NAME, Nothing)
         End If
         Resume Form_Exit
@@ -78,7 +78,7 @@ Form_Error:
 Form_Exit:
         Exit Sub
 Form_Error:
-        If Not ISEmpty(m_strErrorLogFileName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(m_strErrorLogFileName) Then
             WriteToLogFile(m_strErrorLogFileName, Err.Number, Err.Description, sMODULE_NAME, sPROCEDURE_NAME, Nothing)
         End If
         Resume Form_Exit
@@ -93,7 +93,7 @@ Form_Error:
         Dim xString As String
         ' Screen repainting is held off while nodes are added. Form_Exit releases it on both the
         ' normal path and the error path.
-        Call LockWindowUpdate(Handle.ToInt32)
+        Call NTFSManagerCommon.mGlob.LockWindowUpdate(Handle.ToInt32)
         If bIsADomain Then
             If Not IsNothing(oList) Then
                 Dim oName As String
@@ -106,10 +106,10 @@ Form_Error:
             End If
         End If
 Form_Exit:
-        Call LockWindowUpdate(0)
+        Call NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         Exit Sub
 Form_Error:
-        If Not ISEmpty(m_strErrorLogFileName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(m_strErrorLogFileName) Then
             WriteToLogFile(m_strErrorLogFileName, Err.Number, Err.Description, sMODULE_NAME, sPROCEDURE_NAME, Nothing)
         End If
         Resume Form_Exit

@@ -54,7 +54,7 @@ Friend Class EntryImportForm
 
             ' Suppresses repainting while rows are added; ExitHere always releases it, also after
             ' an error.
-            Call LockWindowUpdate(Me.Handle.ToInt32())
+            Call NTFSManagerCommon.mGlob.LockWindowUpdate(Me.Handle.ToInt32())
 
 
             ' Only a database source is imported here, and before listing, so the manager holds
@@ -68,13 +68,13 @@ Friend Class EntryImportForm
         End If
 
 ExitHere:
-        Call LockWindowUpdate(0)
+        Call NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         Exit Sub
 
 ' An error during the import skips the listing, so the window stays empty; it is logged under
 ' "Form_Activate".
 ErrorHandler:
-        If Not ISEmpty(m_ErrorLogFileName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(m_ErrorLogFileName) Then
             Call WriteToLogFile(m_ErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "Form_Activate", Nothing)
         End If
         Resume ExitHere
@@ -196,7 +196,7 @@ ExitHere:
 
 ' Rows added before the error stay listed; the cursor is reset at ExitHere.
 ErrorHandler:
-        If Not ISEmpty(m_ErrorLogFileName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(m_ErrorLogFileName) Then
             Call WriteToLogFile(m_ErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "LoadImportedEntries", Nothing)
         End If
         Resume ExitHere

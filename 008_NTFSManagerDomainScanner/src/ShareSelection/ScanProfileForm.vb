@@ -173,7 +173,7 @@ ERROR_HANDLER:
         ' Reloads the entries saved with the profile. The source is the Access file
         ' SavedProfiles.dat, or for SQL Server a connection name built from this machine's name. 0
         ' is passed as the source instead of ImportDataFromTextFile.
-        bSuccess = m_ProfileObject.ImportData(sProfileName, ProfileType, m_objImportedComputerList, 0, IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDatabaseTypeEnum.DatabaseTypeAccess, NTFSManagerCommon.mGlob.CurrentPath("SavedProfiles.dat", True), "NTFSSecurityManager-" & My.Computer.Name))
+        bSuccess = m_ProfileObject.ImportData(sProfileName, ProfileType, m_objImportedComputerList, 0, IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath("SavedProfiles.dat", True), "NTFSSecurityManager-" & My.Computer.Name))
 
         LoadImportedList = bSuccess
     End Function
@@ -443,16 +443,16 @@ ERROR_HANDLER:
 
         ' Fills the domain cache first, then reads it back from the Access file Hosts.lst or from
         ' the SQL Server table with the SCPRCOMP prefix.
-        If m_objADSearch.GetDomainList(IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDatabaseTypeEnum.DatabaseTypeAccess, NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = True Then
+        If m_objADSearch.GetDomainList(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = True Then
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDatabaseTypeEnum.DatabaseTypeAccess Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bConnected = m_objADSearch.OpenConnection(dbLocal, NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True))
             Else
                 bConnected = NTFSManagerCommon.mGlob.OpenDBConnectionEx(dbLocal, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If bConnected = True Then
-                If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDatabaseTypeEnum.DatabaseTypeAccess Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bRecordFound = m_objADSearch.OpenRecordSet(rsDomains, "SELECT [Domain Name] FROM [tblDomains]", dbLocal, ScanProfileConstants.CursorType.adOpenForwardOnly, ScanProfileConstants.LockType.adLockReadOnly, ScanProfileConstants.CursorLocation.adUseServer)
                 Else
                     bRecordFound = NTFSManagerCommon.mGlob.OpenRecordsetEx(dbLocal, rsDomains, "SELECT [Domain Name] FROM [SCPRCOMPtblDomains]")
@@ -472,7 +472,7 @@ ERROR_HANDLER:
 ' backend that opened it.
 CLEAR_VARIABLES:
         If rsDomains Is Nothing = False Then
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDatabaseTypeEnum.DatabaseTypeAccess Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 Call m_objADSearch.CloseRecordset(rsDomains, True)
             Else
                 Call NTFSManagerCommon.mGlob.CloseRecordsetEx(rsDomains)
@@ -480,7 +480,7 @@ CLEAR_VARIABLES:
         End If
 
 		If dbLocal Is Nothing = False Then
-			If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDatabaseTypeEnum.DatabaseTypeAccess Then
+			If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 				Call m_objADSearch.CloseConnection(dbLocal)
 			Else
 				Call NTFSManagerCommon.mGlob.CloseDBConnectionEx(dbLocal)
@@ -630,15 +630,15 @@ ERROR_HANDLER:
 			cmdRemove.Enabled = True
 		End If
 
-        If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDatabaseTypeEnum.DatabaseTypeSQLServer Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
             strDBPrefix = "SCPRCOMP"
         End If
 
         ' Clears the cached server and domain tables each time the dialog opens, so lookups in
         ' cmdAdd_Click enumerate the network again instead of reusing old results. On SQL Server
         ' the table names carry the SCPRCOMP prefix.
-        Call m_objADSearch.DeleteRecords("[" & strDBPrefix & "tblServers]", (IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDatabaseTypeEnum.DatabaseTypeAccess, NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" & My.Computer.Name)), "")
-        Call m_objADSearch.DeleteRecords("[" & strDBPrefix & "tblDomains]", (IIf(ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDatabaseTypeEnum.DatabaseTypeAccess, NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" & My.Computer.Name)), "")
+        Call m_objADSearch.DeleteRecords("[" & strDBPrefix & "tblServers]", (IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" & My.Computer.Name)), "")
+        Call m_objADSearch.DeleteRecords("[" & strDBPrefix & "tblDomains]", (IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" & My.Computer.Name)), "")
     End Sub
 
 	''' <summary>
@@ -696,7 +696,7 @@ ERROR_HANDLER:
                 ' Domains are loaded lazily, the first time the OS filter is chosen, from either
                 ' NT enumeration or Active Directory.
                 If lstDomainList.Items.Count = 0 Then
-                    If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationMode_Enum.NT_Mode Then
+                    If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService Then
                         Call LoadAllDomains()
                     Else
                         Call LoadAllDomainsForAD()
@@ -1083,7 +1083,7 @@ ERROR_HANDLER:
 
             StrSQL = "[Domain Name]=" & NTFSManagerCommon.mGlob.Quotes(sDomainName)
 
-            If ADConnectionManager.BackEndDatabase = ADConnectionManager.BackEndDatabaseTypeEnum.DatabaseTypeAccess Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 sHostList = "[tbldomains]"
                 sComputerListTable = "[tblServers]"
             End If
@@ -1093,7 +1093,7 @@ ERROR_HANDLER:
 
             'Look for domains
             If lngDomainCount = 0 Then
-                If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationMode_Enum.NT_Mode Then
+                If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService Then
                     bComputerFound = m_objADSearch.GetDomainList(NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True))
                 Else
                     bComputerFound = m_objADSearch.GetDomainListAD(NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True))
@@ -1118,7 +1118,7 @@ ERROR_HANDLER:
             ' Computers for this domain are enumerated only when none are cached yet. The final
             ' membership test below overrides the value set by that enumeration.
             If lngDomainCount = 0 Then
-                If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationMode_Enum.NT_Mode Then
+                If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService Then
                     bComputerFound = m_objADSearch.GetComputerList(NTFSManagerCommon.mGlob.CurrentPath("Hosts.lst", True), sDomainName)
                 Else
                     bComputerFound = m_objADSearch.GetComputerListAD(sDomainName)
@@ -1531,7 +1531,7 @@ ERROR_HANDLER:
 
     Private Sub imgRefresh_Click(ByVal o As Object, ByVal e As EventArgs)
 
-        If ADConnectionManager.EnumerationMode = ADConnectionManager.EnumerationMode_Enum.AD_Mode Then
+        If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
             If ADConnectionManager.EnumerateDomainsInForest() = True Then
                 Call LoadAllDomainsForAD()
             End If

@@ -60,7 +60,7 @@ Form_Exit:
         End If
         Exit Sub
 Form_Error:
-        If Not ISEmpty(m_strErrorLogFileName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(m_strErrorLogFileName) Then
             WriteToLogFile(m_strErrorLogFileName, Err.Number, Err.Description, sMODULE_NAME, sPROCEDURE_NAME, Nothing)
         End If
         Resume Form_Exit
@@ -83,7 +83,7 @@ Form_Error:
 Form_Exit:
         Exit Sub
 Form_Error:
-        If Not ISEmpty(m_strErrorLogFileName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(m_strErrorLogFileName) Then
             WriteToLogFile(m_strErrorLogFileName, Err.Number, Err.Description, sMODULE_NAME, sPROCEDURE_NAME, Nothing)
         End If
         Resume Form_Exit
@@ -102,7 +102,7 @@ Form_Error:
 
         xNode = Nothing
         xSelectedNode = Nothing
-        Call LockWindowUpdate(Handle.ToInt32)
+        Call NTFSManagerCommon.mGlob.LockWindowUpdate(Handle.ToInt32)
         If bIsADomain Then
             If Not IsNothing(oList) Then
                 ' oList is late-bound and is indexed from zero up to UBound.
@@ -145,10 +145,10 @@ Form_Error:
             End If
         End If
 Form_Exit:
-        Call LockWindowUpdate(0)
+        Call NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         Exit Sub
 Form_Error:
-        If Not ISEmpty(m_strErrorLogFileName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(m_strErrorLogFileName) Then
             WriteToLogFile(m_strErrorLogFileName, Err.Number, Err.Description, sMODULE_NAME, sPROCEDURE_NAME, Nothing)
         End If
         Resume Form_Exit
@@ -184,7 +184,7 @@ Form_Error:
         oWorkstationList = Nothing
         oIPAddressList = Nothing
 
-        If Not ISEmpty(Trim(strProfile)) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(Trim(strProfile)) Then
             If Not oParentNode Is Nothing Then
                 ' The node text is upper-cased when it is added, so the domain is looked up by its
                 ' upper-case name.
@@ -207,7 +207,7 @@ Form_Exit:
         Exit Sub
 
 Form_Error:
-        If Not ISEmpty(m_strErrorLogFileName) Then
+        If Not NTFSManagerCommon.mGlob.ISEmpty(m_strErrorLogFileName) Then
             WriteToLogFile(m_strErrorLogFileName, Err.Number, Err.Description, sMODULE_NAME, sPROCEDURE_NAME, Nothing)
         End If
         Resume Form_Exit

@@ -1016,7 +1016,7 @@ ErrorHandler:
 
                 'Frees the memory used by the Db recordset object
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    bIsCloseSuccess = CloseRecordset(mrdsDB, True)
+                    CloseRecordset(mrdsDB, True)
                 Else
                     CloseRecordsetEx(mrdsDB)
                 End If
@@ -1038,7 +1038,7 @@ GetSavedProfilesListFromDB_Exit:
         GetSavedUserProfilesDetails = varReturnValue_1
         If Not mrdsDB Is Nothing Then
             If ADConnectionManager.BackEndDatabase = 0 Then
-                bIsCloseSuccess = CloseRecordset(mrdsDB, True)
+                CloseRecordset(mrdsDB, True)
             Else
                 CloseRecordsetEx(mrdsDB)
             End If
@@ -1107,7 +1107,7 @@ ErrorHandler:
 
                 'Frees the memory used by the Db recordset object
                 If ADConnectionManager.BackEndDatabase = 0 Then
-                    bIsCloseSuccess = CloseRecordset(mrdsDB, True)
+                    CloseRecordset(mrdsDB, True)
                 Else
                     CloseRecordsetEx(mrdsDB)
                 End If
@@ -1127,7 +1127,7 @@ GetSavedProfilesListFromDB_Exit:
         GetSavedShareProfilesDetails = varReturnValue_1
         If Not mrdsDB Is Nothing Then
             If ADConnectionManager.BackEndDatabase = 0 Then
-                bIsCloseSuccess = CloseRecordset(mrdsDB, True)
+                CloseRecordset(mrdsDB, True)
             Else
                 CloseRecordsetEx(mrdsDB)
             End If

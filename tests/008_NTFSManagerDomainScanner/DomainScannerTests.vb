@@ -1,0 +1,78 @@
+' Tests of 008: DomainProfile's domain-name rules and text import, and a ScanProfile created, read
+' and deleted in a temporary data folder through the stubs/ ADODB and ADOX replacement.
+Imports System.IO
+Imports NTFSManagerCommon
+Imports NTFSManagerDomainScanner
+Imports Xunit
+
+Namespace DomainScannerTests
+    <Collection("mGlob state")>
+    Public Class DomainScannerTests
+        Implements IDisposable
+
+        Private ReadOnly root As String = Path.Combine(Path.GetTempPath(), "h008-" & Guid.NewGuid().ToString("N"))
+
+        Public Sub New()
+            Directory.CreateDirectory(root)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            If Directory.Exists(root) Then Directory.Delete(root, True)
+        End Sub
+
+        <Fact>
+        Public Sub IsValidDomainNameRejectsLongNamesAndReservedCharacters()
+            Dim profile As New DomainProfile
+            Dim msg As String = Nothing
+            Assert.True(profile.IsValidDomainName("CORP.LOCAL", msg))
+            Assert.False(profile.IsValidDomainName("ABCDEFGHIJKLMNOP", msg))
+            Assert.Equal("Domain name cannot be greater than 15 characters", msg)
+            Assert.False(profile.IsValidDomainName("CORP\SALES", msg))
+            Assert.Equal("Domain name cannot contain backslash (\)", msg)
+            Assert.False(profile.IsValidDomainName(".CORP", msg))
+            Assert.False(profile.IsValidDomainName("MY CORP", msg))
+            Assert.False(profile.IsValidDomainName("", msg))
+            Assert.Equal("Domain name cannot be empty", msg)
+        End Sub
+
+        <Fact>
+        Public Sub ImportDomainNamesFromTextFileSortsEntriesAndKeepsTheFirstOfDuplicates()
+            Dim file As String = Path.Combine(root, "domains.txt")
+            IO.File.WriteAllText(file, "CORP,SALES" & vbCrLf & "BAD|NAME" & vbCrLf & "CORP" & vbCrLf)
+            Dim valid As New Dictionary(Of String, String)
+            Dim invalid As New Dictionary(Of String, String)
+            Dim profile As New DomainProfile
+            profile.ImportDomainNamesFromTextFile(file, valid, invalid)
+            Assert.Equal(New String() {"CORP", "SALES"}, valid.Keys.ToArray())
+            Assert.Equal("Domain name cannot contain (|)", invalid("BAD|NAME"))
+            Assert.Equal(1, invalid.Count)
+        End Sub
+
+        <Fact>
+        Public Sub ScanProfileIsCreatedReadAndDeleted()
+            mGlob.CommonAppDataPath = root
+            ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = Path.Combine(root, "data")
+            ProductConfiguration.ConfigurationManager.Serialize()
+            Directory.CreateDirectory(mGlob.RetrieveDataFromConfiguration())
+            ADConnectionManager.BackEndDatabase = 0
+
+            Dim profile As New ScanProfile
+            Assert.True(profile.Initialize(mGlob.CurrentPath("", True), mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True), "2.0"))
+            Dim hosts As Object = New String() {"CORP\FS1", "CORP\FS2"}
+            Assert.True(profile.CreateProfileFromComputerList("Lab", ScanProfile.ScanProfileTypeEnum.spTypeSelectedComputerList, ScanProfile.ScanProfileCreationDispositionEnum.spDispositionCreateNew, hosts))
+            ' A second profile of the same name is refused.
+            Assert.ThrowsAny(Of Exception)(Function() profile.CreateProfileFromComputerList("Lab", ScanProfile.ScanProfileTypeEnum.spTypeSelectedComputerList, ScanProfile.ScanProfileCreationDispositionEnum.spDispositionCreateNew, hosts))
+
+            Dim profileType As ScanProfile.ScanProfileTypeEnum
+            Assert.True(profile.GetProfileType("Lab", profileType))
+            Assert.Equal(ScanProfile.ScanProfileTypeEnum.spTypeSelectedComputerList, profileType)
+            Dim computers As Object = Nothing
+            Dim count As Object = Nothing
+            Assert.True(profile.GetProfileComputerList("Lab", "CORP", computers, count))
+            Assert.Equal(2, CInt(count))
+
+            Assert.True(profile.DeleteProfile("Lab"))
+            Assert.False(profile.ScanProfileExists("Lab"))
+        End Sub
+    End Class
+End Namespace
