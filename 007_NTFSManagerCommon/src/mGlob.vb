@@ -182,6 +182,13 @@ Partial Public Module mGlob
 	Public Declare Ansi Function ShowCaret Lib "user32" (ByVal hwnd As Integer) As Integer
 
 	''' <summary>
+	''' Lets a report tree show its tool tips (the tree's tool tip window, TVM_GETTOOLTIPS above).
+	''' </summary>
+	Public Sub EnableTreeviewTooltips(ByVal tvw As TreeView)
+		tvw.ShowNodeToolTips = True
+	End Sub
+
+	''' <summary>
 	''' pszPath must have a capacity of at least MAX_PATH before the call.
 	''' </summary>
 	<DllImport("shell32.dll", EntryPoint:="SHGetFolderPath")> _
@@ -375,7 +382,7 @@ Partial Public Module mGlob
 		End If
 	End Function
 
-	Public Function Nvl(ByVal AData As Object, ByRef AStr_Default As String) As Object
+	Public Function Nvl(ByVal AData As Object, Optional ByRef AStr_Default As String = "") As Object
 		' Only DBNull is replaced; Nothing is returned unchanged.
 		If IsDBNull(AData) Then
 			Nvl = AStr_Default
