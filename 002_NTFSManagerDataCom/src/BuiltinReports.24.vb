@@ -123,10 +123,10 @@ Partial Public Class BuiltinReports
                     ' into the Account Type column.
                     Case "Alias", "Group"
                         strUserOrGroupSID = "Group"
-                        mobjObjectType = mGlob.ObjectType.ADS_GROUP
+                        mobjObjectType = mGlob.ObjectType.Group
                     Case "User"
                         strUserOrGroupSID = "User"
-                        mobjObjectType = mGlob.ObjectType.ADS_USER
+                        mobjObjectType = mGlob.ObjectType.User
                     Case "Well Known Sid"
                         strUserOrGroupSID = "Well Known Sid"
                 End Select

@@ -24,7 +24,7 @@ Partial Public Class BuiltinReports
         Try
             GetSharePathForStoring(FileOrFolderpath, GroupAndMembers)
             BasicFileReports = "SELECT * FROM [NTFSSecurityManager-" & My.Computer.Name & "].dbo." & DatabaseName & " Where 1=2"
-            If DataAccessHelpers.OpenSQLConnection(ObjConnection, "NTFSSecurityManager-" & My.Computer.Name) = True Then
+            If AppConstants.DataAccessHelpers.OpenSQLConnection(ObjConnection, "NTFSSecurityManager-" & My.Computer.Name) = True Then
                 ' Database and table names cannot be SQL parameters, so they are concatenated.
                 ' All row values are passed as parameters.
                 StrStore = "Insert into [NTFSSecurityManager-" & My.Computer.Name & "].dbo." & DatabaseName & "([Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User Name],[Security] ,[Inherited],[Apply To],[Access Type],[SID],[Account Type],[Member of]) values (" & "@HostName,@ShareName,@ObjectName,@ObjectPath,@UserName,@Security,@Inherited,@ApplyTo,@AccessType,@Sid,@AccountType,@MemberOf" & " )"
@@ -53,7 +53,7 @@ Partial Public Class BuiltinReports
                 End If
                 ISSuccess = True
             End If
-            DataAccessHelpers.CloseSQLConnection(ObjConnection, True)
+            AppConstants.DataAccessHelpers.CloseSQLConnection(ObjConnection, True)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFileSecuirtySQL")
         Finally

@@ -21,7 +21,7 @@ Public Class BuiltinReportsTests
     <Fact>
     Public Sub EffectivePermissionOpensFullControlIntoItsRights()
         Dim rights As String = EffectiveRights("Full Control#", "Delete#Take Ownership#")
-        Assert.Equal(11, rights.Split("#"c).Length - 1)
+        Assert.Equal(11, rights.Split(New Char() {"#"c}, StringSplitOptions.RemoveEmptyEntries).Length)
         Assert.DoesNotContain("Delete#", rights.Replace("Delete Subfolders and Files#", ""))
         Assert.Equal("", EffectiveRights("Read Attributes#", "Full Control#"))
     End Sub
