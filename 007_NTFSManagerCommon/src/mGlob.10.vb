@@ -20,13 +20,14 @@ Partial Public Module mGlob
             Dim objLicense As New Licensing2.LicenseManager
             objLicense.SetDataPath(CommonApplicationPath)
             If ShowActivation Then objLicense.ShowActivationDialog()
-            gstrLicenseType = objLicense.Kind
             gblnEvalExpired = False
             If objLicense.IsValid Then
                 gVssEvalType = VSSEvalType.VssEvalTypeFull
             Else
                 gVssEvalType = VSSEvalType.VssEvalTypeEval
             End If
+            ' The licence kind is read once IsValid has loaded the licence data.
+            gstrLicenseType = objLicense.Kind
         Catch ex As Exception
             gVssEvalType = VSSEvalType.VssEvalTypeEval
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "CheckEval")

@@ -2,9 +2,7 @@
 ' rebuilt; it shows the DataTable of its LocalReport's first data source in a grid, pages, finds, zooms,
 ' sorts and prints that grid, and raises the viewer's events around those steps.
 Imports System.ComponentModel
-Imports System.Drawing
 Imports System.Drawing.Printing
-Imports System.Windows.Forms
 
 Namespace Microsoft.Reporting.WinForms
 

@@ -2,7 +2,6 @@
 ' RadioButtonArray): components the designer fills with SetIndex, indexed like VB6 control arrays, that
 ' raise their controls' events with the control as sender.
 Imports System.ComponentModel
-Imports System.Windows.Forms
 
 Namespace Microsoft.VisualBasic.Compatibility.VB6
 

@@ -1,7 +1,5 @@
 ' Stands in for the Visual Basic Power Packs shapes (ShapeContainer, Shape, LineShape, RectangleShape):
 ' a container control that draws the lines and rectangles the designers give it on its parent's background.
-Imports System.Drawing
-Imports System.Windows.Forms
 
 Namespace Microsoft.VisualBasic.PowerPacks
 

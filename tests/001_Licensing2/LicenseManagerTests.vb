@@ -1,4 +1,7 @@
+' Test of 001's licence check as the program reads it (007's mGlob.CheckEval, called at start and
+' after the about dialog): a data folder holding no licence leaves the product an evaluation.
 Imports System.IO
+Imports NTFSManagerCommon
 Imports Xunit
 
 Namespace Licensing2Tests
@@ -7,20 +10,21 @@ Namespace Licensing2Tests
     <Collection("mGlob state")>
     Public Class LicenseManagerTests
 
-        ' The licence manager set up as the about/licence path sets it up, on a data folder holding
-        ' no licence: the product reads as unlicensed and not activated.
         <Fact>
-        Public Sub UnlicensedDataFolderStaysUnlicensed()
+        Public Sub UnlicensedDataFolderRunsAsEvaluation()
             Dim dataPath As String = Path.Combine(Path.GetTempPath(), "lic-" & Guid.NewGuid().ToString("N"))
             Directory.CreateDirectory(dataPath)
             Try
+                mGlob.CommonApplicationPath = dataPath
+                mGlob.gVssEvalType = mGlob.VSSEvalType.VssEvalTypeFull
+                mGlob.CheckEval(False)
+                Assert.Equal(mGlob.VSSEvalType.VssEvalTypeEval, mGlob.gVssEvalType)
                 Dim manager As New Licensing2.LicenseManager()
                 manager.SetDataPath(dataPath)
-                manager.Product = "NTFS Security Manager"
-                manager.Owner = "NTFSSecurityManager"
                 Assert.False(manager.IsValid)
                 Assert.False(manager.IsActivated)
             Finally
+                mGlob.CommonApplicationPath = Nothing
                 Directory.Delete(dataPath, True)
             End Try
         End Sub

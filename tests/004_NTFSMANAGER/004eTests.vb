@@ -8,8 +8,6 @@ Namespace NTFSManagerWizardTests
         <Fact>
         Public Sub StepsFollowTheTabNumbersAndStopAtBothEnds()
             Using wizard As New NTFSMANAGER.frmApplyCAP()
-                ' The tab control picks its first step once the wizard is shown.
-                wizard.Show()
                 Assert.False(wizard.cangoback())
                 Assert.True(wizard.cangofront())
                 For i As Integer = 1 To 4

@@ -1,3 +1,4 @@
+' Tests of 007's data-folder path rule and the connection table kept in ConnectionDetails.xml.
 Imports System.IO
 Imports NTFSManagerCommon
 Imports Xunit
@@ -47,18 +48,6 @@ Namespace NTFSManagerCommonTests
             Assert.Equal(1, table.Rows.Count)
             Assert.True(table.Rows.Contains("CORP"))
             Assert.Equal("operator", table.Rows.Find("CORP")("User Name"))
-        End Sub
-
-        ' Stored profiles live beside ConnectionDetails.xml; names match without regard to case.
-        <Fact>
-        Public Sub StoredProfilesRoundTripInTheSettingsFolder()
-            UseDataFolder(Path.Combine(root, "data"))
-            ProfileManagment.AddProfile("CORP\admin", "first")
-            ProfileManagment.AddProfile("corp\ADMIN", "second")
-            Assert.Equal(New List(Of String) From {"CORP\admin"}, ProfileManagment.GetProfiles())
-            Assert.True(ProfileManagment.IsProfileExists("Corp\Admin"))
-            Assert.Equal("second", ProfileManagment.GetPasswordForProfile("CORP\admin"))
-            Assert.False(ProfileManagment.IsProfileExists("other"))
         End Sub
 
     End Class

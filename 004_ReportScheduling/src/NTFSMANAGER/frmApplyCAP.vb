@@ -70,7 +70,7 @@ Partial Public Class frmApplyCAP
     Friend WithEvents ReloadButton As System.Windows.Forms.Button
 
     Private WithEvents mobjProcessingDialog As ReportScheduling.ProgressDialogController
-    Private WithEvents objStatusUpdater As ProcessStatusUpdater
+    Private WithEvents objStatusUpdater As New ProcessStatusUpdater(False)
 
     Dim _permissionInfo As NTFSManagerCommon.PermissionManagerinfo
     Private _isInputFromProgram As Boolean

@@ -170,7 +170,7 @@ Partial Public Class frmApplyCAP
     ''' <param name="sender">Reference to the sender of the event</param>
     ''' <param name="e">Event Arguments</param>
     ''' <remarks></remarks>
-    Private Sub CheckInputAlreadyGiven(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckInputAlreadyGiven(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
         ' This applies only to Report255 when no saved search is loaded.
         If _permissionInfo.ReportKey = "Report255" And IsSearchLoaded = False Then
 
@@ -205,7 +205,7 @@ Partial Public Class frmApplyCAP
     ''' <param name="sender">Reference to the sender of the event</param>
     ''' <param name="e">Event Arguments</param>
     ''' <remarks></remarks>
-    Private Sub ResetInputFlag(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub ResetInputFlag(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' IsInputAlreadyGiven lives on DomainTreeHelpers and outlasts this form, so it is cleared
         ' on close and the next wizard starts unset.
         mGlob.IsInputAlreadyGiven = False
@@ -217,7 +217,7 @@ Partial Public Class frmApplyCAP
     ''' <param name="sender">Reference to the sender of the event</param>
     ''' <param name="e">Event Arguments</param>
     ''' <remarks></remarks>
-    Private Sub ConfirmClose(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub ConfirmClose(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim objResult As DialogResult
         Dim blnCancelClick As Boolean
         ' The prompt appears only when the dialog is marked as cancelled. Answering No keeps the
@@ -668,7 +668,7 @@ ErrHandler:
     ''' <param name="sender">Reference to the sender of the event</param>
     ''' <param name="e">Event Arguments</param>
     ''' <remarks></remarks>
-    Private Sub InitializeReport(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub InitializeReport(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim strMsg As String = String.Empty
 

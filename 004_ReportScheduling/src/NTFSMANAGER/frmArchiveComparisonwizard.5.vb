@@ -425,7 +425,7 @@ Partial Public Class frmArchiveComparisonwizard
         End Try
     End Sub
 
-    Private Sub ClearReportSelection(sender As Object, e As System.EventArgs)
+    Private Sub ClearReportSelection(sender As Object, e As System.EventArgs) Handles CboRepSelByreports.SelectedIndexChanged
         InitializeForReports(trvRepSelByreports)
         dgServerSelByreports.Rows.Clear()
         ' Columns are removed as well as rows, so the next AddItemsToGridView call recreates them.

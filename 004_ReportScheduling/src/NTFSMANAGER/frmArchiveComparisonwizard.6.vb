@@ -165,7 +165,7 @@ Partial Public Class frmArchiveComparisonwizard
     ''' Handles clicks on the value cells themselves. Clicks on any other column skip every branch
     ''' but still rebuild the tree.
     ''' </summary>
-    Private Sub HandleReferenceCellClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
+    Private Sub HandleReferenceCellClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles dgServerSelByreports.CellClick
 
         ' Make sure we're not clicking the header...
         ' this is in case ColumnHeadersVisible = True
@@ -308,7 +308,7 @@ Partial Public Class frmArchiveComparisonwizard
     ''' Handles clicks on the link columns. The value being edited is always in the column just left
     ''' of the clicked one.
     ''' </summary>
-    Private Sub HandleAddCellClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
+    Private Sub HandleAddCellClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles dgServerSelByreports.CellContentClick
 
         ' Make sure we're not clicking the header...
         ' this is in case ColumnHeadersVisible = True

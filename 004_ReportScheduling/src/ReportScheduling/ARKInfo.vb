@@ -20,7 +20,7 @@ Public Class ARKInfo
         Dim varDomains() As String = Nothing
         Dim lResult As Integer = New NTFSManagerDataCom.Network().GetDomains(varDomains)
         If lResult <> 0 Or varDomains Is Nothing Then
-            WriteError(lResult, "Could not enumerate the domains of the network.", "GetDomainList")
+            WriteError(lResult, "Could not enumerate the domains of the network (netapi32 NetServerEnum, a Windows host call).", "GetDomainList")
             Return 0
         End If
         Dim varRows As New List(Of String())
@@ -39,7 +39,7 @@ Public Class ARKInfo
         Dim varServers() As String = Nothing, varDCs() As String = Nothing
         Dim lResult As Integer = objNetwork.GetServersInDomain(strDomainName, varServers)
         If lResult <> 0 Or varServers Is Nothing Then
-            WriteError(lResult, strDomainName & " : Could not enumerate the computers of this domain.", "GetComputersInDomain")
+            WriteError(lResult, strDomainName & " : Could not enumerate the computers of this domain (netapi32 NetServerEnum, a Windows host call).", "GetComputersInDomain")
             Return 0
         End If
         objNetwork.GetDomainControllersInDomain(strDomainName, varDCs)

@@ -1,8 +1,8 @@
 ' Written for the build: DomainTreeHelpers members that their callers use and no piece declares,
 ' each written from its callers and the pieces beside it (the report windows' NodeClicked/SetWidth,
 ' the domain profile the tree fill reads, the Access forms of the task copies in DomainTreeHelpers.38,
-' the criteria read-back the export wizards call, and the loading twin of
-' SaveAccountsListForScanProfilePowerExport).
+' the criteria read-back the export wizards call, the loading twin of
+' SaveAccountsListForScanProfilePowerExport, and a saved power search's level options).
 Imports NTFSManagerCommon
 
 Namespace ReportScheduling
@@ -171,6 +171,14 @@ err_Handler:
             CloseRecordsetEx(rs)
             CloseDBConnectionEx(cn)
         End If
+    End Sub
+
+    ''' <summary>
+    ''' A saved power search's level options (frmSearchMain). Of these only IsBasic is stored (tblSearchReports,
+    ''' read by GetReportDetails); the others stay as passed.
+    ''' </summary>
+    Public Sub GetReportLevelOptions(ByVal ReportName As String, ByRef LoadOptions As String, ByRef LocalAdmin As String, ByRef MachineName As String, ByRef IsBasic As String)
+        GetReportDetails(ReportName, False, 0, String.Empty, IsBasic:=IsBasic)
     End Sub
 
 End Module

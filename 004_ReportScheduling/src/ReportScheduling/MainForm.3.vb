@@ -8,13 +8,6 @@ Namespace ReportScheduling
 Partial Friend Class MainForm
 	Inherits System.Windows.Forms.Form
 	
-	Public WithEvents mnuActionPane As System.Windows.Forms.ToolStripMenuItem
-	Public WithEvents fraActionPane As System.Windows.Forms.Panel
-	Public WithEvents TvwActionStandard As System.Windows.Forms.TreeView
-	Public WithEvents tmrAction As System.Windows.Forms.Timer
-	Public WithEvents cmdFind As System.Windows.Forms.Button
-	Friend WithEvents Splitter1 As System.Windows.Forms.Splitter
-	
 	Public Sub ActivateMDIForm() Handles MyBase.Activated
 		If Not ActiveMdiChild Is Nothing Then SetActiveWindow()
 		
@@ -162,7 +155,7 @@ Partial Friend Class MainForm
 		DomainTreeHelpers.SetAutoHideModeSetting(_isAutoHide)
 	End Sub
 	
-	Private Sub LoadActionPaneSettings(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+	Private Sub LoadActionPaneSettings(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbClose.Click
 		Dim strActionPaneStyle As String = String.Empty
 		Dim strDT As String = ""
 		Dim strActionPaneVisible As String = ""
@@ -403,7 +396,7 @@ Partial Friend Class MainForm
 		If Not TvwActionStandard.SelectedNode Is Nothing Then RunSelectedAction(cmdOpen, New System.EventArgs())
 	End Sub
 	
-	Private Sub OnAlertCheckRequested(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub OnAlertCheckRequested(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmnuActionClose.Click
 		LoadActionPaneSettings(Me, New System.EventArgs())
 	End Sub
 	

@@ -1,10 +1,27 @@
 ' Written for the start path: MainForm's constructor, which builds the designer's form
-' (MainForm.3.Designer's InitializeComponent).
+' (MainForm.3.Designer's InitializeComponent), and its Load, which the first commit lacks: the report
+' tree gets the built-in reports (PopulateReportTree) and the action pane opens as the saved
+' settings (ShowActionPane / AutoHideMode, read by DomainTreeHelpers.GetActionPaneSetting) say.
 Namespace ReportScheduling
 Partial Friend Class MainForm
 
     Public Sub New()
         InitializeComponent()
+    End Sub
+
+    Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Dim strShowActionPane As String = "", strAutoHideMode As String = ""
+        Try
+            PopulateReportTree()
+        Catch ex As Exception
+            WriteToLog(Err.Number, Err.Description, MODULE_NAME, "MainForm_Load")
+        End Try
+        DomainTreeHelpers.GetActionPaneSetting(strShowActionPane, strAutoHideMode)
+        _isAutoHide = (strAutoHideMode = "Y")
+        pbAutoHide.Image = IIf(_isAutoHide, pbHideON.Image, pbHideOFF.Image)
+        mnuActionPane.Checked = (strShowActionPane <> "N")
+        fraActionPane.Visible = mnuActionPane.Checked
+        ToggleActionPaneVisibility(mnuActionPane, System.EventArgs.Empty)
     End Sub
 
 End Class

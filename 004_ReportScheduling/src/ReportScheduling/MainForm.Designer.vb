@@ -182,6 +182,13 @@ Partial Class MainForm
     Friend WithEvents PermissionsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents CentralPolicyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
 
+    Public WithEvents mnuActionPane As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents fraActionPane As System.Windows.Forms.Panel
+    Public WithEvents TvwActionStandard As System.Windows.Forms.TreeView
+    Public WithEvents tmrAction As System.Windows.Forms.Timer
+    Public WithEvents cmdFind As System.Windows.Forms.Button
+    Friend WithEvents Splitter1 As System.Windows.Forms.Splitter
+
     Public Const MODULE_NAME As String = "NTFSManager-MDIArk"
     Friend WithEvents objStatusUpdater As ProcessStatusUpdater
     Private _isActivated As Boolean

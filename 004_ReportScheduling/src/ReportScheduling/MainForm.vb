@@ -114,7 +114,7 @@ ErrHandler:
     ''' status strip and 3 pixels above its top. For example, a status strip 800 wide gives Left =
     ''' 586.
     ''' </summary>
-    Private Sub PositionProgressBar(ByVal e As Object, ByVal m As EventArgs)
+    Private Sub PositionProgressBar(ByVal e As Object, ByVal m As EventArgs) Handles MyBase.Resize
         If _isFiltered Then
             With vssProgBar
                 .Left = (SbrMain.Width - 214)
@@ -124,7 +124,7 @@ ErrHandler:
     End Sub
 
     Private Sub CleanUpOnClose(ByVal e As Object, _
-                      ByVal m As FormClosedEventArgs)
+                      ByVal m As FormClosedEventArgs) Handles MyBase.FormClosed
         ' Resume Next lets every cleanup step run even if an earlier one fails. For example, Kill
         ' raises an error when no .ark file matches.
         On Error Resume Next

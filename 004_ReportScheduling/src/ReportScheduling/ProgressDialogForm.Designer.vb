@@ -32,6 +32,7 @@ Partial Class ProgressDialogForm
         Me.OverallDescriptionBox = New System.Windows.Forms.RichTextBox
         Me.txtCurrentProcessDescription = New System.Windows.Forms.RichTextBox
         Me.Picture1 = New System.Windows.Forms.PictureBox
+        Me.lblPercentage = New System.Windows.Forms.Label
         CType(Me.Picture1, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
@@ -107,12 +108,20 @@ Partial Class ProgressDialogForm
         Me.Picture1.TabIndex = 9
         Me.Picture1.TabStop = False
         '
+        'lblPercentage
+        '
+        Me.lblPercentage.AutoSize = True
+        Me.lblPercentage.Location = New System.Drawing.Point(11, 110)
+        Me.lblPercentage.Name = "lblPercentage"
+        Me.lblPercentage.TabIndex = 10
+        '
         'frmProgressDialog
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 14.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(280, 141)
         Me.ControlBox = False
+        Me.Controls.Add(Me.lblPercentage)
         Me.Controls.Add(Me.Picture1)
         Me.Controls.Add(Me.txtCurrentProcessDescription)
         Me.Controls.Add(Me.OverallDescriptionBox)
@@ -142,5 +151,6 @@ Partial Class ProgressDialogForm
     Friend WithEvents OverallDescriptionBox As System.Windows.Forms.RichTextBox
     Public WithEvents txtCurrentProcessDescription As System.Windows.Forms.RichTextBox
     Public WithEvents Picture1 As System.Windows.Forms.PictureBox
+    Friend WithEvents lblPercentage As System.Windows.Forms.Label
 End Class
 End Namespace
