@@ -5,7 +5,6 @@ Partial Friend Class PowerExportForm
     Inherits System.Windows.Forms.Form
 
 #Region "Private Variable Declaration"
-	Dim _includeDomainReports As Boolean
 #End Region 'End of Variable Declaration
 
 #Region "Form Event"
@@ -186,7 +185,7 @@ Partial Friend Class PowerExportForm
         ' it to be current.
         txtSchedule.Text = lblSelected.Text
 
-        If _includeDomainReports = True Then
+        If _domainReportsSelected = True Then
             AddReportRows(grdSummary, tvwDomainReports, _isStandardReport)
         End If
 

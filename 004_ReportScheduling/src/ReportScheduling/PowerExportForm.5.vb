@@ -8,7 +8,6 @@ Namespace ReportScheduling
 Partial Friend Class PowerExportForm
     Inherits System.Windows.Forms.Form
 
-    Private _isDomainSelection As Boolean
 
     ''' <summary>
     ''' Loads the delivery settings (export, print, e-mail, zip and display name) of a saved task
@@ -165,13 +164,13 @@ Partial Friend Class PowerExportForm
         ElseIf _currentStep = 1 Then
             lblAction.Text = ReportSelectionTitle
         ElseIf _currentStep = 2 Then
-            If _isDomainSelection = True Then
+            If _domainReportsSelected = True Then
                 lblAction.Text = DomainSelectionSuffix
             Else
                 lblAction.Text = ": Server Selection"
             End If
         ElseIf _currentStep = 3 Then
-            If (_isDomainSelection = True And _includeServerReports = True) Then
+            If (_domainReportsSelected = True And _includeServerReports = True) Then
                 lblAction.Text = ": Server Selection"
             ElseIf _isStandardReport = True Then
                 lblAction.Text = ": Delivery Options"
@@ -179,7 +178,7 @@ Partial Friend Class PowerExportForm
                 lblAction.Text = ": Report Criteria (Optional)"
             End If
         ElseIf _currentStep = 4 Then
-            If (_isDomainSelection = True And _includeServerReports = True) Then
+            If (_domainReportsSelected = True And _includeServerReports = True) Then
                 If _isStandardReport = True Then
                     lblAction.Text = ": Delivery Options"
                 Else
@@ -193,7 +192,7 @@ Partial Friend Class PowerExportForm
                 End If
             End If
         ElseIf _currentStep = 5 Then
-            If (_isDomainSelection = True And _includeServerReports = True) Then
+            If (_domainReportsSelected = True And _includeServerReports = True) Then
                 If _isStandardReport = True Then
                     lblAction.Text = ": Schedule Settings"
                 Else
@@ -207,7 +206,7 @@ Partial Friend Class PowerExportForm
                 End If
             End If
         ElseIf _currentStep = 6 Then
-            If (_isDomainSelection = True And _includeServerReports = True) Then
+            If (_domainReportsSelected = True And _includeServerReports = True) Then
                 If _isStandardReport = True Then
                     lblAction.Text = ": Summary"
                 Else
@@ -247,14 +246,14 @@ Partial Friend Class PowerExportForm
                     lblDescription.Text = "Select the desired report(s) using the checkboxes given below."
             End Select
         ElseIf _currentStep = 2 Then
-            If _isDomainSelection = True Then
+            If _domainReportsSelected = True Then
                 lblDescription.Text = DomainInstructions
             Else
                 lblDescription.Text = ServerInstructions
             End If
         ElseIf _currentStep = 3 Then
             ' The extra server step reuses the server instructions shown at step 2.
-            If (_isDomainSelection = True And _includeServerReports = True) Then
+            If (_domainReportsSelected = True And _includeServerReports = True) Then
                 lblDescription.Text = ServerInstructions
             ElseIf _isStandardReport = True Then
                 lblDescription.Text = " Select the report delivery options. You can Export, E-mail and Print the reports using the options below. In case of export option, for each task, a sub-folder with the task name will be created under the specified export path. All selected reports will be exported to a time-stamped folder in the format ""yyyy-mm-dd hh.mm.ss"" under the task name folder."
@@ -262,7 +261,7 @@ Partial Friend Class PowerExportForm
                 lblDescription.Text = "You may specify a criteria for each of the following reports to filter data. Click Next to keep the current criteria as described under Criteria Description or click Edit Criteria to modify it."
             End If
         ElseIf _currentStep = 4 Then
-            If (_isDomainSelection = True And _includeServerReports = True) Then
+            If (_domainReportsSelected = True And _includeServerReports = True) Then
                 If _isStandardReport = True Then
                     lblDescription.Text = " Select the report delivery options. You can Export, E-mail and Print the reports using the options below. In case of export option, for each task, a sub-folder with the task name will be created under the specified export path. All selected reports will be exported to a time-stamped folder in the format ""yyyy-mm-dd hh.mm.ss"" under the task name folder."
                 Else
@@ -277,7 +276,7 @@ Partial Friend Class PowerExportForm
                 End If
             End If
         ElseIf _currentStep = 5 Then
-            If (_isDomainSelection = True And _includeServerReports = True) Then
+            If (_domainReportsSelected = True And _includeServerReports = True) Then
                 If _isStandardReport = True Then
                     lblDescription.Text = "Enter a unique task name and specify its schedule settings. "
                 Else
@@ -291,7 +290,7 @@ Partial Friend Class PowerExportForm
                 End If
             End If
         ElseIf _currentStep = 6 Then
-            If (_isDomainSelection = True And _includeServerReports = True) Then
+            If (_domainReportsSelected = True And _includeServerReports = True) Then
                 If _isStandardReport = True Then
                     lblDescription.Text = FinishHint
                 Else

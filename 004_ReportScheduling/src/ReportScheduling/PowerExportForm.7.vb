@@ -72,7 +72,7 @@ Partial Friend Class PowerExportForm
 				DeleteStaleScheduleRows(cboReports, _isStandardReport, "", gTaskSettings.HasCustomData)
 			End If
 
-			If _includeDomainReports = True Then
+			If _domainReportsSelected = True Then
 				SaveTreeNodes(tvwDomainReports, _isStandardReport, False)
 			End If
 
@@ -140,18 +140,18 @@ Partial Friend Class PowerExportForm
 						' These two flags set the step count: with both, step 2 is domains, 3
 						' servers, 4 export, 5 schedule and 6 summary; with one, every later step
 						' moves down by one, ending at 5.
-						_includeDomainReports = HasCheckedWithinDepth(tvwReports.Nodes("Domains").FirstNode, 3)
+						_domainReportsSelected = HasCheckedWithinDepth(tvwReports.Nodes("Domains").FirstNode, 3)
 						_includeServerReports = HasCheckedWithinDepth(tvwReports.Nodes("Servers Reports"), 3)
 
 						''Set Step Max
-						_highestStep = IIf(_includeDomainReports = True And _includeServerReports = True, 6, 5)
+						_highestStep = IIf(_domainReportsSelected = True And _includeServerReports = True, 6, 5)
 
 						lblInfo.Text = "Step " & CStr(_currentStep) & " of " & CStr(_highestStep)
 
 						UpdateActionLabel2()
 						UpdateDescriptionLabel()
 
-						If _includeDomainReports = True Then
+						If _domainReportsSelected = True Then
 							PopulateDomainReports(True)
 						End If
 
@@ -162,7 +162,7 @@ Partial Friend Class PowerExportForm
 					End If
 					' When both kinds are included, the domain tree comes first and the server
 					' tree follows on step 3.
-					If _includeDomainReports = True Then
+					If _domainReportsSelected = True Then
 						fraDomainReport.Visible = True
 						tvwDomainReports.Focus()
 						objCurTree = tvwDomainReports
@@ -178,7 +178,7 @@ Partial Friend Class PowerExportForm
 					If HasNodeWithReports(objCurTree, _isStandardReport) = False Then
 						' Assumes the current tree has a selected node; AddServerReportNodes
 						' selects the first one when it adds any.
-						If _includeDomainReports = True Then
+						If _domainReportsSelected = True Then
 							LoadDomainScanRows(grdDomains, objCurTree.SelectedNode.Name, _isStandardReport)
 						Else
 							LoadServerRows(grdServers, objCurTree.SelectedNode.Name, _isStandardReport)
@@ -191,7 +191,7 @@ Partial Friend Class PowerExportForm
 
 				Case 3
 
-					If _includeDomainReports = True And _includeServerReports = True Then
+					If _domainReportsSelected = True And _includeServerReports = True Then
 						fraServerReport.Visible = True
 						tvwServerReports.Focus()
 						objCurTree = tvwServerReports
@@ -219,7 +219,7 @@ Partial Friend Class PowerExportForm
 
 
 				Case 4
-					If _includeDomainReports = True And _includeServerReports = True Then
+					If _domainReportsSelected = True And _includeServerReports = True Then
 
 						LoadExportSettings(_reportSettings)
 
@@ -248,7 +248,7 @@ Partial Friend Class PowerExportForm
 						_isDirty = True
 					End If
 				Case 5
-					If _includeDomainReports = True And _includeServerReports = True Then
+					If _domainReportsSelected = True And _includeServerReports = True Then
 						' Here the settings object is replaced whether or not a schedule is picked
 						' in cboScheduleTask, unlike the single-tree path in step 4.
 						_scheduleSettings = New TaskSchedule
@@ -355,7 +355,7 @@ Herr:
 		Dim i As Short
 		Dim nParentNode As TreeNode
 
-		If _includeDomainReports = True Then
+		If _domainReportsSelected = True Then
 			' The keys "Domains" and "Servers Reports" are looked up elsewhere, so they must not
 			' change.
 			nParentNode = tvwReports.Nodes.Add("Domains", "Domain Reports", "computers", "computers")
