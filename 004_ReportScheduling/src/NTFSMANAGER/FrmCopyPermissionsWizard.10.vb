@@ -260,6 +260,7 @@ Partial Public Class FrmCopyPermissionsWizard
 ' Both the normal path and the error path end here, so the cursor and window update are always
 ' restored.
 PrepareFolderPermissionsReport_Exit:
+        On Error Resume Next
         Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
         mGlob.LockWindowUpdate(False)
         Exit Sub

@@ -394,6 +394,7 @@ PROC_ERR:
 
         DialogResult = System.Windows.Forms.DialogResult.OK
 PROC_EXIT:
+        On Error Resume Next
         Cursor.Current = Cursors.Default
         ' Runs on both the normal and the error path, so any window-update lock is always
         ' released.

@@ -323,6 +323,7 @@ Partial Public Class frmBRWizardForPermission
             MessageBox.Show("Select at least one shared Folder", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
         End If
 L0:
+        On Error Resume Next
         If Not IsNothing(folders) Then
             folders = Nothing
         End If

@@ -187,6 +187,7 @@ Public Class frmGrantSearchMain
 ' Reached both on success and through Resume from ErrHandler, so the cursor is restored and window
 ' updates are unlocked on every path.
 ExitFunc:
+        On Error Resume Next
         If Not IsNothing(objSearchItems) Then
             objSearchItems = Nothing
         End If

@@ -246,6 +246,7 @@ Partial Public Class frmSearchMain
 ' Reached both after success and through Resume from ERROR_HANDLER, so the cursor reset and
 ' LockWindowUpdate(0) run on both paths.
 EXIT_HANDLER:
+        On Error Resume Next
         ' Releases the folder array on both the success and error paths.
         If Not IsNothing(arrSFName) Then
             Erase arrSFName

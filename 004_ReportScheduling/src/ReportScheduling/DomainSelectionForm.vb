@@ -117,6 +117,7 @@ Friend Class DomainSelectionForm
 		ButtonToggle()
 ' Reached on success and after errors, so the window lock and wait cursor are always released.
 ExitSub:
+		On Error Resume Next
 		mGlob.LockWindowUpdate(0)
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 		Exit Sub

@@ -152,6 +152,7 @@ Friend Class DomainSelectionForm2
 ' Both the normal path and the error path end here, so the window-update lock and the wait cursor
 ' are always released.
 frmAppEvalDomainSelectionForm_Activate_Exit:
+        On Error Resume Next
         mGlob.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 		

@@ -78,6 +78,7 @@ Err_Renamed:
                 objTreeview.SelectedNode = ProfileNode
             End If
 Exit_Renamed:
+            On Error Resume Next
             LockWindowUpdate(0)
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             Processing = False
@@ -150,6 +151,7 @@ Err_Renamed:
             Processing = True
             blnReturn = LoadProfileComputerList(strProfileName, objTreeview, DomainNode, blnSetSelectedNodeImage, strNodeImage)
 Exit_Renamed:
+            On Error Resume Next
             Processing = False
             LockWindowUpdate(0)
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default

@@ -434,6 +434,7 @@ LOCAL_ERR:
         End If
 
 LOCAL_EXIT:
+        On Error Resume Next
         l_objARKInfo = Nothing
         LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = Cursors.Default

@@ -195,6 +195,7 @@ ErrHandler1:
         End If
 
 ErrHandler:
+        On Error Resume Next
         LockWindowUpdate(0)
 
         If objRS.State Then objRS.Close()

@@ -145,6 +145,7 @@ Public Class ServerSelection
             End If
         End If
 CleanUp:
+On Error Resume Next
 
         LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default

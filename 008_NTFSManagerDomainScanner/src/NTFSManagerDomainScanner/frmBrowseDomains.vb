@@ -105,6 +105,7 @@ Public Class frmBrowseDomains
 ' Reached on success, when the radio is unchecked and after an error, so the update lock and wait
 ' cursor are always released.
 ExitHandler:
+        On Error Resume Next
         NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         Cursor.Current = Cursors.Default
         Exit Sub
@@ -155,6 +156,7 @@ ErrorHandler:
             End If
         End If
 ExitHandler:
+        On Error Resume Next
         NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         Cursor.Current = Cursors.Default
         If Not IsNothing(domains) Then

@@ -431,6 +431,7 @@ ErrOut:
 ' Reached on success and, through Resume Done, after an error, so the window is always unlocked
 ' and the cursor restored.
 Done:
+        On Error Resume Next
         NTFSManagerCommon.mGlob.LockWindowUpdate(0)
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
@@ -518,6 +519,7 @@ ErrOut:
 ' Reached on success and, through Resume Done, after an error, so the window is always unlocked
 ' and the cursor restored.
 Done:
+        On Error Resume Next
         NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Exit Sub

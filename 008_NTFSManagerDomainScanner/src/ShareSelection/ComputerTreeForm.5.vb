@@ -68,6 +68,7 @@ Partial Friend Class ComputerTreeForm
 		End If
 		
 ExitHandler: 
+		On Error Resume Next
 		' Both the normal and the error path end here, so the window-update lock is released and
 		' the cursor reset even after a failure.
 		LockWindowUpdate(0)

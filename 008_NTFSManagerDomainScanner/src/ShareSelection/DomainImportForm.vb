@@ -66,6 +66,7 @@ Friend Class DomainImportForm
         End If
 
 ExitHere:
+        On Error Resume Next
         Call NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         Exit Sub
 

@@ -68,6 +68,7 @@ Friend Class EntryImportForm
         End If
 
 ExitHere:
+        On Error Resume Next
         Call NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         Exit Sub
 

@@ -379,6 +379,7 @@ ERROR_HANDLER:
 		End If
 
 CLEAR_VARIABLES:
+		On Error Resume Next
 		If ProfileType = ScanProfile.ScanProfileTypeEnum.spTypeSelectedComputerList Then
 			If IsNothing(arrValues) = False Then
 				arrValues = Nothing

@@ -145,6 +145,7 @@ Form_Error:
             End If
         End If
 Form_Exit:
+        On Error Resume Next
         Call NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         Exit Sub
 Form_Error:
