@@ -18,9 +18,6 @@ Imports ReportScheduling
 Namespace NTFSMANAGER
 Partial Public Class frmArchiveComparisonwizard
     Inherits System.Windows.Forms.Form
-    ' This piece names its grid, combo, split container and tree by obfuscated names that no designer
-    ' creates; they are declared here only, so its domain-report branches log an error and do nothing.
-    Private gfa As DataGridView, Sc7w3Z As ComboBox, cpy1I As SplitContainer, cdZ0uZ As TreeView
 
 
 
@@ -35,9 +32,9 @@ Partial Public Class frmArchiveComparisonwizard
         Try
 
             ' Only domain reports are drawn; for server reports the tree is left unchanged.
-            If Sc7w3Z.SelectedItem = "Domain reports" Then
-                cpy1I.Panel2Collapsed = False
-                For Each yRow As DataGridViewRow In gfa.Rows
+            If CboRepSelByreports.SelectedItem = "Domain reports" Then
+                SpCon5ServerSelByreports.Panel2Collapsed = False
+                For Each yRow As DataGridViewRow In dgServerSelByreports.Rows
                     Dim yCmpItems As New List(Of String)
                     Dim ystrArray As String() = Split(yRow.Cells.Item("Compdomain").Value, vbCrLf)
                     For i As Integer = 0 To ystrArray.Length - 1
@@ -49,12 +46,12 @@ Partial Public Class frmArchiveComparisonwizard
                             End If
                         End If
                     Next
-                    AddNodes(cdZ0uZ, yRow.Cells.Item("Refdomain").Value, yCmpItems, yRow.Cells.Item("ReportName").Value)
+                    AddNodes(trvSerSettingsByreports, yRow.Cells.Item("Refdomain").Value, yCmpItems, yRow.Cells.Item("ReportName").Value)
                 Next
-                cdZ0uZ.ExpandAll()
+                trvSerSettingsByreports.ExpandAll()
                 ' With no report rows, Nodes(0) throws and the empty Catch swallows it, leaving
                 ' the tree empty.
-                cdZ0uZ.SelectedNode = cdZ0uZ.Nodes(0)
+                trvSerSettingsByreports.SelectedNode = trvSerSettingsByreports.Nodes(0)
             End If
         Catch ex As Exception
 
@@ -139,13 +136,13 @@ Partial Public Class frmArchiveComparisonwizard
         objProgressDlg.Close()
         _compServers.Clear()
         _compTimes.Clear()
-        For j As Integer = 0 To gfa.Rows.Count - 1
+        For j As Integer = 0 To dgServerSelByreports.Rows.Count - 1
             Dim ymylst As New List(Of String)
             Dim ymydic As New Dictionary(Of String, String)
             Dim ymystr As String = String.Empty
             Dim ymystr1 As String = String.Empty
-            If Sc7w3Z.SelectedItem = "Domain reports" Then
-                GetDomians_ForSelectedReport(gfa.Rows.Item(j).Cells.Item("ReportName").Value, ymylst)
+            If CboRepSelByreports.SelectedItem = "Domain reports" Then
+                GetDomians_ForSelectedReport(dgServerSelByreports.Rows.Item(j).Cells.Item("ReportName").Value, ymylst)
                 ' Only the first checked item is used as the reference; any others are ignored.
                 ymystr = itemlist(0).ToString
                 For Each ymdomainvalue As String In ymylst
@@ -156,7 +153,7 @@ Partial Public Class frmArchiveComparisonwizard
                     If [String].Equals(ymystr, ymystr1) Then
                         ' The cell gets the item as it was checked, not the casing stored in the
                         ' archive, because the match is case-insensitive.
-                        gfa.Rows.Item(j).Cells.Item("Refdomain").Value = itemlist(0).ToString
+                        dgServerSelByreports.Rows.Item(j).Cells.Item("Refdomain").Value = itemlist(0).ToString
                         Exit For
                     Else
                         If Not _compTimes.Contains(ymdomainvalue) Then
@@ -170,14 +167,14 @@ Partial Public Class frmArchiveComparisonwizard
                 ' missed. A report with no sources is never flagged and keeps its old reference.
                 If _compTimes.Count > 0 And ymylst.Count > 0 Then
                     If _compTimes.Count = ymylst.Count Then
-                        If Not _compServers.Contains(gfa.Rows.Item(j).Cells.Item("ReportName").Value) Then
-                            _compServers.Add(gfa.Rows.Item(j).Cells.Item("ReportName").Value)
+                        If Not _compServers.Contains(dgServerSelByreports.Rows.Item(j).Cells.Item("ReportName").Value) Then
+                            _compServers.Add(dgServerSelByreports.Rows.Item(j).Cells.Item("ReportName").Value)
                         End If
                     End If
                 End If
                 _compTimes.Clear()
             Else
-                GetServersForSelectedReport(gfa.Rows.Item(j).Cells.Item("ReportName").Value, ymydic)
+                GetServersForSelectedReport(dgServerSelByreports.Rows.Item(j).Cells.Item("ReportName").Value, ymydic)
                 ymystr = itemlist(0).ToString
                 For Each ymdomainvalue As String In ymydic.Values
 
@@ -185,7 +182,7 @@ Partial Public Class frmArchiveComparisonwizard
                     ymystr = ymystr.ToUpper
                     ymystr1 = ymdomainvalue.ToUpper
                     If [String].Equals(ymystr, ymystr1) Then
-                        gfa.Rows.Item(j).Cells.Item("Refserver").Value = itemlist(0).ToString
+                        dgServerSelByreports.Rows.Item(j).Cells.Item("Refserver").Value = itemlist(0).ToString
                         Exit For
                     Else
                         If Not _compTimes.Contains(ymdomainvalue) Then
@@ -195,8 +192,8 @@ Partial Public Class frmArchiveComparisonwizard
                 Next
                 If _compTimes.Count > 0 And ymydic.Count > 0 Then
                     If _compTimes.Count = ymydic.Count Then
-                        If Not _compServers.Contains(gfa.Rows.Item(j).Cells.Item("ReportName").Value) Then
-                            _compServers.Add(gfa.Rows.Item(j).Cells.Item("ReportName").Value)
+                        If Not _compServers.Contains(dgServerSelByreports.Rows.Item(j).Cells.Item("ReportName").Value) Then
+                            _compServers.Add(dgServerSelByreports.Rows.Item(j).Cells.Item("ReportName").Value)
                         End If
                     End If
                 End If
@@ -236,12 +233,12 @@ Partial Public Class frmArchiveComparisonwizard
         _compTimes.Clear()
         objverifydlg.ReportList.Items.Clear()
         Try
-            For j As Integer = 0 To gfa.Rows.Count - 1
+            For j As Integer = 0 To dgServerSelByreports.Rows.Count - 1
                 Dim ymylst As New List(Of String)
                 Dim ymydic As New Dictionary(Of String, String)
                 Dim ymystr As String = String.Empty
-                If Sc7w3Z.SelectedItem = "Domain reports" Then
-                    GetDomians_ForSelectedReport(gfa.Rows.Item(j).Cells.Item("ReportName").Value, ymylst)
+                If CboRepSelByreports.SelectedItem = "Domain reports" Then
+                    GetDomians_ForSelectedReport(dgServerSelByreports.Rows.Item(j).Cells.Item("ReportName").Value, ymylst)
                     For Each ystritem As String In itemlist
                         ' Collects the checked items this report holds no archived data for; they
                         ' are listed under a group named after the report.
@@ -252,18 +249,18 @@ Partial Public Class frmArchiveComparisonwizard
                         End If
                     Next
                     If _compTimes.Count > 0 Then
-                        If Not _compServers.Contains(gfa.Rows.Item(j).Cells.Item("ReportName").Value) Then
-                            _compServers.Add(gfa.Rows.Item(j).Cells.Item("ReportName").Value)
+                        If Not _compServers.Contains(dgServerSelByreports.Rows.Item(j).Cells.Item("ReportName").Value) Then
+                            _compServers.Add(dgServerSelByreports.Rows.Item(j).Cells.Item("ReportName").Value)
                         End If
                     End If
                     If _compTimes.Count > 0 Then
-                        AddItemsAsGroup(gfa.Rows.Item(j).Cells.Item("ReportName").Value, _compTimes, objverifydlg)
+                        AddItemsAsGroup(dgServerSelByreports.Rows.Item(j).Cells.Item("ReportName").Value, _compTimes, objverifydlg)
                     End If
                     _compTimes.Clear()
                     ' _compServers is cleared per row, so it never carries over between reports.
                     _compServers.Clear()
                 Else
-                    GetServersForSelectedReport(gfa.Rows.Item(j).Cells.Item("ReportName").Value, ymydic)
+                    GetServersForSelectedReport(dgServerSelByreports.Rows.Item(j).Cells.Item("ReportName").Value, ymydic)
                     For Each ystritem As String In itemlist
                         If Not IsitemPresent_InDictionary(ystritem, ymydic) Then
                             If Not _compTimes.Contains(ystritem) Then
@@ -272,12 +269,12 @@ Partial Public Class frmArchiveComparisonwizard
                         End If
                     Next
                     If _compTimes.Count > 0 Then
-                        If Not _compServers.Contains(gfa.Rows.Item(j).Cells.Item("ReportName").Value) Then
-                            _compServers.Add(gfa.Rows.Item(j).Cells.Item("ReportName").Value)
+                        If Not _compServers.Contains(dgServerSelByreports.Rows.Item(j).Cells.Item("ReportName").Value) Then
+                            _compServers.Add(dgServerSelByreports.Rows.Item(j).Cells.Item("ReportName").Value)
                         End If
                     End If
                     If _compTimes.Count > 0 Then
-                        AddItemsAsGroup(gfa.Rows.Item(j).Cells.Item("ReportName").Value, _compTimes, objverifydlg)
+                        AddItemsAsGroup(dgServerSelByreports.Rows.Item(j).Cells.Item("ReportName").Value, _compTimes, objverifydlg)
                     End If
                     _compTimes.Clear()
                     _compServers.Clear()
@@ -304,29 +301,29 @@ Partial Public Class frmArchiveComparisonwizard
     Public Sub ApplyServers(ByVal itemlist As List(Of String))
         _resultsByKey.Clear()
         Try
-            For j As Integer = 0 To gfa.Rows.Count - 1
+            For j As Integer = 0 To dgServerSelByreports.Rows.Count - 1
                 Dim ymylst As New List(Of String)
                 Dim ymydic As New Dictionary(Of String, String)
                 Dim ymystr As String = String.Empty
-                If Sc7w3Z.SelectedItem = "Domain reports" Then
+                If CboRepSelByreports.SelectedItem = "Domain reports" Then
                     ' The cell is reset first, so the new selection replaces the previous one
                     ' rather than extending it.
-                    gfa.Rows.Item(j).Cells.Item("Compdomain").Value = ""
-                    GetDomians_ForSelectedReport(gfa.Rows.Item(j).Cells.Item("ReportName").Value, ymylst)
+                    dgServerSelByreports.Rows.Item(j).Cells.Item("Compdomain").Value = ""
+                    GetDomians_ForSelectedReport(dgServerSelByreports.Rows.Item(j).Cells.Item("ReportName").Value, ymylst)
                     For Each yitem As String In itemlist
                         If ISItemPresent_InList(yitem, ymylst) Then
                             ' Each applicable item is appended in checked order with a trailing
                             ' vbCrLf. Items the report has no data for are dropped, and a report
                             ' with none ends up with an empty cell.
-                            gfa.Rows.Item(j).Cells.Item("Compdomain").Value = gfa.Rows.Item(j).Cells.Item("Compdomain").Value & yitem & vbCrLf
+                            dgServerSelByreports.Rows.Item(j).Cells.Item("Compdomain").Value = dgServerSelByreports.Rows.Item(j).Cells.Item("Compdomain").Value & yitem & vbCrLf
                         End If
                     Next
                 Else
-                    gfa.Rows.Item(j).Cells.Item("Compserver").Value = ""
-                    GetServersForSelectedReport(gfa.Rows.Item(j).Cells.Item("ReportName").Value, ymydic)
+                    dgServerSelByreports.Rows.Item(j).Cells.Item("Compserver").Value = ""
+                    GetServersForSelectedReport(dgServerSelByreports.Rows.Item(j).Cells.Item("ReportName").Value, ymydic)
                     For Each yitem As String In itemlist
                         If IsitemPresent_InDictionary(yitem, ymydic) Then
-                            gfa.Rows.Item(j).Cells.Item("Compserver").Value = gfa.Rows.Item(j).Cells.Item("Compserver").Value & yitem & vbCrLf
+                            dgServerSelByreports.Rows.Item(j).Cells.Item("Compserver").Value = dgServerSelByreports.Rows.Item(j).Cells.Item("Compserver").Value & yitem & vbCrLf
                         End If
                     Next
                 End If

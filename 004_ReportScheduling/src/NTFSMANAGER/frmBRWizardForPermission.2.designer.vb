@@ -61,6 +61,5 @@ Partial Class frmBRWizardForPermission
     Friend WithEvents ServerRadioButton As System.Windows.Forms.RadioButton
     Friend WithEvents DescriptionLabel As System.Windows.Forms.Label
     Friend WithEvents StatusMessageLabel As System.Windows.Forms.Label
-    Friend WithEvents IvleU As System.Windows.Forms.Button
 End Class
 End Namespace

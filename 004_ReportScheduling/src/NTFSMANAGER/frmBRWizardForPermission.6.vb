@@ -354,7 +354,7 @@ L1:
             lvwFolders.Items(0).Selected = True
         End If
     End Sub
-    Private Sub ShowEnterpriseSharesDialog(sender As Object, e As System.EventArgs) Handles IvleU.Click
+    Private Sub ShowEnterpriseSharesDialog(sender As Object, e As System.EventArgs) Handles AddServer.Click
         On Error Resume Next
         IsInputAlreadyGiven = True
         _searchInfo.IsPermissionsReport = True

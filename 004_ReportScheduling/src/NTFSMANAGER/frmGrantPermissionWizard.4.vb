@@ -112,6 +112,7 @@ Partial Public Class frmGrantPermissionWizard
 ' Both the success path and the error path come through here, so the wait cursor is always
 ' restored.
 ExitHandle:
+        On Error Resume Next
         Cursor.Current = Cursors.Default
         LockWindowUpdate(0)
         Exit Sub

@@ -291,6 +291,7 @@ Partial Public Class frmPermissionsModifier
         Me.ThirdGrid.Rows.Clear()
 
 LetContinue:
+        On Error Resume Next
         ' Both the normal path and the error path end here, so the window-update lock is released
         ' and the cursor is restored even if loading fails.
         mGlob.LockWindowUpdate(0)

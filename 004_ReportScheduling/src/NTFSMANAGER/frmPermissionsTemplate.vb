@@ -217,6 +217,7 @@ Public Class frmPermissionsTemplate
 ' Reached on success and, through Resume, after an error, so the cursor is always restored and the
 ' window update lock released.
 Exit_Handler:
+        On Error Resume Next
         If Not IsNothing(arrItems) Then
             arrItems = Nothing
         End If

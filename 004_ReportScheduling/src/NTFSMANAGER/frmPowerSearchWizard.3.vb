@@ -236,6 +236,7 @@ Partial Class frmPowerSearchWizard
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
 
 Exit_Handler:
+        On Error Resume Next
         ' Erase only sets the local variable to Nothing. SharedFolderList still refers to the same
         ' array and keeps its elements.
         If Not IsNothing(aryaction) Then

@@ -1,5 +1,5 @@
 ' The product's domain/computer list component (ProgId NTFSManagerSupport.ARKInfo), written from its
-' callers in DomainTreeHelpers, HostSelectionForm and AccountSelectionForm: it lists the network's
+' callers in DomainTreeHelpers, HostSelectionForm, AccountSelectionForm and mGlob: it lists the network's
 ' domains, or the computers of one domain, through 002's Network (netapi32, a Windows host call) and
 ' stores them in tblDomains / tblServers of the list database, or in the SQL recordset handed in as
 ' rsSQLConnct. Errors are written to ErrorLogFileName.
@@ -12,6 +12,15 @@ Public Class ARKInfo
     Public Property ErrorLogFileName As String = ""
     Public Property IsMDB As Boolean = True
     Public Property rsSQLConnct As Object
+    Public Property WindowHWND As Integer
+
+    ''' <summary>
+    ''' The NetBIOS computer and domain names of a computer, through 007's Utilities.GetNetBiosName
+    ''' (netapi32 NetWkstaGetInfo, a Windows host call, which logs its own failure). Returns 0 when read.
+    ''' </summary>
+    Public Function GetNETBIOSName(ByVal strComputerName As String, ByVal strUserName As String, ByVal strPassword As String, ByVal blnShowConnectAsDlg As Boolean, ByRef strNetbiosComputerName As String, ByRef strNetbiosDomainName As String, ByRef strErrDesc As String) As Integer
+        Return IIf(New NTFSManagerCommon.Utilities().GetNetBiosName(strComputerName, strUserName, strPassword, strNetbiosDomainName, strNetbiosComputerName, strErrDesc), 0, 1)
+    End Function
 
     ''' <summary>
     ''' Adds the network's domains to tblDomains ([Domain Name]). Returns the number added.

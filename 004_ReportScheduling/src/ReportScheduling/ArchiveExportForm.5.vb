@@ -18,8 +18,12 @@ Partial Friend Class ArchiveExportForm
 			cmdBack.Visible = True
 			cmdClose.Text = "C&lose"
 		End If
+		' Leaving the schedule step, the task name and schedule must pass ValidateTaskInput first (as in
+		' PowerExportForm's Next handler); the step routines set _isScheduleStepActive only on that step.
+		If _isScheduleStepActive AndAlso Not ValidateTaskInput(Trim(TxtTaskName.Text), gTaskSettings.Mode) Then Exit Sub
 		If _selectedReportIndex = 0 Or _currentStep < _selectedReportIndex Then _currentStep = _currentStep + 1
 		If _currentStep > 1 Then cmdBack.Enabled = True
+		lblInfo.Text = "Step " & _currentStep & " of " & _selectedReportIndex
 		ShowCurrentStep()
 	End Sub
 
@@ -28,6 +32,7 @@ Partial Friend Class ArchiveExportForm
 	''' </summary>
 	Private Sub cmdBack_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdBack.Click
 		If _currentStep > 1 Then _currentStep = _currentStep - 1
+		lblInfo.Text = "Step " & _currentStep & " of " & _selectedReportIndex
 		cmdNext.Text = "&Next>"
 		ShowCurrentStep()
 	End Sub

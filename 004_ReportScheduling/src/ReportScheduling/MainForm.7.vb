@@ -1,7 +1,8 @@
 ' Written for the start path: MainForm's constructor, which builds the designer's form
 ' (MainForm.3.Designer's InitializeComponent), and its Load, which the first commit lacks: the report
 ' tree gets the built-in reports (PopulateReportTree) and the action pane opens as the saved
-' settings (ShowActionPane / AutoHideMode, read by DomainTreeHelpers.GetActionPaneSetting) say.
+' settings (ShowActionPane / AutoHideMode, read by DomainTreeHelpers.GetActionPaneSetting) say, and
+' with no child window open the report items are disabled (SetDataAvailable).
 Namespace ReportScheduling
 Partial Friend Class MainForm
 
@@ -22,6 +23,7 @@ Partial Friend Class MainForm
         mnuActionPane.Checked = (strShowActionPane <> "N")
         fraActionPane.Visible = mnuActionPane.Checked
         ToggleActionPaneVisibility(mnuActionPane, System.EventArgs.Empty)
+        SetDataAvailable(False)
     End Sub
 
 End Class

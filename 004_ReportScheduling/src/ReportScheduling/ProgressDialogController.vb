@@ -1,6 +1,6 @@
 Namespace ReportScheduling
 ''' <summary>
-''' Drives the StatusDialog shown while report data is collected. Every member that touches the
+''' Drives the progress dialog (ProgressDialogForm) shown while report data is collected. Every member that touches the
 ''' dialog first returns quietly when no dialog is set or it is not shown. In that case handle
 ''' getters return 0 and control getters return Nothing.
 ''' </summary>
@@ -14,7 +14,7 @@ Friend Class ProgressDialogController
 
     Public Delegate Sub ReportCanceledHandler()
     Public Event onReportCollectionCanceled As ReportCanceledHandler
-    Private WithEvents objProgressDlg As StatusDialog
+    Private WithEvents objProgressDlg As ProgressDialogForm
     Private mblnIsCancelButtonEnabled As Boolean
     Private mblnIsCancelButtonVisible As Boolean
     Private mblnCancelButtonClicked As Boolean
@@ -42,9 +42,9 @@ Friend Class ProgressDialogController
             Return objProgressDlg
         End Get
         Set(ByVal value As Object)
-            ' CType throws if the value is not a StatusDialog. Nothing is accepted, and every
+            ' CType throws if the value is not a ProgressDialogForm. Nothing is accepted, and every
             ' dialog call then returns early.
-            objProgressDlg = CType(value, StatusDialog)
+            objProgressDlg = CType(value, ProgressDialogForm)
         End Set
     End Property
     Public Property DataCollectorObject() As Object
@@ -81,6 +81,8 @@ Friend Class ProgressDialogController
     End Property
     Public ReadOnly Property CallBackProcedureName() As String
         Get
+            ' The report windows and wizards joined here from ReportProgress/ProcessingDialog are called back at Prepare.
+            If Not DataCollectorObject Is Nothing AndAlso DataCollectorObject.GetType().GetMethod(dicerCALLBACK_PROCEDURE_NAME) Is Nothing Then Return "Prepare"
             Return dicerCALLBACK_PROCEDURE_NAME
         End Get
     End Property
@@ -216,7 +218,7 @@ Friend Class ProgressDialogController
             'dialog is no longer shown
             Exit Function
         End If
-        Return objProgressDlg.OverallProcessDescription
+        Return objProgressDlg.OverallDescriptionBox
     End Function
     Public Function GetReportItemIndicatorTextControl() As System.Windows.Forms.RichTextBox
         If objProgressDlg Is Nothing Then
@@ -282,7 +284,7 @@ Friend Class ProgressDialogController
             Exit Function
         End If
 
-        lHWND = objProgressDlg.OverallProcessDescription.Handle.ToInt32
+        lHWND = objProgressDlg.OverallDescriptionBox.Handle.ToInt32
 
         Return lHWND
     End Function
@@ -319,7 +321,7 @@ Friend Class ProgressDialogController
             Exit Sub
         End If
         mblnIsProgressBarVisible = blnShow
-        objProgressDlg.ProgressIndicator.Visible = blnShow
+        objProgressDlg.ProgressControl.Visible = blnShow
     End Sub
 
     Public Sub ShowMarquee(ByVal blnShow As Boolean)
@@ -331,7 +333,7 @@ Friend Class ProgressDialogController
             'dialog is no longer shown
             Exit Sub
         End If
-        objProgressDlg.ProgressIndicator.Style = ProgressBarStyle.Marquee
+        objProgressDlg.ProgressControl.Style = ProgressBarStyle.Marquee
     End Sub
 
     ''' <summary>
@@ -433,7 +435,7 @@ Friend Class ProgressDialogController
 
         ' Value must lie within the bar's Minimum and Maximum. Otherwise the call ends here, and
         ' the caption and text do not change.
-        objProgressDlg.ProgressIndicator.Value = lPercent
+        objProgressDlg.ProgressControl.Value = lPercent
 
         ' The caption changes only when the percent changes. mintNewPercentValue starts at 0, so
         ' the caption is first written at 1 percent.
@@ -470,8 +472,8 @@ ErrorHandler:
         End If
 
         'Initialize the values
-        objProgressDlg.ProgressIndicator.Minimum = 0
-        objProgressDlg.ProgressIndicator.Maximum = lngValue
+        objProgressDlg.ProgressControl.Minimum = 0
+        objProgressDlg.ProgressControl.Maximum = lngValue
 
 ErrorHandler:
     End Sub

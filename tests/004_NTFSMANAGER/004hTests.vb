@@ -1,0 +1,32 @@
+Imports System.Security.AccessControl
+Imports Xunit
+
+Namespace NTFSManagerPermissionWizardTests
+    Public Class PermissionWizardRuleTests
+
+        ' The grant/revoke wizards' first step takes only a UNC path (\\server\share...); a local path,
+        ' a drive path or one ending in "\" is turned away before any lookup.
+        <Fact>
+        Public Sub FolderStepTakesOnlyUncPaths()
+            Assert.True(ReportScheduling.DomainTreeHelpers.IsValidUNCPath("\\srv\share\Projects"))
+            Assert.False(ReportScheduling.DomainTreeHelpers.IsValidUNCPath("/tmp/Projects"))
+            Assert.False(ReportScheduling.DomainTreeHelpers.IsValidUNCPath("C:\Projects"))
+            Assert.False(ReportScheduling.DomainTreeHelpers.IsValidUNCPath("\\srv\share\"))
+        End Sub
+
+        ' The permissions modifier adds the ticked rows' rights with +: a row covered by a broader
+        ' ticked row adds nothing, so Full Control with Modify and Read stays exactly FullControl.
+        <Fact>
+        Public Sub TickedRightsCoveredByABroaderRowAreNotCountedTwice()
+            Using modifier As New NTFSMANAGER.frmPermissionsModifier()
+                modifier.AllowPermissionList = New List(Of String) From {"Full Control", "Modify", "Read"}
+                Dim total As FileSystemRights = 0
+                For Each name As String In modifier.AllowPermissionList
+                    total += modifier.ApplySelectedPermissonstoAccessList(name)
+                Next
+                Assert.Equal(FileSystemRights.FullControl, total)
+            End Using
+        End Sub
+
+    End Class
+End Namespace
