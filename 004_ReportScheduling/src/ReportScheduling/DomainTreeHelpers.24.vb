@@ -445,9 +445,9 @@ ErrorHandler:
         If String.IsNullOrEmpty(DomainProfileName) Then
             Select Case ADConnectionManager.EnumerationMode
 
-                Case mGlob.ServerEnumeration.ActiveDirectory
-                    PopulateDomainNodes(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
                 Case mGlob.ServerEnumeration.BrowserService
+                    PopulateDomainNodes(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
+                Case mGlob.ServerEnumeration.ActiveDirectory
 
 
                     ADConnectionManager.GetADDomainsEX(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
