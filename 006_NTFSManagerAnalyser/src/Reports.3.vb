@@ -101,10 +101,10 @@ Partial Public Class Reports
             Select Case (Replace(_dataHandler.GStr_Tab, "Reports-", ""))
                 Case "Report16"
                     ReDim arrtables(0)
-                    ' On the Access backend each table name gets the Gstr_TableTimeStamp prefix
+                    ' On the SQL Server backend each table name gets the Gstr_TableTimeStamp prefix
                     ' inside the brackets, so a stamp S gives "[StblShare]". Other backends use
                     ' the bare table name.
-                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         arrtables(0) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblShare]"
                     Else
                         arrtables(0) = "[tblShare]"
@@ -112,7 +112,7 @@ Partial Public Class Reports
 
                 Case "Report17"
                     ReDim arrtables(0)
-                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         arrtables(0) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblShareSecurity]"
                     Else
                         arrtables(0) = "[tblShareSecurity]"
@@ -122,7 +122,7 @@ Partial Public Class Reports
                 ' security table at index 1. Keep that order when adding a report.
                 Case "Report222"
                     ReDim arrtables(1)
-                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         arrtables(0) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblUserGroups-Folders]"
                         arrtables(1) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblUserGroups-FolderSecurity]"
                     Else
@@ -133,7 +133,7 @@ Partial Public Class Reports
 
                 Case "Report211"
                     ReDim arrtables(1)
-                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         arrtables(0) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups]"
                         arrtables(1) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity]"
                     Else
@@ -142,7 +142,7 @@ Partial Public Class Reports
                     End If
                 Case "Report223"
                     ReDim arrtables(1)
-                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         arrtables(0) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblUserGroups-Files]"
                         arrtables(1) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblUserGroups-FileSecurity]"
                     Else
@@ -153,7 +153,7 @@ Partial Public Class Reports
 
                 Case "Report212"
                     ReDim arrtables(1)
-                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         arrtables(0) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups]"
                         arrtables(1) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]"
                     Else
@@ -164,7 +164,7 @@ Partial Public Class Reports
 
                 Case "Report213"
                     ReDim arrtables(1)
-                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         arrtables(0) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions]"
                         ' The second table name uses "User" in the singular, unlike the first. It
                         ' is kept exactly as written here.
@@ -176,7 +176,7 @@ Partial Public Class Reports
 
                 Case "Report214"
                     ReDim arrtables(1)
-                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         arrtables(0) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions]"
                         arrtables(1) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity]"
                     Else
@@ -186,7 +186,7 @@ Partial Public Class Reports
 
                 Case "Report224"
                     ReDim arrtables(1)
-                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         arrtables(0) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions]"
                         arrtables(1) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity]"
                     Else
@@ -196,7 +196,7 @@ Partial Public Class Reports
 
                 Case "Report215"
                     ReDim arrtables(1)
-                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         arrtables(0) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions]"
                         arrtables(1) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity]"
                     Else
@@ -206,7 +206,7 @@ Partial Public Class Reports
 
                 Case "Report225"
                     ReDim arrtables(1)
-                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         arrtables(0) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions]"
                         arrtables(1) = "[" & _dataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity]"
                     Else
@@ -216,9 +216,9 @@ Partial Public Class Reports
 
                 Case "Report255"
                     ReDim arrtables(1)
-                    ' The PowerSearch reports use the fixed "PowerSearch" prefix on Access rather
+                    ' The PowerSearch reports use the fixed "PowerSearch" prefix on SQL Server rather
                     ' than Gstr_TableTimeStamp.
-                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         arrtables(0) = "[PowerSearchtblFolders-PowerSearch-Property]"
                         arrtables(1) = "[PowerSearchtblFolders-PowerSearch-Security]"
                     Else
@@ -228,7 +228,7 @@ Partial Public Class Reports
 
                 Case "Report256"
                     ReDim arrtables(1)
-                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         arrtables(0) = "[PowerSearchtblFolders-AuditPowerSearch-Property]"
                         arrtables(1) = "[PowerSearchtblFolders-AuditPowerSearch-Security]"
                     Else

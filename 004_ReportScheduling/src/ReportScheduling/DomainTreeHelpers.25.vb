@@ -57,9 +57,9 @@ Partial Module DomainTreeHelpers
         Processing = True
         ' Domain mode hands the work to LoadServerNodes. Server mode resolves binding options and
         ' credentials first. Any other mode adds the nodes directly.
-        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
+        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
             LoadServerNodes(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
             l_str_Domain = String.Empty
             ' With a root and a node, the domain name is the node text. Otherwise it comes from
             ' AStr_DomainName.

@@ -196,7 +196,7 @@ L1:
 
     End Function
     ''' <summary>
-    ''' AD mode goes through GetCompInDomainOnlyDCForCombo. Manual mode asks for binding options
+    ''' Browser-service mode goes through GetCompInDomainOnlyDCForCombo. Active Directory mode asks for binding options
     ''' first. Any other mode only reads what tblADServers already holds.
     ''' </summary>
     Public Sub FillWithComputersOnlyDCForCombo(ByRef cboReference As ComboBox, ByRef ANodeDomain As String, Optional ByRef ABWithSelectedPicture As Boolean = True, Optional ByRef AStr_SelPict As String = "greencomputer", Optional ByRef AStr_DomainName As String = "", Optional ByRef ABWithRoot As Boolean = True)
@@ -204,10 +204,10 @@ L1:
         Dim strSearchString As String
         Dim strArgument As String
         Dim sDBName As String
-        If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory) Then
+        If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService) Then
             GetCompInDomainOnlyDCForCombo(cboReference, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
         Else
-            If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService) Then
+            If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory) Then
                 strSearchString = String.Empty
                 strArgument = String.Empty
                 If (ABWithRoot = True And ANodeDomain Is Nothing = False) Then

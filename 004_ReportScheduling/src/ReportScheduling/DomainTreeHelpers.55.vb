@@ -39,10 +39,10 @@ Partial Module DomainTreeHelpers
         ' exit path must unlock it.
         LockWindowUpdate(ATTreeView.FindForm().Handle.ToInt32)
         Processing = True
-        If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
+        If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
             'Called As Sub
             PopulateDomainServers(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
+        ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
             Dim strdomainName As String = String.Empty
             ' The node's text names the domain only when a root node is shown and present.
             ' Otherwise the name passed in is used.
@@ -145,10 +145,10 @@ Partial Module DomainTreeHelpers
         ATTreeView.Refresh()
         LockWindowUpdate(ATTreeView.FindForm().Handle.ToInt32)
         Processing = True
-        If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
+        If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
             'Called As Sub
             PopulateDomainServers(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
+        ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
             Dim strdomainName As String = ""
             If ABWithRoot = True And Not ANodeDomain Is Nothing Then
                 strdomainName = ANodeDomain.Text

@@ -184,9 +184,9 @@ Partial Class EnterpriseForm
 
                             ' Only these two backend values apply the profile. Any other value
                             ' applies nothing, yet the dialog still closes.
-                            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
+                            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                                 ApplyProfileToReports(Me.tvwApplyToReports, _hostInputOption, strReportName, objprofiletype)
-                            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
+                            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                                 ApplyScanProfileToReportsSql(Me.tvwApplyToReports, _hostInputOption, strReportName, objprofiletype)
                             End If
                         End If
@@ -211,9 +211,9 @@ Partial Class EnterpriseForm
                             End If
 
 
-                            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
+                            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                                 ApplyProfileToReports(Me.tvwApplyToReports, _hostInputOption, strReportName, objprofiletype)
-                            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
+                            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                                 ApplyScanProfileToReportsSql(Me.tvwApplyToReports, _hostInputOption, strReportName, objprofiletype)
                             End If
 
