@@ -91,14 +91,7 @@ Namespace ADODB
 
         Default Public ReadOnly Property Item(ByVal Index As Object) As Parameter
             Get
-                If TypeOf Index Is String Then
-                    For Each p As Parameter In mItems
-                        If String.Equals(p.Name, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return p
-                    Next
-                ElseIf Index IsNot Nothing AndAlso IsNumeric(Index) AndAlso CInt(Index) >= 0 AndAlso CInt(Index) < mItems.Count Then
-                    Return mItems(CInt(Index))
-                End If
-                Throw JetSql.Fail(JetSql.AD_E_ITEMNOTFOUND, "Item cannot be found in the collection corresponding to the requested name or ordinal.")
+                Return JetSql.FindItem(mItems, Function(p) p.Name, Index)
             End Get
         End Property
 

@@ -30,15 +30,7 @@ Namespace ADODB
         ''' <summary>A field by ordinal or name; a missing one raises ADO's error 3265.</summary>
         Default Public ReadOnly Property Item(ByVal Index As Object) As Field
             Get
-                If TypeOf Index Is String Then
-                    For i As Integer = 0 To mNames.Count - 1
-                        If String.Equals(mNames(i), CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return mItems(i)
-                    Next
-                ElseIf Index IsNot Nothing AndAlso IsNumeric(Index) Then
-                    Dim i As Integer = CInt(Index)
-                    If i >= 0 AndAlso i < mItems.Count Then Return mItems(i)
-                End If
-                Throw JetSql.Fail(JetSql.AD_E_ITEMNOTFOUND, "Item cannot be found in the collection corresponding to the requested name or ordinal.")
+                Return JetSql.FindItem(mItems, Function(f) f.Name, Index)
             End Get
         End Property
 

@@ -30,6 +30,21 @@ Namespace ADODB
             Return New COMException(message, hresult)
         End Function
 
+        ''' <summary>
+        ''' A member of an ADO/ADOX collection by name (in any case) or ordinal; a missing one raises
+        ''' ADO's error 3265.
+        ''' </summary>
+        Friend Function FindItem(Of T)(ByVal items As IList(Of T), ByVal nameOfItem As Func(Of T, String), ByVal Index As Object) As T
+            If TypeOf Index Is String Then
+                For Each candidate As T In items
+                    If String.Equals(nameOfItem(candidate), CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return candidate
+                Next
+            ElseIf Index IsNot Nothing AndAlso IsNumeric(Index) AndAlso CInt(Index) >= 0 AndAlso CInt(Index) < items.Count Then
+                Return items(CInt(Index))
+            End If
+            Throw Fail(AD_E_ITEMNOTFOUND, "Item cannot be found in the collection corresponding to the requested name or ordinal.")
+        End Function
+
         ''' <summary>Turns an SQLite failure into the error ADO over Jet gives for the same case.</summary>
         Friend Function FromSqlite(ByVal ex As Exception) As Exception
             If TypeOf ex Is COMException Then Return ex

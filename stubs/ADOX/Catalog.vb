@@ -111,14 +111,7 @@ Namespace ADOX
 
         Default Public ReadOnly Property Item(ByVal Index As Object) As Column
             Get
-                If TypeOf Index Is String Then
-                    For Each c As Column In mItems
-                        If String.Equals(c.Name, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return c
-                    Next
-                ElseIf Index IsNot Nothing AndAlso IsNumeric(Index) AndAlso CInt(Index) >= 0 AndAlso CInt(Index) < mItems.Count Then
-                    Return mItems(CInt(Index))
-                End If
-                Throw ADODB.JetSql.Fail(ADODB.JetSql.AD_E_ITEMNOTFOUND, "Item cannot be found in the collection corresponding to the requested name or ordinal.")
+                Return ADODB.JetSql.FindItem(mItems, Function(c) c.Name, Index)
             End Get
         End Property
 
@@ -164,14 +157,7 @@ Namespace ADOX
 
         Default Public ReadOnly Property Item(ByVal Index As Object) As Table
             Get
-                If TypeOf Index Is String Then
-                    For Each t As Table In mItems
-                        If String.Equals(t.Name, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return t
-                    Next
-                ElseIf Index IsNot Nothing AndAlso IsNumeric(Index) AndAlso CInt(Index) >= 0 AndAlso CInt(Index) < mItems.Count Then
-                    Return mItems(CInt(Index))
-                End If
-                Throw ADODB.JetSql.Fail(ADODB.JetSql.AD_E_ITEMNOTFOUND, "Item cannot be found in the collection corresponding to the requested name or ordinal.")
+                Return ADODB.JetSql.FindItem(mItems, Function(t) t.Name, Index)
             End Get
         End Property
 
