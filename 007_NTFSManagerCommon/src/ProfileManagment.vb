@@ -8,7 +8,7 @@ Imports System.IO
 Public Class ProfileManagment
     Public Const PROFILE_FILE As String = "StoredProfiles.xml"
 
-    Public Shared ReadOnly Property ProfileFilePath() As String
+    Private Shared ReadOnly Property ProfileFilePath() As String
         Get
             Return Path.Combine(mGlob.CurrentPath("Settings", True), PROFILE_FILE)
         End Get
@@ -47,6 +47,16 @@ Public Class ProfileManagment
             profile.SetAttributeValue("Password", password)
         End If
         Directory.CreateDirectory(Path.GetDirectoryName(ProfileFilePath))
+        doc.Save(ProfileFilePath)
+    End Sub
+
+    ''' <summary>Removes the profile stored under that name, if there is one.</summary>
+    Public Shared Sub DeleteProfile(ByVal profileName As String)
+        If Not File.Exists(ProfileFilePath) Then Return
+        Dim doc As XDocument = Load()
+        Dim profile As XElement = Find(doc, profileName)
+        If profile Is Nothing Then Return
+        profile.Remove()
         doc.Save(ProfileFilePath)
     End Sub
 End Class
