@@ -44,52 +44,16 @@ Namespace Pelvera.Windows.Application.Logging
         Private Class TextErrorLogWriter
             Implements IErrorLogWriter
 
-            Private _productName As String = String.Empty
-            Private _productLongName As String = String.Empty
-            Private _productVersion As String = String.Empty
-            Private _errorLogPath As String = String.Empty
-
-            Public Property ProductName() As String Implements IErrorLogWriter.ProductName
-                Get
-                    Return _productName
-                End Get
-                Set(ByVal value As String)
-                    _productName = value
-                End Set
-            End Property
-
-            Public Property ProductLongName() As String Implements IErrorLogWriter.ProductLongName
-                Get
-                    Return _productLongName
-                End Get
-                Set(ByVal value As String)
-                    _productLongName = value
-                End Set
-            End Property
-
-            Public Property ProductVersion() As String Implements IErrorLogWriter.ProductVersion
-                Get
-                    Return _productVersion
-                End Get
-                Set(ByVal value As String)
-                    _productVersion = value
-                End Set
-            End Property
-
-            Public Property ErrorLogPath() As String Implements IErrorLogWriter.ErrorLogPath
-                Get
-                    Return _errorLogPath
-                End Get
-                Set(ByVal value As String)
-                    _errorLogPath = value
-                End Set
-            End Property
+            Public Property ProductName As String = String.Empty Implements IErrorLogWriter.ProductName
+            Public Property ProductLongName As String = String.Empty Implements IErrorLogWriter.ProductLongName
+            Public Property ProductVersion As String = String.Empty Implements IErrorLogWriter.ProductVersion
+            Public Property ErrorLogPath As String = String.Empty Implements IErrorLogWriter.ErrorLogPath
 
             Public Sub WriteToLog(ByVal moduleName As String, ByVal functionName As String, ByVal message As String) Implements IErrorLogWriter.WriteToLog
                 ' A log that cannot be written is skipped, so logging never raises an error.
                 Try
-                    Directory.CreateDirectory(_errorLogPath)
-                    File.AppendAllText(Path.Combine(_errorLogPath, _productName & "ErrorLog.txt"), _
+                    Directory.CreateDirectory(ErrorLogPath)
+                    File.AppendAllText(Path.Combine(ErrorLogPath, ProductName & "ErrorLog.txt"), _
                                        Now.ToString("MM-dd-yyyy HH:mm:ss") & Space(3) & moduleName & "-" & functionName & vbTab & message & vbCrLf)
                 Catch ex As Exception
                 End Try
