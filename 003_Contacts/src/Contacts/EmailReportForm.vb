@@ -144,8 +144,8 @@ Friend Class EmailReportForm
             subject = SubjectTextBox.Text.Trim()
             emailBody = BodyTextBox.Text.Trim()
             ' This relies on Activated having selected index 0. If SelectedItem is Nothing,
-            ' ToString throws and the catch below logs it.
-            exportFormat = ExportFormatComboBox.SelectedItem.ToString()
+            ' ToString throws and the catch below logs it. Lower case, as the export names its file.
+            exportFormat = LCase(ExportFormatComboBox.SelectedItem.ToString())
             compress = CompressCheckBox.Checked
             adDirectory = New Pelvera.DirectoryServices.ActiveDirectory(m_ProductLongName, m_ProductShortName, m_ErrorLogFileName)
             ' Sending goes ahead only when GetDisplayNames returns True for the To box.
@@ -164,7 +164,7 @@ Friend Class EmailReportForm
                     m_ReportName = m_ReportName.Replace("=", "-")
                     DirectoryServiceHelper.ShowReportViewerInNonInteractiveMode(m_ReportDataTable, IO.Path.Combine(m_ExportPath, folderName), exportFormat, m_ProductLongName, m_ProductShortVersion, m_ProductShortName, m_ErrorLogFileName, m_ExportPath, m_ReportName, m_IsEvalPeriod, m_EvalRecordCount, m_ReportHeaders)
                     ' These are the expected paths. For example, ExportPath "C:\E", report "Sales"
-                    ' and format "PDF" give "C:\E\<folder>\Sales.PDF" and
+                    ' and format "PDF" give "C:\E\<folder>\Sales.pdf" and
                     ' "C:\E\<folder>\Sales.zip".
                     attachmentPath = m_ExportPath & "\" & folderName & "\" & m_ReportName & "." & exportFormat
                     zipPath = m_ExportPath & "\" & folderName & "\" & m_ReportName & ".zip"
@@ -182,7 +182,7 @@ Friend Class EmailReportForm
                         For Each fileName In foundFiles
                             attachmentPath = fileName
                             ' The found file's extension is swapped for "zip". For example,
-                            ' "C:\E\f\Sales.PDF" has 3 characters ("PDF") removed after the last
+                            ' "C:\E\f\Sales.pdf" has 3 characters ("pdf") removed after the last
                             ' dot and becomes "C:\E\f\Sales.zip". This relies on the "*." &
                             ' exportFormat search pattern giving an extension of that same length.
                             zipPath = attachmentPath.Remove(attachmentPath.LastIndexOf(".") + 1, exportFormat.Length) & "zip"
