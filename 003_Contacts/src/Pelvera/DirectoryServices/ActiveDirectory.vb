@@ -72,8 +72,6 @@ Public Class ActiveDirectory
 
                             AddressTextBox.SelectionColor = System.Drawing.Color.Red
                             AddressTextBox.SelectionFont = objFont
-
-                            objFont.Dispose()
                         End If
                     End If
                 Next
@@ -111,13 +109,11 @@ Public Class ActiveDirectory
                             AddressTextBox.SelectionLength = strDisplayName.Length
                             AddressTextBox.SelectionColor = System.Drawing.SystemColors.WindowText
                             AddressTextBox.SelectionFont = objFont
-                            objFont.Dispose()
                             ' Moves the caret to the end with a regular font, so text typed
                             ' afterwards is not underlined.
                             AddressTextBox.SelectionStart = AddressTextBox.Text.Length
                             objFont = New Font(System.Windows.Forms.Control.DefaultFont, FontStyle.Regular)
                             AddressTextBox.SelectionFont = objFont
-                            objFont.Dispose()
 
                             bResolved = True
                         Else

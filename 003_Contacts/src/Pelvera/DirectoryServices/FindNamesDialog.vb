@@ -357,14 +357,11 @@ Public Class FindNamesDialog
         richText.SelectionFont = font
         richText.SelectedText = strName
 
-        font.Dispose()
-
         ' The caret is moved to the end in regular font so that text typed after the inserted name
         ' is not underlined.
         font = New Font(Control.DefaultFont, FontStyle.Regular)
         richText.SelectionStart = richText.Text.Length
         richText.SelectionFont = font
-        font.Dispose()
 
     End Sub
 
