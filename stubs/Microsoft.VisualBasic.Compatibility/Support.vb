@@ -155,6 +155,7 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
         End Sub
 
         Public Function GetItemString(ByVal List As ListControl, ByVal Index As Integer) As String
+            If Index = -1 Then Return ""   ' no item selected, as the callers' SelectedIndex gives it
             Dim item As Object = ItemsOf(List)(Index)
             If TypeOf item Is ListBoxItem Then Return DirectCast(item, ListBoxItem).ItemString
             Return List.GetItemText(item)
