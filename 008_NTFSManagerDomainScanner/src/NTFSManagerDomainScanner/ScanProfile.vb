@@ -2361,6 +2361,8 @@ ErrorHandler:
                     Input(cnt, strNextLine)
                     intRetCode = 0
                     strMsg = Nothing
+                    strDomainName = ""
+                    strHostName = ""
                     If objHelper.IsValidIPAddress(strNextLine) Then
                         If Not objHelper.LookupIPAddress(strNextLine, False, strDomainName, strHostName, varExtendedErrList) Then
                             If Not IsNothing(varExtendedErrList) Then
