@@ -50,5 +50,17 @@ Namespace NTFSManagerCommonTests
             Assert.Equal("operator", table.Rows.Find("CORP")("User Name"))
         End Sub
 
+        ' Every permission wizard's first step asks for the domain of the folder's computer (netapi32
+        ' NetWkstaGetInfo): this machine answers its name and domain; a computer that can't be reached fails.
+        <Fact>
+        Public Sub GetComputerDomainNameAnswersThisMachineAndFailsForAnUnreachableOne()
+            Dim domain As String = "", computer As String = "", errors As Object = Nothing
+            Assert.True(mGlob.GetComputerDomainName(Environment.MachineName, Nothing, Nothing, False, 0, domain, computer, errors))
+            Assert.Equal(Environment.MachineName.ToUpper(), computer)
+            Assert.False(mGlob.ISEmpty(domain))
+            Assert.False(mGlob.GetComputerDomainName("NO-SUCH-HOST", Nothing, Nothing, False, 0, domain, computer, errors))
+            Assert.Equal(1, errors(0))
+        End Sub
+
     End Class
 End Namespace
