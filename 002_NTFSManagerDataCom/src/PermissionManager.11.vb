@@ -270,9 +270,18 @@ Partial Public Class PermissionManager
     ''' It then maps the given path to its administrative share and re-enables inheritance there.
     ''' </summary>
     Public Sub GetSharesFromHost(ByVal strpath As String)
-        ' The collection is cleared first so that shares from an earlier host cannot match.
-        Me._shareCollection.Clear()
-        Me._shareCollection.ShareCount = 0
+        Me._shareCollection = GetHostShares(strpath)
+        ' This call only reads the managed copies in _shareCollection.
+        ResolveSharedPath(strpath, Me._shareCollection)
+    End Sub
+
+    ''' <summary>
+    ''' The shares (name, path, type, remark) of the server named in the UNC path, through
+    ''' NetShareEnum level 2. A failing call throws to the caller.
+    ''' </summary>
+    Public Function GetHostShares(ByVal strpath As String) As ShareCollection
+        ' A new collection, so that shares from an earlier host cannot match.
+        Dim shares As New ShareCollection
         Dim retVal As Integer
         Dim totalentries As Integer
         Dim level As Integer
@@ -311,13 +320,13 @@ Partial Public Class PermissionManager
                         Dim shi1 As SHARE_INFO_1
                         shi1 = CType(Marshal.PtrToStructure(itrBufPtr, structtype),
                                 SHARE_INFO_1)
-                        Me._shareCollection.Add(shi1.netname, "Access Denied", shi1.ShareType, shi1.Remark)
+                        shares.Add(shi1.netname, "Access Denied", shi1.ShareType, shi1.Remark)
                     Else
                         Dim shi2 As SHARE_INFO_2
                         shi2 = CType(Marshal.PtrToStructure(itrBufPtr,
                                 structtype),
                                 SHARE_INFO_2)
-                        Me._shareCollection.Add(shi2.shi2_netname, shi2.shi2_path, shi2.shi2_type, shi2.shi2_remark)
+                        shares.Add(shi2.shi2_netname, shi2.shi2_path, shi2.shi2_type, shi2.shi2_remark)
                     End If
 
                     iter += 1
@@ -333,11 +342,8 @@ Partial Public Class PermissionManager
                 NetApiBufferFree(BufPtr)
             End If
         End Try
-        ' This call runs after the buffer is freed and only reads the managed copies in
-        ' _shareCollection.
-        ResolveSharedPath(strpath, Me._shareCollection)
-
-    End Sub
+        Return shares
+    End Function
     ''' <summary>
     ''' Only a True flag does anything. With False, the path is left as it is.
     ''' </summary>

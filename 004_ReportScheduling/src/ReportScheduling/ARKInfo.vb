@@ -3,6 +3,11 @@
 ' domains, or the computers of one domain, through 002's Network (netapi32, a Windows host call) and
 ' stores them in tblDomains / tblServers of the list database, or in the SQL recordset handed in as
 ' rsSQLConnct. Errors are written to ErrorLogFileName.
+' For the report collectors (006 Domain, Resource, Enumerator; FolderPermissionsDialog; 008's account
+' picker) it stores the shares of hosts (002 PermissionManager.GetHostShares, NetShareEnum) and the
+' accounts of a host (002 ADObjectEnumeration), with a tblStatus row (Src, ReportName = the collection
+' key, ReportStatus "D", ReportDate) and a tblError row for what could not be read, in the database
+' passed in (IsMDB) or the recordsets handed in (rsSQLConnct, rsStatus, rsErrorInfo ...).
 Imports System.Runtime.InteropServices
 
 Namespace NTFSManagerSupport
@@ -13,6 +18,12 @@ Public Class ARKInfo
     Public Property IsMDB As Boolean = True
     Public Property rsSQLConnct As Object
     Public Property WindowHWND As Integer
+    Public Property bstrInteractive As String = ""
+    Public Property rsSQLConSec As Object
+    Public Property rsShareothers As Object
+    Public Property rsStatus As Object
+    Public Property rsErrorInfo As Object
+    Public Property rsEnumeration As Object
 
     ''' <summary>
     ''' The NetBIOS computer and domain names of a computer, through 007's Utilities.GetNetBiosName
@@ -32,9 +43,9 @@ Public Class ARKInfo
             WriteError(lResult, "Could not enumerate the domains of the network (netapi32 NetServerEnum, a Windows host call).", "GetDomainList")
             Return 0
         End If
-        Dim varRows As New List(Of String())
+        Dim varRows As New List(Of Object())
         For Each strDomain As String In varDomains
-            varRows.Add(New String() {strDomain})
+            varRows.Add(New Object() {strDomain})
         Next
         Return StoreRows(strListDatabase, "tblDomains", New String() {"Domain Name"}, varRows)
     End Function
@@ -44,23 +55,193 @@ Public Class ARKInfo
     ''' domain controllers as 'DC', the other servers as 'Member'. Returns the number added.
     ''' </summary>
     Public Function GetComputersInDomain(ByVal strDomainName As String, ByVal strListDatabase As String, Optional ByVal lFlags As Integer = 0) As Integer
+        Dim varRows As List(Of Object()) = DomainComputers(strDomainName)
+        If varRows Is Nothing Then Return 0
+        Return StoreRows(strListDatabase, "tblServers", New String() {"Domain Name", "Host Name", "Server Type"}, varRows)
+    End Function
+
+    ''' <summary>
+    ''' The computers of a domain as rows of domain, host and 'DC' or 'Member'; Nothing (logged) when
+    ''' they cannot be enumerated.
+    ''' </summary>
+    Private Function DomainComputers(ByVal strDomainName As String) As List(Of Object())
         Dim objNetwork As New NTFSManagerDataCom.Network
         Dim varServers() As String = Nothing, varDCs() As String = Nothing
         Dim lResult As Integer = objNetwork.GetServersInDomain(strDomainName, varServers)
         If lResult <> 0 Or varServers Is Nothing Then
             WriteError(lResult, strDomainName & " : Could not enumerate the computers of this domain (netapi32 NetServerEnum, a Windows host call).", "GetComputersInDomain")
-            Return 0
+            Return Nothing
         End If
         objNetwork.GetDomainControllersInDomain(strDomainName, varDCs)
-        Dim varRows As New List(Of String())
+        Dim varRows As New List(Of Object())
         For Each strServer As String In varServers
             Dim blnDC As Boolean = varDCs IsNot Nothing AndAlso Array.IndexOf(varDCs, strServer) >= 0
-            varRows.Add(New String() {strDomainName, strServer, IIf(blnDC, "DC", "Member")})
+            varRows.Add(New Object() {strDomainName, strServer, IIf(blnDC, "DC", "Member")})
         Next
-        Return StoreRows(strListDatabase, "tblServers", New String() {"Domain Name", "Host Name", "Server Type"}, varRows)
+        Return varRows
     End Function
 
-    Private Function StoreRows(ByVal strListDatabase As String, ByVal strTable As String, ByVal varFields() As String, ByVal varRows As List(Of String())) As Integer
+    ''' <summary>
+    ''' Adds the shares of the domain's hosts to tblDisk ([Domain Name], [Host Name] "\\HOST" ...) and
+    ''' writes the domain's status row. Scan option 0 takes every computer of the domain, 1 the
+    ''' domain's tblDomainSummaryHostsList, 2 the profile's tblProfileComputerList (rsEnumeration on
+    ''' SQL Server).
+    ''' </summary>
+    Public Sub GetDomainDetails(ByVal strDomainName As String, ByVal strUserName As String, ByVal strPassword As String, ByVal strKey As String, ByVal strDatabase As String, Optional ByVal iScanOption As Integer = 0, Optional ByVal strProfileName As String = "")
+        Dim varHosts As New List(Of String)
+        If iScanOption = 0 Then
+            Dim varRows As List(Of Object()) = DomainComputers(strDomainName)
+            If varRows Is Nothing Then
+                WriteErrorRow(strDatabase, strDomainName, strKey, 0, strDomainName, "Could not enumerate the computers of this domain (netapi32 NetServerEnum, a Windows host call).")
+            Else
+                varRows.ForEach(Sub(r) varHosts.Add(r(1)))
+            End If
+        Else
+            Dim objRs As Object = rsEnumeration, objConn As Object = Nothing
+            Try
+                If IsMDB Then
+                    objConn = CreateObject("ADODB.Connection")
+                    objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strDatabase)
+                    Dim objCmd As Object = CreateObject("ADODB.Command")
+                    objCmd.ActiveConnection = objConn
+                    If iScanOption = 1 Then
+                        objCmd.CommandText = "Select [Host Name] from tblDomainSummaryHostsList where [Domain Name]=?"
+                        objRs = objCmd.Execute(, New Object() {strDomainName})
+                    Else
+                        objCmd.CommandText = "Select [Host Name] from tblProfileComputerList where [Domain Name]=? And [Profile Name]=?"
+                        objRs = objCmd.Execute(, New Object() {strDomainName, strProfileName})
+                    End If
+                End If
+                Do While objRs IsNot Nothing AndAlso Not objRs.EOF
+                    varHosts.Add(objRs.Fields("Host Name").Value)
+                    objRs.MoveNext()
+                Loop
+            Catch ex As Exception
+                WriteErrorRow(strDatabase, strDomainName, strKey, Err.Number, strDomainName, ex.Message)
+            Finally
+                If objConn IsNot Nothing Then objConn.Close()
+            End Try
+        End If
+        For Each strHost As String In varHosts
+            StoreShares(strHost.TrimStart("\"c), strDomainName, strDomainName, strKey, strDatabase)
+        Next
+        WriteStatus(strDatabase, strDomainName, strKey)
+    End Sub
+
+    ''' <summary>
+    ''' Adds the shares of one host to tblDisk ([Host Name] "\\HOST") and writes its status row.
+    ''' </summary>
+    Public Sub GetResourceDetails(ByVal strHostName As String, ByVal strUserName As String, ByVal strPassword As String, ByVal strKey As String, ByVal strDatabase As String)
+        StoreShares(strHostName, Nothing, "\\" & strHostName, strKey, strDatabase)
+        WriteStatus(strDatabase, "\\" & strHostName, strKey)
+    End Sub
+
+    ''' <summary>
+    ''' Adds the shares of one host to the Resources database's tblShares ([Host Name] "\\HOST",
+    ''' [Shares Name], [Shares Path]) for the folder dialog.
+    ''' </summary>
+    Public Sub GetSharesInComputer(ByVal strHostName As String, ByVal strUserName As String, ByVal strPassword As String, ByVal strDatabase As String)
+        Dim varRows As New List(Of Object())
+        For Each objShare As NTFSManagerDataCom.PermissionManager.ShareType In HostShares(strHostName, "\\" & strHostName, "Shares", strDatabase)
+            varRows.Add(New Object() {"\\" & strHostName, objShare.Name, "\\" & strHostName & "\" & objShare.Name})
+        Next
+        StoreRows(strDatabase, "tblShares", New String() {"Host Name", "Shares Name", "Shares Path"}, varRows)
+    End Sub
+
+    ''' <summary>
+    ''' "Enumeration-Shares": the host's shares into the Enumerator database's tblShares (ServerName
+    ''' "\\HOST", [Share Path] "\\HOST\SHARE"). The user and group keys: the host's accounts through 002
+    ''' ADObjectEnumeration (tblDCAllAccounts), moved to tblAllAccounts where the account picker reads
+    ''' them. Either way the host's status row is written.
+    ''' </summary>
+    Public Sub EnumerateObjectsEx(ByVal strServerName As String, ByVal strKey As String, ByVal strDatabase As String, ByVal strUserName As String, ByVal strPassword As String)
+        Dim strSrc As String = "\\" & strServerName.TrimStart("\"c)
+        If strKey = "Enumeration-Shares" Then
+            Dim varRows As New List(Of Object())
+            For Each objShare As NTFSManagerDataCom.PermissionManager.ShareType In HostShares(strServerName.TrimStart("\"c), strSrc, strKey, strDatabase)
+                If objShare.Type = NTFSManagerDataCom.NativeConstants.STYPE_DISKTREE Then varRows.Add(New Object() {"", strSrc, objShare.Name, strSrc & "\" & objShare.Name})
+            Next
+            StoreRows(strDatabase, "tblShares", New String() {"DomainName", "ServerName", "Share Name", "Share Path"}, varRows)
+        Else
+            Dim objEnum As New NTFSManagerDataCom.ADObjectEnumeration
+            objEnum.IsInteractive = bstrInteractive
+            objEnum.ErrorLogFileName = ErrorLogFileName
+            objEnum.ConnectionMGRObject = NTFSManagerCommon.gobjConnectionMGR
+            objEnum.EnumerateObjects(strServerName.TrimStart("\"c), "", strUserName, strPassword)
+            If IsMDB Then
+                Dim objConn As Object = CreateObject("ADODB.Connection")
+                Try
+                    objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strDatabase)
+                    Dim objCmd As Object = CreateObject("ADODB.Command")
+                    objCmd.ActiveConnection = objConn
+                    objCmd.CommandText = "Insert into tblAllAccounts Select DomainName, ServerName, [Account Name], [Account Type], [Account SID] from tblDCAllAccounts where ServerName=?"
+                    objCmd.Execute(, New Object() {strSrc})
+                    objCmd.CommandText = "Delete from tblDCAllAccounts where ServerName=?"
+                    objCmd.Execute(, New Object() {strSrc})
+                Catch ex As Exception
+                    WriteErrorRow(strDatabase, strSrc, strKey, Err.Number, strServerName, ex.Message)
+                Finally
+                    objConn.Close()
+                End Try
+            End If
+        End If
+        WriteStatus(strDatabase, strSrc, strKey)
+    End Sub
+
+    ''' <summary>
+    ''' The host's tblDisk rows (with [Domain Name] when strDomainName is given).
+    ''' </summary>
+    Private Sub StoreShares(ByVal strHostName As String, ByVal strDomainName As String, ByVal strSrc As String, ByVal strKey As String, ByVal strDatabase As String)
+        Dim varRows As New List(Of Object())
+        For Each objShare As NTFSManagerDataCom.PermissionManager.ShareType In HostShares(strHostName, strSrc, strKey, strDatabase)
+            varRows.Add(New Object() {strDomainName, "\\" & strHostName, objShare.Name, ShareTypeName(objShare.Type), objShare.Remark, "Microsoft Windows Network", objShare.Path})
+        Next
+        Dim varFields As New List(Of String)(New String() {"Domain Name", "Host Name", "Share Name", "Share Type", "Comment", "Provider", "Path"})
+        If strDomainName Is Nothing Then
+            varFields.RemoveAt(0)
+            varRows = varRows.ConvertAll(Function(r) r.Skip(1).ToArray())
+        End If
+        StoreRows(strDatabase, "tblDisk", varFields.ToArray(), varRows)
+    End Sub
+
+    ''' <summary>
+    ''' The shares of a host (NetShareEnum, a Windows host call); when they cannot be read, none, and
+    ''' a tblError row under strSrc and strKey.
+    ''' </summary>
+    Private Function HostShares(ByVal strHostName As String, ByVal strSrc As String, ByVal strKey As String, ByVal strDatabase As String) As NTFSManagerDataCom.PermissionManager.ShareType()
+        Try
+            Dim objShares As NTFSManagerDataCom.PermissionManager.ShareCollection = New NTFSManagerDataCom.PermissionManager().GetHostShares("\\" & strHostName)
+            Return If(objShares.Shares, New NTFSManagerDataCom.PermissionManager.ShareType() {})
+        Catch ex As Exception
+            WriteErrorRow(strDatabase, strSrc, strKey, Err.Number, strHostName, "Could not read the shares of this computer (netapi32 NetShareEnum, a Windows host call): " & ex.Message)
+            Return New NTFSManagerDataCom.PermissionManager.ShareType() {}
+        End Try
+    End Function
+
+    Private Shared Function ShareTypeName(ByVal lType As Integer) As String
+        Select Case lType And &HFFFF
+            Case 0 : ShareTypeName = "Disk"
+            Case 1 : ShareTypeName = "Print Queue"
+            Case 2 : ShareTypeName = "Device"
+            Case Else : ShareTypeName = "IPC"
+        End Select
+        If lType < 0 Then ShareTypeName = ShareTypeName & " (Admin)"
+    End Function
+
+    Private Sub WriteStatus(ByVal strDatabase As String, ByVal strSrc As String, ByVal strKey As String)
+        StoreRows(strDatabase, "tblStatus", New String() {"Src", "ReportName", "ReportStatus", "ReportDate"}, New List(Of Object()) From {New Object() {strSrc, strKey, "D", Now.ToString("dd MMM, yyyy hh:mm:ss tt")}}, rsStatus)
+    End Sub
+
+    Private Sub WriteErrorRow(ByVal strDatabase As String, ByVal strSrc As String, ByVal strKey As String, ByVal lNumber As Integer, ByVal strItem As String, ByVal strMessage As String)
+        WriteError(lNumber, strSrc & " : " & strMessage, strKey)
+        StoreRows(strDatabase, "tblError", New String() {"Src", "ReportName", "ErrorNumber", "ErrorItemName", "ErrorMessage"}, New List(Of Object()) From {New Object() {strSrc, strKey, lNumber, strItem, strMessage}}, rsErrorInfo)
+    End Sub
+
+    ''' <summary>
+    ''' Adds the rows to the table of the Jet database (IsMDB), or to the SQL recordset handed in
+    ''' (objSQLRs, else rsSQLConnct).
+    ''' </summary>
+    Private Function StoreRows(ByVal strListDatabase As String, ByVal strTable As String, ByVal varFields() As String, ByVal varRows As List(Of Object()), Optional ByVal objSQLRs As Object = Nothing) As Integer
         Dim objConn As Object = Nothing, objRs As Object
         Try
             If IsMDB Then
@@ -70,9 +251,9 @@ Public Class ARKInfo
                 objRs = CreateObject("ADODB.Recordset")
                 objRs.Open("Select * from [" & strTable & "] where 1=2", objConn, 1, 3)
             Else
-                objRs = rsSQLConnct
+                objRs = If(objSQLRs, rsSQLConnct)
             End If
-            For Each varRow As String() In varRows
+            For Each varRow As Object() In varRows
                 objRs.AddNew()
                 For i As Integer = 0 To UBound(varFields)
                     objRs.Fields(varFields(i)).Value = varRow(i)
