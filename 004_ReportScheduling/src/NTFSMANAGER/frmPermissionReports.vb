@@ -208,7 +208,8 @@ Public Class frmPermissionReports
         ' Tab key, for example "Reports-Report255".
         GObj_DataHandler.GStr_Tab = "Reports" & "-" & mBuiltinReportSelectionInfo.ReportKey
         PermissionProcessStatusDisplay(True)
-        If mBuiltinReportSelectionInfo.IspermissionReport = True And mBuiltinReportSelectionInfo.IsSearchReport = True Then
+        ' Search reports and the built-in wizard's reports both collect by the shared folders chosen.
+        If mBuiltinReportSelectionInfo.IspermissionReport = True Then
             ' These hand the collector the progress dialog's own text boxes, so it can report
             ' progress there and read a cancel request from the hidden box.
             objReports.PermissionsReportStatusWindowHandle = objProcessingDlg.GetReportNameIndicatorHWND()
@@ -284,8 +285,8 @@ Public Class frmPermissionReports
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 ' These file and database names must match the ones
-                ' GetPowerSearchDataCollectionStatus opens.
-                ServerName = CurrentPath("PowerSearch.dat", True)
+                ' GetPowerSearchDataCollectionStatus opens; the built-in reports' tables are in the Reports file.
+                ServerName = IIf(mBuiltinReportSelectionInfo.IsSearchReport, CurrentPath("PowerSearch.dat", True), GObj_DataHandler.DbName("Reports"))
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 ServerName = "NTFSSecurityManager-" & My.Computer.Name
