@@ -35,7 +35,8 @@ Namespace WbemScripting
             Address = strAddress
             Try
                 StatusCode = CInt(New Net.NetworkInformation.Ping().Send(strAddress, 4000).Status)
-            Catch ex As Net.NetworkInformation.PingException When TypeOf ex.InnerException Is Net.Sockets.SocketException
+            Catch ex As Exception When TypeOf ex Is Net.Sockets.SocketException OrElse TypeOf ex.InnerException Is Net.Sockets.SocketException
+                ' The name does not resolve (Mono throws the socket error itself, .NET wraps it).
                 StatusCode = DBNull.Value
             End Try
         End Sub

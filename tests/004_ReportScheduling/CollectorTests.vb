@@ -1,0 +1,57 @@
+' The report collectors' component ARKInfo (ProgId NTFSManagerSupport.ARKInfo) on databases made by
+' 006 DataHandler.CheckDb: NetShareEnum is a Windows host call, so each collection ends with an error
+' row and its status row. And 002's IsHostAvailable through the WMI ping stand-in.
+Imports System.IO
+Imports System.Reflection
+Imports Xunit
+
+Public Class CollectorTests
+
+    Private Shared Function Rows(ByVal db As String, ByVal sql As String) As String
+        Dim cn As Object = CreateObject("ADODB.Connection")
+        cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & db)
+        Dim rs As Object = CreateObject("ADODB.Recordset")
+        rs.Open(sql, cn, 0, 1)
+        Dim s As String = ""
+        Do While Not rs.EOF
+            s &= rs(0).Value & "|" & rs(1).Value & "|" & rs(2).Value & ";"
+            rs.MoveNext()
+        Loop
+        cn.Close()
+        Return s
+    End Function
+
+    <Fact>
+    Public Sub CollectorsWriteTheStatusRowAndTheHostCallsError()
+        Dim folder = Path.Combine(Path.GetTempPath(), "c19-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(folder)
+        Try
+            Dim handler As New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
+            handler.CheckDb("Resources")
+            handler.CheckDb("Enumerator")
+            Dim ark As Object = CreateObject("NTFSManagerSupport.ARKInfo")
+            ark.IsMDB = True
+            ark.GetResourceDetails("HOST1", "", "", "Resources", handler.DbName("Resources"))
+            Assert.Equal("\\HOST1|Resources|D;", Rows(handler.DbName("Resources"), "Select Src, ReportName, ReportStatus from tblStatus"))
+            Assert.Equal("\\HOST1|Resources|HOST1;", Rows(handler.DbName("Resources"), "Select Src, ReportName, ErrorItemName from tblError"))
+            ark.EnumerateObjectsEx("HOST2", "Enumeration-Shares", handler.DbName("Enumerator"), "", "")
+            Assert.Equal("\\HOST2|Enumeration-Shares|D;", Rows(handler.DbName("Enumerator"), "Select Src, ReportName, ReportStatus from tblStatus"))
+            Assert.Equal("\\HOST2|Enumeration-Shares|HOST2;", Rows(handler.DbName("Enumerator"), "Select Src, ReportName, ErrorItemName from tblError"))
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    ' 127.0.0.1 answers (status 0); a name that does not resolve gives WMI's Null, read as 11003.
+    <Fact>
+    Public Sub IsHostAvailableAnswersThroughThePing()
+        Dim isHostAvailable As MethodInfo = GetType(NTFSManagerDataCom.BuiltinReports).Assembly.GetType("AppConstants.DataAccessHelpers").GetMethod("IsHostAvailable")
+        Dim args As Object() = {"127.0.0.1", -1, Nothing}
+        Assert.True(CBool(isHostAvailable.Invoke(Nothing, args)))
+        Assert.Equal(0, args(1))
+        args = New Object() {"no-such-host.invalid", -1, Nothing}
+        isHostAvailable.Invoke(Nothing, args)
+        Assert.Equal(11003, args(1))
+    End Sub
+
+End Class
