@@ -229,7 +229,7 @@ Err_activate:
         grd.ColumnCount = 0
         grd.AllowUserToResizeColumns = True
         grd.AllowUserToResizeRows = True
-        grd.ColumnCount = 5
+        grd.ColumnCount = 6
         grd.AllowUserToAddRows = False
         grd.Columns(0).HeaderText = "Task Name"
         grd.Columns(1).HeaderText = "Run as"
