@@ -1,0 +1,41 @@
+Imports System.IO
+Imports Xunit
+Imports ReportScheduling
+
+Namespace ReportSchedulingTests
+    ' A task saved as Power Export's Finish saves it (DomainTreeHelpers.SaveTask) is kept by the
+    ' scheduler component in the data folder, read back as the task forms read it, and deleted.
+    <Collection("mGlob state")>
+    Public Class ScheduledTaskTests
+        Implements IDisposable
+
+        Private ReadOnly root As String = Path.Combine(Path.GetTempPath(), "tasks-" & Guid.NewGuid().ToString("N"))
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            NTFSManagerCommon.mGlob.CommonAppDataPath = Nothing
+            If Directory.Exists(root) Then Directory.Delete(root, True)
+        End Sub
+
+        <Fact>
+        Public Sub TaskIsSavedReadBackAndDeleted()
+            NTFSManagerCommon.mGlob.CommonAppDataPath = root
+            ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = root
+            ProductConfiguration.ConfigurationManager.Serialize()
+            Dim task As New TaskSchedule With {.m_strTaskName = "Weekly audit", .m_lScheduleType = 1, .m_varvnInterval = 2,
+                .m_varvmsMax = "MONDAY | FRIDAY", .m_strStartDate = "03/07/2024", .m_strStartTime = "14:30",
+                .m_strRunAs = "CORP\admin", .m_strPassword = "secret"}
+            Assert.True(DomainTreeHelpers.SaveTask("Create", task))
+
+            Dim scheduler As Object = CreateObject("NTFSSecAudScheduleMgr.JobScheduler")
+            Dim job As Object = scheduler.Job("Weekly audit")
+            Dim weeks As Object = Nothing, days As Object = Nothing
+            job.Schedule(1).GetWeekInfo(weeks, days)
+            Assert.Equal({"CORP\admin", "2", "MONDAY | FRIDAY"}, {job.Account, CStr(weeks), days})
+            Assert.Equal("At 14:30 every MONDAY | FRIDAY of every 2 week(s), starting 03/07/2024", job.GetSchedules(Nothing)(0))
+
+            scheduler.DeleteTask("Weekly audit")
+            Assert.False(DomainTreeHelpers.IsTaskExists("Weekly audit"))
+        End Sub
+
+    End Class
+End Namespace
