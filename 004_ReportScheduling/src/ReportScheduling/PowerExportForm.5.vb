@@ -337,7 +337,7 @@ Partial Friend Class PowerExportForm
 
             ElseIf category = ReportCategory.BuiltinReportCategory_PERMISSIONS_REPORTS Then
 
-                NavigateToStep()
+                NavigateToServerStep()
 
             End If
         End If

@@ -81,7 +81,10 @@ Partial Friend Class PowerExportForm
                     Exit Sub
                 End If
             End If
+        End If
 
+        If _currentStep = 3 Then
+            ' A Permissions report with a User/Group column takes its accounts on step 3.
             If _includeSelectedReport = True Then
                 If _includeUserGroupColumn Then
                     If lvwSelectedAccounts.Items.Count = 0 Then
@@ -90,9 +93,6 @@ Partial Friend Class PowerExportForm
                     End If
                 End If
             End If
-        End If
-
-        If _currentStep = 3 Then
             ' With both domain and server reports, step 2 checks the domain tree and step 3 checks
             ' the server tree.
             If _domainReportsSelected And _includeServerReports Then 'ensure that atleast one server is selected for shared reports when both
@@ -252,7 +252,7 @@ Partial Friend Class PowerExportForm
             ElseIf eScrId = ReportCategory.BuiltinReportCategory_PERMISSIONS_REPORTS Then
                 tvwReports.ImageList = ImgListTvw
                 tvwReports.CheckBoxes = False
-                NavigateToStep()
+                ShowPermissionsStep()
             Else
                 ' For an unknown category, show the prompt and select combo item 1 for domain user
                 ' resource tasks, or item 2 otherwise. The combo must hold at least three items.
@@ -627,6 +627,88 @@ Partial Friend Class PowerExportForm
 	
 	
 	
+	''' <summary>
+	''' Next in a Permissions report. Leaving the report list (step 2) reads the selected report:
+	''' one with a User/Group column (IDs above 220) takes 7 steps (report, server, accounts, shared
+	''' folders, delivery, schedule, summary), one on shared folders 5 (report, shared folders,
+	''' delivery, schedule, summary). Entering the accounts step lists the accounts of the server or
+	''' scan profile chosen on the server step.
+	''' </summary>
+	Private Sub ShowPermissionsStep()
+		If _currentStep = 2 And cmdNext.Text <> "&Finish" Then
+			Call UpdatePermissionsTitles()
+			_includeSelectedReport = True
+			_highestStep = IIf(_includeUserGroupColumn, 7, 5)
+			lblInfo.Text = "Step " & _currentStep & " of " & _highestStep
+		ElseIf _currentStep = 3 And _includeUserGroupColumn Then
+			Call OnAddAccountsClicked(cmdShowAccounts, New System.EventArgs())
+		End If
+		NavigateToServerStep()
+	End Sub
+
+	''' <summary>
+	''' Shows the panel of _currentStep in a Permissions report, on Next and on Back (from the
+	''' accounts back to the server step, and so on). The report list and Finish are NavigateToStep's.
+	''' </summary>
+	Private Sub NavigateToServerStep()
+		If _currentStep = 1 Or cmdNext.Text = "&Finish" Then
+			NavigateToStep()
+			Exit Sub
+		End If
+		LockWindowUpdate(Me.Handle.ToInt32)
+		fraReports.Visible = False
+		fraServerSelForUserList.Visible = False
+		fraUserListSelection.Visible = False
+		fraServerSelForShareList.Visible = False
+		fraExportSettings.Visible = False
+		fraScheduleSettings.Visible = False
+		fraSummary.Visible = False
+		_isDirty = False
+		' Without a User/Group column the shared folders are step 2, else step 4.
+		Select Case _currentStep - IIf(_includeUserGroupColumn, 2, 0)
+			Case 0
+				lblAction.Text = ServerSelectionSuffix
+				lblDescription.Text = ServerSelectionHint
+				fraServerSelForUserList.Visible = True
+			Case 1
+				lblAction.Text = UserGroupSelectionSuffix
+				lblDescription.Text = AccountInstructions
+				fraUserListSelection.Visible = True
+			Case 2
+				lblAction.Text = SharedFolderSelectionSuffix
+				lblDescription.Text = FolderInstructions
+				fraServerSelForShareList.Visible = True
+			Case 3
+				lblAction.Text = DeliveryOptionsSuffix
+				lblDescription.Text = DeliveryInstructions
+				Call LoadExportSettings(_reportSettings)
+				fraExportSettings.Visible = True
+			Case 4
+				lblAction.Text = ScheduleSettingsSuffix
+				lblDescription.Text = ScheduleInstructions
+				If cboScheduleTask.SelectedIndex = -1 Then
+					_scheduleSettings = New TaskSchedule
+					If gTaskSettings.Mode = "Create" Then
+						Call LoadSchedule(_scheduleSettings)
+					Else
+						Call LoadTaskSettings(Trim(TxtTaskName.Text), _scheduleSettings)
+					End If
+					Call UpdateScheduleText()
+				End If
+				fraScheduleSettings.Visible = True
+				_isDirty = True
+			Case 5
+				lblAction.Text = SummarySuffix
+				lblDescription.Text = FinishHint
+				Call RefreshSummary()
+				fraSummary.Visible = True
+		End Select
+		_folderStepActive = fraServerSelForShareList.Visible
+		_exportStepActive = fraExportSettings.Visible
+		If _currentStep = _highestStep Then cmdNext.Text = "&Finish"
+		LockWindowUpdate(0)
+	End Sub
+
 #End Region
 	
 End Class
