@@ -297,6 +297,7 @@ Partial Friend Class MainForm
 				End If
 			Else
 				objclsBuiltinReportSelectionInfo.IspermissionReport = False
+				frmDirPermissionCreateSinglePermissionObj = New frmBRWizardForPermission
 				frmDirPermissionCreateSinglePermissionObj.BRSelectionInfoObject = objclsBuiltinReportSelectionInfo
 				frmDirPermissionCreateSinglePermissionObj.IsInputFromActionPane = True
 				frmDirPermissionCreateSinglePermissionObj.ShowDialog()
@@ -424,7 +425,6 @@ Partial Friend Class MainForm
 			Case "permission"
 				objclsBuiltinReportSelectionInfo.ReportCategory = "Permissions"
 				objclsBuiltinReportSelectionInfo.IspermissionReport = True
-				objDirectoryPermissionCreateSingleObj = New frmBRWizardForPermission
 			Case "resource"
 				objclsBuiltinReportSelectionInfo.ReportCategory = "Shares and Resources"
 				objclsBuiltinReportSelectionInfo.IspermissionReport = False
@@ -438,6 +438,7 @@ Partial Friend Class MainForm
 				objclsBuiltinReportSelectionInfo = Nothing
 		End Select
 		objclsBuiltinReportSelectionInfo.IsDialogCancelled = True
+		objDirectoryPermissionCreateSingleObj = New frmBRWizardForPermission
 		objDirectoryPermissionCreateSingleObj.BRSelectionInfoObject = objclsBuiltinReportSelectionInfo
 		objDirectoryPermissionCreateSingleObj.IsInputFromActionPane = False
 		objDirectoryPermissionCreateSingleObj.ShowDialog()
