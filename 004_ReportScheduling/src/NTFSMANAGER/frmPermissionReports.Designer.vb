@@ -441,7 +441,7 @@ Partial Class frmPermissionReports
         Me.ClientSize = New System.Drawing.Size(663, 517)
         Me.Controls.Add(Me.SplitContainer1)
         Me.KeyPreview = True
-        Me.Name = "frmPermissionReports"
+        Me.Name = "frmBuiltinReport"
         Me.Text = "frmBuiltinReport"
         Me.tbrTools.ResumeLayout(False)
         Me.tbrTools.PerformLayout()
