@@ -68,6 +68,7 @@ Namespace ReportSchedulingTests
             StartupHelpers.Initialize()
 
             Assert.True(File.Exists(Path.Combine(dataPath, "NTFSManagerMain.lst")))
+            Assert.True(File.Exists(Path.Combine(dataPath, "PowerSearch.dat")))
             Assert.NotNull(StartupHelpers.GObj_DataHandler)
             Assert.NotNull(NTFSManagerCommon.gobjConnectionMGR)
             Assert.Contains("NetServerEnum", File.ReadAllText(Path.Combine(dataPath, "NTFSSecurityManagerErrorLog.Log")))

@@ -527,6 +527,7 @@ Cleanup:
 
         GObj_DataHandler.CheckDb("DomainList")
         GObj_DataHandler.CheckDb("Enumerator")
+        GObj_DataHandler.CheckDb("Power Search")
 
         If ADConnectionManager.BackEndDatabase = 1 Then
             If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
