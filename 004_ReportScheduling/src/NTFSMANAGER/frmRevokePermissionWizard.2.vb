@@ -17,7 +17,7 @@ Partial Public Class frmRevokePermissionWizard
     Private WithEvents mobjProcessingDialog As ReportScheduling.ProgressDialogController
     ' Variable to store the report name for a Ready Template.
 
-    Dim _applyPermissionList As List(Of String)
+    Dim _applyPermissionList As New List(Of String)
 
     Public Property RevokeMode() As Integer
         Get
