@@ -115,7 +115,7 @@ Partial Public Class frmPowerSearchWizard
 	Private Const InitialStep As Short = 1
 
 	Private Const SelectServerHint As String = "Select one or more server(s) to enumerate the shared folders and a server to view all the user/group accounts available."
-	Private _collectedFolders As Collection
+	Private _collectedFolders As New Collection
 	Dim _selectedServer As String
 	Dim _reportProfile As NTFSManagerCommon.ObjectTypeEnum
 	Dim _showParentPermissionWarning As Boolean
