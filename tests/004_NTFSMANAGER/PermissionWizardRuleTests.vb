@@ -28,5 +28,20 @@ Namespace NTFSManagerPermissionWizardTests
             End Using
         End Sub
 
+        ' Revoke wizard: ticked rows are collected broadest first; a row a ticked broader one covers is
+        ' left out (Write and Delete under Modify), one only Full Control covers stays.
+        <Fact>
+        Public Sub RevokeCollectsTickedRowsNotCoveredByABroaderOne()
+            Using wizard As New NTFSMANAGER.frmRevokePermissionWizard()
+                Dim rows As TreeNodeCollection = wizard.TreeViewPermissions.Nodes
+                rows(1).Checked = True
+                rows(4).Checked = True
+                rows(5).Nodes(8).Checked = True
+                rows(5).Nodes(9).Checked = True
+                wizard.CollectSelectedPermissions()
+                Assert.Equal({"Modify", "Delete Subfolders and Files"}, wizard.ApplyPermissionList)
+            End Using
+        End Sub
+
     End Class
 End Namespace
