@@ -13,6 +13,13 @@ Partial Class AccountSelectionForm
     Private WithEvents mobjProcessingDialog As ProgressDialogController
 
     ''' <summary>
+    ''' The report the main window chose. From its action pane (IsInputFromActionPane) the wizard
+    ''' opens on that report's second step.
+    ''' </summary>
+    Public Property BRSelectionInfoObject As NTFSMANAGER.BuiltinReportSelectionInfo
+    Public Property IsInputFromActionPane As Boolean
+
+    ''' <summary>
     ''' Backed by _selectedAccount. Setting the report title through this property replaces that
     ''' field too.
     ''' </summary>
@@ -783,6 +790,10 @@ errHandler:
         ' On Error Resume Next stays in effect for the rest of this procedure.
         On Error Resume Next
         Me.Grd1.ColumnCount = 1
+        If IsInputFromActionPane Then
+            HandleInputNodeClick(tvwInput, New TreeNodeMouseClickEventArgs(tvwInput.Nodes.Find(BRSelectionInfoObject.ReportKey, True)(0), MouseButtons.None, 0, 0, 0))
+            GoNextStep(cmdCancel, New System.EventArgs())
+        End If
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 

@@ -297,7 +297,8 @@ Partial Friend Class MainForm
 				End If
 			Else
 				objclsBuiltinReportSelectionInfo.IspermissionReport = False
-				frmDirPermissionCreateSinglePermissionObj = New frmBRWizardForPermission
+				' This wizard collects and shows the report itself, so IsDialogCancelled stays True.
+				frmDirPermissionCreateSinglePermissionObj = New AccountSelectionForm
 				frmDirPermissionCreateSinglePermissionObj.BRSelectionInfoObject = objclsBuiltinReportSelectionInfo
 				frmDirPermissionCreateSinglePermissionObj.IsInputFromActionPane = True
 				frmDirPermissionCreateSinglePermissionObj.ShowDialog()
@@ -438,7 +439,7 @@ Partial Friend Class MainForm
 				objclsBuiltinReportSelectionInfo = Nothing
 		End Select
 		objclsBuiltinReportSelectionInfo.IsDialogCancelled = True
-		objDirectoryPermissionCreateSingleObj = New frmBRWizardForPermission
+		objDirectoryPermissionCreateSingleObj = If(objclsBuiltinReportSelectionInfo.IspermissionReport, New frmBRWizardForPermission, CObj(New AccountSelectionForm))
 		objDirectoryPermissionCreateSingleObj.BRSelectionInfoObject = objclsBuiltinReportSelectionInfo
 		objDirectoryPermissionCreateSingleObj.IsInputFromActionPane = False
 		objDirectoryPermissionCreateSingleObj.ShowDialog()
