@@ -67,6 +67,7 @@ Namespace ADODB
             If String.IsNullOrEmpty(path) Then
                 Throw JetSql.Fail(JetSql.E_FAIL, "[Microsoft][ODBC Driver Manager] Data source name not found and no default driver specified")
             End If
+            path = JetSql.FindFile(path)
             If Not IO.File.Exists(path) Then
                 Throw JetSql.Fail(JetSql.E_FAIL, "Could not find file '" & path & "'.")
             End If
@@ -127,7 +128,7 @@ Namespace ADODB
         Private Function RunSelectInto(ByVal m As Match, ByVal parameters As IList(Of Object)) As Integer
             Dim source As String = "SELECT " & m.Groups("cols").Value & " " & m.Groups("rest").Value
             Dim target As String = m.Groups("target").Value
-            Dim file As String = m.Groups("file").Value.Replace("''", "'")
+            Dim file As String = JetSql.FindFile(m.Groups("file").Value.Replace("''", "'"))
             If file.Length > 0 Then
                 If Not IO.File.Exists(file) Then Throw JetSql.Fail(JetSql.E_FAIL, "Could not find file '" & file & "'.")
                 NonQuery("ATTACH DATABASE ? AS jetin", New Object() {file})

@@ -101,6 +101,20 @@ Namespace ADODB
             Return p.StartsWith("SQLOLEDB") OrElse p.StartsWith("SQLNCLI") OrElse p.StartsWith("MSOLEDBSQL") OrElse p.Contains("SQL SERVER") OrElse p.Contains("SQL NATIVE")
         End Function
 
+        ''' <summary>The file or folder a path names, found whatever the case of its names, as Jet on Windows finds it; the path as given when there is none.</summary>
+        Friend Function FindFile(ByVal path As String) As String
+            If String.IsNullOrEmpty(path) OrElse IO.File.Exists(path) OrElse IO.Directory.Exists(path) Then Return path
+            Dim dir As String = IO.Path.GetDirectoryName(path)
+            If String.IsNullOrEmpty(dir) Then Return path
+            dir = FindFile(dir)
+            If IO.Directory.Exists(dir) Then
+                For Each entry As String In IO.Directory.EnumerateFileSystemEntries(dir)
+                    If String.Equals(IO.Path.GetFileName(entry), IO.Path.GetFileName(path), StringComparison.OrdinalIgnoreCase) Then Return entry
+                Next
+            End If
+            Return path
+        End Function
+
         Friend Function OpenFile(ByVal path As String) As SqliteConnection
             Dim b As New SqliteConnectionStringBuilder()
             b.DataSource = path

@@ -23,7 +23,7 @@ Namespace ADOX
             If Not keys.TryGetValue("Data Source", path) OrElse String.IsNullOrEmpty(path) Then
                 Throw ADODB.JetSql.Fail(ADODB.JetSql.E_FAIL, "Could not find installable ISAM.")
             End If
-            If IO.File.Exists(path) Then Throw ADODB.JetSql.Fail(-2147217897, "Database already exists.")
+            If IO.File.Exists(ADODB.JetSql.FindFile(path)) Then Throw ADODB.JetSql.Fail(-2147217897, "Database already exists.")
             Dim dir As String = IO.Path.GetDirectoryName(IO.Path.GetFullPath(path))
             If Not IO.Directory.Exists(dir) Then Throw ADODB.JetSql.Fail(ADODB.JetSql.E_FAIL, "'" & path & "' is not a valid path.  Make sure that the path name is spelled correctly and that you are connected to the server on which the file resides.")
             Using cn As SqliteConnection = ADODB.JetSql.OpenFile(path)

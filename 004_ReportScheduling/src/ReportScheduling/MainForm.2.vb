@@ -16,8 +16,6 @@ Namespace ReportScheduling
 Partial Class MainForm
     Inherits System.Windows.Forms.Form
 
-    Public WithEvents fennodexProgBar As System.Windows.Forms.DataGridView
-
 #Region " VB JScript Functions "
     Public Sub MnuToolExport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuToolExport.Click
         Me.Refresh()
@@ -153,7 +151,7 @@ Partial Class MainForm
 #End Region
 
     Public Sub ShowPbar()
-        Dim ShowBar As System.Windows.Forms.DataGridView = Me.fennodexProgBar
+        Dim ShowBar As System.Windows.Forms.DataGridView = Me.vssProgBar
         ProgressLabel.Visible = True
         ' The grid is placed 284 pixels left of the status strip's right edge. For example, a
         ' 900-pixel strip puts it at 616.
@@ -172,8 +170,8 @@ Partial Class MainForm
     Public Sub HidePbar()
         ' Dropping all columns empties the grid before it is hidden, so the next ShowPbar starts
         ' from a bare grid.
-        Me.fennodexProgBar.ColumnCount = 0
-        Me.fennodexProgBar.Visible = False
+        Me.vssProgBar.ColumnCount = 0
+        Me.vssProgBar.Visible = False
         ProgressLabel.Visible = False
         MessageLabel.Text = ""
         MessageLabel.Visible = False

@@ -582,9 +582,7 @@ Partial Class CleanupWizardView
         Dim OLEDBConStatus As Boolean = False
         Try
             ' The Jet 4.0 OLE DB provider is 32-bit only, so a 64-bit process cannot open the file
-            ' and gets False. Mono has no OleDb: the connection it half builds throws again when
-            ' finalized and would end the process, so there it is not built.
-            If Type.GetType("Mono.Runtime") IsNot Nothing Then Throw New NotSupportedException("OleDb is not implemented.")
+            ' and gets False.
             dbConnection = New System.Data.OleDb.OleDbConnection("Provider = Microsoft.jet.oledb.4.0; data source = " + DataSource)
             dbConnection.Open()
             OLEDBConStatus = True
