@@ -836,7 +836,9 @@ Partial Public Class Main
                 _frmManager.rvMain.Dispose()
                 _frmManager.rvMain = Nothing
             End If
-            If Not _frmManager Is Nothing Then
+            ' Closing the viewer disposes its form, whose Disposed handler calls this again: a form
+            ' already disposed is not disposed a second time.
+            If Not _frmManager Is Nothing AndAlso Not _frmManager.IsDisposed Then
                 _frmManager.Dispose()
                 _frmManager = Nothing
             End If
