@@ -74,6 +74,8 @@ Namespace ADODB
             JetSql.EnsureFunctions()
             Dim cn As SqliteConnection = Nothing
             Try
+                ' SQLite takes a file shorter than its 100-byte header for an empty database; Jet does not.
+                If New IO.FileInfo(path).Length < 100 Then Throw New IO.InvalidDataException()
                 cn = JetSql.OpenFile(path)
                 Using check As SqliteCommand = cn.CreateCommand()
                     check.CommandText = "SELECT count(*) FROM sqlite_master"
