@@ -1,6 +1,7 @@
 ' The report collectors' component ARKInfo (ProgId NTFSManagerSupport.ARKInfo) on databases made by
 ' 006 DataHandler.CheckDb: NetShareEnum is a Windows host call, so each collection ends with an error
-' row and its status row. And 002's IsHostAvailable through the WMI ping stand-in.
+' row and its status row, as does a folder walk whose ACL reads fail. And 002's IsHostAvailable
+' through the WMI ping stand-in.
 Imports System.IO
 Imports System.Reflection
 Imports Xunit
@@ -37,6 +38,10 @@ Public Class CollectorTests
             ark.EnumerateObjectsEx("HOST2", "Enumeration-Shares", handler.DbName("Enumerator"), "", "")
             Assert.Equal("\\HOST2|Enumeration-Shares|D;", Rows(handler.DbName("Enumerator"), "Select Src, ReportName, ReportStatus from tblStatus"))
             Assert.Equal("\\HOST2|Enumeration-Shares|HOST2;", Rows(handler.DbName("Enumerator"), "Select Src, ReportName, ErrorItemName from tblError"))
+            handler.CheckDb("Reports")
+            ark.GetFolderDetails("HOST3", "Folders", "Data|\\HOST3\Data", "Permissions", 1, False, 0, True, handler.DbName("Resources"))
+            Assert.Equal("\\HOST3|Folders|D;", Rows(handler.DbName("Resources"), "Select Src, ReportName, ReportStatus from tblStatus where ReportName='Folders'"))
+            Assert.Equal("\\HOST3|Folders|\\HOST3\Data;", Rows(handler.DbName("Resources"), "Select Src, ReportName, ErrorItemName from tblError where ReportName='Folders'"))
         Finally
             Directory.Delete(folder, True)
         End Try

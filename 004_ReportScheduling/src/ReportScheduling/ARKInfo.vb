@@ -149,6 +149,106 @@ Public Class ARKInfo
     End Sub
 
     ''' <summary>
+    ''' The folders of the listed shares ("name|path|name|path...") into tblFolders and their
+    ''' permission rows into tblFolderSecurity ([Host Name] "\\HOST"), and the host's status row.
+    ''' </summary>
+    Public Sub GetFolderDetails(ByVal strHostName As String, ByVal strKey As String, ByVal strListOfShares As String, ByVal strListOption As String, ByVal iListWhat As Short, ByVal blnEnumerate As Boolean, ByVal iSubFolderLevel As Short, ByVal blnHideIdentical As Boolean, ByVal strDatabase As String)
+        WalkShares(False, strHostName, strKey, strListOfShares, blnEnumerate, iSubFolderLevel, blnHideIdentical, strDatabase)
+    End Sub
+
+    ''' <summary>
+    ''' The folders and files of the listed shares into tblFiles and their permission rows into
+    ''' tblFileSecurity ([Host Name] "\\HOST"), and the host's status row.
+    ''' </summary>
+    Public Sub GetFileDetails(ByVal strHostName As String, ByVal strKey As String, ByVal strListOfShares As String, ByVal blnEnumerate As Boolean, ByVal iSubFolderLevel As Short, ByVal blnHideIdentical As Boolean, ByVal strDatabase As String)
+        WalkShares(True, strHostName, strKey, strListOfShares, blnEnumerate, iSubFolderLevel, blnHideIdentical, strDatabase)
+    End Sub
+
+    ''' <summary>
+    ''' The walk is 002 BuiltinReports' own (GetSharesPermissionsForFolders or
+    ''' GetSharePermisisonsForFiles, as Report211/212 run them). It writes to the Reports file, into
+    ''' work tables of the Report211/212 layout, from which the rows are moved to the Resources
+    ''' tables. The walk stores a row for every share root whose ACL it could read (a Windows host
+    ''' call, whose failure it logs), so a share without rows gets a tblError row.
+    ''' </summary>
+    Private Sub WalkShares(ByVal blnFiles As Boolean, ByVal strHostName As String, ByVal strKey As String, ByVal strListOfShares As String, ByVal blnEnumerate As Boolean, ByVal iSubFolderLevel As Short, ByVal blnHideIdentical As Boolean, ByVal strDatabase As String)
+        Dim strSrc As String = "\\" & strHostName
+        Dim varList() As String = Split(strListOfShares, "|")
+        ' The walk's loops stop one short of the upper bound, so each array has one entry more.
+        Dim n As Integer = (UBound(varList) + 1) \ 2
+        Dim varPaths(n) As Object, varEnum(n) As Object, varLevels(n) As Object, varDomains(n) As Object
+        For i As Integer = 0 To n - 1
+            varPaths(i) = varList(2 * i + 1) : varEnum(i) = blnEnumerate : varLevels(i) = CLng(iSubFolderLevel) : varDomains(i) = ""
+        Next
+        Dim varTables() As String = If(blnFiles, New String() {"tblFiles", "tblFileSecurity", "tblUserGroups-Files", "tblUserGroups-FileSecurity"}, New String() {"tblFolders", "tblFolderSecurity", "tblUserGroups-Folders", "tblUserGroups-FolderSecurity"})
+        Dim objWalk As New NTFSManagerDataCom.BuiltinReports
+        ' The walk's files are in strDatabase's folder.
+        objWalk.AppPath = Left(strDatabase, Math.Max(InStrRev(strDatabase, "\"), InStrRev(strDatabase, "/")))
+        objWalk.ConnectionMGRObject = NTFSManagerCommon.gobjConnectionMGR
+        objWalk.ErrorLogFileName = ErrorLogFileName
+        ' "N" is the scheduler's mode, which writes to its validator streams; none is handed here.
+        objWalk.IsInteractive = "Y"
+        Dim strWorkFile As String = objWalk.CurrentPath("NTFSManagerBR.ark")
+        MoveRows(strWorkFile, varTables(2), Nothing, strSrc, strKey, strDatabase, Nothing)
+        MoveRows(strWorkFile, varTables(3), Nothing, strSrc, strKey, strDatabase, Nothing)
+        If blnFiles Then
+            objWalk.GetSharePermisisonsForFiles(varPaths, varEnum, varLevels, "[tblResources-" & varTables(2) & "]", "[tblResources-" & varTables(3) & "]", blnHideIdentical, varDomains)
+        Else
+            objWalk.GetSharesPermissionsForFolders(varPaths, varEnum, varLevels, "[tblResources-" & varTables(2) & "]", "[tblResources-" & varTables(3) & "]", blnHideIdentical, varDomains)
+        End If
+        strWorkFile = objWalk.CurrentPath(objWalk.DatabaseName)
+        Dim varShares As List(Of String) = MoveRows(strWorkFile, varTables(2), varTables(0), strSrc, strKey, strDatabase, rsSQLConnct)
+        MoveRows(strWorkFile, varTables(3), varTables(1), strSrc, strKey, strDatabase, rsSQLConSec)
+        For i As Integer = 0 To n - 1
+            If Not varShares.Contains(varList(2 * i)) Then WriteErrorRow(strDatabase, strSrc, strKey, 0, varPaths(i), "Could not read the permissions of this share (its ACL, a Windows host call); the error log names the failure.")
+        Next
+        WriteStatus(strDatabase, strSrc, strKey)
+    End Sub
+
+    ''' <summary>
+    ''' Moves the rows of the work table [tblResources-layout] of the Reports file (made on first
+    ''' use with the layout's columns) to strTable with [Host Name] strSrc; with no strTable it only
+    ''' empties the work table. The Resources tables hold the layout's columns but the security
+    ''' tables' last four (Access Type, SID, Account Type, Member of). Returns the share names moved.
+    ''' </summary>
+    Private Function MoveRows(ByVal strWorkFile As String, ByVal strLayout As String, ByVal strTable As String, ByVal strSrc As String, ByVal strKey As String, ByVal strDatabase As String, ByVal objSQLRs As Object) As List(Of String)
+        Dim varShares As New List(Of String), varRows As New List(Of Object()), varFields As New List(Of String)
+        Dim objConn As Object = CreateObject("ADODB.Connection")
+        Try
+            objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strWorkFile)
+            If strTable Is Nothing Then
+                Try
+                    objConn.Execute("Select * Into [tblResources-" & strLayout & "] From [" & strLayout & "] Where 1=2")
+                Catch
+                End Try
+            Else
+                Dim objRs As Object = objConn.Execute("Select * from [tblResources-" & strLayout & "]")
+                For i As Integer = 0 To Math.Min(objRs.Fields.Count, 8) - 1
+                    varFields.Add(objRs.Fields(i).Name)
+                Next
+                Do While Not objRs.EOF
+                    Dim varRow(varFields.Count - 1) As Object
+                    For i As Integer = 0 To varFields.Count - 1
+                        varRow(i) = objRs.Fields(i).Value
+                    Next
+                    varRow(0) = strSrc
+                    varShares.Add(varRow(1))
+                    varRows.Add(varRow)
+                    objRs.MoveNext()
+                Loop
+                objRs.Close()
+            End If
+            objConn.Execute("Delete from [tblResources-" & strLayout & "]")
+        Catch ex As Exception
+            WriteErrorRow(strDatabase, strSrc, strKey, Err.Number, strWorkFile, ex.Message)
+        Finally
+            objConn.Close()
+        End Try
+        If strTable IsNot Nothing Then StoreRows(strDatabase, strTable, varFields.ToArray(), varRows, objSQLRs)
+        Return varShares
+    End Function
+
+    ''' <summary>
     ''' "Enumeration-Shares": the host's shares into the Enumerator database's tblShares (ServerName
     ''' "\\HOST", [Share Path] "\\HOST\SHARE"). The user and group keys: the host's accounts through 002
     ''' ADObjectEnumeration (tblDCAllAccounts), moved to tblAllAccounts where the account picker reads
