@@ -52,11 +52,20 @@ Public Class frmPermissionReports
     Dim mBuiltinReportSelectionInfo As BuiltinReportSelectionInfo
 
     ''' <summary>
-    ''' Each activation registers this form as the "Power Search" data handler and disables the main
-    ''' tree view.
+    ''' Search reports keep their data in the Power Search file; the built-in wizard keeps its folders,
+    ''' and the collection its rows and status, in the Reports file.
+    ''' </summary>
+    Private ReadOnly Property ResourceName() As String
+        Get
+            Return If(mBuiltinReportSelectionInfo Is Nothing OrElse mBuiltinReportSelectionInfo.IsSearchReport, "Power Search", "Reports")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Each activation registers this form as the data handler and disables the main tree view.
     ''' </summary>
     Private Sub frmPermissionReports_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
-        SetDataHandler(Me, "Power Search")
+        SetDataHandler(Me, ResourceName)
         Dim blnDataAvailable As Boolean = False
         MainForm.SetDataAvailable(blnDataAvailable)
         MainForm.MnuViewTree.Checked = False
@@ -87,7 +96,7 @@ Public Class frmPermissionReports
 
     Private Sub frmPowerSearchReports_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         InitializeDataGridView(Grd1, True)
-        SetDataHandler(Me, "Power Search")
+        SetDataHandler(Me, ResourceName)
         Me.Text = "Power Search Reports - " & mBuiltinReportSelectionInfo.SearchReportName
         SetToolBarButtonsImage(tbrTools, MainForm.img16by16)
         fraStatus.Visible = False
@@ -767,10 +776,10 @@ Bye:
     End Sub
 
     ''' <summary>
-    ''' Reads ReportStatus for the given window handle from tblStatus in PowerSearch.dat, or from
-    ''' PowerSearchtblStatus under SQL Server Express. It returns "" when no row matches. With any
-    ''' other back end, strStatus is left as the caller passed it. Errors are logged, and the Access
-    ''' objects are closed at Bye.
+    ''' Reads ReportStatus for the given window handle from tblStatus in PowerSearch.dat (the Reports
+    ''' file for a built-in report), or from PowerSearchtblStatus under SQL Server Express. It returns
+    ''' "" when no row matches. With any other back end, strStatus is left as the caller passed it.
+    ''' Errors are logged, and the Access objects are closed at Bye.
     ''' </summary>
     Public Sub GetPowerSearchDataCollectionStatus(ByRef windowhandle As String, ByRef strStatus As String)
         On Error GoTo Bye1
@@ -786,9 +795,9 @@ Bye:
             objCmd = CreateObject("ADODB.Connection")
             objRs = CreateObject("ADODB.Recordset")
 
-            strFileName = "PowerSearch.dat"
+            strFileName = GObj_DataHandler.DbName(ResourceName)
 
-            If OpenConnection(objCmd, CurrentPath(strFileName, True)) = True Then
+            If OpenConnection(objCmd, strFileName) = True Then
                 If OpenRecordSet(objRs, strSql, objCmd, CursorType.adOpenForwardOnly, LockType.adLockBatchOptimistic) = True Then
                     If Not objRs.Eof Then
                         strStatus = objRs("ReportStatus").value
