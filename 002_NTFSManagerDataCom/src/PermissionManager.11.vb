@@ -326,7 +326,7 @@ Partial Public Class PermissionManager
                         shi2 = CType(Marshal.PtrToStructure(itrBufPtr,
                                 structtype),
                                 SHARE_INFO_2)
-                        shares.Add(shi2.shi2_netname, shi2.shi2_path, shi2.shi2_type, shi2.shi2_remark)
+                        shares.Add(shi2.shi2_netname, shi2.shi2_path, shi2.shi2_type, shi2.shi2_remark, shi2.shi2_max_uses)
                     End If
 
                     iter += 1

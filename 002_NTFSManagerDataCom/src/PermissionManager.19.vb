@@ -260,6 +260,7 @@ Partial Public Class PermissionManager
         Dim Path As String
         Dim Type As Int32
         Dim Remark As String
+        Dim MaxUses As Int32
     End Structure
     Structure ShareDescendents
         Dim iscontaindescendents As Boolean
@@ -277,19 +278,21 @@ Partial Public Class PermissionManager
             Erase Shares
         End Sub
 
-        Sub Add(ByVal Name As String, ByVal Path As String, ByVal Type As Int32, ByVal Remark As String)
+        Sub Add(ByVal Name As String, ByVal Path As String, ByVal Type As Int32, ByVal Remark As String, Optional ByVal MaxUses As Int32 = -1)
             If Shares Is Nothing Then
                 ReDim Shares(0)
                 Shares(0).Name = Name
                 Shares(0).Path = Path
                 Shares(0).Type = Type
                 Shares(0).Remark = Remark
+                Shares(0).MaxUses = MaxUses
             Else
                 ReDim Preserve Shares(Shares.Length)
                 Shares(Shares.Length - 1).Name = Name
                 Shares(Shares.Length - 1).Path = Path
                 Shares(Shares.Length - 1).Type = Type
                 Shares(Shares.Length - 1).Remark = Remark
+                Shares(Shares.Length - 1).MaxUses = MaxUses
             End If
             ' ShareCount counts only disk-tree shares, while Shares keeps every share added,
             ' so ShareCount can be less than Shares.Length.

@@ -1,6 +1,7 @@
 ' The product's report component NTFSSecurityManagerRPT, written from its callers: Resources
 ' (Reports.CollectSharedPermissions, the folder permission reports it does not hand to 002's
-' BuiltinReports, i.e. Report213) and ARKStandardReports (002 BuiltinReports and frmApplyCAP, the
+' BuiltinReports, i.e. Report213; Reports.GatherReportShares, the share reports Report16/17, on
+' 002 PermissionManager.GetHostShares) and ARKStandardReports (002 BuiltinReports and frmApplyCAP, the
 ' domain controller of a domain). Only the members the parts call are here; the folder walk and its
 ' permission rows are 002 BuiltinReports' own, the DC lookup is 007 mGlob.GetPDCName.
 Namespace NTFSSecurityManagerRPT
@@ -34,6 +35,69 @@ Namespace NTFSSecurityManagerRPT
                 ' No domain is named for these folders, so no domain controller is looked up.
                 .GetSharesPermissionsForFolders(varFolders, varEnumSubFolders, varSubFolderLevels, strPropTable, strSecurityTable, blnHideIdenticalPermissions, New Object(UBound(varFolders)) {})
             End With
+        End Sub
+
+        ''' <summary>
+        ''' The shares of the listed computers ("\\HOST"), or with blnDomains of the computers of the
+        ''' listed domains (002 Network), into tblShare (DomainName ' ' for a computer on its own):
+        ''' a special share (C$, ADMIN$, IPC$) as 'Admin Share', another folder share as 'Folder
+        ''' Share'. A computer or domain that cannot be read gets a row whose ShareName is "Error: "
+        ''' and why, which the report lists. The security pass (blnSecurity, after the shares pass)
+        ''' writes to tblShareSecurity only such error rows, under the same names, so that the
+        ''' report's join lists them: nothing in the product reads a share's permissions.
+        ''' </summary>
+        Public Sub GetAllShares(ByVal varComputers As Object, ByVal strUserName As Object, ByVal strPassword As Object, ByVal blnSecurity As Boolean, ByVal blnDomains As Boolean)
+            Dim varRows As New List(Of Object())
+            For Each varItem As Object In varComputers
+                If Trim(varItem & "") = "" Then Continue For
+                Dim strDomain As String = IIf(blnDomains, varItem, " ")
+                Dim varHosts() As String = {Replace(varItem, "\", "")}
+                If blnDomains Then
+                    Dim lResult As Integer = New NTFSManagerDataCom.Network().GetServersInDomain(varItem, varHosts)
+                    If lResult <> 0 Then
+                        ShareError(varRows, strDomain, "", lResult, "Could not enumerate the computers of this domain (netapi32 NetServerEnum, error " & lResult & ")")
+                        Continue For
+                    End If
+                End If
+                For Each strHost As String In varHosts
+                    Try
+                        Dim objShares As NTFSManagerDataCom.PermissionManager.ShareCollection = New NTFSManagerDataCom.PermissionManager().GetHostShares("\\" & strHost)
+                        If Not blnSecurity AndAlso objShares.Shares IsNot Nothing Then
+                            For Each objShare As NTFSManagerDataCom.PermissionManager.ShareType In objShares.Shares
+                                If objShare.Type < 0 Or objShare.Type = NTFSManagerDataCom.NativeConstants.STYPE_DISKTREE Then varRows.Add(New Object() {strDomain, strHost, objShare.Name, IIf(objShare.Type < 0, "Admin Share", "Folder Share"), objShare.Remark, objShare.Path, CStr(objShare.MaxUses)})
+                            Next
+                        End If
+                    Catch ex As Exception
+                        ShareError(varRows, strDomain, strHost, Err.Number, "Could not read the shares of this computer (netapi32 NetShareEnum): " & ex.Message)
+                    End Try
+                Next
+            Next
+            Dim varFields() As String = If(blnSecurity, {"DomainName", "ServerName", "SecShareName"}, {"DomainName", "ServerName", "ShareName", "ShareType", "Comment", "Path", "MaximumUses"})
+            Dim objConn As Object = Nothing, objRs As Object = If(blnSecurity, rsShareSecurity, rsShareProp)
+            Try
+                If IsMDB Then
+                    objConn = CreateObject("ADODB.Connection")
+                    objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DBFileName)
+                    objRs = CreateObject("ADODB.Recordset")
+                    objRs.Open("Select * from " & If(blnSecurity, "tblShareSecurity", "tblShare") & " where 1=2", objConn, 1, 3)
+                End If
+                For Each varRow As Object() In varRows
+                    objRs.AddNew()
+                    For i As Integer = 0 To UBound(varRow)
+                        objRs.Fields(varFields(i)).Value = varRow(i)
+                    Next
+                    objRs.Update()
+                Next
+            Catch ex As Exception
+                NTFSManagerCommon.mGlob.WriteToLog(Err.Number, ex.Message, "NTFSSecurityManagerRPT.Resources", "GetAllShares")
+            Finally
+                If objConn IsNot Nothing Then objConn.Close()
+            End Try
+        End Sub
+
+        Private Shared Sub ShareError(ByVal varRows As List(Of Object()), ByVal strDomain As String, ByVal strHost As String, ByVal lNumber As Integer, ByVal strMessage As String)
+            NTFSManagerCommon.mGlob.WriteToLog(lNumber, IIf(strHost = "", strDomain, strHost) & " : " & strMessage, "NTFSSecurityManagerRPT.Resources", "GetAllShares")
+            varRows.Add(New Object() {strDomain, strHost, Left("Error: " & strMessage, 255)})
         End Sub
     End Class
 
