@@ -81,8 +81,8 @@ Partial Public Class Reports
             Dim strCriteria1 As String = ReportId
             ' The ReportID condition is chosen from ReportId, while ExtraFilter and OrderByClause
             ' are chosen from _dataHandler.GStr_Tab. The condition text starts with " And ", so
-            ' the text built before it must already end in a condition it can extend.
-            Dim strQuery As String = "Select  " & Fields & BuildReportIdCondition(strCriteria1) & ExtraFilter & OrderByClause
+            ' it extends the From/Where tail BuildReportQuery gives for the tab and the folder path.
+            Dim strQuery As String = "Select  " & Fields & BuildReportQuery(ReportId) & BuildReportIdCondition(strCriteria1) & ExtraFilter & OrderByClause
 
             Return strQuery
         End Get
