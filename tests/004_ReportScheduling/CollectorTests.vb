@@ -1,6 +1,7 @@
 ' The report collectors' component ARKInfo (ProgId NTFSManagerSupport.ARKInfo) on databases made by
 ' 006 DataHandler.CheckDb: NetShareEnum is a Windows host call, so each collection ends with an error
-' row and its status row, as does a folder walk whose ACL reads fail. And 002's IsHostAvailable
+' row and its status row, as does a folder walk whose ACL reads fail, and the share report's collection
+' through 006's report component. And 002's IsHostAvailable
 ' through the WMI ping stand-in.
 Imports System.IO
 Imports System.Reflection
@@ -42,6 +43,29 @@ Public Class CollectorTests
             ark.GetFolderDetails("HOST3", "Folders", "Data|\\HOST3\Data", "Permissions", 1, False, 0, True, handler.DbName("Resources"))
             Assert.Equal("\\HOST3|Folders|D;", Rows(handler.DbName("Resources"), "Select Src, ReportName, ReportStatus from tblStatus where ReportName='Folders'"))
             Assert.Equal("\\HOST3|Folders|\\HOST3\Data;", Rows(handler.DbName("Resources"), "Select Src, ReportName, ErrorItemName from tblError where ReportName='Folders'"))
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    ' The share report (Report16) as its window runs it: 006 Reports.Collect hands the host to the
+    ' report component's GetAllShares; the host call's error row is what the report's query lists.
+    <Fact>
+    Public Sub SharesReportListsTheHostCallsErrorUnderItsStatus()
+        Dim folder = Path.Combine(Path.GetTempPath(), "c20-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(folder)
+        Try
+            NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB
+            Dim handler As New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder, .GStr_Resource = "Reports", .GStr_Tab = "Reports-Report16", .GGrid = New DataGridView}
+            handler.CheckDb("Reports")
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & handler.DbName("Reports"))
+            cn.Execute("Insert into tblReportConfig (ReportID, Detail1) values ('Report16', 'HOST1')")
+            cn.Close()
+            Dim r As New NTFSManagerAnalyser.Reports With {.GObj_DataHandler = handler}
+            r.Collect("Report16", 0, False, Nothing, New Object() {"\\HOST1", ""})
+            Assert.Equal("\\HOST1|Report16|D;", Rows(handler.DbName("Reports"), "Select Src, ReportName, ReportStatus from tblStatus"))
+            Assert.StartsWith("HOST1|Error: Could not read the shares of this computer", Rows(handler.DbName("Reports"), r.Query))
         Finally
             Directory.Delete(folder, True)
         End Try

@@ -33,10 +33,12 @@ Public Class ReportsTests
     End Sub
 
     <Fact>
-    Public Sub QueryJoinsTheFieldsOfTheReportWithItsSortOrder()
+    Public Sub QueryJoinsTheFieldsTablesAndFolderOfTheReportWithItsSortOrder()
         Dim r = NewReports("Reports-Report212")
         r.IncludeSID = True
-        Assert.Equal("Select  [Folder/File Path], [Folder/File Name], [Folder/File Type], [Owner],[User Name],[SID],[Account Type] ,[Access Type],[Inherited], [Security], [Apply To] ORDER BY [SNo], [Folder/File Type] DESC", r.Query)
+        r.PutUNCFolderPathName("\\SRV\Data")
+        Assert.StartsWith("Select  [Folder/File Path], [Folder/File Name], [Folder/File Type], [Owner],[User Name],[SID],[Account Type] ,[Access Type],[Inherited], [Security], [Apply To] From [tblFiles-UserGroups], [tblFiles-UserGroups-FileSecurity] Where ", r.Query)
+        Assert.EndsWith(" And ([Folder/File Path] like '%\\SRV\Data%') ORDER BY [SNo], [Folder/File Type] DESC", r.Query)
     End Sub
 
 End Class
