@@ -73,25 +73,10 @@ Namespace NTFSSecurityManagerRPT
                 Next
             Next
             Dim varFields() As String = If(blnSecurity, {"DomainName", "ServerName", "SecShareName"}, {"DomainName", "ServerName", "ShareName", "ShareType", "Comment", "Path", "MaximumUses"})
-            Dim objConn As Object = Nothing, objRs As Object = If(blnSecurity, rsShareSecurity, rsShareProp)
             Try
-                If IsMDB Then
-                    objConn = CreateObject("ADODB.Connection")
-                    objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DBFileName)
-                    objRs = CreateObject("ADODB.Recordset")
-                    objRs.Open("Select * from " & If(blnSecurity, "tblShareSecurity", "tblShare") & " where 1=2", objConn, 1, 3)
-                End If
-                For Each varRow As Object() In varRows
-                    objRs.AddNew()
-                    For i As Integer = 0 To UBound(varRow)
-                        objRs.Fields(varFields(i)).Value = varRow(i)
-                    Next
-                    objRs.Update()
-                Next
+                NTFSManagerCommon.mGlob.AddRows(IsMDB, DBFileName, If(blnSecurity, "tblShareSecurity", "tblShare"), varFields, varRows, If(blnSecurity, rsShareSecurity, rsShareProp))
             Catch ex As Exception
                 NTFSManagerCommon.mGlob.WriteToLog(Err.Number, ex.Message, "NTFSSecurityManagerRPT.Resources", "GetAllShares")
-            Finally
-                If objConn IsNot Nothing Then objConn.Close()
             End Try
         End Sub
 

@@ -599,4 +599,33 @@ OpenRecordSet_Err:
 		WriteToLog(Err.Number, Err.Description, MODULE_NAME, "OpenRecordset")
 		Exit Function
 	End Function
+
+	' *******************************************************************************
+	'   <summary>
+	'      Adds rows to a table of the Jet file (blnMDB), or to the open SQL Server recordset
+	'      aObjRs. A row holds the values of strFields in their order and may stop short of
+	'      them. Errors go to the caller.
+	'   </summary>
+	' *******************************************************************************
+	Public Sub AddRows(ByVal blnMDB As Boolean, ByVal strDatabaseName As String, ByVal strTable As String, ByVal strFields() As String, ByVal varRows As List(Of Object()), ByVal aObjRs As Object)
+		Dim objConnection As Object = Nothing
+		Try
+			If blnMDB Then
+				objConnection = CreateObject("ADODB.Connection")
+				objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strDatabaseName)
+				aObjRs = CreateObject("ADODB.Recordset")
+				aObjRs.Open("Select * from [" & strTable & "] where 1=2", objConnection, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
+			End If
+			For Each varRow As Object() In varRows
+				aObjRs.AddNew()
+				For i As Integer = 0 To UBound(varRow)
+					aObjRs.Fields(strFields(i)).Value = varRow(i)
+				Next
+				aObjRs.Update()
+			Next
+			If blnMDB Then aObjRs.Close()
+		Finally
+			If objConnection IsNot Nothing Then objConnection.Close()
+		End Try
+	End Sub
 End Module

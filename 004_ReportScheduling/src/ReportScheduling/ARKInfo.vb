@@ -342,31 +342,12 @@ Public Class ARKInfo
     ''' (objSQLRs, else rsSQLConnct).
     ''' </summary>
     Private Function StoreRows(ByVal strListDatabase As String, ByVal strTable As String, ByVal varFields() As String, ByVal varRows As List(Of Object()), Optional ByVal objSQLRs As Object = Nothing) As Integer
-        Dim objConn As Object = Nothing, objRs As Object
         Try
-            If IsMDB Then
-                objConn = CreateObject("ADODB.Connection")
-                objConn.Provider = "Microsoft.Jet.OLEDB.4.0"
-                objConn.Open(strListDatabase)
-                objRs = CreateObject("ADODB.Recordset")
-                objRs.Open("Select * from [" & strTable & "] where 1=2", objConn, 1, 3)
-            Else
-                objRs = If(objSQLRs, rsSQLConnct)
-            End If
-            For Each varRow As Object() In varRows
-                objRs.AddNew()
-                For i As Integer = 0 To UBound(varFields)
-                    objRs.Fields(varFields(i)).Value = varRow(i)
-                Next
-                objRs.Update()
-            Next
-            If IsMDB Then objRs.Close()
+            NTFSManagerCommon.mGlob.AddRows(IsMDB, strListDatabase, strTable, varFields, varRows, If(objSQLRs, rsSQLConnct))
             Return varRows.Count
         Catch ex As Exception
             WriteError(Err.Number, ex.Message, "StoreRows")
             Return 0
-        Finally
-            If objConn IsNot Nothing Then objConn.Close()
         End Try
     End Function
 
