@@ -49,7 +49,7 @@ Public Class CollectorTests
     End Sub
 
     ' The share report (Report16) as its window runs it: 006 Reports.Collect hands the host to the
-    ' report component's GetAllShares; the host call's error row is what the report's query lists.
+    ' report component's GetAllShares: its status row, and the host call's error row where the report reads it.
     <Fact>
     Public Sub SharesReportListsTheHostCallsErrorUnderItsStatus()
         Dim folder = Path.Combine(Path.GetTempPath(), "c20-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
@@ -65,7 +65,7 @@ Public Class CollectorTests
             Dim r As New NTFSManagerAnalyser.Reports With {.GObj_DataHandler = handler}
             r.Collect("Report16", 0, False, Nothing, New Object() {"\\HOST1", ""})
             Assert.Equal("\\HOST1|Report16|D;", Rows(handler.DbName("Reports"), "Select Src, ReportName, ReportStatus from tblStatus"))
-            Assert.StartsWith("HOST1|Error: Could not read the shares of this computer", Rows(handler.DbName("Reports"), r.Query))
+            Assert.StartsWith("HOST1|Error: Could not read the shares of this computer", Rows(handler.DbName("Reports"), "Select ServerName, ShareName, ShareType from tblShare"))
         Finally
             Directory.Delete(folder, True)
         End Try
