@@ -484,7 +484,7 @@ L1:
 
                     SaveSelectedAdvancedPermissions2(strSearchNameToSave)
 
-                    SaveSelectedApplyRules(strSearchNameToSave, _optReadOnly.Checked, _chkInheritPermissions.CheckState = CheckState.Checked, AllowRadioButton.Checked, DenyRadioButton2.Checked, _optFullControl.Checked, ThisFolderRadioButton.Checked, InheritRadioButton.Checked, InheritCheckBox.CheckState = CheckState.Checked)
+                    SaveSelectedApplyRules(strSearchNameToSave, _optReadOnly.Checked, AllowRadioButton.Checked, DenyRadioButton2.Checked, _chkInheritPermissions.CheckState = CheckState.Checked, _optFullControl.Checked, ThisFolderRadioButton.Checked, InheritRadioButton.Checked, InheritCheckBox.CheckState = CheckState.Checked)
 
                     ' The flag is "N" when at least one account is selected, otherwise "Y".
                     If lvwSelectedAccounts.Items.Count > 0 Then
