@@ -168,8 +168,8 @@ Public Class frmHistoryWindow
                     ' RowCount is checked so an empty grid never reaches the ExportPath lookup.
                     If HistoryGrid.RowCount > 0 Then
                         path = HistoryGrid.Rows(e.RowIndex).Cells("ExportPath").Value
-                        HistoryGrid.Rows.RemoveAt(e.RowIndex)
-                        InitialSettings("CleanItemHistory")
+                        ' DoCleanUp removes the clicked (selected) row with its files and record.
+                        InitialSettings("ClearItemHistory")
 
                     End If
 
@@ -248,7 +248,7 @@ Public Class frmHistoryWindow
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadCommonfiles")
         End Try
     End Sub
-    Private Sub MergeDuplicateRows(sender As Object, e As System.Windows.Forms.DataGridViewCellPaintingEventArgs)
+    Private Sub MergeDuplicateRows(sender As Object, e As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles HistoryGrid.CellPainting
         'Merge duplicate row
         DomainTreeHelpers.MergeSelectedRow(HistoryGrid, 0, e)
     End Sub
@@ -299,6 +299,7 @@ Public Class frmHistoryWindow
                 HistoryGrid.DataSource = Nothing
                 HistoryGrid.DataSource = ds.Tables("ExportDetails")
                 AddLinkColumn()
+                AddButtonColumn()
             End If
             DomainTreeHelpers.CloseOLEDBConnection(objConn)
             ' Index 2 is ExportPath, the third column in the SELECT above. Reordering that query
