@@ -380,7 +380,7 @@ ErrGetRecordCount:
                 CheckandCreateDatabaseSettings(Path.Combine(CurrentPath("Settings", True), SQL_SERVER_SETTINGS), IIf(ADConnectionManager.BackEndDatabase = 0, MDB_DATABASE, SQL_DATABASE), _
                                  IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), _
                                   ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, _
-                                  ADConnectionManager.EnumerationMode, 30, True)
+                                  ADConnectionManager.EnumerationMode, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate)
             Catch ex As Exception
                 WriteToLog(Err.Number, Err.Description, "mGlob", "SetEnumerationSetting")
             End Try
