@@ -15,12 +15,17 @@ Partial Module DomainTreeHelpers
 
     ''' <summary>
     ''' A report window's tree node was picked (or the window came back): caption the window for
-    ''' the node and show its report.
+    ''' the node and show its report. The root ("net") node is no domain or host: it has no report
+    ''' (the report windows leave "net" nodes alone), so the grid is emptied instead.
     ''' </summary>
     Public Sub NodeClicked(ByRef AFrm As Object, ByVal ABForced As Boolean, ByRef ReportDate As String, ByRef ReportStatus As String, ByVal ShowDialog As Boolean)
         On Error GoTo ErrHandler
         SetCaption(AFrm, ABForced)
-        ShowReport(ABForced, ShowDialog, ReportDate, ReportStatus)
+        If AFrm.tvwEnterprise.SelectedNode IsNot Nothing AndAlso AFrm.tvwEnterprise.SelectedNode.ImageKey = "net" Then
+            AFrm.Grd1.ColumnCount = 0
+        Else
+            ShowReport(ABForced, ShowDialog, ReportDate, ReportStatus)
+        End If
         Exit Sub
 ErrHandler:
         mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "NodeClicked")
