@@ -379,7 +379,7 @@ Partial Public Class frmStartupWizard
             End If
 
             If ShowWizard Then
-                StartupCheckBox.Checked = False
+                StartupCheckBox.Checked = True
             Else
                 StartupCheckBox.Checked = False
             End If
@@ -433,6 +433,11 @@ Partial Public Class frmStartupWizard
             End If
 
             ToggleFrames()
+
+            ' The database choice starts as saved, so Next keeps it. A wizard opened at a settings
+            ' node (ShowDatabaseSettings: SQL_NODE) starts on that node's page.
+            If ADConnectionManager.BackEndDatabase = 1 Then SqlDatabaseRadio.Checked = True Else AccessDatabaseRadio.Checked = True
+            If Not String.IsNullOrEmpty(ToSelectNodeTag) Then trvSettings_AfterSelect(Me, New TreeViewEventArgs(New TreeNode() With {.Tag = ToSelectNodeTag}))
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "frmConfigurationSettings_Load")
         End Try
