@@ -56,6 +56,19 @@ Namespace ReportSchedulingTests
             Assert.Equal("keep", server)
         End Sub
 
+        ' The configuration wizard's Finish saves the last-logon days and choice it was given.
+        <Fact>
+        Public Sub EnumerationSettingKeepsTheLastlogonDaysGiven()
+            Dim file As String = Path.Combine(MakeDataFolder(), "Settings", "DatabaseDetails.xml")
+            NTFSManagerCommon.ADConnectionManager.LastlogonFilterDate = 45
+            NTFSManagerCommon.ADConnectionManager.IncludeLastlogonFilterDate = False
+            DomainTreeHelpers.SetEnumerationSetting()
+            Dim days As Integer, include As Boolean = True
+            Assert.True(StartupHelpers.FindLastlogonFilterDate(file, days, include))
+            Assert.Equal(45, days)
+            Assert.False(include)
+        End Sub
+
         ' The components are found, the test database and the default databases are made, and the
         ' domain list (a Windows host call here) fails through ARKInfo's own error path into the log.
         <Fact>
