@@ -112,6 +112,8 @@ Public Class frmHistoryWindow
 
         Try
             Dim btn As New DataGridViewLinkColumn
+            ' Added before it is set up: Mono's link column setters walk the grid's rows.
+            HistoryGrid.Columns.Add(btn)
             With btn
                 .HeaderText = "List of reports"
                 .DataPropertyName = "reportlist"
@@ -126,7 +128,6 @@ Public Class frmHistoryWindow
                 .Tag = "BTR"
                 .Name = "BTR"
             End With
-            HistoryGrid.Columns.Add(btn)
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "AddLinkColumn")
         End Try
