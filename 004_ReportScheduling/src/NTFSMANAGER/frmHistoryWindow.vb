@@ -112,6 +112,8 @@ Public Class frmHistoryWindow
 
         Try
             Dim btn As New DataGridViewLinkColumn
+            ' Added before it is set up: Mono's link column setters walk the grid's rows.
+            HistoryGrid.Columns.Add(btn)
             With btn
                 .HeaderText = "List of reports"
                 .DataPropertyName = "reportlist"
@@ -126,7 +128,6 @@ Public Class frmHistoryWindow
                 .Tag = "BTR"
                 .Name = "BTR"
             End With
-            HistoryGrid.Columns.Add(btn)
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "AddLinkColumn")
         End Try
@@ -168,8 +169,8 @@ Public Class frmHistoryWindow
                     ' RowCount is checked so an empty grid never reaches the ExportPath lookup.
                     If HistoryGrid.RowCount > 0 Then
                         path = HistoryGrid.Rows(e.RowIndex).Cells("ExportPath").Value
-                        HistoryGrid.Rows.RemoveAt(e.RowIndex)
-                        InitialSettings("CleanItemHistory")
+                        ' DoCleanUp removes the clicked (selected) row with its files and record.
+                        InitialSettings("ClearItemHistory")
 
                     End If
 
@@ -248,7 +249,7 @@ Public Class frmHistoryWindow
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadCommonfiles")
         End Try
     End Sub
-    Private Sub MergeDuplicateRows(sender As Object, e As System.Windows.Forms.DataGridViewCellPaintingEventArgs)
+    Private Sub MergeDuplicateRows(sender As Object, e As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles HistoryGrid.CellPainting
         'Merge duplicate row
         DomainTreeHelpers.MergeSelectedRow(HistoryGrid, 0, e)
     End Sub
@@ -299,6 +300,7 @@ Public Class frmHistoryWindow
                 HistoryGrid.DataSource = Nothing
                 HistoryGrid.DataSource = ds.Tables("ExportDetails")
                 AddLinkColumn()
+                AddButtonColumn()
             End If
             DomainTreeHelpers.CloseOLEDBConnection(objConn)
             ' Index 2 is ExportPath, the third column in the SELECT above. Reordering that query
