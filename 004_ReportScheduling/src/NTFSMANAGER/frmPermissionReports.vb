@@ -52,11 +52,20 @@ Public Class frmPermissionReports
     Dim mBuiltinReportSelectionInfo As BuiltinReportSelectionInfo
 
     ''' <summary>
-    ''' Each activation registers this form as the "Power Search" data handler and disables the main
-    ''' tree view.
+    ''' Search reports keep their data in the Power Search file; the built-in wizard keeps its folders,
+    ''' and the collection its rows and status, in the Reports file.
+    ''' </summary>
+    Private ReadOnly Property ResourceName() As String
+        Get
+            Return If(mBuiltinReportSelectionInfo Is Nothing OrElse mBuiltinReportSelectionInfo.IsSearchReport, "Power Search", "Reports")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Each activation registers this form as the data handler and disables the main tree view.
     ''' </summary>
     Private Sub frmPermissionReports_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
-        SetDataHandler(Me, "Power Search")
+        SetDataHandler(Me, ResourceName)
         Dim blnDataAvailable As Boolean = False
         MainForm.SetDataAvailable(blnDataAvailable)
         MainForm.MnuViewTree.Checked = False
@@ -87,7 +96,7 @@ Public Class frmPermissionReports
 
     Private Sub frmPowerSearchReports_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         InitializeDataGridView(Grd1, True)
-        SetDataHandler(Me, "Power Search")
+        SetDataHandler(Me, ResourceName)
         Me.Text = "Power Search Reports - " & mBuiltinReportSelectionInfo.SearchReportName
         SetToolBarButtonsImage(tbrTools, MainForm.img16by16)
         fraStatus.Visible = False
@@ -208,7 +217,8 @@ Public Class frmPermissionReports
         ' Tab key, for example "Reports-Report255".
         GObj_DataHandler.GStr_Tab = "Reports" & "-" & mBuiltinReportSelectionInfo.ReportKey
         PermissionProcessStatusDisplay(True)
-        If mBuiltinReportSelectionInfo.IspermissionReport = True And mBuiltinReportSelectionInfo.IsSearchReport = True Then
+        ' Search reports and the built-in wizard's reports both collect by the shared folders chosen.
+        If mBuiltinReportSelectionInfo.IspermissionReport = True Then
             ' These hand the collector the progress dialog's own text boxes, so it can report
             ' progress there and read a cancel request from the hidden box.
             objReports.PermissionsReportStatusWindowHandle = objProcessingDlg.GetReportNameIndicatorHWND()
@@ -284,8 +294,8 @@ Public Class frmPermissionReports
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 ' These file and database names must match the ones
-                ' GetPowerSearchDataCollectionStatus opens.
-                ServerName = CurrentPath("PowerSearch.dat", True)
+                ' GetPowerSearchDataCollectionStatus opens; the built-in reports' tables are in the Reports file.
+                ServerName = IIf(mBuiltinReportSelectionInfo.IsSearchReport, CurrentPath("PowerSearch.dat", True), GObj_DataHandler.DbName("Reports"))
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 ServerName = "NTFSSecurityManager-" & My.Computer.Name
@@ -766,10 +776,10 @@ Bye:
     End Sub
 
     ''' <summary>
-    ''' Reads ReportStatus for the given window handle from tblStatus in PowerSearch.dat, or from
-    ''' PowerSearchtblStatus under SQL Server Express. It returns "" when no row matches. With any
-    ''' other back end, strStatus is left as the caller passed it. Errors are logged, and the Access
-    ''' objects are closed at Bye.
+    ''' Reads ReportStatus for the given window handle from tblStatus in PowerSearch.dat (the Reports
+    ''' file for a built-in report), or from PowerSearchtblStatus under SQL Server Express. It returns
+    ''' "" when no row matches. With any other back end, strStatus is left as the caller passed it.
+    ''' Errors are logged, and the Access objects are closed at Bye.
     ''' </summary>
     Public Sub GetPowerSearchDataCollectionStatus(ByRef windowhandle As String, ByRef strStatus As String)
         On Error GoTo Bye1
@@ -785,9 +795,9 @@ Bye:
             objCmd = CreateObject("ADODB.Connection")
             objRs = CreateObject("ADODB.Recordset")
 
-            strFileName = "PowerSearch.dat"
+            strFileName = GObj_DataHandler.DbName(ResourceName)
 
-            If OpenConnection(objCmd, CurrentPath(strFileName, True)) = True Then
+            If OpenConnection(objCmd, strFileName) = True Then
                 If OpenRecordSet(objRs, strSql, objCmd, CursorType.adOpenForwardOnly, LockType.adLockBatchOptimistic) = True Then
                     If Not objRs.Eof Then
                         strStatus = objRs("ReportStatus").value

@@ -297,6 +297,8 @@ Partial Friend Class MainForm
 				End If
 			Else
 				objclsBuiltinReportSelectionInfo.IspermissionReport = False
+				' This wizard collects and shows the report itself, so IsDialogCancelled stays True.
+				frmDirPermissionCreateSinglePermissionObj = New AccountSelectionForm
 				frmDirPermissionCreateSinglePermissionObj.BRSelectionInfoObject = objclsBuiltinReportSelectionInfo
 				frmDirPermissionCreateSinglePermissionObj.IsInputFromActionPane = True
 				frmDirPermissionCreateSinglePermissionObj.ShowDialog()
@@ -424,7 +426,6 @@ Partial Friend Class MainForm
 			Case "permission"
 				objclsBuiltinReportSelectionInfo.ReportCategory = "Permissions"
 				objclsBuiltinReportSelectionInfo.IspermissionReport = True
-				objDirectoryPermissionCreateSingleObj = New frmBRWizardForPermission
 			Case "resource"
 				objclsBuiltinReportSelectionInfo.ReportCategory = "Shares and Resources"
 				objclsBuiltinReportSelectionInfo.IspermissionReport = False
@@ -438,6 +439,7 @@ Partial Friend Class MainForm
 				objclsBuiltinReportSelectionInfo = Nothing
 		End Select
 		objclsBuiltinReportSelectionInfo.IsDialogCancelled = True
+		objDirectoryPermissionCreateSingleObj = If(objclsBuiltinReportSelectionInfo.IspermissionReport, New frmBRWizardForPermission, CObj(New AccountSelectionForm))
 		objDirectoryPermissionCreateSingleObj.BRSelectionInfoObject = objclsBuiltinReportSelectionInfo
 		objDirectoryPermissionCreateSingleObj.IsInputFromActionPane = False
 		objDirectoryPermissionCreateSingleObj.ShowDialog()
