@@ -1,8 +1,5 @@
 ' Test of 001's licence check as the program reads it (007's mGlob.CheckEval, called at start and
 ' after the about dialog): a data folder holding no licence leaves the product an evaluation.
-Imports System.IO
-Imports NTFSManagerCommon
-Imports Xunit
 
 Namespace Licensing2Tests
     ' The licence manager builds a form; Mono's Windows Forms must not be started from two test

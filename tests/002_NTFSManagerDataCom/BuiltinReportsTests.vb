@@ -1,8 +1,5 @@
 ' Tests of 002 BuiltinReports' permission rules: the effective permission (allow minus deny, with
 ' Full Control opened into its rights) and the basic-permission and Full Control recognition.
-Imports System.Reflection
-Imports Xunit
-Imports NTFSManagerDataCom
 
 Public Class BuiltinReportsTests
 

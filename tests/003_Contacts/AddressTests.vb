@@ -1,5 +1,4 @@
 ' Tests of 003 Contacts: the mail address check and the directory filter the address book searches with.
-Imports Xunit
 
 Public Class AddressTests
 

@@ -1,6 +1,5 @@
 ' Check Names in the e-mail dialog: the To box keeps drawing with the fonts it was given (with fonts
 ' disposed under it, Mono's box hangs or fails to draw: the wait bounds it).
-Imports Xunit
 
 Public Class CheckNamesTests
 

@@ -1,7 +1,4 @@
 ' E-mail a report from the e-mail dialog with "Compress" ticked: the zip that goes out holds the report.
-Imports System.Net.Sockets
-Imports System.Reflection
-Imports Xunit
 
 Public Class EmailReportTests
 

@@ -1,4 +1,3 @@
-Imports Xunit
 
 Namespace NTFSManagerWizardTests
     ' The Apply CAP wizard moves between its steps by the number written on each step tab

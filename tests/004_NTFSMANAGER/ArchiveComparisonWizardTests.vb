@@ -1,4 +1,3 @@
-Imports Xunit
 
 Namespace ReportSchedulingTests
     ' Archive comparison by reports, domain reports: each report row of the server-selection grid becomes a

@@ -1,7 +1,5 @@
 ' The grant wizard's account list (frmGrantPermissionWizard.LoadDCAllAccountsListToListView) reads a
 ' Jet file through OleDb, as the report windows do.
-Imports System.IO
-Imports Xunit
 
 Namespace NTFSManagerPermissionWizardTests
     <Collection("mGlob state")>

@@ -1,5 +1,3 @@
-Imports System.Security.AccessControl
-Imports Xunit
 
 Namespace NTFSManagerPermissionWizardTests
     Public Class PermissionWizardRuleTests

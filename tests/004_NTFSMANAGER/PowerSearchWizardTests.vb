@@ -1,6 +1,3 @@
-Imports System.IO
-Imports System.Reflection
-Imports Xunit
 
 Namespace NTFSManagerPowerSearchWizardTests
     Public Class PowerSearchWizardTests

@@ -1,5 +1,3 @@
-Imports System.Reflection
-Imports Xunit
 
 Namespace NTFSManagerWizardTests
     ' The Apply CAP wizard shows a security descriptor through its nested SddlParser (Friend, so it

@@ -3,9 +3,6 @@
 ' row and its status row, as does a folder walk whose ACL reads fail, and the share report's collection
 ' through 006's report component. And 002's IsHostAvailable
 ' through the WMI ping stand-in.
-Imports System.IO
-Imports System.Reflection
-Imports Xunit
 
 Public Class CollectorTests
 

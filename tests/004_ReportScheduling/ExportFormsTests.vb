@@ -1,5 +1,3 @@
-Imports Xunit
-Imports ReportScheduling
 
 Namespace ReportSchedulingTests
     ' The export wizard's e-mail delivery step checks each address with PowerExportForm.IsValidMailAddress.

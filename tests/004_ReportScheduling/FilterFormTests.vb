@@ -1,5 +1,3 @@
-Imports Xunit
-Imports ReportScheduling
 
 Namespace ReportSchedulingTests
     ' Reopening Filter on saved conditions, none selected: the toolbar is set from the first row.

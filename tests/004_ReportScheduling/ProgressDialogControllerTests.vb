@@ -1,5 +1,3 @@
-Imports Xunit
-Imports ReportScheduling
 
 Namespace ReportSchedulingTests
     ' The progress dialog runs its job by calling the collector back by ProgressDialogController.CallBackProcedureName:

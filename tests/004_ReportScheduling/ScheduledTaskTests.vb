@@ -1,6 +1,3 @@
-Imports System.IO
-Imports Xunit
-Imports ReportScheduling
 
 Namespace ReportSchedulingTests
     ' A task saved as Power Export's Finish saves it (DomainTreeHelpers.SaveTask) is kept by the

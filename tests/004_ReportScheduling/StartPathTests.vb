@@ -1,6 +1,3 @@
-Imports System.IO
-Imports Xunit
-Imports ReportScheduling
 
 Namespace ReportSchedulingTests
     ' The main program's start path (My/MyApplication.vb's Startup handler) against a data folder made

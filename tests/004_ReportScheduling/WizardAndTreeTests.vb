@@ -1,7 +1,3 @@
-Imports System.IO
-Imports Xunit
-Imports NTFSManagerCommon
-Imports ReportScheduling
 
 Namespace ReportSchedulingTests
     <Collection("mGlob state")>

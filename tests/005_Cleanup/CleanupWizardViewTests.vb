@@ -1,7 +1,4 @@
 ' Tests of 005's cleanup (CleanupWizardView.DoCleanup) on a data folder made for the run.
-Imports System.IO
-Imports Xunit
-Imports Pelvera.Windows.Application.Logging
 
 Namespace CleanupTests
     <Collection("mGlob state")>

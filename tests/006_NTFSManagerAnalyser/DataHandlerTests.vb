@@ -1,8 +1,5 @@
 ' Tests of 006 DataHandler.CheckDb: it makes each resource's database file and its tables (through the
 ' stubs/ ADODB and ADOX replacement) in a temporary data folder.
-Imports System.IO
-Imports Xunit
-Imports NTFSManagerAnalyser
 
 Public Class DataHandlerTests
 

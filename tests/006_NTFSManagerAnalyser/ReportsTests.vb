@@ -1,6 +1,4 @@
 ' Tests of 006 Reports: the report catalogue and the SELECT text Query builds for a report tab.
-Imports Xunit
-Imports NTFSManagerAnalyser
 
 Public Class ReportsTests
 

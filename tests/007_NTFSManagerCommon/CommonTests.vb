@@ -1,7 +1,4 @@
 ' Tests of 007's data-folder path rule and the connection table kept in ConnectionDetails.xml.
-Imports System.IO
-Imports NTFSManagerCommon
-Imports Xunit
 
 Namespace NTFSManagerCommonTests
     ' mGlob keeps its folders in module state, so these run one at a time on their own folder.

@@ -1,9 +1,5 @@
 ' Tests of 008: DomainProfile's domain-name rules and text import, and a ScanProfile created, read
 ' and deleted in a temporary data folder through the stubs/ ADODB and ADOX replacement.
-Imports System.IO
-Imports NTFSManagerCommon
-Imports NTFSManagerDomainScanner
-Imports Xunit
 
 Namespace DomainScannerTests
     <Collection("mGlob state")>

@@ -1,8 +1,5 @@
 ' A scan profile's IP-address list imported from a text file: each address keeps the names its own
 ' lookup gives (127.0.0.1 resolves here; 127.0.0.2 has no name).
-Imports System.Reflection
-Imports NTFSManagerDomainScanner
-Imports Xunit
 
 Public Class IPAddressImportTests
 

@@ -1,9 +1,5 @@
 ' Tests of 009 Pelvera.ReportViewer: the RDL 2005 definition built for a DataTable, and the CSV and
 ' HTML exports of the report's table, through Main as 004 and 003 drive it (no viewer window).
-Imports System.IO
-Imports System.Xml.Serialization
-Imports Xunit
-Imports Pelvera.ReportViewer.Manager
 
 Public Class ReportViewerTests
 
