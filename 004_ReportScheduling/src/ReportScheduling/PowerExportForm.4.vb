@@ -226,6 +226,7 @@ Partial Friend Class PowerExportForm
         blnIncludeSid = False
         _isFolderSelected = True
         _pendingFolders = New Microsoft.VisualBasic.Collection
+        _addedShares = New Microsoft.VisualBasic.Collection
         cmdAddFolder.Enabled = False
 
         ' BackEndDatabase 0 checks databases with CheckDb and 1 checks SQL tables. Any other value
