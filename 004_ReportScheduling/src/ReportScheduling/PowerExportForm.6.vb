@@ -351,10 +351,14 @@ Partial Friend Class PowerExportForm
             If _includeServerReports = True Then
                 Call SaveTreeNodes(tvwServerReports, _isStandardReport, False)
             End If
+            ' A Permissions task keeps its one report, with the shared folders (and accounts) it takes.
+            If _includeSelectedReport = True Then
+                Call SaveReportSchedule(tvwReports.SelectedNode.Name, _isStandardReport, False, tvwReports.SelectedNode.Text, tvwReports.SelectedNode.Text)
+            End If
             Dim bIsNewTaskScheduled As Boolean
             bIsNewTaskScheduled = IIf(gTaskSettings.TaskType = DomainTreeHelpers.TaskType2.TaskTypeStandard, True, False)
-            gTaskSettings.HasReportRequiringSharesListSelection = False
-            gTaskSettings.HasReportRequiringUsersListSelection = False
+            gTaskSettings.HasReportRequiringSharesListSelection = _includeUserGroupColumn Or _folderSelectionMade
+            gTaskSettings.HasReportRequiringUsersListSelection = _includeUserGroupColumn
 
             Call MoveDataForTaskEx("Source", gTaskSettings)
             My.Forms.MainForm.MessageLabel.Text = ""
@@ -677,6 +681,11 @@ Partial Friend Class PowerExportForm
 			Case 2
 				lblAction.Text = SharedFolderSelectionSuffix
 				lblDescription.Text = FolderInstructions
+				' The folders kept for the report (an edited task's) are listed on the first visit.
+				If Not _isEditing Then
+					Call LoadSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, _addedShares)
+					_isEditing = True
+				End If
 				fraServerSelForShareList.Visible = True
 			Case 3
 				lblAction.Text = DeliveryOptionsSuffix
@@ -700,6 +709,9 @@ Partial Friend Class PowerExportForm
 			Case 5
 				lblAction.Text = SummarySuffix
 				lblDescription.Text = FinishHint
+				' The folders and their options go to the temporary store, which Finish moves to the task.
+				Call SaveSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), _addedShares, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"))
+				Call SaveFolderPermBuiltinReportLevelOptions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked, GObj_DataHandler.GetTableResName("TempScheduleInfo"), chkIncludeMembership.Checked, chkIncludeSid.Checked)
 				Call RefreshSummary()
 				fraSummary.Visible = True
 		End Select
