@@ -1,8 +1,6 @@
 ' Members of BuiltinReports that its callers use but no file declared: the file-permission
 ' validation walk and the Access size check with its switch to the next database file.
 ' Written from the callers and the members beside them (ValidateSubFolders, CurrentPath).
-Imports System.IO
-Imports AppConstants
 
 Partial Public Class BuiltinReports
 

@@ -1,7 +1,6 @@
 ' ConnectAsDialog: the "connect as" prompt DataAccessHelpers shows when a host refuses the current
 ' login. It fills the ConnectAsInfo it is given (user name, password, or LoginCanceled). No part
 ' declared it; written from its callers, laid out in code.
-Imports NTFSManagerCommon
 
 Public Class ConnectAsDialog
     Inherits System.Windows.Forms.Form

@@ -1,7 +1,6 @@
 ' The product's own UI framework, written from its callers across the parts: the status updater
 ' that runs a named process while a status window shows its progress lines, and the wizard
 ' views (FormView) with the navigator (NavigatorBase) that steps through them by name.
-Imports System.ComponentModel
 
 Namespace Global.Pelvera.Windows.Application.UI
 

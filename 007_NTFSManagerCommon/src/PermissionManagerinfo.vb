@@ -1,8 +1,6 @@
 ' The selections a permission-manager job (grant, revoke, copy, CAP, search) carries between its
 ' wizard, the report/log writers and 002's PermissionManager; written from the members those parts
 ' set and read. ShareCollection is the list of access rules found on a path (mGlob.shareEnum).
-Imports System.Security.AccessControl
-Imports System.Security.Principal
 
 Public Class PermissionManagerinfo
 

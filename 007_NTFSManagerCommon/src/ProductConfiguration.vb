@@ -1,8 +1,6 @@
 ' The product's configuration file (mGlob.ConfigurationFilePath, NTFSAuditorConfiguration.xml):
 ' where the common application data folder lies. Read by mGlob.RetrieveDataFromConfiguration and
 ' written when the data folder changes.
-Imports System.IO
-Imports System.Xml.Serialization
 
 Namespace Global.ProductConfiguration
 

@@ -3,7 +3,6 @@
 ' settings folder beside ConnectionDetails.xml, in StoredProfiles.xml:
 '   <Profiles><Profile Name="user" Password="secret" /></Profiles>
 ' Names match without regard to case.
-Imports System.IO
 
 Public Class ProfileManagment
     Public Const PROFILE_FILE As String = "StoredProfiles.xml"

@@ -1,6 +1,5 @@
 ' Stand-in for ADODB.Command (COM ProgId "ADODB.Command") with its Parameters: CommandText with
 ' ? placeholders runs on the ActiveConnection with the appended parameter values in order.
-Imports System.Runtime.InteropServices
 
 Namespace ADODB
 

@@ -1,9 +1,6 @@
 ' Stand-in for ADODB.Connection (COM ProgId "ADODB.Connection"). A Jet connection string's Data
 ' Source names a file that is kept as a SQLite database (through Mono.Data.Sqlite); a SQL Server
 ' provider has no server here, so Open fails as ADO does when the server cannot be reached.
-Imports System.Runtime.InteropServices
-Imports System.Text.RegularExpressions
-Imports Mono.Data.Sqlite
 
 Namespace ADODB
 

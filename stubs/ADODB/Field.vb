@@ -1,6 +1,5 @@
 ' Stand-in for ADODB.Field and ADODB.Fields: the columns of an open Recordset, found by name
 ' (case-insensitive, as ADO does) or by ordinal; Value reads and writes the current row.
-Imports System.Globalization
 
 Namespace ADODB
 

@@ -1,10 +1,6 @@
 ' Stand-in for the Microsoft Jet engine behind ADODB: turns the Jet SQL the product gives into
 ' SQLite SQL, converts values between Jet's types and what SQLite stores, raises ADO's errors,
 ' and adds the Jet functions (Now, UCase, LCase) that SQLite lacks.
-Imports System.Globalization
-Imports System.Runtime.InteropServices
-Imports System.Text
-Imports Mono.Data.Sqlite
 
 Namespace ADODB
 

@@ -1,9 +1,6 @@
 ' Stand-in for ADODB.Recordset (COM ProgId "ADODB.Recordset"). The rows of the query are read
 ' from the SQLite file when the recordset opens; AddNew/Update/Delete write straight back to the
 ' table the query reads (a single-table SELECT), addressing each row by its SQLite rowid.
-Imports System.Runtime.InteropServices
-Imports System.Text.RegularExpressions
-Imports Mono.Data.Sqlite
 
 Namespace ADODB
 

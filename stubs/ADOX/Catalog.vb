@@ -1,8 +1,6 @@
 ' Stand-in for the COM library ADOX (ProgIds "ADOX.Catalog", "ADOX.Table", "ADOX.Column"):
 ' Catalog.Create makes the database file a Jet connection string names (kept as SQLite), and
 ' Tables lists, adds and drops its tables through the ADODB stand-in's connection.
-Imports System.Runtime.InteropServices
-Imports Mono.Data.Sqlite
 
 Namespace ADOX
 

@@ -1,9 +1,5 @@
 ' Stands in for the Report Viewer's LocalReport and its helper types: it keeps the report definition and the
 ' data sources, and renders the first data source's rows as plain text for every format (no renderer here).
-Imports System.Collections.ObjectModel
-Imports System.Drawing.Printing
-Imports System.IO
-Imports System.Text
 
 Namespace Microsoft.Reporting.WinForms
 

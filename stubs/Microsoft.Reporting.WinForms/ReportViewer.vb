@@ -1,8 +1,6 @@
 ' Stands in for the Report Viewer control (Microsoft.Reporting.WinForms.ReportViewer): no report renderer is
 ' rebuilt; it shows the DataTable of its LocalReport's first data source in a grid, pages, finds, zooms,
 ' sorts and prints that grid, and raises the viewer's events around those steps.
-Imports System.ComponentModel
-Imports System.Drawing.Printing
 
 Namespace Microsoft.Reporting.WinForms
 

@@ -1,7 +1,6 @@
 ' Stands in for the control arrays of the VB6 upgrade library (VB6.ButtonArray, GroupBoxArray,
 ' RadioButtonArray): components the designer fills with SetIndex, indexed like VB6 control arrays, that
 ' raise their controls' events with the control as sender.
-Imports System.ComponentModel
 
 Namespace Microsoft.VisualBasic.Compatibility.VB6
 

@@ -1,6 +1,5 @@
 ' Stands in for the Support module of the VB6 upgrade library (Microsoft.VisualBasic.Compatibility.VB6):
 ' twips/pixels at the screen's DPI, VB6-style Format, list item data and strings, fonts, default buttons.
-Imports System.Text
 
 Namespace Microsoft.VisualBasic.Compatibility.VB6
 

@@ -1,7 +1,6 @@
 ' Stands in for PowerShell's runspaces (System.Management.Automation and .Runspaces). PowerShell is a host
 ' program that is not here: a pipeline takes its scripts and commands but runs none, returns no objects and
 ' says it had errors, so the caller's own error path reports the job as not done.
-Imports System.Collections.ObjectModel
 
 Namespace System.Management.Automation
 

@@ -1,10 +1,6 @@
 ' GetDAC: reads Dynamic Access Control data -- the central access policy applied to a path, and the
 ' central access policies and rules of a forest from Active Directory -- for PermissionManager and
 ' the apply-policy wizard. No part declared it; written from its callers.
-Imports System.DirectoryServices
-Imports System.Collections.ObjectModel
-Imports System.Management.Automation
-Imports System.Management.Automation.Runspaces
 
 Namespace Global.DynamicAccessControl
 Public Class GetDAC

@@ -2,7 +2,6 @@
 ' permissions" box is cleared. Written from its caller (frmPermissionsModifier.ApplyInheritanceOption):
 ' Copy sets inheritanceoptions 0, Remove 1, Cancel 2 (no change); closing the window leaves
 ' IsDialogCancelled set.
-Imports NTFSManagerCommon
 
 Namespace NTFSMANAGER
 Friend Class frmInheritanceoptions

@@ -1,10 +1,6 @@
 ' frmPermissionsModifier: the members its other pieces call and none declares, written from those
 ' callers: the grid row delegates, the interactive connection flag, the owner line (GetACL) and the
 ' routines that tick the basic and advanced permission grids for one access entry.
-Imports System.IO
-Imports System.Security.AccessControl
-Imports System.Security.Principal
-Imports NTFSManagerCommon
 
 Namespace NTFSMANAGER
 Partial Public Class frmPermissionsModifier

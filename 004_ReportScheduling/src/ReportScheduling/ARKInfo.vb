@@ -8,7 +8,6 @@
 ' accounts of a host (002 ADObjectEnumeration), with a tblStatus row (Src, ReportName = the collection
 ' key, ReportStatus "D", ReportDate) and a tblError row for what could not be read, in the database
 ' passed in (IsMDB) or the recordsets handed in (rsSQLConnct, rsStatus, rsErrorInfo ...).
-Imports System.Runtime.InteropServices
 
 Namespace NTFSManagerSupport
 <ProgId("NTFSManagerSupport.ARKInfo")> _

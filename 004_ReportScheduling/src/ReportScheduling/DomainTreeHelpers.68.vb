@@ -3,7 +3,6 @@
 ' the domain profile the tree fill reads, the Access forms of the task copies in DomainTreeHelpers.38,
 ' the criteria read-back the export wizards call, the loading twin of
 ' SaveAccountsListForScanProfilePowerExport, and a saved power search's level options).
-Imports NTFSManagerCommon
 
 Namespace ReportScheduling
 Partial Module DomainTreeHelpers

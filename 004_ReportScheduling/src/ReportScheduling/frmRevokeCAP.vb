@@ -4,7 +4,6 @@
 ' options and the search name the Revoke CAP run reads, and clears IsDialogCancelled. With
 ' IsSearchLoaded the saved search SearchReportName is read back through DomainTreeHelpers' Revoke CAP
 ' readers.
-Imports NTFSManagerCommon
 
 Namespace ReportScheduling
 Friend Class frmRevokeCAP

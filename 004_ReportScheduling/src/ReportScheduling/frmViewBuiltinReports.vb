@@ -2,7 +2,6 @@
 ' Written from its caller and MainForm's report tree: it lists the built-in report categories and
 ' reports (Reports.GetReportCategories / GetReportTitles, as MainForm.PopulateReportTree reads them);
 ' opening a report selects it in the main window's action tree and runs that tree's Open button.
-Imports NTFSManagerAnalyser
 
 Namespace ReportScheduling
 Friend Class frmViewBuiltinReports

@@ -1,7 +1,6 @@
 ' Pelvera.Windows.Application.Logging: the product's error log, a text file named
 ' <ProductName>ErrorLog.txt in ErrorLogPath (the data folder), one line per entry:
 ' date time, module-function, message. ErrorLog holds the writer the application created.
-Imports System.IO
 
 Namespace Pelvera.Windows.Application.Logging
 

@@ -1,7 +1,6 @@
 ' Pelvera.Windows.Application.Schedule.ScheduleTaskSettings: asks the product's task scheduler
 ' component (NTFSSecAudScheduleMgr.JobScheduler, as 004's DomainTreeHelpers.IsTaskExists does)
 ' about one task. Where the scheduler cannot be reached the task counts as absent / not running.
-Imports Pelvera.Windows.Application.Logging
 
 Namespace Pelvera.Windows.Application.Schedule
 

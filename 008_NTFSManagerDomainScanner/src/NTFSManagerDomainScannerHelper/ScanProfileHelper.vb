@@ -1,10 +1,6 @@
 ' The domain scanner's enumeration helper (ProgId NTFSManagerDomainScannerHelper.ScanProfileHelper),
 ' written from its callers in ScanProfile, UserProfile and ShareProfile: lists the domains of the
 ' forest and the computers of a domain from Active Directory. Errors reach the caller's own error path.
-Imports System.DirectoryServices
-Imports System.DirectoryServices.ActiveDirectory
-Imports System.Runtime.InteropServices
-Imports ShareSelection.ScanProfileConstants
 
 Namespace NTFSManagerDomainScannerHelper
 <ProgId("NTFSManagerDomainScannerHelper.ScanProfileHelper")> _

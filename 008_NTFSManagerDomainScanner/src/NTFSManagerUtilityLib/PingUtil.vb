@@ -1,8 +1,5 @@
 ' The product's network utility (ProgId NTFSManagerUtility.PingUtil), written from its callers in
 ' DomainDataManager and the start-up component check: name lookups over System.Net.
-Imports System.Net
-Imports System.Net.NetworkInformation
-Imports System.Runtime.InteropServices
 
 Namespace NTFSManagerUtilityLib
 <ProgId("NTFSManagerUtility.PingUtil")> _

@@ -1,7 +1,5 @@
 ' The XML and CSV file sources of the report (Main.UseXmlFile / UseCsvFile): the file is read into a
 ' DataTable, which then goes the DataTable way (Main.UseDataTable). Written from the callers.
-Imports Microsoft.VisualBasic.FileIO
-Imports Pelvera.ReportViewer.Manager
 
 Namespace a
 Partial Friend Class DataTableReader

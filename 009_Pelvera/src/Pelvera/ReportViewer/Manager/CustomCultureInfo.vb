@@ -1,7 +1,6 @@
 ' The culture Main.ModifyCultureSettings puts on the thread when it is not en-US: a copy of the named
 ' culture without the user's overrides, so numbers written into the report definition ("0.5in") use
 ' that culture's "." decimal separator. Written from its caller.
-Imports System.Globalization
 
 Namespace Pelvera.ReportViewer.Manager
 Friend Class CustomCultureInfo

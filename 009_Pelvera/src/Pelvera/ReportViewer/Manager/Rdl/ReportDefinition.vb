@@ -2,7 +2,6 @@
 ' classes, in the shape xsd.exe gives them: only the types, elements and choice members the report
 ' generators use. Items/ItemsElementName pairs are xsd choices; each entry of ItemsElementName names
 ' the element written for the entry of Items at the same index.
-Imports System.Xml.Serialization
 
 Namespace Pelvera.ReportViewer.Manager.Rdl
 
