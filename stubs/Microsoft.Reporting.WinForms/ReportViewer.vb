@@ -376,25 +376,34 @@ Namespace Microsoft.Reporting.WinForms
             End Using
         End Function
 
-        ' One printed page: the column headers, then as many rows as fit, in equal-width columns.
+        ' One printed page: the column headers, then as many rows as fit, in equal-width columns; a
+        ' row is as high as its longest wrapped cell. The page is laid out in points, as Mono's printer
+        ' graphics place text in points whatever the page unit, and text is drawn unclipped (NoClip), as
+        ' they drop the text of a clipped layout rectangle.
         Private Sub PrintGridPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
-            Dim area As Rectangle = e.MarginBounds
+            e.Graphics.PageUnit = GraphicsUnit.Point
+            Dim m As Rectangle = e.MarginBounds
+            Dim area As New RectangleF(m.Left * 0.72F, m.Top * 0.72F, m.Width * 0.72F, m.Height * 0.72F)
             Dim columns As Integer = Math.Max(1, m_Grid.Columns.Count)
             Dim colWidth As Single = area.Width / CSng(columns)
-            Using f As New Font(Font.FontFamily, 8), bold As New Font(Font.FontFamily, 8, FontStyle.Bold)
+            Using f As New Font(Font.FontFamily, 8), bold As New Font(Font.FontFamily, 8, FontStyle.Bold), sf As New StringFormat(StringFormatFlags.NoClip)
                 Dim lineHeight As Single = f.GetHeight(e.Graphics) + 2
                 Dim y As Single = area.Top
                 For c As Integer = 0 To m_Grid.Columns.Count - 1
-                    e.Graphics.DrawString(m_Grid.Columns(c).HeaderText, bold, Brushes.Black, New RectangleF(area.Left + c * colWidth, y, colWidth, lineHeight))
+                    e.Graphics.DrawString(m_Grid.Columns(c).HeaderText, bold, Brushes.Black, New RectangleF(area.Left + c * colWidth, y, colWidth, lineHeight), sf)
                 Next
                 y += lineHeight
                 e.Graphics.DrawLine(Pens.Black, area.Left, y, area.Right, y)
-                While m_PrintRow < m_Grid.Rows.Count AndAlso y + lineHeight <= area.Bottom
-                    For c As Integer = 0 To m_Grid.Columns.Count - 1
-                        Dim v As Object = m_Grid.Rows(m_PrintRow).Cells(c).FormattedValue
-                        e.Graphics.DrawString(If(v Is Nothing, "", v.ToString()), f, Brushes.Black, New RectangleF(area.Left + c * colWidth, y, colWidth, lineHeight))
+                Dim firstRowTop As Single = y
+                While m_PrintRow < m_Grid.Rows.Count
+                    Dim texts As String() = m_Grid.Rows(m_PrintRow).Cells.Cast(Of DataGridViewCell)().Select(Function(cell) If(cell.FormattedValue Is Nothing, "", cell.FormattedValue.ToString())).ToArray()
+                    Dim rowHeight As Single = texts.Select(Function(t) e.Graphics.MeasureString(t, f, CInt(colWidth), sf).Height + 2).Concat({lineHeight}).Max()
+                    ' A row higher than the page still prints, alone on its page.
+                    If y > firstRowTop AndAlso y + rowHeight > area.Bottom Then Exit While
+                    For c As Integer = 0 To texts.Length - 1
+                        e.Graphics.DrawString(texts(c), f, Brushes.Black, New RectangleF(area.Left + c * colWidth, y, colWidth, rowHeight), sf)
                     Next
-                    y += lineHeight
+                    y += rowHeight
                     m_PrintRow += 1
                 End While
             End Using
