@@ -39,7 +39,6 @@ Public Class CollectorTests
             ark.EnumerateObjectsEx("HOST2", "Enumeration-Shares", handler.DbName("Enumerator"), "", "")
             Assert.Equal("\\HOST2|Enumeration-Shares|D;", Rows(handler.DbName("Enumerator"), "Select Src, ReportName, ReportStatus from tblStatus"))
             Assert.Equal("\\HOST2|Enumeration-Shares|HOST2;", Rows(handler.DbName("Enumerator"), "Select Src, ReportName, ErrorItemName from tblError"))
-            handler.CheckDb("Reports")
             ark.GetFolderDetails("HOST3", "Folders", "Data|\\HOST3\Data", "Permissions", 1, False, 0, True, handler.DbName("Resources"))
             Assert.Equal("\\HOST3|Folders|D;", Rows(handler.DbName("Resources"), "Select Src, ReportName, ReportStatus from tblStatus where ReportName='Folders'"))
             Assert.Equal("\\HOST3|Folders|\\HOST3\Data;", Rows(handler.DbName("Resources"), "Select Src, ReportName, ErrorItemName from tblError where ReportName='Folders'"))

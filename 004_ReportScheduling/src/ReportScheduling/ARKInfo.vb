@@ -188,6 +188,8 @@ Public Class ARKInfo
         objWalk.ErrorLogFileName = ErrorLogFileName
         ' "N" is the scheduler's mode, which writes to its validator streams; none is handed here.
         objWalk.IsInteractive = "Y"
+        ' The work tables' layouts are those of the Reports file, made here as a built-in report makes it.
+        Call New NTFSManagerAnalyser.DataHandler With {.GStr_Path = objWalk.AppPath}.CheckDb("Reports")
         Dim strWorkFile As String = objWalk.CurrentPath("NTFSManagerBR.ark")
         MoveRows(strWorkFile, varTables(2), Nothing, strSrc, strKey, strDatabase, Nothing)
         MoveRows(strWorkFile, varTables(3), Nothing, strSrc, strKey, strDatabase, Nothing)
@@ -242,7 +244,7 @@ Public Class ARKInfo
         Catch ex As Exception
             WriteErrorRow(strDatabase, strSrc, strKey, Err.Number, strWorkFile, ex.Message)
         Finally
-            objConn.Close()
+            If objConn.State <> 0 Then objConn.Close()
         End Try
         If strTable IsNot Nothing Then StoreRows(strDatabase, strTable, varFields.ToArray(), varRows, objSQLRs)
         Return varShares
