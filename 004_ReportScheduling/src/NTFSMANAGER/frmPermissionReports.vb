@@ -397,15 +397,15 @@ Public Class frmPermissionReports
 
             ' IIf evaluates both of its arguments, so DbName and SingleSQLDbName are both called
             ' whatever the back end is.
-            GetFolderPermReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), mBuiltinReportSelectionInfo.ReportKey, definedUser, GObj_DataHandler.GetTableResName("Power Search"))
-            GetFolderOptionsForSharedFolder(mBuiltinReportSelectionInfo.SharedFolderList(0), IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), mBuiltinReportSelectionInfo.ReportKey, BlSQLDBExist, objSQLAuthenticationType, GObj_DataHandler.GetTableResName("Power Search"))
+            GetFolderPermReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName(ResourceName), GObj_DataHandler.SingleSQLDbName(ResourceName)), mBuiltinReportSelectionInfo.ReportKey, definedUser, GObj_DataHandler.GetTableResName(ResourceName))
+            GetFolderOptionsForSharedFolder(mBuiltinReportSelectionInfo.SharedFolderList(0), IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName(ResourceName), GObj_DataHandler.SingleSQLDbName(ResourceName)), mBuiltinReportSelectionInfo.ReportKey, BlSQLDBExist, objSQLAuthenticationType, GObj_DataHandler.GetTableResName(ResourceName))
 
             ' Pipe-joined key. For example, folder \\srv\share with no SQL database,
             ' authentication 0 and no defined user gives "\\srv\share|False|0|False".
             currentdatabasetype = mBuiltinReportSelectionInfo.SharedFolderList(0) & "|" & BlSQLDBExist & "|" & objSQLAuthenticationType & "|" & definedUser
 
-            GetBuiltinReportStatus(currentdatabasetype, mBuiltinReportSelectionInfo.SearchReportName,
-                                   IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), objSQLInstanceName, GObj_DataHandler.GetTableResName("Power Search"), ReportDate)
+            GetBuiltinReportStatus(currentdatabasetype, If(mBuiltinReportSelectionInfo.IsSearchReport, mBuiltinReportSelectionInfo.SearchReportName, mBuiltinReportSelectionInfo.ReportKey),
+                                   IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName(ResourceName), GObj_DataHandler.SingleSQLDbName(ResourceName)), objSQLInstanceName, GObj_DataHandler.GetTableResName(ResourceName), ReportDate)
         End If
 
         LockWindowUpdate(0)
