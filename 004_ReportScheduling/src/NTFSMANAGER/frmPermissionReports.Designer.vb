@@ -272,6 +272,7 @@ Partial Class frmPermissionReports
         '
         Me.FraBack.Controls.Add(Me.Grd1)
         Me.FraBack.Controls.Add(Me.fraStatus)
+        Me.FraBack.Controls.Add(Me.FraDescription)
         Me.FraBack.Dock = System.Windows.Forms.DockStyle.Fill
         Me.FraBack.Location = New System.Drawing.Point(0, 0)
         Me.FraBack.Name = "FraBack"
@@ -429,7 +430,6 @@ Partial Class frmPermissionReports
         'SplitContainer1.Panel2
         '
         Me.SplitContainer1.Panel2.Controls.Add(Me.FraBack)
-        Me.SplitContainer1.Panel2.Controls.Add(Me.FraDescription)
         Me.SplitContainer1.Size = New System.Drawing.Size(663, 517)
         Me.SplitContainer1.SplitterDistance = 37
         Me.SplitContainer1.TabIndex = 14
