@@ -189,10 +189,11 @@ Public Class frmHistoryWindow
             If HistoryGrid.RowCount > 0 Then
 
                 If HistoryGrid.SelectedRows.Count > 0 Then
-                    ' The path is read before RemoveAt because removing the row changes
-                    ' SelectedRows.
+                    ' The path is read before the row goes because removing it changes
+                    ' SelectedRows. The grid is bound to the history table, so the row is
+                    ' deleted from that table (Mono's Rows.RemoveAt on a bound grid leaves it).
                     path = HistoryGrid.Rows(HistoryGrid.SelectedRows(0).Index).Cells("ExportPath").Value
-                    HistoryGrid.Rows.RemoveAt(HistoryGrid.SelectedRows(0).Index)
+                    CType(HistoryGrid.SelectedRows(0).DataBoundItem, DataRowView).Delete()
                     If Directory.Exists(path) Then
                         Dim mfiles As String() = Directory.GetFiles(path, "*")
                         For Each files In mfiles
