@@ -1,5 +1,3 @@
-Imports System.IO
-Imports Xunit
 
 Namespace ReportSchedulingTests
     ' Archive History's Delete (DoCleanUp): the selected archive leaves the grid's history table, so the
