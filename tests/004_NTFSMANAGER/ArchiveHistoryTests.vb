@@ -1,4 +1,3 @@
-
 Namespace ReportSchedulingTests
     ' Archive History's Delete (DoCleanUp): the selected archive leaves the grid's history table, so the
     ' grid no longer lists it, and its export folder is deleted; the other archive stays.
