@@ -1,4 +1,3 @@
-
 Namespace NTFSManagerWizardTests
     ' The Apply CAP wizard moves between its steps by the number written on each step tab
     ' ("1" to "4"): Next stops on step 4 and Back on step 1.

@@ -1,4 +1,3 @@
-
 Namespace ReportSchedulingTests
     ' Archive comparison by reports, domain reports: each report row of the server-selection grid becomes a
     ' tree branch named after the report, with its reference domain under "Reference Server" and each

@@ -1,4 +1,3 @@
-
 Namespace NTFSManagerPermissionWizardTests
     Public Class PermissionWizardRuleTests
 

@@ -1,4 +1,3 @@
-
 Namespace NTFSManagerPowerSearchWizardTests
     Public Class PowerSearchWizardTests
 

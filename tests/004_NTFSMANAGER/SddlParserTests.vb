@@ -1,4 +1,3 @@
-
 Namespace NTFSManagerWizardTests
     ' The Apply CAP wizard shows a security descriptor through its nested SddlParser (Friend, so it
     ' is reached by reflection).

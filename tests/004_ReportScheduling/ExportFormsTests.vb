@@ -1,4 +1,3 @@
-
 Namespace ReportSchedulingTests
     ' The export wizard's e-mail delivery step checks each address with PowerExportForm.IsValidMailAddress.
     Public Class ExportFormsTests

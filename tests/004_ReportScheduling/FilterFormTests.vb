@@ -1,4 +1,3 @@
-
 Namespace ReportSchedulingTests
     ' Reopening Filter on saved conditions, none selected: the toolbar is set from the first row.
     Public Class FilterFormTests

@@ -1,4 +1,3 @@
-
 Namespace ReportSchedulingTests
     ' The progress dialog runs its job by calling the collector back by ProgressDialogController.CallBackProcedureName:
     ' the report windows and wizards are called at Prepare, the permissions modifier's folder scan at EnumerateFolders.

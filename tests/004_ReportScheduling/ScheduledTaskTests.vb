@@ -1,4 +1,3 @@
-
 Namespace ReportSchedulingTests
     ' A task saved as Power Export's Finish saves it (DomainTreeHelpers.SaveTask) is kept by the
     ' scheduler component in the data folder, read back as the task forms read it, and deleted.

@@ -1,4 +1,3 @@
-
 Namespace ReportSchedulingTests
     ' The main program's start path (My/MyApplication.vb's Startup handler) against a data folder made
     ' for the test: the database settings file, then CheckRequiredDlls, CheckMDAC and Initialize.

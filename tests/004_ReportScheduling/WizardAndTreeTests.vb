@@ -1,4 +1,3 @@
-
 Namespace ReportSchedulingTests
     <Collection("mGlob state")>
     Public Class WizardAndTreeTests
