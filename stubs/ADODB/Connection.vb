@@ -65,6 +65,11 @@ Namespace ADODB
                 Throw JetSql.Fail(JetSql.E_FAIL, "[Microsoft][ODBC Driver Manager] Data source name not found and no default driver specified")
             End If
             path = JetSql.FindFile(path)
+            Dim ext As String = Nothing
+            If keys.TryGetValue("Extended Properties", ext) AndAlso ext.Trim().StartsWith("text", StringComparison.OrdinalIgnoreCase) Then
+                mDb = OpenTextFolder(path.TrimEnd("\"c, "/"c))
+                Return
+            End If
             If Not IO.File.Exists(path) Then
                 Throw JetSql.Fail(JetSql.E_FAIL, "Could not find file '" & path & "'.")
             End If
@@ -84,6 +89,46 @@ Namespace ADODB
             End Try
             mDb = cn
         End Sub
+
+        ' Jet's text driver (Extended Properties 'text;HDR=Yes'): Data Source is a folder and each *.csv or
+        ' *.txt in it a table named by its file name. The first line gives the column names (a blank one is
+        ' NoName, a repeated one takes a number); every value is text, an empty one Null.
+        Private Shared Function OpenTextFolder(ByVal folder As String) As SqliteConnection
+            If Not IO.Directory.Exists(folder) Then Throw JetSql.Fail(JetSql.E_FAIL, "'" & folder & "' is not a valid path.")
+            JetSql.EnsureFunctions()
+            Dim cn As SqliteConnection = JetSql.OpenFile(":memory:")
+            Dim conn As New Connection() With {.mDb = cn}
+            For Each file As String In IO.Directory.GetFiles(folder)
+                Dim kind As String = IO.Path.GetExtension(file).ToLowerInvariant()
+                If kind <> ".csv" AndAlso kind <> ".txt" Then Continue For
+                Using reader As New Microsoft.VisualBasic.FileIO.TextFieldParser(file)
+                    reader.SetDelimiters(",")
+                    Dim names As New List(Of String)
+                    For Each h As String In If(reader.ReadFields(), New String() {})
+                        Dim name As String = If(h.Length = 0, "NoName", h)
+                        Dim k As Integer = 0
+                        While names.Exists(Function(x) String.Equals(x, name, StringComparison.OrdinalIgnoreCase))
+                            k += 1
+                            name = If(h.Length = 0, "NoName", h) & k
+                        End While
+                        names.Add(name)
+                    Next
+                    If names.Count = 0 Then Continue For
+                    Dim table As String = "[" & IO.Path.GetFileName(file) & "]"
+                    conn.NonQuery("CREATE TABLE " & table & " ([" & String.Join("] TEXT COLLATE NOCASE, [", names) & "] TEXT COLLATE NOCASE)", Nothing)
+                    Dim insert As String = "INSERT INTO " & table & " VALUES (" & String.Join(", ", Enumerable.Repeat("?", names.Count)) & ")"
+                    While Not reader.EndOfData
+                        Dim fields As String() = reader.ReadFields()
+                        Dim values(names.Count - 1) As Object
+                        For i As Integer = 0 To names.Count - 1
+                            values(i) = If(i < fields.Length AndAlso fields(i).Length > 0, fields(i), CObj(DBNull.Value))
+                        Next
+                        conn.NonQuery(insert, values)
+                    End While
+                End Using
+            Next
+            Return cn
+        End Function
 
         Public Sub Close()
             If mDb Is Nothing Then Throw JetSql.Fail(JetSql.AD_E_OBJECTCLOSED, "Operation is not allowed when the object is closed.")
