@@ -1,7 +1,8 @@
 Namespace ReportSchedulingTests
     ' Archive comparison reads the two reports and its results file through the Jet text driver: a row
     ' only in the target is Added, one only in the reference Deleted, a key in both with other values
-    ' Modified (one row from each archive), and an unchanged row is in none.
+    ' Modified (one row from each archive), and an unchanged row is in none; an empty key reads as
+    ' Null and is shown as '-'.
     Public Class ArchiveComparerTests
         <Fact>
         Public Sub ComparesTwoArchivesByKey()
@@ -9,13 +10,13 @@ Namespace ReportSchedulingTests
             For Each archive In {"Week1", "Week2"}
                 Directory.CreateDirectory(Path.Combine(root, archive))
             Next
-            File.WriteAllText(Path.Combine(root, "Week1", "Shares.csv"), "Share Name,Path,Rights" & vbCrLf & "S1,C:\a,Full" & vbCrLf & "S2,C:\b,Read" & vbCrLf & "S3,C:\c,Read" & vbCrLf)
+            File.WriteAllText(Path.Combine(root, "Week1", "Shares.csv"), "Share Name,Path,Rights" & vbCrLf & "S1,C:\a,Full" & vbCrLf & "S2,C:\b,Read" & vbCrLf & ",C:\n,Read" & vbCrLf & "S3,C:\c,Read" & vbCrLf)
             File.WriteAllText(Path.Combine(root, "Week2", "Shares.csv"), "Share Name,Path,Rights" & vbCrLf & "S1,C:\a,Full" & vbCrLf & "S2,C:\b,Change" & vbCrLf & "S4,C:\d,Read" & vbCrLf)
             Dim results As DataSet = Nothing
             ArchiveComparer.CompareGivenInputs("Shares", Path.Combine(root, "Week1", "Shares.csv"), Path.Combine(root, "Week2", "Shares.csv"), New List(Of String) From {"Share Name"}, root, results)
             Dim rows = Function(t As String) results.Tables(t).Rows.Cast(Of DataRow).Select(Function(r) r("Compared Folder Name") & " " & r("Share Name") & " " & r("Rights"))
             Assert.Equal({"Week2 S4 Read"}, rows("Added"))
-            Assert.Equal({"Week1 S3 Read"}, rows("Deleted"))
+            Assert.Equal({"Week1 - Read", "Week1 S3 Read"}, rows("Deleted"))
             Assert.Equal({"Week1 S2 Read", "Week2 S2 Change"}, rows("Modified").OrderBy(Function(s) s))
             Directory.Delete(root, True)
         End Sub
