@@ -125,6 +125,7 @@ Partial Public Class frmRevokePermissionWizard
     End Sub
     Public Sub LoadExistingSearch(ByVal strReportName As String)
         Try
+            LoadRevokeOptions(strReportName)
             Dim strExistingAccounts As String = String.Empty
             Dim ExistingAccountsHyperLink As New Dictionary(Of String, List(Of String))
             Dim ExistingAccounts As New List(Of String)

@@ -196,7 +196,7 @@ Partial Public Class frmRevokePermissionWizard
                     ' rebuilds ApplyPermissionList from the tree.
                     CollectSelectedPermissions()
                     SaveRevokeSelectedPermissions(strSearchName)
-                    SaveRevokeOptions(strSearchName, (ApplyToFolderRadio.Checked), (ApplyToFilesRadio.Checked), (ReplaceRadio.Checked), (InheritRadio.Checked), (ApplyToSubfoldersRadio.Checked), (ApplyToAllRadio.Checked), ReplaceCheckBox.CheckState = CheckState.Checked)
+                    SaveRevokeOptions(strSearchName, (ApplyToFilesRadio.Checked), (ApplyToFolderRadio.Checked), (ReplaceRadio.Checked), (InheritRadio.Checked), (ApplyToSubfoldersRadio.Checked), (ApplyToAllRadio.Checked), ReplaceCheckBox.CheckState = CheckState.Checked)
                     ' "Y" is stored only when no accounts are listed.
                     If lvwSelectedAccounts.Items.Count > 0 Then
                         strAllAccounts = "N"
