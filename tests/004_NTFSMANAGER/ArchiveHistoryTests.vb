@@ -1,7 +1,44 @@
 Namespace ReportSchedulingTests
-    ' Archive History's Delete (DoCleanUp): the selected archive leaves the grid's history table, so the
-    ' grid no longer lists it, and its export folder is deleted; the other archive stays.
+    ' Archive History (frmHistoryWindow) on a data folder made for the test, and its report list window.
+    <Collection("mGlob state")>
     Public Class ArchiveHistoryTests
+        Implements IDisposable
+
+        Private ReadOnly root As String = Path.Combine(Path.GetTempPath(), "history-" & Guid.NewGuid().ToString("N"))
+        ' No window manager raises Activated here: this timer does, so the progress dialog runs the window's job.
+        Private WithEvents activator As New System.Windows.Forms.Timer With {.Interval = 50, .Enabled = True}
+
+        Private Sub ActivateProgressDialogs() Handles activator.Tick
+            For Each dialog As Form In Application.OpenForms.OfType(Of ProgressDialogForm)().ToList()
+                GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, {EventArgs.Empty})
+            Next
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            activator.Dispose()
+            mGlob.CommonAppDataPath = Nothing
+            If Directory.Exists(root) Then Directory.Delete(root, True)
+        End Sub
+
+        ' The data folder, with Archive.src made as the product makes it and one history row per archive named.
+        Private Function Archives(ParamArray names As String()) As Object
+            mGlob.CommonAppDataPath = root
+            ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = root
+            ProductConfiguration.ConfigurationManager.Serialize()
+            Dim handler As New NTFSManagerAnalyser.DataHandler With {.GStr_Path = mGlob.CurrentPath("", True)}
+            Directory.CreateDirectory(mGlob.RetrieveDataFromConfiguration())
+            If names.Length = 0 Then Return Nothing
+            handler.CheckDb("Archive")
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & handler.DbName("Archive"))
+            For Each name As String In names
+                cn.Execute("insert into [tblArchiveHistory] ([Archive Name],[Exported Date],[ExportPath]) values ('" & name & "','12/15/2026','" & Path.Combine(root, name) & "')")
+            Next
+            Return cn
+        End Function
+
+        ' Delete (DoCleanUp): the selected archive leaves the grid's history table, so the grid no longer
+        ' lists it, and its export folder is deleted; the other archive stays.
         <Fact>
         Public Sub DeleteRemovesTheSelectedArchiveAndItsFolder()
             Dim folder As String = Path.Combine(Path.GetTempPath(), "archive-" & Guid.NewGuid().ToString("N"))
@@ -22,6 +59,63 @@ Namespace ReportSchedulingTests
                 Assert.Equal("C", window.HistoryGrid.Rows(1).Cells(0).Value)
             End Using
             Assert.False(Directory.Exists(folder))
+        End Sub
+
+        ' Refresh after a Delete reloads the history: the archive left is listed.
+        <Fact>
+        Public Sub RefreshAfterDeleteListsTheArchiveLeft()
+            Archives("A", "B").Close()
+            Using window As New NTFSMANAGER.frmHistoryWindow()
+                window.Show()
+                window.HistoryGrid.Rows(0).Selected = True
+                window.DoCleanUp()
+                window.RefreshButton.PerformClick()
+                Assert.Equal(1, window.HistoryGrid.RowCount)
+                Assert.Equal("B", window.HistoryGrid.Rows(0).Cells("Archive Name").Value)
+            End Using
+        End Sub
+
+        ' Clear all empties the history table and the grid.
+        <Fact>
+        Public Sub ClearAllEmptiesTableAndGrid()
+            Dim cn As Object = Archives("A", "B")
+            Using window As New NTFSMANAGER.frmHistoryWindow()
+                window.Show()
+                window.EventId = "ClearEntireHistory"
+                window.Prepare()
+                Assert.Equal(0, window.HistoryGrid.RowCount)
+            End Using
+            Assert.True(cn.Execute("select * from [tblArchiveHistory]").EOF)
+            cn.Close()
+        End Sub
+
+        ' With no archive yet the "no history items" panel shows instead of the grid, and nothing is logged.
+        <Fact>
+        Public Sub NoArchiveShowsTheNoHistoryPanel()
+            Archives()
+            Using window As New NTFSMANAGER.frmHistoryWindow()
+                window.Show()
+                Assert.True(window.EmptyPanel.Visible And Not window.HistoryGrid.Visible)
+            End Using
+            Assert.False(File.Exists(mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)))
+        End Sub
+
+        ' The report list's Down steps from the first archive to the second.
+        <Fact>
+        Public Sub DownStepsFromTheFirstArchiveToTheSecond()
+            Dim table As New DataTable
+            For Each column As String In {"Archive Name", "Exported Date", "ExportPath"}
+                table.Columns.Add(column)
+            Next
+            table.Rows.Add("A", "1", "/none")
+            table.Rows.Add("B", "2", "/none")
+            Using window As New NTFSMANAGER.frmHistoryWindow(), list As New NTFSMANAGER.frmReportForm With {.HistoryWindow = window}
+                window.HistoryGrid.DataSource = table
+                window.HistoryGrid.Rows(0).Selected = True
+                list.Show()
+                list.DownButton.PerformClick()
+                Assert.Equal("B", list.NameValueLabel.Text)
+            End Using
         End Sub
     End Class
 End Namespace

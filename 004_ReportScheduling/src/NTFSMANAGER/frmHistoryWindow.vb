@@ -78,9 +78,9 @@ Public Class frmHistoryWindow
         Try
             ClearArchiveHistory()
             Dim dr As New Object
-            For Each row As DataGridViewRow In HistoryGrid.Rows
-                HistoryGrid.Rows.Remove(row)
-            Next
+            ' Unbinding empties the grid, and hiding it shows the "no history items" panel behind.
+            HistoryGrid.DataSource = Nothing
+            HistoryGrid.Visible = False
             ' Columns are cleared so the next load does not add a second "List of reports" link
             ' column.
             HistoryGrid.Columns.Clear()
@@ -271,10 +271,9 @@ Public Class frmHistoryWindow
 
     Private Sub RefreshToolStripButton_Click(sender As Object, e As EventArgs) Handles RefreshButton.Click
         Try
-            For Each row As DataGridViewRow In HistoryGrid.Rows
-                HistoryGrid.Rows.Remove(row)
-            Next
-            ' Rows and columns are emptied so LoadArchiveHistory rebuilds the grid from scratch.
+            HistoryGrid.DataSource = Nothing
+            ' Rows (by unbinding) and columns are emptied so LoadArchiveHistory rebuilds the grid
+            ' from scratch.
             HistoryGrid.Columns.Clear()
             ' Refresh goes through the same "Start" path as opening the window, progress dialog
             ' included.
@@ -302,11 +301,13 @@ Public Class frmHistoryWindow
                 HistoryGrid.DataSource = ds.Tables("ExportDetails")
                 AddLinkColumn()
                 AddButtonColumn()
+                ' Index 2 is ExportPath, the third column in the SELECT above. Reordering that
+                ' query changes which column is hidden. The link column is appended after it.
+                Me.HistoryGrid.Columns.Item(2).Visible = False
             End If
             DomainTreeHelpers.CloseOLEDBConnection(objConn)
-            ' Index 2 is ExportPath, the third column in the SELECT above. Reordering that query
-            ' changes which column is hidden. The link column is appended after it.
-            Me.HistoryGrid.Columns.Item(2).Visible = False
+            ' With no history the grid gives way to the "no history items" panel behind it.
+            HistoryGrid.Visible = HistoryGrid.RowCount > 0
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadArchiveHistory")

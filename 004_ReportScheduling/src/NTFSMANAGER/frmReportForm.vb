@@ -29,7 +29,7 @@ Public Class frmReportForm
             intCount = sHistoryWindow.HistoryGrid.Rows.Count
             ' The column names "Archive Name", "Exported Date" and "ExportPath" must match the
             ' history grid's columns.
-            If (intIndex > 1 And intIndex <> intCount And intIndex + 1 <> intCount And intIndex + 1 >= 0) Then
+            If (intIndex >= 0 And intIndex <> intCount And intIndex + 1 <> intCount And intIndex + 1 >= 0) Then
                 sHistoryWindow.HistoryGrid.Rows(intIndex + 1).Selected = True
                 NameValueLabel.Text = sHistoryWindow.HistoryGrid.Rows(intIndex + 1).Cells("Archive Name").Value
                 DateValueLabel.Text = sHistoryWindow.HistoryGrid.Rows(intIndex + 1).Cells("Exported Date").Value
