@@ -31,8 +31,11 @@ Namespace ReportSchedulingTests
             handler.CheckDb("Archive")
             Dim cn As Object = CreateObject("ADODB.Connection")
             cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & handler.DbName("Archive"))
+            Dim insert As Object = CreateObject("ADODB.Command")
+            insert.ActiveConnection = cn
+            insert.CommandText = "insert into [tblArchiveHistory] ([Archive Name],[Exported Date],[ExportPath]) values (?,'12/15/2026',?)"
             For Each name As String In names
-                cn.Execute("insert into [tblArchiveHistory] ([Archive Name],[Exported Date],[ExportPath]) values ('" & name & "','12/15/2026','" & Path.Combine(root, name) & "')")
+                insert.Execute(, {name, Path.Combine(root, name)})
             Next
             Return cn
         End Function
