@@ -258,7 +258,7 @@ Namespace Microsoft.Reporting.WinForms
             End Get
         End Property
 
-        ''' <summary>Print layout shows the grid with the page's margins and a border around it.</summary>
+        ''' <summary>Print layout shows the grid with the page's margins and a border around it; either mode renders the report again.</summary>
         Public Sub SetDisplayMode(ByVal mode As DisplayMode)
             m_DisplayMode = mode
             If mode = DisplayMode.PrintLayout Then
@@ -268,6 +268,7 @@ Namespace Microsoft.Reporting.WinForms
                 Padding = New Padding(0)
                 m_Grid.BorderStyle = BorderStyle.None
             End If
+            RefreshReport()
         End Sub
 
         Public Property ZoomMode As ZoomMode

@@ -1,5 +1,5 @@
 ' Tests of 009 Pelvera.ReportViewer: the RDL 2005 definition built for a DataTable, and the CSV and
-' HTML exports of the report's table, through Main as 004 and 003 drive it (no viewer window).
+' HTML exports of the report's table, through Main as 004 and 003 drive it; and the viewer window's Print Layout.
 
 Public Class ReportViewerTests
 
@@ -78,6 +78,24 @@ Public Class ReportViewerTests
         Dim csv = ExportText(m, "csv")
         Assert.Contains("alice", csv)
         Assert.DoesNotContain("carol", csv)
+    End Sub
+
+    ' Print Layout reloads the report and sets the display mode; on and off, the window still shows every row.
+    <Fact>
+    Public Sub PrintLayoutOnAndOffKeepsTheRowsShown()
+        Dim dir = Path.Combine(Path.GetTempPath(), "rvmtest")
+        Directory.CreateDirectory(dir)
+        Dim m As New Main("Test Product", "1.0", "TP", dir, Path.Combine(dir, "err.log"), False, "", 0)
+        m.CreateReportUsingDataTable(Table())
+        Assert.True(m.LoadReportViewer())
+        Using form = DirectCast(GetType(Main).GetField("_frmManager", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m), Form)
+            Dim layout = DirectCast(form.Controls.Find("tsMain", True)(0), ToolStrip).Items("tsMainBtnPrintLayout")
+            Dim grid = form.Controls.Find("rvMain", True)(0).Controls.OfType(Of DataGridView)().Single()
+            layout.PerformClick()
+            Assert.Equal(3, grid.Rows.Count)
+            layout.PerformClick()
+            Assert.Equal(3, grid.Rows.Count)
+        End Using
     End Sub
 
 End Class
