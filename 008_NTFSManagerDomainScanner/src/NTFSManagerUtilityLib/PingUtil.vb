@@ -44,8 +44,8 @@ Public Class PingUtil
     End Function
 
     ''' <summary>
-    ''' Finds the domain a computer belongs to from its DNS name. False when the host does not
-    ''' reply or its name carries no domain.
+    ''' Finds the domain a computer belongs to from its DNS name. Raises an error saying why when
+    ''' the host does not reply or its name carries no domain.
     ''' </summary>
     Public Function GetComputerDomainName(ByVal strComputerName As String, ByVal blnEstablishSession As Boolean, ByVal strUserName As String, ByVal strPassword As String, ByRef strNetbiosDomainName As String) As Boolean
         Dim strHost As String = String.Empty
@@ -56,7 +56,11 @@ Public Class PingUtil
             If strDomain <> String.Empty Then
                 strNetbiosDomainName = strDomain
                 GetComputerDomainName = True
+            Else
+                Err.Raise(1355, "NTFSManagerUtility.PingUtil", "The name of computer " & strComputerName & " carries no domain.")
             End If
+        Else
+            Err.Raise(53, "NTFSManagerUtility.PingUtil", "The computer " & strComputerName & " does not reply.")
         End If
     End Function
 End Class
