@@ -118,7 +118,7 @@ Form_Error:
             If Not IsNothing(oList) Then
                 ' The placeholder is removed before the real children are added. With no torch
                 ' child left, expanding the domain again does not reload it.
-                tvwEnterprise.Nodes.Remove(oParentNode.FirstNode)
+                oParentNode.Nodes.Remove(oParentNode.FirstNode)
                 For iList = 0 To UBound(oList)
                     strComputerName = oList(iList)
                     ' A name in "DOMAIN\NAME" form is shown without its prefix but keeps the full
