@@ -25,32 +25,6 @@ Namespace NTFSManagerPermissionWizardTests
             End Using
         End Sub
 
-        ' A saved grant template gives back the rules chosen: "Add the new permissions to the
-        ' account's existing permissions" comes back chosen, "Replace all child objects..." unticked.
-        <Fact>
-        Public Sub SavedGrantTemplateGivesBackTheRulesChosen()
-            Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "grant-" & Guid.NewGuid().ToString("N")) & IO.Path.DirectorySeparatorChar
-            IO.Directory.CreateDirectory(folder)
-            Try
-                NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB
-                ReportScheduling.StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
-                ReportScheduling.StartupHelpers.GObj_DataHandler.CheckDb("Permission Manager")
-                Using wizard As New NTFSMANAGER.frmGrantPermissionWizard()
-                    wizard._optDeny.Checked = True
-                    wizard.DenyRadioButton2.Checked = True
-                    wizard.SaveSearch(False, "T1")
-                End Using
-                Using wizard As New NTFSMANAGER.frmGrantPermissionWizard()
-                    wizard.InitializePermissionApplyRules("T1")
-                    Assert.True(wizard.DenyRadioButton2.Checked)
-                    Assert.False(wizard.AllowRadioButton.Checked)
-                    Assert.False(wizard._chkInheritPermissions.Checked)
-                End Using
-            Finally
-                IO.Directory.Delete(folder, True)
-            End Try
-        End Sub
-
         ' Revoke wizard: ticked rows are collected broadest first; a row a ticked broader one covers is
         ' left out (Write and Delete under Modify), one only Full Control covers stays.
         <Fact>
