@@ -103,21 +103,25 @@ Namespace ReportSchedulingTests
             Assert.False(File.Exists(mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)))
         End Sub
 
-        ' The report list's Down steps from the first archive to the second.
+        ' The report list's Down and Up step through the archives, and the row stepped to is the only one selected.
         <Fact>
-        Public Sub DownStepsFromTheFirstArchiveToTheSecond()
+        Public Sub DownAndUpStepThroughTheArchivesSelectingOneRow()
             Dim table As New DataTable
             For Each column As String In {"Archive Name", "Exported Date", "ExportPath"}
                 table.Columns.Add(column)
             Next
-            table.Rows.Add("A", "1", "/none")
-            table.Rows.Add("B", "2", "/none")
+            For Each name As String In {"A", "B", "C"}
+                table.Rows.Add(name, "1", "/none")
+            Next
             Using window As New NTFSMANAGER.frmHistoryWindow(), list As New NTFSMANAGER.frmReportForm With {.HistoryWindow = window}
                 window.HistoryGrid.DataSource = table
                 window.HistoryGrid.Rows(0).Selected = True
                 list.Show()
-                list.DownButton.PerformClick()
-                Assert.Equal("B", list.NameValueLabel.Text)
+                For Each stepTo In {(list.DownButton, "B"), (list.DownButton, "C"), (list.UpButton, "B"), (list.UpButton, "A")}
+                    stepTo.Item1.PerformClick()
+                    Assert.Equal(stepTo.Item2, list.NameValueLabel.Text)
+                    Assert.Equal(1, window.HistoryGrid.SelectedRows.Count)
+                Next
             End Using
         End Sub
     End Class

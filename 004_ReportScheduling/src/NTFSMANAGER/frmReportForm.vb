@@ -30,6 +30,7 @@ Public Class frmReportForm
             ' The column names "Archive Name", "Exported Date" and "ExportPath" must match the
             ' history grid's columns.
             If (intIndex >= 0 And intIndex <> intCount And intIndex + 1 <> intCount And intIndex + 1 >= 0) Then
+                sHistoryWindow.HistoryGrid.ClearSelection()
                 sHistoryWindow.HistoryGrid.Rows(intIndex + 1).Selected = True
                 NameValueLabel.Text = sHistoryWindow.HistoryGrid.Rows(intIndex + 1).Cells("Archive Name").Value
                 DateValueLabel.Text = sHistoryWindow.HistoryGrid.Rows(intIndex + 1).Cells("Exported Date").Value
@@ -46,6 +47,7 @@ Public Class frmReportForm
             Dim intIndex As Long = sHistoryWindow.HistoryGrid.SelectedRows(0).Index
             ' Row 0 has no previous row, so stepping up stops at the top of the list.
             If intIndex > 0 And ((intIndex - 1) >= 0) Then
+                sHistoryWindow.HistoryGrid.ClearSelection()
                 sHistoryWindow.HistoryGrid.Rows(intIndex - 1).Selected = True
                 NameValueLabel.Text = sHistoryWindow.HistoryGrid.Rows(intIndex - 1).Cells("Archive Name").Value
                 DateValueLabel.Text = sHistoryWindow.HistoryGrid.Rows(intIndex - 1).Cells("Exported Date").Value
