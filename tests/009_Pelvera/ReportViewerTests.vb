@@ -1,5 +1,5 @@
 ' Tests of 009 Pelvera.ReportViewer: the RDL 2005 definition built for a DataTable, and the CSV and
-' HTML exports of the report's table, through Main as 004 and 003 drive it; and the viewer window's Print Layout.
+' HTML exports of the report's table, through Main as 004 and 003 drive it; and the viewer window's Print Layout and its Export and Report Settings dialogs.
 
 Public Class ReportViewerTests
 
@@ -80,21 +80,47 @@ Public Class ReportViewerTests
         Assert.DoesNotContain("carol", csv)
     End Sub
 
-    ' Print Layout reloads the report and sets the display mode; on and off, the window still shows every row.
-    <Fact>
-    Public Sub PrintLayoutOnAndOffKeepsTheRowsShown()
+    ' The viewer window as 004 opens it: the report built from a table, then LoadReportViewer.
+    Private Shared Function ViewerForm() As Form
         Dim dir = Path.Combine(Path.GetTempPath(), "rvmtest")
         Directory.CreateDirectory(dir)
         Dim m As New Main("Test Product", "1.0", "TP", dir, Path.Combine(dir, "err.log"), False, "", 0)
         m.CreateReportUsingDataTable(Table())
         Assert.True(m.LoadReportViewer())
-        Using form = DirectCast(GetType(Main).GetField("_frmManager", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m), Form)
+        Return DirectCast(GetType(Main).GetField("_frmManager", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m), Form)
+    End Function
+
+    ' Print Layout reloads the report and sets the display mode; on and off, the window still shows every row.
+    <Fact>
+    Public Sub PrintLayoutOnAndOffKeepsTheRowsShown()
+        Using form = ViewerForm()
             Dim layout = DirectCast(form.Controls.Find("tsMain", True)(0), ToolStrip).Items("tsMainBtnPrintLayout")
             Dim grid = form.Controls.Find("rvMain", True)(0).Controls.OfType(Of DataGridView)().Single()
             layout.PerformClick()
             Assert.Equal(3, grid.Rows.Count)
             layout.PerformClick()
             Assert.Equal(3, grid.Rows.Count)
+        End Using
+    End Sub
+
+    ' Export and Report Settings, on either toolbar, dispose their dialog once it has closed, so Mono's
+    ' finalizer never disposes it later.
+    <Fact>
+    Public Sub ExportAndSettingsDialogsAreDisposedOnceClosed()
+        Using form = ViewerForm()
+            For Each button In {"tsMain/tsMainbtnExport", "tsMain/tsMainbtnReportSettings", "tsExtendedMain/btnExport", "tsExtendedMain/btnReportSettings"}
+                Dim names = button.Split("/"c)
+                Dim dialog As Form = Nothing
+                Using closer As New System.Windows.Forms.Timer With {.Interval = 100}
+                    AddHandler closer.Tick, Sub()
+                                                dialog = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Modal)
+                                                If dialog IsNot Nothing Then closer.Stop() : dialog.Close()
+                                            End Sub
+                    closer.Start()
+                    DirectCast(form.Controls.Find(names(0), True)(0), ToolStrip).Items(names(1)).PerformClick()
+                End Using
+                Assert.True(dialog IsNot Nothing AndAlso dialog.IsDisposed, button)
+            Next
         End Using
     End Sub
 

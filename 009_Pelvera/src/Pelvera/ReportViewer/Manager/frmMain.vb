@@ -382,6 +382,7 @@ Namespace Pelvera.ReportViewer.Manager
                 m_ReportManager.WriteToLog(m_ComponentName, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString(), ex.Message)
             Finally
                 If Not expSettings Is Nothing Then
+                    expSettings.Dispose()
                     expSettings = Nothing
                 End If
             End Try
@@ -397,6 +398,7 @@ Namespace Pelvera.ReportViewer.Manager
                 m_ReportManager.WriteToLog(m_ComponentName, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString(), ex.Message)
             Finally
                 If Not reportSettings Is Nothing Then
+                    reportSettings.Dispose()
                     reportSettings = Nothing
                 End If
             End Try
@@ -575,6 +577,7 @@ Namespace Pelvera.ReportViewer.Manager
                 m_ReportManager.WriteToLog(m_ComponentName, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString(), ex.Message)
             Finally
                 If Not expSettings Is Nothing Then
+                    expSettings.Dispose()
                     expSettings = Nothing
                 End If
             End Try
@@ -593,6 +596,7 @@ Namespace Pelvera.ReportViewer.Manager
                 m_ReportManager.WriteToLog(m_ComponentName, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString(), ex.Message)
             Finally
                 If Not reportSettings Is Nothing Then
+                    reportSettings.Dispose()
                     reportSettings = Nothing
                 End If
             End Try
