@@ -1,5 +1,6 @@
-' Tests of 008: DomainProfile's domain-name rules and text import, and a ScanProfile created, read
-' and deleted in a temporary data folder through the stubs/ ADODB and ADOX replacement.
+' Tests of 008: DomainProfile's domain-name rules and text import, a ScanProfile created, read
+' and deleted in a temporary data folder through the stubs/ ADODB and ADOX replacement, and the scan
+' profile manager's dialogs.
 
 Namespace DomainScannerTests
     <Collection("mGlob state")>
@@ -44,16 +45,21 @@ Namespace DomainScannerTests
             Assert.Equal(1, invalid.Count)
         End Sub
 
-        <Fact>
-        Public Sub ScanProfileIsCreatedReadAndDeleted()
+        ' A ScanProfile initialized on the test's data folder.
+        Private Function NewProfile() As ScanProfile
             mGlob.CommonAppDataPath = root
             ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = Path.Combine(root, "data")
             ProductConfiguration.ConfigurationManager.Serialize()
             Directory.CreateDirectory(mGlob.RetrieveDataFromConfiguration())
             ADConnectionManager.BackEndDatabase = 0
 
-            Dim profile As New ScanProfile
-            Assert.True(profile.Initialize(mGlob.CurrentPath("", True), mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True), "2.0"))
+            NewProfile = New ScanProfile
+            Assert.True(NewProfile.Initialize(mGlob.CurrentPath("", True), mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True), "2.0"))
+        End Function
+
+        <Fact>
+        Public Sub ScanProfileIsCreatedReadAndDeleted()
+            Dim profile As ScanProfile = NewProfile()
             Dim hosts As Object = New String() {"CORP\FS1", "CORP\FS2"}
             Assert.True(profile.CreateProfileFromComputerList("Lab", ScanProfile.ScanProfileTypeEnum.spTypeSelectedComputerList, ScanProfile.ScanProfileCreationDispositionEnum.spDispositionCreateNew, hosts))
             ' A second profile of the same name is refused.
@@ -69,6 +75,37 @@ Namespace DomainScannerTests
 
             Assert.True(profile.DeleteProfile("Lab"))
             Assert.False(profile.ScanProfileExists("Lab"))
+        End Sub
+
+        ' New and Edit in the scan profile manager dispose their ScanProfileForm once it has closed. Under
+        ' Mono one left to the finalizer is laid out there with fonts already freed, and the process dies.
+        <Fact>
+        Public Sub ManagerDisposesTheDialogsOfNewAndEdit()
+            Dim profile As ScanProfile = NewProfile()
+            Assert.True(profile.CreateProfileFromComputerList("Lab", ScanProfile.ScanProfileTypeEnum.spTypeSelectedComputerList, ScanProfile.ScanProfileCreationDispositionEnum.spDispositionCreateNew, New String() {"CORP\FS1"}))
+            Dim manager As Object = Activator.CreateInstance(GetType(ScanProfile).Assembly.GetType("ShareSelection.ScanProfileManagerForm"), True)
+            manager.AppPath = mGlob.CurrentPath("", True)
+            manager.ErrorLogFileName = mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
+            manager.ProfileObject = profile
+            manager.Flags = 1
+            Dim dialogs As New List(Of Form)
+            Using closer As New System.Windows.Forms.Timer With {.Interval = 50, .Enabled = True}
+                AddHandler closer.Tick, Sub()
+                                            For Each dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f.GetType().Name = "ScanProfileForm").ToList()
+                                                dialogs.Add(dialog)
+                                                dialog.Close()
+                                            Next
+                                        End Sub
+                manager.Show()
+                ' No window manager raises Activated here, which lists the saved profiles.
+                GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(manager, {EventArgs.Empty})
+                For Each button As String In {"cmdNew", "cmdEdit"}
+                    CType(manager.Controls.Find(button, True)(0), Button).PerformClick()
+                Next
+            End Using
+            Assert.Equal(2, dialogs.Count)
+            Assert.All(dialogs, Sub(dialog) Assert.True(dialog.IsDisposed))
+            manager.Dispose()
         End Sub
     End Class
 End Namespace

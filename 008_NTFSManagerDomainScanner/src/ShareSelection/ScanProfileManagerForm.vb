@@ -241,6 +241,7 @@ ErrorHandler:
             .ProfileObject = ProfileObject
 
             .ShowDialog()
+            .Dispose()
         End With
 
         dialogFrm = Nothing
@@ -278,6 +279,7 @@ ErrorHandler:
             .Flags = Flags
 
             .ShowDialog()
+            .Dispose()
         End With
 
         dialogFrm = Nothing
