@@ -1,6 +1,6 @@
 ' Stands in for the Report Viewer control (Microsoft.Reporting.WinForms.ReportViewer): no report renderer is
-' rebuilt; it shows the DataTable of its LocalReport's first data source in a grid, pages, finds, zooms,
-' sorts and prints that grid, and raises the viewer's events around those steps.
+' rebuilt; it shows the rows of its LocalReport's first data source, as they were when the report was
+' processed, in a grid, pages, finds, zooms, sorts and prints that grid, and raises the viewer's events around those steps.
 
 Namespace Microsoft.Reporting.WinForms
 
@@ -194,7 +194,7 @@ Namespace Microsoft.Reporting.WinForms
             If Not e.Cancel Then RefreshReport()
         End Sub
 
-        ''' <summary>Shows the first data source's table in the grid, between RenderingBegin and RenderingComplete.</summary>
+        ''' <summary>Processes the report: shows a copy of the first data source's rows in the grid, between RenderingBegin and RenderingComplete.</summary>
         Public Sub RefreshReport()
             Dim begin As New CancelEventArgs()
             RaiseEvent RenderingBegin(Me, begin)
@@ -204,7 +204,7 @@ Namespace Microsoft.Reporting.WinForms
                 If Not m_LocalReport.HasDefinition Then Throw New InvalidOperationException("The report definition has not been specified.")
                 Dim table As DataTable = m_LocalReport.ReportTable()
                 If table Is Nothing Then Throw New InvalidOperationException("A data source instance has not been supplied for the data source.")
-                m_Grid.DataSource = table
+                m_Grid.DataSource = table.Copy()
                 m_Message.Visible = False
                 m_Grid.Visible = True
                 m_CurrentPage = 1
@@ -258,7 +258,8 @@ Namespace Microsoft.Reporting.WinForms
             End Get
         End Property
 
-        ''' <summary>Print layout shows the grid with the page's margins and a border around it; either mode renders the report again.</summary>
+        ''' <summary>Print layout shows the grid with the page's margins and a border around it; either mode redraws the rows
+        ''' the report was processed with, and processes a report that has not been yet.</summary>
         Public Sub SetDisplayMode(ByVal mode As DisplayMode)
             m_DisplayMode = mode
             If mode = DisplayMode.PrintLayout Then
@@ -268,7 +269,7 @@ Namespace Microsoft.Reporting.WinForms
                 Padding = New Padding(0)
                 m_Grid.BorderStyle = BorderStyle.None
             End If
-            RefreshReport()
+            If m_Grid.DataSource Is Nothing Then RefreshReport()
         End Sub
 
         Public Property ZoomMode As ZoomMode

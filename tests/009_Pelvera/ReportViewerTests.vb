@@ -81,25 +81,38 @@ Public Class ReportViewerTests
     End Sub
 
     ' The viewer window as 004 opens it: the report built from a table, then LoadReportViewer.
-    Private Shared Function ViewerForm() As Form
+    Private Shared Function ViewerForm(Optional ByRef m As Main = Nothing) As Form
         Dim dir = Path.Combine(Path.GetTempPath(), "rvmtest")
         Directory.CreateDirectory(dir)
-        Dim m As New Main("Test Product", "1.0", "TP", dir, Path.Combine(dir, "err.log"), False, "", 0)
+        m = New Main("Test Product", "1.0", "TP", dir, Path.Combine(dir, "err.log"), False, "", 0)
         m.CreateReportUsingDataTable(Table())
         Assert.True(m.LoadReportViewer())
         Return DirectCast(GetType(Main).GetField("_frmManager", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m), Form)
     End Function
 
-    ' Print Layout reloads the report and sets the display mode; on and off, the window still shows every row.
+    ' Print Layout on reloads the report. With a sort set, an export then sorts the report's table into a new one
+    ' and clears the old; the preview keeps the rows it was processed with, also when Print Layout is turned
+    ' off, and Refresh shows them sorted.
     <Fact>
-    Public Sub PrintLayoutOnAndOffKeepsTheRowsShown()
-        Using form = ViewerForm()
-            Dim layout = DirectCast(form.Controls.Find("tsMain", True)(0), ToolStrip).Items("tsMainBtnPrintLayout")
+    Public Sub SortedExportLeavesTheRowsInThePreview()
+        Dim m As Main = Nothing
+        Using form = ViewerForm(m)
+            Dim generator = GetType(Main).GetProperty("InstRdlGenerator", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m)
+            Dim columns = DirectCast(generator.GetType().GetField("lstTableInitialProperties").GetValue(generator), List(Of ReportStructures.TableProperties))
+            For i = 0 To columns.Count - 1
+                Dim p = columns(i)
+                p.IsSortOnThisColumn = p.ColumnName = "Account" : p.IsSortByAscendingOrder = False
+                columns(i) = p
+            Next
             Dim grid = form.Controls.Find("rvMain", True)(0).Controls.OfType(Of DataGridView)().Single()
+            Dim layout = DirectCast(form.Controls.Find("tsMain", True)(0), ToolStrip).Items("tsMainBtnPrintLayout")
             layout.PerformClick()
+            Assert.Contains("carol", ExportText(m, "csv"))
             Assert.Equal(3, grid.Rows.Count)
             layout.PerformClick()
             Assert.Equal(3, grid.Rows.Count)
+            DirectCast(form.Controls.Find("tsExtendedMain", True)(0), ToolStrip).Items("btnRefresh").PerformClick()
+            Assert.Equal({"carol", "bob", "alice"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(0).Value)).ToArray())
         End Using
     End Sub
 
