@@ -166,6 +166,8 @@ Namespace Microsoft.Reporting.WinForms
 
         Private ReadOnly m_DataSources As New ReportDataSourceCollection()
         Friend Owner As ReportViewer
+        ' The copy of the rows the viewer processed this report with (RefreshReport); renders use it while it stands.
+        Friend Processed As DataTable
 
         Public Sub New()
         End Sub
@@ -176,8 +178,9 @@ Namespace Microsoft.Reporting.WinForms
             End Get
         End Property
 
-        ''' <summary>The DataTable of the first data source (a DataView gives its table).</summary>
+        ''' <summary>The processed rows, else the DataTable of the first data source (a DataView gives its table).</summary>
         Friend Overrides Function ReportTable() As DataTable
+            If Processed IsNot Nothing Then Return Processed
             If m_DataSources.Count = 0 Then Return Nothing
             Dim v As Object = m_DataSources(0).Value
             If TypeOf v Is DataTable Then Return DirectCast(v, DataTable)

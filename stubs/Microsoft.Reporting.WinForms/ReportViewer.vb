@@ -194,7 +194,8 @@ Namespace Microsoft.Reporting.WinForms
             If Not e.Cancel Then RefreshReport()
         End Sub
 
-        ''' <summary>Processes the report: shows a copy of the first data source's rows in the grid, between RenderingBegin and RenderingComplete.</summary>
+        ''' <summary>Processes the report: shows a copy of the first data source's rows in the grid, and its exports render
+        ''' that copy; between RenderingBegin and RenderingComplete.</summary>
         Public Sub RefreshReport()
             Dim begin As New CancelEventArgs()
             RaiseEvent RenderingBegin(Me, begin)
@@ -202,9 +203,11 @@ Namespace Microsoft.Reporting.WinForms
             Dim failure As Exception = Nothing
             Try
                 If Not m_LocalReport.HasDefinition Then Throw New InvalidOperationException("The report definition has not been specified.")
+                m_LocalReport.Processed = Nothing
                 Dim table As DataTable = m_LocalReport.ReportTable()
                 If table Is Nothing Then Throw New InvalidOperationException("A data source instance has not been supplied for the data source.")
-                m_Grid.DataSource = table.Copy()
+                m_LocalReport.Processed = table.Copy()
+                m_Grid.DataSource = m_LocalReport.Processed
                 m_Message.Visible = False
                 m_Grid.Visible = True
                 m_CurrentPage = 1
@@ -269,7 +272,7 @@ Namespace Microsoft.Reporting.WinForms
                 Padding = New Padding(0)
                 m_Grid.BorderStyle = BorderStyle.None
             End If
-            If m_Grid.DataSource Is Nothing Then RefreshReport()
+            If m_LocalReport.Processed Is Nothing Then RefreshReport()
         End Sub
 
         Public Property ZoomMode As ZoomMode

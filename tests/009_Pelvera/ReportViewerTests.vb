@@ -91,8 +91,8 @@ Public Class ReportViewerTests
     End Function
 
     ' Print Layout on reloads the report. With a sort set, an export then sorts the report's table into a new one
-    ' and clears the old; the preview keeps the rows it was processed with, also when Print Layout is turned
-    ' off, and Refresh shows them sorted.
+    ' and clears the old; the preview and a PDF export keep the rows the report was processed with, also when
+    ' Print Layout is turned off, and Refresh shows them sorted.
     <Fact>
     Public Sub SortedExportLeavesTheRowsInThePreview()
         Dim m As Main = Nothing
@@ -109,6 +109,7 @@ Public Class ReportViewerTests
             layout.PerformClick()
             Assert.Contains("carol", ExportText(m, "csv"))
             Assert.Equal(3, grid.Rows.Count)
+            Assert.Contains("carol", ExportText(m, "pdf"))
             layout.PerformClick()
             Assert.Equal(3, grid.Rows.Count)
             DirectCast(form.Controls.Find("tsExtendedMain", True)(0), ToolStrip).Items("btnRefresh").PerformClick()
