@@ -79,7 +79,7 @@ Module AppDefinitions
     ''' This differs from ERROR_ACCESS_IS_DENIED below. The two values are not interchangeable when
     ''' checking a result.
     ''' </summary>
-    Public Const ERROR_ACCESS_DENIED As Int32 = &H80070000
+    Public Const ERROR_ACCESS_DENIED As Int32 = &H80070005
     Public Enum AuthenticationMode
         WindowsAuthentication = 0
         SQLAuthentication = 1
