@@ -617,9 +617,12 @@ DomainDetailsError:
         Try
             ' Only an exception counts as refused access. If the subkey is missing, OpenSubKey
             ' gives Nothing without throwing, and access is still reported as allowed.
-            Dim localKey As Microsoft.Win32.RegistryKey = _
+            Using baseKey As Microsoft.Win32.RegistryKey = _
             Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
-            Microsoft.Win32.RegistryHive.LocalMachine, strHostName).OpenSubKey(Registrypath, False)
+            Microsoft.Win32.RegistryHive.LocalMachine, strHostName)
+                Dim localKey As Microsoft.Win32.RegistryKey = baseKey.OpenSubKey(Registrypath, False)
+                If localKey IsNot Nothing Then localKey.Close()
+            End Using
             AccessAllowed = True
             ' The Catch path has no Return, so the function gives the Boolean default, False,
             ' whenever opening the remote key throws.

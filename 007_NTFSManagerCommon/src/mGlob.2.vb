@@ -30,8 +30,9 @@ ErrHandler:
 
         If aObjRs.state = 1 Then
             aObjRs.Close()
-            If Not (Information.Err().Number = 0) Then
+            If aObjRs.state = 1 Then
                 aObjRs.CancelUpdate()
+                aObjRs.Close()
             End If
         End If
 

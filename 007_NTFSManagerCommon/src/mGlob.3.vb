@@ -190,6 +190,7 @@ Partial Public Module mGlob
             CloseDBConnectionEx(Conn)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "ZapSQLTable")
+            CloseDBConnectionEx(Conn)
         End Try
     End Function
     '------------------------------------------------------------------------------------------------------------

@@ -493,6 +493,7 @@ L0:
 		Call CloseConnection(Lobj_Connection)
 		Return True
 L0:
+		Call CloseConnection(Lobj_Connection)
 		Return False
 	End Function
 	'

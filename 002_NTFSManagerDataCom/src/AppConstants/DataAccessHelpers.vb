@@ -298,10 +298,11 @@ ErrHandle:
 
         If objRecordset.State = 1 Then
             objRecordset.Close()
-            ' Under Resume Next a failed Close leaves Err set. CancelUpdate then drops a pending
-            ' edit that kept the recordset from closing.
-            If Err.Number <> 0 Then
+            ' A failed Close leaves the recordset open. CancelUpdate then drops a pending
+            ' edit that kept the recordset from closing, and Close runs again.
+            If objRecordset.State = 1 Then
                 objRecordset.CancelUpdate()
+                objRecordset.Close()
             End If
         End If
 
@@ -574,10 +575,9 @@ ErrHandle:
             End If
 
             If Err.Number <> 0 Then
-                ' The stored code comes from Marshal.GetHRForLastWin32Error, not from Err.Number.
-                ' varErrorInfo(0) therefore holds an HRESULT, while the description is the error
-                ' text from Err.
-                lngErrNum = Marshal.GetHRForLastWin32Error()
+                ' The stored code is Err.Number, the code raised by ConnectServer, and the
+                ' description is the error text from Err.
+                lngErrNum = Err.Number
                 strErrDesc = Err.Description
                 ReDim varErrorInfo(1)
                 varErrorInfo(0) = lngErrNum
@@ -660,6 +660,7 @@ ErrHandle:
 
 ErrHandle:
         mGlob.WriteToLog(Err.Number, Err.Description, msZModuleName, "Zap")
+        CloseConnection(objConnection)
         Zap = False
     End Function
 
@@ -929,7 +930,7 @@ ErrHandle:
                 If blnWMIOpen = False Then
                     If Not IsNothing(varErrorInfo) Then
 
-                        If ((varErrorInfo(0) = -2147024896) Or (varErrorInfo(0) = -2147217405) Or (-2147024896)) Then
+                        If ((varErrorInfo(0) = -2147024896) Or (varErrorInfo(0) = -2147217405) Or (varErrorInfo(0) = -2147024891)) Then
 
                             If Not (objConnMGR Is Nothing) Then
                                 If objConnMGR.GetConnectionObject(strDomainName, objConnAsInfo) Then
@@ -1076,7 +1077,7 @@ ErrHandle:
                 If blnWMIOpen = False Then
                     If Not IsNothing(varErrorInfo) Then
 
-                        If ((varErrorInfo(0) = -2147024896) Or (varErrorInfo(0) = -2147217405) Or (-2147024896)) Then
+                        If ((varErrorInfo(0) = -2147024896) Or (varErrorInfo(0) = -2147217405) Or (varErrorInfo(0) = -2147024891)) Then
 
                             If Not (objConnMGR Is Nothing) Then
                                 If objConnMGR.GetConnectionObject(strDomainName, objConnAsInfo) Then
@@ -1223,7 +1224,12 @@ ErrHandle:
         Try
             ' Opens HKLM on the remote host and the subkey read-only. Success means no exception
             ' was raised; a missing subkey returns Nothing and still counts as allowed.
-            Dim ref As RegistryKey = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, strHostName).OpenSubKey(Registrypath, False)
+            Dim baseKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, strHostName)
+            Dim ref As RegistryKey = baseKey.OpenSubKey(Registrypath, False)
+            If ref IsNot Nothing Then
+                ref.Close()
+            End If
+            baseKey.Close()
             IsRegistryAccessAllowed = True
             Return IsRegistryAccessAllowed
         Catch ex As Exception
@@ -1478,6 +1484,7 @@ ErrHandle:
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, msZModuleName, "ZapSQLTable")
+            CloseDBConnectionEx(objConnection)
         End Try
         ZapSQLTable = bolRes
     End Function
@@ -1524,7 +1531,7 @@ ErrHandle:
         strErrDesc = Err.Description
         bolRes = False
         mGlob.WriteToLog(Err.Number, Err.Description, msZModuleName, "OpenDBConnectionEx")
-        Resume Next
+        Return bolRes
 
         Return bolRes
 
@@ -1619,7 +1626,7 @@ ErrHandle:
 
         mGlob.WriteToLog(Err.Number, Err.Description, msZModuleName, "OpenRecordsetEx")
         blnRes = False
-        Resume Next
+        Return blnRes
 
         Return blnRes
 
@@ -1644,6 +1651,7 @@ ErrHandle:
                     GoTo error1
                 End If
             End If
+            bolRes = True
 
 error1:
         Catch ex As Exception

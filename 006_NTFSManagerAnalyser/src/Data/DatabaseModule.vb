@@ -927,7 +927,7 @@ eeClose:
         If objRecordset Is Nothing Then Exit Sub
         If (objRecordset.State = 1) Then
             objRecordset.Close()
-            If Err.Number Then
+            If (objRecordset.State = 1) Then
                 objRecordset.CancelUpdate()
             End If
             If (objRecordset.State = 1) Then
@@ -1132,6 +1132,7 @@ eeClose:
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "ZapSQLTable")
+            NTFSManagerCommon.CloseDBConnectionEx(conn)
 
         End Try
 

@@ -211,9 +211,12 @@ ErrOut:
         If Not (objRecordset Is Nothing) Then
             ' A State of 1 is adStateOpen. Only an open recordset is closed.
             If objRecordset.State = 1 Then
+                ' A Close that fails on a pending edit cancels it and closes again.
+                On Error Resume Next
                 objRecordset.Close()
                 If Err.Number Then
                     objRecordset.CancelUpdate()
+                    objRecordset.Close()
                 End If
             End If
         End If
