@@ -97,6 +97,7 @@ Partial Public Class BuiltinReports
         objResult = objGroup.Invoke("members")
         If Not (objResult Is Nothing) Then
             For Each objMember In objResult
+                objGroup.Dispose()
                 objGroup = New DirectoryEntry(objMember)
                 If (objGroup.SchemaClassName = "Group") Then
 
@@ -131,6 +132,7 @@ Partial Public Class BuiltinReports
             Next
         End If
 
+        objGroup.Dispose()
         'Return Value
         Return bfound
     End Function
@@ -214,6 +216,7 @@ Partial Public Class BuiltinReports
                     If place1 <> 0 Then
                         str = Mid((strValue), 1, place1 - 1)
                         onlyname = str
+                        If onlyname = "" Then onlyname = groupname
                         Exit Sub
                     End If
                     If place1 = 0 Then
@@ -393,6 +396,7 @@ Partial Public Class BuiltinReports
         Dim ObjtGroupType As Integer
         Dim objGroup As DirectoryEntry = Nothing
         Dim objSearch As DirectorySearcher = Nothing
+        Dim resColl As SearchResultCollection = Nothing
         Dim bIsExists As Boolean = False
         Dim strGroupPath As String = String.Empty
         Dim strGroupName As String = String.Empty
@@ -423,20 +427,22 @@ Partial Public Class BuiltinReports
                 ' AttributeScopeQuery makes the search run over the objects named in the "member"
                 ' attribute of parentpath, so each result is a group nested directly inside it.
                 objSearch.AttributeScopeQuery = "member"
-                For Each resEnt As SearchResult In objSearch.FindAll()
+                resColl = objSearch.FindAll()
+                For Each resEnt As SearchResult In resColl
                     strGroupName = ""
                     GetGroupTypeFromPath(resEnt.Path, ObjtGroupType)
                     ' Results whose group type comes back as 2 are neither checked nor descended
                     ' into.
                     If ObjtGroupType <> 2 Then
                         bIsExists = CheckDomainControllerMembership(resEnt.Path, strGroup, strGroupName)
+                        Dim iListLen As Integer = Len(strGroupList)
                         If strGroupName <> "" Then
                             strGroupList = strGroupList & "->" & strGroupName
                         End If
                         If bIsExists Then Exit For
                         bIsExists = FilterOnlyGroupsFromGivenGroup(resEnt.Path, strGroup, strGroupList, hashtable)
                         If bIsExists Then Exit For
-                        strGroupList = strGroupList.Replace("->" & strGroupName, "")
+                        If strGroupName <> "" Then strGroupList = strGroupList.Substring(0, iListLen)
                     End If
                 Next
             End If
@@ -445,6 +451,7 @@ Partial Public Class BuiltinReports
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "FilterOnlyGroupsFromGivenGroup")
         Finally
             ' Disposed at every recursion level, including when the search throws.
+            If resColl IsNot Nothing Then resColl.Dispose()
             If objSearch IsNot Nothing Then objSearch.Dispose()
             If objGroup IsNot Nothing Then objGroup.Dispose()
             objGroup = Nothing
@@ -634,6 +641,13 @@ Partial Public Class BuiltinReports
             ' Errors are logged and the accounts read up to that point are returned, so a failure
             ' yields a partial or empty dictionary rather than an exception.
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetSelectedAccounts")
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
+                If oRecordset IsNot Nothing Then Call DataAccessHelpers.CloseRecordset(oRecordset, True)
+                If oConnection IsNot Nothing Then Call DataAccessHelpers.CloseConnection(oConnection)
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
+                If oRecordset IsNot Nothing Then Call DataAccessHelpers.CloseRecordsetEx(oRecordset)
+                If oConnection IsNot Nothing Then Call DataAccessHelpers.CloseDBConnectionEx(oConnection)
+            End If
         End Try
         Return dictAllowList
     End Function
