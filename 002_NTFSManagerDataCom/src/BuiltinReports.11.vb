@@ -26,7 +26,7 @@ Partial Public Class BuiltinReports
             ' Sized from the first call, so the second call can fill the SID.
             Sid = Marshal.AllocHGlobal(cbSid)
             sidSB.EnsureCapacity(cchReferencedDomainName)
-            success = LookupAccountName(systemname, username, Sid, cbSid, cchReferencedDomainName, cchReferencedDomainName, snu)
+            success = LookupAccountName(systemname, username, Sid, cbSid, sidSB, cchReferencedDomainName, snu)
             If success Then
                 If ConvertSidToStringSid(Sid, strSID) Then
                     sid_string = Marshal.PtrToStringAuto(strSID)
@@ -46,7 +46,7 @@ Partial Public Class BuiltinReports
                             success = LookupAccountName(systemname, username, IntPtr.Zero, cbSid, Nothing, cchReferencedDomainName, snu)
                             Sid = Marshal.AllocHGlobal(cbSid)
                             sidSB.EnsureCapacity(cchReferencedDomainName)
-                            success = LookupAccountName(systemname, username, Sid, cbSid, cchReferencedDomainName, cchReferencedDomainName, snu)
+                            success = LookupAccountName(systemname, username, Sid, cbSid, sidSB, cchReferencedDomainName, snu)
                             If success Then
                                 If ConvertSidToStringSid(Sid, strSID) Then
                                     sid_string = Marshal.PtrToStringAuto(strSID)
@@ -389,8 +389,9 @@ Partial Public Class BuiltinReports
                     AdditionalInfo = AdditionalInfo & "Read Permissions#Change Permissions#"
                 End If
             End If
-            ' Unlike the folder version, no dedupe runs after the Administrators rights are
+            ' As in the folder version, a dedupe runs after the Administrators rights are
             ' appended.
+            AdditionalInfo = RemoveRepeatedPermissionsFromString(AdditionalInfo)
             PermissionChar = Split(AdditionalInfo, "#")
             If IsEmptyList(PermissionChar) Then
                 StoreFileSecurity2(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, Whozname, "", _
@@ -521,9 +522,9 @@ Partial Public Class BuiltinReports
     Public Function IsGuestAccount(ByVal usersid As String) As Boolean
         Dim Result As Boolean = False
         Try
-            ' The test is on the text suffix. Any SID string ending in 501 (Guest RID) or 514
+            ' The test is on the last SID component. Any SID string ending in -501 (Guest RID) or -514
             ' (Domain Guests RID) counts as a guest.
-            If usersid.EndsWith("501") Or usersid.EndsWith("514") Then
+            If usersid.EndsWith("-501") Or usersid.EndsWith("-514") Then
                 Result = True
             End If
         Catch ex As Exception

@@ -98,7 +98,7 @@ Partial Public Class BuiltinReports
     ''' </summary>
     Public Declare Function LookupAccountSid Lib "advapi32.dll" Alias "LookupAccountSidA" (ByVal systemName As String, ByVal psid() As Byte, ByVal accountName As String, ByRef cbAccount As Integer, ByVal domainName As String, ByRef cbDomainName As Integer, ByRef use As Integer) As Boolean
 
-    Private Declare Auto Function LookupAccountName Lib "advapi32.dll" (ByVal systemName As String, ByVal accountName As String, ByVal sid As IntPtr, ByRef cbSid As Integer, ByVal referencedDomainName As String, ByRef cbReferencedDomainName As Integer, ByRef use As Integer) As Boolean
+    Private Declare Auto Function LookupAccountName Lib "advapi32.dll" (ByVal systemName As String, ByVal accountName As String, ByVal sid As IntPtr, ByRef cbSid As Integer, ByVal referencedDomainName As Text.StringBuilder, ByRef cbReferencedDomainName As Integer, ByRef use As Integer) As Boolean
 
     ''' <summary>
     ''' The string returned in ptrSid is allocated by the system and must be released with
