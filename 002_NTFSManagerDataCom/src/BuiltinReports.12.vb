@@ -42,7 +42,7 @@ Partial Public Class BuiltinReports
                                 ' Entries lie back to back in one buffer. With an entry size
                                 ' of S bytes, entry i starts at offset i*S, so the third entry
                                 ' is at 2*S.
-                                Dim ptr As New IntPtr(lpBuffer.ToInt32() + pos)
+                                Dim ptr As New IntPtr(lpBuffer.ToInt64() + pos)
                                 Dim member As LOCALGROUP_MEMBERS_INFO_3 = Marshal.PtrToStructure(ptr, _
                                         GetType(LOCALGROUP_MEMBERS_INFO_3))
                                 pos += Marshal.SizeOf(GetType(LOCALGROUP_MEMBERS_INFO_3))
@@ -59,10 +59,11 @@ Partial Public Class BuiltinReports
                 End If
             Else
                 Dim pos As Integer = 0
+                NetApiBufferFree(lpBuffer)
                 nStatus = NetGroupGetUsers(ServerName, GroupName, 0, lpBuffer, -1, entriesread, totalentries, Nothing)
                 If nStatus = 0 Then
                     For i As Integer = 0 To entriesread - 1
-                        Dim ptr As New IntPtr(lpBuffer.ToInt32() + pos)
+                        Dim ptr As New IntPtr(lpBuffer.ToInt64() + pos)
                         Dim member As LOCALGROUP_MEMBERS_INFO_3 = Marshal.PtrToStructure(ptr, _
                                 GetType(LOCALGROUP_MEMBERS_INFO_3))
                         pos += Marshal.SizeOf(GetType(LOCALGROUP_MEMBERS_INFO_3))
@@ -107,10 +108,11 @@ Partial Public Class BuiltinReports
                             ' buffer is not examined.
                             If tempgroupname = "Users" Then
                                 ismember = True
+                                NetApiBufferFree(lpBuffer)
                                 Exit Try
                             Else
                                 For i As Integer = 0 To entriesread - 1
-                                    ptr = New IntPtr(lpBuffer.ToInt32() + pos)
+                                    ptr = New IntPtr(lpBuffer.ToInt64() + pos)
                                     memberinfo = Marshal.PtrToStructure(ptr, _
                                            GetType(LOCALGROUP_USERS_INFO_0))
                                     pos += Marshal.SizeOf(GetType(LOCALGROUP_USERS_INFO_0))
@@ -130,14 +132,16 @@ Partial Public Class BuiltinReports
                     End If    ' End Registry Access Check
                 End If
             Else
+                NetApiBufferFree(lpBuffer)
                 nStatus = NetUserGetLocalGroups(Servername, username, 0, 1, lpBuffer, 1024, entriesread, totalentries)
                 If nStatus = 0 Then
                     If tempgroupname = "Users" Then
                         ismember = True
+                        NetApiBufferFree(lpBuffer)
                         Exit Try
                     Else
                         For i As Integer = 0 To entriesread - 1
-                            ptr = New IntPtr(lpBuffer.ToInt32() + pos)
+                            ptr = New IntPtr(lpBuffer.ToInt64() + pos)
                             memberinfo = Marshal.PtrToStructure(ptr, _
                                    GetType(LOCALGROUP_USERS_INFO_0))
                             pos += Marshal.SizeOf(GetType(LOCALGROUP_USERS_INFO_0))
@@ -320,11 +324,11 @@ Partial Public Class BuiltinReports
                 End If
                 result = True
             End If
-            DataAccessHelpers.CloseSQLConnection(SQLConn, True)
         Catch ex As Exception
             result = False
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderPropertiesInSQL")
         Finally                             ' Code that always executes
+            DataAccessHelpers.CloseSQLConnection(SQLConn, True)
             SQLConn = Nothing
             sqlCommand = Nothing
             tmpVal = Nothing
@@ -362,10 +366,10 @@ Partial Public Class BuiltinReports
                 End If
                 result = True
             End If
-            DataAccessHelpers.CloseSQLConnection(SQLConn, True)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderSecuritySQL")
         Finally                             ' Code that always executes
+            DataAccessHelpers.CloseSQLConnection(SQLConn, True)
             SQLConn = Nothing
             sqlCommand = Nothing
             tmpVal = Nothing
@@ -404,11 +408,11 @@ Partial Public Class BuiltinReports
                 End If
                 result = True
             End If
-            DataAccessHelpers.CloseSQLConnection(SQLConn, True)
         Catch ex As Exception
             result = False
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFilePropertiesSQL")
         Finally                             ' Code that always executes
+            DataAccessHelpers.CloseSQLConnection(SQLConn, True)
             SQLConn = Nothing
             sqlCommand = Nothing
             tmpVal = Nothing
@@ -442,10 +446,10 @@ Partial Public Class BuiltinReports
                 End If
                 result = True
             End If
-            DataAccessHelpers.CloseSQLConnection(SQLConn, True)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFileSecuirtySQl")
         Finally                             ' Code that always executes
+            DataAccessHelpers.CloseSQLConnection(SQLConn, True)
             SQLConn = Nothing
             sqlCommand = Nothing
             FSSelectString = Nothing
@@ -511,10 +515,10 @@ Partial Public Class BuiltinReports
                 End If
                 InsertBulkFolderSecuritySQL = True
             End If
-            DataAccessHelpers.CloseSQLConnection(SQLConn, True)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "InsertBulkFolderSecuritySQL")
         Finally                             ' Code that always executes
+            DataAccessHelpers.CloseSQLConnection(SQLConn, True)
             SQLConn = Nothing
             sqlCommand = Nothing
             tmpVal = Nothing
