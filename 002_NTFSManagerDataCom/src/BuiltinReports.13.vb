@@ -63,6 +63,8 @@ Partial Public Class BuiltinReports
         Finally
             'Destroy All buffers
 
+            If mssqlcmd IsNot Nothing Then mssqlcmd.Dispose()
+            If sqlconRM IsNot Nothing Then sqlconRM.Dispose()
             sqlconRM = Nothing
             mssqlcmd = Nothing
 
