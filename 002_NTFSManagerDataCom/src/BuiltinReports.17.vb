@@ -129,6 +129,20 @@ Partial Public Class BuiltinReports
             End If
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreSearchBasicPermission")
+            If SQLRsDB IsNot Nothing Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    AppConstants.DataAccessHelpers.CloseRecordset(SQLRsDB, True)
+                Else
+                    AppConstants.DataAccessHelpers.CloseRecordsetEx(SQLRsDB)
+                End If
+            End If
+            If SQLCmdDB IsNot Nothing Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    AppConstants.DataAccessHelpers.CloseConnection(SQLCmdDB)
+                Else
+                    AppConstants.DataAccessHelpers.CloseDBConnectionEx(SQLCmdDB)
+                End If
+            End If
         End Try
     End Sub
 

@@ -140,6 +140,8 @@ Partial Public Class BuiltinReports
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreSearchAdvancedPermissions")
+            If objRst IsNot Nothing Then DataAccessHelpers.CloseRecordset(objRst, True)
+            If objconn IsNot Nothing Then DataAccessHelpers.CloseConnection(objconn)
         End Try
     End Sub
     Private Function CreateFolderSearchBulkInsertQuery(ByVal CustomTableName As String, ByVal HostName As String, ByVal ShareName As String, ByVal FolderName As String, ByVal FolderPath As String, ByVal AccountsearchType As String, ByVal Permissions As String, ByVal AdditionalPermissions As String, ByVal Sid As String, ByVal Acessrights As String, ByVal Inherited As String, ByVal ObjectType As String, ByRef arroutput As List(Of String), ByVal BasicPermissions As String, ByVal fileSize As String, ByVal ExtraPermissions As String, ByVal blnExtraPermissions As Boolean) As Boolean
