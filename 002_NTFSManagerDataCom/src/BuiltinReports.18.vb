@@ -575,12 +575,7 @@ Partial Public Class BuiltinReports
                         StoreSearchProperties = True
                     End If
 
-                    ' The recordset is closed before the connection it was opened on.
-                    Call DataAccessHelpers.CloseRecordset(oRs, True)
-
                 End If
-
-                Call DataAccessHelpers.CloseConnection(oConn)
 
             Else
 
@@ -592,6 +587,9 @@ Partial Public Class BuiltinReports
             StoreSearchProperties = False
             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreSearchProperties")
         Finally
+            ' The recordset is closed before the connection it was opened on.
+            If oRs IsNot Nothing Then Call DataAccessHelpers.CloseRecordset(oRs, True)
+            If oConn IsNot Nothing Then Call DataAccessHelpers.CloseConnection(oConn)
             oConn = Nothing
             oRs = Nothing
             strFolderPath = Nothing
@@ -644,13 +642,12 @@ Partial Public Class BuiltinReports
                 StoreSearchPropertiesInSQL = True
             End If
 
-            ' Called whether or not the connection opened.
-            Call DataAccessHelpers.CloseSQLConnection(oConn, True)
-
         Catch ex As Exception
             StoreSearchPropertiesInSQL = False
             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreSearchPropertiesInSQL")
         Finally
+            ' Called whether or not the connection opened.
+            Call DataAccessHelpers.CloseSQLConnection(oConn, True)
             oConn = Nothing
             oCmd = Nothing
             strFolderPath = Nothing

@@ -218,10 +218,10 @@ Partial Public Class BuiltinReports
                 End If
                 blnSuccess = True
             End If
-            DataAccessHelpers.CloseSQLConnection(ObjConnsql, True)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "InsertSearchBulkFolderSecuritySQL")
         Finally
+            DataAccessHelpers.CloseSQLConnection(ObjConnsql, True)
             ObjConnsql = Nothing
             sqlCmd = Nothing
             pathDatalLen = Nothing
