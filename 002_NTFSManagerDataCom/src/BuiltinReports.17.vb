@@ -107,11 +107,12 @@ Partial Public Class BuiltinReports
                         SQLRsDB.CancelUpdate()
                         NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreSearchbasicpermissions-Storedata")
 
+                    Else
+                        ' The row is written only here. A failure in Update goes to the outer
+                        ' Catch.
+                        SQLRsDB.Update()
+                        Status = True
                     End If
-                    ' The row is written only here. A failure in Update goes to the outer
-                    ' Catch.
-                    SQLRsDB.Update()
-                    Status = True
                 End If
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                     AppConstants.DataAccessHelpers.CloseRecordset(SQLRsDB, True)

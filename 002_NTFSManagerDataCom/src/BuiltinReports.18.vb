@@ -570,9 +570,10 @@ Partial Public Class BuiltinReports
                             oRs.CancelUpdate()
                             StoreSearchProperties = False
                             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreSearchProperties-RecordSetStore")
+                        Else
+                            oRs.Update()
+                            StoreSearchProperties = True
                         End If
-                        oRs.Update()
-                        StoreSearchProperties = True
                     End If
 
                 End If

@@ -120,9 +120,10 @@ Partial Public Class BuiltinReports
                                 blnSuccess = False
                                 objRst.CancelUpdate()
                                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreSearchAdvancedPermissions-Storedata")
+                            Else
+                                objRst.Update()
+                                blnSuccess = True
                             End If
-                            objRst.Update()
-                            blnSuccess = True
                         End If
                         DataAccessHelpers.CloseRecordset(objRst, True)
                     End If

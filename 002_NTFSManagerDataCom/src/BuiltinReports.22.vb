@@ -319,17 +319,20 @@ Partial Public Class BuiltinReports
                                 blnStored = False
                                 adoRs.CancelUpdate()
                                 WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreSearchCompactedPermissions-Storedata")
+                            Else
+                                adoRs.Update()
+                                blnStored = True
                             End If
-                            adoRs.Update()
-                            blnStored = True
                         End If
                         ' Close This Recordset
                         Dim DeleteFile As Boolean = True
                         DataAccessHelpers.CloseRecordset(adoRs, DeleteFile)
+                        blnOpenRS = False
                     End If
 
                     ' The connection is closed even when the recordset failed to open.
                     DataAccessHelpers.CloseConnection(adoCon)
+                    blnOpen = False
 
                 ElseIf ADConnectionManager.BackEndDatabase = 1 Then
                     Dim QueryList As New List(Of String)
@@ -363,6 +366,8 @@ Partial Public Class BuiltinReports
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreSearchCompactedPermissions")
+            If blnOpenRS Then DataAccessHelpers.CloseRecordset(adoRs, True)
+            If blnOpen Then DataAccessHelpers.CloseConnection(adoCon)
         End Try
     End Sub
 

@@ -267,10 +267,10 @@ Partial Public Class BuiltinReports
                             m_adoRecordSet.CancelUpdate()
                             StoreBasicFolderProperties = False
                             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderProperties-RecordSetStore")
+                        Else
+                            m_adoRecordSet.Update()
+                            StoreBasicFolderProperties = True
                         End If
-
-                        m_adoRecordSet.Update()
-                        StoreBasicFolderProperties = True
 
                     End If
 
@@ -434,10 +434,10 @@ Partial Public Class BuiltinReports
                             StoreBasicFolderSecurity = False
                             mobjAdoRecordset.CancelUpdate()
                             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderSecurity-Storedata")
+                        Else
+                            mobjAdoRecordset.Update()
+                            StoreBasicFolderSecurity = True
                         End If
-
-                        mobjAdoRecordset.Update()
-                        StoreBasicFolderSecurity = True
 
                     End If
 

@@ -351,9 +351,10 @@ Partial Public Class BuiltinReports
                             objRecordSet.CancelUpdate()
                             StoreBasicFileProperties = False
                             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFileProperties-recorsetstore")
+                        Else
+                            objRecordSet.Update()
+                            StoreBasicFileProperties = True
                         End If
-                        objRecordSet.Update()
-                        StoreBasicFileProperties = True
                     End If
                     DataAccessHelpers.CloseRecordset(objRecordSet, True)
                 End If
@@ -455,9 +456,10 @@ Partial Public Class BuiltinReports
                             StoreBasicFileSecurity = False
                             objRecordSet.CancelUpdate()
                             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFileSecurity(Storedata)")
+                        Else
+                            objRecordSet.Update()
+                            StoreBasicFileSecurity = True
                         End If
-                        objRecordSet.Update()
-                        StoreBasicFileSecurity = True
                     End If
                     DataAccessHelpers.CloseRecordset(objRecordSet, True)
                 End If

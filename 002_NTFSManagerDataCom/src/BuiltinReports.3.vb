@@ -327,11 +327,12 @@ Partial Public Class BuiltinReports
                             Access = False
                             RecordSetObj.CancelUpdate()
                             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderSecuirty-Storedata")
+                        Else
+                            RecordSetObj.Update()
+                            ' True is reported once Update returns. If Update throws, the Catch
+                            ' leaves the result False.
+                            Access = True
                         End If
-                        RecordSetObj.Update()
-                        ' True is reported once Update returns. If Update throws, the Catch
-                        ' leaves the result False.
-                        Access = True
                     End If
                     ' The recordset is closed even when opening it failed, and the connection
                     ' is always closed after it.
@@ -381,9 +382,10 @@ Partial Public Class BuiltinReports
                             RecordSetObj.CancelUpdate()
                             Stored = False
                             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderProperties-RecordSetStore")
+                        Else
+                            RecordSetObj.Update()
+                            Stored = True
                         End If
-                        RecordSetObj.Update()
-                        Stored = True
                     End If
                     DataAccessHelpers.CloseRecordset(RecordSetObj, True)
                 End If

@@ -536,10 +536,10 @@ Partial Public Class BuiltinReports
                             rsStoreData.CancelUpdate()
                             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFileSecuirty(Storedata)")
 
+                        Else
+                            rsStoreData.Update()
+                            RecordAdd = True
                         End If
-
-                        rsStoreData.Update()
-                        RecordAdd = True
 
                     End If
 
@@ -604,10 +604,10 @@ Partial Public Class BuiltinReports
                             StoreFileProperties = False
                             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFileProperties-RecorStore")
 
+                        Else
+                            rsStoreData.Update()
+                            StoreFileProperties = True
                         End If
-
-                        rsStoreData.Update()
-                        StoreFileProperties = True
 
 
                     End If
