@@ -274,11 +274,7 @@ Partial Public Class BuiltinReports
 
                     End If
 
-                    DataAccessHelpers.CloseRecordset(m_adoRecordSet, True)
-
                 End If
-
-                DataAccessHelpers.CloseConnection(objAdoConnection)
 
             Else
                 StoreBasicFolderProperties = StoreBasicFolderPropertiesInSql(strPermissionTableName, strHostName, strShareName, strFolderName, strFolderPath, strOwnerName, strFolderType, strOwnerdomainName)
@@ -288,6 +284,8 @@ Partial Public Class BuiltinReports
             StoreBasicFolderProperties = False
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderProperties")
         Finally
+            If m_adoRecordSet IsNot Nothing Then DataAccessHelpers.CloseRecordset(m_adoRecordSet, True)
+            If objAdoConnection IsNot Nothing Then DataAccessHelpers.CloseConnection(objAdoConnection)
             objAdoConnection = Nothing
             m_adoRecordSet = Nothing
             strFolderPathOne = Nothing
@@ -355,12 +353,11 @@ Partial Public Class BuiltinReports
 
             End If
 
-            DataAccessHelpers.CloseSQLConnection(objSqlConnection, True)
-
         Catch sysExc As Exception
             StoreBasicFolderPropertiesInSql = False
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderPropertiesInSQL")
         Finally
+            DataAccessHelpers.CloseSQLConnection(objSqlConnection, True)
             objSqlConnection = Nothing
             objsqlCommand = Nothing
             strFolderPathOne = Nothing
@@ -441,11 +438,8 @@ Partial Public Class BuiltinReports
 
                     End If
 
-                    DataAccessHelpers.CloseRecordset(mobjAdoRecordset, True)
-
                 End If
 
-                DataAccessHelpers.CloseConnection(mobjAdoConnection)
             Else
 
                 StoreBasicFolderSecurity = StoreBasicFolderSecurityInSql(strPermissionTableName, strHostName, strShareName, strFolderName, _
@@ -457,6 +451,8 @@ Partial Public Class BuiltinReports
         Catch sysExc As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderSecurity")
         Finally
+            If mobjAdoRecordset IsNot Nothing Then DataAccessHelpers.CloseRecordset(mobjAdoRecordset, True)
+            If mobjAdoConnection IsNot Nothing Then DataAccessHelpers.CloseConnection(mobjAdoConnection)
             mobjAdoConnection = Nothing
             mobjAdoRecordset = Nothing
             strFolderPathOne = Nothing
@@ -536,11 +532,10 @@ Partial Public Class BuiltinReports
 
             End If
 
-            DataAccessHelpers.CloseSQLConnection(objSqlConnection, True)
-
         Catch sysExc As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFolderSecuritySQL")
         Finally
+            DataAccessHelpers.CloseSQLConnection(objSqlConnection, True)
             objSqlConnection = Nothing
             objSqlCommand = Nothing
             strFolderPathOne = Nothing
