@@ -299,7 +299,7 @@ Partial Public Class BuiltinReports
         If Not directoryEntries Is Nothing Then
             For Each subdirectory In directoryEntries
                 If Not _cancelTextBox Is Nothing Then
-                    If Not String.IsNullOrEmpty(_cancelTextBox.Text) Then
+                    If Not String.IsNullOrEmpty(_cancelTextBox.Text.Trim()) Then
                         _cancelRequested = True
                         Exit Sub
                     End If
@@ -365,6 +365,8 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             StoreBasicFileProperties = False
             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFileProperties")
+            If Not objRecordSet Is Nothing Then DataAccessHelpers.CloseRecordset(objRecordSet, True)
+            If Not ObjConnection Is Nothing Then DataAccessHelpers.CloseConnection(ObjConnection)
         Finally
             ObjConnection = Nothing
             objRecordSet = Nothing
@@ -413,6 +415,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             StoreBasicFilePropertiesSQL = False
             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFilePropertiesSQL")
+            If Not con Is Nothing Then DataAccessHelpers.CloseSQLConnection(con, True)
         Finally
             con = Nothing
             command = Nothing
@@ -469,6 +472,8 @@ Partial Public Class BuiltinReports
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFileSecuirty")
+            If Not objRecordSet Is Nothing Then DataAccessHelpers.CloseRecordset(objRecordSet, True)
+            If Not objConnection Is Nothing Then DataAccessHelpers.CloseConnection(objConnection)
         Finally
             objConnection = Nothing
             objRecordSet = Nothing

@@ -887,7 +887,7 @@ PrepareReportError:
         If fileEntriesDirectory IsNot Nothing Then
             For Each fileNameDirectory In fileEntriesDirectory
                 If Not _cancelTextBox Is Nothing Then
-                    If _cancelTextBox.Text <> "" Then _cancelRequested = True
+                    If Not String.IsNullOrEmpty(_cancelTextBox.Text.Trim()) Then _cancelRequested = True
                 End If
                 If fileNameDirectory <> "" Then
                     If _cancelRequested = False Then
@@ -985,7 +985,7 @@ PrepareReportError:
         If fileEntriesDirectory IsNot Nothing Then
             For Each fileNameDirectory In fileEntriesDirectory
                 If Not _cancelTextBox Is Nothing Then
-                    If _cancelTextBox.Text <> "" Then _cancelRequested = True
+                    If Not String.IsNullOrEmpty(_cancelTextBox.Text.Trim()) Then _cancelRequested = True
                 End If
                 If fileNameDirectory <> "" Then
                     If _cancelRequested = False Then
