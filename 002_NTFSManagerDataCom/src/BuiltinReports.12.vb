@@ -103,7 +103,7 @@ Partial Public Class BuiltinReports
                 If DataAccessHelpers.CheckSessionStatus(Servername, IsInteractive) Then
                     If DataAccessHelpers.IsRegistryAccessAllowed(Servername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") = True Then
                         nStatus = NetUserGetLocalGroups(Servername, username, 0, 1, lpBuffer, 1024, entriesread, totalentries)
-                        If nStatus = 0 Then
+                        If nStatus = 0 OrElse nStatus = 234 Then
                             ' For "Users", any successful lookup counts as membership and the
                             ' buffer is not examined.
                             If tempgroupname = "Users" Then
@@ -134,7 +134,7 @@ Partial Public Class BuiltinReports
             Else
                 NetApiBufferFree(lpBuffer)
                 nStatus = NetUserGetLocalGroups(Servername, username, 0, 1, lpBuffer, 1024, entriesread, totalentries)
-                If nStatus = 0 Then
+                If nStatus = 0 OrElse nStatus = 234 Then
                     If tempgroupname = "Users" Then
                         ismember = True
                         NetApiBufferFree(lpBuffer)

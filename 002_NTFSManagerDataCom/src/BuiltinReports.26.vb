@@ -56,7 +56,9 @@ Partial Public Class BuiltinReports
             AppConstants.DataAccessHelpers.CloseSQLConnection(ObjConnection, True)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreBasicFileSecuirtySQL")
+            AppConstants.DataAccessHelpers.CloseSQLConnection(ObjConnection, True)
         Finally
+            If objCommand IsNot Nothing Then objCommand.Dispose()
             ObjConnection = Nothing
             objCommand = Nothing
             BasicFileReports = Nothing
@@ -118,6 +120,7 @@ Partial Public Class BuiltinReports
                 End If
 
                 ' Group membership 
+                BuffString.Length = 0
                 If IncludeMembership = True And ConvertedAccountName <> UNKNOWN_ACCOUNT Then
 
                     ' The buffer is emptied for every ACE so one account's groups never carry
@@ -196,12 +199,12 @@ Partial Public Class BuiltinReports
             If nStatus = 5 Then
                 If CheckSessionStatus(strServername, IsInteractive) AndAlso IsRegistryAccessAllowed(strServername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") Then
                     nStatus = NetUserGetLocalGroups(strServername, strUserName, 0, 1, bufptr, 1024, dwentriesread, dwTotalentries)
-                    If nStatus = 0 Then
+                    If nStatus = 0 OrElse nStatus = 234 Then
                         For i As Integer = 0 To dwentriesread - 1
                             ' Entries are packed as fixed-size structures from bufptr, so
                             ' entry i sits at i * Marshal.SizeOf bytes. For example, with an
                             ' 8-byte entry the third one starts at bufptr + 16.
-                            Dim iterator As IntPtr = New System.IntPtr(bufptr.ToInt32() + arraysize)
+                            Dim iterator As IntPtr = New System.IntPtr(bufptr.ToInt64() + arraysize)
                             struct_typeLocal = DirectCast(Marshal.PtrToStructure(iterator, GetType(LOCALGROUP_USERS_INFO_0)), LOCALGROUP_USERS_INFO_0)
                             arraysize += Marshal.SizeOf(GetType(LOCALGROUP_USERS_INFO_0))
                             If Not listBuiltingroups.Contains(struct_typeLocal.GroupName) Then listBuiltingroups.Add(struct_typeLocal.GroupName)
@@ -210,10 +213,9 @@ Partial Public Class BuiltinReports
                     End If
                 End If
             Else
-                nStatus = NetUserGetLocalGroups(strServername, strUserName, 0, 1, bufptr, 1024, dwentriesread, dwTotalentries)
-                If nStatus = 0 Then
+                If nStatus = 0 OrElse nStatus = 234 Then
                     For i As Integer = 0 To (dwentriesread - 1)
-                        Dim iterator As IntPtr = New System.IntPtr(bufptr.ToInt32() + arraysize)
+                        Dim iterator As IntPtr = New System.IntPtr(bufptr.ToInt64() + arraysize)
                         struct_typeLocal = DirectCast(Marshal.PtrToStructure(iterator, GetType(LOCALGROUP_USERS_INFO_0)), LOCALGROUP_USERS_INFO_0)
                         arraysize += Marshal.SizeOf(GetType(LOCALGROUP_USERS_INFO_0))
                         If Not listBuiltingroups.Contains(struct_typeLocal.GroupName) Then listBuiltingroups.Add(struct_typeLocal.GroupName)
@@ -235,6 +237,7 @@ Partial Public Class BuiltinReports
         Dim propertyNames() As String
         Dim result As SearchResult
         Dim resultEntry As DirectoryEntry
+        Dim results As SearchResultCollection = Nothing
         Dim UserMemberGroups As List(Of String) = New List(Of String)()
         Try
 
@@ -258,7 +261,8 @@ Partial Public Class BuiltinReports
                             ' samaccountname and memberof. memberof lists direct memberships
                             ' as distinguished names.
                             Objsearch = New DirectorySearcher(Objentry, "(objectclass=*)", propertyNames)
-                            For Each result In Objsearch.FindAll()
+                            results = Objsearch.FindAll()
+                            For Each result In results
                                 For Each groupmember As String In result.Properties("memberof")
                                     resultEntry = New DirectoryEntry()
                                     If _hasRights Then
@@ -275,6 +279,7 @@ Partial Public Class BuiltinReports
                                     ElseIf Not UserMemberGroups.Contains(groupmember) Then
                                         UserMemberGroups.Add(groupmember)
                                     End If
+                                    resultEntry.Dispose()
                                 Next
                             Next
                         End If
@@ -286,6 +291,9 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetMembershipForUserFromDC")
         Finally
+            If results IsNot Nothing Then results.Dispose()
+            If Objsearch IsNot Nothing Then Objsearch.Dispose()
+            If Objentry IsNot Nothing Then Objentry.Dispose()
             Objsearch = Nothing
             Objentry = Nothing
         End Try
@@ -405,7 +413,7 @@ Partial Public Class BuiltinReports
                         ' On a miss the "->MemberName" segment added above is taken out again,
                         ' so the next sibling group is tried from the parent's path rather
                         ' than after a dead end.
-                        TraversalPath = TraversalPath.Replace("->" & MemberName, "")
+                        If MemberName <> "" Then TraversalPath = TraversalPath.Replace("->" & MemberName, "")
                     End If
                 Next
             End If
@@ -490,7 +498,7 @@ Partial Public Class BuiltinReports
                     nStatus = NetGroupGetUsers(ServerName, LocalGroupName, 0, bufptr, -1, dwentriesread, dwTotalentries, resumeHandle)
                     If nStatus = 0 Then
                         For i As Integer = 0 To dwentriesread - 1
-                            Dim iterator As IntPtr = New System.IntPtr(bufptr.ToInt32() + arraysize)
+                            Dim iterator As IntPtr = New System.IntPtr(bufptr.ToInt64() + arraysize)
                             struct_typeMember = DirectCast(Marshal.PtrToStructure(iterator, GetType(LOCALGROUP_MEMBERS_INFO_3)), LOCALGROUP_MEMBERS_INFO_3)
                             arraysize += Marshal.SizeOf(GetType(LOCALGROUP_MEMBERS_INFO_3))
                             ' Names already in the list are not added again, so duplicates in
@@ -502,10 +510,9 @@ Partial Public Class BuiltinReports
                 End If
             Else
                 arraysize = 0
-                nStatus = NetGroupGetUsers(ServerName, LocalGroupName, 0, bufptr, -1, dwentriesread, dwTotalentries, resumeHandle)
                 If nStatus = 0 Then
                     For i As Integer = 0 To dwentriesread - 1
-                        Dim iterator As IntPtr = New System.IntPtr(bufptr.ToInt32() + arraysize)
+                        Dim iterator As IntPtr = New System.IntPtr(bufptr.ToInt64() + arraysize)
                         struct_typeMember = DirectCast(Marshal.PtrToStructure(iterator, GetType(LOCALGROUP_MEMBERS_INFO_3)), LOCALGROUP_MEMBERS_INFO_3)
                         arraysize += Marshal.SizeOf(GetType(LOCALGROUP_MEMBERS_INFO_3))
                         If Not GroupMembers.Contains(struct_typeMember.strname) Then GroupMembers.Add(struct_typeMember.strname)
