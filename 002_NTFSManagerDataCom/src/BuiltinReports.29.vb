@@ -248,10 +248,13 @@ Partial Public Class BuiltinReports
                     End If
                     SearchForAuditAdvancedPermissions(FailureInheritedPerms, FailureNotInheritedPerms, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, FAILURE, strFoldername, strShareFolderName, strServerName, ItemObjectType, FailureInheritedExtraPerms, FailureNotInheritedExtraPerms)
                 End If
-                ' The ALL entries are gathered into the Failure lists. When IsFailure is also
-                ' set, those lists already hold the failure permissions, so the ALL call below
-                ' receives both sets merged.
+                ' The ALL entries are gathered into the Failure lists. Fresh lists are used
+                ' here, so failure permissions gathered above are not carried into the ALL call.
                 If IsAll Then
+                    FailureInheritedPerms = New List(Of String)
+                    FailureNotInheritedPerms = New List(Of String)
+                    FailureInheritedExtraPerms = New List(Of String)
+                    FailureNotInheritedExtraPerms = New List(Of String)
                     If ExistingBasicPermDict.ContainsKey(SearchObjectSID + ALL) Then
                         ExistingBasicPermDict.TryGetValue(SearchObjectSID + ALL, strBasicPerm)
                         If Not String.IsNullOrEmpty(strBasicPerm) Then
@@ -456,8 +459,6 @@ Partial Public Class BuiltinReports
                     End If
 
                 ' Same sequence again, using the $ALL and $ALLNI keys and the ALL_ONLY label.
-                ' The basic lists received here may include failure permissions gathered by
-                ' the caller.
                 Case ALL
                     If AdvancedPermissions.Count > 0 Then
                         If HoldingAdvancePerms.ContainsKey(strCurrentSID + ALL) Then
