@@ -258,6 +258,7 @@ Partial Public Class BuiltinReports
         ' Passes the connection string to the ARKInfo component. The COM object is released
         ' right after.
         objARKInfo.Conn(pstrConnString)
+        InitializeArkConnection = True
         objARKInfo = Nothing
         RsObj = Nothing
         ConnObj = Nothing
@@ -344,6 +345,8 @@ Partial Public Class BuiltinReports
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderSecuirty")
+            If RecordSetObj IsNot Nothing Then DataAccessHelpers.CloseRecordset(RecordSetObj, True)
+            If ConnectionObj IsNot Nothing Then DataAccessHelpers.CloseConnection(ConnectionObj)
         Finally
             ConnectionObj = Nothing
             RecordSetObj = Nothing
@@ -398,6 +401,8 @@ Partial Public Class BuiltinReports
             ' Any failure while storing is logged and reported as False.
             Stored = False
             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderProperties")
+            If RecordSetObj IsNot Nothing Then DataAccessHelpers.CloseRecordset(RecordSetObj, True)
+            If ConnectionObj IsNot Nothing Then DataAccessHelpers.CloseConnection(ConnectionObj)
         Finally
             ConnectionObj = Nothing
             RecordSetObj = Nothing
