@@ -114,7 +114,7 @@ Partial Public Class BuiltinReports
         Dim objExistingInheritList As New List(Of String)
         Dim objNonExistingInheritList As New List(Of String)
 
-        ' The four audit lists below are shared by the failure pass and the all pass.
+        ' The four audit lists below are filled by the failure pass; the all pass starts them anew.
         Dim objExistingAuditList As New List(Of String)
         Dim objNonExistingAuditList As New List(Of String)
 
@@ -250,10 +250,13 @@ Partial Public Class BuiltinReports
                     ''''''''''''''''''''''''''''''''''advanced permissions'''''''''''''''''''''''''''''''''
                     SearchAllItemsForAuditAdvancedPermissions(objExistingAuditList, objExistingAuditInheritList, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, FAILURE, strShareName, strShareFolderName, strServerName, objectType, objNonExistingAuditList, objNonExistingAuditInheritList)
                 End If
-                ' The all pass adds to the same four audit lists the failure pass filled and does
-                ' not clear them first. When failure and all are both selected, the all rows also
-                ' carry the failure permissions.
+                ' The all pass starts from fresh audit lists, so its rows carry only the all
+                ' permissions, even when failure and all are both selected.
                 If IsAll Then
+                    objExistingAuditList = New List(Of String)
+                    objNonExistingAuditList = New List(Of String)
+                    objExistingAuditInheritList = New List(Of String)
+                    objNonExistingAuditInheritList = New List(Of String)
                     ' search for ALL, 
                     ''''''''''''''''''''''''Basic Permissions'''''''''''''''''''''''''''''''''''''''
                     If ExistingBasicPermDict.ContainsKey(SearchObjectSID & ALL) Then
@@ -456,7 +459,7 @@ Partial Public Class BuiltinReports
                     If IsThis = True Or IsThisAndSubFolderAndFiles = True Then
                         If PresentBaseInheritedPermissions.Count > 0 Then
                             If Not blnSuccess Then
-                                StoreCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, lstAdvancedExistingNotInheritPerms, lstAdvancedExistingInheritPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.DENY_ONLY, BuiltinReports.YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
+                                StoreCompactedPermissions(Username, strShareName, strShareFolderName, strFolderPath, strServerName, lstAdvancedExistingNotInheritPerms, lstAdvancedExistingInheritPerms, PresentBaseInheritedPermissions, PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, BuiltinReports.YES, ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                             End If
                         End If
                     End If
