@@ -128,10 +128,10 @@ Partial Public Class BuiltinReports
                                                           ItemObejectType, NOTINHERITED, PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True) 'write the report
                     End If
                     
-                ' The following Case handles the case for Failure/Deny. 
+                ' The following Case handles the case for Failure.
                 Case BuiltinReports.FAILURE ' Similar Steps followed in Failure as succes
-                    If HoldingAdvancePerms.ContainsKey(strCurrentSID & BuiltinReports.DENY) Then
-                        HoldingAdvancePerms.TryGetValue(strCurrentSID & BuiltinReports.DENY, AdvancedPermission)
+                    If HoldingAdvancePerms.ContainsKey(strCurrentSID & BuiltinReports.FAILURE) Then
+                        HoldingAdvancePerms.TryGetValue(strCurrentSID & BuiltinReports.FAILURE, AdvancedPermission)
 
 
 
@@ -608,7 +608,7 @@ Partial Public Class BuiltinReports
                         StoreCompactedPermissions(Username, strShareName, strShareFolderName,
                                                         strFolderPath, strServerName,
                                                         addtionalInherited, addtionalNotInherited, PresentBaseInheritedPermissions,
-                                                        PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.DENY_ONLY, YES,
+                                                        PresentBaseNotInheritedPermissions, strCurrentSID, BuiltinReports.FAILURE_ONLY, YES,
                                                         ObjectType, "I", PresentBaseInheritedExtraPermisions, PresentBaseNotInheritedExtraPermisions, True)
                     End If
 
