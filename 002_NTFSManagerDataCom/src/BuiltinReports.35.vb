@@ -137,6 +137,10 @@ Partial Public Class BuiltinReports
                     SearchForAuditAdvancedAllPermissions(listFailureMatchedPermissions, listFailureMatchedPermissionsNI, ExistingAdvancedPermsDict, strUserName, strFolderpath, SearchObjectSID, BuiltinReports.FAILURE, strFoldername, strShareFolderName, strServerName, ItemObjectType, ListFailureExtraPermissions, ListFailureExtraPermissionsNI)
                 End If
                 If IsAll Then
+                    listFailureMatchedPermissions = New List(Of String)
+                    listFailureMatchedPermissionsNI = New List(Of String)
+                    ListFailureExtraPermissions = New List(Of String)
+                    ListFailureExtraPermissionsNI = New List(Of String)
                     If ExistingBasicPermDict.ContainsKey(SearchObjectSID & BuiltinReports.ALL) Then
                         Call ExistingBasicPermDict.TryGetValue(SearchObjectSID & BuiltinReports.ALL, StrExistingPermStrings)
                         If Not String.IsNullOrEmpty(StrExistingPermStrings) Then
