@@ -77,9 +77,10 @@ Partial Public Class BuiltinReports
                 End If
                 ' Tokens are appended in a fixed order, so this exact text appears only when every
                 ' check above passed. None of the tokens tests Synchronize or
-                ' DeleteSubdirectoriesAndFiles, so a mask that lacks them but earns every token is
-                ' still reported as Full Control.
-                If String.Equals(strAccessMaskString, "R-W-X-D-P-O-L-M") Then
+                ' DeleteSubdirectoriesAndFiles, so the latter is also required before a mask that
+                ' earns every token is reported as Full Control. Synchronize is not: a deny Full
+                ' Control entry is stored without it.
+                If String.Equals(strAccessMaskString, "R-W-X-D-P-O-L-M") AndAlso (strAccessMask And System.Security.AccessControl.FileSystemRights.DeleteSubdirectoriesAndFiles) = System.Security.AccessControl.FileSystemRights.DeleteSubdirectoriesAndFiles Then
                     strAccessMaskVal += "Full Control"
                     ' Exit Try skips the Else branch; the function still returns through the
                     ' Return at the end.
