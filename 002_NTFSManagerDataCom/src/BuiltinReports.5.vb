@@ -124,6 +124,7 @@ Partial Public Class BuiltinReports
             strUserPath = Nothing
             strBuiltinLocalAdminPath = Nothing
             strDomainName = Nothing
+            If ChildEntry IsNot Nothing Then ChildEntry.Dispose()
             ChildEntry = Nothing
         End Try
         Return blnResult
@@ -235,6 +236,8 @@ Partial Public Class BuiltinReports
             End If
         Catch ObjEx As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetMembershipForLocalGroups")
+        Finally
+            If ChildEntry IsNot Nothing Then ChildEntry.Dispose()
         End Try
         Return blnResult
     End Function
@@ -330,6 +333,7 @@ Partial Public Class BuiltinReports
             blnStatus = False
             _hasRights = False
         Finally
+            If objDIR IsNot Nothing Then objDIR.Dispose()
             objDIR = Nothing
         End Try
         Return blnStatus
@@ -575,6 +579,7 @@ Partial Public Class BuiltinReports
                         strUserPath = Trim(strUserPath.Replace(strLdapprefix, ""))
                         strMachinePath = strLdapprefix + strUserPath
                         strMachinePath = strMachinePath.Replace("\", "/")
+                        objMember = False
                         objMember = objADEntery.Invoke("ismember", New Object() {strMachinePath})
                         If objMember = True Then
                             blnResult = True
@@ -665,6 +670,7 @@ Partial Public Class BuiltinReports
                             ' Local machine users go through CheckLocalMemberShip with the
                             ' server-qualified path. All other users use ismember with the WinNT
                             ' path.
+                            objMember = False
                             If IslocalMachineuser(strUserPAth) = False Then
                                 objMember = objADEntery.Invoke("ismember", New Object() {strMachinePath})
                             Else
@@ -676,6 +682,7 @@ Partial Public Class BuiltinReports
                                 ' A local group is appended to the path only when the user is
                                 ' found directly in it.
                                 strtraversedpath = strtraversedpath + "->" + objADEntery.Name
+                                objADEntery.Dispose()
                                 Exit For
                             Else
                                 Dim strSubGroupPath As String = String.Empty
@@ -685,6 +692,7 @@ Partial Public Class BuiltinReports
 
                                     If IsNestedGroupMember(strSubGroupPath, strUserPAth, strtraversedpath) Then
                                         blnResult = True
+                                        objADEntery.Dispose()
                                         Exit For
                                     End If
                                 Else
@@ -695,6 +703,7 @@ Partial Public Class BuiltinReports
 
                                     blnResult = GetUserMembershipFromDCgroups(strSubGroupPath, strUserPAth, strtraversedpath)
                                     If blnResult = True Then
+                                        objADEntery.Dispose()
                                         Exit For
                                     End If
                                 End If
@@ -709,6 +718,7 @@ Partial Public Class BuiltinReports
                             strtraversedpath = strtraversedpath + "->" + strCompleteGroupPath
                             blnResult = GetUserMembershipFromDCgroups(strCompleteGroupPath, strUserPAth, strtraversedpath)
                             If blnResult = True Then
+                                objADEntery.Dispose()
                                 Exit For
                             Else
                                 strtraversedpath = strtraversedpath.Replace("->" + strCompleteGroupPath, "")
@@ -717,6 +727,7 @@ Partial Public Class BuiltinReports
 
 
                     End If
+                    objADEntery.Dispose()
                 Next
             End If
         End If
