@@ -121,7 +121,8 @@ Partial Public Class BuiltinReports
         Try
             strEffectiveRights = ""
             ' The trailing "#" makes the split yield one empty entry, and AddSplittedEntries adds
-            ' that to the list as well.
+            ' that to the list as well. The folder list drops it again, so no empty right is
+            ' emitted.
             strTotalRights = "Traverse Folder / Execute File#" & _
                                 "List Folder / Read Data#" & _
                                 "Read Attributes#" & _
@@ -141,6 +142,7 @@ Partial Public Class BuiltinReports
             For Each strPermission In arrFolderPermission
                 If strPermission = "Full Control" Then
                     Call AddSplittedEntries(strTotalRights, listFolderPermission)
+                    listFolderPermission.Remove("")
                     strPermission = Nothing
                 End If
                 ' In VB, comparing a String with Nothing also matches "", so empty segments and a
@@ -349,9 +351,11 @@ Partial Public Class BuiltinReports
 
             ' With several matches the last path is kept. With no match strLDAPGroupPath stays as
             ' the caller passed it, so the caller must preset it.
-            For Each searchResult In SearchResults.FindAll()
-                strLDAPGroupPath = searchResult.Path
-            Next
+            Using groupResults As SearchResultCollection = SearchResults.FindAll()
+                For Each searchResult In groupResults
+                    strLDAPGroupPath = searchResult.Path
+                Next
+            End Using
 
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetGroupPathInDomainController")
@@ -405,9 +409,11 @@ Partial Public Class BuiltinReports
 
             ' The last match wins, and with no match strLDAPUserPath stays as the caller passed
             ' it.
-            For Each searchResult In SearchResults.FindAll()
-                strLDAPUserPath = searchResult.Path
-            Next
+            Using userResults As SearchResultCollection = SearchResults.FindAll()
+                For Each searchResult In userResults
+                    strLDAPUserPath = searchResult.Path
+                Next
+            End Using
 
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetUserPathInDomainController")
@@ -477,7 +483,7 @@ Partial Public Class BuiltinReports
                 sErrorDesc = "The operation was cancelled by the user"
             ElseIf p_nrError = 1203 Then
                 sErrorDesc = "Network Error"
-            ElseIf p_nrError = -2147024896 Then
+            ElseIf p_nrError = 5 Then
                 sErrorDesc = "Access is denied"
             Else
                 sErrorDesc = " Net Connection Failed"
@@ -517,8 +523,9 @@ Partial Public Class BuiltinReports
                 ' DirectoryEntry binds lazily, so reading Guid forces a bind with the entered
                 ' credentials. A failed bind throws, result stays False, the cached credentials
                 ' are not replaced and the credentials are never confirmed.
-                Dim winEntry As New DirectoryEntry("WinNT://" & strResource, strDomainName, strDomainController)
-                domainCtrler = winEntry.Guid.ToString()
+                Using winEntry As New DirectoryEntry("WinNT://" & strResource, strDomainName, strDomainController)
+                    domainCtrler = winEntry.Guid.ToString()
+                End Using
                 result = True
                 EntredUsername = strDomainName
                 EnteredPassword = strDomainController
