@@ -559,6 +559,8 @@ Partial Public Class BuiltinReports
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFileSecuirty")
+            If rsStoreData IsNot Nothing Then DataAccessHelpers.CloseRecordset(rsStoreData, True)
+            If Conn IsNot Nothing Then DataAccessHelpers.CloseConnection(Conn)
         Finally
             Conn = Nothing
             rsStoreData = Nothing
@@ -624,6 +626,8 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             StoreFileProperties = False
             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFileProperties")
+            If rsStoreData IsNot Nothing Then DataAccessHelpers.CloseRecordset(rsStoreData, True)
+            If Conn IsNot Nothing Then DataAccessHelpers.CloseConnection(Conn)
 
         Finally
             Conn = Nothing
