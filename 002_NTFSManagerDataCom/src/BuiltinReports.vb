@@ -781,6 +781,7 @@ PrepareReportError:
 
                 If Err.Number <> 0 Then
                     NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, BuiltInReportTitle, "ProcessDirectory")
+                    Err.Clear()
 
                 End If
             Next fileName
@@ -833,6 +834,7 @@ PrepareReportError:
 
                 If Err.Number <> 0 Then
                     NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, BuiltInReportTitle, "ProcessDirectoryForAudit")
+                    Err.Clear()
 
                 End If
             Next fileName
