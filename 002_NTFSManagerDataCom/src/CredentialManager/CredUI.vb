@@ -174,7 +174,10 @@ Public Class CredUI
         Dim resvalue As Boolean = False
         Dim resValue1 As Boolean
         Try
-            regOpen = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, strHostName).OpenSubKey(Registrypath, False)
+            Using baseKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, strHostName)
+                regOpen = baseKey.OpenSubKey(Registrypath, False)
+                If regOpen IsNot Nothing Then regOpen.Close()
+            End Using
             resvalue = True
             resValue1 = resvalue
         Catch ex As Exception
