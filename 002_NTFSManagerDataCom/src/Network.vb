@@ -46,7 +46,7 @@ Public Class Network
                 ByRef lpTotalEntries As Integer, ByRef resume_handle As Integer) As Integer
 
     Private Declare Auto Function NetApiBufferFree Lib "netapi32.dll" (
-                  ByRef lpBuffer As IntPtr) As Long
+                  ByVal lpBuffer As IntPtr) As Long
 
     Private Declare Auto Function NetApiBufferFree Lib "Netapi32.dll" (
                 ByVal lpBuffer As Integer) As Integer
@@ -114,7 +114,7 @@ Public Class Network
                         serverInfo = CType(Marshal.PtrToStructure(pNetServerEnumBuf, GetType(ServerInfo100)), ServerInfo100)
                         DomainNames(i) = serverInfo.sv100_name
                         pNetServerEnumBuf =
-                            New IntPtr(pNetServerEnumBuf.ToInt32 +
+                            New IntPtr(pNetServerEnumBuf.ToInt64 +
                                        Marshal.SizeOf(serverInfo))
                     Next
 
@@ -159,6 +159,7 @@ Public Class Network
         Dim ResumeHandle As IntPtr
         Dim pNetServerEnumBuf As IntPtr
         Dim i As Integer
+        Dim pDomainName As IntPtr = IntPtr.Zero
         Const PreferedMaxLength As Integer = -1
         Dim nRetValNetServerEnum As Integer
         Dim nFunctionErrorCode As Integer = ERROR_SUCCESS
@@ -166,7 +167,8 @@ Public Class Network
             NetServerEnumBuf = Nothing
             ' Level 101 matches ServerInfo101. The domain name is copied to unmanaged memory
             ' because the declaration takes an IntPtr.
-            nRetValNetServerEnum = NetServerEnum(ResumeHandle, 101, NetServerEnumBuf, PreferedMaxLength, EntriesRead, TotalEntries, intServerType, Marshal.StringToHGlobalAuto(strDomainName), IntPtr.Zero)
+            pDomainName = Marshal.StringToHGlobalAuto(strDomainName)
+            nRetValNetServerEnum = NetServerEnum(ResumeHandle, 101, NetServerEnumBuf, PreferedMaxLength, EntriesRead, TotalEntries, intServerType, pDomainName, IntPtr.Zero)
             If nRetValNetServerEnum = 0 OrElse nRetValNetServerEnum = ERROR_MORE_DATA Then
                 Try
                     ReDim Preserve ServerNames(EntriesRead - 1)
@@ -178,7 +180,7 @@ Public Class Network
                         ' return value.
                         ServerNames(i) = serverInfo.sv101_name.ToString
                         pNetServerEnumBuf =
-                            New IntPtr(pNetServerEnumBuf.ToInt32 +
+                            New IntPtr(pNetServerEnumBuf.ToInt64 +
                                        Marshal.SizeOf(serverInfo))
                     Next
                 Catch e As Exception
@@ -193,6 +195,7 @@ Public Class Network
             If IntPtr.Zero <> NetServerEnumBuf Then
                 Call NetApiBufferFree(NetServerEnumBuf)
             End If
+            Marshal.FreeHGlobal(pDomainName)
         End Try
         GetServersInDomain_Internal = nFunctionErrorCode
     End Function
@@ -251,10 +254,10 @@ Public Class Network
                 Dim iter As IntPtr
 
                 ' Set up variables for pointer arithmetic.
-                Dim iterPos As Integer
+                Dim iterPos As Long
                 Dim shiType As Type = GetType(ShareInfo2)
                 Dim size As Integer = Marshal.SizeOf(shiType)
-                iterPos = bufPtr.ToInt32()
+                iterPos = bufPtr.ToInt64()
                 ShareCollection = New List(Of String)
                 ' Copy the share names into the collection.
                 While sharesRead < entriesRead

@@ -625,7 +625,7 @@ Partial Public Class PermissionManager
     ''' Buffers filled by NetShareEnum and NetShareGetInfo belong to the network API and are
     ''' released through this call.
     ''' </summary>
-    Private Declare Unicode Function NetApiBufferFree Lib "netapi32.dll" (ByRef buffer As System.IntPtr) As Long
+    Private Declare Unicode Function NetApiBufferFree Lib "netapi32.dll" (ByVal buffer As System.IntPtr) As Long
 
     ''' <summary>
     ''' Returns 0 on success. When more entries remain, repeating the call with the same
