@@ -295,7 +295,7 @@ Partial Public Class PermissionManager
             ' the next lines.
             sAllPermissions = CollectPermissionNames(oRights)
             sSuperPermissions = MapBasicRights(sAllPermissions)
-            sBasicPermissions = CollectPermissionNames(CType(sAllPermissions, FileSystemRights))
+            sBasicPermissions = CollectPermissionNames(oRights)
         Catch Excp As Exception
             '==== Add Error Message to List of Previous Error =======
             IsErrorFreeStatus = False
@@ -559,6 +559,7 @@ Partial Public Class PermissionManager
             ' Uses the type code set by the lookup. If the lookup never set it, it stays 0 and
             ' maps to an empty type.
             GetSidUsage(lngUse, sidtype)
+            TranslateAccountSid = (iAccountSize <> 0)
 
         Catch Excp As Exception
             '==== Add Error Message to List of Previous Error =======
@@ -634,12 +635,18 @@ Partial Public Class PermissionManager
                 bEnable = DataAccessHelpers.OpenConnection(oConnection, CurrentPath(sCAPTableName, True))
                 ' oConnection is declared As Object, so Execute is bound at run time. A wrong
                 ' connection type only fails here and is caught below.
-                oConnection.Execute(sSqlCommand)
-                DataAccessHelpers.CloseConnection(oConnection)
+                Try
+                    oConnection.Execute(sSqlCommand)
+                Finally
+                    DataAccessHelpers.CloseConnection(oConnection)
+                End Try
             Else
                 bEnable = DataAccessHelpers.OpenDBConnectionEx(oConnection, "NTFSSecurityManager-" & My.Computer.Name)
-                oConnection.Execute(sSqlCommand)
-                DataAccessHelpers.CloseDBConnectionEx(oConnection)
+                Try
+                    oConnection.Execute(sSqlCommand)
+                Finally
+                    DataAccessHelpers.CloseDBConnectionEx(oConnection)
+                End Try
             End If
         Catch Excp As Exception
             '==== Add Error Message to List of Previous Error =======
