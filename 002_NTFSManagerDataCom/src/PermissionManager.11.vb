@@ -43,6 +43,14 @@ Partial Public Class PermissionManager
                 ErrorDescription.Add(Err.Description)
             End If
             mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "ZapDataTable")
+            ' Closed only after the error is recorded: the close helpers clear Err.
+            If oDBconnection IsNot Nothing Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
+                    AppConstants.DataAccessHelpers.CloseConnection(oDBconnection)
+                Else
+                    AppConstants.DataAccessHelpers.CloseDBConnectionEx(oDBconnection)
+                End If
+            End If
         End Try
     End Sub
 
@@ -234,7 +242,7 @@ Partial Public Class PermissionManager
     Public Sub RemoveInheritance()
         Try
             For Each listobjectSelectionPath As String In Me.SharedFolderList
-                SetStausTextnew(Me._currentPath2, "", "Removing inheritance from this object's parent...", "")
+                SetStausTextnew(listobjectSelectionPath, "", "Removing inheritance from this object's parent...", "")
                 Me.RemoveSelectedShareInheritance(listobjectSelectionPath)
             Next
         Catch ex As Exception
@@ -305,7 +313,7 @@ Partial Public Class PermissionManager
             If (0 = retVal) AndAlso (entriesread > 0) Then
 
                 Dim iter As Integer = 0
-                Dim intBufPtr As Integer = BufPtr.ToInt32()
+                Dim intBufPtr As Long = BufPtr.ToInt64()
                 Dim structtype As Type = IIf(2 = level, _
                 GetType(SHARE_INFO_2), GetType(SHARE_INFO_1))
 
@@ -533,7 +541,7 @@ line1:
 
                 ErrorDescription.Add(Err.Description)
             End If
-            mGlob.WriteToLog(Err.Number, Err.Description, "RemoveAdvancedEmptyRightsAccountfromFile", "DataCom-Permission Manager")
+            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveAdvancedEmptyRightsAccountfromFile")
         End Try
 
     End Sub
