@@ -225,7 +225,7 @@ Partial Public Class PermissionManager
                     End If
                 End If
             Next
-            If IslocalDrive = True Then
+            If IslocalDrive = False Then
                 ApplyInheritanceToPath(strSharedFolder, _inheritanceEnabled)
             End If
         Catch objException As Exception
