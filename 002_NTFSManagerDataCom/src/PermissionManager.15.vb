@@ -427,34 +427,42 @@ Partial Public Class PermissionManager
         Me.ShareDescentdetails.Clear()
         Try
             For Each Sharepath In Me.SharedFolderList
+                Try
 
-                If System.IO.Directory.Exists(Sharepath) Then
-                    Dim objDirInfo As String() = System.IO.Directory.GetDirectories(Sharepath)
-                    Dim objFileInfo As String() = System.IO.Directory.GetFiles(Sharepath)
+                    If System.IO.Directory.Exists(Sharepath) Then
+                        Dim objDirInfo As String() = System.IO.Directory.GetDirectories(Sharepath)
+                        Dim objFileInfo As String() = System.IO.Directory.GetFiles(Sharepath)
 
-                    ' True when the folder has at least one subfolder or file; an empty folder is
-                    ' stored as False.
-                    If objDirInfo.Length > 0 Then
-                        Me.ShareDescentdetails.add(True, Sharepath)
+                        ' True when the folder has at least one subfolder or file; an empty
+                        ' folder is stored as False.
+                        If objDirInfo.Length > 0 Then
+                            Me.ShareDescentdetails.add(True, Sharepath)
 
-                    ElseIf objFileInfo.Length > 0 Then
-                        Me.ShareDescentdetails.add(True, Sharepath)
+                        ElseIf objFileInfo.Length > 0 Then
+                            Me.ShareDescentdetails.add(True, Sharepath)
+
+                        Else
+                            Me.ShareDescentdetails.add(False, Sharepath)
+
+                        End If
+
+                    ElseIf System.IO.File.Exists(Sharepath) Then
 
                     Else
-                        Me.ShareDescentdetails.add(False, Sharepath)
+                        Me.IsErrorFreeStatus = False
+                        If Not ErrorDescription.Contains(Sharepath & " not found") Then
+                            ErrorDescription.Add(Sharepath & " not found")
+                        End If
 
+                        mGlob.WriteToLog(Err.Number, Sharepath & " not found", "DataCom-Permission Manager", "collectShareDescendentDetails")
                     End If
-
-                ElseIf System.IO.File.Exists(Sharepath) Then
-
-                Else
+                Catch ex As Exception
                     Me.IsErrorFreeStatus = False
-                    If Not ErrorDescription.Contains(Sharepath & " not found") Then
-                        ErrorDescription.Add(Sharepath & " not found")
+                    If Not ErrorDescription.Contains(Err.Description) Then
+                        ErrorDescription.Add(Err.Description)
                     End If
-
-                    mGlob.WriteToLog(Err.Number, Sharepath & " not found", "DataCom-Permission Manager", "collectShareDescendentDetails")
-                End If
+                    mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "collectShareDescendentDetails")
+                End Try
             Next
 
         Catch ex As Exception
@@ -493,14 +501,18 @@ Partial Public Class PermissionManager
             Else
                 Me.IsErrorFreeStatus = False
 
-                If Not ErrorDescription.Contains(_currentPath2 & " not found") Then
-                    ErrorDescription.Add(_currentPath2 & " not found")
+                If Not ErrorDescription.Contains(Folderpath & " not found") Then
+                    ErrorDescription.Add(Folderpath & " not found")
                 End If
-                mGlob.WriteToLog(Err.Number, _currentPath2 & " not found", "DataCom-Permission Manager", "CollectFolderDescendantDetails")
+                mGlob.WriteToLog(Err.Number, Folderpath & " not found", "DataCom-Permission Manager", "CollectFolderDescendantDetails")
 
             End If
 
         Catch ex As Exception
+            Me.IsErrorFreeStatus = False
+            If Not ErrorDescription.Contains(Err.Description) Then
+                ErrorDescription.Add(Err.Description)
+            End If
 
             mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "CollectFolderDescendantDetails")
         End Try
@@ -573,8 +585,8 @@ Partial Public Class PermissionManager
         Catch ex As Exception
             Me.IsErrorFreeStatus = False
 
-            If Not ErrorDescription.Contains(_currentPath2 & " not found") Then
-                ErrorDescription.Add(_currentPath2 & " not found")
+            If Not ErrorDescription.Contains(Err.Description) Then
+                ErrorDescription.Add(Err.Description)
             End If
 
             mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "ApplyPermissiontoshare")
@@ -692,9 +704,9 @@ Partial Public Class PermissionManager
 
                     Else
                         Me.IsErrorFreeStatus = False
-                        Me.ErrorDescription.Add("Unable to add the account " + _accountName + " to the directory " + pathdir + " permission list")
+                        Me.ErrorDescription.Add("Unable to add the account " + Me.CopyPermission.Items(_itemIndex).Text + " to the directory " + pathdir + " permission list")
 
-                        mGlob.WriteToLog(Err.Number, "Unable to add the account " + _accountName + " to the directory " + pathdir + " permission list", "DataCom-Permission Manager", "ApplynewPermissiontoDirectory")
+                        mGlob.WriteToLog(Err.Number, "Unable to add the account " + Me.CopyPermission.Items(_itemIndex).Text + " to the directory " + pathdir + " permission list", "DataCom-Permission Manager", "ApplynewPermissiontoDirectory")
 
                     End If
                 End If

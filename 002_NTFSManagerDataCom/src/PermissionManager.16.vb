@@ -72,8 +72,8 @@ Partial Public Class PermissionManager
                         AddPermissionToFile(oAccessRule, _fileSecurity, orginfo)
                     Else
                         IsErrorFreeStatus = False
-                        ErrorDescription.Add("Unable to add the account " & _accountName & " to the directory " & Sharepath & " permission list")
-                        WriteToLog(Err().Number, "Unable to add the account " & _accountName & " to the directory " & Sharepath & " permission list", "DataCom-Permission Manager",
+                        ErrorDescription.Add("Unable to add the account " & CopyPermission.Items(_itemIndex).Text & " to the directory " & Sharepath & " permission list")
+                        WriteToLog(Err().Number, "Unable to add the account " & CopyPermission.Items(_itemIndex).Text & " to the directory " & Sharepath & " permission list", "DataCom-Permission Manager",
                                    "ApplynewPermissiontoDirectory")
                     End If
                 End If
@@ -190,8 +190,8 @@ Partial Public Class PermissionManager
                         AddPermissionToDirectory(oAccessRule, _directorySecurity, orginfo)
                     Else
                         IsErrorFreeStatus = False
-                        ErrorDescription.Add("Unable to add the account " & _accountName & " to the directory " & Sharepath & " permission list")
-                        WriteToLog(Err().Number, "Unable to add the account " & _accountName & " to the directory " & Sharepath & " permission list", "DataCom-Permission Manager",
+                        ErrorDescription.Add("Unable to add the account " & CopyPermission.Items(_itemIndex).Text & " to the directory " & Sharepath & " permission list")
+                        WriteToLog(Err().Number, "Unable to add the account " & CopyPermission.Items(_itemIndex).Text & " to the directory " & Sharepath & " permission list", "DataCom-Permission Manager",
                                    "ApplynewPermissiontoDirectory")
                     End If
                 End If
