@@ -212,9 +212,10 @@ Partial Public Class PermissionManager
         Dim returnString As String = String.Empty
         Dim provisionPages As StringBuilder = New StringBuilder()
         Dim extrahead As String = String.Empty
+        Dim rspace As Runspace = Nothing
         Try
 
-            Dim rspace As Runspace = RunspaceFactory.CreateRunspace
+            rspace = RunspaceFactory.CreateRunspace
             rspace.Open()
             ' The folder path is passed as a runspace variable, not pasted into the script text,
             ' so quotes, spaces or $ in a path are never parsed as PowerShell.
@@ -284,6 +285,8 @@ Partial Public Class PermissionManager
             End If
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "APPlyCAP")
 
+        Finally
+            If rspace IsNot Nothing Then rspace.Close()
         End Try
 
 
@@ -301,9 +304,10 @@ Partial Public Class PermissionManager
         Dim returnString As String = String.Empty
         Dim provisionPages As StringBuilder = New StringBuilder()
         Dim extrahead As String = String.Empty
+        Dim rspace As Runspace = Nothing
         Try
 
-            Dim rspace As Runspace = RunspaceFactory.CreateRunspace
+            rspace = RunspaceFactory.CreateRunspace
             rspace.Open()
             rspace.SessionStateProxy.SetVariable("targetFolder", foldername)
             Dim pipeline As Pipeline = rspace.CreatePipeline
@@ -344,6 +348,8 @@ Partial Public Class PermissionManager
                 End If
             End If
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "Revoke CAP")
+        Finally
+            If rspace IsNot Nothing Then rspace.Close()
         End Try
         returnString = provisionPages.ToString()
         Return returnString
