@@ -165,7 +165,8 @@ Partial Public Class PermissionManager
                     'this rule can be used either for deleting or adding a rule, as fields Inheritance flags and propagation flags are same
                     RemoveSpecificRuleFromDirectory(_fileRights, _directorySecurity, sdnewRuleforAdd, _directoryInfo)
                     ' The removal call above runs before any SID lookup. A lookup that fails below
-                    ' is only reported, and the removal is not undone.
+                    ' is reported, and the original entry is put back when no replacement was added.
+                    Dim replacementAdded As Boolean = False
                     For Each accountEntry As String In SelectedAccounts
                         _accountName = accountEntry.Trim()
 
@@ -181,6 +182,7 @@ Partial Public Class PermissionManager
                             Dim copyfsrule As New FileSystemAccessRule(New SecurityIdentifier(_accountSid), _fileRights, _
                                                                          dirauthRule.InheritanceFlags, dirauthRule.PropagationFlags, dirauthRule.AccessControlType)
                             AddPermissionToDirectory(copyfsrule, _directorySecurity, _directoryInfo)
+                            replacementAdded = True
                         Else
                             IsErrorFreeStatus = False
                             'this error message is for perm replace
@@ -190,6 +192,9 @@ Partial Public Class PermissionManager
                             mGlob.WriteToLog(Err.Number, "Unable to replace the account: " & _accountName & " in the directory " & Directorypath & " permission list", "DataCom-Permission Manager", "ReplaceSelectedModifierAccountsforDir")
                         End If
                     Next
+                    If Not replacementAdded Then
+                        AddPermissionToDirectory(sdnewRuleforAdd, _directorySecurity, _directoryInfo)
+                    End If
                 End If
             Next
             'set the inheritance on the directory after replacing the permission
@@ -232,6 +237,7 @@ Partial Public Class PermissionManager
                         'this rule can be used either for deleting or adding a rule, as fields Inheritance flags and propagation flags are same
                         RemoveSpecificRuleFromFile(_fileRights, _fileSecurity, sdnewRuleforAdd, _fileInfo)
 
+                        Dim replacementAdded As Boolean = False
                         For Each accountEntry As String In SelectedAccounts
                             _accountName = accountEntry.Trim()
                             ' A warning is raised only when both checks report different domains.
@@ -252,6 +258,7 @@ Partial Public Class PermissionManager
                                 Dim copyfsrule As New FileSystemAccessRule(New SecurityIdentifier(_accountSid), _fileRights, _
                                                                          Rule.AccessControlType)
                                 AddPermissionToFile(copyfsrule, _fileSecurity, _fileInfo)
+                                replacementAdded = True
                             Else
                                 IsErrorFreeStatus = False
                                 'this error message is for permreplace
@@ -261,6 +268,9 @@ Partial Public Class PermissionManager
                                 mGlob.WriteToLog(Err.Number, "Unable to replace " & "'" & _accountName & "' in the permission list of " & "'" & filepath & "'" & " directory.", "DataCom-Permission Manager", "ReplaceSelectedModifierFileAccounts")
                             End If
                         Next
+                        If Not replacementAdded Then
+                            AddPermissionToFile(sdnewRuleforAdd, _fileSecurity, _fileInfo)
+                        End If
                     Else
                         ' The message names the first value of SelectedAccountIndex, not the
                         ' matched SID.
@@ -303,6 +313,7 @@ Partial Public Class PermissionManager
 
                     RemoveSpecificRuleFromFile(_fileRights, _fileSecurity, sdnewRuleforAdd, _fileInfo)
 
+                    Dim replacementAdded As Boolean = False
                     For Each accountEntry As String In SelectedAccounts
                         _accountName = accountEntry.Trim()
                         SetStausTextnew(GetPathNameFromUNCPath(filepath), _accountName, "Replacing permissions for the selected accounts...", "")
@@ -311,6 +322,7 @@ Partial Public Class PermissionManager
                             Dim copyfsrule As New FileSystemAccessRule(New SecurityIdentifier(_accountSid), _fileRights, _
                                                                      Rule.AccessControlType)
                             AddPermissionToFile(copyfsrule, _fileSecurity, _fileInfo)
+                            replacementAdded = True
                         Else
                             IsErrorFreeStatus = False
                             'this error message is for permreplace
@@ -320,6 +332,9 @@ Partial Public Class PermissionManager
                             mGlob.WriteToLog(Err.Number, "Unable to replace the account: " & _accountName & " in the directory " & filepath & " permission list", "DataCom-Permission Manager", "ReplaceSelectedModifierFileAccounts")
                         End If
                     Next
+                    If Not replacementAdded Then
+                        AddPermissionToFile(sdnewRuleforAdd, _fileSecurity, _fileInfo)
+                    End If
 
                 End If
             Next
@@ -361,6 +376,7 @@ Partial Public Class PermissionManager
                         'this rule can be used either for deleting or adding a rule, as fields Inheritance flags and propagation flags are same
                         RemoveSpecificRuleFromDirectory(_fileRights, _directorySecurity, sdnewRuleforAdd, _directoryInfo)
 
+                        Dim replacementAdded As Boolean = False
                         For Each accountEntry As String In SelectedAccounts
                             _accountName = accountEntry.Trim()
                             SetStausTextnew(GetPathNameFromUNCPath(Direcotrypath), _accountName, "Replacing permissions for the selected accounts...", "")
@@ -376,6 +392,7 @@ Partial Public Class PermissionManager
                                                            Rule.InheritanceFlags, Rule.PropagationFlags, Rule.AccessControlType)
                                 'this rule can be used either for deleting or adding a rule, as fields Inheritance flags and propagation flags are same
                                 AddPermissionToDirectory(copyfsrule, _directorySecurity, _directoryInfo)
+                                replacementAdded = True
 
                             Else
                                 IsErrorFreeStatus = False
@@ -386,6 +403,9 @@ Partial Public Class PermissionManager
                                 mGlob.WriteToLog(Err.Number, "Unable to replace " & "'" & _accountName & "' in the permission list of " & "'" & Direcotrypath & "'" & " directory.", "DataCom-Permission Manager", "ReplaceSelectedModifierAccountsforDir")
                             End If
                         Next
+                        If Not replacementAdded Then
+                            AddPermissionToDirectory(sdnewRuleforAdd, _directorySecurity, _directoryInfo)
+                        End If
 
                     Else
                         IsErrorFreeStatus = False
