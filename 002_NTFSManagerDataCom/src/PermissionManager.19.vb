@@ -189,6 +189,9 @@ Partial Public Class PermissionManager
             strtrust = Nothing
             UdomainContext = Nothing
             objTrustInfo = Nothing
+            If oDomain IsNot Nothing Then oDomain.Dispose()
+            If oDomainNew IsNot Nothing Then oDomainNew.Dispose()
+            If sDomain IsNot Nothing Then sDomain.Dispose()
         End Try
 
     End Function
@@ -276,6 +279,7 @@ Partial Public Class PermissionManager
         Dim ShareCount As Int32
         Sub Clear()
             Erase Shares
+            ShareCount = 0
         End Sub
 
         Sub Add(ByVal Name As String, ByVal Path As String, ByVal Type As Int32, ByVal Remark As String, Optional ByVal MaxUses As Int32 = -1)
