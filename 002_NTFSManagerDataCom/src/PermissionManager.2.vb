@@ -324,10 +324,10 @@ Partial Public Class PermissionManager
                     End If
                 ElseIf RemoveExplicitPermissions Then
                     If IsGrantActive Then
-                        RemoveExplicitAccountsFromFile(DirectoryPath)
+                        RemoveExplicitAccountsFromDirectory(DirectoryPath)
                         ApplynewPermissiontoDirectory(DirectoryPath, False)
                     ElseIf IsCopyActive Then
-                        RemoveExplicitAccountsFromFile(DirectoryPath)
+                        RemoveExplicitAccountsFromDirectory(DirectoryPath)
                         AddnewPermissiontoDirectory(DirectoryPath, False)
                     End If
                 End If
