@@ -321,30 +321,30 @@ Partial Public Class PermissionManager
         Dim value As System.Security.AccessControl.FileSystemRights
         Dim permissionvale As System.Security.AccessControl.FileSystemRights
 
-        ' Each matched label adds the FileSystemRights value of that right, and the sum
-        ' becomes the rights mask of the new rule. With nothing selected the result is 0.
+        ' Each matched label combines the FileSystemRights value of that right with Or, and the
+        ' result becomes the rights mask of the new rule. With nothing selected the result is 0.
         If ApplyPermissions.Contains("Full Control") Then
             '' Checks if any permissions are set on the permission list. If checked it will be added to the ace.
-            permissionvale += 2032127
+            permissionvale = permissionvale Or 2032127
 
         End If
 
         If ApplyPermissions.Contains("Modify") Then
-            permissionvale += 197055
+            permissionvale = permissionvale Or 197055
         End If
 
         If ApplyPermissions.Contains("Read and Execute (List folder contents)") Then
-            permissionvale += 131241
+            permissionvale = permissionvale Or 131241
         End If
 
         ' Read alone gives 131209 + 1048576 = 1179785. With Write also selected, only 131209
         ' is added here.
         If ApplyPermissions.Contains("Read") Then
             If ApplyPermissions.Contains("Write") Then
-                permissionvale += 131209
+                permissionvale = permissionvale Or 131209
             Else
-                permissionvale += 131209
-                permissionvale += 1048576
+                permissionvale = permissionvale Or 131209
+                permissionvale = permissionvale Or 1048576
             End If
         End If
 
@@ -352,63 +352,63 @@ Partial Public Class PermissionManager
         ' selected, only 278 is added here.
         If ApplyPermissions.Contains("Write") Then
             If ApplyPermissions.Contains("Read and Execute (List folder contents)") Or ApplyPermissions.Contains("Read") Then
-                permissionvale += 278
+                permissionvale = permissionvale Or 278
             Else
-                permissionvale += 278
-                permissionvale += 1048576
+                permissionvale = permissionvale Or 278
+                permissionvale = permissionvale Or 1048576
             End If
         End If
 
         If ApplyPermissions.Contains("Traverse Folder/Execute File") Then
-            permissionvale += 32
+            permissionvale = permissionvale Or 32
         End If
 
         If ApplyPermissions.Contains("List Folder/Read Data") Then
-            permissionvale += 1
+            permissionvale = permissionvale Or 1
         End If
 
         If ApplyPermissions.Contains("Read Attributes") Then
-            permissionvale += 128
+            permissionvale = permissionvale Or 128
         End If
 
         If ApplyPermissions.Contains("Read Extended Attributes") Then
-            permissionvale += 8
+            permissionvale = permissionvale Or 8
         End If
 
         If ApplyPermissions.Contains("Create Files/Write Data") Then
-            permissionvale += 2
+            permissionvale = permissionvale Or 2
         End If
 
         If ApplyPermissions.Contains("Create Folders/Append Data") Then
-            permissionvale += 4
+            permissionvale = permissionvale Or 4
         End If
 
         If ApplyPermissions.Contains("Write Attributes") Then
-            permissionvale += 256
+            permissionvale = permissionvale Or 256
         End If
 
         If ApplyPermissions.Contains("Write Extended Attributes") Then
-            permissionvale += 16
+            permissionvale = permissionvale Or 16
         End If
 
         If ApplyPermissions.Contains("Delete Subfolders and Files") Then
-            permissionvale += 64
+            permissionvale = permissionvale Or 64
         End If
 
         If ApplyPermissions.Contains("Delete") Then
-            permissionvale += 65536
+            permissionvale = permissionvale Or 65536
         End If
 
         If ApplyPermissions.Contains("Read Permissions") Then
-            permissionvale += 131072
+            permissionvale = permissionvale Or 131072
         End If
 
         If ApplyPermissions.Contains("Change Permissions") Then
-            permissionvale += 262144
+            permissionvale = permissionvale Or 262144
         End If
 
         If ApplyPermissions.Contains("Take Ownership") Then
-            permissionvale += 524288
+            permissionvale = permissionvale Or 524288
         End If
 
         value = permissionvale
@@ -417,7 +417,7 @@ Partial Public Class PermissionManager
     End Function
     ''' <summary>
     ''' Same mapping as CollectSelectedPermission, except that Read and Write each add only
-    ''' their own value and never 1048576. For example, Read plus Write gives 131209 + 278 =
+    ''' their own value and never 1048576. For example, Read plus Write gives 131209 Or 278 =
     ''' 131487.
     ''' </summary>
     Public Function CollectSelectedPermissionforRevoke() As System.Security.AccessControl.FileSystemRights
@@ -426,76 +426,76 @@ Partial Public Class PermissionManager
 
         If ApplyPermissions.Contains("Full Control") Then
             '' Checks if any permissions are set on the permission list. If checked it will be added to the ace.
-            permissionvale += 2032127
+            permissionvale = permissionvale Or 2032127
 
         End If
 
         If ApplyPermissions.Contains("Modify") Then
-            permissionvale += 197055
+            permissionvale = permissionvale Or 197055
         End If
 
         If ApplyPermissions.Contains("Read and Execute (List folder contents)") Then
-            permissionvale += 131241
+            permissionvale = permissionvale Or 131241
         End If
 
         If ApplyPermissions.Contains("Read") Then
-            permissionvale += 131209
+            permissionvale = permissionvale Or 131209
         End If
 
         If ApplyPermissions.Contains("Write") Then
-            permissionvale += 278
+            permissionvale = permissionvale Or 278
         End If
 
         If ApplyPermissions.Contains("Traverse Folder/Execute File") Then
-            permissionvale += 32
+            permissionvale = permissionvale Or 32
         End If
 
         If ApplyPermissions.Contains("List Folder/Read Data") Then
-            permissionvale += 1
+            permissionvale = permissionvale Or 1
         End If
 
         If ApplyPermissions.Contains("Read Attributes") Then
-            permissionvale += 128
+            permissionvale = permissionvale Or 128
         End If
 
         If ApplyPermissions.Contains("Read Extended Attributes") Then
-            permissionvale += 8
+            permissionvale = permissionvale Or 8
         End If
 
         If ApplyPermissions.Contains("Create Files/Write Data") Then
-            permissionvale += 2
+            permissionvale = permissionvale Or 2
         End If
 
         If ApplyPermissions.Contains("Create Folders/Append Data") Then
-            permissionvale += 4
+            permissionvale = permissionvale Or 4
         End If
 
         If ApplyPermissions.Contains("Write Attributes") Then
-            permissionvale += 256
+            permissionvale = permissionvale Or 256
         End If
 
         If ApplyPermissions.Contains("Write Extended Attributes") Then
-            permissionvale += 16
+            permissionvale = permissionvale Or 16
         End If
 
         If ApplyPermissions.Contains("Delete Subfolders and Files") Then
-            permissionvale += 64
+            permissionvale = permissionvale Or 64
         End If
 
         If ApplyPermissions.Contains("Delete") Then
-            permissionvale += 65536
+            permissionvale = permissionvale Or 65536
         End If
 
         If ApplyPermissions.Contains("Read Permissions") Then
-            permissionvale += 131072
+            permissionvale = permissionvale Or 131072
         End If
 
         If ApplyPermissions.Contains("Change Permissions") Then
-            permissionvale += 262144
+            permissionvale = permissionvale Or 262144
         End If
 
         If ApplyPermissions.Contains("Take Ownership") Then
-            permissionvale += 524288
+            permissionvale = permissionvale Or 524288
         End If
 
         value = permissionvale
@@ -609,10 +609,10 @@ Partial Public Class PermissionManager
     Public Function GetselectedPropagationflag() As Integer
         Dim Value As PropagationFlags
 
-        ' With ApplyImmediate set, 1 (NoPropagateInherit) is added. CollectPropagationflag
-        ' only returns 0 or 2, so the sum never carries. For example, "Subfolders only" gives
-        ' 2 + 1 = 3, alongside inheritance flag 1.
-        If ApplyImmediate = False Then
+        ' With ApplyImmediate set and some inheritance selected, 1 (NoPropagateInherit) is
+        ' added. CollectPropagationflag only returns 0 or 2, so the sum never carries. For
+        ' example, "Subfolders only" gives 2 + 1 = 3, alongside inheritance flag 1.
+        If ApplyImmediate = False Or GetselectedInheritenceflag() = 0 Then
             Value = CollectPropagationflag()
         Else
             Value = CollectPropagationflag() + 1

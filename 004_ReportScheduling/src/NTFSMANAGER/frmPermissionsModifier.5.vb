@@ -135,12 +135,12 @@ Partial Public Class frmPermissionsModifier
 
     Public Function GetselectedPropagationflag(ByVal applyonto As String, ByVal ImmediateDir As Boolean) As Integer
         Dim PropagationENOTR As PropagationFlags
-        If ImmediateDir = False Then
+        If ImmediateDir = False Or GetselectedInheritenceflag(applyonto) = 0 Then
             PropagationENOTR = CollectPropagationflag(applyonto)
         Else
             ' Adding 1 sets NoPropagateInherit on top of the chosen propagation, so inheriting
             ' children do not pass the entry further down. For example, "Subfolders only" gives
-            ' InheritOnly (2) + 1 = 3, and "This folder only" gives 0 + 1 = 1.
+            ' InheritOnly (2) + 1 = 3. "This folder only" has no inheritance and keeps 0.
             PropagationENOTR = CollectPropagationflag(applyonto) + 1
         End If
         Return PropagationENOTR
