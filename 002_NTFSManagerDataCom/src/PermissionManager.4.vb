@@ -69,8 +69,8 @@ Partial Public Class PermissionManager
 
     ''' <summary>
     ''' Called when a folder lists as empty. It lists the folder again until something shows up,
-    ''' then hands the folder to ProcessFolderTree. Exceptions here are only logged and leave
-    ''' IsErrorFreeStatus and ErrorDescription unchanged.
+    ''' then hands the folder to ProcessFolderTree. Exceptions here are logged and recorded in
+    ''' IsErrorFreeStatus and ErrorDescription.
     ''' </summary>
     Private Sub RefreshEmptyFolderChain(ByVal directoryPath As String, ByVal count As Integer)
         Try
@@ -103,6 +103,11 @@ Partial Public Class PermissionManager
             SingleFolder = Nothing
             SingleFile = Nothing
         Catch ex As Exception
+            IsErrorFreeStatus = False
+            If Not ErrorDescription.Contains(Err.Description) Then
+                ErrorDescription.Add(Err.Description)
+            End If
+
             mGlob.WriteToLog(Err.Number(), Err.Description(), "DataCom-Permission Manager", "UpdatedRefreshDirectory")
         End Try
     End Sub
