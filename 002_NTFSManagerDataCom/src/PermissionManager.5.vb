@@ -480,6 +480,7 @@ Partial Public Class PermissionManager
     Private Sub RemoveSelectedAccountsFromDirectory(ByVal cpath As String)
         Dim syncRule As FileSystemAccessRule
         Dim dirinfo As DirectoryInfo
+        Dim selectedSids As New List(Of String)
         Try
             dirinfo = New DirectoryInfo(cpath)
             ' Collected once per directory and used for every matching rule.
@@ -498,6 +499,7 @@ Partial Public Class PermissionManager
                 ' recorded as an error and the other accounts are still processed.
                 _accountSid = GetSidValue(account, cpath)
                 If (_accountSid <> String.Empty) Then
+                    selectedSids.Add(_accountSid)
                     ' Explicit rules only, with identities given as SIDs. This lets them be
                     ' compared as strings with the resolved SID, ignoring case.
                     For Each _currentAccessRule In _directorySecurity.GetAccessRules(True, False, GetType(SecurityIdentifier))
@@ -542,14 +544,13 @@ Partial Public Class PermissionManager
                 End If
             Next
             ' A removal can leave behind an explicit rule whose rights are exactly
-            ' Synchronize, which grants nothing else. Such rules are cleared for every account
-            ' on the path, not only the selected ones, and only when Allow or Both is
-            ' selected.
+            ' Synchronize, which grants nothing else. Such rules of the selected accounts are
+            ' cleared, only when Allow or Both is selected.
             If (SelectedAceTypelist.Contains("Both") Or SelectedAceTypelist.Contains("Allow")) Then
                 ' Read again because the removals above changed the ACL on disk.
                 _directorySecurity = Directory.GetAccessControl(cpath, AccessControlSections.Access)
                 For Each _currentAccessRule In _directorySecurity.GetAccessRules(True, False, GetType(SecurityIdentifier))
-                    If (Not _currentAccessRule.IsInherited And _currentAccessRule.FileSystemRights = FileSystemRights.Synchronize) Then
+                    If (Not _currentAccessRule.IsInherited And _currentAccessRule.FileSystemRights = FileSystemRights.Synchronize And selectedSids.Exists(Function(s) String.Equals(s, _currentAccessRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase))) Then
                         ' A fresh rule with the same identity, rights, flags and type as the
                         ' leftover one, used to match it for removal.
                         syncRule = New FileSystemAccessRule(_currentAccessRule.IdentityReference, _currentAccessRule.FileSystemRights, _currentAccessRule.InheritanceFlags, _currentAccessRule.PropagationFlags, _currentAccessRule.AccessControlType)

@@ -27,6 +27,7 @@ Partial Public Class PermissionManager
     Private Sub RemoveSelectedAccountsFromFile(ByVal FilePath As String)
         Dim revokeaccessrule As System.Security.AccessControl.FileSystemAccessRule
         Dim FileobjPermission As System.IO.FileInfo
+        Dim selectedSids As New List(Of String)
         Try
 
             FileobjPermission = New System.IO.FileInfo(FilePath)
@@ -49,6 +50,7 @@ Partial Public Class PermissionManager
                 ' RemoveSelectedDirectoryAccounts and RemoveSelectedFileAccount it is skipped
                 ' silently.
                 If _accountSid <> String.Empty Then
+                    selectedSids.Add(_accountSid)
                     ' GetAccessRules(True, False, SecurityIdentifier) returns explicit rules only,
                     ' with identities as SIDs. That is why IdentityReference.ToString can be
                     ' compared with the SID string from GetSidValue.
@@ -104,15 +106,15 @@ Partial Public Class PermissionManager
                 End If
             Next
             ' This second pass runs only for Allow or Both. It reloads the ACL so it sees what the
-            ' removals above left behind. It then removes every explicit rule whose rights are
-            ' exactly Synchronize, whatever account it belongs to, not just the selected ones.
+            ' removals above left behind. It then removes every explicit rule of a selected account
+            ' whose rights are exactly Synchronize.
             If SelectedAceTypelist.Contains("Both") Or SelectedAceTypelist.Contains("Allow") Then
                 _fileSecurity = System.IO.File.GetAccessControl(FilePath, System.Security.AccessControl.AccessControlSections.Access)
 
                 For Each _currentAccessRule In _fileSecurity.GetAccessRules(True, False, GetType(SecurityIdentifier))
                     ' The match is exact equality, so a rule holding Synchronize together with any
                     ' other right is left in place.
-                    If _currentAccessRule.IsInherited = False And _currentAccessRule.FileSystemRights = FileSystemRights.Synchronize Then
+                    If _currentAccessRule.IsInherited = False And _currentAccessRule.FileSystemRights = FileSystemRights.Synchronize And selectedSids.Exists(Function(s) String.Equals(s, _currentAccessRule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase)) Then
                         revokeaccessrule = New System.Security.AccessControl.FileSystemAccessRule(_currentAccessRule.IdentityReference, _currentAccessRule.FileSystemRights, _currentAccessRule.InheritanceFlags, _currentAccessRule.PropagationFlags, _currentAccessRule.AccessControlType)
                         RemoveSpecificAccountFromFile(revokeaccessrule, _fileSecurity, FileobjPermission)
                         _changesMade = True
