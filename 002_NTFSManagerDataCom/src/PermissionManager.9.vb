@@ -576,11 +576,7 @@ Partial Public Class PermissionManager
                     rsADO.update()
                 End If
 
-                ' The recordset is opened only after a successful connection, so it is closed only
-                ' in that branch. CloseConnection runs either way.
-                AppConstants.DataAccessHelpers.CloseRecordset(rsADO, True)
             End If
-            AppConstants.DataAccessHelpers.CloseConnection(cnADO)
 
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -588,6 +584,13 @@ Partial Public Class PermissionManager
                 ErrorDescription.Add(Err.Description)
             End If
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "StoreCollectedCAPS")
+        Finally
+            ' The recordset is opened only after a successful connection, so it is closed only
+            ' in that case. CloseConnection runs either way.
+            If blnConnected = True Then
+                AppConstants.DataAccessHelpers.CloseRecordset(rsADO, True)
+            End If
+            AppConstants.DataAccessHelpers.CloseConnection(cnADO)
         End Try
     End Sub
     ''' <summary>
@@ -645,10 +648,7 @@ Partial Public Class PermissionManager
                     rsADO("Inherited") = Inherited
                     rsADO.update()
                 End If
-
-                AppConstants.DataAccessHelpers.CloseRecordset(rsADO, True)
             End If
-            AppConstants.DataAccessHelpers.CloseConnection(cnADO)
 
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -656,6 +656,11 @@ Partial Public Class PermissionManager
                 ErrorDescription.Add(Err.Description)
             End If
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "StoreCollectedPermissions")
+        Finally
+            If blnConnected = True Then
+                AppConstants.DataAccessHelpers.CloseRecordset(rsADO, True)
+            End If
+            AppConstants.DataAccessHelpers.CloseConnection(cnADO)
         End Try
     End Sub
 
