@@ -197,8 +197,8 @@ Public Class StatusDialogManager
 
             If blnDialogExists Then
 
-                objProgressDlg.OverallProcessLabel.Text = strDescription
-                objProgressDlg.OverallProcessLabel.Refresh()
+                objProgressDlg.txtCurrentProcessDescription.Text = strDescription
+                objProgressDlg.txtCurrentProcessDescription.Refresh()
 
             End If
 
@@ -436,7 +436,11 @@ Public Class StatusDialogManager
 
             If blnDialogExists Then
 
-                objProgressDlg.ProcessProgressBar.Style = ProgressBarStyle.Marquee
+                If blnShow Then
+                    objProgressDlg.ProcessProgressBar.Style = ProgressBarStyle.Marquee
+                Else
+                    objProgressDlg.ProcessProgressBar.Style = ProgressBarStyle.Blocks
+                End If
 
             End If
 
@@ -543,10 +547,10 @@ Public Class StatusDialogManager
                     ' is Int32 arithmetic, so above 21,474,836 items it overflows and the handler
                     ' ends the call with nothing updated.
                     lngPercent = (lngCompleted * 100) / lngTotal
-                    ' This bar receives the percentage, not the item count. A value outside
+                    ' This bar receives the completed share scaled to its Maximum. A value outside
                     ' Minimum..Maximum raises an error, and the handler then skips the title and
                     ' label.
-                    objProgressDlg.ProcessProgressBar.Value = lngPercent
+                    objProgressDlg.ProcessProgressBar.Value = CInt((CLng(objProgressDlg.ProcessProgressBar.Maximum) * lngCompleted) / lngTotal)
 
                     ' The title is rewritten only when the whole percentage changes, not on every
                     ' item.
