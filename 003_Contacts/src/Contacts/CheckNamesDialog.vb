@@ -72,13 +72,15 @@ Friend Partial Class CheckNamesDialog
                 ' used, shown as cn followed by mail in brackets.
                 sName = Result.Properties("cn")(0).ToString() + "[" + Result.Properties("mail")(0).ToString + "]"
                 Dim ObjectType As String
-                If Result.GetDirectoryEntry().SchemaClassName.ToLower = "user" Then
-                    ObjectType = "User"
-                ElseIf Result.GetDirectoryEntry().SchemaClassName.ToLower = "group" Then
-                    ObjectType = "Group"
-                Else
-                    ObjectType = "Contact"
-                End If
+                Using Entry As DirectoryEntry = Result.GetDirectoryEntry()
+                    If Entry.SchemaClassName.ToLower = "user" Then
+                        ObjectType = "User"
+                    ElseIf Entry.SchemaClassName.ToLower = "group" Then
+                        ObjectType = "Group"
+                    Else
+                        ObjectType = "Contact"
+                    End If
+                End Using
                 ' The node key is cn, which OK returns as UserDisplayName. The image key must
                 ' match an Icons key. Any schema class other than user or group gets the Contact
                 ' icon.
@@ -147,6 +149,7 @@ Friend Partial Class CheckNamesDialog
                 FrmUserListingDetails.EMail = CStr(Me.UserTree.SelectedNode.Tag)
 
                 FrmUserListingDetails.ShowDialog()
+                FrmUserListingDetails.Dispose()
                 FrmUserListingDetails = Nothing
             End If
         Catch ex As Exception

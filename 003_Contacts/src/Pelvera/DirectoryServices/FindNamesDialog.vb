@@ -272,13 +272,15 @@ Public Class FindNamesDialog
                             objUserSearchResult = colSearchResults(i)
 
                             'Sets the Objects to the Appropriate Image List Keys..
-                            If objUserSearchResult.GetDirectoryEntry.SchemaClassName.ToLower = "user" Then
-                                Mailtype = "user"
-                            ElseIf objUserSearchResult.GetDirectoryEntry.SchemaClassName.ToLower = "group" Then
-                                Mailtype = "group"
-                            Else
-                                Mailtype = "contact"
-                            End If
+                            Using objEntry As DirectoryEntry = objUserSearchResult.GetDirectoryEntry
+                                If objEntry.SchemaClassName.ToLower = "user" Then
+                                    Mailtype = "user"
+                                ElseIf objEntry.SchemaClassName.ToLower = "group" Then
+                                    Mailtype = "group"
+                                Else
+                                    Mailtype = "contact"
+                                End If
+                            End Using
 
                             ' Name holds the mail address and Text holds cn. Properties reads
                             ' both, and To, Cc and Bcc insert Text. The image key must equal a key
