@@ -110,6 +110,7 @@ Friend Class ContactDetailsDialog
                             WebpageBox.Text = strWeb
                         Next
                     End If
+                    results.Dispose()
                 End If
                 objSearcher.Dispose()
             End If
