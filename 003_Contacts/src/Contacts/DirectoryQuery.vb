@@ -116,7 +116,7 @@ Namespace Contacts
 
 
             Dim resultEnum As System.Collections.IEnumerator = results.GetEnumerator
-            While (resultEnum.MoveNext = True)
+            While (resultEnum IsNot Nothing AndAlso resultEnum.MoveNext = True)
                 result = CType(resultEnum.Current, SearchResult)
                 ' The flag is checked before each result, so setting it from another thread stops
                 ' delivery after the current result. It is never reset here, so a reused instance
@@ -130,6 +130,9 @@ Namespace Contacts
             If TypeOf resultEnum Is IDisposable Then
                 TryCast(resultEnum, IDisposable).Dispose()
             End If
+            If results IsNot Nothing Then results.Dispose()
+            If m_DirectorySearch IsNot Nothing Then m_DirectorySearch.Dispose()
+            If objRootDirectoryEntry IsNot Nothing Then objRootDirectoryEntry.Dispose()
             RaiseEvent SearchCompleted()
 
         End Sub
