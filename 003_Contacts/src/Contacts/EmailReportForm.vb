@@ -404,7 +404,7 @@ Friend Class EmailReportForm
                     ' Disposing the attachment releases its file so the caller can delete the
                     ' export folder.
                     mail.Attachments.Clear()
-                    client = Nothing
+                    client.Dispose()
                     mailAttachment.Dispose()
                 Catch sfrException As SmtpFailedRecipientsException
 
@@ -431,6 +431,11 @@ Friend Class EmailReportForm
                     resultMessage = resultMessage & ex.Message
                     DirectoryServiceHelper.WriteToLogFile(ModuleName, "SendEmail", ex.Message, m_ErrorLogFileName, 0)
 
+                Finally
+                    mailAttachment.Dispose()
+                    If client IsNot Nothing Then
+                        client.Dispose()
+                    End If
                 End Try
 
                 logoStream.Dispose()
@@ -502,9 +507,9 @@ Friend Class EmailReportForm
         Dim ldapPath, namingContext As String
         ldapPath = String.Empty
         namingContext = String.Empty
+        Dim entry As System.DirectoryServices.DirectoryEntry = Nothing
+        Dim searcher As System.DirectoryServices.DirectorySearcher = Nothing
         Try
-            Dim entry As System.DirectoryServices.DirectoryEntry = Nothing
-            Dim searcher As System.DirectoryServices.DirectorySearcher = Nothing
             If (DirectoryServiceHelper.OpenDirectoryEntryObject(("LDAP://RootDSE"), String.Empty, String.Empty, System.DirectoryServices.AuthenticationTypes.Secure, entry)) Then
                 namingContext = entry.Properties(("defaultNamingContext"))(0).ToString()
                 If Not String.IsNullOrEmpty(namingContext) Then
@@ -518,14 +523,15 @@ Friend Class EmailReportForm
                     ' "a\2ab", and a Nothing user name becomes an empty filter value.
                     Dim safeUserName As String = If(userName, "").Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(Chr(0), "\00")
                     If (DirectoryServiceHelper.OpenDirectorySearcher(entry, System.DirectoryServices.SearchScope.Subtree, New String() {"cn", "sAMAccountName"}, ("(&(ObjectCategory=person)(objectclass=user)(sAMAccountName=") + safeUserName + ("))"), searcher)) Then
-                        Dim results As System.DirectoryServices.SearchResultCollection = searcher.FindAll()
-                        If (results.Count > 0) Then
-                            ' If several accounts match, the loop leaves the cn of the last one.
-                            ' With no match the result stays empty.
-                            For Each item As System.DirectoryServices.SearchResult In results
-                                displayName = item.Properties(("cn"))(0).ToString()
-                            Next
-                        End If
+                        Using results As System.DirectoryServices.SearchResultCollection = searcher.FindAll()
+                            If (results.Count > 0) Then
+                                ' If several accounts match, the loop leaves the cn of the last one.
+                                ' With no match the result stays empty.
+                                For Each item As System.DirectoryServices.SearchResult In results
+                                    displayName = item.Properties(("cn"))(0).ToString()
+                                Next
+                            End If
+                        End Using
                     End If
                 End If
             End If
@@ -534,6 +540,12 @@ Friend Class EmailReportForm
             displayName = String.Empty
         Finally
             result = displayName
+            If searcher IsNot Nothing Then
+                searcher.Dispose()
+            End If
+            If entry IsNot Nothing Then
+                entry.Dispose()
+            End If
         End Try
         Return result
     End Function
