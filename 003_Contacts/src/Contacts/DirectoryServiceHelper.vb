@@ -152,6 +152,7 @@ Namespace Contacts
                 Call WriteToLogFile(ModName, "GetDefalutNamingContextEX", ex.Message, DirectoryServiceHelper.gErrorLogFileName, 0)
             Finally
                 GetDefalutNamingContextEX = Path
+                If objRootDSE IsNot Nothing Then objRootDSE.Close()
             End Try
         End Function
 

@@ -148,6 +148,10 @@ Friend Class RecipientPickerDialog
                     strLDAPPath = "LDAP://" & m_strServerNameWithPortNo & "/" & strSearchPath
                     dirEntry.Close()
                     dirEntry = Nothing
+                    ' Each search gets its own query object, so a stopped search that is still
+                    ' running cannot feed results or completion into this one.
+                    bkgSearch_StopSearch()
+                    bkgSearch = New DirectoryQuery
                     With bkgSearch
                         .RootPath = strLDAPPath
                         .FilterString = strFilterString
@@ -175,6 +179,9 @@ Friend Class RecipientPickerDialog
         Catch ex As Exception
             DirectoryServiceHelper.WriteToLogFile("BrowseForReceipientsDialog", "EnumerateRecipients", ex.Message, m_strI2CLogFileName, 0L)
         Finally
+            If dirEntry IsNot Nothing Then
+                dirEntry.Close()
+            End If
         End Try
     End Sub
     ''' <summary>
