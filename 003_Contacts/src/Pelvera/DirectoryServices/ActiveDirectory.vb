@@ -81,6 +81,7 @@ Public Class ActiveDirectory
                 For i = 0 To EmailAddresses.Length - 1
 
                     strDisplayName = String.Empty
+                    bUnresolved = False
 
                     ' Entries that are not valid addresses go to the directory check. Valid
                     ' addresses are kept as typed and count as resolved.
@@ -105,7 +106,7 @@ Public Class ActiveDirectory
                             ' starts after the inserted display name, not after the old entry.
                             iStartIndex = AddressTextBox.SelectionStart + strDisplayName.Length
                             AddressTextBox.SelectedText = strDisplayName
-                            AddressTextBox.SelectionStart = AddressTextBox.Text.IndexOf(strDisplayName)
+                            AddressTextBox.SelectionStart = iStartIndex - strDisplayName.Length
                             AddressTextBox.SelectionLength = strDisplayName.Length
                             AddressTextBox.SelectionColor = System.Drawing.SystemColors.WindowText
                             AddressTextBox.SelectionFont = objFont
@@ -136,7 +137,7 @@ Public Class ActiveDirectory
                                         ByRef DisplayName As String,
                                         ByRef ISDeleteThisList As Boolean) As Boolean
 
-        Dim objFormCheckName As CheckNamesDialog
+        Dim objFormCheckName As CheckNamesDialog = Nothing
         Dim SearchResults As SearchResult
         Dim SearchResultCollection As System.DirectoryServices.SearchResultCollection = Nothing
         Dim IsMultipleValuesAvailable As Boolean = False
@@ -185,6 +186,8 @@ Public Class ActiveDirectory
             WriteToLogFile(ClassName, "ShowCheckNameDialog", ex.Message, gErrorLogFileName, 0L)
         Finally
             ShowCheckNameDialog = IsMultipleValuesAvailable
+            If objFormCheckName IsNot Nothing Then objFormCheckName.Dispose()
+            If SearchResultCollection IsNot Nothing Then SearchResultCollection.Dispose()
             objFormCheckName = Nothing
         End Try
 
@@ -202,7 +205,7 @@ Public Class ActiveDirectory
                                                  ByVal lngHandle As Long,
                                                  ByRef objRecipientSelectionInfo As Collection(Of RecipientSelectionInfo)) As Boolean
 
-        Dim objForm As RecipientPickerDialog
+        Dim objForm As RecipientPickerDialog = Nothing
 
         Try
             objForm = New RecipientPickerDialog(strServerNameWithPortNo, strOrganizationName, strRecipientObjectClassName, strUserName, strPassword, lngHandle)
@@ -224,7 +227,7 @@ Public Class ActiveDirectory
             WriteToLogFile(ClassName, "ShowBrowseForReceipientsDialog", ex.Message, gErrorLogFileName, 0L)
             Return False
         Finally
-
+            If objForm IsNot Nothing Then objForm.Dispose()
         End Try
     End Function
 
@@ -285,7 +288,7 @@ Public Class ActiveDirectory
                     "(&(mailnickname=*)(|(&(objectCategory=person)(objectClass=user)" & _
                     "(!(homeMDB=*))(!(msExchHomeServerName=*)))))(&(mailnickname=*)" & _
                     "(|(&(objectCategory=group)(!(homeMDB=*))(!(msExchHomeServerName=*))))))" & _
-                    "(" & strListofObjects & "))"
+                    strListofObjects & ")"
             Else
                 ' An empty name list drops the cn clause, so every mail-enabled object in the
                 ' domain is returned.
@@ -330,6 +333,9 @@ Public Class ActiveDirectory
             WriteToLogFile(ClassName, "SearchNames", ex.Message, gErrorLogFileName, 0L)
             bEmailsResolved = False
         Finally
+            If SearchResultsCollection IsNot Nothing Then SearchResultsCollection.Dispose()
+            If objLocalDirectorySearcher IsNot Nothing Then objLocalDirectorySearcher.Dispose()
+            If objLocalDirectoryEntry IsNot Nothing Then objLocalDirectoryEntry.Close()
             objLocalDirectorySearcher = Nothing
             objLocalDirectoryEntry = Nothing
             SearchResultsCollection = Nothing
@@ -366,7 +372,7 @@ Public Class ActiveDirectory
              "(&(mailnickname=*)(|(&(objectCategory=person)(objectClass=user)" &
              "(!(homeMDB=*))(!(msExchHomeServerName=*)))))(&(mailnickname=*)" &
              "(|(&(objectCategory=group)(!(homeMDB=*))(!(msExchHomeServerName=*))))))" &
-             "(" & strListofObjects & "))"
+             strListofObjects & ")"
 
             strDomainName = GetDefalutNamingContext(String.Empty)
 
@@ -389,6 +395,9 @@ Public Class ActiveDirectory
             WriteToLogFile(ClassName, "SearchNames", ex.Message, gErrorLogFileName, 0L)
             bIsSearchResultExists = False
         Finally
+            If SearchResultsCollection IsNot Nothing Then SearchResultsCollection.Dispose()
+            If objLocalDirectorySearcher IsNot Nothing Then objLocalDirectorySearcher.Dispose()
+            If objLocalDirectoryEntry IsNot Nothing Then objLocalDirectoryEntry.Close()
             objLocalDirectorySearcher = Nothing
             objLocalDirectoryEntry = Nothing
             SearchResultsCollection = Nothing
@@ -430,6 +439,7 @@ Public Class ActiveDirectory
                 objfindGrid.ShowDialog()
             End If
 
+            objfindGrid.Dispose()
             objfindGrid = Nothing
         Catch ex As Exception
             WriteToLogFile(ClassName, "ShowAddressBookDialog", ex.Message, gErrorLogFileName, 0L)
@@ -474,6 +484,8 @@ Public Class ActiveDirectory
             WriteToLogFile(ClassName, "SearchNames", ex.Message, LogFileName, 0L)
             bIsSearchResultExists = False
         Finally
+            If objLocalDirectorySearcher IsNot Nothing Then objLocalDirectorySearcher.Dispose()
+            If objLocalDirectoryEntry IsNot Nothing Then objLocalDirectoryEntry.Close()
             objLocalDirectorySearcher = Nothing
             objLocalDirectoryEntry = Nothing
             CheckNamesInAD = bIsSearchResultExists
