@@ -247,7 +247,7 @@ Public Class FindNamesDialog
         Dim objDirectorySearcher As DirectorySearcher = Nothing
 
         'Search results collection
-        Dim colSearchResults As SearchResultCollection
+        Dim colSearchResults As SearchResultCollection = Nothing
         Dim objUserSearchResult As SearchResult
         Dim objListViewItem As ListViewItem
 
@@ -285,7 +285,11 @@ Public Class FindNamesDialog
                             ' Name holds the mail address and Text holds cn. Properties reads
                             ' both, and To, Cc and Bcc insert Text. The image key must equal a key
                             ' set on RecipientIcons: contact, user or group.
-                            objListViewItem = RecipientsListView.Items.Add(objUserSearchResult.Properties("mail").Item(0).ToString(), _
+                            Dim strMail As String = ""
+                            If objUserSearchResult.Properties.Contains("mail") = True Then
+                                strMail = objUserSearchResult.Properties("mail").Item(0).ToString()
+                            End If
+                            objListViewItem = RecipientsListView.Items.Add(strMail, _
                             objUserSearchResult.Properties("cn").Item(0).ToString(), Mailtype)
 
                             'phone
@@ -332,13 +336,20 @@ Public Class FindNamesDialog
                         NoEntriesLabel.Visible = True
                     End If
                 End If
-                objDirectorySearcher.Dispose()
             End If
-            objRootEntry.Close()
         Catch excp As Exception
             ' Errors are only logged, so any items added before the failure stay in the list.
             DirectoryServiceHelper.WriteToLogFile(errsource, "FindRecipients", excp.Message, DirectoryServiceHelper.gErrorLogFileName, 0)
         Finally
+            If colSearchResults IsNot Nothing Then
+                colSearchResults.Dispose()
+            End If
+            If objDirectorySearcher IsNot Nothing Then
+                objDirectorySearcher.Dispose()
+            End If
+            If objRootEntry IsNot Nothing Then
+                objRootEntry.Close()
+            End If
             objDirectorySearcher = Nothing
             objRootEntry = Nothing
         End Try
@@ -396,6 +407,7 @@ Public Class FindNamesDialog
                 ' Name was given the mail address when the item was added.
                 frmObj.EMail = RecipientsListView.SelectedItems(0).Name
                 frmObj.ShowDialog()
+                frmObj.Dispose()
                 frmObj = Nothing 'To release memory
             End If
         Catch excp As Exception
