@@ -156,12 +156,12 @@ Friend Class EmailReportForm
                     folderName = Now.ToString("MM") & "-" & Now.ToString("dd") & "-" &
                         Now.ToString("yyyy") & "-" & Now.ToString("HH") & "-" &
                         Now.ToString("mm") & "-" & Now.ToString("ss")
-                    ' ":" and "/" cannot appear in a Windows file name, and m_ReportName becomes
-                    ' part of the attachment path.
+                    ' ":", "/" and "\" cannot appear in a Windows file name, and m_ReportName
+                    ' becomes part of the attachment path.
                     m_ReportName = m_ReportName.Replace(":", "-")
                     m_ReportName = m_ReportName.Replace("/", "-")
                     m_ReportName = m_ReportName.Replace("=", "-")
-                    m_ReportName = m_ReportName.Replace("=", "-")
+                    m_ReportName = m_ReportName.Replace("\", "-")
                     DirectoryServiceHelper.ShowReportViewerInNonInteractiveMode(m_ReportDataTable, IO.Path.Combine(m_ExportPath, folderName), exportFormat, m_ProductLongName, m_ProductShortVersion, m_ProductShortName, m_ErrorLogFileName, m_ExportPath, m_ReportName, m_IsEvalPeriod, m_EvalRecordCount, m_ReportHeaders)
                     ' These are the expected paths. For example, ExportPath "C:\E", report "Sales"
                     ' and format "PDF" give "C:\E\<folder>\Sales.pdf" and

@@ -234,6 +234,7 @@ Namespace Pelvera.DirectoryServices
             Dim ErrorMessage As String = String.Empty
             Dim rootFolderName As String
             Dim CurrentTime As String
+            Dim SendStatus As EMailStaus = EMailStaus.Success
             Try
 
                 '   Check the smtp server name 
@@ -252,7 +253,7 @@ Namespace Pelvera.DirectoryServices
                         CurrentTime = rootFolderName
 
                         ' An empty report name returns Failure. Empty server or address settings
-                        ' are handled differently: they are logged and fall through to Success.
+                        ' are logged and also return Failure.
                         If String.IsNullOrEmpty(ReportName) Then
                             DirectoryServiceHelper.WriteToLogFile(ClassName, "SendMailInScheduleMode", "Report Name cannot be empty.", ErrorLogFileName, 0)
                             Return DirectoryServices.EMailStaus.Failure
@@ -263,7 +264,7 @@ Namespace Pelvera.DirectoryServices
                             ReportName = ReportName.Replace(":", "-")
                             ReportName = ReportName.Replace("/", "-")
                             ReportName = ReportName.Replace("=", "-")
-                            ReportName = ReportName.Replace("=", "-")
+                            ReportName = ReportName.Replace("\", "-")
                         End If
 
 
@@ -306,6 +307,7 @@ Namespace Pelvera.DirectoryServices
                             m_SMTPServerName = SMTPServerName
                             m_FromAddress = m_FromAddress
                         Else
+                            SendStatus = EMailStaus.Failure
                             If Not String.IsNullOrEmpty(ErrorMessage) Then
                                 DirectoryServiceHelper.WriteToLogFile(ClassName, "SendMailInScheduleMode", ErrorMessage, ErrorLogFileName, 0)
                             End If
@@ -319,15 +321,17 @@ Namespace Pelvera.DirectoryServices
                         End If
                     Else
                         Contacts.DirectoryServiceHelper.WriteToLogFile(ClassName, "SendMailInScheduleMode", "From/To address cannot be empty.", ErrorLogFileName, 0)
+                        SendStatus = EMailStaus.Failure
                     End If
 
                 Else
                     Contacts.DirectoryServiceHelper.WriteToLogFile(ClassName, "SendMailInScheduleMode", "SMTP server name cannot be empty.", ErrorLogFileName, 0)
+                    SendStatus = EMailStaus.Failure
                 End If
-                ' Reaching this line returns Success even when the server name or an address was
-                ' empty, or when SendEmail returned False. Those outcomes appear only in the error
-                ' log, so callers cannot tell them from a delivered mail.
-                Return EMailStaus.Success
+                ' Reaching this line returns Success only when SendEmail returned True. An empty
+                ' server name or address, or a False result from SendEmail, returns Failure and
+                ' is also written to the error log.
+                Return SendStatus
             Catch ex As Exception
                 Contacts.DirectoryServiceHelper.WriteToLogFile(ClassName, "SendMailInScheduleMode", ex.Message, ErrorLogFileName, 0)
                 Return EMailStaus.Failure
@@ -416,13 +420,13 @@ Namespace Pelvera.DirectoryServices
                     End If
 
                     objMail.Attachments.Add(objAttachment)
+                    Dim objSMTP As SmtpClient = Nothing
                     Try
                         ' Only the host is given, so the client uses the default SMTP port.
-                        Dim objSMTP As SmtpClient = New SmtpClient(objException)
+                        objSMTP = New SmtpClient(objException)
                         objSMTP.Send(objMail)
                         SendEmail = True
                         objMail.Attachments.Clear()
-                        objSMTP = Nothing
                         objAttachment.Dispose()
                     Catch ex As SmtpFailedRecipientsException
                         SendEmail = False
@@ -447,6 +451,10 @@ Namespace Pelvera.DirectoryServices
                         objMessage += ex.Message
                         DirectoryServiceHelper.WriteToLogFile(ClassName, "SendEmail", ex.Message, ErrorLogFileName, 0)
 
+                    Finally
+                        objAttachment.Dispose()
+                        objMail.Dispose()
+                        If objSMTP IsNot Nothing Then objSMTP.Dispose()
                     End Try
                     'Free up all used resources
                     logoStream.Dispose()
