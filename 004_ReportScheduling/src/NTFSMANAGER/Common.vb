@@ -55,6 +55,7 @@ Public Class FindData
 
         objProgressDlg.DataCollectorObject = Nothing
         objProgressDlg = Nothing
+        processingDialog.Dispose()
 
         Dim strMessage As String
         strMessage = _intOccurances & " occurrence(s) of " & """" & _strFindTextInternal & """ found."
@@ -138,6 +139,7 @@ Public Class FindData
         Dim i As Short
         Dim sPart As Object
         Dim lPos As Object
+        Dim lStart As Integer = 1
 
         ' If pattern contains an * then find any occurance of a string
         'following the * (* & ?*3 * H*OD) - Both treated the same.
@@ -167,7 +169,8 @@ Public Class FindData
         For s = 0 To UBound(sPart)
 
             If sPart(s) <> "*" And Not IsNothing(sPart(s)) Then
-                lPos(s) = InStr(Value, CStr(sPart(s)))
+                lPos(s) = InStr(lStart, Value, CStr(sPart(s)))
+                If CInt(lPos(s)) > 0 Then lStart = CInt(lPos(s)) + Len(CStr(sPart(s)))
 
                 ' If the first part of the string is something other than
                 ' * then the search has to start with that.
@@ -201,8 +204,8 @@ Public Class FindData
 
         IsLikeAnything = True
 
-        ' Two literals found at the same position fail the match. For example, "*ab*ab*" against
-        ' "xaby" gives 2 for both parts.
+        ' Two literals found at the same position fail the match. Each literal is searched for
+        ' after the end of the one before, so "*ab*ab*" against "xaby" gives 2 and 0.
         For s = 0 To UBound(lPos)
             For m = 0 To UBound(lPos)
                 If Not (CStr(lPos(m)) = "*") Then
@@ -343,9 +346,9 @@ Public Class FindProcessingDialog
                 _blnProcessDialogVisible = True
                 objProgressDlg.gProcessingInfo = Me
 
-                ' New sets the caption to String.Empty, not Nothing, so this always replaces the
+                ' New sets the caption to String.Empty, not Nothing, so an empty caption keeps the
                 ' form's Text.
-                If Not IsNothing(_strDlgCaption) Then objProgressDlg.Text = _strDlgCaption
+                If Not String.IsNullOrEmpty(_strDlgCaption) Then objProgressDlg.Text = _strDlgCaption
 
                 ' A width or height of 0 keeps the form's own size.
                 If _intDlgWidth > 0 Then objProgressDlg.Width = _intDlgWidth

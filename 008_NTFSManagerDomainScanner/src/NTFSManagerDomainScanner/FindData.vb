@@ -70,6 +70,7 @@ Public Class FindData
 
         objProgressDlg.DataCollectorObject = Nothing
         objProgressDlg = Nothing
+        objProgressDialog.Dispose()
 
         Dim strMessage As String
 
@@ -154,6 +155,7 @@ Public Class FindData
         Dim StringParts As Object
         Dim cou As Object
         Dim blnCheck As Boolean
+        Dim lngStart As Integer = 1
 
 
         StringParts = Split(strPattern, "+", -1)
@@ -167,7 +169,8 @@ Public Class FindData
 
         For i = 0 To UBound(StringParts)
             If StringParts(i) <> "*" And Not IsNothing(StringParts(i)) Then
-                cou(i) = InStr(strToCheck, StringParts(i))
+                cou(i) = InStr(lngStart, strToCheck, CStr(StringParts(i)))
+                If CInt(cou(i)) > 0 Then lngStart = CInt(cou(i)) + Len(CStr(StringParts(i)))
 
                 ' A literal first part must start the text and a literal last part must end it.
                 ' Failing either check stores -1.
@@ -191,8 +194,8 @@ Public Class FindData
 
         '----------------------------------
         blnCheck = True
-        ' Two literal parts at the same position fail the match, so a pattern that repeats the
-        ' same literal also fails.
+        ' Two literal parts at the same position fail the match. Each part is searched for after
+        ' the one before, so "*ab*ab*" matches "xabyab" but not "xaby".
         Dim z As Int16
         For i = 0 To UBound(cou)
             For z = 0 To UBound(cou)

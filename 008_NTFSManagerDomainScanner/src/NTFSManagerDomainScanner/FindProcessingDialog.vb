@@ -127,7 +127,7 @@ Public Class FindProcessingDialog
                 ' Gives the form a reference back to this wrapper before it opens.
                 objProgressDlg.gProcessingInfo = Me
 
-                If IsNothing(strCaption) = False Then
+                If String.IsNullOrEmpty(strCaption) = False Then
                     objProgressDlg.Text = strCaption
                 End If
 
