@@ -436,12 +436,16 @@ Partial Public Class FrmCopyPermissionsWizard
                         End If
                     End With
 
-                    ' A rights row is added only when both flags are non-empty, so this list can
-                    ' hold fewer rows than the account list. The SID list always gets one row per
-                    ' record.
+                    ' A rights row is added for every record, with empty cells when either flag
+                    ' is missing, so this list stays aligned with the account list. The SID list
+                    ' also gets one row per record.
                     If Not String.IsNullOrEmpty(strFlag) And Not String.IsNullOrEmpty(pFlag) Then
                         With lvwSelectedRightsListView.Items.Add(strFlag)
                             .SubItems.Add(pFlag)
+                        End With
+                    Else
+                        With lvwSelectedRightsListView.Items.Add(String.Empty)
+                            .SubItems.Add(String.Empty)
                         End With
                     End If
 
