@@ -314,7 +314,7 @@ ErrorHandler:
         End Sub
 
         Private Sub SyncOption2Changed(ByVal sender As Object, ByVal e As System.EventArgs) Handles UserRadio.CheckedChanged
-            If GlobalGroupRadio.Checked Then
+            If UserRadio.Checked Then
                 AllUsersRadio.Checked = False
                 AllUsersRadio.Enabled = True
             Else
