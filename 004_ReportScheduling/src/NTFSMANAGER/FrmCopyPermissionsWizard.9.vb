@@ -128,7 +128,8 @@ Partial Public Class FrmCopyPermissionsWizard
 
                ' Options stored for the folder take precedence over the list view columns. The
                ' lookup key is the lower-cased folder path.
-               Dim objobjectsinfo As SharedFolderOptions = DirectCast(objDetailedList.Item(LCase(strDataObject)), SharedFolderOptions)
+               Dim objobjectsinfo As SharedFolderOptions = Nothing
+               objobjectsinfo = DirectCast(objDetailedList.Item(LCase(strDataObject)), SharedFolderOptions)
                If Not objobjectsinfo Is Nothing Then
                   p_bIsrecursive = objobjectsinfo.IncludeSubFolders
                   p_in_level = objobjectsinfo.SubFolderLevel
@@ -147,8 +148,6 @@ Partial Public Class FrmCopyPermissionsWizard
                      Else
                         p_in_level = (objListView.Items(in_listcount).SubItems(2).Text)
                      End If
-
-                     p_in_level = 0
                   End If
                End If
 
@@ -228,7 +227,8 @@ Partial Public Class FrmCopyPermissionsWizard
                strHostName = Mid(strFolderPath, 3, InStr(3, strFolderPath, "\") - 3)
                strDomainName = objListTreeView.Items(in_listcount).ImageKey
 
-               Dim objFolderDetails As SharedFolderOptions = DirectCast(objFoldersDetails.Item(LCase(strFolderPath)), SharedFolderOptions)
+               Dim objFolderDetails As SharedFolderOptions = Nothing
+               objFolderDetails = DirectCast(objFoldersDetails.Item(LCase(strFolderPath)), SharedFolderOptions)
 
                If Not objFolderDetails Is Nothing Then
                   p_bIsrecursive = objFolderDetails.IncludeSubFolders
@@ -246,8 +246,6 @@ Partial Public Class FrmCopyPermissionsWizard
                      Else
                         p_in_level = (objListTreeView.Items(in_listcount).SubItems(2).Text)
                      End If
-
-                     p_in_level = 0
                   End If
                End If
 
@@ -312,6 +310,13 @@ Partial Public Class FrmCopyPermissionsWizard
          End If
       Catch ex As Exception
          mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmCopyPermissionWizard", "UpdateServersForSearchReports")
+         If bSuccess Then
+            If ADConnectionManager.BackEndDatabase = 0 Then
+               mGlob.CloseConnection(cnDB)
+            Else
+               mGlob.CloseDBConnectionEx(cnDB)
+            End If
+         End If
       End Try
    End Sub
 
@@ -345,6 +350,13 @@ Partial Public Class FrmCopyPermissionsWizard
          End If
       Catch ex As Exception
          mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmCopyPermissionWizard", "UpdateHostSettingsForSearchReports")
+         If bSuccess Then
+            If ADConnectionManager.BackEndDatabase = 0 Then
+               mGlob.CloseConnection(cnDB)
+            Else
+               mGlob.CloseDBConnectionEx(cnDB)
+            End If
+         End If
       End Try
    End Sub
 #End Region
