@@ -150,7 +150,7 @@ Public Class frmAccLoadDlg
                 Application.DoEvents()
                 MainForm.msg.Text = ""
             End If
-            If (objTreeNodeObject.Tag = "scanserver") Then
+            If (objTreeNodeObject.Tag = "scanserver" Or objTreeNodeObject.Tag = "rootscan") Then
                 If (objTreeNodeObject.Nodes.ContainsKey("#USER_NAME#") = True) Then
                     objTreeNodeObject.Nodes.Item("#USER_NAME#").Remove()
                 End If
@@ -584,7 +584,11 @@ Public Class frmAccLoadDlg
                 If (Not objDataTable Is Nothing) And (objDataTable.Rows.Count > 0) Then
                     objDataset.Tables("ResultTable").Merge(objDataTable)
                 End If
-                objgrdview.DataSource = objDataset.Tables("ResultTable")
+                If objDataset.Tables.Contains("ResultTable") Then
+                    objgrdview.DataSource = objDataset.Tables("ResultTable")
+                Else
+                    WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadDCAllAccountsListToListView")
+                End If
             End If
             CloseOLEDBConnection(objconnection)
         ElseIf (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseType.SQLServer) Then
@@ -595,7 +599,11 @@ Public Class frmAccLoadDlg
                 If (Not objDataTable Is Nothing) And (objDataTable.Rows.Count > 0) Then
                     objDataset.Tables("ResultTable").Merge(objDataTable)
                 End If
-                objgrdview.DataSource = objDataset.Tables("ResultTable")
+                If objDataset.Tables.Contains("ResultTable") Then
+                    objgrdview.DataSource = objDataset.Tables("ResultTable")
+                Else
+                    WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadDCAllAccountsListToListView")
+                End If
                 sqladapter = Nothing
             End If
             CloseSQLConnection(sqlconnection, False)
@@ -705,7 +713,7 @@ Public Class frmAccLoadDlg
                             If (objsubNodes.Parent.Tag = "DC") Then
                                 If (Not objsubNodes.Parent Is Nothing) Then
                                     NodeText = objsubNodes.Parent.Text
-                                    Me.ServerName = Me.ServerName
+                                    Me.ServerName = objsubNodes.Text
                                     CollectUsersAndGroups(Me.ServerName, NodeText, False)
                                     Me.ReferenceTreeNode = objsubNodes
                                     Me.ISScanProfile = True
@@ -758,7 +766,7 @@ Public Class frmAccLoadDlg
                 If (SubNode.Parent.Tag = "DC") Then
                     If (Not SubNode.Parent Is Nothing) Then
                         NodeText = SubNode.Parent.Text
-                        Me.ServerName = Me.ServerName
+                        Me.ServerName = SubNode.Text
                         CollectUsersAndGroups(Me.ServerName, NodeText, False)
                         Me.ReferenceTreeNode = SubNode
                         AddDCAllAccountsListToListView(SubNode, Me.ServerName, IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.DatabaseType.MSAccess, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
