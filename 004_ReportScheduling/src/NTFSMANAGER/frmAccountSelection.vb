@@ -510,6 +510,7 @@ Public Class frmAccountSelection
             End If
 
             'set nothing for the account dialog
+            objSelAcDlg.Dispose()
             objSelAcDlg = Nothing
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, conModuleName, "cmdBrowse_Click")
@@ -578,7 +579,7 @@ Public Class frmAccountSelection
             'find duplicate item, if not Add items
             If ListItemPresent(lvwSelectedAccounts, strAccount) = False Then
                 AddToListviewAccount(Me.lvwSelectedAccounts, strAccount, strParentDomainOrServer, strIncomplete)
-                lvwSelectedAccounts.Items(lvwSelectedAccounts.Items.Count - 1).Selected = True
+                lvwSelectedAccounts.Items(strAccount).Selected = True
             End If
 
         Catch ex As Exception
