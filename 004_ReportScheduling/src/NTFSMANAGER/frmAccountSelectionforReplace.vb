@@ -513,6 +513,7 @@ Public Class frmAccountSelectionforReplace
                 CollectSelectedUsers(frmAccLoadDlg.tvwUserListServers, False, False)
             End If
 
+            frmAccLoadDlg.Dispose()
             frmAccLoadDlg = Nothing
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, C_MODULE, "cmdBrowse_Click")
@@ -564,7 +565,7 @@ Public Class frmAccountSelectionforReplace
         Try
             If Not DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, strUserFolderName) Then
                 AddSelectedRsToListView(lvwSelectedAccounts, strUserFolderName, strCombinedServerDomain, strDisplayAccountType)
-                lvwSelectedAccounts.Items(lvwSelectedAccounts.Items.Count - 1).Selected = True
+                lvwSelectedAccounts.Items(strUserFolderName).Selected = True
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, C_MODULE, "AddCollectedUsersToListview")
@@ -854,6 +855,7 @@ Public Class frmAccountSelectionforReplace
             frmObj.ShowDialog()
             SearchStartString = frmObj.SearchStartString
             SearchEndString = frmObj.SearchEndString
+            frmObj.Dispose()
             frmObj = Nothing
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, C_MODULE, "btnSearchPattern_Click")
@@ -891,6 +893,7 @@ Public Class frmAccountSelectionforReplace
             ApplyUptoNlevel = FrmFdrOptnLvls.ApplyUptoNlevel
             ApplyafterNlevel = FrmFdrOptnLvls.ApplyafterNlevel
             ApplyLeafNodes = FrmFdrOptnLvls.ApplyLeafNodes
+            FrmFdrOptnLvls.Dispose()
             FrmFdrOptnLvls = Nothing
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, C_MODULE, "cmdEditFolderLevels_Click")
