@@ -247,8 +247,8 @@ errhand:
         'Open the file in append mode
         FileOpen(intFileNo, CurrentPath("NTFSSecurityManagerErrorLog.Log", True), OpenMode.Append)
         lngTotNoOfChars = 90 - Len(aObjectName & "-" & aFunctionName)
-        Print(intFileNo, (String.Format(CStr(Month(Now)), "0#") & "-" & String.Format(CStr(DateAndTime.Day(Now)), "0#") & "-" & String.Format(CStr(Year(Now)), "####")))
-        Print(intFileNo, " " & String.Format(CStr(Hour(Now)), "0#") & ":" & String.Format(CStr(Minute(Now)), "0#") & ":" & String.Format(CStr(Second(Now)), "0#"))
+        Print(intFileNo, (Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####")))
+        Print(intFileNo, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
         ' The line layout is date, time, three spaces, then object-function, a tab, the number, a
         ' tab and the message. For example: NTFSMANAGER-Main-mGlob-Revokepermissionlognew, tab, 5,
         ' tab, text.

@@ -40,8 +40,8 @@ Partial Public Class frmApplyCAP
             _aceTypeNames.Add("SP", "Central Policy ID")
             _aceTypeNames.Add("XA", "Access Allowed Callback")
             _aceTypeNames.Add("XD", "Access Denied Callback")
-            _aceTypeNames.Add("XU", "Access Allowed Object Callback")
-            _aceTypeNames.Add("ZA", "Audit Callback")
+            _aceTypeNames.Add("XU", "Audit Callback")
+            _aceTypeNames.Add("ZA", "Access Allowed Object Callback")
 
 
             _aceFlagNames.Add("CI", "Container Inherit")
@@ -477,8 +477,8 @@ Partial Public Class frmApplyCAP
             msg_len = 90 - Len(aObjectName & "-" & aFunctionName)
             ' Print writes no line end, so the date, the time and the PrintLine below form a
             ' single log line.
-            Print(lFilenum, String.Format(CStr(DateAndTime.Month(Now)), "0#") & "-" & String.Format(CStr(Now.Day), "0#") & "-" & String.Format(CStr(DateAndTime.Year(Now)), "####"))
-            Print(lFilenum, " " & String.Format(CStr(DateAndTime.Hour(Now)), "0#") & ":" & String.Format(CStr(DateAndTime.Minute(Now)), "0#") & ":" & String.Format(CStr(DateAndTime.Second(Now)), "0#"))
+            Print(lFilenum, DateAndTime.Month(Now).ToString("00") & "-" & Now.Day.ToString("00") & "-" & DateAndTime.Year(Now).ToString("0000"))
+            Print(lFilenum, " " & DateAndTime.Hour(Now).ToString("00") & ":" & DateAndTime.Minute(Now).ToString("00") & ":" & DateAndTime.Second(Now).ToString("00"))
             PrintLine(lFilenum, Space(3) & aObjectName & "-" & aFunctionName & vbTab & aErrorNumber & vbTab & aErrorMessage)
 
 CloseFile:
