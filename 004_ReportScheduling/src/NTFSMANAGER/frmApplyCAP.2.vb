@@ -144,9 +144,9 @@ Partial Public Class frmApplyCAP
                             If Not String.IsNullOrEmpty(strNodeTag) AndAlso strNodeTag.StartsWith("*$^&@") Then
                                 ' A checked child is seen twice, here and again in its own
                                 ' recursive call. The list view key check keeps only this first
-                                ' add. So its third argument is curNode.Parent.Parent.Parent,
-                                ' which is the same ancestor its parent node passes.
-                                AddFolderToListView(Me.ItemListView, curNode.Text, curNode.Parent.Parent.Parent.Text)
+                                ' add. So its third argument is curNode.Parent.Parent,
+                                ' which is the same ancestor its own recursive call passes.
+                                AddFolderToListView(Me.ItemListView, curNode.Text, curNode.Parent.Parent.Text)
                             End If
                         End If
                     End If
@@ -486,13 +486,12 @@ Partial Public Class frmApplyCAP
             End If
 
             For Each strHost As String In p_Hostcriteria
-                ' "DOM\host1" gives "host1", and a name without a backslash loses its first
-                ' character, so "Xhost1" also gives "host1". Either way the Src compared is "\\"
-                ' plus that name.
+                ' "DOM\host1" gives "host1", and a name without a backslash is kept whole.
+                ' Either way the Src compared is "\\" plus that name.
                 If InStr(strHost, "\") <> 0 Then
                     hostName = Mid(strHost, InStr(strHost, "\") + 1)
                 Else
-                    hostName = Mid(strHost, 2)
+                    hostName = strHost
                 End If
 
                 strQuery = "Select * from [" & strResource & "tblStatus]where [Src] = " & Quotes("\\" & hostName) & "  And [ReportName] = " & Quotes(strReportName)

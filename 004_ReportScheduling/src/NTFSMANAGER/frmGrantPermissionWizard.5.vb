@@ -658,11 +658,10 @@ ErrorHandler:
                 If InStr(strSource, "\") <> 0 Then
                     strServer = Mid(strSource, InStr(strSource, "\") + 1)
                 Else
-                    strServer = Mid(strSource, 2)
+                    strServer = strSource
                 End If
-                ' Example: sources "DCORP\srv01" and "Xsrv01" both give server "srv01", queried as
-                ' Src "\\srv01". Text after the first backslash is used, otherwise the first
-                ' character is dropped.
+                ' Example: sources "DCORP\srv01" and "srv01" both give server "srv01", queried as
+                ' Src "\\srv01". Text after the first backslash is used, otherwise the whole name.
                 strQuery = "Select * from [" & strTablePrefix & "tblStatus]where [Src] = " & Quotes("\\" & strServer) & "  And [ReportName] = " & Quotes(strReportName)
                 If Not HasData(strQuery, strConnection) Then
                     blnResult = True

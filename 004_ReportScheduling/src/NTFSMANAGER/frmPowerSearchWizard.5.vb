@@ -31,11 +31,11 @@ Partial Public Class frmPowerSearchWizard
             End If
             For Each strServer As String In Servernames
                 ' "DOMAIN\SRV01" becomes "SRV01" (text after the first backslash). Without a
-                ' backslash, only the first character is dropped.
+                ' backslash, the whole name is kept.
                 If InStr(strServer, "\") <> 0 Then
                     Servername = Mid(strServer, InStr(strServer, "\") + 1)
                 Else
-                    Servername = Mid(strServer, 2)
+                    Servername = strServer
                 End If
                 Sql = "Select * from [" & strDBName & "tblStatus]where [Src] = " & Quotes("\\" & Servername) & _
                         "  And [ReportName] = " & Quotes(strReportName)

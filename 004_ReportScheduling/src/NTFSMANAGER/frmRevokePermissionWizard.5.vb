@@ -226,12 +226,11 @@ L1:
                 ' Access tables have no prefix, so any passed prefix is dropped.
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then tablePrefix = String.Empty
                 For Each host As String In hostNames
-                    ' "CORP\SRV01" gives "SRV01". Without a backslash only the first character is
-                    ' dropped, so "XSRV01" gives "SRV01".
+                    ' "CORP\SRV01" gives "SRV01". Without a backslash the whole name is kept.
                     If InStr(host, "\") <> 0 Then
                         hostName = Mid(host, InStr(host, "\") + 1)
                     Else
-                        hostName = Mid(host, 2)
+                        hostName = host
                     End If
                     query = "Select * from [" & tablePrefix & "tblStatus]where [Src] = " & mGlob.Quotes("\\" & hostName) & "  And [ReportName] = " & mGlob.Quotes(reportName)
                     If Not mGlob.HasData(query, databaseName) Then
