@@ -151,8 +151,8 @@ PROC_ERR:
             ' blnReturn stays False when there is no dialog, which leads to the failure message.
             blnReturn = ImportUNCFolderPathListFromFile(_importFilePath)
 
+            mobjProcessingDialog.CloseDialog()
         End If
-        mobjProcessingDialog.CloseDialog()
         If blnReturn = True Then
             If (_evalLimitWarned = False) Then
                 MsgBox("Imported successfully.", MsgBoxStyle.Information, "NTFS Security Manager")
