@@ -282,10 +282,10 @@ Partial Public Class frmApplyCAP
                             tmps = tmps & Seperator2 + "Inheritance" + ": " & _aceFlagNames.Item(subSplit(1)) & Seperator
                         End If
                         Dim rights As String
-                        ' A two-character field is read as one generic code, and the loop runs
-                        ' once with i = 0. An unknown code, or a field shorter than two
+                        ' A two-character field, or a run of two-letter codes such as "GRGX", is
+                        ' read code by code. An unknown code, or a field shorter than two
                         ' characters, gives no Permissions text, only the separator below.
-                        If subSplit(2).Length = 2 Then
+                        If subSplit(2).Length = 2 OrElse (subSplit(2).Length Mod 2 = 0 AndAlso Not subSplit(2).StartsWith("0x", StringComparison.OrdinalIgnoreCase) AndAlso _genericRightNames.ContainsKey(subSplit(2).Substring(0, 2))) Then
                             For i = 0 To subSplit(2).Length - 1 Step 2
                                 rights = subSplit(2).Substring(i, 2)
                                 If _genericRightNames.ContainsKey(rights) Then
