@@ -35,8 +35,8 @@ Partial Public Class frmApplyCAP
             If Me.NextButton.Text = "&Finish" And IsSearchLoaded Then
                 Cursor.Current = Cursors.WaitCursor
 
-                ' The button stays disabled after Finish, and nothing in this handler turns it
-                ' back on.
+                ' The button stays disabled after Finish, and is turned back on only if an
+                ' error occurs.
                 Me.NextButton.Enabled = False
 
                 'Do the entire process and display the report
@@ -76,6 +76,9 @@ Partial Public Class frmApplyCAP
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmApplyCAPWizard", "save search")
+            Cursor.Current = Cursors.Default
+            NextButton.Enabled = True
+            MsgBox("An error occurred while saving the search or preparing the report." & vbCrLf & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "NTFS Security Manager")
         End Try
     End Sub
 
@@ -545,7 +548,7 @@ ErrHandler:
                     If System.IO.Directory.Exists(strItemPath) = False And System.IO.File.Exists(strItemPath) = False Then
                         Continue For
                     Else
-                        AddShareToList(objListView, objshares.SharePath, SharedFolders, objshares.DomainName)
+                        AddShareToList(objListView, strItemPath, SharedFolders, objshares.DomainName)
                     End If
 
                 Next

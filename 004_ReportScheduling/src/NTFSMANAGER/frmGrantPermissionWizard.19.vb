@@ -481,7 +481,7 @@ Partial Public Class frmGrantPermissionWizard
                     If Not Directory.Exists(strComputerPath) And Not File.Exists(strComputerPath) Then
                         Continue For
                     End If
-                    AddSharedFolderItem(objListView, objEnum.SharePath, _sharedFolders, objEnum.DomainName)
+                    AddSharedFolderItem(objListView, strComputerPath, _sharedFolders, objEnum.DomainName)
                 Next
             End If
         Catch ex As Exception

@@ -352,9 +352,8 @@ Partial Public Class frmPowerSearchWizard
                         If Not System.IO.Directory.Exists(strFolderPath) And Not System.IO.File.Exists(strFolderPath) Then
                             Continue For
                         Else
-                            ' The list item gets the profile's SharePath as stored, not the
-                            ' trimmed path used by the checks above.
-                            AddFolderItem(objListView, objShare.SharePath, _collectedFolders, objShare.DomainName)
+                            ' The list item gets the trimmed path used by the checks above.
+                            AddFolderItem(objListView, strFolderPath, _collectedFolders, objShare.DomainName)
                         End If
                     End If
                 Next

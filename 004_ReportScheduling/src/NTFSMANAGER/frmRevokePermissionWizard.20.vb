@@ -315,9 +315,8 @@ Partial Public Class frmRevokePermissionWizard
                             Continue For
                         End If
 
-                        ' The untrimmed SharePath is stored, so the list may hold a trailing
-                        ' backslash that the checks above did not see.
-                        Call AddFolderToList(objListView, shareitem.SharePath, SelectedServers, shareitem.DomainName)
+                        ' The trimmed path the checks above used is stored.
+                        Call AddFolderToList(objListView, strUserName, SelectedServers, shareitem.DomainName)
 
                     End If
 
