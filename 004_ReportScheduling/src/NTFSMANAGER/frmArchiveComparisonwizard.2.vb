@@ -213,6 +213,7 @@ Partial Public Class frmArchiveComparisonwizard
                                         IncreaseStepByDate()
                                     End If
                                 End If
+                                objvaliddialog.Dispose()
                             Else
                                 Call MarkInvalidPath(ImpureArchiveSelectionlist, ArchiveListView)
                                 MessageBox.Show("The archive(s) marked as yellow are not valid path.Please uncheck the items to proceed comparison.", "Archive comparison", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -331,7 +332,12 @@ Partial Public Class frmArchiveComparisonwizard
                 Dim bln As Boolean = False   'reset the flag ;
                 Dim lsivalidreport As New ListViewItem
                 For Each Archives As String In _selectedReports
-                    If HasComparedArchive(Archives, ScanReport) = True Then bln = True Else bln = False
+                    If HasComparedArchive(Archives, ScanReport) = True Then
+                        bln = True
+                    Else
+                        bln = False
+                        Exit For
+                    End If
                 Next
                 If bln = True Then
                     If _reportNames.Contains(ScanReport) = False Then _reportNames.Add(ScanReport)
@@ -410,7 +416,7 @@ Partial Public Class frmArchiveComparisonwizard
                     cmdNext.Enabled = True
                     cmdFinish.Enabled = False
                 ElseIf _currentStep = 5 Then
-                    SummaryPanel.BringToFront()
+                    PnlExportSettings.BringToFront()
                     _currentStep = _currentStep - 1
                     SetStepDetails(_currentStep, False)
                     cmdBack.Enabled = True
@@ -440,14 +446,14 @@ Partial Public Class frmArchiveComparisonwizard
                     _currentStep = _currentStep - 1
                     SetStepDetails(_currentStep, False)
                 ElseIf _currentStep = 4 Then
-                    pnlRefServerTimeSelByreports.BringToFront()
+                    PnlServerSelByreports.BringToFront()
                     _currentStep = _currentStep - 1
                     SetStepDetails(_currentStep, False)
                     cmdBack.Enabled = True
                     cmdNext.Enabled = True
                     cmdFinish.Enabled = False
                 ElseIf _currentStep = 5 Then
-                    pnlCompTimeSelection.BringToFront()
+                    pnlRefServerTimeSelByreports.BringToFront()
                     _currentStep = _currentStep - 1
                     SetStepDetails(_currentStep, False)
                     cmdBack.Enabled = True
@@ -456,15 +462,15 @@ Partial Public Class frmArchiveComparisonwizard
                 ElseIf _currentStep = 6 Then
                     _currentStep = _currentStep - 1
                     SetStepDetails(_currentStep, False)
-                    PnlExportSettings.BringToFront()
-                    pnlCompTimeSelection.SendToBack()
+                    pnlCompTimeSelection.BringToFront()
+                    PnlExportSettings.SendToBack()
                     cmdBack.Enabled = True
                     cmdNext.Enabled = True
                     cmdFinish.Enabled = False
                 ElseIf _currentStep = 7 Then
                     _currentStep = _currentStep - 1
                     SetStepDetails(_currentStep, False)
-                    SummaryPanel.BringToFront()
+                    PnlExportSettings.BringToFront()
                     pnlCompTimeSelection.SendToBack()
                     cmdBack.Enabled = True
                     cmdNext.Enabled = True
