@@ -73,6 +73,7 @@ Partial Public Class frmArchiveComparisonwizard
                     e.Add(checkitem.ImageKey)
                 End If
             Next
+            iscomparedselected = e.Count > 0
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetComparedArchives")
         End Try
@@ -320,13 +321,15 @@ Partial Public Class frmArchiveComparisonwizard
                         objRs.MoveNext()
                     Loop
                 End If
-                CloseRecordset(objRs, True)
             End If
-            CloseConnection(objConn)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetUniqueArchiveNames")
         Finally
+            If (Not objRs Is Nothing) Then
+                CloseRecordset(objRs, True)
+            End If
             If (Not objConn Is Nothing) Then
+                CloseConnection(objConn)
                 objConn = Nothing
             End If
             If (Not objRs Is Nothing) Then
@@ -385,15 +388,13 @@ Partial Public Class frmArchiveComparisonwizard
                 If OpenConnection(objConn, CurrentPath("Archive.src", True)) Then
                     If OpenRecordSet(objRs, query, objConn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly) Then
                         Do While Not objRs.Eof
-                            If Not DisplayArea.Items.ContainsKey(objRs("Exported Date").Value) Then
+                            If Not DisplayArea.Items.ContainsKey(objRs("ExportPath").Value) Then
                                 DisplayArea.Items.Add(objRs("ExportPath").Value, objRs("Exported Date").Value, objRs("ExportPath").Value)
                             End If
                             objRs.Movenext()
                         Loop
                     End If
-                    CloseRecordset(objRs, True)
                 End If
-                CloseConnection(objConn)
             End If
             ' This prompt is added on every pass that does not throw, including when KeyName is
             ' empty.
@@ -401,7 +402,11 @@ Partial Public Class frmArchiveComparisonwizard
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadArchiveTimeDetailsByGroup")
         Finally
+            If (Not objRs Is Nothing) Then
+                CloseRecordset(objRs, True)
+            End If
             If (Not objConn Is Nothing) Then
+                CloseConnection(objConn)
                 objConn = Nothing
             End If
             If (Not objRs Is Nothing) Then
