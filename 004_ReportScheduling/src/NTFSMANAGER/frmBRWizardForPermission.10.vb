@@ -95,7 +95,7 @@ Partial Public Class frmBRWizardForPermission
     End Sub
 
     Public Sub RemoveListItem(ByRef lvFolder As ListView)
-        Dim lListViewIndex As Integer = 0
+        Dim lListViewIndex As Integer = -1
         Try
 
             If lvFolder.SelectedItems.Count > 0 Then
