@@ -211,7 +211,7 @@ Partial Public Class frmBRWizardForPermission
         If IsInputFromActionPane = True Then
             fraReportSelection.Visible = False
             frUserListServerSelection.Visible = False
-            frSelectAccounts.Text = False
+            frSelectAccounts.Visible = False
             frShareListServerSelection.Visible = False
             ' These four reports open on the account frame; all others open on the folder list.
             If _reportSelection.ReportKey = "Report222" Or _
@@ -491,6 +491,8 @@ Partial Public Class frmBRWizardForPermission
             ' DefaultButton2 makes No the default answer, so pressing Enter keeps the wizard open.
             If MsgBox("Are you sure you want to close the Built-in Reports Wizard?", MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, "NTFS Security Manager") = MsgBoxResult.Yes Then
                 Me.Close()
+            Else
+                Exit Sub
             End If
         End If
         If _reportSelection.IspermissionReport Then
