@@ -27,7 +27,7 @@ Partial Public Class frmBRWizardForPermission
 
             ' The key is "Report" plus a number, so "Report223" gives 223. A key that is not
             ' numeric after stripping throws, and the error is logged below.
-            lngObjectType = CShort(Replace(_reportSelection.ReportKey, "Report", ""))
+            If _reportSelection.ReportKey <> ("") Then lngObjectType = CShort(Replace(_reportSelection.ReportKey, "Report", ""))
 
             If _reportSelection.ReportKey = "Report213" Or _reportSelection.ReportKey = "Report214" Or _reportSelection.ReportKey = "Report215" Or _reportSelection.ReportKey = "Report224" Or _reportSelection.ReportKey = "Report225" Then
                 chkIncludeMembership.Visible = False
@@ -115,7 +115,7 @@ Partial Public Class frmBRWizardForPermission
                 Exit Sub
             End If
 
-            ' This guards the empty key that the conversion above would reject.
+            ' As at the top, the empty key is not converted.
             If _reportSelection.ReportKey <> ("") Then lngObjectType = CShort(Replace(_reportSelection.ReportKey, "Report", ""))
 
             If _currentStep = 1 Then
@@ -280,8 +280,16 @@ Partial Public Class frmBRWizardForPermission
             Exit Sub
         Catch exp As Exception
             ' Errors are logged and not rethrown, so the form stays in whatever state it had
-            ' reached.
+            ' reached; after a failed save on Finish the buttons are enabled again and the user is
+            ' told.
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmBRWizardForPermission", "ToggleFrames")
+            If Me.cmdCancel.Text = "&Finish" And Not Me.cmdCancel.Enabled Then
+                Me.cmdOK.Enabled = True
+                Me.cmdClose.Enabled = True
+                Me.cmdCancel.Enabled = True
+                _isBuildingReport = False
+                MsgBox("The report settings could not be saved completely." & vbNewLine & exp.Message, MsgBoxStyle.Exclamation, "NTFS Security Manager")
+            End If
 
         End Try
 
