@@ -107,10 +107,12 @@ Partial Public Class frmBRWizardForPermission
                     CollectSelectedFolders(_reportSelection.ReportKey, lvwFolders)
 
                 End If
-                ' The Next/Finish button stays disabled after saving, so the same report cannot be
-                ' saved twice.
+                ' The form closes only if at least one folder is checked. Otherwise a message is
+                ' shown and the wizard stays open on the folder list with the buttons enabled again.
                 cmdOK.Enabled = True
                 cmdClose.Enabled = True
+                cmdCancel.Enabled = True
+                frFolders.Visible = True
                 _isBuildingReport = False
                 Exit Sub
             End If

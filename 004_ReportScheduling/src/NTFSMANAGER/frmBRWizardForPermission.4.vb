@@ -75,6 +75,8 @@ Partial Public Class frmBRWizardForPermission
                 End If
                 cmdOK.Enabled = True
                 cmdClose.Enabled = True
+                cmdCancel.Enabled = True
+                frFolders.Visible = True
                 _isBuildingReport = False
                 Return
             End If
@@ -133,7 +135,7 @@ Partial Public Class frmBRWizardForPermission
                         ' last step. It is enabled only when at least one server has been picked
                         ' under the matching tree node.
                         cmdCancel.Enabled = tvwSelected.Nodes("dc").GetNodeCount(False) > 0
-                        frSelectAccounts.Visible = True
+                        frUserListServerSelection.Visible = True
                         frShareListServerSelection.Visible = False
                     Else
                         cmdCancel.Enabled = tvwSelected.Nodes("shares").GetNodeCount(False) > 0
