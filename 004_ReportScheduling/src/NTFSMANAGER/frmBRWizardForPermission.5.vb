@@ -588,14 +588,14 @@ Partial Public Class frmBRWizardForPermission
       Dim NewitmX As ListViewItem
 
 
-      ' The source's SubItems(0) is its own main text, which becomes the new item's second column.
+      ' The source's SubItems(1) is its second column, which becomes the new item's second column.
       NewitmX = tmplvw.Items.Add(tmpitm.Name, tmpitm.Text, "")
 
       If NewitmX.SubItems.Count > 1 Then
-         NewitmX.SubItems(0).Text = tmpitm.SubItems(0).Text
+         NewitmX.SubItems(0).Text = tmpitm.SubItems(1).Text
       Else
 
-         NewitmX.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, tmpitm.SubItems(0).Text))
+         NewitmX.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, tmpitm.SubItems(1).Text))
       End If
 
 
