@@ -684,9 +684,9 @@ Partial Public Class frmBRWizardForPermission
          End If
       ElseIf Me.UserRadioButton.Checked Then
 
-         ' The placeholder entry loads nothing, leaving domainnamelist empty for
+         ' The placeholder entry, or no entry, loads nothing, leaving domainnamelist empty for
          ' BuildAccountTypeFilter below.
-         If Me.ServerComboBox.SelectedItem.ToString() <> "--Select a Profile--" Then
+         If Me.ServerComboBox.SelectedItem IsNot Nothing AndAlso Me.ServerComboBox.SelectedItem.ToString() <> "--Select a Profile--" Then
 
             GetComputerListView(Me.ServerComboBox.SelectedItem.ToString(), domainnamelist)
 

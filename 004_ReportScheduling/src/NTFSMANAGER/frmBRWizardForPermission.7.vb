@@ -155,7 +155,7 @@ Partial Public Class frmBRWizardForPermission
             ' With an empty combo box, cmdCancel keeps its previous state.
             If ServerComboBox.Items.Count > 0 Then
                 ' The placeholder entry or an empty entry counts as no profile chosen.
-                If ServerComboBox.SelectedItem.ToString() <> "--Select a Profile--" And Not (ServerComboBox.SelectedItem.ToString() = "") Then
+                If ServerComboBox.SelectedItem IsNot Nothing AndAlso ServerComboBox.SelectedItem.ToString() <> "--Select a Profile--" AndAlso Not (ServerComboBox.SelectedItem.ToString() = "") Then
                     cmdCancel.Enabled = True
                 Else
                     cmdCancel.Enabled = False
@@ -426,6 +426,7 @@ Partial Public Class frmBRWizardForPermission
             'Now Dispay Dialog for new Account Profile
             CreateAccountProfile(ReportComboBox)
         Catch ex As Exception
+            mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmBRWizardForPermission", "CreateProfile_Click")
         End Try
 
     End Sub
@@ -433,7 +434,7 @@ Partial Public Class frmBRWizardForPermission
     Private Sub UpdateHostProfileButtonState(sender As Object, e As EventArgs) Handles ReportComboBox.SelectedIndexChanged
         If ServerRadioButton.Checked = True Then
             If ReportComboBox.Items.Count > 0 Then
-                If ReportComboBox.SelectedItem.ToString() <> "--Select a Profile--" And Not (ReportComboBox.SelectedItem.ToString() = "") Then
+                If ReportComboBox.SelectedItem IsNot Nothing AndAlso ReportComboBox.SelectedItem.ToString() <> "--Select a Profile--" AndAlso Not (ReportComboBox.SelectedItem.ToString() = "") Then
                     cmdCancel.Enabled = True
                 Else
                     cmdCancel.Enabled = False
