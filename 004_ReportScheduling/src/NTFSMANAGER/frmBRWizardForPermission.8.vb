@@ -255,6 +255,7 @@ Error_Handler:
             If dlgresult = Windows.Forms.DialogResult.OK Then
                 CollectSelectedUsers(dlgDomainAccounts.tvwUserListServers, False, False)
             End If
+            dlgDomainAccounts.Dispose()
             dlgDomainAccounts = Nothing
             UpdateAccountButtons()
         Catch ex As Exception
