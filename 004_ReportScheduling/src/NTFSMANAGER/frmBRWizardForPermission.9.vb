@@ -225,7 +225,7 @@ Partial Public Class frmBRWizardForPermission
                     If CurrentSubNode IsNot Nothing Then
                         strpath = String.Empty
                         strpath = CStr(CurrentSubNode.Tag)
-                        If (Not blnCollect OrElse String.IsNullOrEmpty(strpath) OrElse Not strpath.StartsWith("*$^&@")) Then
+                        If (Not blnCollect OrElse CurrentSubNode.ImageKey <> "checked1" OrElse String.IsNullOrEmpty(strpath) OrElse Not strpath.StartsWith("*$^&@")) Then
 
                         Else
                             Dim objBackupSharedPath As New ReportScheduling.SharedFolderOptions()
