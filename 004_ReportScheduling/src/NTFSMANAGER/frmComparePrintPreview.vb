@@ -101,6 +101,7 @@ Public Class frmComparePrintPreview
             ' Set before ShowDialog, because that call does not return until the form closes.
             PreviewBrowser.DocumentText = sbHtml.ToString
             Me.ShowDialog()
+            Return True
         Catch ex As Exception
 
         End Try
@@ -108,7 +109,7 @@ Public Class frmComparePrintPreview
     End Function
 
     Private Sub PageSetupButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PageSetupButton.Click
-        PreviewBrowser.ShowPrintPreviewDialog()
+        PreviewBrowser.ShowPageSetupDialog()
     End Sub
     Private Sub frmComparePrintPreview_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
     End Sub
@@ -116,7 +117,7 @@ Public Class frmComparePrintPreview
     End Sub
 
     Private Sub PrintButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PrintButton.Click
-        PreviewBrowser.ShowPropertiesDialog()
+        PreviewBrowser.ShowPrintDialog()
     End Sub
 
 End Class
