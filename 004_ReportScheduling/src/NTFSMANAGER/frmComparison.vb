@@ -133,10 +133,11 @@ Public Class frmComparison
             End Select
 
             objProcessingDlg.SetTitle("Closing...")
-            ' If any step throws, the error is logged and this CloseDialog call is not reached.
+            ' If any step throws, the error is logged and the dialog is closed in the handler.
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "Prepare")
+            objProcessingDlg.CloseDialog()
         End Try
     End Sub
 
@@ -670,9 +671,12 @@ Public Class frmComparison
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetPrimayKeyList")
         Finally
             If Not objconnection Is Nothing Then
+                ' 0 = adStateClosed
+                If objconnection.State <> 0 Then objconnection.Close()
                 objconnection = Nothing
             End If
             If Not objrecordset Is Nothing Then
+                If objrecordset.State <> 0 Then objrecordset.Close()
                 objrecordset = Nothing
             End If
             If Not objcommand Is Nothing Then
@@ -876,8 +880,8 @@ Public Class frmComparison
     ''' <remarks></remarks>
     Public Function ExportInHtml(ByVal Userexportpath As String, ByVal isinteractiveexport As Boolean, ByRef exportedpath As String) As Boolean
         Dim pathstring As String = String.Empty
+        Dim i As Integer = FreeFile()
         Try
-            Dim i As Integer = FreeFile()
             If Not isinteractiveexport Then
                 pathstring = Userexportpath & "\" & ReportsTree.SelectedNode.Text & ".Html"
             Else
@@ -951,7 +955,7 @@ Public Class frmComparison
                 MessageBox.Show("Report exported Successfully", "NTFS Security Manager", MessageBoxButtons.OK)
             End If
         Catch ex As Exception
-
+            FileClose(i)
         End Try
     End Function
 
@@ -1274,11 +1278,11 @@ Public Class frmComparison
     ''' <remarks></remarks>
     Public Function ExportInHTML_Allrecords(ByVal SelectedReport As String, ByVal RefArchive As String, ByVal CompArchive As String, ByVal Userexportpath As String, ByVal isinteractiveexport As Boolean, ByVal resultable As DataTable) As Boolean
         Dim pathstring As String = String.Empty
+        Dim i As Integer = FreeFile()
         Try
-            Dim i As Integer = FreeFile()
             ' The folder comes from the ExportPath property. The Userexportpath argument does not
             ' choose it.
-            pathstring = ExportPath & "\" & SelectedReport & ".Html"
+            pathstring = ExportPath & "\" & SelectedReport & If(CompareParmater.CompareArchive.Count > 1, " " & Path.GetFileName(CompArchive), "") & ".Html"
             FileOpen(i, pathstring, OpenMode.Output)
             PrintLine(i, "<HTML>")
             PrintLine(i, "<HEAD><TITLE>" & SelectedReport & "</TITLE></HEAD>")
@@ -1323,7 +1327,8 @@ Public Class frmComparison
                 MessageBox.Show("Report exported Successfully", "NTFS Security Manager", MessageBoxButtons.OK)
             End If
         Catch ex As Exception
-
+            NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "ExportInHTML_Allrecords")
+            FileClose(i)
         End Try
     End Function
 
