@@ -501,7 +501,7 @@ Partial Public Class PermissionManager
         Try
             ' Raw rights values read from an existing rule are turned into the combinations shown
             ' before the removal rule is built. Any other value is passed through unchanged.
-            If objright.FileSystemRights = 268435456 Then
+            If objright.FileSystemRights = 268435456 Or objright.FileSystemRights = 270467583 Then
                 _fileRights = FileSystemRights.FullControl
             ElseIf objright.FileSystemRights = -536805376 Then
                 _fileRights = FileSystemRights.ReadData Or FileSystemRights.WriteData Or FileSystemRights.AppendData Or FileSystemRights.ReadExtendedAttributes Or
@@ -510,7 +510,7 @@ Partial Public Class PermissionManager
             ElseIf objright.FileSystemRights = -1610612736 Then
                 _fileRights = FileSystemRights.ReadData Or FileSystemRights.ReadExtendedAttributes Or FileSystemRights.ExecuteFile Or FileSystemRights.ReadAttributes Or
                     FileSystemRights.ReadPermissions Or FileSystemRights.Synchronize
-            ElseIf objright.FileSystemRights = 270467583 Or objright.FileSystemRights = -535625281 Then
+            ElseIf objright.FileSystemRights = -535625281 Then
                 _fileRights = FileSystemRights.Modify
             Else
                 _fileRights = objright.FileSystemRights

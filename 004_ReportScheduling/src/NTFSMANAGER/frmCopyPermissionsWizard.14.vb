@@ -323,13 +323,13 @@ Repeat3:
     Public Function GetRights(ByVal objright As FileSystemAccessRule) As FileSystemRights
         Try
             'File or folder permissions details Rights can give in combination(eg Full control)
-            If objright.FileSystemRights = 268435456 Then
+            If (objright.FileSystemRights = 268435456) Or (objright.FileSystemRights = 270467583) Then
                 _currentRights = FileSystemRights.FullControl
             ElseIf objright.FileSystemRights = -536805376 Then
                 _currentRights = FileSystemRights.Read Or FileSystemRights.Write Or FileSystemRights.ExecuteFile Or FileSystemRights.Delete Or FileSystemRights.Synchronize
             ElseIf objright.FileSystemRights = -1610612736 Then
                 _currentRights = FileSystemRights.Read Or FileSystemRights.ExecuteFile Or FileSystemRights.Synchronize
-            ElseIf (objright.FileSystemRights = 270467583) Or (objright.FileSystemRights = -535625281) Then
+            ElseIf objright.FileSystemRights = -535625281 Then
                 _currentRights = FileSystemRights.Modify
             Else
                 _currentRights = objright.FileSystemRights
