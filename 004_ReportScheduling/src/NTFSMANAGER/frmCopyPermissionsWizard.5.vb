@@ -488,13 +488,13 @@ Handler:
         ' The tag cycles per click: an empty or ascending tag becomes Descending and sorts
         ' ascending, a descending tag becomes Ascending and uses SortOrder.None.
         If SourcePermissionsList.Tag = SortOrder.Ascending Then
-            SourcePermissionsList.Tag = System.Data.SqlClient.SortOrder.Descending
+            SourcePermissionsList.Tag = SortOrder.Descending
             SourcePermissionsList.ListViewItemSorter = New ListViewItemComparer(e.Column, SortOrder.Ascending)
         ElseIf SourcePermissionsList.Tag = SortOrder.Descending Then
-            SourcePermissionsList.Tag = System.Data.SqlClient.SortOrder.Ascending
+            SourcePermissionsList.Tag = SortOrder.Ascending
             SourcePermissionsList.ListViewItemSorter = New ListViewItemComparer(e.Column, SortOrder.None)
         Else
-            SourcePermissionsList.Tag = System.Data.SqlClient.SortOrder.Descending
+            SourcePermissionsList.Tag = SortOrder.Descending
             SourcePermissionsList.ListViewItemSorter = New ListViewItemComparer(e.Column, SortOrder.Ascending)
         End If
     End Sub
@@ -509,13 +509,13 @@ Handler:
 
     Private Sub OnTargetColumnClick(sender As Object, e As System.Windows.Forms.ColumnClickEventArgs) Handles TargetPermissionsList.ColumnClick
         If TargetPermissionsList.Tag = SortOrder.Ascending Then
-            TargetPermissionsList.Tag = System.Data.SqlClient.SortOrder.Descending
+            TargetPermissionsList.Tag = SortOrder.Descending
             TargetPermissionsList.ListViewItemSorter = New ListViewItemComparer(e.Column, SortOrder.Ascending)
         ElseIf TargetPermissionsList.Tag = SortOrder.Descending Then
-            TargetPermissionsList.Tag = System.Data.SqlClient.SortOrder.Ascending
+            TargetPermissionsList.Tag = SortOrder.Ascending
             TargetPermissionsList.ListViewItemSorter = New ListViewItemComparer(e.Column, SortOrder.None)
         Else
-            TargetPermissionsList.Tag = System.Data.SqlClient.SortOrder.Descending
+            TargetPermissionsList.Tag = SortOrder.Descending
             TargetPermissionsList.ListViewItemSorter = New ListViewItemComparer(e.Column, SortOrder.Ascending)
         End If
     End Sub

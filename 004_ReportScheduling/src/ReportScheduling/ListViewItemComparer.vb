@@ -3,8 +3,8 @@
 ' It stands outside any namespace, so the ReportScheduling and NTFSMANAGER forms both find it.
 
 ''' <summary>
-''' Compares two ListViewItems by the text of one column. Descending reverses the order; None
-''' (and Ascending) sort ascending.
+''' Compares two ListViewItems by the text of one column. Ascending sorts ascending; any other
+''' order reverses it, as the column-click toggles pass None for their descending turn.
 ''' </summary>
 Friend Class ListViewItemComparer
     Implements System.Collections.IComparer
@@ -19,7 +19,7 @@ Friend Class ListViewItemComparer
 
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
         Dim result As Integer = String.Compare(ColumnText(CType(x, ListViewItem)), ColumnText(CType(y, ListViewItem)), StringComparison.CurrentCultureIgnoreCase)
-        If _order = System.Windows.Forms.SortOrder.Descending Then result = -result
+        If _order <> System.Windows.Forms.SortOrder.Ascending Then result = -result
         Return result
     End Function
 
