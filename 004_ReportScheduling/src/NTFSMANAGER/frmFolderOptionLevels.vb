@@ -127,6 +127,7 @@ Public Class frmFolderOptionLevels
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        ApplyLeafNodes = False
         ApplyUptoNlevel = False
         ApplyafterNlevel = False
         ApplyonNlevel = False
