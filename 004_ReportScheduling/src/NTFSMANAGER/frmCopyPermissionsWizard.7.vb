@@ -251,7 +251,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     blnGetDbRs = mGlob.OpenRecordSet(objRs, "Select * from tblCopyHostsListForObjectEnum where 1=2", objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     objCon.Execute("Delete from [PermissionManagertblCopyHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(pstrTaskName) & " and [Enum Object Type] = " & mGlob.Quotes(pEnumObjType), , 128S)
-                    blnGetDbRs = mGlob.OpenRecordsetEx(objCon, objRs, "Select * from [PermissionManagertblHostsListForObjectEnum] where 1=2")
+                    blnGetDbRs = mGlob.OpenRecordsetEx(objCon, objRs, "Select * from [PermissionManagertblCopyHostsListForObjectEnum] where 1=2")
                 End If
                 If blnGetDbRs Then
                     ' The host string is stored whole. Each row records the task name as both

@@ -40,7 +40,7 @@ Partial Public Class frmGrantPermissionWizard
                     blnisRSOpenFine = OpenRecordSet(HostRS, "Select * from tblGrantHostsListForObjectEnum where 1=2", objHostConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     objHostConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strReportID) & " and [Enum Object Type] = " & Quotes(pHostType), , 128S)
-                    blnisRSOpenFine = OpenRecordsetEx(objHostConnection, HostRS, "Select * from [PermissionManagertblHostsListForObjectEnum] where 1=2")
+                    blnisRSOpenFine = OpenRecordsetEx(objHostConnection, HostRS, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
                 End If
                 ''Read Computer Names from Selected Objects list add to DB with ReportID
                 ''Update this Report (with ReportID)
@@ -80,6 +80,7 @@ Partial Public Class frmGrantPermissionWizard
             ' Errors are logged and swallowed, so the caller cannot tell whether the rows were
             ' saved.
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "AddHostsForPermissionsReportsInDBInteractiveScanProfile")
+            CloseObjectsQuietly(HostRS, objHostConnection, NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB)
         End Try
     End Sub
 
@@ -144,6 +145,7 @@ Partial Public Class frmGrantPermissionWizard
 
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "AddAccountProfileToDBUserEnumeration")
+            CloseObjectsQuietly(HostRS, objHostConnection, NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB)
         End Try
     End Sub
 
@@ -223,6 +225,7 @@ Partial Public Class frmGrantPermissionWizard
 
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "AddServersForPermissionsReportsInDBInteractive")
+            CloseObjectsQuietly(HostRS, objHostConnection, NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB)
         End Try
     End Sub
 
@@ -274,52 +277,56 @@ Partial Public Class frmGrantPermissionWizard
     End Function
 
     Public Sub SaveAccountsListForScanProfileSearch(ByRef objListView As ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
-        ' Any failing statement is skipped and the next one runs, so no error ever reaches the
-        ' caller.
-        On Error Resume Next
+        ' A failing statement stops the save, and the error reaches the caller once the
+        ' connection is released.
         Dim i As Short
         Dim objAccountsConnection As Object = Nothing
         Dim AccountsRS As Object = Nothing
-        ' Rows for this task are cleared before the connection opens. An empty list view therefore
-        ' leaves the task with no accounts.
-        Call Zap("tblAccountsList", strDBName, "[TaskName] = " & Quotes(strTaskName))
-        objAccountsConnection = CreateObject("ADODB.Connection")
-        If OpenConnection(objAccountsConnection, strDBName) Then
-            AccountsRS = CreateObject("ADODB.Recordset")
-            If OpenRecordSet(AccountsRS, "Select * from [tblAccountsList] where 1=2", objAccountsConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic) Then
-                Dim iedx As Integer = 0
-                For i = iedx To objListView.Items.Count - 1
-                    AccountsRS.AddNew()
-                    ' TaskName is only set when the name is not blank after trimming; otherwise
-                    ' the column keeps its default.
-                    If Not ISEmpty(Trim(strTaskName)) Then
-                        AccountsRS("TaskName").Value = strTaskName
-                    End If
-                    Dim strServer As String = String.Empty
-                    ' The server comes from the Tag of the second subitem; the account name comes
-                    ' from the item text.
-                    strServer = objListView.Items(i).SubItems(1).Tag
-                    If Not String.IsNullOrEmpty(strServer) Then
-                        ' A leading UNC prefix is dropped, so "\\SRV01" is stored as "SRV01". Null
-                        ' or empty values pass through unchanged.
-                        If strServer.StartsWith("\\") Then
-                            strServer = strServer.Remove(0, 2)
+        Try
+            ' Rows for this task are cleared before the connection opens. An empty list view
+            ' therefore leaves the task with no accounts.
+            Call Zap("tblAccountsList", strDBName, "[TaskName] = " & Quotes(strTaskName))
+            objAccountsConnection = CreateObject("ADODB.Connection")
+            If OpenConnection(objAccountsConnection, strDBName) Then
+                AccountsRS = CreateObject("ADODB.Recordset")
+                If OpenRecordSet(AccountsRS, "Select * from [tblAccountsList] where 1=2", objAccountsConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic) Then
+                    Dim iedx As Integer = 0
+                    For i = iedx To objListView.Items.Count - 1
+                        AccountsRS.AddNew()
+                        ' TaskName is only set when the name is not blank after trimming; otherwise
+                        ' the column keeps its default.
+                        If Not ISEmpty(Trim(strTaskName)) Then
+                            AccountsRS("TaskName").Value = strTaskName
                         End If
-                    End If
-                    AccountsRS("ServerName").Value = strServer
-                    AccountsRS("Account Name").Value = objListView.Items(i).Text
-                    AccountsRS("ReportID").Value = strReportID
-                    AccountsRS.Update()
-                Next
-                Dim blnRecordset As Boolean = True
-                Call CloseRecordset(AccountsRS, blnRecordset)
+                        Dim strServer As String = String.Empty
+                        ' The server comes from the Tag of the second subitem; the account name
+                        ' comes from the item text.
+                        strServer = objListView.Items(i).SubItems(1).Tag
+                        If Not String.IsNullOrEmpty(strServer) Then
+                            ' A leading UNC prefix is dropped, so "\\SRV01" is stored as "SRV01".
+                            ' Null or empty values pass through unchanged.
+                            If strServer.StartsWith("\\") Then
+                                strServer = strServer.Remove(0, 2)
+                            End If
+                        End If
+                        AccountsRS("ServerName").Value = strServer
+                        AccountsRS("Account Name").Value = objListView.Items(i).Text
+                        AccountsRS("ReportID").Value = strReportID
+                        AccountsRS.Update()
+                    Next
+                    Dim blnRecordset As Boolean = True
+                    Call CloseRecordset(AccountsRS, blnRecordset)
+                End If
+                Call CloseConnection(objAccountsConnection)
             End If
-            Call CloseConnection(objAccountsConnection)
-        End If
+        Catch ex As Exception
+            CloseObjectsQuietly(AccountsRS, objAccountsConnection, True)
+            Throw
+        End Try
     End Sub
 
     ''' <summary>
-    ''' There is no error handler here, so a failure reaches the caller.
+    ''' A failure releases the connection and then reaches the caller.
     ''' ValidateProfileAndStoreServers catches it, and because bReturn is only set after the save,
     ''' it returns False.
     ''' </summary>
@@ -329,65 +336,82 @@ Partial Public Class frmGrantPermissionWizard
         Dim blnRetVal As Boolean = False
         Dim blnisRSOpenFine As Boolean = False
 
-        ''Open an Account Names list Connection
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-            objHostConnection = CreateObject("ADODB.Connection")
-            blnRetVal = OpenConnection(objHostConnection, GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            blnRetVal = OpenDBConnectionEx(objHostConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
-        End If
-
-        ''Open recordset containing Computer Names If Connection Successful
-        If blnRetVal = True Then
-            Dim strReportName As String
-            Dim HostArray As String
-            Dim strTaskName As String
-            Dim blnSuccess As Boolean
-            strTaskName = strEnumerationType
-
+        Try
+            ''Open an Account Names list Connection
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                objHostConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(HostType), , 128S)
-                HostRS = CreateObject("ADODB.Recordset")
-                blnisRSOpenFine = OpenRecordSet(HostRS, "Select * from tblGrantHostsListForObjectEnum where 1=2", objHostConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
+                objHostConnection = CreateObject("ADODB.Connection")
+                blnRetVal = OpenConnection(objHostConnection, GObj_DataHandler.DbName("Permission Manager"))
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                objHostConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(HostType), , 128S)
-                blnisRSOpenFine = OpenRecordsetEx(objHostConnection, HostRS, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
+                blnRetVal = OpenDBConnectionEx(objHostConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
-            ''Read Computer Names from Selected Objects list add to DB with ReportID
-            ''Update this Report (with ReportID)
-            ''in AccountsLists table (Hosts Db)
 
-            If blnisRSOpenFine = True Then
-                ' Every host is saved with HostOption 2 and the same profile name, whatever the
-                ' entry holds.
-                For Each strItem As String In HostList
-                    strReportName = vbNullString
-                    ''and Update the Database
-                    ''Set/Get Account Name only ver2.0
-                    HostArray$ = strItem
+            ''Open recordset containing Computer Names If Connection Successful
+            If blnRetVal = True Then
+                Dim strReportName As String
+                Dim HostArray As String
+                Dim strTaskName As String
+                Dim blnSuccess As Boolean
+                strTaskName = strEnumerationType
 
-                    strReportName$ = Mid$(HostArray$, InStr(HostArray$, "\") + 1)
-                    HostRS.AddNew()
-                    HostRS("Host Name") = HostArray$
-                    HostRS("TaskName") = strTaskName
-                    HostRS("Enum Object Type") = HostType
-                    HostRS("HostOption") = 2  ''I agree option
-                    HostRS("ProfileName") = strProfileName
-                    HostRS.Update()
-
-                Next
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    blnSuccess = True
-                    Call CloseRecordset(HostRS, blnSuccess)
+                    objHostConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(HostType), , 128S)
+                    HostRS = CreateObject("ADODB.Recordset")
+                    blnisRSOpenFine = OpenRecordSet(HostRS, "Select * from tblGrantHostsListForObjectEnum where 1=2", objHostConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+                    objHostConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(HostType), , 128S)
+                    blnisRSOpenFine = OpenRecordsetEx(objHostConnection, HostRS, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
+                End If
+                ''Read Computer Names from Selected Objects list add to DB with ReportID
+                ''Update this Report (with ReportID)
+                ''in AccountsLists table (Hosts Db)
+
+                If blnisRSOpenFine = True Then
+                    ' Every host is saved with HostOption 2 and the same profile name, whatever the
+                    ' entry holds.
+                    For Each strItem As String In HostList
+                        strReportName = vbNullString
+                        ''and Update the Database
+                        ''Set/Get Account Name only ver2.0
+                        HostArray$ = strItem
+
+                        strReportName$ = Mid$(HostArray$, InStr(HostArray$, "\") + 1)
+                        HostRS.AddNew()
+                        HostRS("Host Name") = HostArray$
+                        HostRS("TaskName") = strTaskName
+                        HostRS("Enum Object Type") = HostType
+                        HostRS("HostOption") = 2  ''I agree option
+                        HostRS("ProfileName") = strProfileName
+                        HostRS.Update()
+
+                    Next
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                        blnSuccess = True
+                        Call CloseRecordset(HostRS, blnSuccess)
+                    Else
+                        Call CloseRecordsetEx(HostRS)
+                    End If
+                End If
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    Call CloseConnection(objHostConnection)
                 Else
-                    Call CloseRecordsetEx(HostRS)
+                    Call CloseDBConnectionEx(objHostConnection)
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                Call CloseConnection(objHostConnection)
-            Else
-                Call CloseDBConnectionEx(objHostConnection)
-            End If
+        Catch ex As Exception
+            CloseObjectsQuietly(HostRS, objHostConnection, NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB)
+            Throw
+        End Try
+    End Sub
+
+    Private Sub CloseObjectsQuietly(ByRef objRS As Object, ByRef objConnection As Object, ByVal blnAccess As Boolean)
+        On Error Resume Next
+        Dim blnOpen As Boolean = True
+        If blnAccess Then
+            If objRS IsNot Nothing Then Call CloseRecordset(objRS, blnOpen)
+            If objConnection IsNot Nothing Then Call CloseConnection(objConnection)
+        Else
+            If objRS IsNot Nothing Then Call CloseRecordsetEx(objRS)
+            If objConnection IsNot Nothing Then Call CloseDBConnectionEx(objConnection)
         End If
     End Sub
 
