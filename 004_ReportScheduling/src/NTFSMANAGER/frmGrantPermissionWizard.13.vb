@@ -566,7 +566,7 @@ Partial Public Class frmGrantPermissionWizard
 
         For Each objNode As TreeNode In BaxBox.Nodes
             BasicEnumChildNodes(objNode, intChecked)
-            If intChecked Then
+            If intChecked AndAlso objNode.Checked Then
                 Dim treeNodeText As String = objNode.Text
                 If treeNodeText.StartsWith("b", StringComparison.InvariantCultureIgnoreCase) Then
                     If Not BasicPermissions.Contains(treeNodeText) Then
