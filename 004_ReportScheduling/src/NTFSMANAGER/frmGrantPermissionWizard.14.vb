@@ -207,7 +207,7 @@ LocalErrHandler:
         ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
             ' Close and delete objects
             CloseRecordsetEx(pADORecordSet)
-            CloseDBConnectionEx(SqlCon)
+            CloseDBConnectionEx(pADOConnection)
             SqlCmd = Nothing
         End If
         Exit Sub
@@ -385,6 +385,18 @@ LocalErrHandler:
             Cursor.Current = Cursors.Default
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "LoadSelectedProfileForObjectEnum")
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                If Not pADORecordSet Is Nothing Then
+                    If pADORecordSet.State Then pADORecordSet.Close()
+                End If
+                If Not pADOConnection Is Nothing Then
+                    If pADOConnection.State Then pADOConnection.Close()
+                End If
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+                CloseRecordsetEx(pADORecordSet)
+                CloseDBConnectionEx(pADOConnection)
+            End If
+            Cursor.Current = Cursors.Default
         End Try
     End Sub
 
