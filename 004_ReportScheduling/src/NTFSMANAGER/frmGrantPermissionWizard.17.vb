@@ -156,9 +156,10 @@ Partial Public Class frmGrantPermissionWizard
                     m_strTagname = objMasterNode.Tag
                     If Not blnIsCanelled Then
                         If Not String.IsNullOrEmpty(m_strTagname) Then
-                            If m_strTagname.StartsWith("*$^&@") Then
-                                ' Top-level shares always take the computer name from two levels
-                                ' up; there is no WKC or DC case here.
+                            If m_strTagname.StartsWith("*$^&@") AndAlso objMasterNode.Parent IsNot Nothing Then
+                                ' Top-level shares take the computer name from two levels up and
+                                ' are listed only when they have a parent; there is no WKC or DC
+                                ' case here.
                                 AddSharedFolderToListviewWithLimit(lvwFolders, objMasterNode.Text, objMasterNode.Parent.Parent.Text)
                             End If
                         End If
@@ -237,7 +238,7 @@ Partial Public Class frmGrantPermissionWizard
                                     If _sharedFolders Is Nothing Then
                                         _sharedFolders = New Collection
                                     End If
-                                    If Not (_sharedFolders.Contains(LCase((objChildNode.Text)))) Then
+                                    If objChildNode.ImageKey = "checked1" AndAlso Not (_sharedFolders.Contains(LCase((objChildNode.Text)))) Then
                                         _sharedFolders.Add(objgrpPermission, LCase((objChildNode.Text)))
                                     End If
                                     objgrpPermission = Nothing
@@ -307,7 +308,7 @@ Partial Public Class frmGrantPermissionWizard
                     m_strTagname = objMasterNode.Tag
                     If Not blnIsCanelled Then
                         If Not String.IsNullOrEmpty(m_strTagname) Then
-                            If m_strTagname.StartsWith("*$^&@") Then
+                            If m_strTagname.StartsWith("*$^&@") AndAlso objMasterNode.Parent IsNot Nothing Then
                                 m_strFolderName = m_strTagname.Replace("*$^&@", "").Trim
                                 If objMasterNode.Parent.Parent.Tag = "WKC" Or objMasterNode.Parent.Parent.Tag = "DC" Then
                                     AddSharedFolderToListviewWithLimit(lvwFolders, objMasterNode.Text, objMasterNode.Parent.Parent.Parent.Text)
