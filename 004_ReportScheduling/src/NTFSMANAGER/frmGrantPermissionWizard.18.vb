@@ -136,7 +136,7 @@ Partial Public Class frmGrantPermissionWizard
                     If Not blnIsCanelled Then
                         If Not String.IsNullOrEmpty(strSYD) Then
                             If strSYD.StartsWith("*$^&@") Then
-                                AddSharedFolderToListviewWithLimit(lvwFolders, nodesN.Text, nodesN.Parent.Parent.Text)
+                                AddSharedFolderToListviewWithLimit(lvwFolders, nodesN.Text, "")
                             End If
                         End If
                     End If
@@ -424,9 +424,10 @@ Partial Public Class frmGrantPermissionWizard
             If Not blnIsCancelled Then
                 If Not String.IsNullOrEmpty(strSYD) Then
                     If strSYD.StartsWith("*$^&@") Then
-                        ' A marked PresentNode must have a grandparent. If it has none, the
+                        ' A marked root PresentNode gets an empty local path. Any other marked
+                        ' PresentNode must have a grandparent. If it has none, the
                         ' exception ends this call and the rest of this subtree is not visited.
-                        AddCollectedUserToListview(lvwFolders, PresentNode.Text, strPath, PresentNode.Parent.Parent.Text)
+                        AddCollectedUserToListview(lvwFolders, PresentNode.Text, strPath, If(PresentNode.Parent Is Nothing, "", PresentNode.Parent.Parent.Text))
                     End If
                 End If
             End If
