@@ -188,6 +188,20 @@ Partial Public Class frmGrantPermissionWizard
         Catch ex As Exception
 
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "PrepareSelectedServersListForShareEnum")
+            If Not objRecordset Is Nothing Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    CloseRecordset(objRecordset, True)
+                Else
+                    CloseRecordsetEx(objRecordset)
+                End If
+            End If
+            If Not objConnection Is Nothing Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    CloseConnection(objConnection)
+                Else
+                    CloseDBConnectionEx(objConnection)
+                End If
+            End If
 
         End Try
 
@@ -321,7 +335,7 @@ L1:
     ''' This parameter decides whether the data collection method is called</param>
     ''' <remarks>This is called when we are done building our search out of options provided</remarks>
     Public Sub SaveSearch(ByVal blnProceedDataCollection As Boolean, Optional ByRef strSearchReportName As String = Nothing)
-        Dim intRustJobID As Short
+        Dim intRustJobID As Short = 255
         Dim strSearchNameToSave As String = String.Empty
         Dim strFolderList As String = String.Empty
         Dim strExcludeEmptyGroups As String = String.Empty
@@ -513,10 +527,11 @@ L1:
                         SaveSelectedServerForAccountEnumerationforGrant(strSearchNameToSave, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Permission Manager"), GObj_DataHandler.SingleSQLDbName("Permission Manager")), GObj_DataHandler.GetTableResName("Permission Manager"), strDCServer, strDCName, DCOption, "", "")
                     Next
 
-                    ' Workstations are saved with empty domain controller fields and an empty
+                    ' Workstations are saved with empty domain controller fields and their mapped
                     ' workstation name.
                     For Each strWkServer As String In SelectedWk.Keys
                         Dim strWkName As String = String.Empty
+                        SelectedWk.TryGetValue(strWkServer, strWkName)
                         SaveSelectedServerForAccountEnumerationforGrant(strSearchNameToSave, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Permission Manager"), GObj_DataHandler.SingleSQLDbName("Permission Manager")), GObj_DataHandler.GetTableResName("Permission Manager"), "", "", DCOption, strWkServer, strWkName)
                     Next
 
