@@ -22,9 +22,9 @@ Partial Public Class frmGrantPermissionWizard
                 Strsql = "Update " & "[" & "tblHostsListForObjectEnum" & "] Set " & "[TaskName]=" & Quotes(NewTaskname) & "where " & "[TaskName]=" & Quotes(_currentDomain)
                 If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     ActiveRecordset = CreateObject("ADODB.Recordset")
-                    bln_RecordsetOpen = OpenRecordSet(ActiveRecordset, "Select " & "[TaskName]" & " from " & "tblHostsListForObjectEnum" & " where " & "[Taskname]=" & Quotes(_currentDomain), ActiveConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
+                    bln_RecordsetOpen = OpenRecordSet(ActiveRecordset, "Select " & "[TaskName]" & " from " & "tblHostsListForObjectEnum" & " where " & "[Taskname]=" & Quotes(ObjTaskname), ActiveConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
-                    bln_RecordsetOpen = OpenRecordsetEx(ActiveConnection, ActiveRecordset, "Select " & "[TaskName]" & " from " & "tblHostsListForObjectEnum" & " where " & "[Taskname]=" & Quotes(_currentDomain))
+                    bln_RecordsetOpen = OpenRecordsetEx(ActiveConnection, ActiveRecordset, "Select " & "[TaskName]" & " from " & "tblHostsListForObjectEnum" & " where " & "[Taskname]=" & Quotes(ObjTaskname))
                 End If
                 If (bln_RecordsetOpen) Then
 
@@ -61,11 +61,11 @@ Partial Public Class frmGrantPermissionWizard
             If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 ActiveConnection = CreateObject("ADODB.Connection")
                 bln_ConnectionOpen = OpenConnection(ActiveConnection, GObj_DataHandler.DbName("Permission Manager"))
-                Strsql = "Update " & "[" & "tblGrantReportHostInputSettings" & "] Set " & "[TaskName]=" & Quotes(NewTaskname) & "where " & "[TaskName]=" & Quotes(_currentDomain)
+                Strsql = "Update " & "[" & "tblGrantReportHostInputSettings" & "] Set " & "[TaskName]=" & Quotes(NewTaskname) & "where " & "[TaskName]=" & Quotes(ObjTaskname)
             ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 bln_ConnectionOpen = OpenDBConnectionEx(ActiveConnection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 StrTableName = GObj_DataHandler.GetTableResName("Permission Manager")
-                Strsql = "Update " & "[" & StrTableName & "tblGrantReportHostInputSettings" & "] Set " & "[TaskName]=" & Quotes(NewTaskname) & "where " & "[TaskName]=" & Quotes(_currentDomain)
+                Strsql = "Update " & "[" & StrTableName & "tblGrantReportHostInputSettings" & "] Set " & "[TaskName]=" & Quotes(NewTaskname) & "where " & "[TaskName]=" & Quotes(ObjTaskname)
             End If
             If (bln_ConnectionOpen) Then
                 ActiveConnection.Execute(Strsql)
@@ -96,9 +96,9 @@ Partial Public Class frmGrantPermissionWizard
             If (bln_ConnectionOpen) Then
                 If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     ActiveRecordset = CreateObject("ADODB.Recordset")
-                    bln_RecordsetOpen = OpenRecordSet(ActiveRecordset, "Select " & "[TaskName]" & " from " & "tblReportHostInputSettings" & " where " & "[Taskname]=" & Quotes(_currentDomain), ActiveConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
+                    bln_RecordsetOpen = OpenRecordSet(ActiveRecordset, "Select " & "[TaskName]" & " from " & "tblReportHostInputSettings" & " where " & "[Taskname]=" & Quotes(ObjTaskname), ActiveConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
-                    bln_RecordsetOpen = OpenRecordsetEx(ActiveConnection, ActiveRecordset, "Select " & "[TaskName]" & " from " & "tblReportHostInputSettings" & " where " & "[Taskname]=" & Quotes(_currentDomain))
+                    bln_RecordsetOpen = OpenRecordsetEx(ActiveConnection, ActiveRecordset, "Select " & "[TaskName]" & " from " & "tblReportHostInputSettings" & " where " & "[Taskname]=" & Quotes(ObjTaskname))
                 End If
                 If (bln_RecordsetOpen) Then
                     While Not ActiveRecordset.EOF
