@@ -345,7 +345,7 @@ Public Class frmManagerReport
                 Call FillDGridSQL(Grd1, r.Query, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Reports"), r.GetGridHeader, StartupHelpers.gblnSortColumn2, True)
             End If
             ReportViewerSQLQuery = r.Query
-            ReportDBName = StartupHelpers.GObj_DataHandler.DbName("Power Search")
+            ReportDBName = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Reports"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Reports"))
             ReportHeaderName = mobjSelectionInfo.ReportName
             FieldDisplayName = r.GetGridHeader
         End If
@@ -784,8 +784,8 @@ ErrHandler:
             End If
             CloseDBConnectionEx(objConnection)
         End If
-' Reached from both the normal path and the error handler. On Access it closes anything still
-' open, so an error after opening still releases the connection.
+' Reached from both the normal path and the error handler. It closes anything still open, so an
+' error after opening still releases the connection.
 ExitHandler:
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If Not objConnection Is Nothing Then
@@ -794,6 +794,15 @@ ExitHandler:
 
             If Not objRecordSet Is Nothing Then
                 Call CloseRecordset(objRecordSet)
+            End If
+
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+            If Not objRecordSet Is Nothing Then
+                CloseRecordsetEx(objRecordSet)
+            End If
+
+            If Not objConnection Is Nothing Then
+                CloseDBConnectionEx(objConnection)
             End If
 
         End If
