@@ -354,6 +354,7 @@ Public Class frmManagerReports
                 ReportHeaderName = objSelectioninfo.ReportName
             End If
         Next
+        Call mGlob.LockWindowUpdate(0)
     End Sub
     ''' <summary>
     ''' Like ManagerRepost, this needs the dialog from Collect and reads the refresh flag from
@@ -561,7 +562,7 @@ Public Class frmManagerReports
                 FillDGridSQL(Grd1, objR.Query, GObj_DataHandler.SingleSQLDbName("Reports"), objR.GetGridHeader, gblnSortColumn2, True)
             End If
             ReportViewerSQLQuery = objR.Query
-            ReportDBName = GObj_DataHandler.DbName("Power Search")
+            ReportDBName = IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Reports"), GObj_DataHandler.SingleSQLDbName("Reports"))
             ReportHeaderName = objSelectioninfo.ReportName
             FieldDisplayName = objR.GetGridHeader
         End If
@@ -753,7 +754,7 @@ MYERR:
 
         Dim Col_Index As Integer = 1
 
-        For Col_Index = 1 To Grd1.ColumnCount
+        For Col_Index = 2 To Grd1.ColumnCount - 1
             MergeSelectedRow(eventSender, Col_Index, eventArgs)
         Next
         ' Reads the last column, so this assumes the grid has at least one column. Fill mode and
@@ -1084,8 +1085,10 @@ err_Handler:
                     End If
                 End If
                 Call CloseRecordsetEx(objRecordset)
+                objRecordset = Nothing
             End If
             CloseDBConnectionEx(objConnection)
+            objConnection = Nothing
         End If
 
 CleanUp:
@@ -1096,11 +1099,18 @@ CleanUp:
             If objRecordset IsNot Nothing Then
                 Call CloseRecordset(objRecordset, True)
             End If
+        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            If objRecordset IsNot Nothing Then
+                Call CloseRecordsetEx(objRecordset)
+            End If
+            If objConnection IsNot Nothing Then
+                CloseDBConnectionEx(objConnection)
+            End If
         End If
         Exit Sub
 
 err_Handler:
-        ' Errors resume at CleanUp, which closes the Access objects if they are still set.
+        ' Errors resume at CleanUp, which closes the objects still set on either back end.
         WriteToLog(Err.Number, Err.Description, "modglob", "GetPowerSearchReportDataCollectionStatus")
         Resume CleanUp
     End Sub
@@ -1119,6 +1129,7 @@ err_Handler:
             Call objSearchDetails.LoadNewSearchSummaryforManagerReport(objSelectioninfo)
             Call objSearchDetails.ShowDialog()
 
+            objSearchDetails.Dispose()
             objSearchDetails = Nothing
 
         Catch ex As Exception
