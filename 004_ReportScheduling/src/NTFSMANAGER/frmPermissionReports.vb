@@ -361,7 +361,7 @@ Public Class frmPermissionReports
             End If
 
             ReportViewerSQLQuery = objReports.Query
-            ReportDBName = GObj_DataHandler.DbName("Power Search")
+            ReportDBName = IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Reports"), GObj_DataHandler.SingleSQLDbName("Reports"))
             ReportHeaderName = mBuiltinReportSelectionInfo.ReportName
             FieldDisplayName = objReports.GetGridHeader
 

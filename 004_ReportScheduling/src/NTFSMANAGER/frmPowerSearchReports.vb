@@ -457,7 +457,7 @@ Public Class frmPowerSearchReports
                     FillDGridSQL(Grd1, objShareFolderpermReports.Query, GObj_DataHandler.SingleSQLDbName("Reports"), objShareFolderpermReports.GetGridHeader, gblnSortColumn2, True)
                 End If
                 ReportViewerSQLQuery = objShareFolderpermReports.Query 'assign sql statement to report viewer module level variable
-                ReportDBName = GObj_DataHandler.DbName("Power Search")
+                ReportDBName = IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Reports"), GObj_DataHandler.SingleSQLDbName("Reports"))
                 ReportHeaderName = objSearchMenuSelection.ReportName
                 FieldDisplayName = objShareFolderpermReports.GetGridHeader
 
