@@ -316,12 +316,12 @@ ErrHandler:
         Dim blnConnected, el As Boolean
         Dim mFromDate, mTomorrowDate As String
 
-        mFromDate = FromDatePicker.Value.ToString("MM/dd/yyyy")
+        mFromDate = FromDatePicker.Value.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         Dim tmpDate As Date
         ' The upper bound is the day after the To date, so rows from any time on the To day are
         ' included. For example, a To value of the 15th gives a bound of midnight on the 16th.
         tmpDate = ToDatePicker.Value.AddDays(1)
-        mTomorrowDate = tmpDate.ToString("MM/dd/yyyy")
+        mTomorrowDate = tmpDate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture)
         ' Fromdate, Todate and Viewmode record the range and view of the last collection, all in
         ' MM/dd/yyyy form except the view text.
         Fromdate = FromDatePicker.Value.ToString("MM/dd/yyyy")
@@ -415,6 +415,13 @@ ErrHandler:
         If mstrTmp = "C" Then
             StatusLabel.Text = "Status: Canceled"
             txtStatus.Text = "Canceling..."
+            If blnConnected Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    CloseConnection(objAccessConnection)
+                Else
+                    CloseDBConnectionEx(objAccessConnection)
+                End If
+            End If
             CollectAccess()
             Exit Sub
 
