@@ -121,7 +121,7 @@ Partial Public Class PermissionManager
                 Case "Read Extended Attributes"
                     If Not (_advancedPermissions.Contains("Full Control") Or _
                             _advancedPermissions.Contains("Modify") Or _
-                            _advancedPermissions.Contains("ReadandExecute") Or _
+                            _advancedPermissions.Contains("ReadAndExecute") Or _
                             _advancedPermissions.Contains("Read")) Then
                         _basicPermissions.Add("Read Extended Attributes")
                         join = "Read Extended Attributes"
@@ -171,7 +171,7 @@ Partial Public Class PermissionManager
                 Case "Read Permissions"
                     If Not (_advancedPermissions.Contains("Full Control") Or _
                             _advancedPermissions.Contains("Modify") Or _
-                            _advancedPermissions.Contains("ReadandExecute") Or _
+                            _advancedPermissions.Contains("ReadAndExecute") Or _
                             _advancedPermissions.Contains("Read")) Then
                         _basicPermissions.Add("Read Permissions")
                         join = "Read Permissions"

@@ -84,7 +84,7 @@ Partial Public Class frmPermissionsModifier
                     End If
 
                 Case "Read Extended Attributes"
-                    If ((_basicRightsList.Contains("Full Control")) Or (_basicRightsList.Contains("Modify")) Or (_basicRightsList.Contains("ReadandExecute")) Or (_basicRightsList.Contains("Read"))) = False Then
+                    If ((_basicRightsList.Contains("Full Control")) Or (_basicRightsList.Contains("Modify")) Or (_basicRightsList.Contains("ReadAndExecute")) Or (_basicRightsList.Contains("Read"))) = False Then
                         _advancedRightsList.Add("Read Extended Attributes")
                         lstr_KeyValue = "Read Extended Attributes"
                     End If
@@ -124,7 +124,7 @@ Partial Public Class frmPermissionsModifier
                         lstr_KeyValue = "Delete"
                     End If
                 Case "Read Permissions"
-                    If ((_basicRightsList.Contains("Full Control")) Or (_basicRightsList.Contains("Modify")) Or (_basicRightsList.Contains("ReadandExecute")) Or (_basicRightsList.Contains("Read"))) = False Then
+                    If ((_basicRightsList.Contains("Full Control")) Or (_basicRightsList.Contains("Modify")) Or (_basicRightsList.Contains("ReadAndExecute")) Or (_basicRightsList.Contains("Read"))) = False Then
                         _advancedRightsList.Add("Read Permissions")
                         lstr_KeyValue = "Read Permissions"
                     End If
@@ -370,6 +370,7 @@ Partial Public Class frmPermissionsModifier
 
                 Managerinfo = Nothing
                 control.Close()
+                control.Dispose()
                 control = Nothing
                 ' The cached entries are cleared and the path reloaded, so the grid shows the
                 ' access list as it is after the grant.
@@ -387,6 +388,8 @@ Partial Public Class frmPermissionsModifier
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "btnGrantcall_Click")
 
+        Finally
+            If control IsNot Nothing Then control.Dispose()
         End Try
 
     End Sub
