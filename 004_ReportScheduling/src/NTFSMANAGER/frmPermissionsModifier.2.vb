@@ -442,12 +442,12 @@ ErrHandler:
 
                 ' Only Nodes(0) is checked, so the torch placeholder is removed only while it is
                 ' still the first child.
-                If RootNode.Nodes(0).Text = "Searching folders and files..." And RootNode.Nodes(0).ImageKey = "torch" Then
+                If RootNode.Nodes.Count > 0 AndAlso RootNode.Nodes(0).Text = "Searching folders and files..." AndAlso RootNode.Nodes(0).ImageKey = "torch" Then
                     RootNode.Nodes(0).Remove()
                 End If
             End If
 
-            If RootNode.ImageKey = "ShareList" And RootNode.FirstNode.Tag = "#FOLDER#" Then
+            If RootNode.ImageKey = "ShareList" AndAlso RootNode.FirstNode.Tag = "#FOLDER#" Then
                 If RootNode.Nodes.ContainsKey("#FOLDER#") Then
                     RootNode.Nodes.Item("#FOLDER#").Remove()
                 End If
@@ -468,7 +468,7 @@ ErrHandler:
                 End If
             End If
 
-            If RootNode.Tag = "ScanShares" And RootNode.FirstNode.Tag = "#FOLDER#" Then
+            If RootNode.Tag = "ScanShares" AndAlso RootNode.FirstNode.Tag = "#FOLDER#" Then
                 If RootNode.Nodes.ContainsKey("#FOLDER#") Then
                     RootNode.Nodes.Item("#FOLDER#").Remove()
                 End If
@@ -491,7 +491,7 @@ ErrHandler:
                 End If
             End If
 
-            If RootNode.ImageKey = "shares" And RootNode.FirstNode.Tag = "#FOLDER#" Then
+            If RootNode.ImageKey = "shares" AndAlso RootNode.FirstNode.Tag = "#FOLDER#" Then
 
                 'If node is a share list node to expand and show then it will search the shares
 
