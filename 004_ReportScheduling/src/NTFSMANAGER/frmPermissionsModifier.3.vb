@@ -119,30 +119,38 @@ Partial Public Class frmPermissionsModifier
                 If ADConnectionManager.BackEndDatabase() = mGlob.DatabaseOption.MDB Then
                     strracecondtion = CreateObject("ADODB.Connection")
                     If OpenConnection(strracecondtion, prDbPath) Then
-                        rsracecondition = CreateObject("ADODB.Recordset")
-                        If OpenRecordSet(rsracecondition, "Select * from [tblShares] where [ServerName] in (" + strracestring + ")", strracecondtion, CursorType.adOpenForwardOnly, LockType.adLockReadOnly) Then
-
-                            Do While Not rsracecondition.EOF
-                                AddSharesToDomain(rsracecondition("DomainName").Value, rsracecondition("ServerName").Value, rsracecondition("Share Path").Value, ReferenceNode, IsStatusShouldbeChecked, IsProfile)
-                                rsracecondition.MoveNext()
-                            Loop
-                            CloseRecordset(rsracecondition, True)
-                        End If
-
-                        CloseConnection(strracecondtion)
+                        Try
+                            rsracecondition = CreateObject("ADODB.Recordset")
+                            If OpenRecordSet(rsracecondition, "Select * from [tblShares] where [ServerName] in (" + strracestring + ")", strracecondtion, CursorType.adOpenForwardOnly, LockType.adLockReadOnly) Then
+                                Try
+                                    Do While Not rsracecondition.EOF
+                                        AddSharesToDomain(rsracecondition("DomainName").Value, rsracecondition("ServerName").Value, rsracecondition("Share Path").Value, ReferenceNode, IsStatusShouldbeChecked, IsProfile)
+                                        rsracecondition.MoveNext()
+                                    Loop
+                                Finally
+                                    CloseRecordset(rsracecondition, True)
+                                End Try
+                            End If
+                        Finally
+                            CloseConnection(strracecondtion)
+                        End Try
                     End If
                 ElseIf ADConnectionManager.BackEndDatabase() = DatabaseType.SQL Then
                     If OpenDBConnectionEx(strracecondtion, prDbPath) Then
-                        If OpenRecordsetEx(strracecondtion, rsracecondition, "Select * from [" + strTableResName + "tblShares] where [ServerName] in (" + strracestring + ")") Then
-
-                            Do While Not rsracecondition.EOF
-                                AddSharesToDomain(rsracecondition("DomainName").Value, rsracecondition("ServerName").Value, rsracecondition("Share Path").Value, ReferenceNode, IsStatusShouldbeChecked, IsProfile)
-                                rsracecondition.MoveNext()
-                            Loop
-                            CloseRecordsetEx(rsracecondition)
-                        End If
-
-                        CloseDBConnectionEx(strracecondtion)
+                        Try
+                            If OpenRecordsetEx(strracecondtion, rsracecondition, "Select * from [" + strTableResName + "tblShares] where [ServerName] in (" + strracestring + ")") Then
+                                Try
+                                    Do While Not rsracecondition.EOF
+                                        AddSharesToDomain(rsracecondition("DomainName").Value, rsracecondition("ServerName").Value, rsracecondition("Share Path").Value, ReferenceNode, IsStatusShouldbeChecked, IsProfile)
+                                        rsracecondition.MoveNext()
+                                    Loop
+                                Finally
+                                    CloseRecordsetEx(rsracecondition)
+                                End Try
+                            End If
+                        Finally
+                            CloseDBConnectionEx(strracecondtion)
+                        End Try
                     End If
                 End If
 
@@ -197,7 +205,7 @@ Partial Public Class frmPermissionsModifier
                 If Not InStr(attr, "\") = 0 Then
                     subKey = Mid(attr, InStr(attr, "\") + 1)
                 Else
-                    subKey = Mid(attr, 2)
+                    subKey = attr
                 End If
 
                 strTodate = "Select * from [" + strTableResName + "tblStatus]where [Src] = " + Quotes("\\" + subKey) + "  And [ReportName] = " + Quotes(Server)
