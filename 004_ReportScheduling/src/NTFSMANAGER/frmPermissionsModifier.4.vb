@@ -303,7 +303,7 @@ PermissionUpdation:
             End If
          End If
       Catch ex As Exception
-         WriteToLog(Err.Number, Err.Description, "btnUpdate_Click", MODULE_NAME)
+         WriteToLog(Err.Number, Err.Description, MODULE_NAME, "btnUpdate_Click")
       End Try
    End Sub
    ''' <summary>
