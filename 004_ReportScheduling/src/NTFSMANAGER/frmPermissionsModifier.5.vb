@@ -28,7 +28,10 @@ Partial Public Class frmPermissionsModifier
         IsRegistryAccessAllowed = False
         Try
             ' The subkey is opened read-only, so the check needs no write access.
-            rk = RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, strHostName).OpenSubKey(Registrypath, False)
+            Using baseKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, strHostName)
+                rk = baseKey.OpenSubKey(Registrypath, False)
+                If rk IsNot Nothing Then rk.Close()
+            End Using
             IsRegistryAccessAllowed = True
         Catch ex As Exception
             Dim lngErrorCode As Long
@@ -195,7 +198,7 @@ Partial Public Class frmPermissionsModifier
         strUNCPath = ""
 
         If Microsoft.VisualBasic.Right(strUNCPath, 1) = "\" Then strUNCPath = Microsoft.VisualBasic.Mid(strUNCPath, 1, Microsoft.VisualBasic.Len(strUNCPath) - 1)
-        If String.Equals(strUNCPath.IndexOf(1), "/", StringComparison.InvariantCultureIgnoreCase) = True Then
+        If String.Equals(Microsoft.VisualBasic.Mid(strUNCPath, 2, 1), "/", StringComparison.InvariantCultureIgnoreCase) = True Then
             If Not ReportScheduling.DomainTreeHelpers.IsValidUNCPath(strUNCPath) Then
                 MsgBox("The share/folder UNC path is incorrect.", vbExclamation, "NTFS Security Manager")
                 Exit Sub
