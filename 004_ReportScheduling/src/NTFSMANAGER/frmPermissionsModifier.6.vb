@@ -417,7 +417,7 @@ Partial Public Class frmPermissionsModifier
         'Get the flag value from IgnoreKeyboardInputForNodeSelection by passing the keycode
         _ignoreKeyboardInput = mGlob.IgnoreKeyboardInputForNodeSelection(bytKeyCode)
         'If no equal to flase control is passed to the next statment
-        If _ignoreKeyboardInput = False Then
+        If _ignoreKeyboardInput = False AndAlso FolderTree.SelectedNode IsNot Nothing Then
             'Assign bytkeycode value to 0
             bytKeyCode = 0
             'The condition checks whether the selected node's Checked value is True or False
