@@ -23,6 +23,22 @@ Public Class BuiltinReportsTests
         Assert.Equal("", EffectiveRights("Read Attributes#", "Full Control#"))
     End Sub
 
+    ' Full Control opened into its rights adds no empty right.
+    <Fact>
+    Public Sub FullControlAddsNoEmptyRight()
+        Assert.DoesNotContain("##", EffectiveRights("Full Control#", "Delete#"))
+    End Sub
+
+    ' Only the Guest (501) and Domain Guests (514) RIDs are guests, not any RID ending in those digits.
+    <Fact>
+    Public Sub OnlyTheGuestRidsAreGuests()
+        Dim reports As New BuiltinReports
+        Assert.True(reports.IsGuestAccount("S-1-5-21-1004336348-1177238915-682003330-501"))
+        Assert.True(reports.IsGuestAccount("S-1-5-21-1004336348-1177238915-682003330-514"))
+        Assert.False(reports.IsGuestAccount("S-1-5-21-1004336348-1177238915-682003330-1501"))
+        Assert.False(reports.IsGuestAccount("S-1-5-21-1004336348-1177238915-682003330-2514"))
+    End Sub
+
     <Fact>
     Public Sub BasicPermissionIsFoundAmongAdvancedOnes()
         Dim reports As New BuiltinReports
@@ -39,6 +55,25 @@ Public Class BuiltinReportsTests
             "Create Files / Write Data#Create Folders / Append Data#Write Attributes#Write Extended Attributes#" &
             "Delete Subfolders and Files#Delete#Read Permissions#Change Permissions#Take Ownership#", present, New List(Of String))
         Assert.Equal(New String() {"Full Control"}, present.ToArray())
+    End Sub
+
+End Class
+
+' The SQL Server back end with no server to reach: opening the connection and a recordset on it fail.
+<Collection("mGlob state")>
+Public Class DataAccessHelpersTests
+
+    <Fact>
+    Public Sub AnUnreachableSqlServerOpensNothing()
+        Dim helpers As Type = GetType(BuiltinReports).Assembly.GetType("AppConstants.DataAccessHelpers")
+        Try
+            NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL
+            Dim args As Object() = {Nothing, "NTFSSecurityManager-TEST"}
+            Assert.False(CBool(helpers.GetMethod("OpenDBConnectionEx").Invoke(Nothing, args)))
+            Assert.False(CBool(helpers.GetMethod("OpenRecordsetEx").Invoke(Nothing, New Object() {args(0), Nothing, "Select 1"})))
+        Finally
+            NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB
+        End Try
     End Sub
 
 End Class
