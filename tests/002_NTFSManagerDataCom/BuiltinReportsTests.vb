@@ -57,6 +57,52 @@ Public Class BuiltinReportsTests
         Assert.Equal(New String() {"Full Control"}, present.ToArray())
     End Sub
 
+    ' An account audited on failure only, with the Failure and All audit kinds both chosen: each
+    ' audit search writes its one row under Failure, and none under All (both outcomes).
+    <Fact>
+    Public Sub FailureAuditEntryIsReportedUnderFailureOnly()
+        Dim folder = Path.Combine(Path.GetTempPath(), "br-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Dim db As String = folder & "PowerSearch.dat"
+        Directory.CreateDirectory(folder)
+        Try
+            NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB
+            CreateObject("ADOX.Catalog").Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & db)
+            AuditRows(db, "Create Table [tblAudit] ([TaskName] Text(255), [Host Name] Text(255), [SecShareName] Text(255), [SecFolder/FileName] Text(255), [SecFolder/FilePath] Memo, [User/Group Name] Text(255), [Permissions] Memo, [Additional Permissions] Memo, [SID] Text(255), [Access Control Type] Text(50), [Inherited] Text(10), [Object Type] Text(50))")
+            Dim reports As New BuiltinReports With {.AppPath = folder, .ReportName = "Audit", .BasicPermissions = New List(Of String) From {"Modify"},
+                .AdvancedPermissions = New List(Of String), .AuditReportInfoSelection = New AuditInfoSelection}
+            GetType(BuiltinReports).GetField("_secondTableName", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(reports, "[tblAudit]")
+            Dim sid As String = "S-1-5-21-7"
+            Dim entries As New Dictionary(Of String, String) From {{sid & "$Failure", "Modify#"}}
+            reports.SearchAuditEntriesForPrincipalAllPermissions(entries, New Dictionary(Of String, String), False, True, sid, "User1", "\\HOST\Data", "User", "Data", "Data", "HOST", "Folder", True)
+            Assert.Equal("Failure;", AuditRows(db, "Delete from tblAudit"))
+            reports.SearchAuditEntriesForPrincipalPermissions(entries, New Dictionary(Of String, String), False, True, sid, "User1", "\\HOST\Data", "User", "Data", "Data", "HOST", "Folder", True)
+            Assert.Equal("Failure;", AuditRows(db, "Delete from tblAudit"))
+            reports.SearchAllItemsForAuditPrincipalPermissions(entries, New Dictionary(Of String, String), False, True, sid, "User1", "\\HOST\Data", "Data", "Data", "HOST", "Folder", True)
+            Assert.Equal("Failure;", AuditRows(db, "Delete from tblAudit"))
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    ' The audit types of the rows stored so far, then runs sql.
+    Private Shared Function AuditRows(ByVal db As String, ByVal sql As String) As String
+        Dim cn As Object = CreateObject("ADODB.Connection")
+        cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & db)
+        Dim s As String = ""
+        If Not sql.StartsWith("Create") Then
+            Dim rs As Object = CreateObject("ADODB.Recordset")
+            rs.Open("Select [Access Control Type] from tblAudit order by [Access Control Type]", cn, 0, 1)
+            Do While Not rs.EOF
+                s &= rs(0).Value & ";"
+                rs.MoveNext()
+            Loop
+            rs.Close()
+        End If
+        cn.Execute(sql)
+        cn.Close()
+        Return s
+    End Function
+
 End Class
 
 ' The SQL Server back end with no server to reach: opening the connection and a recordset on it fail.
