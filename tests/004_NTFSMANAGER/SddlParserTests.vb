@@ -26,5 +26,22 @@ Namespace NTFSManagerWizardTests
             Assert.Contains(">Trustee: Built-in Administrators|", text)
         End Sub
 
+        ' A rights field of several two-letter codes names each of them, in the lines the wizard shows
+        ' and in the entries its ACE list is built from.
+        <Fact>
+        Public Sub RunOfRightCodesNamesEachCode()
+            Assert.Contains(">Permissions: Generic Read (Read)|Generic Execute (Read and Execute)|", ParseSddl("D:(A;;GRGX;;;SY)"))
+            Dim parserType As Type = GetType(NTFSMANAGER.frmApplyCAP).GetNestedType("SddlParser", BindingFlags.NonPublic)
+            Dim entries As List(Of String) = parserType.GetMethod("DACParse").Invoke(Activator.CreateInstance(parserType), New Object() {"D:(A;;GRGX;;;SY)"})
+            Assert.Equal({"Type: Access Allowed#Permissions: Generic Read (Read)|Generic Execute (Read and Execute)#Trustee:Local System#"}, entries)
+        End Sub
+
+        ' XU is the callback audit entry and ZA the callback object allow entry.
+        <Fact>
+        Public Sub CallbackEntriesAreNamedByTheirType()
+            Assert.Contains(">Type: Audit Callback|", ParseSddl("S:(XU;SA;FA;;;SY)"))
+            Assert.Contains(">Type: Access Allowed Object Callback|", ParseSddl("D:(ZA;;FA;;;SY)"))
+        End Sub
+
     End Class
 End Namespace
