@@ -22,5 +22,28 @@ Namespace ReportSchedulingTests
                 Assert.False(wizard.SpCon5ServerSelByreports.Panel2Collapsed)
             End Using
         End Sub
+
+        ' Export of the comparison with two compared archives: each archive's result for a report is kept
+        ' in a file of its own, named after the archive, and neither overwrites the other.
+        <Fact>
+        Public Sub ExportKeepsTheResultOfEachComparedArchive()
+            Dim root As String = Path.Combine(Path.GetTempPath(), "comparison-" & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(root)
+            Dim result As New DataTable
+            result.Columns.Add("Share Name")
+            result.Rows.Add("ADDED RECORDS")
+            Try
+                Using window As New NTFSMANAGER.frmComparison With {.ExportPath = root}
+                    window.CompareParmater.ReferenceArchive = Path.Combine(root, "Archive_2026-12-13 9.5.7")
+                    window.CompareParmater.CompareArchive.AddRange({Path.Combine(root, "Archive_2026-12-14 9.5.7"), Path.Combine(root, "Archive_2026-12-15 9.5.7")})
+                    For Each archive As String In window.CompareParmater.CompareArchive
+                        window.ExportInHTML_Allrecords("Shares", window.CompareParmater.ReferenceArchive, archive, root, False, result)
+                    Next
+                End Using
+                Assert.Equal(2, Directory.GetFiles(root, "Shares*.Html").Length)
+            Finally
+                Directory.Delete(root, True)
+            End Try
+        End Sub
     End Class
 End Namespace

@@ -25,6 +25,17 @@ Namespace NTFSManagerPermissionWizardTests
             End Using
         End Sub
 
+        ' The permissions modifier's folder tree takes Space as a tick of the selected node; with no node
+        ' selected yet the key does nothing, and the form stays up.
+        <Fact>
+        Public Sub SpaceInTheFolderTreeWithNoNodeSelectedDoesNothing()
+            Using modifier As New NTFSMANAGER.frmPermissionsModifier()
+                Assert.Null(modifier.FolderTree.SelectedNode)
+                GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(modifier.FolderTree, {New KeyEventArgs(Keys.Space)})
+                Assert.Null(modifier.FolderTree.SelectedNode)
+            End Using
+        End Sub
+
         ' Revoke wizard: ticked rows are collected broadest first; a row a ticked broader one covers is
         ' left out (Write and Delete under Modify), one only Full Control covers stays.
         <Fact>
