@@ -24,4 +24,17 @@ Public Class AddressTests
         Assert.Equal("(&(objectCategory=person)(objectClass=contact))", CStr(Helper("GetLDAPFilterString").Invoke(Nothing, {"contact"})))
     End Sub
 
+    ' The recipient picker's search of a directory that cannot be reached ends, with no result.
+    <Fact>
+    Public Sub SearchOfUnreachableDirectoryEnds()
+        Dim query As Object = Activator.CreateInstance(GetType(Pelvera.DirectoryServices.Mailer).Assembly.GetType("Contacts.DirectoryQuery"), True)
+        query.RootPath = "LDAP://127.0.0.1:1/DC=example,DC=com"
+        query.FilterString = "(cn=*)"
+        query.PropertiesToLoad = New String() {"cn"}
+        Dim search As Threading.Tasks.Task = Threading.Tasks.Task.Run(Sub() query.StartSearch())
+        Dim ended As Boolean = search.Wait(30000)
+        query.ISThreadStoped = True
+        Assert.True(ended)
+    End Sub
+
 End Class

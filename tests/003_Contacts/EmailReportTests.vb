@@ -52,4 +52,16 @@ Public Class EmailReportTests
         IO.File.Delete(folder & ".log")
     End Sub
 
+    ' A scheduled mail that cannot go out, for want of an SMTP server, says so.
+    <Fact>
+    Public Sub ScheduledMailWithoutServerReportsFailure()
+        Dim table As New DataTable
+        table.Columns.Add("Share Name")
+        table.Rows.Add("Public")
+        Dim folder As String = IO.Path.GetTempPath() & Guid.NewGuid().ToString("N")
+        Dim mailer As New Pelvera.DirectoryServices.Mailer("p", "p", "2.2", "Shares", folder, folder & ".log", False, 10)
+        Assert.Equal(Pelvera.DirectoryServices.EMailStaus.Failure, mailer.SendMailInScheduleMode(table, "alice@example.com", "Shares", "", "csv", False))
+        IO.File.Delete(folder & ".log")
+    End Sub
+
 End Class

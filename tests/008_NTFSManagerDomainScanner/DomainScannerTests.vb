@@ -32,6 +32,14 @@ Namespace DomainScannerTests
             Assert.Equal("Domain name cannot be empty", msg)
         End Sub
 
+        ' Find in a report window: each literal of the pattern is looked for after the one before.
+        <Fact>
+        Public Sub FindMatchesLiteralsInTheirOrder()
+            Dim find As MethodInfo = GetType(FindData).GetMethod("strLike", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Assert.True(CBool(find.Invoke(New FindData, {"xabyab", "*ab*ab*"})))
+            Assert.False(CBool(find.Invoke(New FindData, {"domain admins", "*admins*domain*"})))
+        End Sub
+
         <Fact>
         Public Sub ImportDomainNamesFromTextFileSortsEntriesAndKeepsTheFirstOfDuplicates()
             Dim file As String = Path.Combine(root, "domains.txt")
