@@ -45,5 +45,46 @@ Namespace ReportSchedulingTests
                 Directory.Delete(root, True)
             End Try
         End Sub
+
+        ' Archive comparison by date: a reference report is common only when every compared archive
+        ' holds it; one that the first archive lacks goes to the list the user is asked to drop.
+        <Fact>
+        Public Sub ReportMissingFromOneComparedArchiveIsNotCommon()
+            Dim root As String = Path.Combine(Path.GetTempPath(), "compare-" & Guid.NewGuid().ToString("N"))
+            Dim first As String = Path.Combine(root, "first"), last As String = Path.Combine(root, "last")
+            Directory.CreateDirectory(first)
+            Directory.CreateDirectory(last)
+            File.WriteAllText(Path.Combine(first, "Shares.csv"), "a")
+            File.WriteAllText(Path.Combine(last, "Shares.csv"), "a")
+            File.WriteAllText(Path.Combine(last, "Users.csv"), "a")
+            Try
+                Using wizard As New NTFSMANAGER.frmArchiveComparisonwizard()
+                    Dim field = Function(name As String) CType(GetType(NTFSMANAGER.frmArchiveComparisonwizard).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(wizard), List(Of String))
+                    field("_selectedArchives").AddRange({"Shares", "Users"})
+                    field("_selectedReports").AddRange({first, last})
+                    wizard.SeperateValidReports()
+                    Assert.Equal({"Shares"}, field("_reportNames"))
+                    Assert.Equal({"Users"}, field("_selectedTimes"))
+                End Using
+            Finally
+                Directory.Delete(root, True)
+            End Try
+        End Sub
+
+        ' By reports, Previous brings forward the panel of the step it lands on: from the summary
+        ' (step 7) the export settings, from there (step 6) the compared time periods.
+        <Fact>
+        Public Sub PreviousByReportsShowsTheEarlierStepsPanel()
+            Using wizard As New NTFSMANAGER.frmArchiveComparisonwizard()
+                Dim flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+                Dim wizardType As Type = GetType(NTFSMANAGER.frmArchiveComparisonwizard)
+                wizardType.GetField("_currentStep", flags).SetValue(wizard, 7)
+                Dim previous As MethodInfo = wizardType.GetMethod("TogglePanelForStepsBackWard", flags)
+                previous.Invoke(wizard, {"By reports"})
+                Assert.Equal(0, wizard.Controls.GetChildIndex(wizard.pnlExportSettings))
+                previous.Invoke(wizard, {"By reports"})
+                Assert.Equal(0, wizard.Controls.GetChildIndex(wizard.pnlCompTimeSelection))
+            End Using
+        End Sub
     End Class
 End Namespace

@@ -1,0 +1,62 @@
+Namespace NTFSManagerPermissionWizardTests
+    ' The Copy Permissions wizard: its folder lists, the rights it reads from a rule and the accounts
+    ' of a saved task.
+    <Collection("mGlob state")>
+    Public Class CopyPermissionsWizardTests
+
+        ' A second click on a column header sorts the other way.
+        <Fact>
+        Public Sub SecondHeaderClickSortsTheOtherWay()
+            Using wizard As New NTFSMANAGER.FrmCopyPermissionsWizard()
+                ' A list sorts only once its window exists.
+                Assert.NotEqual(IntPtr.Zero, wizard.TargetPermissionsList.Handle)
+                For Each name As String In {"\\srv\b", "\\srv\a", "\\srv\c"}
+                    wizard.TargetPermissionsList.Items.Add(name)
+                Next
+                Dim click As MethodInfo = wizard.GetType().GetMethod("OnTargetColumnClick", BindingFlags.NonPublic Or BindingFlags.Instance)
+                click.Invoke(wizard, {wizard.TargetPermissionsList, New ColumnClickEventArgs(0)})
+                Assert.Equal("\\srv\a", wizard.TargetPermissionsList.Items(0).Text)
+                click.Invoke(wizard, {wizard.TargetPermissionsList, New ColumnClickEventArgs(0)})
+                Assert.Equal("\\srv\c", wizard.TargetPermissionsList.Items(0).Text)
+            End Using
+        End Sub
+
+        ' A rule whose raw rights are generic all with the whole full control mask is Full Control,
+        ' in the wizard's list and where the permission manager replaces an account's rights.
+        <Fact>
+        Public Sub GenericAllWithTheFullControlMaskIsFullControl()
+            Dim rule As New FileSystemAccessRule(New Security.Principal.SecurityIdentifier("S-1-5-32-544"), CType(270467583, FileSystemRights), AccessControlType.Allow)
+            Using wizard As New NTFSMANAGER.FrmCopyPermissionsWizard()
+                Assert.Equal(FileSystemRights.FullControl, wizard.GetRights(rule))
+            End Using
+            Assert.Equal(FileSystemRights.FullControl, New NTFSManagerDataCom.PermissionManager().GetRights(rule))
+        End Sub
+
+        ' A saved task's account without rights flags keeps an empty flags row, so the flags of the
+        ' account after it stay on that account's row.
+        <Fact>
+        Public Sub FlagsOfASavedTaskStayOnTheirAccount()
+            Dim folder As String = Path.Combine(Path.GetTempPath(), "copy-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+            Directory.CreateDirectory(folder)
+            Try
+                StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
+                StartupHelpers.GObj_DataHandler.CheckDb("Permission Manager")
+                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
+                Dim cn As Object = CreateObject("ADODB.Connection")
+                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                cn.Execute("Insert into [tblCopySelectedAccounts] ([TaskName],[Account Name],[Access Type],[Rights],[IsInherited],[AccountSID]) values ('task','CORP\Guest','Allow','Read','False','S-1-5-21-1-501')")
+                cn.Execute("Insert into [tblCopySelectedAccounts] values ('task','CORP\Auditors','Allow','Modify','False','This folder only','S-1-5-21-1-1000','3','2')")
+                cn.Close()
+                Using wizard As New NTFSMANAGER.FrmCopyPermissionsWizard()
+                    Dim args As Object() = {wizard.ResultsList, wizard.Flagslist, wizard.SID, "task"}
+                    wizard.GetType().GetMethod("PopulateListViewAccounts", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, args)
+                    Assert.Equal("CORP\Auditors", wizard.ResultsList.Items(1).Text)
+                    Assert.Equal("3", wizard.Flagslist.Items(1).Text)
+                End Using
+            Finally
+                Directory.Delete(folder, True)
+            End Try
+        End Sub
+
+    End Class
+End Namespace
