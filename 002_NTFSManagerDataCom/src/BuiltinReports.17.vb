@@ -107,11 +107,12 @@ Partial Public Class BuiltinReports
                         SQLRsDB.CancelUpdate()
                         NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreSearchbasicpermissions-Storedata")
 
+                    Else
+                        ' The row is written only here. A failure in Update goes to the outer
+                        ' Catch.
+                        SQLRsDB.Update()
+                        Status = True
                     End If
-                    ' The row is written only here. A failure in Update goes to the outer
-                    ' Catch.
-                    SQLRsDB.Update()
-                    Status = True
                 End If
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
                     AppConstants.DataAccessHelpers.CloseRecordset(SQLRsDB, True)
@@ -129,6 +130,20 @@ Partial Public Class BuiltinReports
             End If
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreSearchBasicPermission")
+            If SQLRsDB IsNot Nothing Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    AppConstants.DataAccessHelpers.CloseRecordset(SQLRsDB, True)
+                Else
+                    AppConstants.DataAccessHelpers.CloseRecordsetEx(SQLRsDB)
+                End If
+            End If
+            If SQLCmdDB IsNot Nothing Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    AppConstants.DataAccessHelpers.CloseConnection(SQLCmdDB)
+                Else
+                    AppConstants.DataAccessHelpers.CloseDBConnectionEx(SQLCmdDB)
+                End If
+            End If
         End Try
     End Sub
 

@@ -258,6 +258,7 @@ Partial Public Class BuiltinReports
         ' Passes the connection string to the ARKInfo component. The COM object is released
         ' right after.
         objARKInfo.Conn(pstrConnString)
+        InitializeArkConnection = True
         objARKInfo = Nothing
         RsObj = Nothing
         ConnObj = Nothing
@@ -327,11 +328,12 @@ Partial Public Class BuiltinReports
                             Access = False
                             RecordSetObj.CancelUpdate()
                             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderSecuirty-Storedata")
+                        Else
+                            RecordSetObj.Update()
+                            ' True is reported once Update returns. If Update throws, the Catch
+                            ' leaves the result False.
+                            Access = True
                         End If
-                        RecordSetObj.Update()
-                        ' True is reported once Update returns. If Update throws, the Catch
-                        ' leaves the result False.
-                        Access = True
                     End If
                     ' The recordset is closed even when opening it failed, and the connection
                     ' is always closed after it.
@@ -343,6 +345,8 @@ Partial Public Class BuiltinReports
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderSecuirty")
+            If RecordSetObj IsNot Nothing Then DataAccessHelpers.CloseRecordset(RecordSetObj, True)
+            If ConnectionObj IsNot Nothing Then DataAccessHelpers.CloseConnection(ConnectionObj)
         Finally
             ConnectionObj = Nothing
             RecordSetObj = Nothing
@@ -381,9 +385,10 @@ Partial Public Class BuiltinReports
                             RecordSetObj.CancelUpdate()
                             Stored = False
                             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderProperties-RecordSetStore")
+                        Else
+                            RecordSetObj.Update()
+                            Stored = True
                         End If
-                        RecordSetObj.Update()
-                        Stored = True
                     End If
                     DataAccessHelpers.CloseRecordset(RecordSetObj, True)
                 End If
@@ -396,6 +401,8 @@ Partial Public Class BuiltinReports
             ' Any failure while storing is logged and reported as False.
             Stored = False
             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFolderProperties")
+            If RecordSetObj IsNot Nothing Then DataAccessHelpers.CloseRecordset(RecordSetObj, True)
+            If ConnectionObj IsNot Nothing Then DataAccessHelpers.CloseConnection(ConnectionObj)
         Finally
             ConnectionObj = Nothing
             RecordSetObj = Nothing

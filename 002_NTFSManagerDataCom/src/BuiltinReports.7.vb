@@ -536,10 +536,10 @@ Partial Public Class BuiltinReports
                             rsStoreData.CancelUpdate()
                             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFileSecuirty(Storedata)")
 
+                        Else
+                            rsStoreData.Update()
+                            RecordAdd = True
                         End If
-
-                        rsStoreData.Update()
-                        RecordAdd = True
 
                     End If
 
@@ -559,6 +559,8 @@ Partial Public Class BuiltinReports
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFileSecuirty")
+            If rsStoreData IsNot Nothing Then DataAccessHelpers.CloseRecordset(rsStoreData, True)
+            If Conn IsNot Nothing Then DataAccessHelpers.CloseConnection(Conn)
         Finally
             Conn = Nothing
             rsStoreData = Nothing
@@ -604,10 +606,10 @@ Partial Public Class BuiltinReports
                             StoreFileProperties = False
                             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFileProperties-RecorStore")
 
+                        Else
+                            rsStoreData.Update()
+                            StoreFileProperties = True
                         End If
-
-                        rsStoreData.Update()
-                        StoreFileProperties = True
 
 
                     End If
@@ -624,6 +626,8 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             StoreFileProperties = False
             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreFileProperties")
+            If rsStoreData IsNot Nothing Then DataAccessHelpers.CloseRecordset(rsStoreData, True)
+            If Conn IsNot Nothing Then DataAccessHelpers.CloseConnection(Conn)
 
         Finally
             Conn = Nothing

@@ -98,7 +98,7 @@ Partial Public Class BuiltinReports
     ''' </summary>
     Public Declare Function LookupAccountSid Lib "advapi32.dll" Alias "LookupAccountSidA" (ByVal systemName As String, ByVal psid() As Byte, ByVal accountName As String, ByRef cbAccount As Integer, ByVal domainName As String, ByRef cbDomainName As Integer, ByRef use As Integer) As Boolean
 
-    Private Declare Auto Function LookupAccountName Lib "advapi32.dll" (ByVal systemName As String, ByVal accountName As String, ByVal sid As IntPtr, ByRef cbSid As Integer, ByVal referencedDomainName As String, ByRef cbReferencedDomainName As Integer, ByRef use As Integer) As Boolean
+    Private Declare Auto Function LookupAccountName Lib "advapi32.dll" (ByVal systemName As String, ByVal accountName As String, ByVal sid As IntPtr, ByRef cbSid As Integer, ByVal referencedDomainName As Text.StringBuilder, ByRef cbReferencedDomainName As Integer, ByRef use As Integer) As Boolean
 
     ''' <summary>
     ''' The string returned in ptrSid is allocated by the system and must be released with
@@ -781,6 +781,7 @@ PrepareReportError:
 
                 If Err.Number <> 0 Then
                     NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, BuiltInReportTitle, "ProcessDirectory")
+                    Err.Clear()
 
                 End If
             Next fileName
@@ -833,6 +834,7 @@ PrepareReportError:
 
                 If Err.Number <> 0 Then
                     NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, BuiltInReportTitle, "ProcessDirectoryForAudit")
+                    Err.Clear()
 
                 End If
             Next fileName
@@ -887,7 +889,7 @@ PrepareReportError:
         If fileEntriesDirectory IsNot Nothing Then
             For Each fileNameDirectory In fileEntriesDirectory
                 If Not _cancelTextBox Is Nothing Then
-                    If _cancelTextBox.Text <> "" Then _cancelRequested = True
+                    If Not String.IsNullOrEmpty(_cancelTextBox.Text.Trim()) Then _cancelRequested = True
                 End If
                 If fileNameDirectory <> "" Then
                     If _cancelRequested = False Then
@@ -985,7 +987,7 @@ PrepareReportError:
         If fileEntriesDirectory IsNot Nothing Then
             For Each fileNameDirectory In fileEntriesDirectory
                 If Not _cancelTextBox Is Nothing Then
-                    If _cancelTextBox.Text <> "" Then _cancelRequested = True
+                    If Not String.IsNullOrEmpty(_cancelTextBox.Text.Trim()) Then _cancelRequested = True
                 End If
                 If fileNameDirectory <> "" Then
                     If _cancelRequested = False Then

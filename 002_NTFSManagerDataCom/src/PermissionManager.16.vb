@@ -72,8 +72,8 @@ Partial Public Class PermissionManager
                         AddPermissionToFile(oAccessRule, _fileSecurity, orginfo)
                     Else
                         IsErrorFreeStatus = False
-                        ErrorDescription.Add("Unable to add the account " & _accountName & " to the directory " & Sharepath & " permission list")
-                        WriteToLog(Err().Number, "Unable to add the account " & _accountName & " to the directory " & Sharepath & " permission list", "DataCom-Permission Manager",
+                        ErrorDescription.Add("Unable to add the account " & CopyPermission.Items(_itemIndex).Text & " to the directory " & Sharepath & " permission list")
+                        WriteToLog(Err().Number, "Unable to add the account " & CopyPermission.Items(_itemIndex).Text & " to the directory " & Sharepath & " permission list", "DataCom-Permission Manager",
                                    "ApplynewPermissiontoDirectory")
                     End If
                 End If
@@ -190,8 +190,8 @@ Partial Public Class PermissionManager
                         AddPermissionToDirectory(oAccessRule, _directorySecurity, orginfo)
                     Else
                         IsErrorFreeStatus = False
-                        ErrorDescription.Add("Unable to add the account " & _accountName & " to the directory " & Sharepath & " permission list")
-                        WriteToLog(Err().Number, "Unable to add the account " & _accountName & " to the directory " & Sharepath & " permission list", "DataCom-Permission Manager",
+                        ErrorDescription.Add("Unable to add the account " & CopyPermission.Items(_itemIndex).Text & " to the directory " & Sharepath & " permission list")
+                        WriteToLog(Err().Number, "Unable to add the account " & CopyPermission.Items(_itemIndex).Text & " to the directory " & Sharepath & " permission list", "DataCom-Permission Manager",
                                    "ApplynewPermissiontoDirectory")
                     End If
                 End If
@@ -501,7 +501,7 @@ Partial Public Class PermissionManager
         Try
             ' Raw rights values read from an existing rule are turned into the combinations shown
             ' before the removal rule is built. Any other value is passed through unchanged.
-            If objright.FileSystemRights = 268435456 Then
+            If objright.FileSystemRights = 268435456 Or objright.FileSystemRights = 270467583 Then
                 _fileRights = FileSystemRights.FullControl
             ElseIf objright.FileSystemRights = -536805376 Then
                 _fileRights = FileSystemRights.ReadData Or FileSystemRights.WriteData Or FileSystemRights.AppendData Or FileSystemRights.ReadExtendedAttributes Or
@@ -510,7 +510,7 @@ Partial Public Class PermissionManager
             ElseIf objright.FileSystemRights = -1610612736 Then
                 _fileRights = FileSystemRights.ReadData Or FileSystemRights.ReadExtendedAttributes Or FileSystemRights.ExecuteFile Or FileSystemRights.ReadAttributes Or
                     FileSystemRights.ReadPermissions Or FileSystemRights.Synchronize
-            ElseIf objright.FileSystemRights = 270467583 Or objright.FileSystemRights = -535625281 Then
+            ElseIf objright.FileSystemRights = -535625281 Then
                 _fileRights = FileSystemRights.Modify
             Else
                 _fileRights = objright.FileSystemRights

@@ -22,5 +22,69 @@ Namespace ReportSchedulingTests
                 Assert.False(wizard.SpCon5ServerSelByreports.Panel2Collapsed)
             End Using
         End Sub
+
+        ' Export of the comparison with two compared archives: each archive's result for a report is kept
+        ' in a file of its own, named after the archive, and neither overwrites the other.
+        <Fact>
+        Public Sub ExportKeepsTheResultOfEachComparedArchive()
+            Dim root As String = Path.Combine(Path.GetTempPath(), "comparison-" & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(root)
+            Dim result As New DataTable
+            result.Columns.Add("Share Name")
+            result.Rows.Add("ADDED RECORDS")
+            Try
+                Using window As New NTFSMANAGER.frmComparison With {.ExportPath = root}
+                    window.CompareParmater.ReferenceArchive = Path.Combine(root, "Archive_2026-12-13 9.5.7")
+                    window.CompareParmater.CompareArchive.AddRange({Path.Combine(root, "Archive_2026-12-14 9.5.7"), Path.Combine(root, "Archive_2026-12-15 9.5.7")})
+                    For Each archive As String In window.CompareParmater.CompareArchive
+                        window.ExportInHTML_Allrecords("Shares", window.CompareParmater.ReferenceArchive, archive, root, False, result)
+                    Next
+                End Using
+                Assert.Equal(2, Directory.GetFiles(root, "Shares*.Html").Length)
+            Finally
+                Directory.Delete(root, True)
+            End Try
+        End Sub
+
+        ' Archive comparison by date: a reference report is common only when every compared archive
+        ' holds it; one that the first archive lacks goes to the list the user is asked to drop.
+        <Fact>
+        Public Sub ReportMissingFromOneComparedArchiveIsNotCommon()
+            Dim root As String = Path.Combine(Path.GetTempPath(), "compare-" & Guid.NewGuid().ToString("N"))
+            Dim first As String = Path.Combine(root, "first"), last As String = Path.Combine(root, "last")
+            Directory.CreateDirectory(first)
+            Directory.CreateDirectory(last)
+            File.WriteAllText(Path.Combine(first, "Shares.csv"), "a")
+            File.WriteAllText(Path.Combine(last, "Shares.csv"), "a")
+            File.WriteAllText(Path.Combine(last, "Users.csv"), "a")
+            Try
+                Using wizard As New NTFSMANAGER.frmArchiveComparisonwizard()
+                    Dim field = Function(name As String) CType(GetType(NTFSMANAGER.frmArchiveComparisonwizard).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(wizard), List(Of String))
+                    field("_selectedArchives").AddRange({"Shares", "Users"})
+                    field("_selectedReports").AddRange({first, last})
+                    wizard.SeperateValidReports()
+                    Assert.Equal({"Shares"}, field("_reportNames"))
+                    Assert.Equal({"Users"}, field("_selectedTimes"))
+                End Using
+            Finally
+                Directory.Delete(root, True)
+            End Try
+        End Sub
+
+        ' By reports, Previous brings forward the panel of the step it lands on: from the summary
+        ' (step 7) the export settings, from there (step 6) the compared time periods.
+        <Fact>
+        Public Sub PreviousByReportsShowsTheEarlierStepsPanel()
+            Using wizard As New NTFSMANAGER.frmArchiveComparisonwizard()
+                Dim flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+                Dim wizardType As Type = GetType(NTFSMANAGER.frmArchiveComparisonwizard)
+                wizardType.GetField("_currentStep", flags).SetValue(wizard, 7)
+                Dim previous As MethodInfo = wizardType.GetMethod("TogglePanelForStepsBackWard", flags)
+                previous.Invoke(wizard, {"By reports"})
+                Assert.Equal(0, wizard.Controls.GetChildIndex(wizard.pnlExportSettings))
+                previous.Invoke(wizard, {"By reports"})
+                Assert.Equal(0, wizard.Controls.GetChildIndex(wizard.pnlCompTimeSelection))
+            End Using
+        End Sub
     End Class
 End Namespace

@@ -27,7 +27,7 @@ Partial Public Class frmBRWizardForPermission
 
             ' The key is "Report" plus a number, so "Report223" gives 223. A key that is not
             ' numeric after stripping throws, and the error is logged below.
-            lngObjectType = CShort(Replace(_reportSelection.ReportKey, "Report", ""))
+            If _reportSelection.ReportKey <> ("") Then lngObjectType = CShort(Replace(_reportSelection.ReportKey, "Report", ""))
 
             If _reportSelection.ReportKey = "Report213" Or _reportSelection.ReportKey = "Report214" Or _reportSelection.ReportKey = "Report215" Or _reportSelection.ReportKey = "Report224" Or _reportSelection.ReportKey = "Report225" Then
                 chkIncludeMembership.Visible = False
@@ -107,15 +107,17 @@ Partial Public Class frmBRWizardForPermission
                     CollectSelectedFolders(_reportSelection.ReportKey, lvwFolders)
 
                 End If
-                ' The Next/Finish button stays disabled after saving, so the same report cannot be
-                ' saved twice.
+                ' The form closes only if at least one folder is checked. Otherwise a message is
+                ' shown and the wizard stays open on the folder list with the buttons enabled again.
                 cmdOK.Enabled = True
                 cmdClose.Enabled = True
+                cmdCancel.Enabled = True
+                frFolders.Visible = True
                 _isBuildingReport = False
                 Exit Sub
             End If
 
-            ' This guards the empty key that the conversion above would reject.
+            ' As at the top, the empty key is not converted.
             If _reportSelection.ReportKey <> ("") Then lngObjectType = CShort(Replace(_reportSelection.ReportKey, "Report", ""))
 
             If _currentStep = 1 Then
@@ -280,8 +282,16 @@ Partial Public Class frmBRWizardForPermission
             Exit Sub
         Catch exp As Exception
             ' Errors are logged and not rethrown, so the form stays in whatever state it had
-            ' reached.
+            ' reached; after a failed save on Finish the buttons are enabled again and the user is
+            ' told.
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmBRWizardForPermission", "ToggleFrames")
+            If Me.cmdCancel.Text = "&Finish" And Not Me.cmdCancel.Enabled Then
+                Me.cmdOK.Enabled = True
+                Me.cmdClose.Enabled = True
+                Me.cmdCancel.Enabled = True
+                _isBuildingReport = False
+                MsgBox("The report settings could not be saved completely." & vbNewLine & exp.Message, MsgBoxStyle.Exclamation, "NTFS Security Manager")
+            End If
 
         End Try
 

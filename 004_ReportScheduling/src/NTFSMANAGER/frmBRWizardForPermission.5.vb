@@ -588,14 +588,14 @@ Partial Public Class frmBRWizardForPermission
       Dim NewitmX As ListViewItem
 
 
-      ' The source's SubItems(0) is its own main text, which becomes the new item's second column.
+      ' The source's SubItems(1) is its second column, which becomes the new item's second column.
       NewitmX = tmplvw.Items.Add(tmpitm.Name, tmpitm.Text, "")
 
       If NewitmX.SubItems.Count > 1 Then
-         NewitmX.SubItems(0).Text = tmpitm.SubItems(0).Text
+         NewitmX.SubItems(0).Text = tmpitm.SubItems(1).Text
       Else
 
-         NewitmX.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, tmpitm.SubItems(0).Text))
+         NewitmX.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, tmpitm.SubItems(1).Text))
       End If
 
 
@@ -684,9 +684,9 @@ Partial Public Class frmBRWizardForPermission
          End If
       ElseIf Me.UserRadioButton.Checked Then
 
-         ' The placeholder entry loads nothing, leaving domainnamelist empty for
+         ' The placeholder entry, or no entry, loads nothing, leaving domainnamelist empty for
          ' BuildAccountTypeFilter below.
-         If Me.ServerComboBox.SelectedItem.ToString() <> "--Select a Profile--" Then
+         If Me.ServerComboBox.SelectedItem IsNot Nothing AndAlso Me.ServerComboBox.SelectedItem.ToString() <> "--Select a Profile--" Then
 
             GetComputerListView(Me.ServerComboBox.SelectedItem.ToString(), domainnamelist)
 

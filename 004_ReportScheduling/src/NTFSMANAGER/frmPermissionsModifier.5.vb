@@ -28,7 +28,10 @@ Partial Public Class frmPermissionsModifier
         IsRegistryAccessAllowed = False
         Try
             ' The subkey is opened read-only, so the check needs no write access.
-            rk = RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, strHostName).OpenSubKey(Registrypath, False)
+            Using baseKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, strHostName)
+                rk = baseKey.OpenSubKey(Registrypath, False)
+                If rk IsNot Nothing Then rk.Close()
+            End Using
             IsRegistryAccessAllowed = True
         Catch ex As Exception
             Dim lngErrorCode As Long
@@ -135,12 +138,12 @@ Partial Public Class frmPermissionsModifier
 
     Public Function GetselectedPropagationflag(ByVal applyonto As String, ByVal ImmediateDir As Boolean) As Integer
         Dim PropagationENOTR As PropagationFlags
-        If ImmediateDir = False Then
+        If ImmediateDir = False Or GetselectedInheritenceflag(applyonto) = 0 Then
             PropagationENOTR = CollectPropagationflag(applyonto)
         Else
             ' Adding 1 sets NoPropagateInherit on top of the chosen propagation, so inheriting
             ' children do not pass the entry further down. For example, "Subfolders only" gives
-            ' InheritOnly (2) + 1 = 3, and "This folder only" gives 0 + 1 = 1.
+            ' InheritOnly (2) + 1 = 3. "This folder only" has no inheritance and keeps 0.
             PropagationENOTR = CollectPropagationflag(applyonto) + 1
         End If
         Return PropagationENOTR
@@ -195,7 +198,7 @@ Partial Public Class frmPermissionsModifier
         strUNCPath = ""
 
         If Microsoft.VisualBasic.Right(strUNCPath, 1) = "\" Then strUNCPath = Microsoft.VisualBasic.Mid(strUNCPath, 1, Microsoft.VisualBasic.Len(strUNCPath) - 1)
-        If String.Equals(strUNCPath.IndexOf(1), "/", StringComparison.InvariantCultureIgnoreCase) = True Then
+        If String.Equals(Microsoft.VisualBasic.Mid(strUNCPath, 2, 1), "/", StringComparison.InvariantCultureIgnoreCase) = True Then
             If Not ReportScheduling.DomainTreeHelpers.IsValidUNCPath(strUNCPath) Then
                 MsgBox("The share/folder UNC path is incorrect.", vbExclamation, "NTFS Security Manager")
                 Exit Sub
