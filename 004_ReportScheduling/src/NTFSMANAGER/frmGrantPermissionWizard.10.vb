@@ -90,13 +90,7 @@ Partial Public Class frmGrantPermissionWizard
             ' VB sets Err from the caught exception, so its number and description are what get
             ' logged.
             Call NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveSelectedAceList")
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                If Not (rs Is Nothing) Then Call mGlob.CloseRecordset(rs, True)
-                If Not (cn Is Nothing) Then mGlob.CloseConnection(cn)
-            Else
-                If Not (rs Is Nothing) Then Call mGlob.CloseRecordsetEx(rs)
-                If Not (cn Is Nothing) Then mGlob.CloseDBConnectionEx(cn)
-            End If
+            CloseObjectsQuietly(rs, cn, NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB)
         End Try
 
     End Sub
@@ -392,13 +386,7 @@ Partial Public Class frmGrantPermissionWizard
 
         Catch ex As Exception
             Call NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveReportDetails")
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                If Not (rs Is Nothing) Then Call mGlob.CloseRecordset(rs, True)
-                If Not (cn Is Nothing) Then mGlob.CloseConnection(cn)
-            Else
-                If Not (rs Is Nothing) Then Call mGlob.CloseRecordsetEx(rs)
-                If Not (cn Is Nothing) Then mGlob.CloseDBConnectionEx(cn)
-            End If
+            CloseObjectsQuietly(rs, cn, NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB)
         End Try
 
     End Sub

@@ -261,16 +261,8 @@ Partial Public Class frmGrantPermissionWizard
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "IsValidSearchReport")
-            Try
-                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB OrElse ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                    If mobjRs IsNot Nothing Then mGlob.CloseRecordset(mobjRs, True)
-                    If mobjConnection IsNot Nothing Then mGlob.CloseConnection(mobjConnection)
-                Else
-                    If mobjRs IsNot Nothing Then mGlob.CloseRecordsetEx(mobjRs)
-                    If mobjConnection IsNot Nothing Then mGlob.CloseDBConnectionEx(mobjConnection)
-                End If
-            Catch
-            End Try
+            ' The Access close helpers release the objects on either back end.
+            CloseObjectsQuietly(mobjRs, mobjConnection, True)
         End Try
         Return malreadyexists
     End Function

@@ -188,20 +188,7 @@ Partial Public Class frmGrantPermissionWizard
         Catch ex As Exception
 
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "PrepareSelectedServersListForShareEnum")
-            If Not objRecordset Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    CloseRecordset(objRecordset, True)
-                Else
-                    CloseRecordsetEx(objRecordset)
-                End If
-            End If
-            If Not objConnection Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    CloseConnection(objConnection)
-                Else
-                    CloseDBConnectionEx(objConnection)
-                End If
-            End If
+            CloseObjectsQuietly(objRecordset, objConnection, ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB)
 
         End Try
 
