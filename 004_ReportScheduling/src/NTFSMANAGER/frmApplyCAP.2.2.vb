@@ -19,6 +19,14 @@ Partial Public Class frmApplyCAP
         Private Shared _trusteeNames As New Dictionary(Of String, String)
         Private Shared _reservedCodes As New List(Of String)
 
+        ''' <summary>
+        ''' A rights field is read code by code when it is one two-letter code or a run of known
+        ''' codes such as "GRGX". A hex mask ("0x...") is not.
+        ''' </summary>
+        Private Shared Function IsRightCodes(ByVal field As String) As Boolean
+            Return field.Length = 2 OrElse (field.Length Mod 2 = 0 AndAlso Not field.StartsWith("0x", StringComparison.OrdinalIgnoreCase) AndAlso _genericRightNames.ContainsKey(field.Substring(0, 2)))
+        End Function
+
         Sub New()
             _entries = New List(Of String)
             ' _aceFlagNames serves as the "already filled" marker, because all tables are filled
@@ -285,7 +293,7 @@ Partial Public Class frmApplyCAP
                         ' A two-character field, or a run of two-letter codes such as "GRGX", is
                         ' read code by code. An unknown code, or a field shorter than two
                         ' characters, gives no Permissions text, only the separator below.
-                        If subSplit(2).Length = 2 OrElse (subSplit(2).Length Mod 2 = 0 AndAlso Not subSplit(2).StartsWith("0x", StringComparison.OrdinalIgnoreCase) AndAlso _genericRightNames.ContainsKey(subSplit(2).Substring(0, 2))) Then
+                        If IsRightCodes(subSplit(2)) Then
                             For i = 0 To subSplit(2).Length - 1 Step 2
                                 rights = subSplit(2).Substring(i, 2)
                                 If _genericRightNames.ContainsKey(rights) Then

@@ -69,7 +69,7 @@ Partial Public Class frmApplyCAP
                         If _aceFlagNames.ContainsKey(subpart1(1)) Then
                             returntext = returntext & "Inheritance: " & _aceFlagNames(subpart1(1)) & "#"
                         End If
-                        If subpart1(2).Length = 2 OrElse (subpart1(2).Length Mod 2 = 0 AndAlso Not subpart1(2).StartsWith("0x", StringComparison.OrdinalIgnoreCase) AndAlso _genericRightNames.ContainsKey(subpart1(2).Substring(0, 2))) Then
+                        If IsRightCodes(subpart1(2)) Then
                             ' The list outlives the loop, so it is cleared here to keep one ACE's
                             ' rights out of the next.
                             permissionList.Clear()
