@@ -404,7 +404,6 @@ Friend Class EmailReportForm
                     ' Disposing the attachment releases its file so the caller can delete the
                     ' export folder.
                     mail.Attachments.Clear()
-                    client.Dispose()
                     mailAttachment.Dispose()
                 Catch sfrException As SmtpFailedRecipientsException
 
