@@ -269,6 +269,7 @@ Partial Public Class frmPermissionsModifier
                     End If
 
 
+                    intchk = CShort(ActiveNode.GetNodeCount(False))
                     If (ActiveNode.Checked = True) Then
                         _checkedNodeCount += intchk
                     Else
