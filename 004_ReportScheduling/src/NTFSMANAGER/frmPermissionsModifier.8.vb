@@ -264,7 +264,7 @@ Partial Public Class frmPermissionsModifier
             If e.RowIndex >= 0 Then
                 ' Only one account list shows a selection at a time. IsBasicAccountSelected
                 ' records which list it came from.
-                Me.ResultsGrid.CurrentCell.Selected = False
+                If Me.ResultsGrid.CurrentCell IsNot Nothing Then Me.ResultsGrid.CurrentCell.Selected = False
                 Dim strname As String = String.Empty
                 Dim l As DataGridViewCell = SecondaryGrid.Rows(e.RowIndex).Cells(e.ColumnIndex)
                 ' Column 1 holds an index into mGlob.shareEnum.Shares, not a name. The SID is
@@ -341,7 +341,7 @@ Partial Public Class frmPermissionsModifier
         Try
             If e.KeyCode = Keys.Down Or e.KeyCode = Keys.Up Then
                 If Me.SecondaryGrid.RowCount > 0 Then
-                    Me.ResultsGrid.CurrentCell.Selected = False
+                    If Me.ResultsGrid.CurrentCell IsNot Nothing Then Me.ResultsGrid.CurrentCell.Selected = False
                     ' KeyDown fires before the grid moves its current cell. The handler therefore
                     ' works out the row being moved to itself, and does nothing at the first row
                     ' on Up or the last row on Down, where the cursor will not move.
