@@ -562,6 +562,8 @@ Err_Handler:
                 objselcinfo = Nothing
                 frmrev.Close()
                 frmrev = Nothing
+            Else
+                frmrev.Dispose()
             End If
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, MODULE_NAME, "EditRevokeReport")
@@ -620,6 +622,8 @@ Err_Handler:
                 objselcinfo = Nothing
                 frmgrant.Close()
                 frmgrant = Nothing
+            Else
+                frmgrant.Dispose()
             End If
 
         Catch ex As Exception
@@ -792,6 +796,8 @@ Err_Handler:
                 objselcinfocap = Nothing
                 frmcap.Close()
                 frmcap = Nothing
+            Else
+                frmcap.Dispose()
             End If
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, MODULE_NAME, "EditRevokeCAP")
@@ -851,6 +857,8 @@ Err_Handler:
                 objselcinfo = Nothing
                 frmgrantcap.Close()
                 frmgrantcap = Nothing
+            Else
+                frmgrantcap.Dispose()
             End If
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, MODULE_NAME, "EditApplyCAP")
@@ -911,6 +919,8 @@ Err_Handler:
                 objselcinfo = Nothing
                 frmcopy.Close()
                 frmcopy = Nothing
+            Else
+                frmcopy.Dispose()
             End If
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, MODULE_NAME, "EditCopyReport")
