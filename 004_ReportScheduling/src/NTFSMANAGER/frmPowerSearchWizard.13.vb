@@ -314,6 +314,14 @@ Partial Public Class frmPowerSearchWizard
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "LoadSelectedProfileForObjectEnum")
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+            If ADConnectionManager.BackEndDatabase = 0 Then
+                CloseRecordset(objHostsList, True)
+                CloseConnection(objConnection)
+            Else
+                CloseRecordsetEx(objHostsList)
+                CloseDBConnectionEx(objConnection)
+            End If
         End Try
 
     End Sub
@@ -478,6 +486,11 @@ Partial Public Class frmPowerSearchWizard
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "IsValidSearchReport")
+            If ADConnectionManager.BackEndDatabase = 0 Then
+                CloseConnection(objConnection)
+            Else
+                CloseDBConnectionEx(objConnection)
+            End If
         End Try
 
     End Function
