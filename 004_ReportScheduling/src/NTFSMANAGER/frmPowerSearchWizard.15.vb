@@ -179,6 +179,7 @@ Partial Public Class frmPowerSearchWizard
                 CollectSelectedUsers(cmDgUserList.tvwUserListServers, False, False)
             End If
 
+            cmDgUserList.Dispose()
             cmDgUserList = Nothing
 
             ' Runs whether the dialog was confirmed or cancelled.
@@ -251,7 +252,7 @@ Partial Public Class frmPowerSearchWizard
                     strServer = node.Tag
                     If Not blnIsCanelled Then
                         If Not String.IsNullOrEmpty(strServer) Then
-                            If strServer.StartsWith("*$^&@") Then
+                            If strServer.StartsWith("*$^&@") AndAlso node.Parent IsNot Nothing AndAlso node.Parent.Parent IsNot Nothing Then
                                 Dim strRootFolderName As String = strServer.Replace("*$^&@", "").Trim
                                 ' Under "WKC" or "DC" nodes the tree has one more level, so the
                                 ' server name sits one parent higher. For example, a folder node
@@ -412,7 +413,7 @@ Partial Public Class frmPowerSearchWizard
                     strServer = node.Tag
                     If Not blnIsCanelled Then
                         If Not String.IsNullOrEmpty(strServer) Then
-                            If strServer.StartsWith("*$^&@") Then
+                            If strServer.StartsWith("*$^&@") AndAlso node.Parent IsNot Nothing AndAlso node.Parent.Parent IsNot Nothing Then
                                 AddFolderToListView(lvwFolders, node.Text, node.Parent.Parent.Text)
                             End If
                         End If
