@@ -125,7 +125,9 @@ Partial Public Class frmPowerSearchWizard
                         ' When the grandparent node is tagged "WKC" or "DC", the server name is
                         ' read one level higher, from the great-grandparent. For example, in the
                         ' tree Server > WKC > X > Share, "Server" is passed in, not "WKC".
-                        If chNode.Parent.Parent.Tag = "WKC" Or chNode.Parent.Parent.Tag = "DC" Then
+                        If chNode.Parent Is Nothing OrElse chNode.Parent.Parent Is Nothing Then
+                            ' A root has no ancestor to supply the server name, so it is not listed.
+                        ElseIf chNode.Parent.Parent.Tag = "WKC" Or chNode.Parent.Parent.Tag = "DC" Then
                             Me.AddFolderToListView(Me.lvwFolders, chNode.Text, chNode.Parent.Parent.Parent.Text)
                         Else
                             Me.AddFolderToListView(Me.lvwFolders, chNode.Text, chNode.Parent.Parent.Text)
@@ -206,10 +208,9 @@ Partial Public Class frmPowerSearchWizard
                         End If
 
                     End If
-                    ' Children are walked by SearchSharesSubNodes, not by this method. Below this
-                    ' level the "server"/"scanserver" exclusion applies and the WKC/DC step is not
-                    ' taken.
-                    Call Me.SearchSharesSubNodes(ChildNode, blnIsCancelled, blnCollect)
+                    ' Children are walked by this method as well, so the WKC/DC step is taken at
+                    ' every level below.
+                    Call Me.SearchSharesSubNodes_t(ChildNode, blnIsCancelled, blnCollect)
                 Next
             End If
         Catch ex As Exception
@@ -288,7 +289,7 @@ Partial Public Class frmPowerSearchWizard
                 End If
                 If chNode.Checked = True Then
                     strNodeTag = chNode.Tag
-                    If blnIsCanelled = False And Not String.IsNullOrEmpty(strNodeTag) AndAlso strNodeTag.StartsWith("*$^&@") = True Then
+                    If blnIsCanelled = False And Not String.IsNullOrEmpty(strNodeTag) AndAlso strNodeTag.StartsWith("*$^&@") = True AndAlso chNode.Parent IsNot Nothing AndAlso chNode.Parent.Parent IsNot Nothing Then
                         Me.AddFolderToListView(Me.lvwFolders, chNode.Text, chNode.Parent.Parent.Text)
                     End If
                 End If
