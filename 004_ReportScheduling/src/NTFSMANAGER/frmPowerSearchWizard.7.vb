@@ -218,6 +218,7 @@ Partial Public Class frmPowerSearchWizard
 
                     For Each k1 In SelectedWk.Keys
                         Dim strWkValue As String = String.Empty
+                        SelectedWk.TryGetValue(k1, strWkValue)
                         Call DomainTreeHelpers.SaveSelectedServerForAccountEnumeration(strProfileName, IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"), "", "", DCOption, k1, strWkValue)
 
                     Next
@@ -313,6 +314,7 @@ Partial Public Class frmPowerSearchWizard
                     strTrusteeDomain = lvwFol.Items(i).ImageKey
                     ' Options held in the folder collection take precedence over the list's
                     ' subitem columns.
+                    ffObject = Nothing
                     ffObject = colTemp(LCase(strFolderPath))
                     If Not ffObject Is Nothing Then
                         strSubFoldersFlag = ffObject.IncludeSubFolders
@@ -325,7 +327,6 @@ Partial Public Class frmPowerSearchWizard
                             Else
                                 strSubFolderLevel = lvwFol.Items(i).SubItems(2).Text
                             End If
-                            strSubFolderLevel = 0
                         End If
                     End If
 
