@@ -100,8 +100,8 @@ Partial Public Class frmRevokePermissionWizard
     End Sub
 
     ''' <summary>
-    ''' This method has no error handler, so any failure goes to the caller and the closes below are
-    ''' skipped.
+    ''' This method has no Catch, so any failure goes to the caller; the closes at the end still run
+    ''' in the Finally block.
     ''' </summary>
     Public Sub SaveAccountsListForRevoke(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
         Dim intCount As Short
@@ -120,51 +120,44 @@ Partial Public Class frmRevokePermissionWizard
             ZapSQLTable("[PermissionManagertblRevokeAccountsList]", strDBName, "[TaskName] = " & Quotes(strTaskName))
             boolResult = OpenDBConnectionEx(cn, strDBName)
         End If
-        If (boolResult) Then
-            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                rs = CreateObject("ADODB.Recordset")
-                ' Forward-only with optimistic locking is enough because rows are only appended,
-                ' never read back or revisited.
-                m_boolConnectionOpened = OpenRecordSet(rs, "Select * from [tblRevokeAccountsList] where 1=2", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
-            Else
-                m_boolConnectionOpened = OpenRecordsetEx(cn, rs, "Select * from [PermissionManagertblRevokeAccountsList] where 1=2")
-            End If
-
-            If (m_boolConnectionOpened) Then
-                For intCount = 0 To objListView.Items.Count - 1 Step 1
-                    rs.AddNew()
-                    If Not ISEmpty(Trim(strTaskName)) Then
-                        rs("TaskName").Value = strTaskName
-                    End If
-                    rs("ServerName").Value = strHostName
-                    rs("Account Name").Value = objListView.Items.Item(intCount).Text
-                    rs("ReportID").Value = strReportID
-                    rs.Update()
-                Next
+        Try
+            If (boolResult) Then
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    CloseRecordset(rs, True)
+                    rs = CreateObject("ADODB.Recordset")
+                    ' Forward-only with optimistic locking is enough because rows are only appended,
+                    ' never read back or revisited.
+                    m_boolConnectionOpened = OpenRecordSet(rs, "Select * from [tblRevokeAccountsList] where 1=2", cn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
-                    CloseRecordsetEx(rs)
+                    m_boolConnectionOpened = OpenRecordsetEx(cn, rs, "Select * from [PermissionManagertblRevokeAccountsList] where 1=2")
                 End If
+
+                If (m_boolConnectionOpened) Then
+                    For intCount = 0 To objListView.Items.Count - 1 Step 1
+                        rs.AddNew()
+                        If Not ISEmpty(Trim(strTaskName)) Then
+                            rs("TaskName").Value = strTaskName
+                        End If
+                        rs("ServerName").Value = strHostName
+                        rs("Account Name").Value = objListView.Items.Item(intCount).Text
+                        rs("ReportID").Value = strReportID
+                        rs.Update()
+                    Next
+                End If
+            End If
+        Finally
+            ' These closes run on every path, including when an exception is raised and when the
+            ' connection or recordset did not open.
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                CloseRecordset(rs, True)
+            Else
+                CloseRecordsetEx(rs)
             End If
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(cn)
             Else
                 CloseDBConnectionEx(cn)
             End If
-        End If
-        ' These closes run on every path that completes normally, including when the connection or
-        ' recordset did not open and after the closes above have already run.
-        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-            CloseRecordset(rs, True)
-        Else
-            CloseRecordsetEx(rs)
-        End If
-        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-            CloseConnection(cn)
-        Else
-            CloseDBConnectionEx(cn)
-        End If
+        End Try
     End Sub
 
     Public Sub SaveAccountsListforRevokeAllAccountSql(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
@@ -232,6 +225,10 @@ Partial Public Class frmRevokePermissionWizard
                     rs("ReportID").Value = strReportID
                     rs.Update()
                 Next
+                ' Checked here, before the closes below clear Err.
+                If Err.Number <> 0 Then
+                    WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "SaveAccountsListForRevokeAllAccount")
+                End If
                 CloseRecordset(rs, True)
             End If
             CloseConnection(cn)
@@ -309,6 +306,10 @@ Partial Public Class frmRevokePermissionWizard
                     rs("ReportID").Value = strReportID
                     rs.Update()
                 Next
+                ' Checked here, before the closes below clear Err.
+                If Err.Number <> 0 Then
+                    WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "SaveAccountsListForScanProfileRevoke")
+                End If
                 CloseRecordset(rs, True)
             End If
             CloseConnection(cn)

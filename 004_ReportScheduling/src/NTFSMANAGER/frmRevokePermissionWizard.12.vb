@@ -16,7 +16,7 @@ Partial Public Class frmRevokePermissionWizard
 
     Public Sub SaveAccountsListForScanProfileSQLRevoke(ByRef objListView As ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
         ' Any failing statement is skipped and execution carries on with the next one. Nothing is
-        ' reported to the caller, so a failed delete or insert leaves no trace here.
+        ' reported to the caller; a failed insert is logged after the loop.
         On Error Resume Next
         ' The counter is a Short, so it can only index list items up to 32767.
         Dim lngCount As Short
@@ -50,6 +50,10 @@ Partial Public Class frmRevokePermissionWizard
                     objRs("ReportID").Value = strReportID
                     objRs.Update()
                 Next
+                ' Checked here, before the closes below clear Err.
+                If Err.Number <> 0 Then
+                    WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "SaveAccountsListForScanProfileSQLRevoke")
+                End If
                 CloseRecordsetEx(objRs)
             End If
             CloseDBConnectionEx(objConn)
