@@ -245,6 +245,13 @@ Partial Public Class frmPowerSearchWizard
 
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "AddHostsForPermissionsReportsInDBInteractiveScanProfile")
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                Call mGlob.CloseRecordset(objADORs, True)
+                Call mGlob.CloseConnection(objADOCmd)
+            Else
+                Call mGlob.CloseRecordsetEx(objADORs)
+                Call mGlob.CloseDBConnectionEx(objADOCmd)
+            End If
         End Try
 
     End Sub
@@ -329,6 +336,13 @@ Partial Public Class frmPowerSearchWizard
 
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "AddAccountProfileToDBUserEnumeration")
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                Call mGlob.CloseRecordset(objADORs, True)
+                Call mGlob.CloseConnection(objADOCmd)
+            Else
+                Call mGlob.CloseRecordsetEx(objADORs)
+                Call mGlob.CloseDBConnectionEx(objADOCmd)
+            End If
         End Try
 
     End Sub
@@ -422,6 +436,13 @@ Partial Public Class frmPowerSearchWizard
 
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "AddServersForPermissionsReportsInDBInteractive")
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                Call mGlob.CloseRecordset(objADORs, True)
+                Call mGlob.CloseConnection(objADOCmd)
+            Else
+                Call mGlob.CloseRecordsetEx(objADORs)
+                Call mGlob.CloseDBConnectionEx(objADOCmd)
+            End If
         End Try
 
     End Sub

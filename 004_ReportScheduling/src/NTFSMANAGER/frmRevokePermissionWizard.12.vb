@@ -185,6 +185,7 @@ Partial Public Class frmRevokePermissionWizard
         Catch Ex As Exception
             ' This catch logs under the name passed here, so search the log for that string.
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER" & "-" & "Main" & "-" & "frmRevokePermissionWizard", "AddHostsForPermissionsReportsInDBInteractiveScanProfile")
+            CloseOpenDbObjects(objConn, objRs)
         End Try
     End Sub
 
@@ -279,6 +280,7 @@ Partial Public Class frmRevokePermissionWizard
             End If
         Catch Ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER" & "-" & "Main" & "-" & "frmRevokePermissionWizard", "AddAccountProfileToDBUserEnumeration")
+            CloseOpenDbObjects(objConn, objRs)
         End Try
 
     End Sub
@@ -385,6 +387,7 @@ Partial Public Class frmRevokePermissionWizard
             End If
         Catch Ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER" & "-" & "Main" & "-" & "frmRevokePermissionWizard", "AddServersForPermissionsReportsInDBInteractive")
+            CloseOpenDbObjects(objConn, objRs)
         End Try
     End Sub
 
@@ -435,6 +438,16 @@ Partial Public Class frmRevokePermissionWizard
         Return blnIsReturned
     End Function
 
+    Private Sub CloseOpenDbObjects(ByRef objConn As Object, ByRef objRs As Object)
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+            CloseRecordset(objRs, True)
+            CloseConnection(objConn)
+        Else
+            CloseRecordsetEx(objRs)
+            CloseDBConnectionEx(objConn)
+        End If
+    End Sub
+
 #End Region
 
 
@@ -473,6 +486,10 @@ Partial Public Class frmRevokePermissionWizard
                     objRs("ReportID").Value = strReportID
                     objRs.Update()
                 Next
+                ' Checked here, before the closes below clear Err.
+                If Err.Number <> 0 Then
+                    WriteToLog(Err.Number, Err.Description, "NTFSMANAGER" & "-" & "Main" & "-" & "frmRevokePermissionWizard", "SaveAccountsListForScanProfileSearch")
+                End If
                 CloseRecordset(objRs, True)
             End If
             CloseConnection(objConn)
