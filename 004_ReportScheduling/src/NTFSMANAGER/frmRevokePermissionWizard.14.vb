@@ -227,7 +227,6 @@ Partial Public Class frmRevokePermissionWizard
         Dim objCommand As SqlClient.SqlCommand
         Dim objDBConnection As Object = Nothing
         Dim objDBRecordSet As Object = Nothing
-        Dim cnn As New SqlClient.SqlConnection
         ' Only this flag is reset here; with no matching row the other two keep whatever the
         ' caller passed in.
         blnHideIdenticalPermissions = False
@@ -263,6 +262,9 @@ Partial Public Class frmRevokePermissionWizard
 ' Normal completion also falls through to this label, so this cleanup runs on success and on error
 ' alike.
 Err_Handler:
+        If Err.Number <> 0 Then
+            WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "GetSearchPermReportLevelOptions")
+        End If
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' A nonzero ADO State means the object is still open.
             If objDBRecordSet IsNot Nothing AndAlso objDBRecordSet.State Then
@@ -275,7 +277,7 @@ Err_Handler:
             objDBRecordSet = Nothing
         ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             CloseRecordsetEx(objDBRecordSet)
-            CloseDBConnectionEx(cnn)
+            CloseDBConnectionEx(objDBConnection)
             objCommand = Nothing
         End If
     End Sub
