@@ -150,6 +150,8 @@ Partial Public Class frmRevokePermissionWizard
             Cursor.Current = Cursors.Default
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "LoadSelectedProfileForObjectEnum")
+            CloseOpenDbObjects(l_connection, l_recordset)
+            Cursor.Current = Cursors.Default
         End Try
     End Sub
 
@@ -342,12 +344,12 @@ Partial Public Class frmRevokePermissionWizard
                         End If
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
                     Call CloseRecordset(Recordset, True)
                 Else
                     Call CloseRecordsetEx(Recordset)
                 End If
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
                     Call CloseConnection(ConnectADO)
                 Else
                     Call CloseDBConnectionEx(ConnectADO)
