@@ -294,6 +294,7 @@ Namespace NTFSMANAGER
                 If DiaResult = Windows.Forms.DialogResult.OK Then
                     CollectSelectedUsers(frmAccLoadDlg.tvwUserListServers, False, False)
                 End If
+                frmAccLoadDlg.Dispose()
                 frmAccLoadDlg = Nothing
                 ' The selection is reset whether the dialog returned OK or was cancelled.
                 ResetSelection()

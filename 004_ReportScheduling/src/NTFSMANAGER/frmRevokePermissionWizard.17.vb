@@ -93,6 +93,7 @@ Partial Public Class frmRevokePermissionWizard
             If frmMyDialogRes = Windows.Forms.DialogResult.OK Then
                 CollectSelectedUsers(frmAccLoadObj.tvwUserListServers, False, False)
             End If
+            frmAccLoadObj.Dispose()
             frmAccLoadObj = Nothing
             ' Runs whether the dialog was confirmed or cancelled.
             ReservedHook()

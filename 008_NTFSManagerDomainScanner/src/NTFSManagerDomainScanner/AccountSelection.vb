@@ -1258,6 +1258,7 @@ Err1:
                 'Take only selected servers under each domain.
                 CollectSelectedUsers(frmDomServ.tvwUserListServers, False, False)
             End If
+            frmDomServ.Dispose()
             frmDomServ = Nothing
 
             If lvwSelectedAccounts.Items.Count > 0 Then
