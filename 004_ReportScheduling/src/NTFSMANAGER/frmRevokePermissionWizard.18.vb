@@ -437,7 +437,7 @@ Partial Public Class frmRevokePermissionWizard
                     ' Replace removes every occurrence of the marker, not only a leading one, and
                     ' Trim then drops surrounding blanks. For example, the marker followed by "
                     ' \\srv\share " yields "\\srv\share".
-                    mstrFullUNCpath = mstrFullPath.Replace("*$^&@", "").Trim
+                    mstrFullUNCpath = If(mstrFullPath, String.Empty).Replace("*$^&@", "").Trim
                     If blnIsCanelled = False _
                         AndAlso Not String.IsNullOrEmpty(mstrFullPath) _
                         AndAlso mstrFullPath.StartsWith("*$^&@") Then
