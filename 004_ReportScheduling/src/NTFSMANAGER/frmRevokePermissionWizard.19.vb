@@ -68,7 +68,7 @@ Partial Public Class frmRevokePermissionWizard
                 If (Not blnIsCancelled) AndAlso Not String.IsNullOrEmpty(lstrDirName) AndAlso lstrDirName.StartsWith("*$^&@") Then
                     ' The domain is the text of the grandparent node, two levels above the share
                     ' node.
-                    AddAccountIfAbsent(lvwFolders, PresentNode.Text, lstrTempDirName, PresentNode.Parent.Parent.Text)
+                    AddAccountIfAbsent(lvwFolders, PresentNode.Text, lstrTempDirName, If(PresentNode.Parent Is Nothing OrElse PresentNode.Parent.Parent Is Nothing, "", PresentNode.Parent.Parent.Text))
                 End If
             End If
             If PresentNode.Nodes.Count > 0 Then
@@ -81,7 +81,7 @@ Partial Public Class frmRevokePermissionWizard
                             lstrDirName = selectednode.Tag
                             Dim lstrTempDirName As String = lstrDirName.Replace("*$^&@", "").Trim
                             If (Not blnIsCancelled) AndAlso Not String.IsNullOrEmpty(lstrDirName) AndAlso lstrDirName.StartsWith("*$^&@") Then
-                                AddAccountIfAbsent(lvwFolders, selectednode.Text, lstrTempDirName, selectednode.Parent.Parent.Text)
+                                AddAccountIfAbsent(lvwFolders, selectednode.Text, lstrTempDirName, If(selectednode.Parent.Parent Is Nothing, "", selectednode.Parent.Parent.Text))
                             End If
 
                         End If
@@ -288,43 +288,47 @@ Partial Public Class frmRevokePermissionWizard
             ' _aceCount is a form field and is also the loop counter in BuildSummary, so neither
             ' loop may call the other. After the loop it holds the item count.
             For _aceCount = 0 To lstViewTo.Items.Count - 1
-                _folderPath2 = lstViewTo.Items.Item(_aceCount).Text
-                ' Empty for a path without a leading double backslash.
-                _serverName = GetServerNameFromUNCPath(_folderPath2)
-                ' Anything that is not an existing directory is treated as a file. A path that is
-                ' neither makes GetAccessControl throw, and the catch then ends the loop, so later
-                ' items are not loaded.
-                If System.IO.Directory.Exists(_folderPath2) Then
-                    lDirectoryInfo = New System.IO.DirectoryInfo(_folderPath2)
-                    ' Only the access rules section is read; owner and audit data are not
-                    ' requested.
-                    _directorySecurity = System.IO.Directory.GetAccessControl(_folderPath2, System.Security.AccessControl.AccessControlSections.Access)
-                    ' Inherited rules are returned too and dropped by the IsInherited test below,
-                    ' leaving explicit rules only.
-                    If Not _directorySecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier)) Is Nothing Then
-                        For Each _accessRule In _directorySecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
-                            If _accessRule.IsInherited = False Then
-                                _accountDisplayName = DomainTreeHelpers.TranslateAccountSid(_accessRule.IdentityReference, _serverName, _exportFilePath, _lastFolderPath)
-                                ' The key is the path and the text is the account name, so one row
-                                ' is added per explicit rule. An account with separate allow and
-                                ' deny rules appears twice, and several rows share one key.
-                                lvwSelectedAccounts.Items.Add(_folderPath2, _accountDisplayName, " ")
-                            End If
-                        Next
+                Try
+                    _folderPath2 = lstViewTo.Items.Item(_aceCount).Text
+                    ' Empty for a path without a leading double backslash.
+                    _serverName = GetServerNameFromUNCPath(_folderPath2)
+                    ' Anything that is not an existing directory is treated as a file. A path that is
+                    ' neither makes GetAccessControl throw; the error is logged and the loop goes on
+                    ' to the next item.
+                    If System.IO.Directory.Exists(_folderPath2) Then
+                        lDirectoryInfo = New System.IO.DirectoryInfo(_folderPath2)
+                        ' Only the access rules section is read; owner and audit data are not
+                        ' requested.
+                        _directorySecurity = System.IO.Directory.GetAccessControl(_folderPath2, System.Security.AccessControl.AccessControlSections.Access)
+                        ' Inherited rules are returned too and dropped by the IsInherited test below,
+                        ' leaving explicit rules only.
+                        If Not _directorySecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier)) Is Nothing Then
+                            For Each _accessRule In _directorySecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
+                                If _accessRule.IsInherited = False Then
+                                    _accountDisplayName = DomainTreeHelpers.TranslateAccountSid(_accessRule.IdentityReference, _serverName, _exportFilePath, _lastFolderPath)
+                                    ' The key is the path and the text is the account name, so one row
+                                    ' is added per explicit rule. An account with separate allow and
+                                    ' deny rules appears twice, and several rows share one key.
+                                    lvwSelectedAccounts.Items.Add(_folderPath2, _accountDisplayName, " ")
+                                End If
+                            Next
+                        End If
+                    Else
+                        lFileInfo = New System.IO.FileInfo(_folderPath2)
+                        _fileSecurity = System.IO.File.GetAccessControl(_folderPath2, System.Security.AccessControl.AccessControlSections.Access)
+                        If Not _fileSecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier)) Is Nothing Then
+                            ' For files, inherited rules are excluded by the call itself.
+                            For Each _accessRule In _fileSecurity.GetAccessRules(True, False, GetType(System.Security.Principal.SecurityIdentifier))
+                                If _accessRule.IsInherited = False Then
+                                    _accountDisplayName = DomainTreeHelpers.TranslateAccountSid(_accessRule.IdentityReference, _serverName, _exportFilePath, _lastFolderPath)
+                                    lvwSelectedAccounts.Items.Add(_folderPath2, _accountDisplayName, " ")
+                                End If
+                            Next
+                        End If
                     End If
-                Else
-                    lFileInfo = New System.IO.FileInfo(_folderPath2)
-                    _fileSecurity = System.IO.File.GetAccessControl(_folderPath2, System.Security.AccessControl.AccessControlSections.Access)
-                    If Not _fileSecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier)) Is Nothing Then
-                        ' For files, inherited rules are excluded by the call itself.
-                        For Each _accessRule In _fileSecurity.GetAccessRules(True, False, GetType(System.Security.Principal.SecurityIdentifier))
-                            If _accessRule.IsInherited = False Then
-                                _accountDisplayName = DomainTreeHelpers.TranslateAccountSid(_accessRule.IdentityReference, _serverName, _exportFilePath, _lastFolderPath)
-                                lvwSelectedAccounts.Items.Add(_folderPath2, _accountDisplayName, " ")
-                            End If
-                        Next
-                    End If
-                End If
+                Catch ex As Exception
+                    mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "AddallAccountofSelectedSharetolist")
+                End Try
             Next _aceCount
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "AddallAccountofSelectedSharetolist")
