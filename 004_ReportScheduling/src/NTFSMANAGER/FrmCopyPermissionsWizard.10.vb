@@ -176,6 +176,7 @@ Partial Public Class FrmCopyPermissionsWizard
         ' Every destination row is taken, whether or not it is checked.
         For i = 0 To lvDestinationFolder.Items.Count - 1
             szTargetFolerList.Add(lvDestinationFolder.Items(i).Text)
+            iSRCounter = iSRCounter + 1
         Next
         ' Checked row indexes are stored as their string form, for example index 3 becomes "3".
         For Each lValue In ResultsList.CheckedIndices

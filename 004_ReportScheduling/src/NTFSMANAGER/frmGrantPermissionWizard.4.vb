@@ -35,6 +35,7 @@ Partial Public Class frmGrantPermissionWizard
         lngTotalSharesCounter = 0
         For I = 0 To folderListView.Items.Count - 1
             lstSelectedFolders.Add(folderListView.Items(I).Text)
+            lngTotalSharesCounter = lngTotalSharesCounter + 1
         Next
         ' Account names are trimmed, blanks are skipped and duplicates dropped. Contains is
         ' case-sensitive, so names that differ only in case are both kept.
@@ -88,7 +89,6 @@ Partial Public Class frmGrantPermissionWizard
         strResId = GetSelectedApplyonto()
         CollectSelectedPermissions()
         PermissionInfo.ApplyPermissions = ApplyPermissionList
-        ' This is always "0", since the counter is set to 0 and never changed in this method.
         PermissionInfo.SharedFolderCounter = CType(lngTotalSharesCounter, String)
         PermissionInfo.GroupsRequired = False
         PermissionInfo.SharedFolderList = lstSelectedFolders

@@ -462,6 +462,7 @@ ErrHandler:
             ' Holds the folder paths in list order, and is passed on as SharedFolderList.
             For index = 0 To pResultsListView.Items.Count - 1
                 AccountCollection.Add(pResultsListView.Items.Item(index).Text)
+                Folders = Folders + 1
             Next
 
             ' Account names are trimmed, and blanks and exact case-sensitive duplicates are
