@@ -127,8 +127,8 @@ L0:
             mobjProcessingDialog.ShowCancelButton(False)
             mobjProcessingDialog.SetReportDescription("Processing """ & _currentProfileName & """. Please wait...")
             blnSuccessfullyImported = ImportUNCFolderPathListFromFile(_currentProfileName)
+            mobjProcessingDialog.CloseDialog()
         End If
-        mobjProcessingDialog.CloseDialog()
         UpdateFolderButtons()
         ' Success means at least one line in the file was a valid UNC path and was added to the
         ' list.

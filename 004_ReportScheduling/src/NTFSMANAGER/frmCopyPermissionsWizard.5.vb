@@ -441,9 +441,8 @@ ErrorHandler:
             mobjProcessingDialog.ShowCancelButton(False)
             mobjProcessingDialog.SetReportDescription("Processing """ & _importFilePath & """. Please wait...")
             blnStatus = ImportUNCFolderPathListFromFile(_importFilePath)
+            mobjProcessingDialog.CloseDialog()
         End If
-
-        mobjProcessingDialog.CloseDialog()
 
         If blnStatus Then
             ' The failure message covers both an unreadable file and a file in which no line

@@ -453,8 +453,8 @@ ErrorResume:
             mobjProcessingDialog.ShowCancelButton(False)
             mobjProcessingDialog.SetReportDescription("Processing """ & _importFilePath & """. Please wait...")
             blnImported = ImportUNCFolderPathListFromFile(_importFilePath)
+            mobjProcessingDialog.CloseDialog()
         End If
-        mobjProcessingDialog.CloseDialog()
         UpdateButtonStates()
         ' A False result, including when no dialog exists, shows the failure message.
         If blnImported Then

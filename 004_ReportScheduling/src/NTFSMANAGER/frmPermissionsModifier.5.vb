@@ -341,8 +341,8 @@ err_cmdAddFolder_Click:
             ' The message shows _folderPath, the same folder that GetFolders lists under RootNode.
             mobjProcessingDialog.SetReportDescription("Enumerating """ & _folderPath & """subfolders and files. Please wait...")
             GetFolders()
+            mobjProcessingDialog.CloseDialog()
         End If
-        mobjProcessingDialog.CloseDialog()
     End Sub
 
     Public Sub GetFolders()

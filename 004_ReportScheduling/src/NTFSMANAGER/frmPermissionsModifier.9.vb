@@ -76,9 +76,8 @@ Partial Public Class frmPermissionsModifier
 
                 ' Call subroutine to import list of UNC folder paths
                 bResult = ImportUNCFolderPathListFromFile(_importFilePath)
+                mobjupdateDialog.CloseDialog()
             End If
-
-            mobjupdateDialog.CloseDialog()
 
             ' bResult stays False when there is no dialog object, so that case is reported as a
             ' failed import.

@@ -538,9 +538,9 @@ errhandler:
             mobjProcessingDialog.ShowCancelButton(False)
             mobjProcessingDialog.SetReportDescription("Processing """ & _importFilePath & """. Please wait...")
             blnResult = ImportUNCFolderPathListFromFile(_importFilePath)
+            mobjProcessingDialog.CloseDialog()
         End If
 
-        mobjProcessingDialog.CloseDialog()
         UpdateButtonStates()
 
         ' The result stays False when there is no progress dialog.

@@ -63,8 +63,8 @@ Namespace NTFSMANAGER
                 ' Cancel is hidden because the import loop never checks for cancellation.
                 mobjProcessingDialog.SetReportDescription("Processing """ & _importFilePath & """. Please wait...")
                 isImported = ImportUNCFolderPathListFromFile(_importFilePath)
+                mobjProcessingDialog.CloseDialog()
             End If
-            mobjProcessingDialog.CloseDialog()
             UpdateButtonStates()
             If isImported Then
                 If Not _evaluationLimitShown Then MsgBox("Imported successfully.", MsgBoxStyle.Information, "NTFS Security Manager")

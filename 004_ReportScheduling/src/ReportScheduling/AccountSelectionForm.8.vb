@@ -333,9 +333,8 @@ ErrHandler:
 			mobjProcessingDialog.SetReportDescription("Processing """ & _currentFolder & """. Please wait...")
 			' Without a progress dialog, blnSuccess stays False and the failure message is shown.
 			blnSuccess = ImportUNCFolderPathListFromFile(_currentFolder)
+			mobjProcessingDialog.CloseDialog()
 		End If
-		
-		mobjProcessingDialog.CloseDialog()
 		
 		UpdateButtonStates2()
 		

@@ -87,9 +87,8 @@ EventErrHandler:
             mobjProcessingDialog.ShowCancelButton(False)
             mobjProcessingDialog.SetReportDescription("Processing """ & _currentFolderPath & """. Please wait...")
             blnData = ImportUNCFolderPathListFromFile(_currentFolderPath)
+            mobjProcessingDialog.CloseDialog()
         End If
-
-        mobjProcessingDialog.CloseDialog()
 
         UpdateControlStates()
 

@@ -409,9 +409,9 @@ ErrorHandler:
             mobjProcessingDialog.SetReportDescription("Processing """ & _exportFolder & """. Please wait...")
 
             success = ImportUNCFolderPathListFromFile(_exportFolder)
+            mobjProcessingDialog.CloseDialog()
         End If
 
-        mobjProcessingDialog.CloseDialog()
         Call UpdateControlStates()
 
         If success Then

@@ -721,8 +721,8 @@ ErrHandler:
             mobjProcessingDialog.ShowCancelButton(False)
             mobjProcessingDialog.SetReportDescription("Processing " & Chr(34) & strUNCSourcePath & Chr(34) & ". Please wait...")
             blnValid = ImportUNCFolderPathListFromFile(strUNCSourcePath)
+            mobjProcessingDialog.CloseDialog()
         End If
-        mobjProcessingDialog.CloseDialog()
 
         ' blnValid is True when at least one line was a valid path, even if other lines were
         ' skipped.
