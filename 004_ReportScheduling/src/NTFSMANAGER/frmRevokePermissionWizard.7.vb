@@ -36,8 +36,9 @@ Partial Public Class frmRevokePermissionWizard
 
         Try
 
-            ' The prompt can only appear while mnCurrentMenuID is between 201 and 299. Answering
-            ' No abandons the whole save before anything is written.
+            ' The ID is set to 255 here, inside 201..299, so the prompt can appear. Answering No
+            ' abandons the whole save before anything is written.
+            mnCurrentMenuID = 255
             If (mnCurrentMenuID > 200 And mnCurrentMenuID < 300) Then
                 If cmdOK.Text = "&Generate" And cmdOK.Enabled = True Then
                     If _includeFilesWithParentPermissions Then
