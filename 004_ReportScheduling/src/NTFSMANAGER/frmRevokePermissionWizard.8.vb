@@ -77,6 +77,7 @@ Partial Public Class frmRevokePermissionWizard
                     ' The item's ImageKey holds the domain name stored with the row.
                     strDomainName = lvwServers.Items(intCount).ImageKey
                     ' Options chosen for a folder are looked up by the folder path in lower case.
+                    objSearchServerOptions = Nothing
                     objSearchServerOptions = cServerOptions(LCase(strFolderPath))
                     If objSearchServerOptions Is Nothing = False Then
                         blnIncludeFolders = objSearchServerOptions.IncludeSubFolders
@@ -94,7 +95,6 @@ Partial Public Class frmRevokePermissionWizard
                             Else
                                 intFolderLevel = CShort(lvwServers.Items(intCount).SubItems(2).Text)
                             End If
-                            intFolderLevel = 0
                         End If
                     End If
                     ' blnIncludeFiles comes from the parameter, so every row of this task gets the
@@ -244,6 +244,7 @@ Err:
         Catch ex As Exception
             ' Any exception is logged and swallowed, so a failed rename does not stop the caller.
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "UpdateServersForSearchReports")
+            CloseOpenDbObjects(dbCon, rsDB)
         End Try
     End Sub
     ''' <summary>
@@ -300,6 +301,7 @@ Err:
         Catch ex As Exception
             ' Any exception is logged and swallowed, so a failed rename does not stop the caller.
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "UpdateServersForSearchReports")
+            CloseOpenDbObjects(dbCon, rsDB)
         End Try
     End Sub
     ''' <summary>
@@ -337,6 +339,7 @@ Err:
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "UpdateHostSettingsForSearchReports")
+            CloseOpenDbObjects(dbCon, rsDB)
         End Try
     End Sub
     ''' <summary>
