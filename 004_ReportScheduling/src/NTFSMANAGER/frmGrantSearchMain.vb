@@ -310,6 +310,8 @@ ErrHandler:
                     objReportInfo = Nothing
                     objfrmGrantPermission.Close()
                     objfrmGrantPermission = Nothing
+                Else
+                    objfrmGrantPermission.Dispose()
                 End If
 
             Else
@@ -331,6 +333,7 @@ ErrHandler:
                 selectedReportName = Me.lstSavedReports.SelectedItems.Item(0).Text
                 objSummaryForm.LoadSearchSummaryforGrant(selectedReportName)
                 objSummaryForm.ShowDialog()
+                objSummaryForm.Dispose()
                 objSummaryForm = Nothing
             Else
                 MessageBox.Show("Select any one report from the list of report.", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Warning)

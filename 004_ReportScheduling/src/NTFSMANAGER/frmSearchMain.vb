@@ -11,6 +11,7 @@ Partial Public Class frmSearchMain
     Dim mIsUser As Boolean = False
     Dim mIsLocalGroup As Boolean = False
     Dim mIsGlobalGroup As Boolean = False
+    Dim mPrepareFailed As Boolean = False
 
     ''' <summary>
     ''' Marker text for the placeholder row, trailing space included. Every check compares against
@@ -173,6 +174,7 @@ Partial Public Class frmSearchMain
     Private Sub PrepareFolderPermissionsReport(ByRef strReportname As String, ByRef objRptPowerSearch As BuiltinReportSelectionInfo)
         ' Any failing helper call skips every later step and goes to the log-and-cleanup path.
         On Error GoTo ERROR_HANDLER
+        mPrepareFailed = False
         Dim blnIncludePropagated As Boolean = False
         Dim blnHideIdenticalPermissions As Boolean = False
         Dim blnIncludeFiles As Boolean = False
@@ -258,6 +260,7 @@ ERROR_HANDLER:
         NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, _
                                                     MODULE_NAME, _
                                                     "PrepareFolderPermissionsReport")
+        mPrepareFailed = True
         Resume EXIT_HANDLER
     End Sub
     Private Sub cmdGenerate_Click(ByVal sender As Object, ByVal e As System.EventArgs) _
@@ -270,6 +273,7 @@ ERROR_HANDLER:
                 ' MObjReportInfo must be assigned before Run is clicked; its fields are written in
                 ' place, and as a ByRef property argument it is written back through the setter.
                 PrepareFolderPermissionsReport(strReportname, MObjReportInfo)
+                If mPrepareFailed Then Exit Sub
                 MObjReportInfo.ReportCategory = "Power Search"
                 MObjReportInfo.IspermissionReport = True
                 MObjReportInfo.IsSearchReport = True
@@ -452,6 +456,7 @@ ExitHandler:
                 winEditReport.IsSearchLoaded = True
                 winEditReport.SearchReportName = strFoldername
                 response = winEditReport.ShowDialog()
+                winEditReport.Dispose()
                 winEditReport = Nothing
                 ' The run prompt appears only when neither the dialog result nor the wizard's flag
                 ' reports a cancel.
@@ -461,7 +466,8 @@ ExitHandler:
                     If MsgResponse = Windows.Forms.DialogResult.Yes Then
                         strFoldername = lstSavedReports.SelectedItems.Item(0).Text
                         PrepareFolderPermissionsReport(strFoldername, MObjReportInfo)
-                        MObjReportInfo.ReportCategory = "Permission Manager"
+                        If mPrepareFailed Then ReloadReports() : Exit Sub
+                        MObjReportInfo.ReportCategory = "Power Search"
                         MObjReportInfo.IspermissionReport = True
                         MObjReportInfo.IsSearchReport = True
                         MObjReportInfo.SearchReportName = strFoldername
@@ -491,6 +497,7 @@ ExitHandler:
                 strFoldername = lstSavedReports.SelectedItems.Item(0).Text
                 objfrminfo.LoadSearchSummary(strFoldername)
                 objfrminfo.ShowDialog()
+                objfrminfo.Dispose()
                 objfrminfo = Nothing
             End If
         Catch ex As Exception
