@@ -191,9 +191,12 @@ Public Class frmShareFolderSelection
                 strFolderName = String.Empty
                 strFolderName = objListViewItem.Text
 
-                objTreeNode = ShareTreeView.Nodes.Find("*$^&@" & strFolderName, True)(0)
-                objTreeNode.Checked = True
-                SetParentNode(objTreeNode)
+                Dim arrFoundNodes() As TreeNode = ShareTreeView.Nodes.Find("*$^&@" & strFolderName, True)
+                If arrFoundNodes.Length > 0 Then
+                    objTreeNode = arrFoundNodes(0)
+                    objTreeNode.Checked = True
+                    SetParentNode(objTreeNode)
+                End If
 
 
             Next objListViewItem
@@ -316,7 +319,9 @@ Public Class frmShareFolderSelection
                         strRequiredHostsForSharesScan = strRequiredHostsForSharesScan.Remove(Len(strRequiredHostsForSharesScan) - 1, 1)
                     End If
 
-                    colSharedFoldersInfo = New Collection
+                    If colSharedFoldersInfo Is Nothing Then
+                        colSharedFoldersInfo = New Collection
+                    End If
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         PowerSearchRecordset = CreateObject("ADODB.Connection")
                         If OpenConnection(PowerSearchRecordset, strReportName) Then
@@ -355,6 +360,13 @@ Public Class frmShareFolderSelection
 
         Catch ex As Exception
             mGlob.WriteToLog(Err().Number, Err().Description, C_MODULE, "")
+            If ADConnectionManager.BackEndDatabase = 0 Then
+                CloseRecordset(rsSharedFoldersList, True)
+                CloseConnection(PowerSearchRecordset)
+            Else
+                CloseRecordsetEx(rsSharedFoldersList)
+                CloseDBConnectionEx(PowerSearchRecordset)
+            End If
         End Try
     End Function
 
