@@ -563,7 +563,7 @@ Partial Public Class frmStartupWizard
                 EmptyPanel.BringToFront()
                 HeaderLabel.Text = "Welcome to NTFS Security Manager configuration settings"
                 HeaderDescriptionLabel.Text = "Select a setting from the list of settings to configure."
-            ElseIf PageIndex = 1 Then
+            ElseIf PageIndex = 2 Then
                 EnumerationPanel.BringToFront()
                 HeaderLabel.Text = "Computer Enumeration"
                 HeaderDescriptionLabel.Text = "Select an option for enumerating computers in your domain. In order to automatically enumerate computers in your network, the application may be configured to use either the Computer Browser Service (uses Windows Network APIs) or your Active Directory (queries your AD for Computer Accounts)."

@@ -335,7 +335,7 @@ Public Class frmStartupWizard_temp
 
                 HeaderLabel.Text = "Welcome to NTFS Security Manager configuration settings"
                 HeaderDescriptionLabel.Text = "Select a setting from the list of settings to configure."
-            ElseIf Prefpanelno = 1 Then
+            ElseIf Prefpanelno = 3 Then
                 EnumerationPanel.BringToFront()
 
                 HeaderLabel.Text = "Computer Enumeration"
@@ -967,9 +967,9 @@ Public Class frmStartupWizard_temp
         End Try
     End Sub
     ''' <summary>
-    ''' Server and user names are written only when SQL authentication is selected; otherwise both
-    ''' go out empty. The file is the same DatabaseDetails.xml under the Settings folder that
-    ''' ValidateSQLSettings writes.
+    ''' The server name is written only when SQL Server is selected, and the user name only with SQL
+    ''' authentication; otherwise they go out empty. The file is the same DatabaseDetails.xml under
+    ''' the Settings folder that ValidateSQLSettings writes.
     ''' </summary>
     Public Sub UpdateDatabaseSettings()
         Dim DBType As String
@@ -982,12 +982,12 @@ Public Class frmStartupWizard_temp
             Else
                 DBType = "SQL"
             End If
-            If SqlAuthOptionButton.Checked = True Then
+            If SqlServerOptionButton.Checked = True Then
+                strSQLServerName = SqlServerNameBox.Text.Trim()
                 If WindowsAuthOptionButton.Checked = True Then
                     WinProfile = True
                 Else
                     WinProfile = False
-                    strSQLServerName = SqlServerNameBox.Text.Trim()
                     strSQLUserName = SqlUserComboBox.Text.Trim()
                 End If
             End If
@@ -1268,6 +1268,7 @@ Public Class frmStartupWizard_temp
                 strSQLUserName = SqlUserComboBox.Text.Trim()
                 strSQLPassword = SqlPasswordBox.Text.Trim()
                 If WindowsAuthOptionButton.Checked = True Then
+                    WinProfile = True
                     ADConnectionManager.CurrentAuthMode = 0
                 Else
                     ADConnectionManager.CurrentAuthMode = 1
@@ -1344,6 +1345,7 @@ Public Class frmStartupWizard_temp
 
                 If WindowsAuthOptionButton.Checked = True Then
 
+                    WinProfile = True
                     ADConnectionManager.CurrentAuthMode = 0
                 Else
                     ADConnectionManager.CurrentAuthMode = 1
