@@ -273,9 +273,9 @@ Public Class frmUserListServerSelection
             If Me.ServerOption.Checked Then
                 If Me.tvwUserListServers.SelectedNode IsNot Nothing Then
                     If Me.tvwUserListServers.SelectedNode.ImageKey = "greencomputer" Then
-                        Me.CancelBtn.Enabled = True
+                        Me.OkButton.Enabled = True
                     Else
-                        Me.CancelBtn.Enabled = False
+                        Me.OkButton.Enabled = False
                     End If
 
                 End If
@@ -314,7 +314,7 @@ Public Class frmUserListServerSelection
                 ElseIf Me.ComputerProfileOption.Checked Then
                     If Not NTFSManagerCommon.mGlob.GB_FullVersion Then
                         If Me.ComputerProfileOption.Checked Then
-                            If Me.SavedProfilesComboBox.SelectedItem.ToString <> "--Select a Profile--" And Me.SavedProfilesComboBox.SelectedItem.ToString <> String.Empty Then
+                            If Me.SavedProfilesComboBox.SelectedItem IsNot Nothing AndAlso (Me.SavedProfilesComboBox.SelectedItem.ToString <> "--Select a Profile--" And Me.SavedProfilesComboBox.SelectedItem.ToString <> String.Empty) Then
                                 If Not DomainTreeHelpers.IsValidScanProfileDomainList(Me.SavedProfilesComboBox.SelectedItem.ToString) Then
                                     DomainTreeHelpers.ShowAppEvalDomainRestrictionMessage()
                                     Exit Function
@@ -341,7 +341,7 @@ Public Class frmUserListServerSelection
 
                 ElseIf Me.ComputerProfileOption.Checked Then
                     ' The full version rejects only the placeholder entry.
-                    If Me.SavedProfilesComboBox.SelectedItem.ToString = "--Select a Profile--" Then
+                    If Me.SavedProfilesComboBox.SelectedItem Is Nothing OrElse Me.SavedProfilesComboBox.SelectedItem.ToString = "--Select a Profile--" Then
                         MessageBox.Show("Select a valid Scan Profile (Computers)", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Function
                     End If
