@@ -600,7 +600,11 @@ errHandler:
         If tvwAccounts.Nodes(strNodeText).NextNode Is Nothing Then
 
             ' Selects the next node, or the previous one when the removed node is last.
-            strNodeToSelect = tvwAccounts.Nodes(strNodeText).PrevNode.Name
+            If tvwAccounts.Nodes(strNodeText).PrevNode Is Nothing Then
+                strNodeToSelect = ""
+            Else
+                strNodeToSelect = tvwAccounts.Nodes(strNodeText).PrevNode.Name
+            End If
 
         Else
             strNodeToSelect = tvwAccounts.Nodes(strNodeText).NextNode.Name

@@ -211,7 +211,7 @@ ErrHandler:
 		Dim n As TreeNode
 		n = eventArgs.Node
 		' CStr of a missing Tag gives "", so nodes without a Tag disable Remove.
-		cmdRemove.Enabled = Len(Trim(CStr(n.Tag))) > 0
+		cmdRemove.Enabled = n IsNot Nothing AndAlso Len(Trim(CStr(n.Tag))) > 0
 	End Sub
 
 	Private Sub CountCheckedInput(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.TreeViewEventArgs) Handles tvwCriteria1.AfterCheck
