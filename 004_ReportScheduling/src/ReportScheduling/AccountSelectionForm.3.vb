@@ -29,9 +29,11 @@ Partial Friend Class AccountSelectionForm
 		mGlob.LockWindowUpdate(0) 'enable updates
 		Exit Sub
 ErrHandler:
-		' Any error jumps here and skips the remaining steps, including restoring the cursor and
-		' unlocking redraw.
+		' Any error jumps here and skips the remaining steps; the cursor and redraw are still
+		' restored below.
 		mGlob.WriteToLog(Err.Number, Err.Description, "frmARKBuiltinReport", "FormUnload")
+		Cursor.Current = System.Windows.Forms.Cursors.Default
+		mGlob.LockWindowUpdate(0) 'enable updates
 	End Sub
 
 	Private Sub HandleFormLoad(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
@@ -158,7 +160,7 @@ ErrHandler:
 			optAcctType1.Enabled = True
 			If Index = 0 Then
 				' An empty Tag or "-1" means no remembered type, so both options are cleared.
-				If optDom0.Tag = "" Or optDom0.Tag = "-1" Then
+				If CStr(optDom0.Tag) = "" Or CStr(optDom0.Tag) = "-1" Then
 					optAcctType0.Checked = False
 					optAcctType1.Checked = False
 				Else
