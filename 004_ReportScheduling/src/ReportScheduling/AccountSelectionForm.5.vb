@@ -113,7 +113,7 @@ Partial Friend Class AccountSelectionForm
                 ' The folders, their options and the display option are saved before the report is
                 ' prepared.
                 Call SaveSharedFolderList(lvwFolders, tvwInput.SelectedNode.Name, _folderOptions, StartupHelpers.GObj_DataHandler.DbName("Reports"))
-                Call DomainTreeHelpers.SaveFolderPermBuiltinReportLevelOptions(StartupHelpers.GObj_DataHandler.DbName("Reports"), tvwInput.SelectedNode.Name, CBool(chkHideIdenticalPermissions.CheckState = CheckState.Checked), "", CBool(""), CBool(""))
+                Call DomainTreeHelpers.SaveFolderPermBuiltinReportLevelOptions(StartupHelpers.GObj_DataHandler.DbName("Reports"), tvwInput.SelectedNode.Name, CBool(chkHideIdenticalPermissions.CheckState = CheckState.Checked), "", False, False)
 
                 Call PrepareFolderPermissionsReport(tvwInput.SelectedNode.Name, lvwFolders)
 
