@@ -97,7 +97,7 @@ Partial Friend Class AccountSelectionForm
             Do Until parentNode Is Nothing
                 _domainCheckedCount = _domainCheckedCount + 1
                 ReDim Preserve arrPath2(_domainCheckedCount)
-                arrPath2(_domainCheckedCount) = parentNode.Text
+                arrPath2(_domainCheckedCount - 1) = parentNode.Text
                 parentNode = parentNode.NextNode
 
             Loop
