@@ -242,10 +242,12 @@ Partial Friend Class AccountSelectionForm
         ' duplicates by that key.
         ToListviewItem = ListViewVar.Items.Add(FromListviewItem.Name, FromListviewItem.Text, "")
         If ToListviewItem.SubItems.Count > 1 Then
-            ToListviewItem.SubItems(0).Text = FromListviewItem.SubItems(0).Text
+            ToListviewItem.SubItems(1).Text = FromListviewItem.SubItems(1).Text
         Else
-            ToListviewItem.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, FromListviewItem.SubItems(0).Text))
+            ToListviewItem.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, FromListviewItem.SubItems(1).Text))
         End If
+        ' The newly added item is selected so it is visible and ready to be removed.
+        ToListviewItem.Selected = True
     End Sub
 
 
@@ -260,8 +262,6 @@ Partial Friend Class AccountSelectionForm
                 ' the selected list is not added a second time.
                 If Not DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, lvwAccountsList.SelectedItems(0).Name) Then
                     AddItemListToListView(lvwSelectedAccounts, lvwAccountsList.SelectedItems(0))
-                    ' The newly added item is selected so it is visible and ready to be removed.
-                    lvwSelectedAccounts.Items(lvwSelectedAccounts.Items.Count - 1).Selected = True
                 End If
             End If
         End If

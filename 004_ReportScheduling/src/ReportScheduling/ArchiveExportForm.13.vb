@@ -467,7 +467,7 @@ NextPart:
                     If DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, Me.dgAccountList.SelectedRows(rowIndex).Cells(0).Value.ToString()) = False Then
                         AddGridRowToList(lvwSelectedAccounts, Me.dgAccountList.SelectedRows(rowIndex))
 
-                        lvwSelectedAccounts.Items(lvwSelectedAccounts.Items.Count - 1).Selected = True
+                        lvwSelectedAccounts.Items(Me.dgAccountList.SelectedRows(rowIndex).Cells(0).Value.ToString()).Selected = True
 
                         ' Runs once per newly added account and saves the whole list each time; a
                         ' report node must be selected in tvwReports.
