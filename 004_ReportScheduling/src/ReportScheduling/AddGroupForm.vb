@@ -133,6 +133,8 @@ Friend Class AddGroupForm
         Err.Clear()
 
         k = gAcctNamesTree.Nodes(Trim(LCase(k))).Text
+        ' An added account is keyed by its lowercased full name, which is looked up next.
+        If Err.Number <> 0 Then Err.Clear() : k = gAcctNamesTree.Nodes(LCase(Trim(txtAcctName.Text))).Text
         If Err.Number = 0 Then
             MsgBox("The specified account name already exists in the list", MsgBoxStyle.Information, "NTFS Security Manager")
             Exit Function
