@@ -50,7 +50,7 @@ Friend Class AdvancedScheduleForm
         ' Both sides are in minutes. Index 1 of cboEvery is Hours, so the interval is multiplied
         ' by 60. For example, every 2 hours is 120 minutes, and a duration of 2 h 0 min (120) is
         ' rejected because the duration must be strictly greater.
-        If ((UpDownHour.Value * 60) + UpDownMinute.Value) <= (UpDownEvery.Value * IIf(cboEvery.SelectedIndex = 1, 60, 1)) Then
+        If ChkRepeatTask.CheckState = CheckState.Checked AndAlso ((UpDownHour.Value * 60) + UpDownMinute.Value) <= (UpDownEvery.Value * IIf(cboEvery.SelectedIndex = 1, 60, 1)) Then
 
             MsgBox("The duration must be greater than the repetition interval.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "NTFS Security Manager")
             Exit Sub
