@@ -327,6 +327,7 @@ Module ArchiveComparer
         Dim TotalColumns As Integer = 0
         Dim TotalRows As Integer = 0
         Dim vart As Date
+        Dim txtStreamWriter As StreamWriter = Nothing
         Try
             ' An existing file is never overwritten. The first free name of the form name(1).CSV,
             ' name(2).CSV, ... is used, and m_outputfilefolder moves to it so that later reads use
@@ -346,7 +347,7 @@ Module ArchiveComparer
                     End If
                 Loop
             End If
-            Dim txtStreamWriter As StreamWriter = File.CreateText(txtFilePath)
+            txtStreamWriter = File.CreateText(txtFilePath)
             TotalColumns = datset.Tables(0).Columns.Count
             TotalRows = datset.Tables(0).Rows.Count
             With txtStreamWriter
@@ -376,7 +377,7 @@ Module ArchiveComparer
                                 ' after the folder path. The row itself is rewritten, not just the
                                 ' text sent to the file.
                                 vart = CDate(dtrow(1))
-                                dtrow.Item(1) = Format(vart, "dddd, MMM d yyyy HH:mm:ss tt")
+                                dtrow.Item(1) = Format(vart, "dddd, MMM d yyyy hh:mm:ss tt")
                                 strValue = CType(dtrow(1), String)
                             End If
                             If IntColumns <= TotalColumns Then
@@ -399,6 +400,9 @@ Module ArchiveComparer
             mGlob.WriteToLog(Err.Number, Err.Description, S_MODULE_NAME, "WriteToCsv")
         Finally
             dtColumns = Nothing
+            If Not txtStreamWriter Is Nothing Then
+                txtStreamWriter.Dispose()
+            End If
         End Try
         Return bresult
     End Function
@@ -862,6 +866,7 @@ Module ArchiveComparer
                             primaryvalue = m_PrimaryKeys.Item(countervariable)
                             If Not primaryvalue Is Nothing Then
                                 bresult = CompareData.Tables(0).Columns.Contains(primaryvalue)
+                                If Not bresult Then Exit For
                             End If
                         Next
                     End If
@@ -1319,12 +1324,11 @@ Module ArchiveComparer
             ' Clear removes rows but keeps the tables, so an earlier run does not mix in.
             ' dsResults is this same object and is emptied by the next call.
             ComparedDataset.Clear()
-            ' This clears the list object kept from the previous call. If the caller passes that
-            ' same list again, it is emptied before being assigned, so a new list is needed each
-            ' time.
+            ' This clears the copy kept from the previous call. The caller's list is copied, so
+            ' the same list can be passed again.
             PrimaryKeys.Clear()
 
-            PrimaryKeys = lstPrimaryKeys
+            PrimaryKeys = If(lstPrimaryKeys Is Nothing, Nothing, New List(Of String)(lstPrimaryKeys))
             AppDataPath = strAppDataPath
             AbsoluteReferenceFile = strReferencefile
             AbsoluteTargetFile = strTargetFile
