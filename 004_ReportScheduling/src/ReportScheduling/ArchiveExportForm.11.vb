@@ -178,9 +178,9 @@ Partial Friend Class ArchiveExportForm
 
 		Select Case SchScheduleHandle.ScheduleType
 			Case 0, 1, 2, 3, 4
-				'The date is kept as MM/dd/yyyy so that a later edit does not depend on the regional date format
-				taskInfo.m_strStartDate = VB6.Format(SchScheduleHandle.StartDate, "MM/dd/yyyy")
-				taskInfo.m_strEndDate = VB6.Format(SchScheduleHandle.EndDate, "MM/dd/yyyy")
+				'SaveTask stores the dates month first; they are read as such and kept in the regional date format
+				taskInfo.m_strStartDate = CStr(Date.ParseExact(SchScheduleHandle.StartDate, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture))
+				taskInfo.m_strEndDate = CStr(Date.ParseExact(SchScheduleHandle.EndDate, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture))
 				taskInfo.m_strStartTime = SchScheduleHandle.StartTime
 				' The end-date flag is set when the stored end date is not empty.
 				taskInfo.m_blnEndDate = CBool(SchScheduleHandle.EndDate <> "")

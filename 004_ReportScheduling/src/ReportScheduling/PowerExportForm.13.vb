@@ -90,8 +90,8 @@ Partial Friend Class PowerExportForm
 
         Select Case varStartTime.ScheduleType
             Case 0, 1, 2, 3, 4
-                tASKOBJ.m_strStartDate = Microsoft.VisualBasic.Compatibility.VB6.Format(varStartTime.StartDate, "MM/dd/yyyy")
-                tASKOBJ.m_strEndDate = Microsoft.VisualBasic.Compatibility.VB6.Format(varStartTime.EndDate, "MM/dd/yyyy")
+                tASKOBJ.m_strStartDate = CStr(Date.ParseExact(varStartTime.StartDate, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture))
+                tASKOBJ.m_strEndDate = CStr(Date.ParseExact(varStartTime.EndDate, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture))
                 tASKOBJ.m_strStartTime = varStartTime.StartTime
                 ' Any non-empty end date turns the end-date flag on.
                 tASKOBJ.m_blnEndDate = varStartTime.EndDate <> ""
