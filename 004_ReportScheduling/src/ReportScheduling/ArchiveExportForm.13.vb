@@ -88,7 +88,7 @@ NextPart:
         '* Purpose   - Enumerates the user accounts and groups of the hosts
         '*             listed for the report
         '***********************************************************************
-        Dim noHosts As Boolean
+        Dim noHosts As Boolean = True
         Dim VarSelRS As Object
         Dim VarDbObj As Object
         Dim enumerator As Object
