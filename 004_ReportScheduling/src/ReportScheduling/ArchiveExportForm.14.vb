@@ -165,7 +165,7 @@ Partial Friend Class ArchiveExportForm
 
     Private Sub LoadReportFolders(ByRef reportName As String)
 
-        Dim isEmptyResult As Boolean
+        Dim isEmptyResult As Boolean = True
         Dim hostIndex As Short
         Dim folderEnumerator As Object = Nothing
         Dim connection As Object
