@@ -459,7 +459,7 @@ Partial Friend Class ArchiveExportForm
     'Date                       :       January 29,2010
     '******************************************************************************/
     Private Sub UpdateNextButtonState(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _cboAccountType.SelectedIndexChanged
-        If _cboAccountType.SelectedItem.ToString() <> "--Select a Profile--" Then
+        If _cboAccountType.SelectedItem IsNot Nothing AndAlso _cboAccountType.SelectedItem.ToString() <> "--Select a Profile--" Then
             cmdNext.Enabled = True
         Else
             cmdNext.Enabled = False
