@@ -107,8 +107,8 @@ Partial Class ArchiveExportForm
             LoadReportTree(sSql, True, "unchecked")
             If Not mGlob.ISEmpty(SelectedBuiltinReportName) Then
                 ' Searches every tree level for a node whose key equals the stored report name.
-                Dim node = tvwReports.Nodes.Find(SelectedBuiltinReportName, True)(0)
-                tvwReports.SelectedNode = node
+                Dim nodes = tvwReports.Nodes.Find(SelectedBuiltinReportName, True)
+                If nodes.Length > 0 Then tvwReports.SelectedNode = nodes(0)
             End If
             ' Category 1 hides the selection when the tree loses focus; category 2 keeps it
             ' visible.
