@@ -343,12 +343,13 @@ Partial Friend Class ArchiveExportForm
 	End Sub
 
 	''' <summary>
-	''' Returns False with an empty name if the scheduler component cannot be created. Otherwise it
-	''' probes "__@ARKVolatileTask0@__", then 1, 2 and so on, and returns the first name with no
-	''' existing task.
+	''' Returns False with an empty name if the scheduler component cannot be created or a task
+	''' lookup fails. Otherwise it probes "__@ARKVolatileTask0@__", then 1, 2 and so on, and
+	''' returns the first name with no existing task.
 	''' </summary>
 	Private Function GetUniqueTempTaskName(ByRef taskName As String) As Boolean
-		' Errors do not raise here. Err is checked explicitly after CreateObject.
+		' Errors do not raise here. Err is checked explicitly after CreateObject and after the name
+		' search.
 		On Error Resume Next
 		Dim keepSearching As Boolean
 		Dim index As Short
@@ -373,6 +374,12 @@ Partial Friend Class ArchiveExportForm
 			End If
 			index = index + 1
 		Loop
+		If Err.Number <> 0 Then
+			NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "PowerExport", "GetUniqueTempTaskName")
+			taskName = ""
+			Err.Clear()
+			Exit Function
+		End If
 		GetUniqueTempTaskName = True
 	End Function
 End Class
