@@ -199,8 +199,8 @@ Partial Friend Class ArchiveExportForm
                     End If
                 Case 5
                     If _hasDomainReports = True And _hasServerReports = True Then
-                        _scheduleInfo = New TaskSchedule
                         If cboScheduleTask.SelectedIndex = -1 Then
+                            _scheduleInfo = New TaskSchedule
                             If gTaskSettings.Mode = "Create" Then
                                 LoadDefaultSchedule(_scheduleInfo)
                             Else
