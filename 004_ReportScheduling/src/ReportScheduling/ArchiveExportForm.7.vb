@@ -28,11 +28,14 @@ Partial Friend Class ArchiveExportForm
                     ' Find searches every level by node Name, not Text, and the first match is
                     ' taken. Under On Error Resume Next, a report with no matching node does not
                     ' stop the loop.
+                    node = Nothing
                     node = tvwReports.Nodes.Find(lobjRecordSetTmp("Report Name").Value, True)(0)
-                    node.Checked = True
-                    ' Replays the tree's click handling for each saved report, passing no mouse
-                    ' button, zero clicks and zero coordinates.
-                    OnTreeViewMouseClick(Me.tvwReports, New System.Windows.Forms.TreeNodeMouseClickEventArgs(node, System.Windows.Forms.MouseButtons.None, 0, 0, 0))
+                    If node IsNot Nothing Then
+                        node.Checked = True
+                        ' Replays the tree's click handling for each saved report, passing no mouse
+                        ' button, zero clicks and zero coordinates.
+                        OnTreeViewMouseClick(Me.tvwReports, New System.Windows.Forms.TreeNodeMouseClickEventArgs(node, System.Windows.Forms.MouseButtons.None, 0, 0, 0))
+                    End If
                     lobjRecordSetTmp.MoveNext()
                 Loop
 
