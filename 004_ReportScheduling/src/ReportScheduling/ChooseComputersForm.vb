@@ -204,7 +204,7 @@ Friend Class ChooseComputersForm
             ' A key matches when it contains the node's text plus a backslash. For example, "CORP"
             ' matches "DCORP\SRV1".
             If InStr(tvn.Name, Node.Text & "\") <> 0 Then
-                tvwEnterprise.Nodes.Item(tvn.Name).ImageKey = "checkednew"
+                tvwEnterprise.Nodes.Find(tvn.Name, True)(0).ImageKey = "checkednew"
             End If
             tvn = tvn.NextNode
         Loop Until tvn Is Nothing
