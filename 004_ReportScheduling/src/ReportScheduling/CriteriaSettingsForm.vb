@@ -74,9 +74,9 @@ Friend Class CriteriaSettingsForm
             blnAdded = True
         End If
 
-        tvwCriteria.Nodes.Clear()
+        If Not tvwCriteria Is Nothing Then tvwCriteria.Nodes.Clear()
 
-        If blnMultiSelect Then
+        If blnMultiSelect AndAlso Not tvwCriteria Is Nothing Then
 
             strCriteria1 = VB6.CopyArray(objReports.GetCriteria2())
             For x = 0 To UBound(strCriteria1)
@@ -205,7 +205,7 @@ Friend Class CriteriaSettingsForm
         strCriteria1 = Microsoft.VisualBasic.Left(strCriteria1, Len(strCriteria1) - 1)
         gReportSettings.Criteria1 = strCriteria1
 
-        For x = 0 To tvw.Nodes.Count - 1
+        For x = 0 To If(tvw Is Nothing, -1, tvw.Nodes.Count - 1)
             strNodeTag = CStr(tvw.Nodes(x).Tag)
             ' Only tagged group nodes go into CustomGroupsList, as "Text|Tag" pairs joined by
             ' commas, e.g. "Sales|AB,Ops|CD".
@@ -272,7 +272,7 @@ Friend Class CriteriaSettingsForm
         ElseIf shtReportVal > 100 And shtReportVal < 300 Then
             tvw = tvwAccounts
         End If
-        For x = 0 To tvw.Nodes.Count - 1
+        For x = 0 To If(tvw Is Nothing, -1, tvw.Nodes.Count - 1)
             If tvw.Nodes(x).Checked = True Then
                 intCheckedCritetia2 = intCheckedCritetia2 + 1
                 Exit For
@@ -304,7 +304,7 @@ Friend Class CriteriaSettingsForm
     Private Sub cmdRemove_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdRemove.Click
 
         Dim strKey As String
-        Dim nextKey As String
+        Dim nextKey As String = ""
         Dim reportid As String
 
         If tvwAccounts.SelectedNode Is Nothing = True Then Exit Sub
@@ -316,7 +316,7 @@ Friend Class CriteriaSettingsForm
         ' Selection moves to the next sibling, or to the previous one when the removed node was
         ' last.
         If tvwAccounts.Nodes(strKey).NextNode Is Nothing = True Then
-            nextKey = tvwAccounts.Nodes(strKey).PrevNode.Name
+            If Not tvwAccounts.Nodes(strKey).PrevNode Is Nothing Then nextKey = tvwAccounts.Nodes(strKey).PrevNode.Name
         Else
             nextKey = tvwAccounts.Nodes(strKey).NextNode.Name
         End If
