@@ -17,7 +17,7 @@ Partial Module DomainTreeHelpers
                 strReport = .Nodes(intCount).Text
                 If strReport = strReportName Then
                     .Nodes.Remove(intCount)
-                    intCount = 1
+                    intCount = 0
                 Else
                     intCount = intCount + 1
                 End If
