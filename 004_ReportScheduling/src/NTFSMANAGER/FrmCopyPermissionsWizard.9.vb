@@ -13,8 +13,7 @@ Partial Public Class FrmCopyPermissionsWizard
    'OUTPUT PARAM: None
    '==========================
    Public Sub SaveAccountsListSQLforCopy(ByRef objListView As ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
-      ' A Short index limits the loop to 32767 list items.
-      Dim in_row As Short
+      Dim in_row As Integer
       'var for Db connection
       Dim cnDb As Object = Nothing
       Dim rec As Object = Nothing

@@ -137,7 +137,7 @@ Partial Public Class FrmCopyPermissionsWizard
                                                   ByVal strReportID As String, ByVal strDBName As String)
         'Method to add the Accounts List items into tblCopyAccountsList
         On Error Resume Next
-        Dim intCount As Short
+        Dim intCount As Integer
         Dim dbCon As Object = Nothing
         Dim recSet As Object = Nothing
 
@@ -189,7 +189,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
         'Method to add the Accounts List items into tblCopyAccountsList
         On Error Resume Next
-        Dim intCount As Short
+        Dim intCount As Integer
         Dim dbCon As Object = Nothing
         Dim recSet As Object = Nothing
 
@@ -235,7 +235,7 @@ Partial Public Class FrmCopyPermissionsWizard
                                                     ByVal strDBName As String)
 
         On Error Resume Next
-        Dim intCount As Short
+        Dim intCount As Integer
         Dim dbCon As Object = Nothing
         Dim recSet As Object = Nothing
 
@@ -400,7 +400,7 @@ Partial Public Class FrmCopyPermissionsWizard
     Public Sub SaveAccountsListForCopy(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, _
                                           ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
 
-        Dim intCount As Short
+        Dim intCount As Integer
         Dim dbCon As Object = Nothing
         Dim recSet As Object = Nothing
         Dim blnconnection As Boolean = False

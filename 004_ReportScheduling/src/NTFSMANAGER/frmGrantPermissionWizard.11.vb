@@ -23,7 +23,7 @@ Partial Public Class frmGrantPermissionWizard
     Public Sub SaveAccountsListForSearch(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
         Dim objRS As Object = Nothing
         Dim objConnection As Object = Nothing
-        Dim iCount As Short
+        Dim iCount As Integer
         Dim bResult As Boolean = False
         ' A BackEndDatabase of 0 selects the Access tables. Any other value selects the SQL Server
         ' tables, whose names carry a prefix.
@@ -49,9 +49,8 @@ Partial Public Class frmGrantPermissionWizard
                 blnOpenRecordset = mGlob.OpenRecordsetEx(objConnection, objRS, "Select * from [PowerSearchtblAccountsList] where 1=2")
             End If
             If (blnOpenRecordset = True) Then
-                ' iCount is a Short, so the list can hold at most 32767 items. An empty list
-                ' writes no rows, which leaves the task with no accounts once the delete above has
-                ' run.
+                ' An empty list writes no rows, which leaves the task with no accounts once the
+                ' delete above has run.
                 For iCount = 0 To objListView.Items.Count - 1
                     objRS.AddNew()
                     ' A blank or whitespace-only task name leaves TaskName unassigned on the new
@@ -101,7 +100,7 @@ Partial Public Class frmGrantPermissionWizard
     Public Sub SaveAccountsListSQLSearch(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
         Dim objRS As Object = Nothing
         Dim objConnection As Object = Nothing
-        Dim iCount As Short
+        Dim iCount As Integer
         Dim strSQL As String = String.Empty
         Try
             mGlob.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
@@ -142,7 +141,7 @@ Partial Public Class frmGrantPermissionWizard
         ' row can therefore be saved with some fields unset, and nothing is logged.
         On Error Resume Next
 
-        Dim iCount As Short
+        Dim iCount As Integer
         Dim strServerName As String
         Dim objRS As Object = Nothing
         Dim objConnection As Object = Nothing
@@ -184,7 +183,7 @@ Partial Public Class frmGrantPermissionWizard
     Public Sub SaveAccountsListForGrant(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
         Dim objRS As Object = Nothing
         Dim objConnection As Object = Nothing
-        Dim iCount As Short
+        Dim iCount As Integer
         Dim bResult As Boolean = False
         If (ADConnectionManager.BackEndDatabase = 0) Then
             mGlob.Zap("tblGrantAccountsList", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
@@ -245,7 +244,7 @@ Partial Public Class frmGrantPermissionWizard
     Public Sub SaveAccountsListSQLforGrant(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
         Dim objRS As Object = Nothing
         Dim objConnection As Object = Nothing
-        Dim iCount As Short
+        Dim iCount As Integer
         Dim strSQL As String = String.Empty
         Try
             mGlob.ZapSQLTable("[PermissionManagertblGrantAccountsList]", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
@@ -284,7 +283,7 @@ Partial Public Class frmGrantPermissionWizard
 
         On Error Resume Next
 
-        Dim iCount As Short
+        Dim iCount As Integer
         Dim strServerName As String
         Dim objRS As Object = Nothing
         Dim objConnection As Object = Nothing
@@ -330,7 +329,7 @@ Partial Public Class frmGrantPermissionWizard
 
         On Error Resume Next
 
-        Dim iCount As Short
+        Dim iCount As Integer
         Dim strServerName As String
         Dim objRS As Object = Nothing
         Dim objConnection As Object = Nothing

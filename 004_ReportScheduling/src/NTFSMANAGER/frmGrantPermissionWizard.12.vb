@@ -279,7 +279,7 @@ Partial Public Class frmGrantPermissionWizard
     Public Sub SaveAccountsListForScanProfileSearch(ByRef objListView As ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
         ' A failing statement stops the save, and the error reaches the caller once the
         ' connection is released.
-        Dim i As Short
+        Dim i As Integer
         Dim objAccountsConnection As Object = Nothing
         Dim AccountsRS As Object = Nothing
         Try

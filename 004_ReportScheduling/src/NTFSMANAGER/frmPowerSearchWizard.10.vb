@@ -23,7 +23,7 @@ Partial Public Class frmPowerSearchWizard
         Dim objADOCmd As Object = Nothing
         Dim objADORs As Object = Nothing
         Dim strSearchString As String = String.Empty
-        Dim i As Short
+        Dim i As Integer
 
         Try
 
@@ -90,7 +90,7 @@ Partial Public Class frmPowerSearchWizard
         Dim objADOCmd As Object = Nothing
         Dim objADORs As Object = Nothing
         Dim strSearchString As String = String.Empty
-        Dim i As Short
+        Dim i As Integer
         Dim strHostName As String
 
         'Clear existing rows of the task

@@ -19,7 +19,7 @@ Partial Public Class frmPowerSearchWizard
         ' From here on, a failing step is skipped and execution continues. A row that fails to
         ' save does not stop the rest, and nothing is reported.
         On Error Resume Next
-        Dim intIndex As Short
+        Dim intIndex As Integer
         Dim g_ADOGenForTree As Object = Nothing
         Dim g_ADOConnForTree As Object = Nothing
 

@@ -359,7 +359,7 @@ ErrorHandler:
     ''' </summary>
     Public Sub SaveAccountsListForSearch(ByRef objListView As ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
         Dim blnOpenConn As Boolean
-        Dim intLoop As Short
+        Dim intLoop As Integer
         Dim objConnection As Object
         Dim objRecordset As Object
         objConnection = Nothing

@@ -320,7 +320,7 @@ errHandler:
     ''' </summary>
     Public Sub SaveAccountsListForSearch(ByRef objListView As ListView, strTaskName As String, strReportID As String, strHostName As String, strDBName As String)
         Dim dbHostingReport As Object = Nothing, rstADHostingreport As Object = Nothing
-        Dim intRowCount As Int16
+        Dim intRowCount As Integer
         Dim blnConnection As Boolean = False
         Dim blnRecordSet As Boolean = False
 
@@ -341,9 +341,8 @@ errHandler:
                 blnRecordSet = OpenRecordsetEx(dbHostingReport, rstADHostingreport, "Select * from [PowerSearchtblAccountsList] where 1=2")
             End If
             If blnRecordSet Then
-                ' The counter is Int16, so a list of more than 32,768 items throws
-                ' OverflowException; there is no Try here, so the exception reaches the caller
-                ' after the old rows are already deleted.
+                ' There is no Try here, so an exception reaches the caller after the old rows are
+                ' already deleted.
                 For intRowCount = 0 To objListView.Items.Count - 1
 
                     rstADHostingreport.AddNew()

@@ -10,7 +10,7 @@ Partial Public Class frmRevokePermissionWizard
     ''' all stamped with the given report ID.
     ''' </summary>
     Public Sub SaveAccountsListSQLSearch(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
-        Dim intCount As Short
+        Dim intCount As Integer
         Dim cn As Object = Nothing
         Dim rs As Object = Nothing
         Dim strServerName As String = String.Empty
@@ -23,8 +23,6 @@ Partial Public Class frmRevokePermissionWizard
                 ' Selecting with 1=2 returns no rows but still carries the table's columns, so
                 ' AddNew can append rows without reading the existing list.
                 If (OpenRecordsetEx(cn, rs, "Select * from [PowerSearchtblAccountsList] where 1=2")) Then
-                    ' The Short counter holds at most 32767, so a list with more items overflows
-                    ' before the last rows are written.
                     For intCount = 0 To objListView.Items.Count - 1 Step 1
                         rs.AddNew()
                         ' TaskName is written only when it is not blank; otherwise the column is
@@ -64,7 +62,7 @@ Partial Public Class frmRevokePermissionWizard
         ' Errors are neither raised nor logged here; each failing statement is skipped and
         ' execution carries on with the next one, so a partly written list is possible.
         On Error Resume Next
-        Dim intCount As Short
+        Dim intCount As Integer
         Dim cn As Object = Nothing
         Dim rs As Object = Nothing
         ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & Quotes(strTaskName))
@@ -104,7 +102,7 @@ Partial Public Class frmRevokePermissionWizard
     ''' in the Finally block.
     ''' </summary>
     Public Sub SaveAccountsListForRevoke(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
-        Dim intCount As Short
+        Dim intCount As Integer
         Dim cn As Object = Nothing
         Dim rs As Object = Nothing
         Dim boolResult As Boolean = False
@@ -161,7 +159,7 @@ Partial Public Class frmRevokePermissionWizard
     End Sub
 
     Public Sub SaveAccountsListforRevokeAllAccountSql(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
-        Dim intCount As Short
+        Dim intCount As Integer
         Dim cn As Object = Nothing
         Dim rs As Object = Nothing
         Dim strServerName As String = String.Empty
@@ -200,7 +198,7 @@ Partial Public Class frmRevokePermissionWizard
     ''' </summary>
     Public Sub SaveAccountsListForRevokeAllAccount(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
         On Error Resume Next
-        Dim intCount As Short
+        Dim intCount As Integer
         Dim cn As Object = Nothing
         Dim rs As Object = Nothing
         Zap("tblRevokeAccountsList", strDBName, "[TaskName] = " & Quotes(strTaskName))
@@ -240,7 +238,7 @@ Partial Public Class frmRevokePermissionWizard
     ''' Same rows as the SQL branch of SaveAccountsListForRevoke, but with logging on failure.
     ''' </summary>
     Public Sub SaveAccountsListSQLforRevoke(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
-        Dim intCount As Short
+        Dim intCount As Integer
         Dim cn As Object = Nothing
         Dim rs As Object = Nothing
         Dim strServerName As String = String.Empty
@@ -278,7 +276,7 @@ Partial Public Class frmRevokePermissionWizard
     ''' </summary>
     Public Sub SaveAccountsListForScanProfileRevoke(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
         On Error Resume Next
-        Dim intCount As Short
+        Dim intCount As Integer
         Dim cn As Object = Nothing
         Dim rs As Object = Nothing
         Zap("tblRevokeAccountsList", strDBName, "[TaskName] = " & Quotes(strTaskName))

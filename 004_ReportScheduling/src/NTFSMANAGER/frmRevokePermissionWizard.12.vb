@@ -18,8 +18,7 @@ Partial Public Class frmRevokePermissionWizard
         ' Any failing statement is skipped and execution carries on with the next one. Nothing is
         ' reported to the caller; a failed insert is logged after the loop.
         On Error Resume Next
-        ' The counter is a Short, so it can only index list items up to 32767.
-        Dim lngCount As Short
+        Dim lngCount As Integer
         Dim objConn As Object = Nothing
         Dim objRs As Object = Nothing
         Dim strServerName As String
@@ -459,7 +458,7 @@ Partial Public Class frmRevokePermissionWizard
     ''' </summary>
     Public Sub SaveAccountsListForScanProfileSearch(ByRef objListView As ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
         On Error Resume Next
-        Dim lngCount As Short
+        Dim lngCount As Integer
         Dim objConn As Object = Nothing
         Dim objRs As Object = Nothing
         'Delete the AccountsList table (if exists) for the given Task

@@ -51,7 +51,7 @@ Partial Module DomainTreeHelpers
   End Sub
 
   Public Sub LoadAllAccountsListToListView(ByRef objgrdview As DataGridView, ByRef strServerName As String, ByRef strFilter As String, ByRef strDBName As String)
-    On Error Resume Next
+    On Error GoTo LoadFailed
     Dim strSTMT As String = String.Empty
     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
       If ISEmpty(strFilter) Then
@@ -91,6 +91,12 @@ Partial Module DomainTreeHelpers
         CloseSQLConnection(objSQLConnection, False)
       End If
     End If
+    Exit Sub
+LoadFailed:
+    Dim objLoadErr As Exception = Err.GetException()
+    If Not objConnection Is Nothing Then CloseOLEDBConnection(objConnection)
+    If Not objSQLConnection Is Nothing Then CloseSQLConnection(objSQLConnection, False)
+    Throw objLoadErr
   End Sub
 
   Public Sub LoadAllAccountsListToListViewtt(ByRef objgrdview As DataGridView, ByRef strServerName As String, ByRef strFilter As String, ByRef strDBName As String)
@@ -126,7 +132,7 @@ Partial Module DomainTreeHelpers
   ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
   Public Sub SaveAccountsList(ByRef objListView As ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String, ByVal strResName As String)
     Dim blnConnOpen As Boolean
-    Dim intCount As Short
+    Dim intCount As Integer
     Dim objDB As Object = Nothing
     Dim objRS As Object = Nothing
     blnConnOpen = False
