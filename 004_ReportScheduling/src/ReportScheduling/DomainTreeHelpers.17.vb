@@ -145,13 +145,15 @@ Partial Module DomainTreeHelpers
 
 
     ''' <summary>
-    ''' Returns True as soon as the list view has at least one item, whatever its selection state.
-    ''' An empty list returns False by default.
+    ''' Returns True as soon as the list view has at least one checked item, or, in a list view
+    ''' without check boxes, at least one item. An empty list returns False by default.
     ''' </summary>
     Public Function IsAnySharedFolderSelectedInListview(ByVal objListView As ListView) As Boolean
 
         For intCount As Int16 = 0 To objListView.Items.Count - 1
-            Return True
+            If objListView.Items(intCount).Checked OrElse Not objListView.CheckBoxes Then
+                Return True
+            End If
         Next
 
     End Function
