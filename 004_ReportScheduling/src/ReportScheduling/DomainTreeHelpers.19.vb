@@ -194,6 +194,7 @@ Err_Renamed:
                         objComputerNode = DomainNode.Nodes.Add("D" + DomainNode.Text + "\" & ProfileComputerNames(ProfileindxList), UCase(ProfileComputerNames(ProfileindxList)), strNodeImage, strNodeImage)
                         If CBool(blnSetSelectedNodeImage) Then objComputerNode.SelectedImageKey = "greencomputersel"
                     Next
+                    blnReturn = True
                 Else
                     ' With no computers, the placeholder stays and is relabelled, and both the
                     ' domain and that child get error images.
