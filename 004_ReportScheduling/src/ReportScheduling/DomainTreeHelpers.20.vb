@@ -59,6 +59,8 @@ ByVal ProfileType As NTFSManagerCommon.ScanProfileTypeEnum _
             & "[Report Name] = " & Quotes(strReportName)
             If Not ISEmpty(strTaskName) Then
                 strSQLStatement = strSQLStatement & " And [TaskName] = " & Quotes(strTaskName)
+            ElseIf Not blnFromSchedule Then
+                strSQLStatement = strSQLStatement & " AND [TaskName] IS NULL"
             End If
 
             If ADConnectionManager.BackEndDatabase = 0 Then
@@ -81,7 +83,8 @@ ByVal ProfileType As NTFSManagerCommon.ScanProfileTypeEnum _
             If blnOpenConnection Then
                 ' Option 128 is adExecuteNoRecords. The delete runs before the insert so each
                 ' report and task name keep a single settings row. When the task name is empty the
-                ' delete covers every row of the report.
+                ' delete covers every row of the report from a schedule, and otherwise only rows
+                ' with a null TaskName.
                 objConn.Execute(strSQLStatement, , 128S)
 
                 If blnOpenRecordset Then
