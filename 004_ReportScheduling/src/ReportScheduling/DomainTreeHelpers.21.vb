@@ -302,6 +302,8 @@ CommitError:
         End If
 
 CommitExit:
+        If Not IsNothing(RsSQLConnct) Then CloseRecordsetEx(RsSQLConnct)
+        If Not IsNothing(objSQLConnct) Then CloseDBConnectionEx(objSQLConnct)
         o = Nothing
         GetDomainList = blnIsSuccess
         Exit Function
@@ -503,6 +505,8 @@ CommitError:
         Catch
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "ShowReportViewer")
             intViewerStatus = False
+            LockWindowUpdate(0)
+            CloseConnection(objSQLConnect)
         Finally
             objRV = Nothing
 
