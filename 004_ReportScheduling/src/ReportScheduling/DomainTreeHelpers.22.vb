@@ -125,10 +125,10 @@ Partial Module DomainTreeHelpers
                     objReport.AddReportHeader("Generated on", ReportGeneratedDate)
                 End If
                 ' "Nothing" here is the literal string default, not a null reference; a header is
-                ' added unless both arguments still hold it, and an empty domain falls back to the
-                ' server header.
+                ' added unless both arguments still hold it, and an empty or default domain falls
+                ' back to the server header.
                 If Not (strDomainName = "Nothing" And strHostName = "Nothing") Then
-                    If Not (strDomainName = "") Then
+                    If Not (strDomainName = "" Or strDomainName = "Nothing") Then
                         objReport.AddReportHeader("Domain ", strDomainName)
                     Else
                         objReport.AddReportHeader("Server ", strHostName)
@@ -157,6 +157,8 @@ Partial Module DomainTreeHelpers
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "ShowReportViewerEx")
             LockWindowUpdate(0)
+            Call CloseOLEDBConnection(dbConnect)
+            CloseSQLConnection(dbConnectsql, True)
             Int_Counter = 0
         Finally
             objReport = Nothing
