@@ -70,12 +70,12 @@ Partial Module DomainTreeHelpers
                             If Not IsDBNull(e.Value) Then
                                 ' Values are trimmed before comparing, so "A" and "A " merge. A
                                 ' DBNull cell stays "", so it merges with blank cells.
-                                valuea = Trim(e.Value.ToString)
+                                valuea = Trim(Convert.ToString(e.Value))
                             End If
                             ' On the last row this reads past the end and throws, so the catch
                             ' below skips every bottom-line check for that row, and the whole row
                             ' comparison runs before the bound test on the next line.
-                            valueb = Trim(DataGridView.Rows(e.RowIndex + 1).Cells(ColumnIndex).Value.ToString)
+                            valueb = Trim(Convert.ToString(DataGridView.Rows(e.RowIndex + 1).Cells(ColumnIndex).Value))
 
                             If e.RowIndex < DataGridView.Rows.Count - 1 AndAlso valueb <> valuea Then
                                 If Not (IsDBNull(valueb) AndAlso IsDBNull(valuea)) Then
@@ -143,7 +143,7 @@ Partial Module DomainTreeHelpers
                                     If DataGridView.Rows(e.RowIndex - 1) IsNot Nothing Then
                                         If DataGridView.Rows(e.RowIndex - 1).Cells(ColumnIndex) IsNot Nothing Then
                                             If Not IsDBNull(DataGridView.Rows(e.RowIndex - 1).Cells(ColumnIndex).Value) Then
-                                                actualCellValue = Trim(DataGridView.Rows(e.RowIndex - 1).Cells(ColumnIndex).Value.ToString)
+                                                actualCellValue = Trim(Convert.ToString(DataGridView.Rows(e.RowIndex - 1).Cells(ColumnIndex).Value))
                                             End If
                                         End If
                                     End If
@@ -178,7 +178,7 @@ Partial Module DomainTreeHelpers
                                                 StopMerge = True
                                             Else
                                                 If Not (IsDBNull(DataGridView.Rows(e.RowIndex - 1).Cells(0).Value) And IsDBNull(DataGridView.Rows(e.RowIndex).Cells(0).Value)) Then
-                                                    If DataGridView.Rows(e.RowIndex - 1).Cells(0).Value.ToString <> DataGridView.Rows(e.RowIndex).Cells(0).Value.ToString Then
+                                                    If Convert.ToString(DataGridView.Rows(e.RowIndex - 1).Cells(0).Value) <> Convert.ToString(DataGridView.Rows(e.RowIndex).Cells(0).Value) Then
                                                         e.Graphics.DrawString(CStr(e.Value), e.CellStyle.Font, Brushes.Black, CType(e.CellBounds.X + 2, Single), CType(e.CellBounds.Y + 5, Single), StringFormat.GenericDefault)
                                                     End If
                                                 End If
@@ -231,7 +231,7 @@ Partial Module DomainTreeHelpers
             If Not IsDBNull(e.Value) Then
                 Dim bcolor = e.CellStyle.BackColor
 
-                If DGridView.CurrentCell.ColumnIndex = e.ColumnIndex AndAlso DGridView.CurrentCell.RowIndex = e.RowIndex Then
+                If DGridView.CurrentCell IsNot Nothing AndAlso DGridView.CurrentCell.ColumnIndex = e.ColumnIndex AndAlso DGridView.CurrentCell.RowIndex = e.RowIndex Then
                     ' Setting Handled suppresses the grid's selection painting, so the current
                     ' cell gets its own background here.
                     bcolor = Color.LightBlue
