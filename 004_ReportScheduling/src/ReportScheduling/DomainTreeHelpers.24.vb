@@ -412,62 +412,66 @@ ErrorHandler:
         ' must pass through those lines.
         LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
         Processing = True
+        Try
 
-        ' Without AB_Forced the existing nodes are kept and new ones are added alongside them.
-        If AB_Forced Then
-            ATTreeView.Nodes.Clear()
-        End If
+            ' Without AB_Forced the existing nodes are kept and new ones are added alongside them.
+            If AB_Forced Then
+                ATTreeView.Nodes.Clear()
+            End If
 
-        ATTreeView.ImageList = My.Forms.MainForm.img16by16
+            ATTreeView.ImageList = My.Forms.MainForm.img16by16
 
-        If ABWithRoot Then
+            If ABWithRoot Then
 
-            If AddRootTreeNode(ATTreeView, StartupHelpers.GObj_DataHandler.GStr_Resource, objTreeNode, "net") Then
+                If AddRootTreeNode(ATTreeView, StartupHelpers.GObj_DataHandler.GStr_Resource, objTreeNode, "net") Then
 
-                ' Only the frmChooseComputers form shows the root as "Enterprise".
-                If ATTreeView.FindForm().Name = "frmChooseComputers" Then
-                    objTreeNode.Text = "Enterprise"
+                    ' Only the frmChooseComputers form shows the root as "Enterprise".
+                    If ATTreeView.FindForm().Name = "frmChooseComputers" Then
+                        objTreeNode.Text = "Enterprise"
+                    End If
+                    objTreeNode.ForeColor = SystemColors.Highlight
+                    objTreeNode.NodeFont = New Font(Control.DefaultFont, FontStyle.Bold)
+                    With objTreeNode
+                        ' Reassigning the unchanged text after the bold font is set makes the node
+                        ' measure its label again.
+                        .Text = .Text + ""
+                    End With
+
                 End If
-                objTreeNode.ForeColor = SystemColors.Highlight
-                objTreeNode.NodeFont = New Font(Control.DefaultFont, FontStyle.Bold)
-                With objTreeNode
-                    ' Reassigning the unchanged text after the bold font is set makes the node
-                    ' measure its label again.
-                    .Text = .Text + ""
-                End With
 
             End If
 
-        End If
+            ' A profile name takes precedence over the enumeration mode. With no profile and a mode
+            ' other than the two listed, nothing is added beyond the root.
+            If String.IsNullOrEmpty(DomainProfileName) Then
+                Select Case ADConnectionManager.EnumerationMode
 
-        ' A profile name takes precedence over the enumeration mode. With no profile and a mode
-        ' other than the two listed, nothing is added beyond the root.
-        If String.IsNullOrEmpty(DomainProfileName) Then
-            Select Case ADConnectionManager.EnumerationMode
-
-                Case mGlob.ServerEnumeration.BrowserService
-                    PopulateDomainNodes(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
-                Case mGlob.ServerEnumeration.ActiveDirectory
+                    Case mGlob.ServerEnumeration.BrowserService
+                        PopulateDomainNodes(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
+                    Case mGlob.ServerEnumeration.ActiveDirectory
 
 
-                    ADConnectionManager.GetADDomainsEX(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
-            End Select
-        Else : PopulateDomainTree(DomainProfileName, ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict)
-        End If
-
-        ' The root is expanded and selected after its children exist, so the expansion shows them.
-        If ABWithRoot Then
-            If Not objTreeNode Is Nothing Then
-                objTreeNode.Expand()
-                ATTreeView.SelectedNode = objTreeNode
+                        ADConnectionManager.GetADDomainsEX(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
+                End Select
+            Else : PopulateDomainTree(DomainProfileName, ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict)
             End If
-        End If
+
+            ' The root is expanded and selected after its children exist, so the expansion shows
+            ' them.
+            If ABWithRoot Then
+                If Not objTreeNode Is Nothing Then
+                    objTreeNode.Expand()
+                    ATTreeView.SelectedNode = objTreeNode
+                End If
+            End If
 
 
-        Processing = False
-        LockWindowUpdate(0)
+        Finally
+            Processing = False
+            LockWindowUpdate(0)
 
-        Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+            Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        End Try
 
     End Sub
 
