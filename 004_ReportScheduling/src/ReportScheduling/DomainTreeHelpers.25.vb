@@ -203,10 +203,10 @@ Partial Module DomainTreeHelpers
                             objNode = ATTreeView.Nodes(0).Nodes.Add(CStr(objRs("Domain Name").Value), CStr(objRs("Domain Name").Value), AStr_SelPict, AStr_SelPict)
                         End If
                     Else
-                        If Not ATTreeView.Nodes.ContainsKey(CStr(objRs("Domain Name").Value)) Then
-                            ' Without a root the key starts out empty. It only becomes the domain
-                            ' name at the rename further down.
-                            objNode = ATTreeView.Nodes.Add("", CStr(objRs("Domain Name").Value), AStr_SelPict, AStr_SelPict)
+                        If Not ATTreeView.Nodes.ContainsKey(CStr(objRs("Domain Name").Value)) AndAlso Not ATTreeView.Nodes.ContainsKey("D" & CStr(objRs("Domain Name").Value)) Then
+                            ' Without a root the key starts out as the domain name. The rename
+                            ' further down may give it a prefix.
+                            objNode = ATTreeView.Nodes.Add(CStr(objRs("Domain Name").Value), CStr(objRs("Domain Name").Value), AStr_SelPict, AStr_SelPict)
                         End If
                     End If
                     If Not ABSkipSearchNode Then
@@ -228,6 +228,8 @@ Partial Module DomainTreeHelpers
             End If
         End If
 CleanUp:
+        If objSQLRs IsNot Nothing Then CloseRecordsetEx(objSQLRs)
+        If objSQLConn IsNot Nothing Then CloseDBConnectionEx(objSQLConn)
         ' The close helpers must match the back end that opened the objects.
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
             CloseRecordset(objRs, True)
