@@ -223,7 +223,7 @@ L0:
         Else
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseRecordsetEx(objRecordset)
-                CloseDBConnectionEx(objSqlConnection)
+                CloseDBConnectionEx(objConnection)
                 objSqlCommand = Nothing
             End If
         End If
@@ -285,6 +285,14 @@ L0:
 
             If Not objRecordset Is Nothing Then
                 CloseRecordset(objRecordset, True)
+            End If
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+            If Not objRecordset Is Nothing Then
+                CloseRecordsetEx(objRecordset)
+            End If
+
+            If Not objConnection Is Nothing Then
+                CloseDBConnectionEx(objConnection)
             End If
         End If
         Exit Sub
