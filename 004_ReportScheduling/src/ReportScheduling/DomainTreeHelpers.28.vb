@@ -471,7 +471,8 @@ ErrHandler:
                 ' Items are keyed by their display text, so exports with the same date and time
                 ' show once.
                 If Not (Displayarea.Items.ContainsKey(itemstr)) Then
-                    Displayarea.Items.Add(itemstr, itemstr, "")
+                    listitem.Name = itemstr
+                    Displayarea.Items.Add(listitem)
                 End If
             Next
         Catch ex As Exception
