@@ -111,6 +111,8 @@ Partial Module DomainTreeHelpers
                         ReferenceDataset.Merge(Selecteddetails)
                     End If
                     ReferenceDataset.WriteXml(Path.Combine(My.Application.Info.DirectoryPath, "ReferenceSelecteddetails.xml"))
+                Else
+                    ReferenceDataset.WriteXml(Path.Combine(My.Application.Info.DirectoryPath, "ReferenceSelecteddetails.xml"))
                 End If
             End If
 
@@ -195,7 +197,7 @@ Partial Module DomainTreeHelpers
 
             For Each itm As String In items
                 For Each subitem As ListViewItem In displayarea.Items
-                    If String.Equals(itm, subitem.Text) Then
+                    If String.Equals(itm, subitem.Text) AndAlso subitem.Group Is groupname Then
                         subitem.Checked = True
                     End If
                 Next
@@ -309,6 +311,9 @@ Partial Module DomainTreeHelpers
                 For Each rw As DataRow In selectedrows
                     ReferenceDataset.Tables("SelectedReportdetails").Rows.Remove(rw)
                 Next
+                If subitems.Count = 0 Then
+                    ReferenceDataset.WriteXml(Path.Combine(My.Application.Info.DirectoryPath, "ReferenceSelecteddetails.xml"))
+                End If
 
                 If Not subitems.Count = 0 Then
                     CheckCreateTempFileForReference()
@@ -372,7 +377,7 @@ Partial Module DomainTreeHelpers
         Try
             If Not IsPresentAlready Then
                 If Not subitems.Count = 0 Then
-                    CheckCreateTempFileForReference()
+                    CheckCreateTempFileForCompared()
                     ReferenceDataset.ReadXml(Path.Combine(My.Application.Info.DirectoryPath, "ComparedSelecteddetails.xml"))
                     If Not Selecteddetails.Columns.Contains("mainitem") Then
                         Selecteddetails.Columns.Add("mainitem")
@@ -411,6 +416,9 @@ Partial Module DomainTreeHelpers
                 For Each rw As DataRow In selectedrows
                     ReferenceDataset.Tables("Selecteddetails").Rows.Remove(rw)
                 Next
+                If subitems.Count = 0 Then
+                    ReferenceDataset.WriteXml(Path.Combine(My.Application.Info.DirectoryPath, "ComparedSelecteddetails.xml"))
+                End If
 
                 If Not subitems.Count = 0 Then
                     CheckCreateTempFileForReference()
