@@ -11,8 +11,9 @@ Partial Module DomainTreeHelpers
             .tvwEnterprise.Enabled = Visibility
             .tvwEnterprise.Visible = Visibility
             If Visibility = False Then
-                ' Hiding twice in a row saves 0, so the original position is lost.
-                .GSin_OldPannelPosition = .PannelRes.Left
+                ' A position of 0 is not saved, so hiding twice in a row keeps the original
+                ' position.
+                If .PannelRes.Left <> 0 Then .GSin_OldPannelPosition = .PannelRes.Left
                 .PannelRes.Left = 0
             Else
                 .PannelRes.Left = .GSin_OldPannelPosition
