@@ -181,6 +181,15 @@ Partial Module DomainTreeHelpers
 
             End If
         Catch ex As Exception
+        Finally
+            Try
+                recobj.Close()
+            Catch
+            End Try
+            Try
+                conobj.Close()
+            Catch
+            End Try
         End Try
 
 
@@ -231,6 +240,8 @@ Partial Module DomainTreeHelpers
                         trvview.Nodes("ArchiveNamesRootNode").Nodes("ArchiveNamesSubNodes" & rootname).SelectedImageKey = "root1"
                         If Not trvview.Nodes("ArchiveNamesRootNode").Nodes("ArchiveNamesSubNodes" & rootname).Nodes.ContainsKey("ArchiveNamesSubNodes1" & Listitem) Then
                             trvview.Nodes("ArchiveNamesRootNode").Nodes("ArchiveNamesSubNodes" & rootname).Nodes.Add("ArchiveNamesSubNodes1" & Listitem, Listitem)
+                            trvview.Nodes("ArchiveNamesRootNode").Nodes("ArchiveNamesSubNodes" & rootname).Nodes("ArchiveNamesSubNodes1" & Listitem).ImageKey = "root2"
+                            trvview.Nodes("ArchiveNamesRootNode").Nodes("ArchiveNamesSubNodes" & rootname).Nodes("ArchiveNamesSubNodes1" & Listitem).SelectedImageKey = "root2"
                         End If
                     Else
                         If Not trvview.Nodes("ArchiveNamesRootNode").Nodes("ArchiveNamesSubNodes" & rootname).Nodes.ContainsKey("ArchiveNamesSubNodes1" & Listitem) Then
@@ -269,6 +280,8 @@ Partial Module DomainTreeHelpers
                         trvview.Nodes("ArchiveNamesRootNode").Nodes("ArchiveNamesSubNodes" & rootname).SelectedImageKey = "root1"
                         If Not trvview.Nodes("ArchiveNamesRootNode").Nodes("ArchiveNamesSubNodes" & rootname).Nodes.ContainsKey("ArchiveNamesSubNodes1" & Listitem) Then
                             trvview.Nodes("ArchiveNamesRootNode").Nodes("ArchiveNamesSubNodes" & rootname).Nodes.Add("ArchiveNamesSubNodes1" & Listitem, Listitem)
+                            trvview.Nodes("ArchiveNamesRootNode").Nodes("ArchiveNamesSubNodes" & rootname).Nodes("ArchiveNamesSubNodes1" & Listitem).ImageKey = "root2"
+                            trvview.Nodes("ArchiveNamesRootNode").Nodes("ArchiveNamesSubNodes" & rootname).Nodes("ArchiveNamesSubNodes1" & Listitem).SelectedImageKey = "root2"
                         End If
                     Else
                         If Not trvview.Nodes("ArchiveNamesRootNode").Nodes("ArchiveNamesSubNodes" & rootname).Nodes.ContainsKey("ArchiveNamesSubNodes1" & Listitem) Then
