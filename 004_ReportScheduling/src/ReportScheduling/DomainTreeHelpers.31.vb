@@ -71,13 +71,14 @@ Partial Module DomainTreeHelpers
                     ReportHeaderName = ReportHeaderName.Substring(0, 48)
                 End If
             End If
-            ' Characters not allowed in Windows file names become "_". Only the two-character
-            ' sequence "<>" is matched, so a lone "<" or ">" is kept.
-            If (ReportHeaderName.Contains("/") = True) Or (ReportHeaderName.Contains("\") = True) Or (ReportHeaderName.Contains("|") = True) Or (ReportHeaderName.Contains("<>") = True) Or (ReportHeaderName.Contains("*") = True) Or (ReportHeaderName.Contains("?") = True) Or (ReportHeaderName.Contains(":") = True) Or (ReportHeaderName.Contains(ControlChars.Quote) = True) Then
+            ' Characters not allowed in Windows file names become "_". A "<" or ">" is matched
+            ' on its own.
+            If (ReportHeaderName.Contains("/") = True) Or (ReportHeaderName.Contains("\") = True) Or (ReportHeaderName.Contains("|") = True) Or (ReportHeaderName.Contains("<") = True) Or (ReportHeaderName.Contains(">") = True) Or (ReportHeaderName.Contains("*") = True) Or (ReportHeaderName.Contains("?") = True) Or (ReportHeaderName.Contains(":") = True) Or (ReportHeaderName.Contains(ControlChars.Quote) = True) Then
                 ReportHeaderName = ReportHeaderName.Replace("/", "_")
                 ReportHeaderName = ReportHeaderName.Replace("\", "_")
                 ReportHeaderName = ReportHeaderName.Replace("|", "_")
-                ReportHeaderName = ReportHeaderName.Replace("<>", "_")
+                ReportHeaderName = ReportHeaderName.Replace("<", "_")
+                ReportHeaderName = ReportHeaderName.Replace(">", "_")
                 ReportHeaderName = ReportHeaderName.Replace("*", "_")
                 ReportHeaderName = ReportHeaderName.Replace("?", "_")
                 ReportHeaderName = ReportHeaderName.Replace(":", "_")
@@ -169,8 +170,8 @@ Partial Module DomainTreeHelpers
             ' fill.
             If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Or IsPermissionReport = True) Then
                 Call CloseOLEDBConnection(objCon)
-                LockWindowUpdate(0)
             End If
+            LockWindowUpdate(0)
             Dim intResp As Integer = Mailer.ShowEmailDialog(Ds.Tables("ResultTable"))
             ' The sender and SMTP server are saved after both a successful send and an aborted
             ' one, and only when a From address was entered. They pre-fill the next dialog through
@@ -180,10 +181,13 @@ Partial Module DomainTreeHelpers
                     Call StoreConfigSettings(Mailer.SMTPServerName, Mailer.FromAddress)
                 End If
             End If
+            If intResp = Pelvera.DirectoryServices.EMailStaus.Success Then blnSuccess = True
 
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "EmailReportViewerDataEx")
             blnSuccess = False
+            If objCon IsNot Nothing Then Call CloseOLEDBConnection(objCon)
+            If GobjConString IsNot Nothing Then Call CloseSQLConnection(GobjConString, True)
         Finally
             Mailer = Nothing
             EmailReportViewerDataEX = IIf(blnSuccess = True, True, False)
@@ -233,11 +237,12 @@ Partial Module DomainTreeHelpers
                     ReportHeaderName = ReportHeaderName.Substring(0, 48)
                 End If
             End If
-            If (ReportHeaderName.Contains("/") = True) Or (ReportHeaderName.Contains("\") = True) Or (ReportHeaderName.Contains("|") = True) Or (ReportHeaderName.Contains("<>") = True) Or (ReportHeaderName.Contains("*") = True) Or (ReportHeaderName.Contains("?") = True) Or (ReportHeaderName.Contains(":") = True) Or (ReportHeaderName.Contains(ControlChars.Quote) = True) Then
+            If (ReportHeaderName.Contains("/") = True) Or (ReportHeaderName.Contains("\") = True) Or (ReportHeaderName.Contains("|") = True) Or (ReportHeaderName.Contains("<") = True) Or (ReportHeaderName.Contains(">") = True) Or (ReportHeaderName.Contains("*") = True) Or (ReportHeaderName.Contains("?") = True) Or (ReportHeaderName.Contains(":") = True) Or (ReportHeaderName.Contains(ControlChars.Quote) = True) Then
                 ReportHeaderName = ReportHeaderName.Replace("/", "_")
                 ReportHeaderName = ReportHeaderName.Replace("\", "_")
                 ReportHeaderName = ReportHeaderName.Replace("|", "_")
-                ReportHeaderName = ReportHeaderName.Replace("<>", "_")
+                ReportHeaderName = ReportHeaderName.Replace("<", "_")
+                ReportHeaderName = ReportHeaderName.Replace(">", "_")
                 ReportHeaderName = ReportHeaderName.Replace("*", "_")
                 ReportHeaderName = ReportHeaderName.Replace("?", "_")
                 ReportHeaderName = ReportHeaderName.Replace(":", "_")
@@ -272,12 +277,14 @@ Partial Module DomainTreeHelpers
             End If
 
             ' The caller's table is sent as given; no columns are renamed in this path.
+            LockWindowUpdate(0)
             Dim intResp As Integer = mailer.ShowEmailDialog(DtResultTable)
             If intResp = Pelvera.DirectoryServices.EMailStaus.Success Or intResp = Pelvera.DirectoryServices.EMailStaus.Cancel Then
                 If Not String.IsNullOrEmpty(mailer.FromAddress) Then
                     Call StoreConfigSettings(mailer.SMTPServerName, mailer.FromAddress)
                 End If
             End If
+            If intResp = Pelvera.DirectoryServices.EMailStaus.Success Then blnSuccess = True
 
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "EmailReportViewerDataExForPermissionData")

@@ -273,13 +273,13 @@ Partial Friend Module DomainTreeHelpers
                 End If
 
             End If
-            ' Only the pair "<>" is matched, not "<" or ">" on its own. For example, "A/B:C"
-            ' becomes "A_B_C".
-            If strReportcaption.Contains("/") Or strReportcaption.Contains("\") Or strReportcaption.Contains("|") Or strReportcaption.Contains("<>") Or strReportcaption.Contains("*") Or strReportcaption.Contains("?") Or strReportcaption.Contains(":") Or strReportcaption.Contains("""") Then
+            ' For example, "A/B:C" becomes "A_B_C".
+            If strReportcaption.Contains("/") Or strReportcaption.Contains("\") Or strReportcaption.Contains("|") Or strReportcaption.Contains("<") Or strReportcaption.Contains(">") Or strReportcaption.Contains("*") Or strReportcaption.Contains("?") Or strReportcaption.Contains(":") Or strReportcaption.Contains("""") Then
                 strReportcaption = strReportcaption.Replace("/", "_")
                 strReportcaption = strReportcaption.Replace("\", "_")
                 strReportcaption = strReportcaption.Replace("|", "_")
-                strReportcaption = strReportcaption.Replace("<>", "_")
+                strReportcaption = strReportcaption.Replace("<", "_")
+                strReportcaption = strReportcaption.Replace(">", "_")
                 strReportcaption = strReportcaption.Replace("*", "_")
                 strReportcaption = strReportcaption.Replace("?", "_")
                 strReportcaption = strReportcaption.Replace(":", "_")
