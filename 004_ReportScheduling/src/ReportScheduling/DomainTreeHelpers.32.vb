@@ -67,7 +67,7 @@ ExitGetRecordCount:
                 CloseDBConnectionEx(objADOConnectionObject)
             End If
         End If
-        If Not objADOConnectionObject Is Nothing Then
+        If Not objADORecordsetObject Is Nothing Then
             If ADConnectionManager.BackEndDatabase = 0 Then
                 CloseRecordset(objADORecordsetObject, True)
             Else
@@ -211,6 +211,8 @@ ErrGetRecordCount:
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "SaveAccountsListForScanProfilePowerExport")
+        Finally
+            CloseReportDbObjects(objADOConnection, objADORecordSet, True, True)
         End Try
     End Sub
     Private Function ResetRowColors(ByVal dgGrid As DataGridView) As Boolean
