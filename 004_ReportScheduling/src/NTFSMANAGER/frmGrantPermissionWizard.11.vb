@@ -137,9 +137,8 @@ Partial Public Class frmGrantPermissionWizard
     ''' </summary>
     Public Sub SaveAccountsListForScanProfileSQLSearch(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
 
-        ' Errors are not reported here; each failing statement is skipped and execution goes on. A
-        ' row can therefore be saved with some fields unset, and nothing is logged.
-        On Error Resume Next
+        ' A failing statement is logged and stops the save; rows added before it remain saved.
+        On Error GoTo ErrHandler
 
         Dim iCount As Integer
         Dim strServerName As String
@@ -158,7 +157,7 @@ Partial Public Class frmGrantPermissionWizard
                     ' The server comes from each row's second column Tag, not from a parameter, so
                     ' every account can carry its own server. A leading "\\" is dropped, so
                     ' "\\FS01" is stored as "FS01". A Tag without that prefix is stored as it is.
-                    strServerName = objListView.Items.Item(iCount).SubItems.Item(1).Tag
+                    If objListView.Items.Item(iCount).SubItems.Count > 1 Then strServerName = objListView.Items.Item(iCount).SubItems.Item(1).Tag
                     If Not String.IsNullOrEmpty(strServerName) Then
                         If strServerName.StartsWith("\\") Then
                             strServerName = strServerName.Remove(0, 2)
@@ -174,6 +173,10 @@ Partial Public Class frmGrantPermissionWizard
             mGlob.CloseDBConnectionEx(objConnection)
         End If
         objRS = Nothing
+        Exit Sub
+ErrHandler:
+        NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveAccountsListForScanProfileSQLSearch")
+        CloseObjectsQuietly(objRS, objConnection, False)
     End Sub
 
     ''' <summary>
@@ -281,7 +284,7 @@ Partial Public Class frmGrantPermissionWizard
     ''' </summary>
     Public Sub SaveAccountsListForScanProfileGrant(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
 
-        On Error Resume Next
+        On Error GoTo ErrHandler
 
         Dim iCount As Integer
         Dim strServerName As String
@@ -303,7 +306,7 @@ Partial Public Class frmGrantPermissionWizard
                     strServerName = String.Empty
                     ' Each row takes its server from its own second column Tag, and a leading "\\"
                     ' is removed below.
-                    strServerName = objListView.Items.Item(iCount).SubItems.Item(1).Tag
+                    If objListView.Items.Item(iCount).SubItems.Count > 1 Then strServerName = objListView.Items.Item(iCount).SubItems.Item(1).Tag
 
                     If Not String.IsNullOrEmpty(strServerName) Then
                         If strServerName.StartsWith("\\") Then
@@ -319,6 +322,10 @@ Partial Public Class frmGrantPermissionWizard
             End If
             mGlob.CloseConnection(objConnection)
         End If
+        Exit Sub
+ErrHandler:
+        NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveAccountsListForScanProfileGrant")
+        CloseObjectsQuietly(objRS, objConnection, True)
     End Sub
 
     ''' <summary>
@@ -327,7 +334,7 @@ Partial Public Class frmGrantPermissionWizard
     ''' </summary>
     Public Sub SaveAccountsListForScanProfileSQLGrant(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
 
-        On Error Resume Next
+        On Error GoTo ErrHandler
 
         Dim iCount As Integer
         Dim strServerName As String
@@ -345,7 +352,7 @@ Partial Public Class frmGrantPermissionWizard
                     strServerName = String.Empty
                     ' Each row takes its server from its own second column Tag, and a leading "\\"
                     ' is removed below.
-                    strServerName = objListView.Items.Item(iCount).SubItems.Item(1).Tag
+                    If objListView.Items.Item(iCount).SubItems.Count > 1 Then strServerName = objListView.Items.Item(iCount).SubItems.Item(1).Tag
                     If Not String.IsNullOrEmpty(strServerName) Then
                         If strServerName.StartsWith("\\") Then
                             strServerName = strServerName.Remove(0, 2)
@@ -361,6 +368,10 @@ Partial Public Class frmGrantPermissionWizard
             mGlob.CloseDBConnectionEx(objConnection)
         End If
         objRS = Nothing
+        Exit Sub
+ErrHandler:
+        NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveAccountsListForScanProfileSQLGrant")
+        CloseObjectsQuietly(objRS, objConnection, False)
     End Sub
 
 End Class

@@ -82,10 +82,8 @@ Partial Public Class frmPowerSearchWizard
     'Save the listview values for Scan profile Permissions Report
     Public Sub SaveAccountsListForScanProfileSQLSearch(ByRef objListView As ListView, ByVal strTaskName As String, _
                                     ByVal strReportID As String, ByVal strDBName As String)
-        ' Errors are neither raised nor logged here. A failing statement is skipped and the next
-        ' one runs, so the loop keeps going past a bad row and the caller cannot tell that the
-        ' save failed.
-        On Error Resume Next
+        ' A failing statement is logged and stops the save; rows added before it remain saved.
+        On Error GoTo ErrHandler
 
         Dim objADOCmd As Object = Nothing
         Dim objADORs As Object = Nothing
@@ -110,12 +108,10 @@ Partial Public Class frmPowerSearchWizard
                         objADORs("TaskName").Value = strTaskName
                     End If
 
-                    ' Reset for each row. Under On Error Resume Next a failed read of
-                    ' SubItems(1).Tag (for example, an item with no second column) skips the
-                    ' assignment, so without this reset the previous row's host would be saved
-                    ' again.
+                    ' Reset for each row, so an item with no second column is saved with an
+                    ' empty host rather than the previous row's.
                     strHostName = String.Empty
-                    strHostName = objListView.Items(i).SubItems(1).Tag
+                    If objListView.Items(i).SubItems.Count > 1 Then strHostName = objListView.Items(i).SubItems(1).Tag
 
                     ' The null or empty check has to come first because StartsWith would fail on
                     ' Nothing. A UNC prefix is stripped, so "\\HOST01" is stored as "HOST01".
@@ -145,6 +141,11 @@ Partial Public Class frmPowerSearchWizard
         ' method closes nothing.
         objADORs = Nothing
 
+        Exit Sub
+ErrHandler:
+        NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "SaveAccountsListForScanProfileSQLSearch")
+        Call mGlob.CloseRecordsetEx(objADORs)
+        Call mGlob.CloseDBConnectionEx(objADOCmd)
     End Sub
 
 #End Region

@@ -16,9 +16,8 @@ Partial Public Class frmPowerSearchWizard
 
     Public Sub SaveAccountsListForScanProfileSearch(ByRef objListView As ListView, ByVal strTaskName As String,
                                                    ByVal strReportID As String, ByVal strDBName As String)
-        ' From here on, a failing step is skipped and execution continues. A row that fails to
-        ' save does not stop the rest, and nothing is reported.
-        On Error Resume Next
+        ' A failing step is logged and stops the save; rows added before it remain saved.
+        On Error GoTo ErrHandler
         Dim intIndex As Integer
         Dim g_ADOGenForTree As Object = Nothing
         Dim g_ADOConnForTree As Object = Nothing
@@ -43,9 +42,10 @@ Partial Public Class frmPowerSearchWizard
                         g_ADOGenForTree("TaskName").Value = strTaskName
                     End If
                     Dim strAccountName As String = String.Empty
-                    ' Each list item needs a second subitem whose Tag holds the server name. A
-                    ' leading "\\" is dropped, so "\\FS01" is stored as "FS01".
-                    strAccountName = objListView.Items(intIndex).SubItems(1).Tag
+                    ' The server name is the Tag of the second subitem; an item without one is
+                    ' saved with an empty server. A leading "\\" is dropped, so "\\FS01" is stored
+                    ' as "FS01".
+                    If objListView.Items(intIndex).SubItems.Count > 1 Then strAccountName = objListView.Items(intIndex).SubItems(1).Tag
                     If Not String.IsNullOrEmpty(strAccountName) Then
                         If strAccountName.StartsWith("\\") Then
                             strAccountName = strAccountName.Remove(0, 2)
@@ -60,6 +60,11 @@ Partial Public Class frmPowerSearchWizard
             End If
             Call mGlob.CloseConnection(g_ADOConnForTree)
         End If
+        Exit Sub
+ErrHandler:
+        NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "SaveAccountsListForScanProfileSearch")
+        Call mGlob.CloseRecordset(g_ADOGenForTree, True)
+        Call mGlob.CloseConnection(g_ADOConnForTree)
     End Sub
 
     Private Sub SaveEnumTypeHosts(ByVal strTaskName As String, ByRef objType As String,

@@ -99,14 +99,14 @@ ErrGetRecordCount:
         Return blnReturn
     End Function
     Public Sub SaveAccountsListForScanProfile(ByRef objListView As ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
-        On Error Resume Next
-        Dim intCounter As Short
+        On Error GoTo ErrHandler
+        Dim intCounter As Integer
         Dim objADOConnection As Object = Nothing
         Dim objADORecordSet As Object = Nothing
 
         ' Deleting the existing rows for this ReportID first makes the save a replace, so saving
-        ' again does not duplicate accounts. Under On Error Resume Next, a failure in any step is
-        ' skipped silently and the following steps still run.
+        ' again does not duplicate accounts. A failed step is logged and stops the save; rows added
+        ' before it remain saved.
         Zap("tblAccountsList", strDBName, "[ReportID] = " & Quotes(strReportID))
         objADOConnection = CreateObject("ADODB.Connection")
 
@@ -117,7 +117,6 @@ ErrGetRecordCount:
             ' the table's columns.
             If OpenRecordSet(objADORecordSet, "Select * from [tblAccountsList] where 1=2", objADOConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic) = True Then
                 Dim strAccountName As String
-                ' The counter is a Short, so the index range is limited to 32767.
                 For intCounter = 0 To objListView.Items.Count - 1
                     objADORecordSet.AddNew()
                     ' A blank or whitespace-only task name leaves TaskName unassigned on the new
@@ -128,7 +127,7 @@ ErrGetRecordCount:
                     strAccountName = String.Empty
                     ' This variant reads the server from the Tag of the second subitem. The
                     ' PowerExport variant reads the item's own Tag.
-                    strAccountName = objListView.Items(intCounter).SubItems(1).Tag
+                    If objListView.Items(intCounter).SubItems.Count > 1 Then strAccountName = objListView.Items(intCounter).SubItems(1).Tag
                     If Not String.IsNullOrEmpty(strAccountName) Then
                         ' Only one leading pair of backslashes is removed, so "\\FS01" becomes
                         ' "FS01".
@@ -147,10 +146,15 @@ ErrGetRecordCount:
             End If
             CloseConnection(objADOConnection)
         End If
+        Exit Sub
+ErrHandler:
+        WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "SaveAccountsListForScanProfile")
+        CloseRecordset(objADORecordSet, True)
+        CloseConnection(objADOConnection)
     End Sub
     Public Sub SaveAccountsListForScanProfilePowerExport(ByRef objListView As ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String, ByVal strResName As String)
         Dim blnSuccess As Boolean = False
-        Dim intCounter As Short
+        Dim intCounter As Integer
         Dim objADOConnection As Object = Nothing
         Dim objADORecordSet As Object = Nothing
         Dim blnIsOpen As Boolean = False

@@ -217,7 +217,7 @@ ErrHandler:
     ''' </summary>
     ''' -----------------------------------------------------------------------------
     Public Sub SaveAccountsListSQL(ByRef objListView As ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
-        Dim _IntCnt As Short
+        Dim _IntCnt As Integer
         Dim objRecordset As Object = Nothing
         Dim _ObjConn As Object = Nothing
         Dim strTemp As String = String.Empty
@@ -231,7 +231,6 @@ ErrHandler:
                 ' 1=2 returns no rows. The recordset is opened only so that AddNew has the table's
                 ' columns.
                 If (OpenRecordsetEx(_ObjConn, objRecordset, "Select * from [BRtblAccountsList] where 1=2")) Then
-                    ' The counter is Short, so a list with more than 32767 items overflows.
                     For _IntCnt = 0 To objListView.Items.Count - 1
                         objRecordset.AddNew()
                         ' TaskName is left unset when the name is blank or only whitespace.
@@ -263,10 +262,9 @@ ErrHandler:
     ''' </summary>
     ''' -----------------------------------------------------------------------------
     Public Sub SaveAccountsListForScanProfileSQL(ByRef objListView As ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
-        ' Any failed statement is skipped without logging, so a row can be saved with some fields
-        ' missing.
-        On Error Resume Next
-        Dim _IntCnt As Short
+        ' A failed statement is logged and stops the save; rows added before it remain saved.
+        On Error GoTo ErrHandler
+        Dim _IntCnt As Integer
         Dim objRecordset As Object = Nothing
         Dim _ObjConn As Object = Nothing
 
@@ -280,8 +278,9 @@ ErrHandler:
                         objRecordset("TaskName").Value = strTaskName
                     End If
                     Dim strServerName As String = String.Empty
-                    ' Each item needs a second subitem. An empty Tag gives an empty server name.
-                    strServerName = CStr(objListView.Items(_IntCnt).SubItems(1).Tag)
+                    ' An item without a second subitem, or with an empty Tag, gives an empty server
+                    ' name.
+                    If objListView.Items(_IntCnt).SubItems.Count > 1 Then strServerName = CStr(objListView.Items(_IntCnt).SubItems(1).Tag)
                     If Not String.IsNullOrEmpty(strServerName) Then
                         ' A leading UNC prefix is removed, so "\\SRV01" is stored as "SRV01".
                         If strServerName.StartsWith("\\") Then
@@ -298,6 +297,11 @@ ErrHandler:
             CloseDBConnectionEx(_ObjConn)
         End If
         objRecordset = Nothing
+        Exit Sub
+ErrHandler:
+        NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "SaveAccountsListForScanProfileSQL")
+        CloseRecordsetEx(objRecordset)
+        CloseDBConnectionEx(_ObjConn)
     End Sub
 
 #End Region
