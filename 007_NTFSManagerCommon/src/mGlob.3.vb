@@ -353,8 +353,8 @@ errhappened:
         GetSQLRecordSet = False
         Try
             If OpenDBConnectionEx(objCnSRC, strSQLDatabaseName) Then
-                OpenRecordsetEx(objCnSRC, objSQLRS, strQuery)
-                GetSQLRecordSet = True
+                GetSQLRecordSet = OpenRecordsetEx(objCnSRC, objSQLRS, strQuery)
+                If Not GetSQLRecordSet Then CloseDBConnectionEx(objCnSRC)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetSQLRecordSet")

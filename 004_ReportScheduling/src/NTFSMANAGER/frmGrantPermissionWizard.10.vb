@@ -412,10 +412,6 @@ Partial Public Class frmGrantPermissionWizard
         ' name itself is not checked.
         If (Not mGlob.ISEmpty(strDBFullPath) And Not mGlob.ISEmpty(strReportID)) Then
 
-            ' The delete runs before the connection opens, so a failed open still leaves the task
-            ' with no options row.
-            Call mGlob.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
-
             If mGlob.OpenDBConnectionEx(cn, strDBFullPath) Then
 
                 If (mGlob.OpenRecordsetEx(cn, rs, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE 1=2")) Then
@@ -435,6 +431,9 @@ Partial Public Class frmGrantPermissionWizard
                     rs("Include Files").Value = mStrIncludeFiles
                     rs("Show Exact Permissions").Value = ExactPermissions
 
+                    ' The task's old row is deleted only now, when the new one is ready to be
+                    ' written.
+                    Call mGlob.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
                     rs.Update()
 
                     mGlob.CloseRecordsetEx(rs)

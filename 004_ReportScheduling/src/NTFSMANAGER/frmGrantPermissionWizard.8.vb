@@ -296,15 +296,11 @@ Partial Public Class frmGrantPermissionWizard
         If mGlob.ISEmpty(strReportID) Then Exit Sub
 
         If ADConnectionManager.BackEndDatabase = 0 Then
-            ' The delete runs before the connection is opened. If opening fails, the task's
-            ' previous options are removed and none are written.
-            Call mGlob.Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
             objConn = CreateObject("ADODB.Connection")
             blnOK = mGlob.OpenConnection(objConn, strDBFullPath)
         Else
             ' On the non-zero backend the table name uses the fixed "PowerSearch" prefix, not a
             ' caller-supplied one.
-            Call mGlob.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
             blnOK = mGlob.OpenDBConnectionEx(objConn, strDBFullPath)
         End If
 
@@ -329,6 +325,12 @@ Partial Public Class frmGrantPermissionWizard
                 objRS("Hide Identical Permissions").Value = strHideIdenticalPermissions
                 objRS("Include Files").Value = strIncludeFiles
                 objRS("Show Exact Permissions").Value = strShowExactPermissions
+                ' The task's old row is deleted only now, when the new one is ready to be written.
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    Call mGlob.Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
+                Else
+                    Call mGlob.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
+                End If
                 objRS.Update()
 
                 If ADConnectionManager.BackEndDatabase = 0 Then

@@ -13,9 +13,9 @@ Partial Public Class frmPowerSearchWizard
 
     ''' <summary>
     ''' Stores one row of report-level options for a task. The task's existing rows are deleted
-    ''' first, so each call replaces the saved options rather than adding to them. If strDBFullPath
-    ''' or strReportID is empty, nothing is deleted or written. The ByRef flags are only read here
-    ''' and are never changed.
+    ''' just before the new row is written, so each call replaces the saved options rather than
+    ''' adding to them. If strDBFullPath or strReportID is empty, nothing is deleted or written. The
+    ''' ByRef flags are only read here and are never changed.
     ''' </summary>
     Public Sub SaveFolderPermBuiltinReportLevelOptionsForSearch(ByVal strTaskName As String, ByVal strDBFullPath As String, ByVal strReportID As String, ByRef blnHideIdenticalPermissions As Boolean, ByRef blnIncludeFiles As Boolean, ByRef blnExactPermissions As Boolean)
         Dim L_objRS As Object = Nothing
@@ -28,16 +28,11 @@ Partial Public Class frmPowerSearchWizard
         On Error GoTo ErrHandler
         If Not mGlob.ISEmpty(strDBFullPath) And Not mGlob.ISEmpty(strReportID) Then
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                ' The delete runs on its own before the connection is opened. If opening the
-                ' connection or the recordset fails afterwards, the old row is already gone and no
-                ' new row is written.
-                Call mGlob.Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
                 L_objConn = CreateObject("ADODB.Connection")
                 L_blnOpen = mGlob.OpenConnection(L_objConn, strDBFullPath)
             Else
                 ' Any backend other than Access takes this branch. It uses the
                 ' PowerSearch-prefixed table through the SQL helpers.
-                Call mGlob.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
                 L_blnOpen = mGlob.OpenDBConnectionEx(L_objConn, strDBFullPath)
             End If
             If L_blnOpen = True Then
@@ -61,6 +56,13 @@ Partial Public Class frmPowerSearchWizard
                     L_objRS("Hide Identical Permissions").Value = L_blnHideIdenticalPermissions
                     L_objRS("Include Files").Value = L_blnIncludeFiles
                     L_objRS("Show Exact Permissions").Value = L_blnShowExactPermissions
+                    ' The task's old row is deleted only now, when the new one is ready to be
+                    ' written.
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                        Call mGlob.Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
+                    Else
+                        Call mGlob.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
+                    End If
                     L_objRS.Update()
                     ' After this close, L_objRS is still not Nothing, so CleanUp closes it a
                     ' second time. The close helpers must therefore accept an object that is

@@ -218,7 +218,6 @@ Partial Public Class frmPowerSearchWizard
         Dim objRecordsetDB As Object = Nothing
         ' When the path or the report ID is empty, nothing is deleted and nothing is written.
         If Not ISEmpty(strDBFullPath) And Not ISEmpty(strReportID) Then
-            ZapSQLTable("[" & "PowerSearch" & "tblFolderPermReportLevelOptions" & "]", strDBFullPath, "[TaskName] = " & Quotes(strTaskName))
             If OpenDBConnectionEx(objConnection, strDBFullPath) Then
                 If OpenRecordsetEx(objConnection, objRecordsetDB, "SELECT * FROM [" & "PowerSearch" & "tblFolderPermReportLevelOptions" & "] WHERE 1=2") = True Then
                     ' Uses the same "Y"/"N" text encoding as the other saved option tables.
@@ -231,6 +230,9 @@ Partial Public Class frmPowerSearchWizard
                     objRecordsetDB.Fields("Hide Identical Permissions").Value = strHideIdenticalPermissions
                     objRecordsetDB.Fields("Include Files").Value = strIncludeFiles
                     objRecordsetDB.Fields("Show Exact Permissions").Value = strExactPermissions
+                    ' The task's old row is deleted only now, when the new one is ready to be
+                    ' written.
+                    ZapSQLTable("[" & "PowerSearch" & "tblFolderPermReportLevelOptions" & "]", strDBFullPath, "[TaskName] = " & Quotes(strTaskName))
                     objRecordsetDB.Update()
                     CloseRecordsetEx(objRecordsetDB)
                 End If

@@ -214,7 +214,6 @@ Partial Public Class frmRevokePermissionWizard
         ' Nothing is written if either the database path or the report ID is empty. Only the SQL
         ' Server table and calls are used here, whatever back end is selected.
         If Not (ISEmpty(strDBFullPath)) And Not (ISEmpty(strReportID)) Then
-            ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & Quotes(strTaskName))
             If OpenDBConnectionEx(dbHostingreport, strDBFullPath) Then
                 If OpenRecordsetEx(dbHostingreport, rstADHostingreport, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE 1=2") Then
                     ' The ByRef flags are only read here, never changed, so the caller's values
@@ -228,6 +227,9 @@ Partial Public Class frmRevokePermissionWizard
                     rstADHostingreport("Hide Identical Permissions").Value = bFolderPermExceptionReportHideIdenticalPermissions
                     rstADHostingreport("Include Files").Value = strIncludeFiles
                     rstADHostingreport("Show Exact Permissions").Value = strbFolderPermExceptionReportExactPermissions
+                    ' The task's old row is deleted only now, when the new one is ready to be
+                    ' written.
+                    ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & Quotes(strTaskName))
                     rstADHostingreport.Update()
                     CloseRecordsetEx(rstADHostingreport)
                 End If

@@ -142,13 +142,9 @@ Partial Public Class frmRevokePermissionWizard
         Dim strExactPermissions As String
         If mGlob.ISEmpty(strDBFullPath) = False And mGlob.ISEmpty(strReportID) = False Then
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                ' The task's old options row is deleted first, so only one row per task remains
-                ' after the insert.
-                mGlob.Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
                 conDB = CreateObject("ADODB.Connection")
                 blnConnection = mGlob.OpenConnection(conDB, strDBFullPath)
             Else
-                mGlob.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
                 blnConnection = mGlob.OpenDBConnectionEx(conDB, strDBFullPath)
             End If
             If blnConnection = True Then
@@ -169,6 +165,13 @@ Partial Public Class frmRevokePermissionWizard
                     rsDB.Fields("Hide Identical Permissions").Value = strHideIdenticalPermissions
                     rsDB.Fields("Include Files").Value = strIncludeFiles
                     rsDB.Fields("Show Exact Permissions").Value = strExactPermissions
+                    ' The task's old options row is deleted only now, when the new one is ready to
+                    ' be written, so only one row per task remains after the insert.
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                        mGlob.Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
+                    Else
+                        mGlob.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
+                    End If
                     rsDB.Update()
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(rsDB, True)

@@ -19,9 +19,6 @@ Partial Module DomainTreeHelpers
         Dim strIncludeSID As String = String.Empty
 
         If Not ISEmpty(strDBFullPath) And Not ISEmpty(strReportID) Then
-            'Delete Existing
-            ZapSQLTable("[BRtblFolderPermReportLevelOptions]", strDBFullPath, "[ReportID] = " & Quotes(strReportID))
-
             If OpenDBConnectionEx(conADO1, strDBFullPath) Then
                 'Fix for 413 Code Review: Query formation crashes if the value contains single/double quotes like reports saved with name as AD's and NTFS's
                 If OpenRecordsetEx(conADO1, rs1, "SELECT * FROM [BRtblFolderPermReportLevelOptions] WHERE 1=2") Then
@@ -35,6 +32,8 @@ Partial Module DomainTreeHelpers
                     rs1("Hide Identical Permissions").Value = strHide
                     rs1("Include Membership").Value = strIncludeMemberShip
                     rs1("Include SID").Value = strIncludeSID
+                    'Delete Existing
+                    ZapSQLTable("[BRtblFolderPermReportLevelOptions]", strDBFullPath, "[ReportID] = " & Quotes(strReportID))
                     rs1.Update()
                     CloseRecordsetEx(rs1)
                 End If
@@ -101,11 +100,13 @@ ErrCode:
         ' Fix for ETA-1046 
         Try
 
-            ' True means only that the connection opened. A failure to open the recordset is only
-            ' logged.
+            ' True means that both the connection and the recordset opened. If the recordset
+            ' fails to open, the connection is closed and False is returned.
             If (OpenDBConnectionEx(objCnSRC, strSQLDatabaseName)) Then
-                OpenRecordsetEx(objCnSRC, objSQLRS, strQuery)
-                GetSQLRecordSet = True
+                GetSQLRecordSet = OpenRecordsetEx(objCnSRC, objSQLRS, strQuery)
+                If Not GetSQLRecordSet Then
+                    CloseDBConnectionEx(objCnSRC)
+                End If
             End If
 
         Catch ex As Exception
