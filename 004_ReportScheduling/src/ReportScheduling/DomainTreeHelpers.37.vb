@@ -164,6 +164,7 @@ Namespace ReportScheduling
                                     Quotes(oRS("Profile Type").value) & ")")
                                 oRS.MoveNext()
                             Loop
+                            oRS.Close()
                         End If
                     End If
 
