@@ -77,6 +77,7 @@ Partial Module DomainTreeHelpers
             ' description are logged. The grant and revoke loaders log under the same procedure
             ' name.
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "LoadSavedSearchReports")
+            CloseReportDbObjects(objCon, rs, isConOpen, Flag)
         End Try
         Return ndic
     End Function
@@ -148,6 +149,7 @@ Partial Module DomainTreeHelpers
             ' Logged under the same procedure name as the grant loader, so the two cannot be told
             ' apart in the log.
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "LoadSavedSearchReports")
+            CloseReportDbObjects(objCon, rs, isConOpen, Flag)
         End Try
         Return ndic
     End Function
@@ -330,7 +332,7 @@ Partial Module DomainTreeHelpers
                             ' Each row overwrites lstItem, so the policy from the last row read is
                             ' returned.
                             policy = (rs("Selected Policy").value).ToString
-                            If Not IsDBNull(policy) Then
+                            If Not IsDBNull(rs("Selected Policy").value) Then
                                 lstItem = policy
                             End If
                             rs.Movenext

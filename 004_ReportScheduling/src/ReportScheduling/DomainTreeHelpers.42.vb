@@ -54,10 +54,7 @@ Partial Module DomainTreeHelpers
                         Do While Not mBEDataReader.Eof
                             'Write retreived data 
                             Dim lstSelectedCAP As String = mBEDataReader("Selected Policy").value.ToString()
-                            If Not IsDBNull(lstSelectedCAP) Then 'Because Name is a String
-                                ' A NULL column reaches here as an empty string, because
-                                ' DBNull.ToString returns one, and it is stored like any other
-                                ' value.
+                            If Not IsDBNull(mBEDataReader("Selected Policy").value) Then
                                 lstItem = lstSelectedCAP
                             End If
                             mBEDataReader.Movenext()
