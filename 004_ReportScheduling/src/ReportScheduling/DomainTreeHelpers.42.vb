@@ -251,9 +251,7 @@ Partial Module DomainTreeHelpers
                         Do While Not mBEDataReader.Eof
 
                             'Write retreived data 
-                            If Not IsDBNull(mBEDataReader("Folder Path").value.ToString()) Then 'Because Name is a String
-                                ' A NULL path reaches here as an empty string and is added to the
-                                ' list.
+                            If Not IsDBNull(mBEDataReader("Folder Path").value) Then
                                 lstItems.Add(mBEDataReader("Folder Path").value.ToString())
                             End If
 
@@ -329,7 +327,7 @@ Partial Module DomainTreeHelpers
                         Do While Not mBEDataReader.Eof
 
                             'Write retreived data 
-                            If Not IsDBNull(mBEDataReader("Folder Path").value.ToString()) Then 'Because Name is a String
+                            If Not IsDBNull(mBEDataReader("Folder Path").value) Then
                                 lstItems.Add(mBEDataReader("Folder Path").value.ToString())
                             End If
 
@@ -399,7 +397,7 @@ Partial Module DomainTreeHelpers
                         Do While Not mBEDataReader.Eof
 
                             'Write retreived data 
-                            If Not IsDBNull(mBEDataReader("Folder Path").value.ToString()) Then 'Because Name is a String
+                            If Not IsDBNull(mBEDataReader("Folder Path").value) Then
                                 ' Duplicate paths are kept, and rows are added in the order the
                                 ' backend returns them.
                                 lstItems.Add(mBEDataReader("Folder Path").value.ToString())

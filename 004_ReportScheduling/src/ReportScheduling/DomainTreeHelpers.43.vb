@@ -41,7 +41,7 @@ Partial Module DomainTreeHelpers
 
                     If Err.Number = 0 Then
                         Do While Not Rs.Eof
-                            If IsDBNull(Rs("Folder Path").value.ToString) = False Then lstItems.Add(Rs("Folder Path").value.ToString)
+                            If IsDBNull(Rs("Folder Path").value) = False Then lstItems.Add(Rs("Folder Path").value.ToString)
                             Rs.Movenext()
                         Loop
                     End If
@@ -136,6 +136,7 @@ Partial Module DomainTreeHelpers
             ' Logged under the name given here. The caller still receives the list, holding
             ' whatever was read before the error.
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetSelectedAccountsForSearch")
+            CloseReportDbObjects(Con, Rs, Ret, RetfillPolicy)
         End Try
         Return lstSelectedAccounts
     End Function
@@ -199,6 +200,7 @@ Partial Module DomainTreeHelpers
         Catch ex As Exception
             ' The caller still receives the list, holding whatever was read before the error.
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetSelectedAccountsForSearch")
+            CloseReportDbObjects(Con, Rs, Ret, RetfillPolicy)
         End Try
         Return lstSelectedAccounts
     End Function
@@ -372,7 +374,7 @@ Partial Module DomainTreeHelpers
                 End If
                 If RetfillPolicy Then
                     Do While Not Rs.Eof
-                        If IsDBNull(Rs("Name").value.ToString) = False Then
+                        If IsDBNull(Rs("Name").value) = False Then
                             strPermision = Rs("Name").value.ToString
                             ' Duplicates are skipped, both within the rows and against entries
                             ' already in the caller's list. String comparison here is ordinal and

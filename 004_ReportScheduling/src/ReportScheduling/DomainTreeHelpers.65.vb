@@ -40,7 +40,7 @@ Namespace ReportScheduling
                     If rst Then
                         If Err.Number = 0 Then
                             Do Until objRs.Eof
-                                If Not IsDBNull(objRs("Folder Path").value.ToString()) Then
+                                If Not IsDBNull(objRs("Folder Path").value) Then
                                     lstItems.Add(objRs("Folder Path").value.ToString)
                                 End If
                                 objRs.Movenext()
