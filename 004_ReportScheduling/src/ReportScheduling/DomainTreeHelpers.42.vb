@@ -119,7 +119,7 @@ Partial Module DomainTreeHelpers
                         Do While Not mBEDataReader.Eof
                             'Write retreived data 
                             Dim lstItems As String = mBEDataReader("Name").value.ToString()
-                            If Not IsDBNull(lstItems) Then 'Because Name is a String
+                            If Not IsDBNull(mBEDataReader("Name").value) Then
                                 lstItem = lstItems
                             End If
                             mBEDataReader.Movenext()
@@ -184,7 +184,7 @@ Partial Module DomainTreeHelpers
                         Do While Not mBEDataReader.Eof
                             'Write retreived data 
                             Dim lstItems As String = mBEDataReader("Name").value.ToString()
-                            If Not IsDBNull(lstItems) Then 'Because Name is a String
+                            If Not IsDBNull(mBEDataReader("Name").value) Then
                                 If Not lstItem.Contains(lstItems) Then
                                     lstItem.Add(lstItems)
                                 End If

@@ -45,7 +45,7 @@ Namespace ReportScheduling
                     End If
                     If blnOpenExec = True Then
                         Do While Not objRs.Eof
-                            If IsDBNull(objRs("Name").Value.ToString) = False Then
+                            If IsDBNull(objRs("Name").Value) = False Then
                                 strOldPerm = objRs("Name").Value.ToString
                                 ' Contains scans the whole list, so each row costs time in
                                 ' proportion to the list's length.
@@ -137,6 +137,7 @@ Namespace ReportScheduling
 
             Catch ex As Exception
                 WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetReportDetailsforRevokeCAP")
+                CloseReportDbObjects(objConn, objRs, blnResult, blnOpenExec)
             End Try
 
         End Sub
@@ -199,6 +200,7 @@ Namespace ReportScheduling
 
             Catch ex As Exception
                 WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetReportDetailsforApplyCAP")
+                CloseReportDbObjects(objConn, objRs, blnResult, blnOpenExec)
             End Try
 
         End Sub
@@ -268,6 +270,7 @@ Namespace ReportScheduling
                 ' Grant and revoke both log under the name GetReportDetails, so a log entry does
                 ' not tell which of the two failed.
                 WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetReportDetails")
+                CloseReportDbObjects(objConn, objRs, blnResult, blnOpenExec)
             End Try
         End Sub
 
@@ -336,6 +339,7 @@ Namespace ReportScheduling
                 ' Grant and revoke both log under the name GetReportDetails, so a log entry does
                 ' not tell which of the two failed.
                 WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetReportDetails")
+                CloseReportDbObjects(objConn, objRs, blnResult, blnOpenExec)
             End Try
         End Sub
 
@@ -371,9 +375,9 @@ Namespace ReportScheduling
                         If Err.Number = 0 Then
                             Do While Not objRs.Eof
                                 ' The value is converted to a string once, and that string is used
-                                ' for both the check and the add.
+                                ' for both the Contains check and the add.
                                 strOldPerm = objRs("Name").Value.ToString
-                                If IsDBNull(strOldPerm) = False Then
+                                If IsDBNull(objRs("Name").Value) = False Then
                                     If Not lstItems.Contains(strOldPerm) Then
                                         lstItems.Add(strOldPerm)
                                     End If
@@ -396,6 +400,23 @@ Namespace ReportScheduling
             Catch ex As Exception
                 WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetSelectedAceList")
             End Try
+        End Sub
+
+        Private Sub CloseReportDbObjects(ByRef objConn As Object, ByRef objRs As Object, ByVal blnResult As Boolean, ByVal blnOpenExec As Boolean)
+            If blnOpenExec = True Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    CloseRecordset(objRs, True) 'CloseRecordset
+                Else
+                    CloseRecordsetEx(objRs)
+                End If
+            End If
+            If blnResult = True Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    CloseConnection(objConn) 'Close connection 
+                Else
+                    CloseDBConnectionEx(objConn) 'Close connection 
+                End If
+            End If
         End Sub
 
 #End Region

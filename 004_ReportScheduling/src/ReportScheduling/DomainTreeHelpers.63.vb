@@ -237,6 +237,7 @@ Partial Module DomainTreeHelpers
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetReportDetails")
+            CloseReportDbObjects(AdoCnSearchReport, AdoRsSearchReport, blnOpenConnection, blnRecordOpen)
         End Try
     End Sub
 
