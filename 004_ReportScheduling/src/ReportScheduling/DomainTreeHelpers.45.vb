@@ -223,6 +223,7 @@ Partial Friend Module DomainTreeHelpers
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetReportDetails")
+            CloseReportDbObjects(objConnection, objReports, blnOpened, blnObjRecOpen)
         End Try
     End Sub
 
@@ -256,7 +257,7 @@ Partial Friend Module DomainTreeHelpers
                             ' n+1 slots: indexes 0 to n-1 take the folder paths and the last is
                             ' left Nothing. For example, 3 rows give 4 slots.
                             ReDim Preserve lstItems(iCount)
-                            If Not IsDBNull(objEffectivity("Folder Path").value.ToString) Then
+                            If Not IsDBNull(objEffectivity("Folder Path").value) Then
                                 lstItems(iCount - 1) = objEffectivity("Folder Path").value.ToString
                             End If
                             objEffectivity.Movenext()
