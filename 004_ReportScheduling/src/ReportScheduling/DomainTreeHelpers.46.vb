@@ -56,6 +56,7 @@ Partial Module DomainTreeHelpers
             End If
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetSavedSearchShareFolderList")
+            CloseReportDbObjects(objDBConn, objRst, bIsOpened, bIsRecsetOpened)
         End Try
     End Sub
 
@@ -86,7 +87,7 @@ Partial Module DomainTreeHelpers
                 If bIsRecsetOpened Then
                     If Err.Number = 0 Then
                         Do While Not objRst.Eof
-                            If Not IsDBNull(objRst("Folder Path").value.ToString) Then
+                            If Not IsDBNull(objRst("Folder Path").value) Then
                                 lstItems.Add(objRst("Folder Path").value.ToString)
                             End If
                             ' Both flags are overwritten on every row, so the last row read
@@ -111,6 +112,7 @@ Partial Module DomainTreeHelpers
             End If
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetSavedSearchShareFolderList")
+            CloseReportDbObjects(objDBConn, objRst, bIsOpened, bIsRecsetOpened)
         End Try
     End Sub
 
@@ -143,7 +145,7 @@ Partial Module DomainTreeHelpers
                 If bIsRecsetOpened Then
                     If Err.Number = 0 Then
                         Do While Not objRst.Eof
-                            If Not IsDBNull(objRst("Folder Path").value.ToString) Then
+                            If Not IsDBNull(objRst("Folder Path").value) Then
                                 lstItems.Add(objRst("Folder Path").value.ToString)
                             End If
                             objRst.Movenext()
@@ -163,6 +165,7 @@ Partial Module DomainTreeHelpers
             End If
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetSavedSearchShareFolderList")
+            CloseReportDbObjects(objDBConn, objRst, bIsOpened, bIsRecsetOpened)
         End Try
     End Sub
 
@@ -212,6 +215,7 @@ Partial Module DomainTreeHelpers
             End If
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetSelectedAccountsForSearch")
+            CloseReportDbObjects(objDBConn, objRst, bIsOpened, bIsRecsetOpened)
         End Try
         Return lstItems
     End Function
