@@ -164,6 +164,8 @@ Partial Module DomainTreeHelpers
 lbl_FunctionExit:
 
         'close recordset and db
+        If Not lobj_Rs_DSN Is Nothing Then CloseRecordsetEx(lobj_Rs_DSN)
+        If Not lobj_Con_DSN Is Nothing Then CloseDBConnectionEx(lobj_Con_DSN)
 
         If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             CloseRecordset(lobj_MainRecordSet, True)
@@ -197,54 +199,66 @@ lb_Err:
         ' LockWindowUpdate(0) call below to release it.
         LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
         Processing = True
+        Try
 
-        If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
-            GetComputersInDomain_OnlyWORKSTATIONS(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
+            If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
+                GetComputersInDomain_OnlyWORKSTATIONS(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+            ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
 
-            Dim lstr_On As String = String.Empty
-            If ABWithRoot And (Not ANodeDomain Is Nothing) Then
-                lstr_On = ANodeDomain.Text
-            Else
-                lstr_On = AStr_DomainName
-            End If
-            Dim lstr_DBPath As Object = String.Empty
-            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                lstr_DBPath = MAIN_DB
-            End If
-            Dim lbln_LocalBinding As Boolean = False
-            ' When GetBindingOptions returns False, no credentials are asked for, and the stored
-            ' tblADServers rows for this domain are deleted before listing.
-            Dim lbln_Result As Boolean = (ADConnectionManager.GetBindingOptions(lstr_On, lbln_LocalBinding, Nothing))
-
-            If lbln_Result Then
-                ' Both values are cleared first so credentials from an earlier domain are not
-                ' passed on.
-                ADConnectionManager.ServerEnumUserName = String.Empty
-                ADConnectionManager.ServerEnumPassword = String.Empty
-
-                Dim lbln_Cancelled As Boolean = False
-                ADConnectionManager.GetBindingCredentials(lstr_On, ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, lbln_Cancelled)
-                ' A cancelled credential prompt is treated as local binding.
-                ADConnectionManager.IsLocalBinding = lbln_Cancelled
-
-                'Login and Get the Servers
-                ADConnectionManager.ShowStatusEnumeration("enumerate", ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, ADConnectionManager.IsLocalBinding, ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-
-                ' The listing reads tblADServers, which the enumeration above is expected to fill.
-                AddNodes_OnlyWORKSTATIONS(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-            Else
-
-                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(lstr_On))
+                Dim lstr_On As String = String.Empty
+                If ABWithRoot And (Not ANodeDomain Is Nothing) Then
+                    lstr_On = ANodeDomain.Text
                 Else
-                    ZapSQLTable("[" & lstr_DBPath & "tblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "[Domain Name]=" & Quotes(lstr_On))
+                    lstr_On = AStr_DomainName
                 End If
+                Dim lstr_DBPath As Object = String.Empty
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+                    lstr_DBPath = MAIN_DB
+                End If
+                Dim lbln_LocalBinding As Boolean = False
+                ' When GetBindingOptions returns False, no credentials are asked for, and the stored
+                ' tblADServers rows for this domain are deleted before listing.
+                Dim lbln_Result As Boolean = (ADConnectionManager.GetBindingOptions(lstr_On, lbln_LocalBinding, Nothing))
+
+                If lbln_Result Then
+                    ' Both values are cleared first so credentials from an earlier domain are not
+                    ' passed on.
+                    ADConnectionManager.ServerEnumUserName = String.Empty
+                    ADConnectionManager.ServerEnumPassword = String.Empty
+
+                    Dim lbln_Cancelled As Boolean = False
+                    ADConnectionManager.GetBindingCredentials(lstr_On, ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, lbln_Cancelled)
+                    ' A cancelled credential prompt is treated as local binding.
+                    ADConnectionManager.IsLocalBinding = lbln_Cancelled
+
+                    'Login and Get the Servers
+                    ADConnectionManager.ShowStatusEnumeration("enumerate", ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, ADConnectionManager.IsLocalBinding, ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+
+                    ' The listing reads tblADServers, which the enumeration above is expected to
+                    ' fill.
+                    AddNodes_OnlyWORKSTATIONS(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                Else
+
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                        Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(lstr_On))
+                    Else
+                        ZapSQLTable("[" & lstr_DBPath & "tblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "[Domain Name]=" & Quotes(lstr_On))
+                    End If
+                    AddNodes_OnlyWORKSTATIONS(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                    ' ANodeDomain is read here only when a root domain node is given. The relabelling
+                    ' repeats what AddNodes_OnlyWORKSTATIONS applies when the domain has no member
+                    ' hosts.
+                    If ABWithRoot AndAlso Not ANodeDomain Is Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
+                        ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
+                        ANodeDomain.ImageKey = "domainerror"
+                        ANodeDomain.FirstNode.ImageKey = "computererror"
+                        ANodeDomain.FirstNode.SelectedImageKey = "computererror"
+                    End If
+                End If
+
+            Else
                 AddNodes_OnlyWORKSTATIONS(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-                ' ANodeDomain is read here whatever ABWithRoot says, so this path needs a domain
-                ' node. The relabelling repeats what AddNodes_OnlyWORKSTATIONS applies when the
-                ' domain has no member hosts.
-                If ANodeDomain.ImageKey = "domainerror" Then
+                If ABWithRoot AndAlso Not ANodeDomain Is Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
                     ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                     ANodeDomain.ImageKey = "domainerror"
                     ANodeDomain.FirstNode.ImageKey = "computererror"
@@ -252,22 +266,14 @@ lb_Err:
                 End If
             End If
 
-        Else
-            AddNodes_OnlyWORKSTATIONS(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-            If ANodeDomain.ImageKey = "domainerror" Then
-                ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
-                ANodeDomain.ImageKey = "domainerror"
-                ANodeDomain.FirstNode.ImageKey = "computererror"
-                ANodeDomain.FirstNode.SelectedImageKey = "computererror"
-            End If
-        End If
+        Finally
+            ' Every path, including an exception, re-enables the form and clears Processing.
+            ATTreeView.FindForm.Enabled = True
+            Processing = False
 
-        ' Every path that gets here re-enables the form and clears Processing.
-        ATTreeView.FindForm.Enabled = True
-        Processing = False
-
-        LockWindowUpdate(0)
-        Cursor.Current = Cursors.Default
+            LockWindowUpdate(0)
+            Cursor.Current = Cursors.Default
+        End Try
 
     End Sub
 
@@ -376,8 +382,10 @@ lbl_Function_Exit:
             End If
 
         Catch err_Ex As Exception
-            ' The exception is swallowed without logging. The caller sees no error, and the tree
+            ' The exception is logged and not rethrown. The caller sees no error, and the tree
             ' keeps whatever nodes were added before the failure.
+            mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "AddNodes_OnlyWORKSTATIONS")
+            CloseReportDbObjects(lobj_MainConn, lobj_MainRecordSet, True, True)
             If Not lobj_MainConn Is Nothing Then lobj_MainConn = Nothing
             If Not lobj_MainRecordSet Is Nothing Then lobj_MainRecordSet = Nothing
         Finally
