@@ -187,6 +187,12 @@ L0:
         Else
             CloseRecordsetEx(rsMainSQL)
             CloseDBConnectionEx(rsSQLMain)
+            If rsSQLConnct IsNot Nothing Then
+                CloseRecordsetEx(rsSQLConnct)
+            End If
+            If cnSQLConnct IsNot Nothing Then
+                CloseDBConnectionEx(cnSQLConnct)
+            End If
         End If
         Return bRet
 L1:
