@@ -479,6 +479,8 @@ ErrHandler:
 
 
 CleanUp:
+        CloseRecordsetEx(objRs)
+        CloseDBConnectionEx(objConn)
         objSupportDLL = Nothing
         Exit Function
 

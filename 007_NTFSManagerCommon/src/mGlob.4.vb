@@ -141,6 +141,8 @@ L0:
         End If
         CloseRecordsetEx(objRS)
         CloseDBConnectionEx(objConnectionForDom)
+        CloseRecordsetEx(objRecSQL)
+        CloseDBConnectionEx(objConnectionSQL)
         Exit Function
 L1:
         WriteToLog(Err.Number, Err.Description, "mGlob", "GetComputersInDomainOnlyDC")

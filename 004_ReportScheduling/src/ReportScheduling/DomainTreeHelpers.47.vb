@@ -137,6 +137,8 @@ Cleanup:
         Else
             CloseRecordsetEx(lrsComputers)
             CloseDBConnectionEx(loConnection)
+            CloseRecordsetEx(lrsConTemp)
+            CloseDBConnectionEx(lConTemp)
         End If
         Exit Function
 ErrorHandler:

@@ -210,6 +210,8 @@ L0:
             Else
                 CloseRecordsetEx(lrsDomainList)
                 CloseDBConnectionEx(lcnMyConnection)
+                CloseRecordsetEx(rsConnect)
+                CloseDBConnectionEx(cmCurCommand)
             End If
             Exit Function
 ' Errors are logged and not raised, and cleanup still runs. The return value stays True because it
@@ -369,6 +371,8 @@ L0:
             Else
                 CloseRecordsetEx(lrsComputerList)
                 CloseDBConnectionEx(lcnMyConnection)
+                CloseRecordsetEx(rsConnect)
+                CloseDBConnectionEx(cmCurCommand)
             End If
             Exit Function
 ' As in GetDomainsCombo, errors are only logged and the function still returns True after cleanup.

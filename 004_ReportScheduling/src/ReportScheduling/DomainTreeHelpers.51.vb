@@ -134,6 +134,8 @@ Exit_Function:
         Else
             CloseRecordsetEx(objRecordSet)
             CloseDBConnectionEx(objConnection)
+            CloseRecordsetEx(objSQLRecordSet)
+            CloseDBConnectionEx(objSQLConnection)
         End If
         Exit Function
 

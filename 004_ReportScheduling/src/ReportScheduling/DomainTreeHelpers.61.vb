@@ -157,6 +157,8 @@ L0:
     Else
         CloseRecordsetEx(objADORecSet)
         CloseDBConnectionEx(objADOConn)
+        CloseRecordsetEx(rsSQLConnct)
+        CloseDBConnectionEx(dbConnection)
 
     End If
     Exit Function

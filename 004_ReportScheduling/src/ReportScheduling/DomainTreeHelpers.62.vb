@@ -220,6 +220,8 @@ L0:
         Else
             CloseRecordsetEx(rs)
             CloseDBConnectionEx(dbConnt)
+            CloseRecordsetEx(rsSql)
+            CloseDBConnectionEx(conSql)
         End If
         Exit Function
 

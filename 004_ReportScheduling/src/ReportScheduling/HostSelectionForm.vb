@@ -435,6 +435,8 @@ LOCAL_ERR:
 
 LOCAL_EXIT:
         On Error Resume Next
+        CloseRecordsetEx(LObjRs)
+        CloseDBConnectionEx(LObjCn)
         l_objARKInfo = Nothing
         LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = Cursors.Default

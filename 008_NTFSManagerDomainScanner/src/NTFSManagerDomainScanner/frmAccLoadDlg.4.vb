@@ -377,6 +377,8 @@ Partial Public Class frmAccLoadDlg
         Else
             CloseRecordsetEx(ALSuppotsRecSet)
             CloseDBConnectionEx(alSupportsConn)
+            CloseRecordsetEx(ALrsSQLServers)
+            CloseDBConnectionEx(AlSQLServers)
         End If
 
         Exit Function

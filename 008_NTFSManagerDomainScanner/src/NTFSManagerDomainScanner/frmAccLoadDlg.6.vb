@@ -254,6 +254,8 @@ Finish:
         Else
             mGlob.CloseRecordsetEx(rsRecordset)
             mGlob.CloseDBConnectionEx(cnConnection)
+            mGlob.CloseRecordsetEx(rsSQLRecordset)
+            mGlob.CloseDBConnectionEx(cnSQLConnection)
         End If
 
         Exit Function

@@ -217,6 +217,8 @@ CleanUp:
         Else
             mGlob.CloseRecordsetEx(rs)
             mGlob.CloseDBConnectionEx(conn)
+            mGlob.CloseRecordsetEx(rsSQLConnct)
+            mGlob.CloseDBConnectionEx(AdoSqlConn)
         End If
         Exit Function
 ErrorHandler:

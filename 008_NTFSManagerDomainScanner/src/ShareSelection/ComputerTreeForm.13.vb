@@ -237,6 +237,8 @@ PROC_EXIT:
         Else
             Call mGlob.CloseRecordsetEx(objRecordset)
             Call mGlob.CloseDBConnectionEx(objConnection)
+            Call mGlob.CloseRecordsetEx(objSQLRecordset)
+            Call mGlob.CloseDBConnectionEx(objSQLConnection)
         End If
         Exit Function
 PROC_ERR:

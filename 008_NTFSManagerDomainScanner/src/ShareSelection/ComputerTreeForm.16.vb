@@ -195,6 +195,8 @@ CleanUp:
         Else
             mGlob.CloseRecordsetEx(rsDomainComputers)
             mGlob.CloseDBConnectionEx(cnDomainComputers)
+            mGlob.CloseRecordsetEx(rsSQLConnct)
+            mGlob.CloseDBConnectionEx(cnSQLConnct)
         End If
         Exit Function
 errhandler:

@@ -169,6 +169,8 @@ Exit_Renamed:
 		Else
 			NTFSManagerCommon.mGlob.CloseRecordsetEx(rst)
 			NTFSManagerCommon.mGlob.CloseDBConnectionEx(con)
+			NTFSManagerCommon.mGlob.CloseRecordsetEx(tempCon)
+			NTFSManagerCommon.mGlob.CloseDBConnectionEx(temprst)
 		End If
 		
 		Exit Function   'BUG: This line of code was added to prevent code from incorrectly running into error handling code.
