@@ -208,9 +208,9 @@ Partial Module DomainTreeHelpers
     End Sub
     ''' <summary>
     ''' Loads the saved server choices for one task from tblAccountEnumerationInfo, always in the
-    ''' "Power Search" database. Entries are added to the caller's dictionary, keyed by server name
-    ''' with the domain as the value, and existing entries are kept. dctSelectedDC must not be
-    ''' Nothing.
+    ''' "Power Search" database. Entries are added to the caller's dictionaries, keyed by server name
+    ''' with the domain as the value, and existing entries are kept. dctSelectedDC and dctSelectedWK
+    ''' must not be Nothing.
     ''' </summary>
     Sub GetSavedSearchAccountEnumerationDetails(ByVal strTaskName As String, ByVal strTabName As String, ByRef dctSelectedDC As Dictionary(Of String, String), ByRef iDCoptionSelected As Integer, ByRef dctSelectedWK As Dictionary(Of String, String))
 
@@ -257,8 +257,8 @@ Partial Module DomainTreeHelpers
                             ' cannot convert throws, and the Catch logs it.
                             iDCoptionSelected = CInt(mRS("DCOption").Value.ToString())
 
-                            If Not String.IsNullOrEmpty(mRS("WkServerName").Value.ToString) And Not dctSelectedDC.ContainsKey(mRS("WkServerName").Value.ToString) Then
-                                dctSelectedDC.Add(mRS("WkServerName").Value.ToString, mRS("WkDomainName").Value.ToString)
+                            If Not String.IsNullOrEmpty(mRS("WkServerName").Value.ToString) And Not dctSelectedWK.ContainsKey(mRS("WkServerName").Value.ToString) Then
+                                dctSelectedWK.Add(mRS("WkServerName").Value.ToString, mRS("WkDomainName").Value.ToString)
                             End If
                             mRS.Movenext()
 
