@@ -57,7 +57,6 @@ Namespace ReportScheduling
             Catch ex As Exception
                 lngErr = Err.Number
                 strErrMsg = Err.Description
-                mGlob.WriteToLog(lngErr, strErrMsg, "modGlob", "GetReportStatusWithTableName")
                 If lngErr <> -2147467259 Then
                     mGlob.WriteToLog(lngErr, strErrMsg, "modGlob", "GetReportStatusWithTableName")
                 End If
@@ -126,6 +125,7 @@ Namespace ReportScheduling
                         GetReportStatusWithTableName(strQuery, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Domains"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Domains")), ReportGenerated, Status)
                     End If
                 End If
+                GetReportCollectionDate = (Status <> "Error")
             Catch ex As Exception
                 mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetReportCollectionDate")
             End Try
