@@ -63,6 +63,7 @@ exitfunc:
         Exit Function
 errhandler:
         WriteToLog(Err.Number, Err.Description, "mGlob", "GetSavedProfileDomainsEx")
+        PopulateDomainTree = False
         Resume exitfunc
 
     End Function
