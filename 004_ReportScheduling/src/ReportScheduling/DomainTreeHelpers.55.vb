@@ -39,6 +39,7 @@ Partial Module DomainTreeHelpers
         ' exit path must unlock it.
         LockWindowUpdate(ATTreeView.FindForm().Handle.ToInt32)
         Processing = True
+        Try
         If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
             'Called As Sub
             PopulateDomainServers(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
@@ -91,9 +92,11 @@ Partial Module DomainTreeHelpers
         End If
         ' The form is left enabled whichever enumeration mode ran.
         ATTreeView.FindForm().Enabled = True
+        Finally
         Processing = False
         LockWindowUpdate(0)
         Cursor.Current = Cursors.Default
+        End Try
     End Sub
 
     ''' <summary>
@@ -145,6 +148,7 @@ Partial Module DomainTreeHelpers
         ATTreeView.Refresh()
         LockWindowUpdate(ATTreeView.FindForm().Handle.ToInt32)
         Processing = True
+        Try
         If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
             'Called As Sub
             PopulateDomainServers(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
@@ -185,9 +189,11 @@ Partial Module DomainTreeHelpers
             End If
         End If
         ATTreeView.FindForm().Enabled = True
+        Finally
         Processing = False
         LockWindowUpdate(0)
         Cursor.Current = Cursors.Default
+        End Try
     End Sub
 
 #End Region
