@@ -214,6 +214,8 @@ expfunc:
             Else
                 CloseRecordsetEx(objRs)
                 CloseDBConnectionEx(objConn)
+                CloseRecordsetEx(objRsC)
+                CloseDBConnectionEx(objConnC)
             End If
             Exit Function
 ErrHandler:
