@@ -14,89 +14,92 @@ Partial Module DomainTreeHelpers
         Dim ___n As TreeNode = New TreeNode
         Cursor.Current = Cursors.WaitCursor
         ATTreeView.Refresh()
-        ' Painting of the whole form stays off until LockWindowUpdate(0) at the end, so any new
-        ' exit path must release it first.
+        ' Painting of the whole form stays off until LockWindowUpdate(0) in the Finally block at the
+        ' end, which every exit path passes through.
         LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
+        Try
 
-        Dim Objtemp As Object = Nothing
-        Dim Str_Dom As String
-        Processing = True
-        ' Without AB_Forced, existing nodes stay; the key checks below keep a refill from adding
-        ' duplicates.
-        If AB_Forced = True Then ATTreeView.Nodes.Clear()
-        If ABWithRoot = True Then
-            If AddRootTreeNode(ATTreeView, GObj_DataHandler.GStr_Resource, ___nodeRoot, "net") = True Then
-                If ATTreeView.FindForm.Name = "frmChooseComputers" Then
-                    ___nodeRoot.Text = "Enterprise"
-                End If
-                ___nodeRoot.ForeColor = SystemColors.Highlight
-                ___nodeRoot.NodeFont = New Font(Control.DefaultFont, FontStyle.Bold)
-                ___nodeRoot.Text += String.Empty
-            End If
-        End If
-        DomainProfileName = String.Empty
-        If GetSavedProfiles(Objtemp) = True Then
-            For ___soli = 0 To UBound(Objtemp) Step 1
-                Dim ObjList_1Dim As Object = Nothing
-                Dim ObjList_2Dim As Object = Nothing
-                Dim ary_domainNames As Object = Nothing
-                Dim ary_computerNames As Object = Nothing
-                Str_Dom = String.Empty
-                Str_Dom = Objtemp(___soli)
-
-                If GetDomainListForScanProfile(Str_Dom, ObjList_2Dim, ary_domainNames) = True Then
-
-                    If Not IsNothing(ObjList_2Dim) = True Then
-                        For A As Integer = 0 To UBound(ObjList_2Dim) Step 1
-                            If GetComputerListForScanProfile(Str_Dom, ObjList_2Dim(A), ObjList_1Dim, ary_computerNames) = True Then
-                                If Not IsNothing(ObjList_1Dim) Then
-                                    For B = 0 To UBound(ObjList_1Dim) Step 1
-                                        ' With the root, these loops still run but add nothing to
-                                        ' the tree.
-                                        If ABWithRoot = False Then
-                                            If ATTreeView.Nodes.ContainsKey(SCANPROFILE_ROOT) = False Then
-                                                ATTreeView.Nodes.Add(SCANPROFILE_ROOT, "Scan Profile (Computers)")
-                                            End If
-                                            If ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes.ContainsKey(Objtemp(___soli)) = False Then
-                                                ___n = ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes.Add(Objtemp(___soli), Objtemp(___soli), AStr_SelPict, AStr_SelPict)
-                                            End If
-                                            ' Computers are keyed under the profile, not the
-                                            ' domain, so a name listed in two domains of one
-                                            ' profile gets a single node.
-                                            If Not ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes(Objtemp(___soli)).Nodes.ContainsKey(ObjList_1Dim(B)) Then
-                                                Dim ___nServer As New TreeNode
-                                                ___nServer = ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes(Objtemp(___soli)).Nodes.Add(ObjList_1Dim(B), ObjList_1Dim(B))
-                                                With ___nServer
-                                                    .Tag = "scanserver"
-                                                    ' This placeholder child shows an expand sign before
-                                                    ' the computer's shares are listed; it is keyed by
-                                                    ' SHARE_TAG.
-                                                    .Nodes.Add(SHARE_TAG, "Searching for shares.....")
-                                                End With
-                                            End If
-
-                                        End If
-                                    Next
-                                End If
-                            End If
-                        Next
+            Dim Objtemp As Object = Nothing
+            Dim Str_Dom As String
+            Processing = True
+            ' Without AB_Forced, existing nodes stay; the key checks below keep a refill from adding
+            ' duplicates.
+            If AB_Forced = True Then ATTreeView.Nodes.Clear()
+            If ABWithRoot = True Then
+                If AddRootTreeNode(ATTreeView, GObj_DataHandler.GStr_Resource, ___nodeRoot, "net") = True Then
+                    If ATTreeView.FindForm.Name = "frmChooseComputers" Then
+                        ___nodeRoot.Text = "Enterprise"
                     End If
+                    ___nodeRoot.ForeColor = SystemColors.Highlight
+                    ___nodeRoot.NodeFont = New Font(Control.DefaultFont, FontStyle.Bold)
+                    ___nodeRoot.Text += String.Empty
                 End If
-            Next
-        End If
-
-        If ABWithRoot = True Then
-            If Not ___nodeRoot Is Nothing Then
-                ___nodeRoot.Expand()
-                ATTreeView.SelectedNode = ___nodeRoot
-
             End If
-        End If
+            DomainProfileName = String.Empty
+            If GetSavedProfiles(Objtemp) = True Then
+                For ___soli = 0 To UBound(Objtemp) Step 1
+                    Dim ObjList_1Dim As Object = Nothing
+                    Dim ObjList_2Dim As Object = Nothing
+                    Dim ary_domainNames As Object = Nothing
+                    Dim ary_computerNames As Object = Nothing
+                    Str_Dom = String.Empty
+                    Str_Dom = Objtemp(___soli)
 
-        Processing = False
+                    If GetDomainListForScanProfile(Str_Dom, ObjList_2Dim, ary_domainNames) = True Then
 
-        LockWindowUpdate(0)
-        Cursor.Current = Cursors.Default
+                        If Not IsNothing(ObjList_2Dim) = True Then
+                            For A As Integer = 0 To UBound(ObjList_2Dim) Step 1
+                                If GetComputerListForScanProfile(Str_Dom, ObjList_2Dim(A), ObjList_1Dim, ary_computerNames) = True Then
+                                    If Not IsNothing(ObjList_1Dim) Then
+                                        For B = 0 To UBound(ObjList_1Dim) Step 1
+                                            ' With the root, these loops still run but add nothing to
+                                            ' the tree.
+                                            If ABWithRoot = False Then
+                                                If ATTreeView.Nodes.ContainsKey(SCANPROFILE_ROOT) = False Then
+                                                    ATTreeView.Nodes.Add(SCANPROFILE_ROOT, "Scan Profile (Computers)")
+                                                End If
+                                                If ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes.ContainsKey(Objtemp(___soli)) = False Then
+                                                    ___n = ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes.Add(Objtemp(___soli), Objtemp(___soli), AStr_SelPict, AStr_SelPict)
+                                                End If
+                                                ' Computers are keyed under the profile, not the
+                                                ' domain, so a name listed in two domains of one
+                                                ' profile gets a single node.
+                                                If Not ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes(Objtemp(___soli)).Nodes.ContainsKey(ObjList_1Dim(B)) Then
+                                                    Dim ___nServer As New TreeNode
+                                                    ___nServer = ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes(Objtemp(___soli)).Nodes.Add(ObjList_1Dim(B), ObjList_1Dim(B))
+                                                    With ___nServer
+                                                        .Tag = "scanserver"
+                                                        ' This placeholder child shows an expand sign before
+                                                        ' the computer's shares are listed; it is keyed by
+                                                        ' SHARE_TAG.
+                                                        .Nodes.Add(SHARE_TAG, "Searching for shares.....")
+                                                    End With
+                                                End If
+
+                                            End If
+                                        Next
+                                    End If
+                                End If
+                            Next
+                        End If
+                    End If
+                Next
+            End If
+
+            If ABWithRoot = True Then
+                If Not ___nodeRoot Is Nothing Then
+                    ___nodeRoot.Expand()
+                    ATTreeView.SelectedNode = ___nodeRoot
+
+                End If
+            End If
+
+        Finally
+            Processing = False
+
+            LockWindowUpdate(0)
+            Cursor.Current = Cursors.Default
+        End Try
     End Sub
 
 End Module
