@@ -31,110 +31,113 @@ Partial Friend Class ComputerTreeForm
         ' Stays True until the end of the fill, so other code can tell that the tree is being
         ' built.
         NTFSManagerCommon.mGlob.Processing = True
-        If AB_Forced Then
-            ATTreeView.Nodes.Clear()
-        End If
-
-        ATTreeView.ImageList = Me.img16by16
-        If ShowLine Then
-            ' The code below looks up "SCANROOTSlash" by key, so this root must exist, either from
-            ' this block or from an earlier call.
-            If Not ATTreeView.Nodes.ContainsKey("SCANROOTSlash") Then
-                ATTreeView.Nodes.Add("SCANROOTSlash", "Scan Profiles (Computers)")
-                ATTreeView.Nodes.Item("SCANROOTSlash").ImageKey = "dots"
-                ATTreeView.Nodes.Item("SCANROOTSlash").SelectedImageKey = "dots"
-                ATTreeView.Nodes.Item("SCANROOTSlash").NodeFont = New Font("Tahoma", 8, FontStyle.Bold)
-                ATTreeView.Nodes.Item("SCANROOTSlash").Text = ATTreeView.Nodes.Item("SCANROOTSlash").Text & String.Empty
+        Try
+            If AB_Forced Then
+                ATTreeView.Nodes.Clear()
             End If
-        End If
 
-        LStr_PathOfReportConfigFile = NTFSManagerCommon.mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-        LStr_PathOfTheConfigFileOfUser = NTFSManagerCommon.mGlob.CurrentPathNew("", True)
-        If ScanUtilities.GetSavedProfiles(LRS_Profiles, LStr_PathOfReportConfigFile, LStr_PathOfTheConfigFileOfUser) Then
-
-            ' Shows a single marker child instead of profiles. The key check stops a second marker
-            ' from being added on a later call.
-            If LRS_Profiles Is Nothing Then
-                If Not ATTreeView.Nodes.Item("SCANROOTSlash").Nodes.ContainsKey("SCANROOTempty") Then
-                    ATTreeView.Nodes.Item("SCANROOTSlash").Nodes.Add("SCANROOTempty", "<No Profile found. Configure using Scan Profiles Manager.>")
-                    ATTreeView.Nodes.Item("SCANROOTSlash").Nodes.Item("SCANROOTempty").ImageKey = "dots"
-                    ATTreeView.Nodes.Item("SCANROOTSlash").Nodes.Item("SCANROOTempty").SelectedImageKey = "dots"
+            ATTreeView.ImageList = Me.img16by16
+            If ShowLine Then
+                ' The code below looks up "SCANROOTSlash" by key, so this root must exist, either from
+                ' this block or from an earlier call.
+                If Not ATTreeView.Nodes.ContainsKey("SCANROOTSlash") Then
+                    ATTreeView.Nodes.Add("SCANROOTSlash", "Scan Profiles (Computers)")
+                    ATTreeView.Nodes.Item("SCANROOTSlash").ImageKey = "dots"
+                    ATTreeView.Nodes.Item("SCANROOTSlash").SelectedImageKey = "dots"
+                    ATTreeView.Nodes.Item("SCANROOTSlash").NodeFont = New Font("Tahoma", 8, FontStyle.Bold)
+                    ATTreeView.Nodes.Item("SCANROOTSlash").Text = ATTreeView.Nodes.Item("SCANROOTSlash").Text & String.Empty
                 End If
             End If
 
+            LStr_PathOfReportConfigFile = NTFSManagerCommon.mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
+            LStr_PathOfTheConfigFileOfUser = NTFSManagerCommon.mGlob.CurrentPathNew("", True)
+            If ScanUtilities.GetSavedProfiles(LRS_Profiles, LStr_PathOfReportConfigFile, LStr_PathOfTheConfigFileOfUser) Then
 
-            For LI_profile = 0 To CShort(UBound(LRS_Profiles))
-                ' Cleared for each profile so that lists from the previous profile are not reused
-                ' when the lookup does not assign them.
-                LRS_domains = Nothing
-                LRS_server = Nothing
-                LDV_value1 = Nothing
-                LDV_value2 = Nothing
-                LStr_CurrentProfile = String.Empty
-                LStr_CurrentProfile = LRS_Profiles(LI_profile)
-                If GetDomainListForScanProfile(LStr_CurrentProfile, LRS_domains, LDV_value2) Then
-                    If Not IsNothing(LRS_domains) Then
-                        For LI_domain = 0 To UBound(LRS_domains)
-                            If GetComputerListForScanProfile(LStr_CurrentProfile, LRS_domains(LI_domain), LRS_server, LDV_value1) Then
-                                If Not IsNothing(LRS_server) Then
-                                    For LI_server = 0 To UBound(LRS_server)
-                                        ' Profile, domain and computer nodes are added only when
-                                        ' ABWithRoot is False. When it is True, no profile nodes
-                                        ' are created under the root.
-                                        If Not ABWithRoot Then
-                                            ' The profile name is both the key and the text. A
-                                            ' profile already in the tree is reused, so duplicate
-                                            ' names collapse into one node.
-                                            If Not ATTreeView.Nodes("SCANROOTSlash").Nodes.ContainsKey(LRS_Profiles(LI_profile)) Then
-                                                ARN_Root = ATTreeView.Nodes("SCANROOTSlash").Nodes.Add(LRS_Profiles(LI_profile), LRS_Profiles(LI_profile), AStr_SelPict, AStr_SelPict)
-                                            End If
-                                            If Not ATTreeView.Nodes("SCANROOTSlash").Nodes(LRS_Profiles(LI_profile)).Nodes.ContainsKey(LRS_domains(LI_domain)) Then
-                                                ATTreeView.Nodes("SCANROOTSlash").Nodes(LRS_Profiles(LI_profile)).Nodes.Add(LRS_domains(LI_domain), LRS_domains(LI_domain))
-                                            End If
-                                            If Not ATTreeView.Nodes("SCANROOTSlash").Nodes(LRS_Profiles(LI_profile)).Nodes(LRS_domains(LI_domain)).Nodes.ContainsKey(LRS_server(LI_server)) Then
-                                                LRN_Server = New TreeNode
-                                                LRN_Server = ATTreeView.Nodes("SCANROOTSlash").Nodes(LRS_Profiles(LI_profile)).Nodes(LRS_domains(LI_domain)).Nodes.Add(LRS_server(LI_server), LRS_server(LI_server))
-                                                ' The "scanserver" tag marks this node as a computer
-                                                ' whose users can be loaded.
-                                                LRN_Server.Tag = "scanserver"
-                                                ' The placeholder child gives the node an expand
-                                                ' glyph before any users are known. Its
-                                                ' "#USER_NAME#" key and tag identify it as the child
-                                                ' to replace once users load.
-                                                LRN_Server.Nodes.Add("#USER_NAME#", "Searching for users.....")
-                                                LRN_Server.Nodes.Item("#USER_NAME#").Tag = "#USER_NAME#"
-                                            End If
-                                        End If
-                                    Next
-                                End If
-                            End If
-                        Next
+                ' Shows a single marker child instead of profiles. The key check stops a second marker
+                ' from being added on a later call.
+                If LRS_Profiles Is Nothing Then
+                    If Not ATTreeView.Nodes.Item("SCANROOTSlash").Nodes.ContainsKey("SCANROOTempty") Then
+                        ATTreeView.Nodes.Item("SCANROOTSlash").Nodes.Add("SCANROOTempty", "<No Profile found. Configure using Scan Profiles Manager.>")
+                        ATTreeView.Nodes.Item("SCANROOTSlash").Nodes.Item("SCANROOTempty").ImageKey = "dots"
+                        ATTreeView.Nodes.Item("SCANROOTSlash").Nodes.Item("SCANROOTempty").SelectedImageKey = "dots"
                     End If
                 End If
-            Next LI_profile
-        Else
-            If LRS_Profiles Is Nothing Then
-                If Not ATTreeView.Nodes.Item("SCANROOTSlash").Nodes.ContainsKey("SCANROOTempty") Then
-                    ATTreeView.Nodes.Item("SCANROOTSlash").Nodes.Add("SCANROOTempty", "<No Profile found. Configure using Scan Profiles Manager.>")
-                    ATTreeView.Nodes.Item("SCANROOTSlash").Nodes.Item("SCANROOTempty").ImageKey = "dots"
-                    ATTreeView.Nodes.Item("SCANROOTSlash").Nodes.Item("SCANROOTempty").SelectedImageKey = "dots"
+
+
+                For LI_profile = 0 To CShort(UBound(LRS_Profiles))
+                    ' Cleared for each profile so that lists from the previous profile are not reused
+                    ' when the lookup does not assign them.
+                    LRS_domains = Nothing
+                    LRS_server = Nothing
+                    LDV_value1 = Nothing
+                    LDV_value2 = Nothing
+                    LStr_CurrentProfile = String.Empty
+                    LStr_CurrentProfile = LRS_Profiles(LI_profile)
+                    If GetDomainListForScanProfile(LStr_CurrentProfile, LRS_domains, LDV_value2) Then
+                        If Not IsNothing(LRS_domains) Then
+                            For LI_domain = 0 To UBound(LRS_domains)
+                                If GetComputerListForScanProfile(LStr_CurrentProfile, LRS_domains(LI_domain), LRS_server, LDV_value1) Then
+                                    If Not IsNothing(LRS_server) Then
+                                        For LI_server = 0 To UBound(LRS_server)
+                                            ' Profile, domain and computer nodes are added only when
+                                            ' ABWithRoot is False. When it is True, no profile nodes
+                                            ' are created under the root.
+                                            If Not ABWithRoot Then
+                                                ' The profile name is both the key and the text. A
+                                                ' profile already in the tree is reused, so duplicate
+                                                ' names collapse into one node.
+                                                If Not ATTreeView.Nodes("SCANROOTSlash").Nodes.ContainsKey(LRS_Profiles(LI_profile)) Then
+                                                    ARN_Root = ATTreeView.Nodes("SCANROOTSlash").Nodes.Add(LRS_Profiles(LI_profile), LRS_Profiles(LI_profile), AStr_SelPict, AStr_SelPict)
+                                                End If
+                                                If Not ATTreeView.Nodes("SCANROOTSlash").Nodes(LRS_Profiles(LI_profile)).Nodes.ContainsKey(LRS_domains(LI_domain)) Then
+                                                    ATTreeView.Nodes("SCANROOTSlash").Nodes(LRS_Profiles(LI_profile)).Nodes.Add(LRS_domains(LI_domain), LRS_domains(LI_domain))
+                                                End If
+                                                If Not ATTreeView.Nodes("SCANROOTSlash").Nodes(LRS_Profiles(LI_profile)).Nodes(LRS_domains(LI_domain)).Nodes.ContainsKey(LRS_server(LI_server)) Then
+                                                    LRN_Server = New TreeNode
+                                                    LRN_Server = ATTreeView.Nodes("SCANROOTSlash").Nodes(LRS_Profiles(LI_profile)).Nodes(LRS_domains(LI_domain)).Nodes.Add(LRS_server(LI_server), LRS_server(LI_server))
+                                                    ' The "scanserver" tag marks this node as a computer
+                                                    ' whose users can be loaded.
+                                                    LRN_Server.Tag = "scanserver"
+                                                    ' The placeholder child gives the node an expand
+                                                    ' glyph before any users are known. Its
+                                                    ' "#USER_NAME#" key and tag identify it as the child
+                                                    ' to replace once users load.
+                                                    LRN_Server.Nodes.Add("#USER_NAME#", "Searching for users.....")
+                                                    LRN_Server.Nodes.Item("#USER_NAME#").Tag = "#USER_NAME#"
+                                                End If
+                                            End If
+                                        Next
+                                    End If
+                                End If
+                            Next
+                        End If
+                    End If
+                Next LI_profile
+            Else
+                If LRS_Profiles Is Nothing Then
+                    If Not ATTreeView.Nodes.Item("SCANROOTSlash").Nodes.ContainsKey("SCANROOTempty") Then
+                        ATTreeView.Nodes.Item("SCANROOTSlash").Nodes.Add("SCANROOTempty", "<No Profile found. Configure using Scan Profiles Manager.>")
+                        ATTreeView.Nodes.Item("SCANROOTSlash").Nodes.Item("SCANROOTempty").ImageKey = "dots"
+                        ATTreeView.Nodes.Item("SCANROOTSlash").Nodes.Item("SCANROOTempty").SelectedImageKey = "dots"
+                    End If
                 End If
             End If
-        End If
 
-        If ABWithRoot Then
-            If Not LRN_Seperator Is Nothing Then
-                LRN_Seperator.Expand()
-                ATTreeView.SelectedNode = LRN_Seperator
+            If ABWithRoot Then
+                If Not LRN_Seperator Is Nothing Then
+                    LRN_Seperator.Expand()
+                    ATTreeView.SelectedNode = LRN_Seperator
+                End If
+            Else
+                If ATTreeView.Nodes.ContainsKey("SCANROOTSlash") Then
+                    ATTreeView.Nodes.Item("SCANROOTSlash").Expand()
+                End If
             End If
-        Else
-            If ATTreeView.Nodes.ContainsKey("SCANROOTSlash") Then
-                ATTreeView.Nodes.Item("SCANROOTSlash").Expand()
-            End If
-        End If
-        NTFSManagerCommon.mGlob.Processing = False
-        NTFSManagerCommon.mGlob.LockWindowUpdate(0)
-        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        Finally
+            NTFSManagerCommon.mGlob.Processing = False
+            NTFSManagerCommon.mGlob.LockWindowUpdate(0)
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        End Try
 
     End Sub
 
