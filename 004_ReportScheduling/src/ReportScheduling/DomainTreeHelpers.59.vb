@@ -285,6 +285,9 @@ Exit_Renamed:
 
             CloseConnection(adoconnect)
         Else
+            CloseRecordsetEx(objRecordSet)
+            CloseDBConnectionEx(objConnect)
+
             CloseRecordsetEx(adorecnodes)
 
             CloseDBConnectionEx(adoconnect)
