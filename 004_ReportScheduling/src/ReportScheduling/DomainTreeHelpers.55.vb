@@ -40,38 +40,49 @@ Partial Module DomainTreeHelpers
         LockWindowUpdate(ATTreeView.FindForm().Handle.ToInt32)
         Processing = True
         Try
-        If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
-            'Called As Sub
-            PopulateDomainServers(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
-            Dim strdomainName As String = String.Empty
-            ' The node's text names the domain only when a root node is shown and present.
-            ' Otherwise the name passed in is used.
-            If ABWithRoot = True And Not ANodeDomain Is Nothing Then
-                strdomainName = ANodeDomain.Text
+            If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
+                'Called As Sub
+                PopulateDomainServers(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+            ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
+                Dim strdomainName As String = String.Empty
+                ' The node's text names the domain only when a root node is shown and present.
+                ' Otherwise the name passed in is used.
+                If ABWithRoot = True And Not ANodeDomain Is Nothing Then
+                    strdomainName = ANodeDomain.Text
+                Else
+                    strdomainName = AStr_DomainName
+                End If
+                'added above one for this nodes should be filled only for the current domain.
+                If (ADConnectionManager.GetBindingOptions(strdomainName, False, Nothing)) = True Then
+                    ' Both are cleared before each lookup so they never go in still holding the
+                    ' previous domain's credentials.
+                    ADConnectionManager.ServerEnumUserName = String.Empty
+                    ADConnectionManager.ServerEnumPassword = String.Empty
+                    Dim IsLocalMachineBinding As Boolean = False
+                    ADConnectionManager.GetBindingCredentials(strdomainName, ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, IsLocalMachineBinding)
+                    ADConnectionManager.IsLocalBinding = IsLocalMachineBinding
+                    ADConnectionManager.ShowStatusEnumeration("enumerateex", ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, ADConnectionManager.IsLocalBinding, ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                    ' In this mode the domain node also receives a folder listing rooted at its own
+                    ' text.
+                    GetFolders(ANodeDomain, ANodeDomain.Text, ATTreeView)
+                Else
+                    ' Rows are matched on [Domain Name] with the quoted domain name, so only this
+                    ' domain's entries are affected.
+                    Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(strdomainName))
+                    AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                    ' If the domain node is marked as an error, its first child becomes the "nothing
+                    ' found" entry. That child must exist here, or FirstNode is Nothing.
+                    If ANodeDomain.ImageKey = "domainerror" Then
+                        ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
+                        ANodeDomain.ImageKey = "domainerror"
+                        ANodeDomain.FirstNode.ImageKey = "computererror"
+                        ANodeDomain.FirstNode.SelectedImageKey = "computererror"
+                    End If
+                End If
             Else
-                strdomainName = AStr_DomainName
-            End If
-            'added above one for this nodes should be filled only for the current domain.
-            If (ADConnectionManager.GetBindingOptions(strdomainName, False, Nothing)) = True Then
-                ' Both are cleared before each lookup so they never go in still holding the
-                ' previous domain's credentials.
-                ADConnectionManager.ServerEnumUserName = String.Empty
-                ADConnectionManager.ServerEnumPassword = String.Empty
-                Dim IsLocalMachineBinding As Boolean = False
-                ADConnectionManager.GetBindingCredentials(strdomainName, ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, IsLocalMachineBinding)
-                ADConnectionManager.IsLocalBinding = IsLocalMachineBinding
-                ADConnectionManager.ShowStatusEnumeration("enumerateex", ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, ADConnectionManager.IsLocalBinding, ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-                ' In this mode the domain node also receives a folder listing rooted at its own
-                ' text.
+                'fromNetwork
                 GetFolders(ANodeDomain, ANodeDomain.Text, ATTreeView)
-            Else
-                ' Rows are matched on [Domain Name] with the quoted domain name, so only this
-                ' domain's entries are affected.
-                Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(strdomainName))
-                AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-                ' If the domain node is marked as an error, its first child becomes the "nothing
-                ' found" entry. That child must exist here, or FirstNode is Nothing.
+
                 If ANodeDomain.ImageKey = "domainerror" Then
                     ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                     ANodeDomain.ImageKey = "domainerror"
@@ -79,23 +90,12 @@ Partial Module DomainTreeHelpers
                     ANodeDomain.FirstNode.SelectedImageKey = "computererror"
                 End If
             End If
-        Else
-            'fromNetwork
-            GetFolders(ANodeDomain, ANodeDomain.Text, ATTreeView)
-
-            If ANodeDomain.ImageKey = "domainerror" Then
-                ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
-                ANodeDomain.ImageKey = "domainerror"
-                ANodeDomain.FirstNode.ImageKey = "computererror"
-                ANodeDomain.FirstNode.SelectedImageKey = "computererror"
-            End If
-        End If
-        ' The form is left enabled whichever enumeration mode ran.
-        ATTreeView.FindForm().Enabled = True
+            ' The form is left enabled whichever enumeration mode ran.
+            ATTreeView.FindForm().Enabled = True
         Finally
-        Processing = False
-        LockWindowUpdate(0)
-        Cursor.Current = Cursors.Default
+            Processing = False
+            LockWindowUpdate(0)
+            Cursor.Current = Cursors.Default
         End Try
     End Sub
 
@@ -149,50 +149,50 @@ Partial Module DomainTreeHelpers
         LockWindowUpdate(ATTreeView.FindForm().Handle.ToInt32)
         Processing = True
         Try
-        If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
-            'Called As Sub
-            PopulateDomainServers(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
-            Dim strdomainName As String = ""
-            If ABWithRoot = True And Not ANodeDomain Is Nothing Then
-                strdomainName = ANodeDomain.Text
+            If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
+                'Called As Sub
+                PopulateDomainServers(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+            ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
+                Dim strdomainName As String = ""
+                If ABWithRoot = True And Not ANodeDomain Is Nothing Then
+                    strdomainName = ANodeDomain.Text
+                Else
+                    strdomainName = AStr_DomainName
+                End If
+                'added above one for this nodes should be filled only for the current domain.
+                If (ADConnectionManager.GetBindingOptions(strdomainName, False, Nothing)) = True Then
+                    ADConnectionManager.ServerEnumUserName = String.Empty
+                    ADConnectionManager.ServerEnumPassword = String.Empty
+                    Dim IsLocalMachineBinding As Boolean = False
+                    ADConnectionManager.GetBindingCredentials(strdomainName, ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, IsLocalMachineBinding)
+                    ADConnectionManager.IsLocalBinding = IsLocalMachineBinding
+                    ADConnectionManager.ShowStatusEnumeration("enumerateex", ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, ADConnectionManager.IsLocalBinding, ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                    ' This variant adds share nodes here instead of a folder listing.
+                    AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                Else
+                    Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(strdomainName))
+                    AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
+                        ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
+                        ANodeDomain.ImageKey = "domainerror"
+                        ANodeDomain.FirstNode.ImageKey = "computererror"
+                        ANodeDomain.FirstNode.SelectedImageKey = "computererror"
+                    End If
+                End If
             Else
-                strdomainName = AStr_DomainName
-            End If
-            'added above one for this nodes should be filled only for the current domain.
-            If (ADConnectionManager.GetBindingOptions(strdomainName, False, Nothing)) = True Then
-                ADConnectionManager.ServerEnumUserName = String.Empty
-                ADConnectionManager.ServerEnumPassword = String.Empty
-                Dim IsLocalMachineBinding As Boolean = False
-                ADConnectionManager.GetBindingCredentials(strdomainName, ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, IsLocalMachineBinding)
-                ADConnectionManager.IsLocalBinding = IsLocalMachineBinding
-                ADConnectionManager.ShowStatusEnumeration("enumerateex", ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, ADConnectionManager.IsLocalBinding, ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-                ' This variant adds share nodes here instead of a folder listing.
                 AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-            Else
-                Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(strdomainName))
-                AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-                If ANodeDomain.ImageKey = "domainerror" Then
+            If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
                     ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                     ANodeDomain.ImageKey = "domainerror"
                     ANodeDomain.FirstNode.ImageKey = "computererror"
                     ANodeDomain.FirstNode.SelectedImageKey = "computererror"
                 End If
             End If
-        Else
-            AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-            If ANodeDomain.ImageKey = "domainerror" Then
-                ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
-                ANodeDomain.ImageKey = "domainerror"
-                ANodeDomain.FirstNode.ImageKey = "computererror"
-                ANodeDomain.FirstNode.SelectedImageKey = "computererror"
-            End If
-        End If
-        ATTreeView.FindForm().Enabled = True
+            ATTreeView.FindForm().Enabled = True
         Finally
-        Processing = False
-        LockWindowUpdate(0)
-        Cursor.Current = Cursors.Default
+            Processing = False
+            LockWindowUpdate(0)
+            Cursor.Current = Cursors.Default
         End Try
     End Sub
 

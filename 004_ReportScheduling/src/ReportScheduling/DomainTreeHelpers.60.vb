@@ -103,49 +103,60 @@ Partial Module DomainTreeHelpers
         ' Redrawing of the form stays suspended until LockWindowUpdate(0) at the end, so each path
         ' must reach that call.
         LockWindowUpdate(ATTreeView.FindForm().Handle.ToInt32())
-        Processing = True
+        Try
+            Processing = True
 
-        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
-            GetComputersInDomainForEnterPrise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
-            Dim ADomain As String = String.Empty
-            If ABWithRoot And (Not (ANodeDomain Is Nothing)) Then
-                ADomain = ANodeDomain.Text
-            Else
-                ADomain = AStr_DomainName
-            End If
-
-            ' The prefix stays empty for Access and is "MainDB" for SQL Server, which selects
-            ' "[tblADServers]" or "[MainDBtblADServers]".
-            Dim DBNameStr As Object = String.Empty
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                DBNameStr = MAIN_DB
-            End If
-
-            Dim LocalBinding As Boolean = False
-            If NTFSManagerCommon.ADConnectionManager.GetBindingOptions(ADomain, LocalBinding, Nothing) Then
-                ' The stored credentials are cleared before they are filled for this domain, so
-                ' values from an earlier domain do not carry over.
-                NTFSManagerCommon.ADConnectionManager.ServerEnumUserName = String.Empty
-                NTFSManagerCommon.ADConnectionManager.ServerEnumPassword = String.Empty
-                Dim IsLocalBinding As Boolean = False
-                NTFSManagerCommon.ADConnectionManager.GetBindingCredentials(ADomain, NTFSManagerCommon.ADConnectionManager.ServerEnumUserName, NTFSManagerCommon.ADConnectionManager.ServerEnumPassword, IsLocalBinding)
-                NTFSManagerCommon.ADConnectionManager.IsLocalBinding = IsLocalBinding
-                ' Enumeration status is shown before the tree is filled from the database.
-                NTFSManagerCommon.ADConnectionManager.ShowStatusEnumeration("enumerate", NTFSManagerCommon.ADConnectionManager.ServerEnumUserName, NTFSManagerCommon.ADConnectionManager.ServerEnumPassword, NTFSManagerCommon.ADConnectionManager.IsLocalBinding, ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-                AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-            Else
-                ' With no binding options, this domain's stored rows are deleted first, so the
-                ' fill that follows finds none for it.
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    Zap("tblADServers", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(ADomain))
+            If NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
+                GetComputersInDomainForEnterPrise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+            ElseIf NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
+                Dim ADomain As String = String.Empty
+                If ABWithRoot And (Not (ANodeDomain Is Nothing)) Then
+                    ADomain = ANodeDomain.Text
                 Else
-                    ZapSQLTable("[" & DBNameStr & "tblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "[Domain Name]=" & Quotes(ADomain))
+                    ADomain = AStr_DomainName
                 End If
+
+                ' The prefix stays empty for Access and is "MainDB" for SQL Server, which selects
+                ' "[tblADServers]" or "[MainDBtblADServers]".
+                Dim DBNameStr As Object = String.Empty
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+                    DBNameStr = MAIN_DB
+                End If
+
+                Dim LocalBinding As Boolean = False
+                If NTFSManagerCommon.ADConnectionManager.GetBindingOptions(ADomain, LocalBinding, Nothing) Then
+                    ' The stored credentials are cleared before they are filled for this domain, so
+                    ' values from an earlier domain do not carry over.
+                    NTFSManagerCommon.ADConnectionManager.ServerEnumUserName = String.Empty
+                    NTFSManagerCommon.ADConnectionManager.ServerEnumPassword = String.Empty
+                    Dim IsLocalBinding As Boolean = False
+                    NTFSManagerCommon.ADConnectionManager.GetBindingCredentials(ADomain, NTFSManagerCommon.ADConnectionManager.ServerEnumUserName, NTFSManagerCommon.ADConnectionManager.ServerEnumPassword, IsLocalBinding)
+                    NTFSManagerCommon.ADConnectionManager.IsLocalBinding = IsLocalBinding
+                    ' Enumeration status is shown before the tree is filled from the database.
+                    NTFSManagerCommon.ADConnectionManager.ShowStatusEnumeration("enumerate", NTFSManagerCommon.ADConnectionManager.ServerEnumUserName, NTFSManagerCommon.ADConnectionManager.ServerEnumPassword, NTFSManagerCommon.ADConnectionManager.IsLocalBinding, ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                    AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                Else
+                    ' With no binding options, this domain's stored rows are deleted first, so the
+                    ' fill that follows finds none for it.
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                        Zap("tblADServers", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(ADomain))
+                    Else
+                        ZapSQLTable("[" & DBNameStr & "tblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "[Domain Name]=" & Quotes(ADomain))
+                    End If
+                    AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                    ' The error marking is applied again after the fill. It relies on the domain node
+                    ' still having a first child.
+                If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
+                        ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
+                        ANodeDomain.ImageKey = "domainerror"
+                        ANodeDomain.FirstNode.ImageKey = "computererror"
+                        ANodeDomain.FirstNode.SelectedImageKey = "computererror"
+                    End If
+                End If
+
+            Else
                 AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-                ' The error marking is applied again after the fill. It relies on the domain node
-                ' still having a first child.
-                If ANodeDomain.ImageKey = "domainerror" Then
+            If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
                     ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                     ANodeDomain.ImageKey = "domainerror"
                     ANodeDomain.FirstNode.ImageKey = "computererror"
@@ -153,21 +164,13 @@ Partial Module DomainTreeHelpers
                 End If
             End If
 
-        Else
-            AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-            If ANodeDomain.ImageKey = "domainerror" Then
-                ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
-                ANodeDomain.ImageKey = "domainerror"
-                ANodeDomain.FirstNode.ImageKey = "computererror"
-                ANodeDomain.FirstNode.SelectedImageKey = "computererror"
-            End If
-        End If
-
-        ' The form is re-enabled whichever enumeration mode ran.
-        ATTreeView.FindForm().Enabled = True
-        Processing = False
-        LockWindowUpdate(0)
-        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        Finally
+            ' The form is re-enabled whichever enumeration mode ran.
+            ATTreeView.FindForm().Enabled = True
+            Processing = False
+            LockWindowUpdate(0)
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        End Try
     End Sub
     'This procedure  will add only the computer names to a node which is passed to this
     Public Sub AddNodesForEnterprise(ByRef ATree As System.Windows.Forms.TreeView, ByRef ANodeDomain As System.Windows.Forms.TreeNode, ByRef ABWithSelectedPicture As Boolean, ByRef AStr_SelPict As String, Optional ByRef AStr_DomainName As String = "", Optional ByRef ABWithRoot As Boolean = True)
@@ -268,6 +271,8 @@ Partial Module DomainTreeHelpers
             End If
             Exit Sub
         Catch ex As Exception
+            CloseReportDbObjects(ADOCn, ADORs, ABln_ConnectionOpen, ABln_RecordsetOpen)
+            WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "AddNodesForEnterprise")
             If ADOCn IsNot Nothing Then
                 ADOCn = Nothing
             End If
