@@ -301,6 +301,7 @@ Partial Module DomainTreeHelpers
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "LoadSavedSearchReports")
+            CloseReportDbObjects(AdoCnSearchReport, AdoRsSearchReport, blnOpenConnection, blnRecordOpen)
         End Try
         ' Always returns a dictionary, never Nothing. It is empty when the connection or recordset
         ' fails to open, and partial when a row fails part way through.
@@ -364,6 +365,7 @@ Partial Module DomainTreeHelpers
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "LoadSavedSearchReports")
+            CloseReportDbObjects(AdoCnSearchReport, AdoRsSearchReport, blnOpenConnection, blnRecordOpen)
         End Try
         Return applyCAPList
     End Function

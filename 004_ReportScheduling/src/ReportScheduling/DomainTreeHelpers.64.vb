@@ -65,6 +65,7 @@ Partial Module DomainTreeHelpers
                 End If
             Catch ex As Exception
                 NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "LoadSavedSearchReports")
+                CloseReportDbObjects(dbCon, rs, bOpen, blnSuccess)
             End Try
             Return objDictionary
         End Function
@@ -188,6 +189,7 @@ Partial Module DomainTreeHelpers
                 End If
             Catch ex As Exception
                 NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "GetSelectedAccountsForSearch")
+                CloseReportDbObjects(dbCon, rs, bOpen, blnSuccess)
             End Try
             Return objList
         End Function
