@@ -240,6 +240,7 @@ Namespace ReportScheduling
                 ' Failures are only logged and never rethrown, so the caller cannot tell whether
                 ' the history row was written.
                 NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "AddApplyCAPReport")
+                CloseReportDbObjects(objCon, objRs, True, True)
             End Try
 
         End Sub
@@ -342,6 +343,7 @@ Namespace ReportScheduling
 
             Catch ex As Exception
                 NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "AddRevokeCAPReport")
+                CloseReportDbObjects(objCon, objRs, True, True)
             End Try
 
         End Sub
