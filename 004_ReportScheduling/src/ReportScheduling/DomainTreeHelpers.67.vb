@@ -211,12 +211,12 @@ Partial Friend Module DomainTreeHelpers
 
                 End If
             End If
-            ' Passing 0 releases the redraw lock taken above.
-            Call LockWindowUpdate(0)
         Catch
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "ShowReportViewerForPermissionReports")
             sngToDisplay = 0
         Finally
+            ' Passing 0 releases the redraw lock taken above.
+            Call LockWindowUpdate(0)
             mReportViewer = Nothing
             ' CBool(-1) is True and CBool(0) is False, so True is returned only when sngToDisplay
             ' was set to -1 above.
@@ -339,6 +339,7 @@ Partial Friend Module DomainTreeHelpers
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "EmailReportViewerDataExForPermissionData")
             sngToDisplay = 0
         Finally
+            Call LockWindowUpdate(0)
 
             objMailer = Nothing
             EmailReportViewerDataEXForPermissionChangeData = CBool(sngToDisplay)
@@ -389,7 +390,10 @@ Partial Friend Module DomainTreeHelpers
 
 
             If IsRecordsetOpened Then
-                viewreport.DataSource = Rst
+                Dim dtView As New DataTable
+                Dim daView As New System.Data.OleDb.OleDbDataAdapter
+                daView.Fill(dtView, Rst)
+                viewreport.DataSource = dtView
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = AuthenticationMode.WindowsAuthentication Then
                     CloseRecordset(Rst, True)
                 Else
@@ -480,6 +484,7 @@ Partial Friend Module DomainTreeHelpers
             End If
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "ModifierReport")
+            CloseReportDbObjects(ConMain, RstMain, True, True)
         End Try
 
     End Sub
