@@ -256,7 +256,7 @@ ErrHandler:
                 SetChildNodesCheckBox = SetChildNodesCheckBox + 1
             End If
 
-            LNod_Child.Checked = True
+            LNod_Child.Checked = IIf(blnCheck, True, False)
             LNod_Child = LNod_Child.NextNode
         Loop
 
