@@ -71,8 +71,10 @@ Partial Module DomainTreeHelpers
                 objServers.IsMDB = False
                 ' The "where 1=2" filter opens an empty recordset that still carries the table's
                 ' columns, which the scanning component is given to write into.
-                If Not GetSQLRecordSet(rsq, rs, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [MainDBtblDomains] where 1=2") Then _
-                  Exit Function
+                If Not GetSQLRecordSet(rsq, rs, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [MainDBtblDomains] where 1=2") Then
+                    GetDomains = False
+                    Exit Function
+                End If
                 objServers.rsSQLConnct = rs
             End If
             objServers.GetDomainList(NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True))
@@ -111,12 +113,12 @@ Partial Module DomainTreeHelpers
             If bRecordsetOpen Then
                 Do While Not RecordSet.EOF
                     If ABWithRoot Then
-                        If Not ATree.Nodes(0).Nodes.ContainsKey(RecordSet("Domain Name").Value) Then
+                        If Not ATree.Nodes(0).Nodes.ContainsKey(DomainNodeKey(ATree, ABOnlyDomains, RecordSet("Domain Name").Value)) Then
                             RSNode = ATree.Nodes(0).Nodes.Add(RecordSet("Domain Name").Value, RecordSet("Domain Name").Value, AStr_SelPict, AStr_SelPict)
                         End If
                     Else
-                        If Not ATree.Nodes.ContainsKey(RecordSet("Domain Name").Value) Then
-                            RSNode = ATree.Nodes.Add("", RecordSet("Domain Name").Value, AStr_SelPict, AStr_SelPict)
+                        If Not ATree.Nodes.ContainsKey(DomainNodeKey(ATree, ABOnlyDomains, RecordSet("Domain Name").Value)) Then
+                            RSNode = ATree.Nodes.Add(RecordSet("Domain Name").Value, RecordSet("Domain Name").Value, AStr_SelPict, AStr_SelPict)
                         End If
                     End If
                     If Not ABOnlyDomains Then
@@ -143,14 +145,22 @@ Error_Handler_Exit:
         Else
             CloseRecordsetEx(RecordSet)
             CloseDBConnectionEx(Connection)
+            If rs IsNot Nothing Then CloseRecordsetEx(rs)
+            If rsq IsNot Nothing Then CloseDBConnectionEx(rsq)
         End If
         Exit Function
 
 Error_Handler:
         ' The error is logged and swallowed; the caller gets no exception.
         NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", CstSub)
+        GetDomains = False
         Resume Error_Handler_Exit
 
+    End Function
+
+    Private Function DomainNodeKey(ByVal ATree As System.Windows.Forms.TreeView, ByVal ABOnlyDomains As Boolean, ByVal AName As String) As String
+        If Not ABOnlyDomains AndAlso ATree.FindForm.Name = "frmChooseComputers" Then Return "D" & AName
+        Return AName
     End Function
 
 #End Region
