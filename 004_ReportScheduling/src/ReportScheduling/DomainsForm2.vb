@@ -471,6 +471,7 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
 
                 lFrmFilter.ShowDialog(Me)
 
+                lFrmFilter.Dispose()
                 lFrmFilter = Nothing
 
             Case "customize", "MnuPopupCustomize"

@@ -75,6 +75,7 @@ Partial Class MainForm
     Public Sub MnuToolFilter_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuToolFilter.Click
         Dim CN As New FilterForm
         CN.ShowDialog(Me)
+        CN.Dispose()
         CN = Nothing
     End Sub
 
