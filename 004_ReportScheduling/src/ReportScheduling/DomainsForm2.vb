@@ -412,6 +412,7 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
     Private Sub tbrTools_ButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles refreshex.Click, _tbrTools_Button2.Click, preview.Click, _tbrTools_Button4.Click, print.Click, _tbrTools_Button6.Click, export.Click, _tbrTools_Button8.Click, filter.Click, _tbrTools_Button10.Click, customize.Click, email.Click, ToolStripSeparator4.Click, ToolStripSeparator3.Click, ToolStripButton2.Click, ToolStripSeparator2.Click, ToolStripButton1.Click, MnuPopupRefresh.Click, MnuPopupPreview.Click, MnuPopupCustomize.Click, MnuPopupFilter.Click, MnuPopupExport.Click
 
         Dim bl_IsTypeGrid As Boolean
+        Dim bl_ToolsDisabled As Boolean
         ' Both ToolStripButton and ToolStripMenuItem derive from ToolStripItem, so one cast covers
         ' every sender.
         Dim tempObj As ToolStripItem = CType(sender, ToolStripItem)
@@ -428,6 +429,7 @@ Partial Friend Class DomainsForm2 : Inherits System.Windows.Forms.Form
                 ' The toolbar stays disabled while refreshing. It is re-enabled only when the
                 ' refreshed grid has rows.
                 DisableToolBarIcons(GObj_DataHandler.GStr_Resource, tbrTools, False)
+                bl_ToolsDisabled = True
 
                 ' The refresh source follows focus. If the tree is not focused and the tab strip
                 ' is visible and enabled, the grid is refreshed. Otherwise the tree is refreshed.
@@ -490,6 +492,7 @@ ExitHandler:
 
 ErrHandler:
         WriteToLog(Err.Number, Err.Description, C_Module, "tbrTools_ButtonClick")
+        If bl_ToolsDisabled Then DisableToolBarIcons(GObj_DataHandler.GStr_Resource, tbrTools, IIf(Grd1.Rows.Count > 0, True, False))
         Resume ExitHandler
     End Sub
 

@@ -318,6 +318,7 @@ Partial Friend Class DomainsForm3
 
     Private Sub tbrTools_ButtonClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles refreshex.Click, _tbrTools_Button2.Click, preview.Click, _tbrTools_Button4.Click, print.Click, _tbrTools_Button6.Click, export.Click, _tbrTools_Button8.Click, filter.Click, _tbrTools_Button10.Click, customize.Click, email.Click, ToolStripSeparator4.Click, ToolStripSeparator3.Click, ToolStripButton2.Click, ToolStripSeparator2.Click, ToolStripButton1.Click, MnuPopupRefresh.Click, MnuPopupPreview.Click, MnuPopupCustomize.Click, MnuPopupFilter.Click, MnuPopupExport.Click
         Dim ClickStatus As Boolean
+        Dim LBo_ToolsDisabled As Boolean = False
         ' Every item wired to this handler is a ToolStripItem, so the cast holds.
         Dim button As ToolStripItem = eventSender
         ' Any error in a branch is logged under this form and routine, and the handler then exits
@@ -335,6 +336,7 @@ Partial Friend Class DomainsForm3
                 ' The toolbar stays disabled for the refresh and is enabled again afterwards only
                 ' when the grid has at least one row.
                 DisableToolBarIcons(GObj_DataHandler.GStr_Resource, tbrTools, False)
+                LBo_ToolsDisabled = True
                 ' This reads as: tree not focused, and the tab strip visible and enabled. Then the
                 ' tab data is refreshed. Otherwise the tree is refreshed, but only if it is
                 ' visible and enabled.
@@ -388,6 +390,10 @@ L0:
         Exit Sub
 L1:
         NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, Mstr_CurrentForm, "tbrTools_ButtonClick")
+        If LBo_ToolsDisabled Then
+            LBo_ToolsDisabled = False
+            DisableToolBarIcons(GObj_DataHandler.GStr_Resource, tbrTools, IIf(Grd1.Rows.Count > 0, True, False))
+        End If
         Resume L0
     End Sub
 

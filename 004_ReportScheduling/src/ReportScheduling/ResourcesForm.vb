@@ -421,6 +421,7 @@ Partial Friend Class ResourcesForm
 
     Private Sub tbrTools_ButtonClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles refreshex.Click, _tbrTools_Button2.Click, preview.Click, _tbrTools_Button4.Click, print.Click, _tbrTools_Button6.Click, export.Click, _tbrTools_Button8.Click, filter.Click, _tbrTools_Button10.Click, customize.Click, _tbrTools_Button12.Click, favorites.Click, exportplus.Click, _tbrTools_Button14.Click, printplus.Click, _tbrTools_Button16.Click, email.Click, MnuPopupRefresh.Click, MnuPopupPreview.Click, MnuPopupCustomize.Click, MnuPopupFilter.Click, MnuPopupExport.Click
         Dim bRefresh As Boolean
+        Dim lBln_ToolsDisabled As Boolean
         Dim Button As System.Windows.Forms.ToolStripItem
 
         Dim lComp_Node As System.Windows.Forms.TreeNode
@@ -441,6 +442,7 @@ Partial Friend Class ResourcesForm
             Select Case lstrKey
                 Case "refreshex", "MnuPopupRefresh"
                     DisableToolBarIcons(GObj_DataHandler.GStr_Resource, tbrTools, False)
+                    lBln_ToolsDisabled = True
                     ' If the tree lacks focus and the tab strip can take it, the grid side is
                     ' refreshed. Otherwise the tree is refreshed, but only if it is visible and
                     ' enabled. If it is neither, bRefresh stays False and nothing refreshes.
@@ -498,6 +500,7 @@ ExitHere:
 
 ErrorHandler:
         WriteToLog(Err.Number, Err.Description, mCstrResourceFormName, "tbrTools_ButtonClick")
+        If lBln_ToolsDisabled Then DisableToolBarIcons(GObj_DataHandler.GStr_Resource, tbrTools, IIf(Grd1.Rows.Count > 0, True, False))
         Resume ExitHere
 
     End Sub
