@@ -385,9 +385,9 @@ ErrHandler:
 			Case optScanOption0.Checked
 				cmdOK.Enabled = True
 			Case optScanOption1.Checked
-				If cboScanProfiles.Items.Count > 0 Then
+				If cboScanProfiles.Items.Count > 0 AndAlso cboScanProfiles.SelectedIndex >= 0 Then
 					' An item data value of -1 marks an entry that is not a profile. With an empty
-					' list, the button states stay as they were.
+					' list or no entry selected, the button states stay as they were.
 					If GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) = -1 Then
 						cmdOK.Enabled = False
 						cmdEditProfile.Enabled = False
