@@ -293,12 +293,12 @@ Partial Class EnterpriseForm
                                     strReportNames = String.Empty
                                     For lngInnerLoop = 0 To Me.tvwApplyToReports.Nodes.Count - 1
                                         strReportNames = tvwApplyToReports.Nodes(lngInnerLoop).Name
-                                    Next
 
-                                    ' Records that the hosts came from this scan profile and its
-                                    ' type, so the report can be re-resolved from the profile
-                                    ' later.
-                                    DomainTreeHelpers.SaveReportHostInputOption(strReportNames, Nothing, True, _hostInputOption, strReportName, objprofiletype)
+                                        ' Records that the hosts came from this scan profile and its
+                                        ' type, so the report can be re-resolved from the profile
+                                        ' later.
+                                        DomainTreeHelpers.SaveReportHostInputOption(strReportNames, Nothing, True, _hostInputOption, strReportName, objprofiletype)
+                                    Next
                                 End If
                             End If
                         End If

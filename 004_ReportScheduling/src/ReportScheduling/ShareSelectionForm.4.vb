@@ -217,14 +217,13 @@ Namespace ReportScheduling
 
                                             If gobjReportInfo.IsPermissionsReport Then
                                                 Dim lstrReportName As String = String.Empty
-                                                ' Only the last node's Name survives this loop, so
-                                                ' the host-input option is saved under the last
-                                                ' report listed in tvwApplyToReports. A node added
-                                                ' without a key has an empty Name.
+                                                ' The host-input option is saved under each report
+                                                ' listed in tvwApplyToReports. A node added without
+                                                ' a key has an empty Name.
                                                 For lintCounter1 As Integer = 0 To tvwApplyToReports.Nodes.Count - 1
                                                     lstrReportName = tvwApplyToReports.Nodes.Item(lintCounter1).Name
+                                                    Call DomainTreeHelpers.SaveReportHostInputOption(lstrReportName, Nothing, True, _hostInputOption, lstrProfileName, lobjProfileType)
                                                 Next
-                                                Call DomainTreeHelpers.SaveReportHostInputOption(lstrReportName, Nothing, True, _hostInputOption, lstrProfileName, lobjProfileType)
                                             End If
 
                                         End If

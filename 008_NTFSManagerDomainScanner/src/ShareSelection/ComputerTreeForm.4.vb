@@ -197,8 +197,8 @@ Partial Friend Class ComputerTreeForm
                                 Dim j1 As Integer
                                 For j1 = 0 To tvwApplyToReports.Nodes.Count - 1
                                     ParentReportName = tvwApplyToReports.Nodes.Item(j1).Name
+                                    Call SaveReportHostInputOption(ParentReportName, Nothing, True, _hostInputOption, SelectedProfileName, SelectedProfileType)
                                 Next
-                                Call SaveReportHostInputOption(ParentReportName, Nothing, True, _hostInputOption, SelectedProfileName, SelectedProfileType)
                             End If
                         End If
                     Else
