@@ -187,13 +187,13 @@ Partial Friend Class EnterpriseForm
             System.Windows.Forms.Application.DoEvents()
             My.Forms.MainForm.MessageLabel.Text = ""
 
-            ' An already checked domain is unchecked and passed through HandleNodeCheck so the
+            ' An already checked domain stays checked and is passed through HandleNodeCheck so the
             ' newly filled servers get the same child, parent and count handling; _isLoadingHosts
             ' is cleared so that call is not skipped.
             If objNode.Checked Then
                 If objNode.Checked Or (Not objNode.Checked) Then
                     _isLoadingHosts = False
-                    objNode.Checked = IIf(objNode.Checked, False, True)
+                    objNode.Checked = True
                     HandleNodeCheck(tvwEnterprise, New System.Windows.Forms.TreeNodeMouseClickEventArgs(objNode, Windows.Forms.MouseButtons.None, 0, 0, 0))
 
                 End If
