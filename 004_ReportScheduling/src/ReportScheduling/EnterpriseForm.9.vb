@@ -276,7 +276,7 @@ err_Renamed:
                             End If
                         End If
                     Else
-                        If chtemp.Tag = "server" Then
+                        If chtemp.Tag = "server" AndAlso chtemp Is chrnode Then
                             tvwSelected.Nodes.Add(chtemp.Name, chtemp.Text)
                         End If
                     End If
@@ -356,7 +356,9 @@ err_Renamed:
                             End If
                         End If
                     End If
-                    SearchSubNodesForComputers(chrnode, colServers, blnStandardReport)
+                    If chrnode.Nodes.Count > 0 Then
+                        SearchSubNodesForComputers(chrnode, colServers, blnStandardReport)
+                    End If
                 Next
             End If
 
