@@ -209,7 +209,7 @@ Friend Class ExportSettings2
     End Property
     Public Property TaskName() As String
         Get
-            TaskName = mstrFileName
+            TaskName = mstrTaskName
         End Get
         Set(ByVal Value As String)
             mstrTaskName = Value
