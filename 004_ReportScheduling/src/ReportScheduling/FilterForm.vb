@@ -552,7 +552,7 @@ err_KeyPress:
                 instIdx = InStrRev(strTable, ",", index1)
 
                 If instIdx <> 0 Then
-                    iEvent = Mid(strTable, instIdx, index1 - 1) & "." & iEvent
+                    iEvent = Mid(strTable, instIdx + 1, index1 - instIdx - 1) & "." & iEvent
                 Else
                     iEvent = Replace(Microsoft.VisualBasic.Left(strTable, index1 - 1), "Select", "") & "." & iEvent
                 End If
@@ -592,6 +592,7 @@ err_KeyPress:
             If cbValues.Items.Count <> 0 Then cbValues.SelectedIndex = 0
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "FILTER OPERATION", "Filter Load values Returned Error")
+            If ADOConObj IsNot Nothing AndAlso ADOConObj.State <> 0 Then ADOConObj.Close()
         End Try
     End Sub
 
@@ -640,7 +641,7 @@ err_KeyPress:
             OpenConnection(ADOConObj, GObj_DataHandler.DbName("Filter"))
             OpenRecordSet(ADORecordSetfld, "Select * from tblFilter Where RLevel=" & Quotes(strTabCap) & _
                     " And STab=" & Quotes(strTab) & _
-                    " And [Domain Name]=" & Quotes(strDomain) & _
+                    IIf(Len(strDomain) = 0, "", " And [Domain Name]=" & Quotes(strDomain)) & _
                     IIf(Len(strHost) = 0, "", " And [Host Name]=" & _
                     Quotes(strHost)) & " Order By Sno", ADOConObj, CursorType.adOpenDynamic, LockType.adLockPessimistic)
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
@@ -650,7 +651,7 @@ err_KeyPress:
                 OpenRecordsetEx(ADOConObj, ADORecordSetfld, _
                      "Select * from [" & strDBName & "tblFilter] Where RLevel=" & Quotes(strTabCap) & _
                         " And STab=" & Quotes(strTab) & _
-                        " And [Domain Name]=" & Quotes(strDomain) & _
+                        IIf(Len(strDomain) = 0, "", " And [Domain Name]=" & Quotes(strDomain)) & _
                         IIf(Len(strHost) = 0, "", " And [Host Name]=" & _
                         Quotes(strHost)) & " Order By Sno")
             End If
