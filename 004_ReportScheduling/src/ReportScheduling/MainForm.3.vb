@@ -128,6 +128,7 @@ Partial Friend Class MainForm
 	Private Sub ToggleActionPaneVisibility(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuActionPane.Click
 		If mnuActionPane.Checked = True Then
 			Splitter1.Visible = True
+			fraActionPane.Visible = True
 			' The strip is shown only in auto-hide mode.
 			If _isAutoHide = True Then tbAction.Visible = True
 		Else
