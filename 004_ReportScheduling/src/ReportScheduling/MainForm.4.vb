@@ -183,6 +183,7 @@ Partial Friend Class MainForm
         Dim objfrmArchiveComparisonwizard As frmArchiveComparisonwizard = Nothing
         objfrmArchiveComparisonwizard = New frmArchiveComparisonwizard
         objfrmArchiveComparisonwizard.ShowDialog()
+        objfrmArchiveComparisonwizard.Dispose()
         objfrmArchiveComparisonwizard = Nothing
     End Sub
 
@@ -225,6 +226,7 @@ Partial Friend Class MainForm
             ' be handed over before ShowDialog.
             objsearchform.MObjReportInfo = objrepselectionInfo
             dlgResult = objsearchform.ShowDialog()
+            objsearchform.Dispose()
             objsearchform = Nothing
 
             If dlgResult = Windows.Forms.DialogResult.OK Then
@@ -338,6 +340,7 @@ ErrorHandler:
 
             objsearchform.ShowDialog()
 
+            objsearchform.Dispose()
             objsearchform = Nothing
 
             If Not objrepselectionInfo.IsDialogCancelled Then
@@ -376,6 +379,7 @@ ErrorHandler:
             objsearchform = New frmSearchMain
             objsearchform.MObjReportInfo = objrepselectionInfo
             dlgResult = objsearchform.ShowDialog()
+            objsearchform.Dispose()
             objsearchform = Nothing
 
             If dlgResult = Windows.Forms.DialogResult.OK Or dlgResult = Windows.Forms.DialogResult.Yes Then
@@ -468,6 +472,7 @@ ErrorHandler:
 
             Dim objfrmStartupWizard As New frmStartupWizard(True)
             objfrmStartupWizard.ShowDialog()
+            objfrmStartupWizard.Dispose()
             objfrmStartupWizard = Nothing
 
         Catch ex As Exception
@@ -493,6 +498,7 @@ ErrorHandler:
             objDetailsForm.loadAppliedpermissionDetailforRevoke(reportName, folderList, accountList, permissionList, aceTypeList, applyOnto, searchReportName)
             objDetailsForm.ViewLogButton.Visible = True
             objDetailsForm.ShowDialog()
+            objDetailsForm.Dispose()
             objDetailsForm = Nothing
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, MODULE_NAME, "CmdDetails_Click")
@@ -514,6 +520,7 @@ ErrorHandler:
             objgrantsearchform.MObjReportInfo = objPermissioninfo
 
             dlgResult = objgrantsearchform.ShowDialog()
+            objgrantsearchform.Dispose()
             objgrantsearchform = Nothing
 
             If dlgResult = Windows.Forms.DialogResult.OK Or dlgResult = Windows.Forms.DialogResult.Yes Then
@@ -546,6 +553,7 @@ ErrorHandler:
             objRevokesearchform = New frmPermissionsTemplate
             objRevokesearchform.MObjReportInfo = objPermissioninfo
             dlgResult = objRevokesearchform.ShowDialog()
+            objRevokesearchform.Dispose()
             objRevokesearchform = Nothing
 
             If dlgResult = Windows.Forms.DialogResult.OK Or dlgResult = Windows.Forms.DialogResult.Yes Then
