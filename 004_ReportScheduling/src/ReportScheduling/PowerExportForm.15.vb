@@ -224,6 +224,7 @@ Partial Friend Class PowerExportForm
                         lstrHostName = VB.Mid(lstrHostName, InStr(lstrHostName, "\") + 1)
                     End If
                     lstr_Hosts(lint_Count) = lstrHostName
+                    lint_Count = lint_Count + 1
                     lobj_Recordset.MoveNext()
                 Loop
 
