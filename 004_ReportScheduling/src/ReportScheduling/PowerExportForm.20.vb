@@ -208,22 +208,26 @@ Partial Friend Class PowerExportForm
                     objRecSet("ProfileName") = ProfileName
 
                     objRecSet.Update()
-                    If ADConnectionManager.BackEndDatabase = 0 Then
-                        CloseRecordset(objRecSet, True)
-                    Else
-                        CloseRecordsetEx(objRecSet)
-                    End If
                 End If
+            End If
+        Catch ex As Exception
+            Call WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerExport", "AddAccountProfileToDBUserEnumeration")
+        Finally
+            If blnSuccess Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    CloseRecordset(objRecSet, True)
+                Else
+                    CloseRecordsetEx(objRecSet)
+                End If
+            End If
 
-
+            If blnout Then
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     CloseConnection(objConn)
                 Else
                     CloseDBConnectionEx(objConn)
                 End If
             End If
-        Catch ex As Exception
-            Call WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerExport", "AddAccountProfileToDBUserEnumeration")
         End Try
     End Sub
 
@@ -350,6 +354,7 @@ Partial Friend Class PowerExportForm
             If cmdValue = System.Windows.Forms.DialogResult.OK Then
                 CollectSelectedUsers(frmAccLdDlg.tvwUserListServers, False, False)
             End If
+            frmAccLdDlg.Dispose()
             frmAccLdDlg = Nothing
             UpdateRemoveButtonState()
         Catch ex As Exception
