@@ -130,8 +130,8 @@ Partial Friend Class PowerExportForm
     End Sub
 
     ''' <summary>
-    ''' Ticks each node tagged "server" whose text equals strServer. A matching node's children are
-    ''' not searched.
+    ''' Ticks the first node tagged "server" whose text equals strServer and returns True when one
+    ''' is found. A matching node's children are not searched.
     ''' </summary>
     Private Function CheckServerInTree(ByVal strServer As String, ByRef trv As TreeView) As Boolean
 
@@ -139,7 +139,7 @@ Partial Friend Class PowerExportForm
         For Each rootnode As TreeNode In trv.Nodes
             Dim blnserver As Boolean = (rootnode.Tag = "server" And rootnode.Text = strServer)
             If blnserver = True Then
-                rootnode.Checked = True : Exit For
+                rootnode.Checked = True : blnFound = True : Exit For
             Else
                 CheckServerInNode(strServer, rootnode, blnFound) : If blnFound = True Then Exit For
             End If
@@ -152,7 +152,7 @@ Partial Friend Class PowerExportForm
 
         Dim blnserver As Boolean = (rootnode.Text = strServer And rootnode.Tag = "server")
         If blnserver = True Then
-            rootnode.Checked = True
+            rootnode.Checked = True : blnFound = True
         Else
             For Each NewNode As TreeNode In rootnode.Nodes
                 CheckServerInNode(strServer, NewNode, blnFound) : If blnFound = True Then Exit For
@@ -444,7 +444,7 @@ Partial Friend Class PowerExportForm
                 For Each neededNode In PresentNode.Nodes
                     If Not neededNode Is Nothing Then
                         tagValue = String.Empty : tagValue = neededNode.Tag
-                        If blnCollect AndAlso Not String.IsNullOrEmpty(tagValue) AndAlso tagValue.StartsWith("*$^&@") Then
+                        If blnCollect AndAlso neededNode.ImageKey = "checked1" AndAlso Not String.IsNullOrEmpty(tagValue) AndAlso tagValue.StartsWith("*$^&@") Then
                             objYVNCC = New SharedFolderOptions
                             objYVNCC.SharedFolderName = neededNode.Text
                             Includesubfolders = objYVNCC.IncludeSubFolders
