@@ -251,7 +251,7 @@ Partial Friend Class PowerExportForm
                     strSelectedUsers = Node.Tag
                     If Not blnIsCanelled AndAlso (Not String.IsNullOrEmpty(strSelectedUsers) AndAlso strSelectedUsers.StartsWith("*$^&@")) Then
 
-                        AddCollectedFolderItem(lvwFolders, Node.Text, Node.Parent.Parent.Text)
+                        AddCollectedFolderItem(lvwFolders, Node.Text, "")
 
                     End If
                 End If
@@ -450,9 +450,9 @@ Partial Friend Class PowerExportForm
 
             If Not blnIsCancelled AndAlso (Not String.IsNullOrEmpty(strSelectedUsers) AndAlso strSelectedUsers.StartsWith("*$^&@")) Then
 
-                ' Uses the grandparent text as the server name, so a marked node must have at
-                ' least two ancestors here.
-                AddCollectedUsersToListView(lvwFolders, PresentNode.Text, displayName, PresentNode.Parent.Parent.Text)
+                ' Uses the grandparent text as the server name, or an empty name for a root, so a
+                ' marked non-root node must have at least two ancestors here.
+                AddCollectedUsersToListView(lvwFolders, PresentNode.Text, displayName, If(PresentNode.Parent Is Nothing, "", PresentNode.Parent.Parent.Text))
 
             End If
 
