@@ -1,5 +1,6 @@
 Namespace ReportSchedulingTests
     ' Reopening Filter on saved conditions, none selected: the toolbar is set from the first row.
+    <Collection("mGlob state")>
     Public Class FilterFormTests
 
         <Fact>
@@ -11,6 +12,35 @@ Namespace ReportSchedulingTests
                 Assert.True(f.Toolbar1.Items("delopen").Enabled)
                 Assert.False(f.Toolbar1.Items("delclose").Enabled)
             End Using
+        End Sub
+
+        ' Filter opened with no domain lists the saved conditions of every domain; OK writes the
+        ' list back in their place, so the next opening lists each condition once.
+        <Fact>
+        Public Sub OkWithNoDomainKeepsEachConditionOnce()
+            Dim folder = Path.Combine(Path.GetTempPath(), "filter-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+            Directory.CreateDirectory(folder)
+            Try
+                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
+                StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
+                StartupHelpers.GObj_DataHandler.CheckDb("Filter")
+                Dim cn As Object = CreateObject("ADODB.Connection")
+                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("Filter"))
+                cn.Execute("Insert into tblFilter ([RLevel], [Domain Name], [Host Name], [STab], [Sno], [Conditions]) values ('Domains', 'CORP', '', 'Domains-Shares', 1, '[Share Name] Is Null')")
+                cn.Close()
+                For Each opening In {"save", "reopen"}
+                    Using f As New FilterForm
+                        For Each field In {"strTabCap=Domains", "strTab=Domains-Shares", "strDomain=", "strHost="}
+                            GetType(FilterForm).GetField(field.Split("="c)(0), BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, field.Split("="c)(1))
+                        Next
+                        GetType(FilterForm).GetMethod("LoadConditions", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, Nothing)
+                        Assert.Equal({"[Share Name] Is Null"}, f.lbConditions.Items.Cast(Of Object).Select(Function(item) CStr(item)).ToArray())
+                        If opening = "save" Then GetType(FilterForm).GetMethod("SaveFiltCriteria", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, Nothing)
+                    End Using
+                Next
+            Finally
+                Directory.Delete(folder, True)
+            End Try
         End Sub
 
     End Class
