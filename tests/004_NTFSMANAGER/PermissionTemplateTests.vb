@@ -64,5 +64,26 @@ Namespace NTFSManagerPermissionWizardTests
             End Using
         End Sub
 
+        ' A folder without options of its own is saved with its own row's settings (no subfolders,
+        ' level 2), not with those of the folder saved before it.
+        <Fact>
+        Public Sub FolderWithoutOptionsIsSavedWithItsOwnSettings()
+            Dim options As New Collection
+            options.Add(New ReportScheduling.SharedFolderOptions With {.SharedFolderName = "a", .SubFolderLevel = 5}, "\\srv\a")
+            Using wizard As New NTFSMANAGER.frmRevokePermissionWizard()
+                GetType(NTFSMANAGER.frmRevokePermissionWizard).GetField("SelectedServers", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(wizard, options)
+                wizard.lvwFolders.Items.Add("\\srv\a")
+                wizard.lvwFolders.Items.Add("\\srv\b").SubItems.AddRange({"False", "2"})
+                wizard.SaveSearch(False, "T3")
+            End Using
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+            Dim rs As Object = cn.Execute("Select [Folder Level],[Include subFolders] from [tblRevokeSharedFoldersList] where [Folder Path]='\\srv\b'")
+            Assert.False(rs.EOF)
+            Assert.Equal(2, CInt(rs("Folder Level").Value))
+            Assert.False(CBool(rs("Include subFolders").Value))
+            cn.Close()
+        End Sub
+
     End Class
 End Namespace
