@@ -1,4 +1,5 @@
 Namespace NTFSManagerPowerSearchWizardTests
+    <Collection("mGlob state")>
     Public Class PowerSearchWizardTests
 
         ' A folder imported from a list file gets its options object under its lower-cased path, so the
@@ -27,6 +28,27 @@ Namespace NTFSManagerPowerSearchWizardTests
                 cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & handler.DbName("Power Search"))
                 Assert.Equal(2, CInt(cn.Execute("Select [Folder Level] from [tblSharedFoldersList]")(0).Value))
                 cn.Close()
+            Finally
+                Directory.Delete(folder, True)
+            End Try
+        End Sub
+
+        ' A search's workstation server saved for account enumeration is read back into the
+        ' workstation list, not into the domain controller list.
+        <Fact>
+        Public Sub SavedWorkstationServerIsReadBackAsAWorkstation()
+            Dim folder As String = Path.Combine(Path.GetTempPath(), "ps" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+            Directory.CreateDirectory(folder)
+            Try
+                NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB
+                ReportScheduling.StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
+                Dim handler As NTFSManagerAnalyser.DataHandler = ReportScheduling.StartupHelpers.GObj_DataHandler
+                handler.CheckDb("Power Search")
+                ReportScheduling.DomainTreeHelpers.SaveSelectedServerForAccountEnumeration("Search1", handler.DbName("Power Search"), handler.GetTableResName("Power Search"), "", "", 1, "WS01", "CORP")
+                Dim controllers As New Dictionary(Of String, String), workstations As New Dictionary(Of String, String), dcOption As Integer
+                ReportScheduling.DomainTreeHelpers.GetSavedSearchAccountEnumerationDetails("Search1", "", controllers, dcOption, workstations)
+                Assert.Equal("CORP", workstations("WS01"))
+                Assert.Empty(controllers)
             Finally
                 Directory.Delete(folder, True)
             End Try
