@@ -85,5 +85,35 @@ Namespace NTFSManagerPermissionWizardTests
             cn.Close()
         End Sub
 
+        ' A saved revoke template's folder row without a path adds no folder: the folder lists
+        ' read back hold the saved folder alone, not an empty path after it.
+        <Fact>
+        Public Sub FolderRowWithoutPathGivesNoFolder()
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+            cn.Execute("Insert into [tblRevokeSharedFoldersList] ([TaskName],[ServerName],[Folder Path],[Include subFolders],[Include Files]) values ('T1','HOST','\\HOST\share',True,False)")
+            cn.Execute("Insert into [tblRevokeSharedFoldersList] ([TaskName],[ServerName],[Include subFolders],[Include Files]) values ('T1','HOST',True,False)")
+            cn.Close()
+            Dim folders As New List(Of String)
+            ReportScheduling.DomainTreeHelpers.GetSavedShareFolderListforRevoke("T1", folders)
+            Assert.Equal({"\\HOST\share"}, folders)
+            folders.Clear()
+            ReportScheduling.DomainTreeHelpers.GetSavedSearchShareFolderListforRevoke("T1", folders, False, False)
+            Assert.Equal({"\\HOST\share"}, folders)
+        End Sub
+
+        ' A revoke policy row without a policy keeps the policy saved before it.
+        <Fact>
+        Public Sub PolicyRowWithoutPolicyKeepsTheSavedPolicy()
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+            cn.Execute("Insert into [tblRevokeCentralPolicyDetails] values ('T1','Finance','Finance')")
+            cn.Execute("Insert into [tblRevokeCentralPolicyDetails] ([TaskName],[Policy Name]) values ('T1','Finance')")
+            cn.Close()
+            Dim policy As String = ""
+            ReportScheduling.DomainTreeHelpers.GetSelectedCAPforRevokeCAP("T1", policy)
+            Assert.Equal("Finance", policy)
+        End Sub
+
     End Class
 End Namespace
