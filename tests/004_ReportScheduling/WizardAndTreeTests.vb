@@ -49,5 +49,36 @@ Namespace ReportSchedulingTests
             End Using
         End Sub
 
+        ' A domain list filled without a root (DomainSelectionForm2, the report wizards) from the
+        ' browser service's cached domains: filled again without clearing, each domain stays one node.
+        <Fact>
+        Public Sub DomainTreeWithoutRootKeepsOneNodePerDomain()
+            Dim root As String = folder & "data"
+            Dim mode As Integer = ADConnectionManager.EnumerationMode
+            mGlob.CommonAppDataPath = root
+            ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = root
+            ProductConfiguration.ConfigurationManager.Serialize()
+            Try
+                Directory.CreateDirectory(mGlob.RetrieveDataFromConfiguration())
+                StartupHelpers.GObj_DataHandler.GStr_Path = mGlob.CurrentPath("", True)
+                StartupHelpers.GObj_DataHandler.CheckDb("DomainList")
+                Dim cn As Object = CreateObject("ADODB.Connection")
+                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("DomainList"))
+                cn.Execute("Insert into tblDomains ([Domain Name]) values ('CORP')")
+                cn.Execute("Insert into tblDomains ([Domain Name]) values ('LAB')")
+                cn.Close()
+                ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService
+                Using window As New Form, tree As New TreeView
+                    window.Controls.Add(tree)
+                    DomainTreeHelpers.FillTreeWithDomainsEX(tree, False, False, "computers", False)
+                    DomainTreeHelpers.FillTreeWithDomainsEX(tree, False, False, "computers", False)
+                    Assert.Equal({"CORP", "LAB"}, tree.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray())
+                End Using
+            Finally
+                ADConnectionManager.EnumerationMode = mode
+                mGlob.CommonAppDataPath = Nothing
+            End Try
+        End Sub
+
     End Class
 End Namespace
