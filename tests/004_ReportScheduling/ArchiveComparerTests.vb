@@ -20,5 +20,25 @@ Namespace ReportSchedulingTests
             Assert.Equal({"Week1 S2 Read", "Week2 S2 Change"}, rows("Modified").OrderBy(Function(s) s))
             Directory.Delete(root, True)
         End Sub
+
+        ' A second comparison given the same key list finds the same rows as the first.
+        <Fact>
+        Public Sub SecondComparisonWithTheSameKeyList()
+            Dim root As String = Path.Combine(Path.GetTempPath(), "compare-" & Guid.NewGuid().ToString("N"))
+            Dim files As New List(Of String)
+            For Each archive In {"Week1", "Week2"}
+                Directory.CreateDirectory(Path.Combine(root, archive))
+                files.Add(Path.Combine(root, archive, "Shares.csv"))
+            Next
+            File.WriteAllText(files(0), "Share Name,Path,Rights" & vbCrLf & "S1,C:\a,Full" & vbCrLf & "S2,C:\b,Read" & vbCrLf)
+            File.WriteAllText(files(1), "Share Name,Path,Rights" & vbCrLf & "S1,C:\a,Full" & vbCrLf)
+            Dim keys As New List(Of String) From {"Share Name"}
+            For Each run In {1, 2}
+                Dim results As DataSet = Nothing
+                ArchiveComparer.CompareGivenInputs("Shares", files(0), files(1), keys, root, results)
+                Assert.Equal({"Week1 S2"}, results.Tables("Deleted").Rows.Cast(Of DataRow).Select(Function(r) r("Compared Folder Name") & " " & r("Share Name")))
+            Next
+            Directory.Delete(root, True)
+        End Sub
     End Class
 End Namespace

@@ -33,5 +33,27 @@ Namespace ReportSchedulingTests
             Assert.False(DomainTreeHelpers.IsTaskExists("Weekly audit"))
         End Sub
 
+        ' With day-first regional dates, a one-time task on the 25th is loaded back by the archive
+        ' export wizard on its own day and time.
+        <Fact>
+        Public Sub OneTimeTaskLoadsWithDayFirstDates()
+            NTFSManagerCommon.mGlob.CommonAppDataPath = root
+            ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = root
+            ProductConfiguration.ConfigurationManager.Serialize()
+            Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+            Try
+                Assert.True(DomainTreeHelpers.SaveTask("Create", New TaskSchedule With {.m_strTaskName = "Audit once", .m_lScheduleType = 4,
+                    .m_strStartDate = "25/03/2024", .m_strStartTime = "14:30", .m_strRunAs = "CORP\admin", .m_strPassword = "secret"}))
+                Using wizard As New ArchiveExportForm
+                    wizard.GetType().GetMethod("LoadTask", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, {"Audit once", New TaskSchedule})
+                    Assert.Equal(New Date(2024, 3, 25), wizard.DtpOnce.Value.Date)
+                    Assert.Equal(New Date(2024, 3, 25, 14, 30, 0), wizard.dtpStartTime.Value)
+                End Using
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+        End Sub
+
     End Class
 End Namespace
