@@ -54,5 +54,58 @@ Namespace NTFSManagerPowerSearchWizardTests
             End Try
         End Sub
 
+        ' A listed folder that has no options object of its own is saved with the level of its own
+        ' Level column, not with the options of the folder saved before it.
+        <Fact>
+        Public Sub FolderWithoutOptionsIsSavedWithItsOwnLevel()
+            Dim folder As String = Path.Combine(Path.GetTempPath(), "ps" & Guid.NewGuid().ToString("N")) & "/"
+            Directory.CreateDirectory(folder)
+            Try
+                Dim handler As New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
+                handler.CheckDb("Power Search")
+                NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB
+                Using wizard As New NTFSMANAGER.frmPowerSearchWizard()
+                    Dim folders As New Collection
+                    folders.Add(New ReportScheduling.SharedFolderOptions With {.SharedFolderName = "\\SRV01\Data", .SubFolderLevel = 2}, "\\srv01\data")
+                    wizard.lvwFolders.Items.Add("\\SRV01\Data").SubItems.AddRange(New String() {"True", "2"})
+                    wizard.lvwFolders.Items.Add("\\SRV01\Home").SubItems.AddRange(New String() {"True", "3"})
+                    Dim flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+                    wizard.GetType().GetMethod("SaveSharedFolders", flags).Invoke(wizard, New Object() {wizard.lvwFolders, "Report301", "task", folders, handler.DbName("Power Search"), ""})
+                End Using
+                Dim cn As Object = CreateObject("ADODB.Connection")
+                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & handler.DbName("Power Search"))
+                Assert.Equal(3, CInt(cn.Execute("Select [Folder Level] from [tblSharedFoldersList] where [Folder Path] = '\\SRV01\Home'")(0).Value))
+                cn.Close()
+            Finally
+                Directory.Delete(folder, True)
+            End Try
+        End Sub
+
+        ' Shares loaded for one computer stay in the dialog's share collection when the shares of
+        ' another computer are added to the tree afterwards.
+        <Fact>
+        Public Sub SharesOfAnEarlierComputerStayCollected()
+            Dim file As String = Path.Combine(Path.GetTempPath(), "Enum-" & Guid.NewGuid().ToString("N") & ".ark")
+            CreateObject("ADOX.Catalog").Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & file)
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & file)
+            cn.Execute("Create table [tblShares] ([DomainName] Text(255),[ServerName] Text(255),[Share Path] Text(255))")
+            cn.Execute("Insert into [tblShares] values ('CORP\corp.local','\\SRV01','\\SRV01\Data')")
+            cn.Execute("Insert into [tblShares] values ('CORP\corp.local','\\SRV02','\\SRV02\Home')")
+            cn.Close()
+            NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB
+            Try
+                Using dialog As New NTFSMANAGER.frmShareFolderSelection()
+                    Dim load As MethodInfo = dialog.GetType().GetMethod("LoadDataIntoTRVWReportsRef", BindingFlags.NonPublic Or BindingFlags.Instance)
+                    load.Invoke(dialog, New Object() {New List(Of String) From {"SRV01"}, dialog.ShareTreeView, file, "", False})
+                    load.Invoke(dialog, New Object() {New List(Of String) From {"SRV02"}, dialog.ShareTreeView, file, "", False})
+                    Assert.True(dialog.colSharedFoldersInfo.Contains("\\srv01\data"))
+                    Assert.True(dialog.colSharedFoldersInfo.Contains("\\srv02\home"))
+                End Using
+            Finally
+                IO.File.Delete(file)
+            End Try
+        End Sub
+
     End Class
 End Namespace
