@@ -55,5 +55,31 @@ Namespace ReportSchedulingTests
             End Try
         End Sub
 
+        ' The host selection window saves a report's scan profile with no task (HostSelectionForm):
+        ' that replaces the report's own row only, and the row a scheduled task keeps for the same
+        ' report stays.
+        <Fact>
+        Public Sub HostInputSavedWithoutTaskKeepsTheTaskRow()
+            Dim folder As String = Path.Combine(root, "data") & Path.DirectorySeparatorChar
+            Directory.CreateDirectory(folder)
+            ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
+            StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
+            StartupHelpers.GObj_DataHandler.CheckDb("Schedule")
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("Schedule"))
+            cn.Execute("Insert into tblReportHostInputSettings ([TaskName],[Report Name],[Host Input Option],[Profile Name],[Profile Type]) values ('Weekly audit','Report16',1,'Servers',2)")
+
+            DomainTreeHelpers.SaveReportHostInputOption("Report16", Nothing, False, ReportHostInputOptionEnum.HostInputOptionFromScanProfile, "Workstations", ScanProfileTypeEnum.spTypeSelectedComputerList)
+
+            Dim rs As Object = cn.Execute("Select [TaskName], [Profile Name] from tblReportHostInputSettings where [Report Name] = 'Report16' order by [Profile Name]")
+            Dim rows As New List(Of String)
+            Do While Not rs.EOF
+                rows.Add(If(IsDBNull(rs(0).Value), "", CStr(rs(0).Value)) & "/" & CStr(rs(1).Value))
+                rs.MoveNext()
+            Loop
+            cn.Close()
+            Assert.Equal({"Weekly audit/Servers", "/Workstations"}, rows.ToArray())
+        End Sub
+
     End Class
 End Namespace

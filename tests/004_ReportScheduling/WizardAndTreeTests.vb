@@ -80,5 +80,20 @@ Namespace ReportSchedulingTests
             End Try
         End Sub
 
+        ' The report wizards' folder list (tick boxes) counts only ticked folders as chosen; a
+        ' folder list without tick boxes counts every folder it lists.
+        <Fact>
+        Public Sub OnlyTickedFoldersCountAsChosen()
+            Using ticked As New ListView With {.CheckBoxes = True}, listed As New ListView()
+                ticked.Items.Add("\\SRV01\Data")
+                ticked.Items.Add("\\SRV01\Users")
+                Assert.False(DomainTreeHelpers.IsAnySharedFolderSelectedInListview(ticked))
+                ticked.Items(1).Checked = True
+                Assert.True(DomainTreeHelpers.IsAnySharedFolderSelectedInListview(ticked))
+                listed.Items.Add("\\SRV01\Data")
+                Assert.True(DomainTreeHelpers.IsAnySharedFolderSelectedInListview(listed))
+            End Using
+        End Sub
+
     End Class
 End Namespace
