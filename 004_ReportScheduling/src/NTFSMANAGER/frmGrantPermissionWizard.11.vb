@@ -23,7 +23,7 @@ Partial Public Class frmGrantPermissionWizard
     Public Sub SaveAccountsListForSearch(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
         Dim objRS As Object = Nothing
         Dim objConnection As Object = Nothing
-        Dim iCount As Short
+        Dim iCount As Integer
         Dim bResult As Boolean = False
         ' A BackEndDatabase of 0 selects the Access tables. Any other value selects the SQL Server
         ' tables, whose names carry a prefix.
@@ -49,9 +49,8 @@ Partial Public Class frmGrantPermissionWizard
                 blnOpenRecordset = mGlob.OpenRecordsetEx(objConnection, objRS, "Select * from [PowerSearchtblAccountsList] where 1=2")
             End If
             If (blnOpenRecordset = True) Then
-                ' iCount is a Short, so the list can hold at most 32767 items. An empty list
-                ' writes no rows, which leaves the task with no accounts once the delete above has
-                ' run.
+                ' An empty list writes no rows, which leaves the task with no accounts once the
+                ' delete above has run.
                 For iCount = 0 To objListView.Items.Count - 1
                     objRS.AddNew()
                     ' A blank or whitespace-only task name leaves TaskName unassigned on the new
@@ -101,7 +100,7 @@ Partial Public Class frmGrantPermissionWizard
     Public Sub SaveAccountsListSQLSearch(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
         Dim objRS As Object = Nothing
         Dim objConnection As Object = Nothing
-        Dim iCount As Short
+        Dim iCount As Integer
         Dim strSQL As String = String.Empty
         Try
             mGlob.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
@@ -138,11 +137,10 @@ Partial Public Class frmGrantPermissionWizard
     ''' </summary>
     Public Sub SaveAccountsListForScanProfileSQLSearch(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
 
-        ' Errors are not reported here; each failing statement is skipped and execution goes on. A
-        ' row can therefore be saved with some fields unset, and nothing is logged.
-        On Error Resume Next
+        ' A failing statement is logged and stops the save; rows added before it remain saved.
+        On Error GoTo ErrHandler
 
-        Dim iCount As Short
+        Dim iCount As Integer
         Dim strServerName As String
         Dim objRS As Object = Nothing
         Dim objConnection As Object = Nothing
@@ -159,7 +157,7 @@ Partial Public Class frmGrantPermissionWizard
                     ' The server comes from each row's second column Tag, not from a parameter, so
                     ' every account can carry its own server. A leading "\\" is dropped, so
                     ' "\\FS01" is stored as "FS01". A Tag without that prefix is stored as it is.
-                    strServerName = objListView.Items.Item(iCount).SubItems.Item(1).Tag
+                    If objListView.Items.Item(iCount).SubItems.Count > 1 Then strServerName = objListView.Items.Item(iCount).SubItems.Item(1).Tag
                     If Not String.IsNullOrEmpty(strServerName) Then
                         If strServerName.StartsWith("\\") Then
                             strServerName = strServerName.Remove(0, 2)
@@ -175,6 +173,10 @@ Partial Public Class frmGrantPermissionWizard
             mGlob.CloseDBConnectionEx(objConnection)
         End If
         objRS = Nothing
+        Exit Sub
+ErrHandler:
+        NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveAccountsListForScanProfileSQLSearch")
+        CloseObjectsQuietly(objRS, objConnection, False)
     End Sub
 
     ''' <summary>
@@ -184,7 +186,7 @@ Partial Public Class frmGrantPermissionWizard
     Public Sub SaveAccountsListForGrant(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
         Dim objRS As Object = Nothing
         Dim objConnection As Object = Nothing
-        Dim iCount As Short
+        Dim iCount As Integer
         Dim bResult As Boolean = False
         If (ADConnectionManager.BackEndDatabase = 0) Then
             mGlob.Zap("tblGrantAccountsList", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
@@ -245,7 +247,7 @@ Partial Public Class frmGrantPermissionWizard
     Public Sub SaveAccountsListSQLforGrant(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strHostName As String, ByVal strDBName As String)
         Dim objRS As Object = Nothing
         Dim objConnection As Object = Nothing
-        Dim iCount As Short
+        Dim iCount As Integer
         Dim strSQL As String = String.Empty
         Try
             mGlob.ZapSQLTable("[PermissionManagertblGrantAccountsList]", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
@@ -282,9 +284,9 @@ Partial Public Class frmGrantPermissionWizard
     ''' </summary>
     Public Sub SaveAccountsListForScanProfileGrant(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
 
-        On Error Resume Next
+        On Error GoTo ErrHandler
 
-        Dim iCount As Short
+        Dim iCount As Integer
         Dim strServerName As String
         Dim objRS As Object = Nothing
         Dim objConnection As Object = Nothing
@@ -304,7 +306,7 @@ Partial Public Class frmGrantPermissionWizard
                     strServerName = String.Empty
                     ' Each row takes its server from its own second column Tag, and a leading "\\"
                     ' is removed below.
-                    strServerName = objListView.Items.Item(iCount).SubItems.Item(1).Tag
+                    If objListView.Items.Item(iCount).SubItems.Count > 1 Then strServerName = objListView.Items.Item(iCount).SubItems.Item(1).Tag
 
                     If Not String.IsNullOrEmpty(strServerName) Then
                         If strServerName.StartsWith("\\") Then
@@ -320,6 +322,10 @@ Partial Public Class frmGrantPermissionWizard
             End If
             mGlob.CloseConnection(objConnection)
         End If
+        Exit Sub
+ErrHandler:
+        NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveAccountsListForScanProfileGrant")
+        CloseObjectsQuietly(objRS, objConnection, True)
     End Sub
 
     ''' <summary>
@@ -328,9 +334,9 @@ Partial Public Class frmGrantPermissionWizard
     ''' </summary>
     Public Sub SaveAccountsListForScanProfileSQLGrant(ByRef objListView As System.Windows.Forms.ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
 
-        On Error Resume Next
+        On Error GoTo ErrHandler
 
-        Dim iCount As Short
+        Dim iCount As Integer
         Dim strServerName As String
         Dim objRS As Object = Nothing
         Dim objConnection As Object = Nothing
@@ -346,7 +352,7 @@ Partial Public Class frmGrantPermissionWizard
                     strServerName = String.Empty
                     ' Each row takes its server from its own second column Tag, and a leading "\\"
                     ' is removed below.
-                    strServerName = objListView.Items.Item(iCount).SubItems.Item(1).Tag
+                    If objListView.Items.Item(iCount).SubItems.Count > 1 Then strServerName = objListView.Items.Item(iCount).SubItems.Item(1).Tag
                     If Not String.IsNullOrEmpty(strServerName) Then
                         If strServerName.StartsWith("\\") Then
                             strServerName = strServerName.Remove(0, 2)
@@ -362,6 +368,10 @@ Partial Public Class frmGrantPermissionWizard
             mGlob.CloseDBConnectionEx(objConnection)
         End If
         objRS = Nothing
+        Exit Sub
+ErrHandler:
+        NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveAccountsListForScanProfileSQLGrant")
+        CloseObjectsQuietly(objRS, objConnection, False)
     End Sub
 
 End Class

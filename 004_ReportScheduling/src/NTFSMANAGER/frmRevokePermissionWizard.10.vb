@@ -214,7 +214,6 @@ Partial Public Class frmRevokePermissionWizard
         ' Nothing is written if either the database path or the report ID is empty. Only the SQL
         ' Server table and calls are used here, whatever back end is selected.
         If Not (ISEmpty(strDBFullPath)) And Not (ISEmpty(strReportID)) Then
-            ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & Quotes(strTaskName))
             If OpenDBConnectionEx(dbHostingreport, strDBFullPath) Then
                 If OpenRecordsetEx(dbHostingreport, rstADHostingreport, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE 1=2") Then
                     ' The ByRef flags are only read here, never changed, so the caller's values
@@ -228,6 +227,9 @@ Partial Public Class frmRevokePermissionWizard
                     rstADHostingreport("Hide Identical Permissions").Value = bFolderPermExceptionReportHideIdenticalPermissions
                     rstADHostingreport("Include Files").Value = strIncludeFiles
                     rstADHostingreport("Show Exact Permissions").Value = strbFolderPermExceptionReportExactPermissions
+                    ' The task's old row is deleted only now, when the new one is ready to be
+                    ' written.
+                    ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & Quotes(strTaskName))
                     rstADHostingreport.Update()
                     CloseRecordsetEx(rstADHostingreport)
                 End If
@@ -320,7 +322,7 @@ errHandler:
     ''' </summary>
     Public Sub SaveAccountsListForSearch(ByRef objListView As ListView, strTaskName As String, strReportID As String, strHostName As String, strDBName As String)
         Dim dbHostingReport As Object = Nothing, rstADHostingreport As Object = Nothing
-        Dim intRowCount As Int16
+        Dim intRowCount As Integer
         Dim blnConnection As Boolean = False
         Dim blnRecordSet As Boolean = False
 
@@ -341,9 +343,8 @@ errHandler:
                 blnRecordSet = OpenRecordsetEx(dbHostingReport, rstADHostingreport, "Select * from [PowerSearchtblAccountsList] where 1=2")
             End If
             If blnRecordSet Then
-                ' The counter is Int16, so a list of more than 32,768 items throws
-                ' OverflowException; there is no Try here, so the exception reaches the caller
-                ' after the old rows are already deleted.
+                ' There is no Try here, so an exception reaches the caller after the old rows are
+                ' already deleted.
                 For intRowCount = 0 To objListView.Items.Count - 1
 
                     rstADHostingreport.AddNew()

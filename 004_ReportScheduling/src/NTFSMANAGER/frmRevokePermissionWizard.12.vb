@@ -16,10 +16,9 @@ Partial Public Class frmRevokePermissionWizard
 
     Public Sub SaveAccountsListForScanProfileSQLRevoke(ByRef objListView As ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
         ' Any failing statement is skipped and execution carries on with the next one. Nothing is
-        ' reported to the caller, so a failed delete or insert leaves no trace here.
+        ' reported to the caller; a failed insert is logged after the loop.
         On Error Resume Next
-        ' The counter is a Short, so it can only index list items up to 32767.
-        Dim lngCount As Short
+        Dim lngCount As Integer
         Dim objConn As Object = Nothing
         Dim objRs As Object = Nothing
         Dim strServerName As String
@@ -50,6 +49,10 @@ Partial Public Class frmRevokePermissionWizard
                     objRs("ReportID").Value = strReportID
                     objRs.Update()
                 Next
+                ' Checked here, before the closes below clear Err.
+                If Err.Number <> 0 Then
+                    WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "SaveAccountsListForScanProfileSQLRevoke")
+                End If
                 CloseRecordsetEx(objRs)
             End If
             CloseDBConnectionEx(objConn)
@@ -181,6 +184,7 @@ Partial Public Class frmRevokePermissionWizard
         Catch Ex As Exception
             ' This catch logs under the name passed here, so search the log for that string.
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER" & "-" & "Main" & "-" & "frmRevokePermissionWizard", "AddHostsForPermissionsReportsInDBInteractiveScanProfile")
+            CloseOpenDbObjects(objConn, objRs)
         End Try
     End Sub
 
@@ -275,6 +279,7 @@ Partial Public Class frmRevokePermissionWizard
             End If
         Catch Ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER" & "-" & "Main" & "-" & "frmRevokePermissionWizard", "AddAccountProfileToDBUserEnumeration")
+            CloseOpenDbObjects(objConn, objRs)
         End Try
 
     End Sub
@@ -381,6 +386,7 @@ Partial Public Class frmRevokePermissionWizard
             End If
         Catch Ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER" & "-" & "Main" & "-" & "frmRevokePermissionWizard", "AddServersForPermissionsReportsInDBInteractive")
+            CloseOpenDbObjects(objConn, objRs)
         End Try
     End Sub
 
@@ -431,6 +437,16 @@ Partial Public Class frmRevokePermissionWizard
         Return blnIsReturned
     End Function
 
+    Private Sub CloseOpenDbObjects(ByRef objConn As Object, ByRef objRs As Object)
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+            CloseRecordset(objRs, True)
+            CloseConnection(objConn)
+        Else
+            CloseRecordsetEx(objRs)
+            CloseDBConnectionEx(objConn)
+        End If
+    End Sub
+
 #End Region
 
 
@@ -442,7 +458,7 @@ Partial Public Class frmRevokePermissionWizard
     ''' </summary>
     Public Sub SaveAccountsListForScanProfileSearch(ByRef objListView As ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
         On Error Resume Next
-        Dim lngCount As Short
+        Dim lngCount As Integer
         Dim objConn As Object = Nothing
         Dim objRs As Object = Nothing
         'Delete the AccountsList table (if exists) for the given Task
@@ -469,6 +485,10 @@ Partial Public Class frmRevokePermissionWizard
                     objRs("ReportID").Value = strReportID
                     objRs.Update()
                 Next
+                ' Checked here, before the closes below clear Err.
+                If Err.Number <> 0 Then
+                    WriteToLog(Err.Number, Err.Description, "NTFSMANAGER" & "-" & "Main" & "-" & "frmRevokePermissionWizard", "SaveAccountsListForScanProfileSearch")
+                End If
                 CloseRecordset(objRs, True)
             End If
             CloseConnection(objConn)

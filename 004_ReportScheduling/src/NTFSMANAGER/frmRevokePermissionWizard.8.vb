@@ -77,6 +77,7 @@ Partial Public Class frmRevokePermissionWizard
                     ' The item's ImageKey holds the domain name stored with the row.
                     strDomainName = lvwServers.Items(intCount).ImageKey
                     ' Options chosen for a folder are looked up by the folder path in lower case.
+                    objSearchServerOptions = Nothing
                     objSearchServerOptions = cServerOptions(LCase(strFolderPath))
                     If objSearchServerOptions Is Nothing = False Then
                         blnIncludeFolders = objSearchServerOptions.IncludeSubFolders
@@ -94,7 +95,6 @@ Partial Public Class frmRevokePermissionWizard
                             Else
                                 intFolderLevel = CShort(lvwServers.Items(intCount).SubItems(2).Text)
                             End If
-                            intFolderLevel = 0
                         End If
                     End If
                     ' blnIncludeFiles comes from the parameter, so every row of this task gets the
@@ -142,13 +142,9 @@ Partial Public Class frmRevokePermissionWizard
         Dim strExactPermissions As String
         If mGlob.ISEmpty(strDBFullPath) = False And mGlob.ISEmpty(strReportID) = False Then
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                ' The task's old options row is deleted first, so only one row per task remains
-                ' after the insert.
-                mGlob.Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
                 conDB = CreateObject("ADODB.Connection")
                 blnConnection = mGlob.OpenConnection(conDB, strDBFullPath)
             Else
-                mGlob.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
                 blnConnection = mGlob.OpenDBConnectionEx(conDB, strDBFullPath)
             End If
             If blnConnection = True Then
@@ -169,6 +165,13 @@ Partial Public Class frmRevokePermissionWizard
                     rsDB.Fields("Hide Identical Permissions").Value = strHideIdenticalPermissions
                     rsDB.Fields("Include Files").Value = strIncludeFiles
                     rsDB.Fields("Show Exact Permissions").Value = strExactPermissions
+                    ' The task's old options row is deleted only now, when the new one is ready to
+                    ' be written, so only one row per task remains after the insert.
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                        mGlob.Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
+                    Else
+                        mGlob.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
+                    End If
                     rsDB.Update()
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(rsDB, True)
@@ -244,6 +247,7 @@ Err:
         Catch ex As Exception
             ' Any exception is logged and swallowed, so a failed rename does not stop the caller.
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "UpdateServersForSearchReports")
+            CloseOpenDbObjects(dbCon, rsDB)
         End Try
     End Sub
     ''' <summary>
@@ -300,6 +304,7 @@ Err:
         Catch ex As Exception
             ' Any exception is logged and swallowed, so a failed rename does not stop the caller.
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "UpdateServersForSearchReports")
+            CloseOpenDbObjects(dbCon, rsDB)
         End Try
     End Sub
     ''' <summary>
@@ -337,6 +342,7 @@ Err:
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "UpdateHostSettingsForSearchReports")
+            CloseOpenDbObjects(dbCon, rsDB)
         End Try
     End Sub
     ''' <summary>

@@ -88,7 +88,7 @@ NextPart:
         '* Purpose   - Enumerates the user accounts and groups of the hosts
         '*             listed for the report
         '***********************************************************************
-        Dim noHosts As Boolean
+        Dim noHosts As Boolean = True
         Dim VarSelRS As Object
         Dim VarDbObj As Object
         Dim enumerator As Object
@@ -467,7 +467,7 @@ NextPart:
                     If DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, Me.dgAccountList.SelectedRows(rowIndex).Cells(0).Value.ToString()) = False Then
                         AddGridRowToList(lvwSelectedAccounts, Me.dgAccountList.SelectedRows(rowIndex))
 
-                        lvwSelectedAccounts.Items(lvwSelectedAccounts.Items.Count - 1).Selected = True
+                        lvwSelectedAccounts.Items(Me.dgAccountList.SelectedRows(rowIndex).Cells(0).Value.ToString()).Selected = True
 
                         ' Runs once per newly added account and saves the whole list each time; a
                         ' report node must be selected in tvwReports.

@@ -54,10 +54,7 @@ Partial Module DomainTreeHelpers
                         Do While Not mBEDataReader.Eof
                             'Write retreived data 
                             Dim lstSelectedCAP As String = mBEDataReader("Selected Policy").value.ToString()
-                            If Not IsDBNull(lstSelectedCAP) Then 'Because Name is a String
-                                ' A NULL column reaches here as an empty string, because
-                                ' DBNull.ToString returns one, and it is stored like any other
-                                ' value.
+                            If Not IsDBNull(mBEDataReader("Selected Policy").value) Then
                                 lstItem = lstSelectedCAP
                             End If
                             mBEDataReader.Movenext()
@@ -122,7 +119,7 @@ Partial Module DomainTreeHelpers
                         Do While Not mBEDataReader.Eof
                             'Write retreived data 
                             Dim lstItems As String = mBEDataReader("Name").value.ToString()
-                            If Not IsDBNull(lstItems) Then 'Because Name is a String
+                            If Not IsDBNull(mBEDataReader("Name").value) Then
                                 lstItem = lstItems
                             End If
                             mBEDataReader.Movenext()
@@ -187,7 +184,7 @@ Partial Module DomainTreeHelpers
                         Do While Not mBEDataReader.Eof
                             'Write retreived data 
                             Dim lstItems As String = mBEDataReader("Name").value.ToString()
-                            If Not IsDBNull(lstItems) Then 'Because Name is a String
+                            If Not IsDBNull(mBEDataReader("Name").value) Then
                                 If Not lstItem.Contains(lstItems) Then
                                     lstItem.Add(lstItems)
                                 End If
@@ -254,9 +251,7 @@ Partial Module DomainTreeHelpers
                         Do While Not mBEDataReader.Eof
 
                             'Write retreived data 
-                            If Not IsDBNull(mBEDataReader("Folder Path").value.ToString()) Then 'Because Name is a String
-                                ' A NULL path reaches here as an empty string and is added to the
-                                ' list.
+                            If Not IsDBNull(mBEDataReader("Folder Path").value) Then
                                 lstItems.Add(mBEDataReader("Folder Path").value.ToString())
                             End If
 
@@ -332,7 +327,7 @@ Partial Module DomainTreeHelpers
                         Do While Not mBEDataReader.Eof
 
                             'Write retreived data 
-                            If Not IsDBNull(mBEDataReader("Folder Path").value.ToString()) Then 'Because Name is a String
+                            If Not IsDBNull(mBEDataReader("Folder Path").value) Then
                                 lstItems.Add(mBEDataReader("Folder Path").value.ToString())
                             End If
 
@@ -402,7 +397,7 @@ Partial Module DomainTreeHelpers
                         Do While Not mBEDataReader.Eof
 
                             'Write retreived data 
-                            If Not IsDBNull(mBEDataReader("Folder Path").value.ToString()) Then 'Because Name is a String
+                            If Not IsDBNull(mBEDataReader("Folder Path").value) Then
                                 ' Duplicate paths are kept, and rows are added in the order the
                                 ' backend returns them.
                                 lstItems.Add(mBEDataReader("Folder Path").value.ToString())
