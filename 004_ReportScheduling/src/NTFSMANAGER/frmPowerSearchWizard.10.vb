@@ -246,13 +246,7 @@ ErrHandler:
 
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "AddHostsForPermissionsReportsInDBInteractiveScanProfile")
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                Call mGlob.CloseRecordset(objADORs, True)
-                Call mGlob.CloseConnection(objADOCmd)
-            Else
-                Call mGlob.CloseRecordsetEx(objADORs)
-                Call mGlob.CloseDBConnectionEx(objADOCmd)
-            End If
+            Call DomainTreeHelpers.CloseReportDbObjects(objADOCmd, objADORs)
         End Try
 
     End Sub
@@ -337,13 +331,7 @@ ErrHandler:
 
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "AddAccountProfileToDBUserEnumeration")
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                Call mGlob.CloseRecordset(objADORs, True)
-                Call mGlob.CloseConnection(objADOCmd)
-            Else
-                Call mGlob.CloseRecordsetEx(objADORs)
-                Call mGlob.CloseDBConnectionEx(objADOCmd)
-            End If
+            Call DomainTreeHelpers.CloseReportDbObjects(objADOCmd, objADORs)
         End Try
 
     End Sub
@@ -437,13 +425,7 @@ ErrHandler:
 
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "AddServersForPermissionsReportsInDBInteractive")
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                Call mGlob.CloseRecordset(objADORs, True)
-                Call mGlob.CloseConnection(objADOCmd)
-            Else
-                Call mGlob.CloseRecordsetEx(objADORs)
-                Call mGlob.CloseDBConnectionEx(objADOCmd)
-            End If
+            Call DomainTreeHelpers.CloseReportDbObjects(objADOCmd, objADORs)
         End Try
 
     End Sub

@@ -184,7 +184,7 @@ Partial Public Class frmRevokePermissionWizard
         Catch Ex As Exception
             ' This catch logs under the name passed here, so search the log for that string.
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER" & "-" & "Main" & "-" & "frmRevokePermissionWizard", "AddHostsForPermissionsReportsInDBInteractiveScanProfile")
-            CloseOpenDbObjects(objConn, objRs)
+            DomainTreeHelpers.CloseReportDbObjects(objConn, objRs)
         End Try
     End Sub
 
@@ -279,7 +279,7 @@ Partial Public Class frmRevokePermissionWizard
             End If
         Catch Ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER" & "-" & "Main" & "-" & "frmRevokePermissionWizard", "AddAccountProfileToDBUserEnumeration")
-            CloseOpenDbObjects(objConn, objRs)
+            DomainTreeHelpers.CloseReportDbObjects(objConn, objRs)
         End Try
 
     End Sub
@@ -386,7 +386,7 @@ Partial Public Class frmRevokePermissionWizard
             End If
         Catch Ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER" & "-" & "Main" & "-" & "frmRevokePermissionWizard", "AddServersForPermissionsReportsInDBInteractive")
-            CloseOpenDbObjects(objConn, objRs)
+            DomainTreeHelpers.CloseReportDbObjects(objConn, objRs)
         End Try
     End Sub
 
@@ -436,16 +436,6 @@ Partial Public Class frmRevokePermissionWizard
         End Try
         Return blnIsReturned
     End Function
-
-    Private Sub CloseOpenDbObjects(ByRef objConn As Object, ByRef objRs As Object)
-        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-            CloseRecordset(objRs, True)
-            CloseConnection(objConn)
-        Else
-            CloseRecordsetEx(objRs)
-            CloseDBConnectionEx(objConn)
-        End If
-    End Sub
 
 #End Region
 

@@ -216,7 +216,7 @@ ErrHandler:
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "SaveAccountsListForScanProfilePowerExport")
         Finally
-            CloseReportDbObjects(objADOConnection, objADORecordSet, True, True)
+            CloseReportDbObjects(objADOConnection, objADORecordSet)
         End Try
     End Sub
     Private Function ResetRowColors(ByVal dgGrid As DataGridView) As Boolean

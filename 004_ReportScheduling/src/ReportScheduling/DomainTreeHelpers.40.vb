@@ -490,7 +490,7 @@ L1:
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "LoadSavedSearchReports")
-            CloseReportDbObjects(Conn, rsSearchReportCollection, True, True)
+            CloseReportDbObjects(Conn, rsSearchReportCollection)
         End Try
         ' Col is returned even after an error, so callers get an empty dictionary rather than
         ' Nothing.

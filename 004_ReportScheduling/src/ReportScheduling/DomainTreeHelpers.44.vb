@@ -402,7 +402,7 @@ Namespace ReportScheduling
             End Try
         End Sub
 
-        Private Sub CloseReportDbObjects(ByRef objConn As Object, ByRef objRs As Object, ByVal blnResult As Boolean, ByVal blnOpenExec As Boolean)
+        Friend Sub CloseReportDbObjects(ByRef objConn As Object, ByRef objRs As Object, Optional ByVal blnResult As Boolean = True, Optional ByVal blnOpenExec As Boolean = True)
             If blnOpenExec = True Then
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(objRs, True) 'CloseRecordset

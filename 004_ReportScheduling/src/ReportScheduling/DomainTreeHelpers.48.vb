@@ -385,7 +385,7 @@ lbl_Function_Exit:
             ' The exception is logged and not rethrown. The caller sees no error, and the tree
             ' keeps whatever nodes were added before the failure.
             mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "AddNodes_OnlyWORKSTATIONS")
-            CloseReportDbObjects(lobj_MainConn, lobj_MainRecordSet, True, True)
+            CloseReportDbObjects(lobj_MainConn, lobj_MainRecordSet)
             If Not lobj_MainConn Is Nothing Then lobj_MainConn = Nothing
             If Not lobj_MainRecordSet Is Nothing Then lobj_MainRecordSet = Nothing
         Finally

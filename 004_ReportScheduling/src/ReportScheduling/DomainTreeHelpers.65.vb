@@ -240,7 +240,7 @@ Namespace ReportScheduling
                 ' Failures are only logged and never rethrown, so the caller cannot tell whether
                 ' the history row was written.
                 NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "AddApplyCAPReport")
-                CloseReportDbObjects(objCon, objRs, True, True)
+                CloseReportDbObjects(objCon, objRs)
             End Try
 
         End Sub
@@ -343,7 +343,7 @@ Namespace ReportScheduling
 
             Catch ex As Exception
                 NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "AddRevokeCAPReport")
-                CloseReportDbObjects(objCon, objRs, True, True)
+                CloseReportDbObjects(objCon, objRs)
             End Try
 
         End Sub

@@ -133,7 +133,7 @@ Partial Module DomainTreeHelpers
             End If
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "AddGrantReport")
-            CloseReportDbObjects(objconnection, objrecordset, True, True)
+            CloseReportDbObjects(objconnection, objrecordset)
         End Try
     End Sub
 
@@ -260,7 +260,7 @@ Partial Module DomainTreeHelpers
             End If
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "AddRevokeReport")
-            CloseReportDbObjects(objconnection, objrecordset, True, True)
+            CloseReportDbObjects(objconnection, objrecordset)
         End Try
     End Sub
 
@@ -425,7 +425,7 @@ Partial Module DomainTreeHelpers
             ' Logging uses the Err object, not ex. The method name passed here is the label that
             ' identifies this report in the log.
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "AddCopyPermissionReport")
-            CloseReportDbObjects(objconnection, objrecordset, True, True)
+            CloseReportDbObjects(objconnection, objrecordset)
         End Try
     End Sub
 

@@ -484,7 +484,7 @@ Partial Friend Module DomainTreeHelpers
             End If
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "ModifierReport")
-            CloseReportDbObjects(ConMain, RstMain, True, True)
+            CloseReportDbObjects(ConMain, RstMain)
         End Try
 
     End Sub
