@@ -172,10 +172,9 @@ Partial Friend Class PowerExportForm
 
             Dim PresentFolderPath As String = FolderToScan.Replace("*$^&@", "").Trim
             If Not blnIsCancelled AndAlso Not String.IsNullOrEmpty(FolderToScan) AndAlso FolderToScan.StartsWith("*$^&@") Then
-                ' This needs a grandparent node; on a node nearer the root the Parent.Parent
-                ' access throws, the Catch logs it, and that node's sub nodes are then not
-                ' searched.
-                AddCollectedUsersToListView(lvwFolders, PresentNode.Text, PresentFolderPath, PresentNode.Parent.Parent.Text)
+                ' Uses the grandparent node's text; a node nearer the root has no grandparent,
+                ' so an empty string is passed.
+                AddCollectedUsersToListView(lvwFolders, PresentNode.Text, PresentFolderPath, If(PresentNode.Parent IsNot Nothing AndAlso PresentNode.Parent.Parent IsNot Nothing, PresentNode.Parent.Parent.Text, ""))
             End If
 
 
@@ -196,7 +195,7 @@ Partial Friend Class PowerExportForm
                             Dim FolderPath As String = FolderToScan.Replace("*$^&@", "").Trim
                             If Not blnIsCancelled AndAlso Not String.IsNullOrEmpty(FolderToScan) AndAlso FolderToScan.StartsWith("*$^&@") Then
                                 'KEY: to add parent and sub node account information  to the listview
-                                AddCollectedUsersToListView(lvwFolders, SubNode.Text, FolderPath, SubNode.Parent.Parent.Text)
+                                AddCollectedUsersToListView(lvwFolders, SubNode.Text, FolderPath, If(SubNode.Parent IsNot Nothing AndAlso SubNode.Parent.Parent IsNot Nothing, SubNode.Parent.Parent.Text, ""))
                             End If
                         End If
                     End If
