@@ -127,10 +127,12 @@ Partial Friend Class PowerExportForm
                 ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called
                 ' every time. BackEndDatabase 0 picks DbName; any other value picks
                 ' SingleSQLDbName.
+                If Not tvwReports.SelectedNode Is Nothing Then
                 If HasMissingHostStatus(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
 					CollectHostShares(tvwReports.SelectedNode.Name)
 				End If
                 LoadServerShares(lvwFolders, tvwReports.SelectedNode.Name, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), _addedShares, GObj_DataHandler.GetTableResName("Enumerator"))
+                End If
                 UpdateControlStates()
                 ' Reset and Next stay disabled until at least one share is listed, so the wizard
                 ' cannot move on with an empty folder list.
