@@ -130,8 +130,10 @@ Partial Friend Class PowerExportForm
                     If recordset("FldCount").Value = 0 Then
                         allFound = False
                         tree.SelectedNode = tree.nodes(index)
+                        recordset.Close()
                         Exit For
                     End If
+                    recordset.Close()
                 End If
             Next
 
