@@ -63,6 +63,7 @@ Partial Friend Class PowerExportForm
 			' Only a new task inserts a row into tblScheduleMain; an edit keeps its existing row.
 			If gTaskSettings.Mode = "Create" Then
 				SaveTaskToDatabase(Trim(TxtTaskName.Text), _isStandardReport)
+				blnSaved = blnSaved And Not gTaskSettings.TaskError
 			End If
 
 			If gTaskSettings.Mode <> "Create" Then
@@ -249,10 +250,10 @@ Partial Friend Class PowerExportForm
 					End If
 				Case 5
 					If _domainReportsSelected = True And _includeServerReports = True Then
-						' Here the settings object is replaced whether or not a schedule is picked
-						' in cboScheduleTask, unlike the single-tree path in step 4.
-						_scheduleSettings = New TaskSchedule
+						' As in the single-tree path in step 4, the settings object is replaced
+						' only when no schedule is picked in cboScheduleTask.
 						If cboScheduleTask.SelectedIndex = -1 Then
+							_scheduleSettings = New TaskSchedule
 							If gTaskSettings.Mode = "Create" Then
 								LoadSchedule(_scheduleSettings)
 							Else
@@ -331,6 +332,8 @@ Partial Friend Class PowerExportForm
 			Else
 				CloseDBConnectionEx(gdb)
 			End If
+		Else
+			gTaskSettings.TaskError = True
 		End If
 ' Reached after success and after any error via Resume, so the connection is closed here in both
 ' cases.
@@ -344,6 +347,7 @@ Hex:
 
 		Exit Sub
 Herr:
+		gTaskSettings.TaskError = True
 		WriteToLog(Err.Number, Err.Description, "frmPowerExport", "SaveTaskInDB")
 		Resume Hex
 	End Sub
