@@ -649,6 +649,7 @@ ErrHandler:
                 End If
             End If
         End With
+        grphSample.Dispose()
     End Sub
 
 
