@@ -4,6 +4,7 @@ Namespace ReportScheduling
 Friend Class SelectReportsForm
 	Inherits System.Windows.Forms.Form
 	Dim Loading As Boolean
+	Dim SourceNodes As New System.Collections.Generic.List(Of TreeNode)
 	Public gSourceTree As Object
 	Public gApplyToReportsTree As Object
 	
@@ -36,7 +37,7 @@ Friend Class SelectReportsForm
         Dim key As String
         For tmp_Index As Short = 0 To lstReports.Items.Count - 1 Step 1
             If lstReports.GetItemChecked(tmp_Index) = True Then
-                key = gSourceTree.Nodes(GetItemData(lstReports, tmp_Index)).Name
+                key = SourceNodes(GetItemData(lstReports, tmp_Index)).Name
                 destTree.Nodes.Add(key, lstReports.Items(tmp_Index).ToString())
             End If
         Next
@@ -60,6 +61,7 @@ Friend Class SelectReportsForm
 		Loading = True
 		
 		lstReports.Items.Clear()
+		SourceNodes.Clear()
 		
 		' If the first root has children, list the children of every root. Otherwise list the
 		' roots themselves.
@@ -106,9 +108,10 @@ Friend Class SelectReportsForm
 		
 		Do While Not (rFirstChildNode Is Nothing)
 			itemIndex = lstReports.Items.Add(rFirstChildNode.Text)
-			' Item data holds the node's Index among its own siblings, which AddChildTree uses to
+			' Item data holds the node's position in SourceNodes, which AddChildTree uses to
 			' find the source node.
-			SetItemData(lstReports, itemIndex, rFirstChildNode.Index)
+			SetItemData(lstReports, itemIndex, SourceNodes.Count)
+			SourceNodes.Add(rFirstChildNode)
 			
 			rFirstChildNode = rFirstChildNode.NextNode
 		Loop 
