@@ -352,7 +352,10 @@ ErrHandler:
 		Dim IsValid As Boolean
 
 		IsValid = True
-		If ShowMessage = False Then Exit Function
+		If ShowMessage = False Then
+			CanApplyScanProfileToNodes = IsValid
+			Exit Function
+		End If
 
 		'UPGRADE_WARNING: Couldn't resolve default property of object objTrees.Nodes.Count. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		For lngRowCount = 0 To objTrees.Nodes.Count - 1
@@ -374,7 +377,7 @@ ErrHandler:
 		If optScanOption0.Checked Then
 			cmdOK.Enabled = True
 		ElseIf optScanOption1.Checked Then
-			If cboScanProfiles.Items.Count > 0 Then
+			If cboScanProfiles.Items.Count > 0 AndAlso cboScanProfiles.SelectedIndex >= 0 Then
 				If VB6.GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) = -1 Then
 					cmdOK.Enabled = False
 					cmdEditProfile.Enabled = False
