@@ -98,7 +98,7 @@ Partial Friend Class ShareSelectionForm
                             End If
                         End If
 
-                        AddCheckedHostNodes(lobjComputersNode, pblnIsModePage)
+                        If lobjComputersNode.GetNodeCount(False) > 0 Then AddCheckedHostNodes(lobjComputersNode, pblnIsModePage)
                     Else
                         If lobjComputersNode.GetNodeCount(False) > 0 Then
                             If lobjComputersNode.FirstNode.ImageKey <> "torch" Then
