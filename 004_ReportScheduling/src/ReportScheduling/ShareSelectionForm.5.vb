@@ -300,6 +300,7 @@ Partial Friend Class ShareSelectionForm
                     End If
                 End If
             End If
+            iTempValue = 1
             If nodTemp.Checked Then
                 _checkedNodeCount = _checkedNodeCount + iTempValue
             Else
