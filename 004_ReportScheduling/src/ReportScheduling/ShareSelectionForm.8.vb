@@ -487,12 +487,12 @@ lhErr:
 				objResource = String.Empty
 			End If
 			For Each strSelectedServer In objSelectedServers
-				' "DOM\SRV" gives "SRV". A name without a backslash loses its first character,
-				' e.g. "XSRV" gives "SRV". The result is matched as "\\SRV" in Src.
+				' "DOM\SRV" gives "SRV". A name without a backslash is used as it is,
+				' e.g. "SRV" gives "SRV". The result is matched as "\\SRV" in Src.
 				If Not InStr(strSelectedServer, "\") = 0 Then
 					strLocalServerName = Mid(strSelectedServer, InStr(strSelectedServer, "\") + 1)
 				Else
-					strLocalServerName = Mid(strSelectedServer, 2)
+					strLocalServerName = strSelectedServer
 				End If
 				strSqlQuery = "Select * from [" & objResource & "tblStatus]" & "where [Src] = " & mGlob.Quotes("\\" & strLocalServerName) & "  And [ReportName] = " & mGlob.Quotes(strReportName)
 				' Returns True as soon as one server has no status row for this report. An empty
