@@ -87,30 +87,42 @@ Partial Friend Class ShareSelectionForm
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     cnMainConnection = CreateObject("ADODB.Connection")
                     If OpenConnection(cnMainConnection, db_Filename) Then
+                        Try
                         rsRecorset = CreateObject("ADODB.Recordset")
                         If OpenRecordSet(rsRecorset, "Select * from [tblShares]" & " where [ServerName] in (" & strServerList & ")", cnMainConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly) Then
+                            Try
                             Do While Not rsRecorset.EOF
                                 AddShareToDomainNode(rsRecorset("DomainName").Value, rsRecorset("ServerName").Value, rsRecorset("Share Path").Value, nParentNode, blnIsCurrentDomain, IsUserMgtAvailable)
                                 rsRecorset.MoveNext()
                             Loop
+                            blnFlag = True
+                            Finally
                             CloseRecordset(rsRecorset, True)
+                            End Try
                         End If
+                        Finally
                         CloseConnection(cnMainConnection)
+                        End Try
                     End If
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                     If OpenDBConnectionEx(cnMainConnection, db_Filename) Then
-
+                        Try
                         If OpenRecordsetEx(cnMainConnection, rsRecorset, "Select * from [" & strTableNamePrefix & "tblShares]" & _
                         " where [ServerName] in (" & strServerList & ")") Then
+                            Try
                             Do While Not rsRecorset.EOF
                                 AddShareToDomainNode(rsRecorset("DomainName").Value, rsRecorset("ServerName").Value, rsRecorset("Share Path").Value, nParentNode, blnIsCurrentDomain, IsUserMgtAvailable)
                                 rsRecorset.MoveNext()
                             Loop
+                            blnFlag = True
+                            Finally
                             CloseRecordsetEx(rsRecorset)
+                            End Try
                         End If
-
+                        Finally
                         CloseDBConnectionEx(cnMainConnection)
+                        End Try
                     End If
                 End If
             End If
@@ -118,6 +130,7 @@ Partial Friend Class ShareSelectionForm
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmEnterpriseWithShare", "LoadSharesToTreeView")
         End Try
 
+        Return blnFlag
     End Function
     Public Sub TraverseEachServerNodeAndEnumerateShares(ByRef RootNode As TreeNode)
         Try
