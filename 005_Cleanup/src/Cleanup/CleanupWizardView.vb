@@ -125,12 +125,12 @@ Partial Class CleanupWizardView
             End If
 
         Catch ex As Exception
-            Throw New ApplicationException("Could not complete the cleanup process", ex)
+            ErrorLog.ActiveErrorLogWriter.WriteToLog("TaskCleaner.Startup", "DoCleanup", New Object() {"Could not complete the cleanup process", ex.Message})
         Finally
             ' The Finally re-enables Finish and tells the host to finish even when a step fails or
             ' throws.
             Me.canFinish = True
-            Me.wizardHost.Finish()
+            Me.FinishHost()
         End Try
     End Sub
 
@@ -502,6 +502,7 @@ Partial Class CleanupWizardView
 
             Me.CloseSQLConnection(sqlconnection)
         Finally
+            Me.CloseSQLConnection(sqlconnection)
             sqlconnection = Nothing
             objcmd = Nothing
             sqlconnection = Nothing
@@ -555,9 +556,21 @@ Partial Class CleanupWizardView
     ''' In Marquee style the bar animates regardless of Value.
     ''' </summary>
     Private Sub updatableObject_ProcessStatusUpdate(ByVal sender As Object, ByVal pse As ProcessStatusUpdateEventArgs) Handles updatableObject.ProcessStatusUpdate
+        If Me.InvokeRequired Then
+            Me.Invoke(New StatusUpdateCallback(AddressOf updatableObject_ProcessStatusUpdate), sender, pse)
+            Return
+        End If
         Me.CleanupProcessLabel.Text = pse.StatusText
         Me.CleanupProcessLabel.Refresh()
         Me.CleanupProgress.Value = pse.PercentageCompleted
+    End Sub
+    Private Delegate Sub StatusUpdateCallback(ByVal sender As Object, ByVal pse As ProcessStatusUpdateEventArgs)
+    Private Sub FinishHost()
+        If Me.InvokeRequired Then
+            Me.Invoke(New MethodInvoker(AddressOf FinishHost))
+        Else
+            Me.wizardHost.Finish()
+        End If
     End Sub
     Private Function xmllocation() As Boolean
         Dim DBConnXML As OleDbConnection = Nothing
@@ -738,6 +751,7 @@ Partial Class CleanupWizardView
                         objCon.Execute(sqlcmds)
                         objDBResults.MoveNext()
                     Loop
+                    DropTaskSQLDatabase = True
                 End If
                 DatabaseAccess.Database.CloseRecordsetEx(objDBResults)
 
@@ -745,6 +759,9 @@ Partial Class CleanupWizardView
             DatabaseAccess.Database.CloseDBConnectionEx(objCon)
 
         Catch ex As Exception
+            DropTaskSQLDatabase = False
+            ErrorLog.ActiveErrorLogWriter.WriteToLog("TaskCleaner.Startup", "DropTaskSQLDatabase", ex.Message)
+            DatabaseAccess.Database.CloseDBConnectionEx(objCon)
         End Try
 
 
@@ -764,6 +781,7 @@ Partial Class CleanupWizardView
                         SQLCMDName = "Use Master Drop database [" & strDatabaseName + "-" + UninstallWizard.AppServices.Computer.Name + "]"
                         Dim objSQLcmd As New SqlClient.SqlCommand(SQLCMDName, ObjSQLConn)
                         objSQLcmd.ExecuteNonQuery()
+                        objSQLcmd.Dispose()
                     End If
                 Next
 
@@ -771,6 +789,8 @@ Partial Class CleanupWizardView
 
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("TaskCleaner.Startup", "CleanSQLDetails", ex.Message)
+        Finally
+            Me.CloseSQLConnection(ObjSQLConn)
         End Try
     End Sub
 
@@ -860,6 +880,7 @@ Partial Class CleanupWizardView
             End If
 
         Catch ex As Exception
+            ErrorLog.ActiveErrorLogWriter.WriteToLog("TaskCleaner.Startup", "DoesDatabaseExist", ex.Message)
         Finally
             DoesDatabaseExist = retValue
         End Try
@@ -900,6 +921,7 @@ Partial Class CleanupWizardView
             End If
 
         Catch ex As Exception
+            ErrorLog.ActiveErrorLogWriter.WriteToLog("TaskCleaner.Startup", "DeleteDataBase", ex.Message)
         Finally
             SQLCmd = Nothing
             Call NewCloseSQLCOnnection(objDBConnection)
