@@ -43,11 +43,12 @@ Public Class CleanupUninstallWizard
         Else
             Try
                 ' Blocks every close, including the one the Finish button's OK result would
-                ' trigger, until Finish sets this back after navigation succeeds.
+                ' trigger, until Finish or a failed start sets this back.
                 canClose = False
                 ' Cleanup errors are logged inside DoCleanup and do not reach this Catch.
                 CType(Me.Navigator, CleanupNavigator).DoCleanup()
             Catch ex As Exception
+                canClose = True
                 ErrorLog.ActiveErrorLogWriter.WriteToLog("CleanupUninstallWizard", "FinishButton_Click", ex.Message)
                 MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
@@ -114,6 +115,7 @@ Public Class CleanupUninstallWizard
             ErrorLog.ActiveErrorLogWriter.WriteToLog("CleanupUninstallWizard.IWizardClose", "Finish", ex.Message)
             MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
+            Me.canClose = True
             System.Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
         End Try
     End Sub
