@@ -69,7 +69,7 @@ Friend Class ErrorMessageForm
             For RowCount = 0 To .RowCount - 1
                 For ColumnCount = 0 To .ColumnCount - 1
                     ' Every cell, including the last in a row, is followed by a comma.
-                    Print(nFileNo, .Rows(RowCount).Cells(ColumnCount).Value & ",")
+                    Print(nFileNo, """" & Replace(.Rows(RowCount).Cells(ColumnCount).Value & "", """", """""") & """,")
                 Next
                 PrintLine(nFileNo, "")
             Next
@@ -97,6 +97,8 @@ ErrHandler1:
     Private Sub frmErrorMsg_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Activated
 
         If mbln_OldReportStatus Then Exit Sub
+
+        mbln_OldReportStatus = True
 
         Me.Refresh()
 
@@ -133,7 +135,7 @@ ErrHandler1:
         objADO = Nothing
         objRS = Nothing
 
-        ' Activated can call this more than once, so the old rows are removed first.
+        ' The old rows are removed first.
         GrdErr.Rows.Clear()
         'Create the connection object
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
@@ -198,9 +200,9 @@ ErrHandler:
         On Error Resume Next
         LockWindowUpdate(0)
 
-        If objRS.State Then objRS.Close()
+        If objRS IsNot Nothing AndAlso objRS.State Then objRS.Close()
 
-        If objADO.State Then objADO.Close()
+        If objADO IsNot Nothing AndAlso objADO.State Then objADO.Close()
 
         objRS = Nothing
         objADO = Nothing
@@ -220,6 +222,7 @@ ErrHandler1:
         GrdErr.Columns(0).HeaderText = "Domain/Server"
         GrdErr.Columns(1).HeaderText = "Information"
         GrdErr.Columns(2).HeaderText = "Remarks"
+        gr.Dispose()
 
     End Sub
 
