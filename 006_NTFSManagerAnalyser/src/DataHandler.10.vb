@@ -6,8 +6,8 @@ Imports Data
 Partial Public Class DataHandler
 
     Private Function WriteXmlReport(ByVal pBln_AllRows As Boolean) As Boolean
-        ' Errors after the file opens are ignored, so True is returned even if a write fails. Only
-        ' a failed open returns False.
+        ' Errors after the file opens do not stop the writing, but an error still held in Err once
+        ' the file is closed returns False, as a failed open does.
         On Error Resume Next
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         'Function : WriteXmlReport
@@ -64,6 +64,7 @@ Partial Public Class DataHandler
         End If
         'Close File.
         FileClose(lI_i)
+        If Err.Number <> 0 Then Exit Function
         WriteXmlReport = True
 
     End Function
@@ -116,6 +117,7 @@ Partial Public Class DataHandler
         End If
         'Close File.
         FileClose(lI_i)
+        If Err.Number <> 0 Then Exit Function
 
         WriteCsvReport = True
     End Function
@@ -281,6 +283,7 @@ Partial Public Class DataHandler
 
         locCat_TableDB = Nothing
         locTbl_Table = Nothing
+        lobj_a.Close()
         lobj_a = Nothing
 
     End Function
