@@ -36,6 +36,8 @@ Partial Public Class DataHandler
         ' contain spaces, such as "[Server Type]".
         rsTemp.Open("Select " & ColumnName & " from " & TableName, Connection, 3, 2)
 
+        rsTemp.Close()
+        Connection.Close()
         Connection = Nothing
         rsTemp = Nothing
 
@@ -66,10 +68,11 @@ ErrHandler:
     End Function
 
     ''' <summary>
-    ''' Brings the database at DBPath up to the current layout. This Sub has no error handler, so a
-    ''' failed statement raises to the caller.
+    ''' Brings the database at DBPath up to the current layout. If a statement fails, the connection
+    ''' is closed and the error raises to the caller.
     ''' </summary>
     Private Sub UpgradeSchema(ByRef DBPath As String, ByRef ReportType As String)
+        On Error GoTo ErrHandler
         Dim AddNewTable As Boolean
         Dim command As Object = Nothing
 
@@ -189,12 +192,14 @@ ErrHandler:
 
                 ' Rewords stored criteria text from "ex:" to "e.g.", matching exact old strings
                 ' only. Rows already reworded are left as they are.
+                If TableExists(DBPath, "tblCriteria1") Then
                 command.Execute("Update tblcriteria1 set criteria1 = " & _
                 DatabaseModule.Quotes("OS type (e.g. Windows 2000 Server)") & " where criteria1 = " & DatabaseModule.Quotes("OS type (ex: Windows 2000 Server)"), , 128S)
 
                 command.Execute("update tblcriteria1 set criteria1 = " & _
                  DatabaseModule.Quotes("Server type (e.g. Domain Controller, Member Server)") & " where criteria1 = " & _
                   DatabaseModule.Quotes("Server type (ex: Domain Controller, Member Server)"), , 128S)
+                End If
             Else
                 'Upgrade from 2.0 to 2.1
 
@@ -273,6 +278,14 @@ ErrHandler:
             command.Close()
             command = Nothing
         End If
+        Exit Sub
+ErrHandler:
+        Dim failure As Exception = Err.GetException()
+        If Not (command Is Nothing) Then
+            If command.State <> 0 Then command.Close()
+            command = Nothing
+        End If
+        Throw failure
     End Sub
 
 
