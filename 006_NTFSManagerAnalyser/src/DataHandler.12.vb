@@ -15,6 +15,7 @@ Partial Public Class DataHandler
         ' The parameter becomes the Jet Data Source, so it must hold the database file path, not a
         ' full connection string. The Jet 4.0 provider exists only for 32-bit processes.
         objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _connectionString)
+        Try
 
         ' Jet raises an error on CREATE TABLE for a table that already exists, so each table is
         ' created only after TableExists reports it missing.
@@ -111,6 +112,9 @@ Partial Public Class DataHandler
         Else
             objConn.execute("Create Table [tblRevokeSharedFoldersList] ([TaskName] Text(255), ServerName TEXT(255),  [Folder Path] TEXT(255), [Folder Level] Integer, [Include subFolders] YesNo, [Include Files] YesNo, ReportID Text(50),[DomainName] text(255))", , CShort(128))
         End If
+        Finally
+            objConn.Close()
+        End Try
     End Sub
 
 End Class
