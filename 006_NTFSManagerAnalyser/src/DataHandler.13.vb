@@ -121,10 +121,12 @@ Partial Public Class DataHandler
                     MoveScheduledReportsToNewTable(strConnectionString, "[" & strPrefix & "tblScheduleMast]", "[" & strPrefix & "tblScheduledReports]", strPrefix)
                     RebuildSchedules(strConnectionString, strPrefix)
                     'change the old format to new format
-                    'check criteria value OS type (ex: Windows 2000 Server)  and OS type (e.g. Windows 2000 Server)
-                    objConnection.execute("Update [" & strPrefix & "tblcriteria1] set criteria1 = " & DatabaseModule.Quotes("OS type (e.g. Windows 2000 Server)") & " where criteria1 = " & DatabaseModule.Quotes("OS type (ex: Windows 2000 Server)"), , 128)
-                    'check criteria value Server type (ex: Domain Controller, Member Server)  and Server type (e.g. Domain Controller, Member Server)
-                    objConnection.execute("update [" & strPrefix & "tblcriteria1] set criteria1 = " & DatabaseModule.Quotes("Server type (e.g. Domain Controller, Member Server)") & " where criteria1 = " & DatabaseModule.Quotes("Server type (ex: Domain Controller, Member Server)"), , 128)
+                    If (SqlObjectExists(objConnection, strPrefix & "tblCriteria1")) Then
+                        'check criteria value OS type (ex: Windows 2000 Server)  and OS type (e.g. Windows 2000 Server)
+                        objConnection.execute("Update [" & strPrefix & "tblcriteria1] set criteria1 = " & DatabaseModule.Quotes("OS type (e.g. Windows 2000 Server)") & " where criteria1 = " & DatabaseModule.Quotes("OS type (ex: Windows 2000 Server)"), , 128)
+                        'check criteria value Server type (ex: Domain Controller, Member Server)  and Server type (e.g. Domain Controller, Member Server)
+                        objConnection.execute("update [" & strPrefix & "tblcriteria1] set criteria1 = " & DatabaseModule.Quotes("Server type (e.g. Domain Controller, Member Server)") & " where criteria1 = " & DatabaseModule.Quotes("Server type (ex: Domain Controller, Member Server)"), , 128)
+                    End If
                 Else
                     ' The new tables already existed, so only their name columns are widened to
                     ' 255.
