@@ -70,6 +70,7 @@ Partial Public Class DataHandler
                                     GoTo SkipToEnd
                                 End If
                         End Select
+                        CloseDBConnectionEx(LCnn_SQL)
                     End If
             End Select
 
@@ -264,8 +265,7 @@ Partial Public Class DataHandler
             LCnn_SQLOld.Execute("Create Table [tblSelectedBasicPermissions]    ([TaskName] nvarchar(255), [Name] nvarchar(255),[Type] nvarchar(5))", , 128S)
             LCnn_SQLOld.Execute("Create Table [tblSelectedAdvancedPermissions]    ([TaskName] nvarchar(255), [Name] nvarchar(255),[Type] nvarchar(5))", , 128S)
 
-                            LCnn_SQL.Execute("Create Table [tblSearchReports]    ([TaskName] Text(255), [Description] Text(255),[Type] Text(5),[Inheritance Mode] Integer,[UserProfile] Text(255),[User] Text(5),[LocalGroup] Text(5),[GlobalGroup] Text(5),[ReportType] Text(10),[IsBasic] text(10))", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblSearchReports]    ([TaskName] nvarchar(255), [Description] nvarchar(255),[Type] nvarchar(5),[UserProfile] nvarchar(255))", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblSearchReports]    ([TaskName] nvarchar(255), [Description] nvarchar(255),[Type] nvarchar(5),[Inheritance Mode] Integer,[UserProfile] nvarchar(255),[User] nvarchar(5),[LocalGroup] nvarchar(5),[GlobalGroup] nvarchar(5),[ReportType] nvarchar(10),[IsBasic] nvarchar(10))", , 128S)
             LCnn_SQLOld.Execute("Create Table [tblFolders-PowerSearch-Property] ([TaskName] nvarchar(255),[Host Name] nvarchar(255), [Share Name] nvarchar(255), [Folder/File Name] nvarchar(255), [Folder/File Path] nvarchar(255), [Owner] nvarchar(255))", , 128S)
             LCnn_SQLOld.Execute("Create Table [tblFolders-PowerSearch-Security]([TaskName] nvarchar(255),[Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolder/FileName] nvarchar(255), [SecFolder/FilePath] nvarchar(255),[User/Group Name] nvarchar(255),[Access Control Type] nvarchar(25) ,[Permissions] nvarchar(max),[Extra Permissions]nvarchar(max), [Inherited] nvarchar(6),[SID] nvarchar(255),[Object Type] nvarchar(10))", , 128S)
 
@@ -273,40 +273,40 @@ Partial Public Class DataHandler
                         ' first column, so rows from several tasks share a table and are told
                         ' apart by TaskName.
                         Case "Permission Manager"
-            LCnn_SQLOld.Execute("Create Table [tblGrantSharedFoldersList] ([TaskName] Text(255), ServerName TEXT(255),  [Folder Path] TEXT(255), [Folder Level] Integer, [Include subFolders] YesNo, ReportID Text(50),[DomainName] text(255))", , 128S)
-            LCnn_SQLOld.Execute("Create Table [tblGrantAccountsList]        ([TaskName] Text(255), ServerName TEXT(255),  [Account Name] TEXT(255), ReportID Text(50))", , 128S)
-            LCnn_SQLOld.Execute("Create table [tblGrantReportHostInputSettings] ([TaskName] Text(255),[Domain Name] Text(255), [Report Name] Text(55), [Host Input Option] Number, [Profile Name] Text(150), [Profile Type] Number)", , 128S)
-            LCnn_SQLOld.Execute("Create Table [tblGrantHostsListForObjectEnum]     ([TaskName] Text(255), [Host Name] Text(255), [Report Name] Text(50), [Enum Object Type] Text(40),[HostOption] Number,[ProfileName] text(255))", , 128S)
-            LCnn_SQLOld.Execute("Create Table [tblGrantSelectedAceTypes]    ([TaskName] Text(255), [Name] Text(25))", , 128S)
-            LCnn_SQLOld.Execute("Create Table [tblGrantSelectedApplyontoOption]    ([TaskName] Text(255), [Name] Text(255), [Mode] Text(3))", , 128S)
-            LCnn_SQLOld.Execute("Create Table [tblGrantSelectedApplyRules]    ([TaskName] Text(255), [ResetAllAccountMode] Text(3), [ResetExistAccountMode] Text(3), [ModifyExistAccountMode] Text(3), [RemoveExplicitAccount] Text(3), [IncludeDescendants] Text(3))", , 128S)
-            LCnn_SQLOld.Execute("Create Table [tblGrantSelectedPermissions]    ([TaskName] Text(255), [Name] Text(255))", , 128S)
-            LCnn_SQLOld.Execute("Create Table [tblGrantSearchReports]    ([TaskName] Text(255), [Description] Text(255),[Type] Text(5),[UserProfile] Text(255),[User] Text(5),[LocalGroup] Text(5),[GlobalGroup] Text(5))", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblGrantAccountEnumerationInfo]([TaskName] text(255),[DCDomainName] TEXT(255), [DCServerName] Text(255),[DCOption] Number,[WkDomainName] TEXT(255), [WkServerName] Text(255),[WkOption] Number)", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblManagerReports] ([Path] TEXT(255),[AccountName] TEXT(255), [Security] text(255), [Inherited] Text(255), [ApplyTo] Text(255),[AccessType] Text(255))", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblRevokeoptions] ([TaskName] Text(255),[Revokemode] Text(3), [ExactPermissionMode] Text(3))", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblRevokeSharedFoldersList] ([TaskName] Text(255), ServerName TEXT(255),  [Folder Path] TEXT(255), [Folder Level] Integer, [Include subFolders] YesNo, [Include Files] YesNo, ReportID Text(50),[DomainName] text(255))", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblRevokeAccountsList]        ([TaskName] Text(255), ServerName TEXT(255),  [Account Name] TEXT(255), ReportID Text(50))", , 128S)
-                            LCnn_SQLOld.Execute("Create table [tblRevokeReportHostInputSettings] ([TaskName] Text(255),[Domain Name] Text(255), [Report Name] Text(55), [Host Input Option] Number, [Profile Name] Text(150), [Profile Type] Number)", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblRevokeHostsListForObjectEnum]     ([TaskName] Text(255), [Host Name] Text(255), [Report Name] Text(50), [Enum Object Type] Text(40),[HostOption] Number,[ProfileName] text(255))", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblRevokeSelectedAceTypes]    ([TaskName] Text(255), [Name] Text(25))", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblRevokeSelectedPermissions]    ([TaskName] Text(255), [Name] Text(255))", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblRevokeSearchReports]    ([TaskName] Text(255), [Description] Text(255),[Type] Text(5),[UserProfile] Text(255),[User] Text(5),[ShareProfile] Text(255),[LocalGroup] Text(5),[GlobalGroup] Text(5))", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblRevokeAccountEnumerationInfo]([TaskName] text(255),[DCDomainName] TEXT(255), [DCServerName] Text(255),[DCOption] Number,[WkDomainName] TEXT(255), [WkServerName] Text(255),[WkOption] Number)", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblCopyHostsListForObjectEnum]     ([TaskName] Text(255), [Host Name] Text(255), [Report Name] Text(50), [Enum Object Type] Text(40),[HostOption] Number,[ProfileName] text(255))", , 128S)
-                            LCnn_SQLOld.Execute("Create table [tblCopyReportHostInputSettings] ([TaskName] Text(255),[Domain Name] Text(255), [Report Name] Text(55), [Host Input Option] Number, [Profile Name] Text(150), [Profile Type] Number)", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblCopySourceFoldersList] ([TaskName] Text(255), ServerName TEXT(255),  [Folder Path] TEXT(255), [Folder Level] Integer, [Include subFolders] YesNo, ReportID Text(50),[DomainName] text(255))", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblCopyTargetFoldersList] ([TaskName] Text(255), ServerName TEXT(255),  [Folder Path] TEXT(255), [Folder Level] Integer, [Include subFolders] YesNo, ReportID Text(50),[DomainName] text(255))", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblCopySearchReports] ([TaskName] Text(255), [Description] Text(255),[Type] Text(5),[UserProfile] Text(255),[User] Text(5),[SourceShareProfile] Text(255),[TargetShareProfile] Text(255),[LocalGroup] Text(5),[GlobalGroup] Text(5))", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblCopySelectedApplyRules] ([TaskName] Text(255), [ResetAllAccountMode] Text(3), [ResetExistAccountMode] Text(3), [ModifyExistAccountMode] Text(3), [RemoveExplicitAccount] Text(3), [IncludeDescendants] Text(3), [AllowInheritance] Text(3), [CopyInheritance] Text(3), [RemoveInheritance] Text(3), [SelectAll] Text(3), [SelectExplicitOnly] Text(3),[ExcludeExplicitOnly] Text(3), [SelectInheritOnly] Text(3),[ExcludeInheritOnly] Text(3))", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblCopyShareIndex] ([TaskName] Text(255), [ReportID] Text(255), ServerName TEXT(255), [ShareIndex] Integer, [DomainName] TEXT(255))", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblCopyAccountIndex] ([TaskName] Text(255), [ReportID] Text(255), ServerName TEXT(255), [ShareIndex] Integer, [DomainName] TEXT(255))", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblCopySelectedAccounts] ([TaskName] Text(255), [Account Name] Text(255), [Access Type] Text(20), [Rights] Text(255), [IsInherited] Text(50), [ApplyTo] Text(50),[AccountSID] Text(255),[IFlg] Text(50),[PFlg] Text(50))", , 128S)
-                            LCnn_SQLOld.Execute("Create Table [tblCopyCheckedAccounts] ([TaskName] Text(255), [Account Name] Text(255), [Access Type] Text(20), [Rights] Text(255), [IsInherited] Text(50), [ApplyTo] Text(50), [Index] Integer, [ReportID] Text(50))", , 128S)
+            LCnn_SQLOld.Execute("Create Table [tblGrantSharedFoldersList] ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] bit, ReportID nvarchar(50),[DomainName] nvarchar(255))", , 128S)
+            LCnn_SQLOld.Execute("Create Table [tblGrantAccountsList]        ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Account Name] nvarchar(255), ReportID nvarchar(50))", , 128S)
+            LCnn_SQLOld.Execute("Create table [tblGrantReportHostInputSettings] ([TaskName] nvarchar(255),[Domain Name] nvarchar(255), [Report Name] nvarchar(55), [Host Input Option] Integer, [Profile Name] nvarchar(150), [Profile Type] Integer)", , 128S)
+            LCnn_SQLOld.Execute("Create Table [tblGrantHostsListForObjectEnum]     ([TaskName] nvarchar(255), [Host Name] nvarchar(255), [Report Name] nvarchar(50), [Enum Object Type] nvarchar(40),[HostOption] Integer,[ProfileName] nvarchar(255))", , 128S)
+            LCnn_SQLOld.Execute("Create Table [tblGrantSelectedAceTypes]    ([TaskName] nvarchar(255), [Name] nvarchar(25))", , 128S)
+            LCnn_SQLOld.Execute("Create Table [tblGrantSelectedApplyontoOption]    ([TaskName] nvarchar(255), [Name] nvarchar(255), [Mode] nvarchar(3))", , 128S)
+            LCnn_SQLOld.Execute("Create Table [tblGrantSelectedApplyRules]    ([TaskName] nvarchar(255), [ResetAllAccountMode] nvarchar(3), [ResetExistAccountMode] nvarchar(3), [ModifyExistAccountMode] nvarchar(3), [RemoveExplicitAccount] nvarchar(3), [IncludeDescendants] nvarchar(3))", , 128S)
+            LCnn_SQLOld.Execute("Create Table [tblGrantSelectedPermissions]    ([TaskName] nvarchar(255), [Name] nvarchar(255))", , 128S)
+            LCnn_SQLOld.Execute("Create Table [tblGrantSearchReports]    ([TaskName] nvarchar(255), [Description] nvarchar(255),[Type] nvarchar(5),[UserProfile] nvarchar(255),[User] nvarchar(5),[LocalGroup] nvarchar(5),[GlobalGroup] nvarchar(5))", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblGrantAccountEnumerationInfo]([TaskName] nvarchar(255),[DCDomainName] nvarchar(255), [DCServerName] nvarchar(255),[DCOption] Integer,[WkDomainName] nvarchar(255), [WkServerName] nvarchar(255),[WkOption] Integer)", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblManagerReports] ([Path] nvarchar(255),[AccountName] nvarchar(255), [Security] nvarchar(255), [Inherited] nvarchar(255), [ApplyTo] nvarchar(255),[AccessType] nvarchar(255))", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblRevokeoptions] ([TaskName] nvarchar(255),[Revokemode] nvarchar(3), [ExactPermissionMode] nvarchar(3))", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblRevokeSharedFoldersList] ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] bit, [Include Files] bit, ReportID nvarchar(50),[DomainName] nvarchar(255))", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblRevokeAccountsList]        ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Account Name] nvarchar(255), ReportID nvarchar(50))", , 128S)
+                            LCnn_SQLOld.Execute("Create table [tblRevokeReportHostInputSettings] ([TaskName] nvarchar(255),[Domain Name] nvarchar(255), [Report Name] nvarchar(55), [Host Input Option] Integer, [Profile Name] nvarchar(150), [Profile Type] Integer)", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblRevokeHostsListForObjectEnum]     ([TaskName] nvarchar(255), [Host Name] nvarchar(255), [Report Name] nvarchar(50), [Enum Object Type] nvarchar(40),[HostOption] Integer,[ProfileName] nvarchar(255))", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblRevokeSelectedAceTypes]    ([TaskName] nvarchar(255), [Name] nvarchar(25))", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblRevokeSelectedPermissions]    ([TaskName] nvarchar(255), [Name] nvarchar(255))", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblRevokeSearchReports]    ([TaskName] nvarchar(255), [Description] nvarchar(255),[Type] nvarchar(5),[UserProfile] nvarchar(255),[User] nvarchar(5),[ShareProfile] nvarchar(255),[LocalGroup] nvarchar(5),[GlobalGroup] nvarchar(5))", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblRevokeAccountEnumerationInfo]([TaskName] nvarchar(255),[DCDomainName] nvarchar(255), [DCServerName] nvarchar(255),[DCOption] Integer,[WkDomainName] nvarchar(255), [WkServerName] nvarchar(255),[WkOption] Integer)", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblCopyHostsListForObjectEnum]     ([TaskName] nvarchar(255), [Host Name] nvarchar(255), [Report Name] nvarchar(50), [Enum Object Type] nvarchar(40),[HostOption] Integer,[ProfileName] nvarchar(255))", , 128S)
+                            LCnn_SQLOld.Execute("Create table [tblCopyReportHostInputSettings] ([TaskName] nvarchar(255),[Domain Name] nvarchar(255), [Report Name] nvarchar(55), [Host Input Option] Integer, [Profile Name] nvarchar(150), [Profile Type] Integer)", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblCopySourceFoldersList] ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] bit, ReportID nvarchar(50),[DomainName] nvarchar(255))", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblCopyTargetFoldersList] ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] bit, ReportID nvarchar(50),[DomainName] nvarchar(255))", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblCopySearchReports] ([TaskName] nvarchar(255), [Description] nvarchar(255),[Type] nvarchar(5),[UserProfile] nvarchar(255),[User] nvarchar(5),[SourceShareProfile] nvarchar(255),[TargetShareProfile] nvarchar(255),[LocalGroup] nvarchar(5),[GlobalGroup] nvarchar(5))", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblCopySelectedApplyRules] ([TaskName] nvarchar(255), [ResetAllAccountMode] nvarchar(3), [ResetExistAccountMode] nvarchar(3), [ModifyExistAccountMode] nvarchar(3), [RemoveExplicitAccount] nvarchar(3), [IncludeDescendants] nvarchar(3), [AllowInheritance] nvarchar(3), [CopyInheritance] nvarchar(3), [RemoveInheritance] nvarchar(3), [SelectAll] nvarchar(3), [SelectExplicitOnly] nvarchar(3),[ExcludeExplicitOnly] nvarchar(3), [SelectInheritOnly] nvarchar(3),[ExcludeInheritOnly] nvarchar(3))", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblCopyShareIndex] ([TaskName] nvarchar(255), [ReportID] nvarchar(255), ServerName nvarchar(255), [ShareIndex] Integer, [DomainName] nvarchar(255))", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblCopyAccountIndex] ([TaskName] nvarchar(255), [ReportID] nvarchar(255), ServerName nvarchar(255), [ShareIndex] Integer, [DomainName] nvarchar(255))", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblCopySelectedAccounts] ([TaskName] nvarchar(255), [Account Name] nvarchar(255), [Access Type] nvarchar(20), [Rights] nvarchar(255), [IsInherited] nvarchar(50), [ApplyTo] nvarchar(50),[AccountSID] nvarchar(255),[IFlg] nvarchar(50),[PFlg] nvarchar(50))", , 128S)
+                            LCnn_SQLOld.Execute("Create Table [tblCopyCheckedAccounts] ([TaskName] nvarchar(255), [Account Name] nvarchar(255), [Access Type] nvarchar(20), [Rights] nvarchar(255), [IsInherited] nvarchar(50), [ApplyTo] nvarchar(50), [Index] Integer, [ReportID] nvarchar(50))", , 128S)
 
                         ' This resource gets a single table holding one row per recorded action.
                         Case "ViewReport"
-            LCnn_SQLOld.Execute("Create Table [tblViewReport] ([TaskName] Text(255), [Account Name] Text(255), [Date] Text(50), [Share Path] Text(255),[Permissions] Text(255),[AccessType] Text(255),[ApplyOnTo] Text(255), [Action Performed] Text(255), [Task Status] Text(255))", , 128S)
+            LCnn_SQLOld.Execute("Create Table [tblViewReport] ([TaskName] nvarchar(255), [Account Name] nvarchar(255), [Date] nvarchar(50), [Share Path] nvarchar(255),[Permissions] nvarchar(255),[AccessType] nvarchar(255),[ApplyOnTo] nvarchar(255), [Action Performed] nvarchar(255), [Task Status] nvarchar(255))", , 128S)
                     End Select
                 End If
             End If
@@ -320,6 +320,7 @@ Partial Public Class DataHandler
             ' Execution then continues to SkipToEnd and returns the current LFlg_DBExists.
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "CheckSQLDB")
             CloseDBConnectionEx(LCnn_SQLOld)
+            CloseDBConnectionEx(LCnn_SQL)
         End Try
 
 SkipToEnd:
