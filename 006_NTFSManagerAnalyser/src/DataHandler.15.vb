@@ -140,6 +140,7 @@ Partial Public Class DataHandler
             Next
             ado = Nothing
             objTable = Nothing
+            Call tables.Close()
             tables = Nothing
         End If
         Return sBlnFound
@@ -166,7 +167,9 @@ Partial Public Class DataHandler
             ElseIf pRs.fields("FldCount").Value > 0 Then
                 pBool = True
             End If
+            Call pRs.Close()
         End If
+        pRs = Nothing
         Return pBool
 
     End Function
@@ -185,6 +188,17 @@ Partial Public Class DataHandler
             Call OpenRecordsetEx(dbconn, rs, "Select " & sFieldName & " from " & sTableName)
         Else
             CanQueryColumn = False
+        End If
+
+        If Not rs Is Nothing Then
+            If rs.State <> 0 Then
+                Call rs.Close()
+            End If
+        End If
+        If Not dbconn Is Nothing Then
+            If dbconn.State <> 0 Then
+                Call dbconn.Close()
+            End If
         End If
 
         dbconn = Nothing
