@@ -49,7 +49,7 @@ Partial Public Class DataHandler
 
                                 ' The first non-empty printer among the copied rows becomes the
                                 ' printer for every default row added below.
-                                If Data.DatabaseModule.ISEmpty(strPrinter) Then
+                                If Data.DatabaseModule.ISEmpty(strPrinter) AndAlso Not IsDBNull(oRsReports("Printer").value) Then
                                     strPrinter = oRsReports("Printer").value
                                 End If
 
@@ -95,6 +95,9 @@ Partial Public Class DataHandler
             ' target table.
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "MoveScheduledReportsToNewTableSQL")
         Finally
+            If oRsReports IsNot Nothing AndAlso oRsReports.State Then oRsReports.Close()
+            If oRsInsert IsNot Nothing AndAlso oRsInsert.State Then oRsInsert.Close()
+            If oCon IsNot Nothing AndAlso oCon.State Then oCon.Close()
             oRsReports = Nothing
             oRsInsert = Nothing
             oCon = Nothing
