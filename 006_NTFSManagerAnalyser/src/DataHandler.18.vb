@@ -30,6 +30,7 @@ Partial Public Class DataHandler
 
             'Open the domain list database
             If OpenDBConnectionEx(objConnectionDomain, SingleSQLDbName("DomainList")) = False Then
+                objConnection.Close()
                 Return
             End If
 
@@ -91,8 +92,8 @@ Partial Public Class DataHandler
                     End While
 
                     objRecordsetViews.Close()
-                    objConnectionDomain.Close()
                 End If
+                objConnectionDomain.Close()
 
                 'Open the schedules that are not meant for all domains
                 OpenRecordsetExWithLocation(objConnection, objRecordsetViews, "Select * from [" & DomainName & "tblSchedules] where [Option] <> " & DatabaseModule.Quotes("All"), CType(3, CursorLocationEnum))
@@ -109,7 +110,7 @@ Partial Public Class DataHandler
                         'Read the task name
                         strViewDisplayName = objRecordsetViews("TaskName").Value
                         'Read the schema tab
-                        strTab = ReplaceNull(CStr(objRecordsetViews("STab").Value), "")
+                        strTab = ReplaceNull(If(IsDBNull(objRecordsetViews("STab").Value), "", CStr(objRecordsetViews("STab").Value)), "")
 
                         If DatabaseModule.ISEmpty(strTab) Then
                             'If there is no schema tab given, the level holds the domain name
@@ -140,6 +141,8 @@ Partial Public Class DataHandler
 
                                 'Open the server list database
                                 If OpenDBConnectionEx(objConnectionHost, SingleSQLDbName("ServerList")) = False Then
+                                    objRecordsetViews.Close()
+                                    objConnection.Close()
                                     Return
                                 End If
 
@@ -197,6 +200,11 @@ Partial Public Class DataHandler
         Catch ex As System.Exception
             ' Any error ends the rebuild without reporting it. The statements already run are not
             ' in a transaction, so their changes stay in the table.
+            If objRecordset IsNot Nothing AndAlso objRecordset.State <> 0 Then objRecordset.Close()
+            If objRecordsetViews IsNot Nothing AndAlso objRecordsetViews.State <> 0 Then objRecordsetViews.Close()
+            If objConnectionHost IsNot Nothing AndAlso objConnectionHost.State <> 0 Then objConnectionHost.Close()
+            If objConnectionDomain IsNot Nothing AndAlso objConnectionDomain.State <> 0 Then objConnectionDomain.Close()
+            If objConnection IsNot Nothing AndAlso objConnection.State <> 0 Then objConnection.Close()
             objRecordsetViews = Nothing
             objRecordset = Nothing
             objConnection = Nothing
