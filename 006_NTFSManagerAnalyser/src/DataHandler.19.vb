@@ -61,6 +61,7 @@ Partial Public Class DataHandler
                                     rss = Nothing
                                     Return bDefaultTablesExist
                             End Select
+                            mGlob.CloseDBConnectionEx(rss)
                         End If
                 End Select
 SkipToSaveResult:
