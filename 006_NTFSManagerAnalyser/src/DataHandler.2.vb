@@ -18,6 +18,7 @@ Partial Public Class DataHandler
         Dim rstEvntTask As Object = Nothing
         Dim defaultPrinter As String = ""
 
+        Try
         cn = CreateObject("ADODB.Connection")
         cn.Open(DRIVER & osfPath)
 
@@ -56,7 +57,7 @@ Partial Public Class DataHandler
                         rstEvntTask.Update()
                         ' Takes the printer from the first copied row that has one. If no copied
                         ' row has a printer, the default tasks get an empty Printer.
-                        If DatabaseModule.ISEmpty(defaultPrinter) Then
+                        If DatabaseModule.ISEmpty(defaultPrinter) AndAlso Not IsDBNull(rstEvnt("Printer").value) Then
                             defaultPrinter = rstEvnt("Printer").value
                         End If
                         rstEvnt.MoveNext()
@@ -91,9 +92,13 @@ Partial Public Class DataHandler
 
             cn.Close()
         End If
+        Finally
+        ' Closing the connection also closes any recordset still open on it.
+        If cn IsNot Nothing AndAlso cn.State Then cn.Close()
         rstEvnt = Nothing
         rstEvntTask = Nothing
         cn = Nothing
+        End Try
     End Sub
 
 #End Region
