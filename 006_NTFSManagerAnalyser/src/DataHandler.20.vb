@@ -78,8 +78,10 @@ Partial Public Class DataHandler
                     RebuildSchedules(strDBName, "")
                     ' Stored criteria text is reworded from "ex:" to "e.g." only on that migration
                     ' pass; rows with any other text are left alone.
-                    objSqlConnection.Execute("Update tblcriteria1 set criteria1 = " & DatabaseModule.Quotes("OS type (e.g. Windows 2000 Server)") & " where criteria1 = " & DatabaseModule.Quotes("OS type (ex: Windows 2000 Server)"), , 128)
-                    objSqlConnection.Execute("update tblcriteria1 set criteria1 = " & DatabaseModule.Quotes("Server type (e.g. Domain Controller, Member Server)") & " where criteria1 = " & DatabaseModule.Quotes("Server type (ex: Domain Controller, Member Server)"), , 128)
+                    If TableExists2(strDBName, "tblCriteria1") = True Then
+                        objSqlConnection.Execute("Update tblcriteria1 set criteria1 = " & DatabaseModule.Quotes("OS type (e.g. Windows 2000 Server)") & " where criteria1 = " & DatabaseModule.Quotes("OS type (ex: Windows 2000 Server)"), , 128)
+                        objSqlConnection.Execute("update tblcriteria1 set criteria1 = " & DatabaseModule.Quotes("Server type (e.g. Domain Controller, Member Server)") & " where criteria1 = " & DatabaseModule.Quotes("Server type (ex: Domain Controller, Member Server)"), , 128)
+                    End If
                 Else
                     ' Tables created on an earlier pass may have narrower columns, so they are
                     ' widened to nvarchar(255) instead.
