@@ -72,6 +72,8 @@ Partial Public Class DataHandler
                                         End If
                                 End Select
                             End If
+                            lObj_TempConn.Close()
+                            lObj_TempConn = Nothing
                         Else
                             ' A failed open returns True, the database-existence result, without
                             ' any table being checked or created.
