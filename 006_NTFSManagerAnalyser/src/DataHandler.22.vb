@@ -146,6 +146,7 @@ Partial Public Class DataHandler
                 ElseIf RS("FldCount").Value > 0 Then
                     F = True    'Record exists
                 End If
+                RS.Close()
             End If
 
 
