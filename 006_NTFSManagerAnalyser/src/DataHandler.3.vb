@@ -147,6 +147,15 @@ Partial Public Class DataHandler
             Call Dbconnect.Close()
         End If
 ExitHandler:
+        On Error Resume Next
+        If Not RsComputers Is Nothing Then If RsComputers.State Then RsComputers.Close()
+        If Not DomainsRS Is Nothing Then If DomainsRS.State Then DomainsRS.Close()
+        If Not SchedulesRS Is Nothing Then If SchedulesRS.State Then SchedulesRS.Close()
+        If Not DbServconnect Is Nothing Then If DbServconnect.State Then DbServconnect.Close()
+        If Not DbDomconnect Is Nothing Then If DbDomconnect.State Then DbDomconnect.Close()
+        If Not Dbconnect Is Nothing Then If Dbconnect.State Then Dbconnect.Close()
+        DomainsRS = Nothing
+        DbDomconnect = Nothing
         SchedulesRS = Nothing
         RsComputers = Nothing
         Dbconnect = Nothing
@@ -179,12 +188,12 @@ ErrHandler:
             ARKInfo.rsSQLConnct = rsSQLConnct
         End If
 
+        ARKInfo.GetComputersInDomain(DomainName, DbName("ServerList"))
+
         If ADConnectionManager.BackEndDatabase = 1 Then
             CloseRecordsetEx(rsSQLConnct)
             CloseDBConnectionEx(rsServer)
         End If
-
-        ARKInfo.GetComputersInDomain(DomainName, DbName("ServerList"))
         ARKInfo = Nothing
     End Sub
 
