@@ -56,6 +56,8 @@ Partial Public Class DataHandler
                                 Exit Function
                             End If
                     End Select
+                    LObj_DB.Close()
+                    LObj_DB = Nothing
                 End If
         End Select
         ' From here on the result stays False unless the create path reaches the end of the
@@ -72,6 +74,7 @@ Partial Public Class DataHandler
                 ' This must keep the same definition as tblCAPHistory in the ViewReport case
                 ' below, so that files from either path have the same layout.
                 LObj_DB.execute("Create Table [tblCAPHistory] ([TaskName] Memo, [Date] Date, [Share Path] Memo,[Policy Name] TEXT(255), [Action Performed] Memo, [Task Status] Memo)", , 128)
+                LObj_DB.Close()
             End If
             Exit Function
         End If
