@@ -45,7 +45,7 @@ Partial Public Class DataHandler
                 ' IsSuspended is True only when Export saw more than the header row, so an empty
                 ' grid ends the report with the error note.
                 If IsSuspended Then
-                    PrintLine(lshtFile, "   <br><br><font <font style='width:98%;background-color:#ffeee0;text-align:center'>End of report</font>")
+                    PrintLine(lshtFile, "   <br><br><font style='width:98%;background-color:#ffeee0;text-align:center'>End of report</font>")
                 Else
                     PrintLine(lshtFile, "   <br/><br/><Font Color='Red'>Error in collecting data for all selected items.</Font>")
                 End If
@@ -73,6 +73,7 @@ Partial Public Class DataHandler
         IsSuspended = False
         Exit Function
 ErrHand:
+        If lshtFile <> 0 Then FileClose(lshtFile)
         CloseExport = False
     End Function
 
@@ -196,6 +197,7 @@ ErrHand:
         FileClose(lshtFile)
         Return llngFlag
 ErrHand:
+        FileClose(lshtFile)
         Return False
     End Function
 
@@ -232,6 +234,7 @@ ErrHand:
         FileClose(lshtFile)
         Return llngFlag
 ErrHand:
+        FileClose(lshtFile)
         Return False
     End Function
 
@@ -256,6 +259,7 @@ ErrHand:
         FileClose(lshtFile)
         Return llngFlag
 ErrHand:
+        FileClose(lshtFile)
         Return False
     End Function
 
