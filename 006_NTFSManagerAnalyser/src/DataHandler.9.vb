@@ -63,6 +63,7 @@ Partial Public Class DataHandler
         'handle any errors that occurred when the recordset was opened.
         If VB.Err.Number <> 0 Then
             MsgBox(VB.Err.Description)
+            objDB.Close()
             Exit Function
         End If
         ' Registry tables already carry the host or domain in their name, and report tables get no
