@@ -145,7 +145,7 @@ Partial Public Class DataHandler
                 Data.DatabaseModule.CloseRecordset(objRs, True)
             End If
             ' Called even when OpenConnection returned False. An exception skips both close
-            ' calls, because the Finally block only drops the references.
+            ' calls; the Finally block then closes whatever is still open.
             Data.DatabaseModule.CloseConnection(objConn)
         Catch ex As Exception
             ' Err.Number and Err.Description come from the caught exception. The inserts are
@@ -153,6 +153,8 @@ Partial Public Class DataHandler
             ' already written. The next call clears the table again before re-inserting.
             WriteToLog(Err.Number, Err.Description, "DataHandler", "UpdateNewPrimaryKeys")
         Finally
+            Data.DatabaseModule.CloseRecordset(objRs, True)
+            Data.DatabaseModule.CloseConnection(objConn)
             If Not (objConn Is Nothing) Then
                 objConn = Nothing
             End If
