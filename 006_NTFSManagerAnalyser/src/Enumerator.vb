@@ -165,11 +165,18 @@ Imports Data
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ' "where 1=2" matches no rows, so each recordset opens empty but still carries
                     ' the table's columns. ARKInfo receives them through rsSQLConnct, rsStatus and
-                    ' rsErrorInfo. If any open fails the function exits early, and Collect is
-                    ' still True.
-                    If GetSQLRecordSet(Impl_DBConnection, Impl_RecordsetEnumeration, "NTFSSecurityManager-" & System.Environment.MachineName, "Select * from " & GStr_TableNames(0) & " where 1=2") = False Then Exit Function
-                    If GetSQLRecordSet(Impl_DBConnection, Impl_StatusRecordsetEnumeration, "NTFSSecurityManager-" & System.Environment.MachineName, "Select * from [EnumerationtblStatus] where 1=2") = False Then Exit Function
-                    If GetSQLRecordSet(Impl_DBConnection, Impl_ErrorRecordsetEnumeration, "NTFSSecurityManager-" & System.Environment.MachineName, "Select * from [EnumerationtblError] where 1=2") = False Then Exit Function
+                    ' rsErrorInfo. If any open fails, whatever was opened is closed, Collect is
+                    ' set to False and the function exits early.
+                    If GetSQLRecordSet(Impl_DBConnection, Impl_RecordsetEnumeration, "NTFSSecurityManager-" & System.Environment.MachineName, "Select * from " & GStr_TableNames(0) & " where 1=2") = False _
+                        OrElse GetSQLRecordSet(Impl_DBConnection, Impl_StatusRecordsetEnumeration, "NTFSSecurityManager-" & System.Environment.MachineName, "Select * from [EnumerationtblStatus] where 1=2") = False _
+                        OrElse GetSQLRecordSet(Impl_DBConnection, Impl_ErrorRecordsetEnumeration, "NTFSSecurityManager-" & System.Environment.MachineName, "Select * from [EnumerationtblError] where 1=2") = False Then
+                        If Impl_RecordsetEnumeration IsNot Nothing Then CloseRecordsetEx(Impl_RecordsetEnumeration)
+                        If Impl_StatusRecordsetEnumeration IsNot Nothing Then CloseRecordsetEx(Impl_StatusRecordsetEnumeration)
+                        If Impl_ErrorRecordsetEnumeration IsNot Nothing Then CloseRecordsetEx(Impl_ErrorRecordsetEnumeration)
+                        If Impl_DBConnection IsNot Nothing Then CloseDBConnectionEx(Impl_DBConnection)
+                        Collect = False
+                        Exit Function
+                    End If
                     ' IsMDB tells ARKInfo which back end to write to. In Access mode no recordsets
                     ' are handed over, and the database is reached through the DbName path passed
                     ' to EnumerateObjectsEx.
@@ -203,7 +210,7 @@ Imports Data
 
             ' The status check covers only StrServers(0), the first server that was still pending.
             ' The function returns True whether or not this check succeeds.
-            If GetReportStatusWithTableName(StrServers(0), .CollectionKey, Prev_DBName, (N_Data_Handler.GStr_Interactive = "Y"), "EnumerationtblError", "EnumerationtblStatus", GStr_Status_Info) = True Then
+            If GetReportStatusWithTableName("\\" & StrServers(0), .CollectionKey, Prev_DBName, (N_Data_Handler.GStr_Interactive = "Y"), "EnumerationtblError", "EnumerationtblStatus", GStr_Status_Info) = True Then
                 Exit Function
             End If
 
@@ -309,6 +316,7 @@ Imports Data
                     End If
                 End With
                 For Each varServer As DomainUserNameandPasswordInfo In varServers
+                    If Array.IndexOf(StrServers, varServer.ServerName) < 0 Then Continue For
 
                     ServerName = varServer.ServerName
                     'call to enumerate the objects present on the machine
@@ -325,6 +333,13 @@ Imports Data
                 'clears all the objects created for DB & FS enumeration
                 varDBLocation = Nothing
 
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+                    CloseRecordsetEx(Impl_RecordsetPermissions)
+                    CloseRecordsetEx(Impl_StatusRecordsetPermissions)
+                    CloseRecordsetEx(Impl_ErrorRecordsetPermissions)
+                    CloseDBConnectionEx(Impl_DBConnection)
+                End If
+
                 If GetReportStatusWithTableName("\\" & StrServers(0), .CollectionKey, Prev_DBName, (N_Data_Handler.GStr_Interactive = "Y"), "EnumerationtblError", "EnumerationtblStatus", GStr_Status_Info) = True Then
                     Exit Function
                 End If
@@ -334,9 +349,9 @@ Imports Data
 
             End With
         Catch ex As Exception
-            ' Exceptions are logged and not rethrown. The caller receives the value set before the
-            ' failure, which is True once the first statement of the With block has run.
+            ' Exceptions are logged and not rethrown. The caller receives False.
             WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "CollectFolderWithDictionary")
+            CollectFolderWithDictionary = False
         End Try
     End Function
 
