@@ -254,10 +254,11 @@ Public Class PermissionAnalyser
             bx.ErrorDescription = minmPermissionRpt.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
-            ' Err holds the caught exception here. A failure anywhere above skips both the
-            ' copy-back to bx and CloseDialog. It is only logged, and bx keeps whatever status it
-            ' had before this job.
+            ' Err holds the caught exception here. A failure anywhere above skips the normal
+            ' copy-back to bx, so the status in bx is marked failed here and the dialog is closed.
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "GrantRules")
+            bx.IsErrorFreeStatus = False
+            If objProcessingDlg IsNot Nothing Then objProcessingDlg.CloseDialog()
         End Try
     End Sub
 
@@ -320,6 +321,8 @@ Public Class PermissionAnalyser
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "RevokeRules")
+            bx.IsErrorFreeStatus = False
+            If objProcessingDlg IsNot Nothing Then objProcessingDlg.CloseDialog()
         End Try
     End Sub
 
@@ -600,7 +603,7 @@ Public Class PermissionAnalyser
             bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
             bx.ErrorDescription = minmPermissionRpt.ErrorDescription
             objProcessingDlg.CloseDialog()
-            minmPermissionRpt = Nothing
+            minmPermissionRpt = New NTFSManagerDataCom.PermissionManager
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "Updatepermissions")
         End Try
