@@ -46,7 +46,7 @@ Partial Public Class Reports
             Case "Report4"
                 ' Domain, server type (detail) and OS type (name) are all read from the same
                 ' tblReportConfig table.
-                BuildReportQuery = " From tblDomainMaster Where DomainName in (Select detail1 from tblReportConfig where detail1 is not null) And servertype in (select detail from tblReportConfig where detail is not null) And  ostype in (select name from tblReportConfig where name is not null) or servername like 'Error%'"
+                BuildReportQuery = " From tblDomainMaster Where DomainName in (Select detail1 from tblReportConfig where detail1 is not null) And servertype in (select detail from tblReportConfig where detail is not null) And  (ostype in (select name from tblReportConfig where name is not null) or ostype like 'Error%')"
             Case "Report5"
                 ' The join to tblDomainMaster supplies OSType, so application servers can be
                 ' filtered by the selected OS types.
@@ -86,7 +86,7 @@ Partial Public Class Reports
                 ' whose DomainName is a single space. Every other row must match a selected domain
                 ' instead. The same pattern recurs in every tbluser, share and inventory report
                 ' below.
-                BuildReportQuery = " From tbluser where (type in (Select name from tblReportConfig where name <> null) or " & Where & ") And ReportID = 'Report8' And (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+                BuildReportQuery = " From tbluser where (type in (Select name from tblReportConfig where name <> null)" & IIf(Where = "", "", " or " & Where) & ") And ReportID = 'Report8' And (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
             Case "Report9"
                 ' tbluser holds rows for several reports, so the ReportID condition keeps only
                 ' this report's rows.
@@ -103,12 +103,12 @@ Partial Public Class Reports
                 Next
                 ' The parentheses turn the list into an IN operand. Two selected criteria X and Y
                 ' give "(" & Quotes("X Info.") & "," & Quotes("Y Info.") & ")".
-                Where = "(" & strwhere1 & ")"
+                Where = IIf(strwhere1 = "", "", "(" & strwhere1 & ")")
 
                 ' Error rows only pass when their Type is one of the "<criterion> Info." values
                 ' built above. Rows of other types pass only through the tblReportConfig name
                 ' list.
-                BuildReportQuery = " From tbluser where (type in (Select name from tblReportConfig where name <> null) or (GroupName like 'Error%' and Type in " & Where & ")) And ReportID = 'Report10' And (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+                BuildReportQuery = " From tbluser where (type in (Select name from tblReportConfig where name <> null)" & IIf(Where = "", "", " or (GroupName like 'Error%' and Type in " & Where & ")") & ") And ReportID = 'Report10' And (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
             Case "Report11"
                 ' Because AND binds tighter than OR, a row whose UserName starts with "Error"
                 ' passes without matching the type or Status lists.
