@@ -585,9 +585,9 @@ Partial Public Class Reports
             If strReportID = "Report2" Or strReportID = "Report3" Or _
                strReportID = "Report5" Or strReportID = "Report6" Or _
                strReportID = "Report7" Then
-                If ix > 0 Then
+                If lngcount > 0 Then
                     If strReportID <> "Report114" Then
-                        For i = 0 To ix - 1
+                        For i = 0 To lngcount - 1
                             If Not Trim(varComputer(i)) = "" Then
                                 Call SetStatus(varComputer(i), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("."), _dataHandler.SingleSQLDbName(".")), Nothing, Nothing)
                             End If
