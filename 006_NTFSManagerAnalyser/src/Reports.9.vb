@@ -67,7 +67,12 @@ Partial Public Class Reports
                 resources.rsShareProp = shareRecordset
 
                 If reportType = "Report17" Then
-                    If Not (GetSQLRecordSet(connection, shareSecurityRecordset, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & Me._dataHandler.Gstr_TableTimeStamp & "tblShareSecurity] Where 1=2")) Then Exit Sub
+                    If Not (GetSQLRecordSet(connection, shareSecurityRecordset, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & Me._dataHandler.Gstr_TableTimeStamp & "tblShareSecurity] Where 1=2")) Then
+                        CloseRecordsetEx(shareRecordset)
+                        CloseRecordsetEx(shareSecurityRecordset)
+                        CloseDBConnectionEx(connection)
+                        Exit Sub
+                    End If
                     resources.rsShareSecurity = shareSecurityRecordset
                 End If
 
