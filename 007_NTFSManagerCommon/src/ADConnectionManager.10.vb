@@ -222,7 +222,7 @@ Partial Public Class ADConnectionManager
     ''' </summary>
     Public Shared Function MakeBindingWithoutDCName(ByVal strDomainName As String, ByVal Username As String, ByVal Password As String, Optional ByVal IsLocal As Boolean = False, Optional ByVal ParentWindow As System.Windows.Forms.IWin32Window = Nothing, Optional ByRef strCuurentForestName As String = Nothing) As Boolean
         Dim blnResult As Boolean = False
-        Dim Srchent As System.DirectoryServices.DirectoryEntry = New System.DirectoryServices.DirectoryEntry()
+        Dim Srchent As System.DirectoryServices.DirectoryEntry = Nothing
         Dim strDomainControllerName As String = String.Empty
         Dim objDirectoryContext As System.DirectoryServices.ActiveDirectory.DirectoryContext
         Dim objForest As System.DirectoryServices.ActiveDirectory.Forest
@@ -311,6 +311,10 @@ Partial Public Class ADConnectionManager
             End If
             WriteToLog(Microsoft.VisualBasic.Err.Number, Microsoft.VisualBasic.Err.Description, MODULE_NAME, "MakeBindingWithoutDCName for domain=" + strDomainName)
             blnResult = False
+        Finally
+            If Srchent IsNot Nothing Then
+                Srchent.Dispose()
+            End If
         End Try
         Return blnResult
     End Function
@@ -402,6 +406,8 @@ Partial Public Class ADConnectionManager
             If BTemp = True Then
 
                 While Not ADORs.EOF
+                    Dim strNodeKey As String = ADORs("Domain Name").Value
+                    If ABOnlyDomains = False AndAlso ATree.FindForm().Name = "frmChooseComputers" Then strNodeKey = "D" & strNodeKey
                     If ABWithRoot = True Then
                         ' The Domains group node uses the key Slash and is made once, under the
                         ' first root node when ABWithRoot is set, which needs ATree to hold at
@@ -413,9 +419,10 @@ Partial Public Class ADConnectionManager
                             Node2.NodeFont = New Font("Tahoma", 8, FontStyle.Bold)
                             Node2.Text += ""
                         End If
-                        ' The domain name is both key and text, so a domain already in the group
-                        ' is not added again on a later call.
-                        If ATree.Nodes(0).Nodes("Slash").Nodes.ContainsKey(ADORs("Domain Name").Value) = False Then
+                        ' The domain name is both key and text (the key with a D prefix on
+                        ' frmChooseComputers), so a domain already in the group is not added
+                        ' again on a later call.
+                        If ATree.Nodes(0).Nodes("Slash").Nodes.ContainsKey(strNodeKey) = False Then
 
                             Node1 = ATree.Nodes(0).Nodes("Slash").Nodes.Add(ADORs("Domain Name").Value, ADORs("Domain Name").Value, AStr_SelPict, AStr_SelPict)
 
@@ -430,7 +437,7 @@ Partial Public Class ADConnectionManager
                             Node2.Text += ""
                         End If
 
-                        If ATree.Nodes("Slash").Nodes.ContainsKey(ADORs("Domain Name").Value) = False Then
+                        If ATree.Nodes("Slash").Nodes.ContainsKey(strNodeKey) = False Then
 
                             Node1 = ATree.Nodes("Slash").Nodes.Add(ADORs("Domain Name").Value, ADORs("Domain Name").Value, AStr_SelPict, AStr_SelPict)
 
@@ -542,9 +549,16 @@ L1:
             End If
         Catch ex As Exception
             WriteToLog(Microsoft.VisualBasic.Err.Number, Microsoft.VisualBasic.Err.Description, MODULE_NAME, "SaveADComputerListToDB")
+            If BackEndDatabase = 0 Then 'ACCESS DB
+                CloseRecordset(sqlAdoRst, True)
+                CloseConnection(sqlAdoConn)
+            Else
+                CloseRecordsetEx(sqlAdoRst)
+                CloseDBConnectionEx(sqlAdoConn)
+            End If
         Finally
-            ' Setting Nothing only drops the references; closing happens in the Try body, before
-            ' this point.
+            ' Setting Nothing only drops the references; closing happens in the Try body or the
+            ' Catch, before this point.
             If sqlAdoConn IsNot Nothing Then
                 sqlAdoConn = Nothing
             End If
