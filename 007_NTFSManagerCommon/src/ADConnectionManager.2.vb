@@ -80,15 +80,20 @@ Partial Public Class ADConnectionManager
 
             If toftblADDomains Then 'Records Seems
                 Do While Not ADO_RecordSet.EOF ' Read All
+                    Dim LKey As Object = ADO_RecordSet("Domain Name").Value
+                    If ABOnlyDomains = False AndAlso ATree.FindForm.Name = "frmChooseComputers" Then
+                        LKey = "D" & LKey
+                    End If
                     If ABWithRoot = True Then
                         ' With ABWithRoot the tree must already have a root node at index 0,
-                        ' and domains are added beneath it. Nodes are keyed by domain name, so
-                        ' a domain already present is not added again.
-                        If ATree.Nodes.Item(0).Nodes.ContainsKey(ADO_RecordSet("Domain Name").Value) = False Then
+                        ' and domains are added beneath it. Nodes are keyed by domain name (with
+                        ' a D prefix on frmChooseComputers), so a domain already present is not
+                        ' added again.
+                        If ATree.Nodes.Item(0).Nodes.ContainsKey(LKey) = False Then
                             Domains = ATree.Nodes(0).Nodes.Add(ADO_RecordSet("Domain Name").Value, ADO_RecordSet("Domain Name").Value, AStr_SelPict, AStr_SelPict)
                         End If
                     Else
-                        If ATree.Nodes.ContainsKey(ADO_RecordSet("Domain Name").Value) = False Then
+                        If ATree.Nodes.ContainsKey(LKey) = False Then
                             Domains = ATree.Nodes.Add(ADO_RecordSet("Domain Name").Value, ADO_RecordSet("Domain Name").Value, AStr_SelPict, AStr_SelPict)
                         End If
                     End If
@@ -277,10 +282,14 @@ L1:
                     Dim dslist As String() = {"useraccountcontrol", "name", "lastlogon", "pwdlastset"}
                     ' Only the four attributes read below are requested from the directory.
                     dss = New DirectorySearcher(dse, "(&(objectcategory=computer))", dslist)
+                    dss.PageSize = 1000
                     src = dss.FindAll()
                     For Each findResult In src
                         Computertype = String.Empty
                         compName = String.Empty
+                        pwdlastset = 0
+                        lastlogontimestamp = 0
+                        intValue = 0
                         MyProperties = findResult.Properties
                         ' Only the last value of each property loop is kept.
                         For Each pwdValue As Long In MyProperties("pwdlastset")
@@ -334,8 +343,8 @@ L1:
                                     'If This dateDifference above is withing the LastLogonFilter Date
                                     If dateDifference.Days <= LastlogonFilterDate Then
                                         ' Dictionary.Add throws on a name already present. The
-                                        ' outer Catch then logs and ends the search, and the
-                                        ' names gathered so far are returned.
+                                        ' outer Catch then logs and ends the search, and an
+                                        ' empty dictionary is returned.
                                         comps.Add(compName.ToString, Computertype)
                                     ElseIf dateDifference1.Days <= LastlogonFilterDate Then
                                         comps.Add(compName.ToString, Computertype)
@@ -353,7 +362,11 @@ L1:
         Catch ex As Exception
             'Catching the Error
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "EnumerateComputersTreeNode for domain=" & strDomainName)
+            comps.Clear()
         Finally
+            If src IsNot Nothing Then src.Dispose()
+            If dss IsNot Nothing Then dss.Dispose()
+            If dse IsNot Nothing Then dse.Dispose()
             'Setting the objects to nothing
             dirContext = Nothing
             src = Nothing
@@ -361,8 +374,7 @@ L1:
             dse = Nothing
             dss = Nothing
         End Try
-        ' The dictionary maps computer name to type. After a failure it holds only the
-        ' computers added before it.
+        ' The dictionary maps computer name to type. After a failure it is empty.
         Return comps
 
     End Function
@@ -444,11 +456,18 @@ L1:
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "SaveADComputerListToDB")
+            If BackEndDatabase = 0 Then
+                CloseRecordset(ADORecordset, True)
+                CloseConnection(ADO_Connection)
+            Else
+                CloseRecordsetEx(ADORecordset)
+                CloseDBConnectionEx(ADO_Connection)
+            End If
         Finally
             'Make it Nothing to reclaim its memory space.
             If Not ADO_Connection Is Nothing Then
-                ' On an exception the close calls above are skipped, and only the references
-                ' are dropped here.
+                ' On an exception the Catch closes them, and the references are dropped
+                ' here.
                 ADO_Connection = Nothing
             End If
             If Not ADORecordset Is Nothing Then
@@ -502,6 +521,7 @@ L1:
 
         End If 'Caching/Writing computers into tblADservers
 
+        Exit Function
 L0:
         WriteToLog(Err.Number, Err.Description, "mGlob", "GetADComputersInDomainEx")
 
