@@ -70,6 +70,7 @@ Partial Public Class ADConnectionManager
 						Dim objForest As System.DirectoryServices.ActiveDirectory.Forest = System.DirectoryServices.ActiveDirectory.Forest.GetForest(objContext)
 						Dim strForestName As String = String.Empty
 						strCuurentForestName = objForest.Name
+						objForest.Dispose()
 						blnSucess = True
 					End If
 				End If
@@ -89,7 +90,7 @@ Partial Public Class ADConnectionManager
 				Else
 					MessageBox.Show("Logon failure : unknown username or bad password", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Information)
 				End If
-				If String.IsNullOrEmpty(strPDCName) = True Then
+				If String.IsNullOrEmpty(strPDCName) = False Then
 					Dim strComputerName As String = String.Empty
 					strComputerName = strPDCName
 					Dim CurrDisplayMsg As String = Nothing
@@ -110,6 +111,9 @@ Partial Public Class ADConnectionManager
 			' assigned.
 			blnSucess = False
 		Finally
+			If objDirEntry IsNot Nothing Then
+				objDirEntry.Dispose()
+			End If
 		End Try
 		Return blnSucess
 	End Function
@@ -253,6 +257,8 @@ Partial Public Class ADConnectionManager
 			blnIsLocal = blnSucess
 		Catch ex As Exception
 			WriteToLog(Err.Number, "Domain=" & strDomainName & Space(1) & Err.Description, MODULE_NAME, "GetBindingOptions")
+		Finally
+			frmConnectionManager.Dispose()
 		End Try
 		Return blnStatus
 	End Function
@@ -410,6 +416,7 @@ Partial Public Class ADConnectionManager
 						processupdater.OnProcessStatusUpdate("Updating connection information....")
 						Call ADConnectionManager.UpdateConnectionTable(strDomainList, "Connected")
 						blnSucess = True
+						EstablishLDAPConnection = True
 					Else
 						dgConnectEntries.SelectedRows(0).Cells("ConnectionStatus").Value = "Not Connected"
 						dgConnectEntries.SelectedRows(0).Cells("ConnectionStatus").Style.ForeColor = Color.Red
@@ -548,6 +555,7 @@ Partial Public Class ADConnectionManager
 				Else
 					CloseRecordsetEx(objTmpRs)
 				End If
+				blnIsOpen = False
 			End If
 			' The connection is closed even when opening it or the recordset failed.
 			If 0 = BackEndDatabase
@@ -555,9 +563,24 @@ Partial Public Class ADConnectionManager
 			Else
 				CloseDBConnectionEx(objTmpCn)
 			End If
+			blnSucess = False
 		Catch ex As Exception
 			WriteToLog(Err.Number, Err.Description, MODULE_NAME, "SaveADComputersInDomainToDB")
 		Finally
+			If blnIsOpen Then
+				If 0 = BackEndDatabase
+					CloseRecordset(objTmpRs, True)
+				Else
+					CloseRecordsetEx(objTmpRs)
+				End If
+			End If
+			If blnSucess Then
+				If 0 = BackEndDatabase
+					CloseConnection(objTmpCn)
+				Else
+					CloseDBConnectionEx(objTmpCn)
+				End If
+			End If
 			If objTmpCn IsNot Nothing Then
 				objTmpCn = Nothing
 			End If
