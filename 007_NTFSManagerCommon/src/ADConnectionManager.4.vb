@@ -61,10 +61,9 @@ Partial Public Class ADConnectionManager
                         If blnIsData Then
                             Do While Not objRst.EOF
                                 ProcessUpdater.OnProcessStatusUpdate("Enumerating servers for:" & Space(1) & strDomainName)
-                                ' Dictionary.Add throws on a host name that is already present, so
-                                ' a duplicate row in the cache ends the method in the Catch, and
-                                ' neither w nor dctServerItems is assigned.
-                                dctGroupTree.Add(objRst("Host Name").value, strDomainName)
+                                ' A host name that is already present is skipped, so a duplicate
+                                ' row in the cache is added only once.
+                                If Not dctGroupTree.ContainsKey(objRst("Host Name").value) Then dctGroupTree.Add(objRst("Host Name").value, strDomainName)
                                 objRst.MoveNext()
                             Loop
                         End If
@@ -191,7 +190,7 @@ Partial Public Class ADConnectionManager
             ' Returning before Rows.Clear leaves any rows already in the grid in place when there
             ' are no connections.
             If ConnectionTable.Rows.Count <= 0 Then Exit Sub
-            dgStore.Rows.Clear()
+            dgStore.Invoke(New MethodInvoker(AddressOf dgStore.Rows.Clear))
             arrSelectedRows = ConnectionTable.Select("[Domain Name]<>" & mGlob.Quotes(""))
             rowCount = 0
             For Each objSelectRow In arrSelectedRows
@@ -272,7 +271,7 @@ Partial Public Class ADConnectionManager
                         If blnIsData Then
                             Do While Not objRst.EOF
                                 ProcessUpdater.OnProcessStatusUpdate("Enumerating servers for:" & Space(1) & strDomainName)
-                                dctGroupTree.Add(objRst("Host Name").value, strDomainName)
+                                If Not dctGroupTree.ContainsKey(objRst("Host Name").value) Then dctGroupTree.Add(objRst("Host Name").value, strDomainName)
                                 objRst.MoveNext()
                             Loop
                         End If
