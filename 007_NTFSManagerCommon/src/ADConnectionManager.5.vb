@@ -222,6 +222,7 @@ L1:
                 frmEnumeration.ConnectInfo = ConnInfo
                 frmEnumeration.Text = "Edit domain"
                 frmEnumeration.ShowDialog()
+                frmEnumeration.Dispose()
                 frmEnumeration = Nothing
                 ' Only the first matching row is opened for editing.
                 Exit For
@@ -231,6 +232,9 @@ L1:
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "EditExistingConnection")
         Finally
+            If frmEnumeration IsNot Nothing Then
+                frmEnumeration.Dispose()
+            End If
             frmEnumeration = Nothing
         End Try
     End Sub
