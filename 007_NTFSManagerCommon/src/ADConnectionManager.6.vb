@@ -135,23 +135,24 @@ Partial Public Class ADConnectionManager
                         Next
                     End If
                 End If
+            End If
+        Catch ex As Exception
+            Call WriteToLog(Err().Number, Err().Description, MODULE_NAME, "LoadADDomainList")
+        Finally
+            ' Closes the recordset and connection on every path, then drops the references.
+            If lngState = True Then
                 If BackEndDatabase = 0 Then
                     CloseRecordset(RS, True)
                 Else
                     CloseRecordsetEx(RS)
                 End If
             End If
-            If BackEndDatabase = 0 Then
-                CloseConnection(Conn)
-            Else
-                CloseDBConnectionEx(Conn)
-            End If
-        Catch ex As Exception
-            Call WriteToLog(Err().Number, Err().Description, MODULE_NAME, "LoadADDomainList")
-        Finally
-            ' Closing happens only on the normal path in the Try body. This block just drops the
-            ' references.
             If Conn Is Nothing = False Then
+                If BackEndDatabase = 0 Then
+                    CloseConnection(Conn)
+                Else
+                    CloseDBConnectionEx(Conn)
+                End If
                 Conn = Nothing
             End If
             If RS Is Nothing = False Then
@@ -210,21 +211,23 @@ Partial Public Class ADConnectionManager
                     ' Runs only when the recordset opened.
                     Call ADConnectionManager.GetConnectedForestEntries()
                 End If
+            End If
+        Catch ex As Exception
+            Call WriteToLog(Err().Number, Err().Description, MODULE_NAME, "LoadADDomainList")
+        Finally
+            If lngState = True Then
                 If BackEndDatabase = 0 Then
                     CloseRecordset(RS, True)
                 Else
                     CloseRecordsetEx(RS)
                 End If
             End If
-            If BackEndDatabase = 0 Then
-                CloseConnection(Conn)
-            Else
-                CloseDBConnectionEx(Conn)
-            End If
-        Catch ex As Exception
-            Call WriteToLog(Err().Number, Err().Description, MODULE_NAME, "LoadADDomainList")
-        Finally
             If Conn Is Nothing = False Then
+                If BackEndDatabase = 0 Then
+                    CloseConnection(Conn)
+                Else
+                    CloseDBConnectionEx(Conn)
+                End If
                 Conn = Nothing
             End If
             If RS Is Nothing = False Then
@@ -295,21 +298,23 @@ Partial Public Class ADConnectionManager
                         End If
                     Next
                 End If
+            End If
+        Catch ex As Exception
+            Call WriteToLog(Err().Number, Err().Description, MODULE_NAME, "GetADDomainListUsingContext")
+        Finally
+            If lngState = True Then
                 If BackEndDatabase = 0 Then
                     CloseRecordset(RS, True)
                 Else
                     CloseRecordsetEx(RS)
                 End If
             End If
-            If BackEndDatabase = 0 Then
-                CloseConnection(Conn)
-            Else
-                CloseDBConnectionEx(Conn)
-            End If
-        Catch ex As Exception
-            Call WriteToLog(Err().Number, Err().Description, MODULE_NAME, "GetADDomainListUsingContext")
-        Finally
             If Conn Is Nothing = False Then
+                If BackEndDatabase = 0 Then
+                    CloseConnection(Conn)
+                Else
+                    CloseDBConnectionEx(Conn)
+                End If
                 Conn = Nothing
             End If
             If RS Is Nothing = False Then
@@ -326,10 +331,10 @@ Partial Public Class ADConnectionManager
     ''' </summary>
     Public Shared Function GetNetBiosDomainName(ByVal dnsDomainName As String, ByVal strForestName As String, ByVal UserName As String, ByVal Password As String, Optional ByVal ParentWindow As System.Windows.Forms.IWin32Window = Nothing) As String
         Dim Domain As String = String.Empty
-        Dim Rootdse As DirectoryEntry
+        Dim Rootdse As DirectoryEntry = Nothing
         Dim strConfigurationContext As String = String.Empty
-        Dim searcher As DirectorySearcher
-        Dim entry As DirectoryEntry
+        Dim searcher As DirectorySearcher = Nothing
+        Dim entry As DirectoryEntry = Nothing
         Dim DCName As String = String.Empty
         Dim result As SearchResult
         Try
@@ -348,7 +353,7 @@ Partial Public Class ADConnectionManager
                     ' ServerBind matches a path that names a specific server. Credentials are used
                     ' only when both user name and password are non-empty; otherwise the current
                     ' logon is used.
-                    Rootdse = New DirectoryEntry("LDAP://" & DCName & "/RootDSE", UserName, Password, AuthenticationTypes.ServerBind)
+                    Rootdse = New DirectoryEntry("LDAP://" & DCName & "/RootDSE", UserName, Password, AuthenticationTypes.Secure Or AuthenticationTypes.ServerBind)
                 Else
                     Rootdse = New DirectoryEntry("LDAP://" & DCName & "/RootDSE")
                 End If
@@ -390,6 +395,10 @@ Partial Public Class ADConnectionManager
                 MessageBox.Show(ex.Message, "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
             Call WriteToLog(Err().Number, Err().Description, MODULE_NAME, "GetNetbiosDomainName")
+        Finally
+            If searcher IsNot Nothing Then searcher.Dispose()
+            If entry IsNot Nothing Then entry.Dispose()
+            If Rootdse IsNot Nothing Then Rootdse.Dispose()
         End Try
         Return Domain
     End Function
@@ -458,7 +467,7 @@ Partial Public Class ADConnectionManager
             If IsLocal = False Then
                 If (String.IsNullOrEmpty(strDCName) = False) Then
                     If (Not String.IsNullOrEmpty(Username)) AndAlso (Not String.IsNullOrEmpty(Password)) Then
-                        oDom = New DirectoryEntry("LDAP://" & strDCName & "/RootDSE", Username, Password, AuthenticationTypes.ServerBind)
+                        oDom = New DirectoryEntry("LDAP://" & strDCName & "/RootDSE", Username, Password, AuthenticationTypes.Secure Or AuthenticationTypes.ServerBind)
                     Else
                         oDom = New DirectoryEntry("LDAP://" & strDCName & "/RootDSE")
                     End If
