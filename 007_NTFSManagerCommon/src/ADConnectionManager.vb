@@ -558,15 +558,21 @@ Partial Public Class ADConnectionManager
                 While Not adoRS.EOF
                     ' With a root, domains go under the first top-level node, so the tree must
                     ' already have one. Otherwise the error is logged and the function ends.
+                    Dim strKey As String = adoRS("Domain Name").Value
+                    If Not ABOnlyDomains AndAlso ATree.FindForm.Name = "frmChooseComputers" Then strKey = "D" & strKey
                     If ABWithRoot Then
-                        ' The domain name is the node key, so a name already in the tree is not
+                        ' The node key is looked up first, so a domain already in the tree is not
                         ' added a second time.
-                        If Not ATree.Nodes(0).Nodes.ContainsKey(adoRS("Domain Name").Value) Then
+                        If Not ATree.Nodes(0).Nodes.ContainsKey(strKey) Then
                             AT2Domain = ATree.Nodes(0).Nodes.Add(adoRS("Domain Name").Value, adoRS("Domain Name").Value, AStr_SelPict, AStr_SelPict)
+                        Else
+                            AT2Domain = ATree.Nodes(0).Nodes(strKey)
                         End If
                     Else
-                        If Not ATree.Nodes.ContainsKey(adoRS("Domain Name").Value) Then
+                        If Not ATree.Nodes.ContainsKey(strKey) Then
                             AT2Domain = ATree.Nodes.Add(adoRS("Domain Name").Value, adoRS("Domain Name").Value, AStr_SelPict, AStr_SelPict)
+                        Else
+                            AT2Domain = ATree.Nodes(strKey)
                         End If
                     End If
                     If Not ABOnlyDomains Then
@@ -649,6 +655,7 @@ L1:
                                 adoRS.Update()
                             End If
                         End If
+                        dchilda.Dispose()
                     Next
                 End If
 
@@ -668,7 +675,15 @@ L1:
             End If
         Catch exp As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadADDomainList_temp")
+            If BackEndDatabase = 0 Then     'then 0 == MDB
+                mGlob.CloseRecordset(adoRS, True)
+                mGlob.CloseConnection(adoConn)
+            Else
+                mGlob.CloseRecordsetEx(adoRS)
+                mGlob.CloseDBConnectionEx(adoConn)
+            End If
         Finally
+            de.Dispose()
             If adoConn IsNot Nothing Then
                 adoConn = Nothing
             End If
