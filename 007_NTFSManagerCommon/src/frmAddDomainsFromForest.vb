@@ -170,7 +170,7 @@ Public Class frmAddDomainsFromForest
     ''' </summary>
     ''' <param name="objCombo">combo to fill with the domains</param>
     Public Sub LoadDomains(ByRef objCombo As ComboBox)
-        Dim root As DirectoryEntry
+        Dim root As DirectoryEntry = Nothing
 
         Try
             'clear the combo before operation
@@ -190,6 +190,7 @@ Public Class frmAddDomainsFromForest
                     objCombo.Items.Add(entry.Name)
 
                 End If
+                entry.Dispose()
             Next
 
             If objCombo.Items.Count > 0 Then objCombo.SelectedIndex = 0
@@ -197,6 +198,7 @@ Public Class frmAddDomainsFromForest
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadDomains")
         Finally
+            If root IsNot Nothing Then root.Dispose()
             root = Nothing
         End Try
 
@@ -506,10 +508,10 @@ Public Class frmAddDomainsFromForest
         Dim rowindex As Integer = 0
         Try
             rowindex = _HideGrid.Rows.Count
-            _HideGrid.Rows.Add()
-            _HideGrid.Rows(rowindex + 1).Cells(0).Value = DomainName
-            _HideGrid.Rows(rowindex + 1).Cells(1).Value = UserName
-            _HideGrid.Rows(rowindex + 1).Cells(2).Value = Password
+            rowindex = _HideGrid.Rows.Add()
+            _HideGrid.Rows(rowindex).Cells(0).Value = DomainName
+            _HideGrid.Rows(rowindex).Cells(1).Value = UserName
+            _HideGrid.Rows(rowindex).Cells(2).Value = Password
 
 
             _HideGrid.Update()
@@ -578,6 +580,7 @@ Public Class frmAddDomainsFromForest
                 ' rejected. This makes it the connection check: on failure the catch below runs
                 ' and lsAvailableDomains keeps its previous contents.
                 ForestContext = System.DirectoryServices.ActiveDirectory.Forest.GetForest(dncContext)
+                ForestContext.Dispose()
 
 
 
@@ -596,13 +599,13 @@ Public Class frmAddDomainsFromForest
                 ' domain names and its values as forest names.
                 lsAvailableDomains = ADConnectionManager.GetADDomainListUsingForestName(_PDCName, False, ForestName, UserName, Password, CheckUsingAdmin, Updater.UpdaterUI)
 
-                ' With the store option checked, the profile is always written. Without it, an
-                ' existing profile is only refreshed with the new password, and no new profile is
-                ' created.
-                If Applet Then
+                ' For alternate credentials, with the store option checked, the profile is always
+                ' written. Without it, an existing profile is only refreshed with the new password,
+                ' and no new profile is created.
+                If Applet AndAlso Not CheckUsingAdmin Then
                     ProfileManagment.AddProfile(UserName, Password)
                 Else
-                    If ProfileManagment.IsProfileExists(UserName) Then
+                    If ProfileManagment.IsProfileExists(UserName) AndAlso Not CheckUsingAdmin Then
                         ProfileManagment.AddProfile(UserName, Password)
                     End If
 
@@ -1173,6 +1176,7 @@ Public Class frmAddDomainsFromForest
 
                 'OK Assume GC is found 
                 'Get the PDC name and try to pass
+                ForestContext.Dispose()
                 _PDCName = String.Empty
                 _PDCName = GetPDCName(ForestName, False)
                 If Not String.IsNullOrEmpty(_PDCName) Then
@@ -1183,10 +1187,10 @@ Public Class frmAddDomainsFromForest
 
                 lsAvailableDomains = ADConnectionManager.GetADDomainListUsingForestName(_PDCName, False, ForestName, UserName, Password, CheckUsingAdmin, Updater.UpdaterUI)
 
-                If Applet Then
+                If Applet AndAlso Not CheckUsingAdmin Then
                     ProfileManagment.AddProfile(UserName, Password)
                 Else
-                    If ProfileManagment.IsProfileExists(UserName) Then
+                    If ProfileManagment.IsProfileExists(UserName) AndAlso Not CheckUsingAdmin Then
                         ProfileManagment.AddProfile(UserName, Password)
                     End If
 
