@@ -149,15 +149,16 @@ Public Class frmConnectionManager
                     ' the dialog stays open without a status change.
                     If IsProfileAdmin = False Then
                         If String.IsNullOrEmpty(ADConnectionManager.ServerEnumPassword) Then
-                            Dim objPassword As New frmPasswordConnect(strDomainName, strLogonID)
-                            ' The prompt is owned by the status updater's window so it appears
-                            ' above the progress display.
-                            Dim objReturn As DialogResult = objPassword.ShowDialog(statusupdater.UpdaterUI)
-                            If objReturn = Windows.Forms.DialogResult.OK Then
-                                ADConnectionManager.ServerEnumUserName = strLogonID
-                                ' Leading and trailing spaces typed in the password are dropped.
-                                ADConnectionManager.ServerEnumPassword = objPassword.txtPassword.Text.Trim
-                            End If
+                            Using objPassword As New frmPasswordConnect(strDomainName, strLogonID)
+                                ' The prompt is owned by the status updater's window so it appears
+                                ' above the progress display.
+                                Dim objReturn As DialogResult = objPassword.ShowDialog(statusupdater.UpdaterUI)
+                                If objReturn = Windows.Forms.DialogResult.OK Then
+                                    ADConnectionManager.ServerEnumUserName = strLogonID
+                                    ' Leading and trailing spaces typed in the password are dropped.
+                                    ADConnectionManager.ServerEnumPassword = objPassword.txtPassword.Text.Trim
+                                End If
+                            End Using
                         End If
                     End If
 
@@ -460,12 +461,13 @@ Public Class frmConnectionManager
                     End If
                     If IsProfileAdmin = False Then
                         If String.IsNullOrEmpty(ADConnectionManager.ServerEnumPassword) Then
-                            Dim objPassword As New frmPasswordConnect(strDomainName, strLogonID)
-                            Dim objReturn As DialogResult = objPassword.ShowDialog(statusupdater.UpdaterUI)
-                            If objReturn = Windows.Forms.DialogResult.OK Then
-                                ADConnectionManager.ServerEnumUserName = strLogonID
-                                ADConnectionManager.ServerEnumPassword = objPassword.txtPassword.Text.Trim
-                            End If
+                            Using objPassword As New frmPasswordConnect(strDomainName, strLogonID)
+                                Dim objReturn As DialogResult = objPassword.ShowDialog(statusupdater.UpdaterUI)
+                                If objReturn = Windows.Forms.DialogResult.OK Then
+                                    ADConnectionManager.ServerEnumUserName = strLogonID
+                                    ADConnectionManager.ServerEnumPassword = objPassword.txtPassword.Text.Trim
+                                End If
+                            End Using
                         End If
                     End If
 
@@ -581,12 +583,13 @@ Public Class frmConnectionManager
                     End If
                     If IsProfileAdmin = False Then
                         If String.IsNullOrEmpty(ADConnectionManager.ServerEnumPassword) Then
-                            Dim objPassword As New frmPasswordConnect(strDomainName, strLogonID)
-                            Dim objReturn As DialogResult = objPassword.ShowDialog(statusupdater.UpdaterUI)
-                            If objReturn = Windows.Forms.DialogResult.OK Then
-                                ADConnectionManager.ServerEnumUserName = strLogonID
-                                ADConnectionManager.ServerEnumPassword = objPassword.txtPassword.Text.Trim
-                            End If
+                            Using objPassword As New frmPasswordConnect(strDomainName, strLogonID)
+                                Dim objReturn As DialogResult = objPassword.ShowDialog(statusupdater.UpdaterUI)
+                                If objReturn = Windows.Forms.DialogResult.OK Then
+                                    ADConnectionManager.ServerEnumUserName = strLogonID
+                                    ADConnectionManager.ServerEnumPassword = objPassword.txtPassword.Text.Trim
+                                End If
+                            End Using
                         End If
                     End If
 
