@@ -244,7 +244,7 @@ Public Class frmEnumeration
                 If mGlob.IsValidAccountName(cboUserName.Text.Trim.ToString) Then
                     flag = True
                     'Set password
-                    If String.IsNullOrEmpty(txtPassword.Text.Trim.ToString) Then
+                    If String.IsNullOrEmpty(txtPassword.Text) Then
                         mGlob.ShowTip(Me.StatusTip, "Password field cannot be empty.", Me.txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
                         flag = False
                         Exit Function
@@ -398,7 +398,7 @@ Public Class frmEnumeration
                 ' store below.
                 _domainPassword = System.Net.CredentialCache.DefaultNetworkCredentials.Password
             Else
-                _domainPassword = Me.txtPassword.Text.Trim
+                _domainPassword = Me.txtPassword.Text
             End If
             Updater.OnProcessStatusUpdate("Contacting domain:" & Space(1) & strDomain)
             If ADConnectionManager.MakeBinding(strDomain, strDomain_User, _domainPassword, blnConnectCevrilir, Updater.UpdaterUI, sidName) Then
