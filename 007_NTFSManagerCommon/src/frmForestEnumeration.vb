@@ -135,7 +135,7 @@ Public Class frmForestEnumeration
     End Sub
 
     Public Sub LoadDomains(ByRef objCombo As ComboBox)
-        Dim oRootDSE As DirectoryEntry
+        Dim oRootDSE As DirectoryEntry = Nothing
         Dim oEntry As DirectoryEntry
         Try
             objCombo.Items.Clear()
@@ -146,9 +146,13 @@ Public Class frmForestEnumeration
             ' Entries with an empty name are skipped.
             oRootDSE = New DirectoryEntry("WinNT:")
             For Each oEntry In oRootDSE.Children
-                If Not String.IsNullOrEmpty(oEntry.Name.ToString) Then
-                    objCombo.Items.Add(oEntry.Name)
-                End If
+                Try
+                    If Not String.IsNullOrEmpty(oEntry.Name.ToString) Then
+                        objCombo.Items.Add(oEntry.Name)
+                    End If
+                Finally
+                    oEntry.Dispose()
+                End Try
             Next
             If objCombo.Items.Count > 0 Then
                 objCombo.SelectedIndex = 0
@@ -156,6 +160,7 @@ Public Class frmForestEnumeration
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadDomains")
         Finally
+            If oRootDSE IsNot Nothing Then oRootDSE.Dispose()
             oRootDSE = Nothing
         End Try
     End Sub
