@@ -144,6 +144,7 @@ Public Class frmForestManager
 
                             'connected successfully
                             Me.dgConnectEntries.SelectedRows(0).Cells("forestConnectionStatus").Value = "Connected"
+                            Me.dgConnectEntries.SelectedRows(0).Cells("forestConnectionStatus").Style.ForeColor = System.Drawing.Color.Green
                             ADConnectionManager.ForestEnumUserName = strLogonUserName
                             ADConnectionManager.ForestEnumPassword = strLogonPassword
                             ADConnectionManager.UpdateForestConnectionTable(strOrgName, "Connected")
