@@ -233,10 +233,11 @@ L1:
 
             WriteToLog(0, "Common", "", "OnAppDataFolderChange")
 
-            ' No copy or move takes place when the source and destination are the same folder, or
-            ' when the source is not named after the application data folder. This keeps an
-            ' arbitrary folder from being moved.
-            If String.Compare(diSourcePath.FullName, diNewCommAppPath.FullName, StringComparison.InvariantCultureIgnoreCase) = 0 OrElse _
+            ' No copy or move takes place when the source and destination are the same folder,
+            ' when the destination lies inside the source (the copy would descend into its own
+            ' output), or when the source is not named after the application data folder. This
+            ' keeps an arbitrary folder from being moved.
+            If String.Compare(diSourcePath.FullName, diNewCommAppPath.FullName, StringComparison.InvariantCultureIgnoreCase) = 0 OrElse blnIsSubFolder OrElse _
                sNewAppDataPath.EndsWith("\" & APPDATA_FOLDER, StringComparison.InvariantCultureIgnoreCase) = False Then
                 WriteToLog(0, "Move or Copy operation not triggered", "Common", "onappdatafolderchange")
                 Exit Sub
@@ -556,8 +557,8 @@ L1:
                 ' structure empty.
                 If returncode = 0 Then
 
-                    NetApiBufferFree(pDomainControllerInfo)
                     DomainControllerInfo = Marshal.PtrToStructure(pDomainControllerInfo, GetType(DOMAIN_CONTROLLER_INFO))
+                    NetApiBufferFree(pDomainControllerInfo)
 
                     ' blnIsDNS becomes True only when the controller address is an internet
                     ' address.
