@@ -312,6 +312,12 @@ Public Class AccountSelection
             'Initialize object variables
             enumref = Nothing
             arr_strservername = Nothing
+
+            'close recordsets and connection
+            If Not xRecordset Is Nothing Then mGlob.CloseRecordsetEx(xRecordset)
+            If Not zRecordset Is Nothing Then mGlob.CloseRecordsetEx(zRecordset)
+            If Not recRecordset Is Nothing Then mGlob.CloseRecordsetEx(recRecordset)
+            If Not cnConnection Is Nothing Then mGlob.CloseDBConnectionEx(cnConnection)
         End Try
     End Function
 
@@ -443,6 +449,8 @@ Err1:
             If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
 
                 'close connection and recordset
+                mGlob.CloseRecordset(xRecordset, True)
+                mGlob.CloseConnection(xConnection)
                 xConnection = Nothing
                 xRecordset = Nothing
 
@@ -1443,7 +1451,7 @@ Err1:
                 AddSelectedAccounts(lvwSelectedAccounts, strUserName, strMainServer, strDomain)
 
                 'Set the focus back to added item.
-                lvwSelectedAccounts.Items(lvwSelectedAccounts.Items.Count - 1).Selected = True
+                lvwSelectedAccounts.Items(strUserName).Selected = True
 
             End If
 
