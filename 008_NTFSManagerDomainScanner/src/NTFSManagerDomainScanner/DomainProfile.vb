@@ -454,7 +454,7 @@ Public Class DomainProfile
             Dim iInd As Integer
             iInd = strDomainName.IndexOf(" ")
 
-            If (iInd > 0) Then
+            If (iInd >= 0) Then
                 strmsg = "Domain name cannot contain whitespaces"
                 Return blnValid
             End If
@@ -748,11 +748,13 @@ ErrTrap:
             ' Only the keys are stored; the dictionary values are not. Each domain opens and
             ' closes its own connection in SaveDomainProfileInformation, so 200 domains mean 200
             ' connections.
+            blnResult = True
             For Each strComputerName In dctDomainList.Keys
-                SaveDomainProfileInformation(strDatabaseName, strProfileName, strComputerName, DomainProfileTypeEnum.spTypeImportedComputerList, strdatasource, ScanType)
+                If Not SaveDomainProfileInformation(strDatabaseName, strProfileName, strComputerName, DomainProfileTypeEnum.spTypeImportedComputerList, strdatasource, ScanType) Then
+                    blnResult = False
+                End If
 
             Next
-            blnResult = True
 
         End If
 
@@ -1019,7 +1021,7 @@ ErrTrap:
         If (Not (CheckForDomainProfileDB())) Then
             strMessage = INITIALIZE_CALLED_ERROR_DESC
             MessageBox.Show(strMessage, "Domain Profile", MessageBoxButtons.OK, MessageBoxIcon.Information)
-        ElseIf (Microsoft.VisualBasic.IsNothing(Trim(strProfileName))) Then
+        ElseIf (String.IsNullOrEmpty(Trim(strProfileName))) Then
             strMessage = INVALID_PROFILENAME_ERROR_DESC
             MessageBox.Show(strMessage, "Domain Profile", MessageBoxButtons.OK, MessageBoxIcon.Information)
         ElseIf profileType <> DomainProfileTypeEnum.spTypeImportedComputerList Then
@@ -1090,17 +1092,20 @@ ErrTrap:
         If (Not (CheckForDomainProfileDB())) Then
             strMessage = INITIALIZE_CALLED_ERROR_DESC
             MessageBox.Show(strMessage, "Domain Profile", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Return (blnResult)
         End If
 
-        If (Microsoft.VisualBasic.IsNothing(Trim(strProfileName))) Then
+        If (String.IsNullOrEmpty(Trim(strProfileName))) Then
             strMessage = INVALID_PROFILENAME_ERROR_DESC
             MessageBox.Show(strMessage, "Domain Profile", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Return (blnResult)
         End If
 
 
         If profileType <> DomainProfileTypeEnum.spTypeSelectedComputerList Then
             strMessage = INVALID_PROFILE_TYPE_ERROR_DESC
             MessageBox.Show(strMessage, "Domain Profile", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Return (blnResult)
         End If
 
 
@@ -1114,6 +1119,7 @@ ErrTrap:
             If (DomainProfileExists(strProfileName)) Then
                 strMessage = "A Profile called " & Quotes(strProfileName) & " already exists."
                 MessageBox.Show(strMessage, "Domain Profile", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Return (blnResult)
             End If
         End If
 
@@ -1234,11 +1240,13 @@ ErrTrap:
             ' Entries are written as given, with no IsValidDomainName or duplicate check, and the
             ' data source column is stored empty. Duplicates are dropped later by the DISTINCT
             ' read.
+            blnResult = True
             For Each strDomainName In DomainList
-                SaveDomainProfileInformation(strDatabaseName, strProfileName, strDomainName, DomainProfileTypeEnum.spTypeImportedComputerList, "", ScanType)
+                If Not SaveDomainProfileInformation(strDatabaseName, strProfileName, strDomainName, DomainProfileTypeEnum.spTypeImportedComputerList, "", ScanType) Then
+                    blnResult = False
+                End If
 
             Next
-            blnResult = True
 
         End If
 
@@ -1730,7 +1738,7 @@ ErrTrap:
         blnRecordset = False
         iIndex = 0
 
-        If ProfileList.Count <= 0 Then
+        If ProfileList.Count > 0 Then
             ProfileList.Clear()
         End If
 
@@ -2084,7 +2092,7 @@ ErrTrap:
                         Quotes(strProfileName), db, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
             Else
                 blnRecordset = mGlob.OpenRecordsetEx(db, rsProfileDetails, _
-                    "SELECT [Data Source] FROM [SCPRDOMAINtblSavedProfileDetails] WHERE [Profile Name]=" & _
+                    "SELECT [Data Source] FROM [SCPRDOMAINtblDomainProfileDetails] WHERE [Profile Name]=" & _
                         Quotes(strProfileName))
             End If
 
