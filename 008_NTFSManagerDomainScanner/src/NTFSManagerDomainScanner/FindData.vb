@@ -107,7 +107,7 @@ Public Class FindData
             While (lngCol < objDataGrid.ColumnCount And enIsSearchContinues = True)
                 Dim strText As String
 
-                strText = LCase(objDataGrid.Rows(lngRow).Cells(lngCol).Value.ToString())
+                strText = LCase(Convert.ToString(objDataGrid.Rows(lngRow).Cells(lngCol).Value))
 
                 If GetInputState() <> 0 Then System.Windows.Forms.Application.DoEvents()
 
