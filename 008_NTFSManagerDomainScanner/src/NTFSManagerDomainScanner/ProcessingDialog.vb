@@ -258,7 +258,7 @@ Public Class ProcessingDialog
     Public Sub ShowMarquee(ByVal blnShow As Boolean)
         If Not objProgressDlg Is Nothing Then
             If dialogShown Then
-                objProgressDlg.OverallProgressBar.Style = System.Windows.Forms.ProgressBarStyle.Marquee
+                objProgressDlg.OverallProgressBar.Style = If(blnShow, System.Windows.Forms.ProgressBarStyle.Marquee, System.Windows.Forms.ProgressBarStyle.Blocks)
             End If
         End If
     End Sub
