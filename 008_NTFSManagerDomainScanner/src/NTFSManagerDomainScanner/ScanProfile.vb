@@ -424,7 +424,7 @@ ErrorHandler:
                 Err.Raise(ScanProfileErrorConstants.spErrorObjectNotInitialized, CLASS_NAME, strErrDescription)
             End If
 
-            If IsNothing(Trim(strProfileName)) Then
+            If ISEmpty(Trim(strProfileName)) Then
                 strErrDescription = ERR_MSG_INVALIDPROFILENAME
                 Err.Raise(ScanProfileErrorConstants.spErrorInvalidArgument, CLASS_NAME, strErrDescription)
             End If
@@ -643,7 +643,7 @@ ErrorHandler:
         End Sub
 
         Friend Function TryGetProfileName(ByRef strProfileName As String) As Boolean
-            If Not IsNothing(Trim(pSelectedProfile)) Then
+            If Not ISEmpty(Trim(pSelectedProfile)) Then
                 strProfileName = pSelectedProfile
                 TryGetProfileName = True
             Else
@@ -1235,7 +1235,7 @@ ErrorHandler:
             Dim iStart As Short
             Dim bValidHost As Boolean = False
             iStart = 0
-            If IsNothing(Trim(strValidHostName)) Then
+            If ISEmpty(Trim(strValidHostName)) Then
                 bValidHost = False
             Else
                 iStart = InStr(strValidHostName, " ")
@@ -1266,7 +1266,7 @@ ErrorHandler:
                 strErrDescription = ERR_MSG_NOINIT
                 Err.Raise(ScanProfileErrorConstants.spErrorObjectNotInitialized, CLASS_NAME, strErrDescription)
             End If
-            If (IsNothing(Trim(strProfileName))) Then
+            If (ISEmpty(Trim(strProfileName))) Then
                 strErrDescription = ERR_MSG_INVALIDPROFILENAME
                 Err.Raise(ScanProfileErrorConstants.spErrorInvalidArgument, CLASS_NAME, strErrDescription)
             End If
@@ -1948,8 +1948,8 @@ ErrorHandler:
 
         Private Function IsInitialized() As Boolean
             Dim bInitialized As Boolean = False
-            If Not IsNothing(Trim(ProfilesDatabaseName)) Then
-                If Not IsNothing(Trim(pErrorLogFileName)) Then
+            If Not ISEmpty(Trim(ProfilesDatabaseName)) Then
+                If Not ISEmpty(Trim(pErrorLogFileName)) Then
                     If ProfileTablesExists() Then
                         bInitialized = True
                     End If
