@@ -879,7 +879,7 @@ ErrorHandler:
     ''' Only nodes tagged "server" are collected. The key is "domain\host" and the value is the
     ''' host. The domain is the grandparent's text, which fits the computer, group, domain nesting
     ''' built by AddNodes; e.g. PC1 under DOM's "Workstation(s)" gives "DOM\PC1". A server node
-    ''' directly under a top-level domain has no grandparent, so its key starts with a backslash. A
+    ''' directly under a top-level domain has no grandparent, so its parent's text is the domain. A
     ''' server node at the top of the tree has no Parent, so the lookup throws and the Catch logs it
     ''' without adding anything.
     ''' </summary>
@@ -896,6 +896,8 @@ ErrorHandler:
                 strName = CurrentNode.Text
                 If CurrentNode.Parent.Parent IsNot Nothing Then
                     stDomain = CurrentNode.Parent.Parent.Text
+                Else
+                    stDomain = CurrentNode.Parent.Text
                 End If
                 ' The same node can arrive here more than once, so an existing key is skipped;
                 ' Dictionary.Add would throw on a duplicate.
@@ -961,11 +963,10 @@ ErrorHandler:
 
             UserProfInfoObject.SelectedServers = Serverlist
 
-            ' IIf evaluates both arguments, so cboScanprofiles.SelectedItem is read here even
-            ' though this branch only runs with the servers option chosen. The result is always
-            ' String.Empty and ProfileType.Server. With no item selected in the combo box, this
-            ' line fails before either property is set.
-            UserProfInfoObject.SelectedScanProfileName = IIf(ServersRadio.Checked = True, String.Empty, cboScanprofiles.SelectedItem.ToString)
+            ' If evaluates only the chosen argument, so cboScanprofiles.SelectedItem is not read
+            ' here, where the servers option is chosen. The result is always String.Empty and
+            ' ProfileType.Server.
+            UserProfInfoObject.SelectedScanProfileName = If(ServersRadio.Checked = True, String.Empty, cboScanprofiles.SelectedItem.ToString)
             UserProfInfoObject.ScanProfileMode = IIf(ServersRadio.Checked = True, UserProfileInfo.ProfileType.Server, UserProfileInfo.ProfileType.ScanProfile)
 
         Else
@@ -977,7 +978,7 @@ ErrorHandler:
                 GetComputerListView(cboScanprofiles.SelectedItem.ToString(), objServerList, UserProfInfoObject.AppPath, UserProfInfoObject.ErrorLogFileName)
             End If
             UserProfInfoObject.SelectedServers = objServerList
-            ' IIf evaluates both arguments here as well; in this branch the result is always the
+            ' IIf evaluates both arguments here; in this branch the result is always the
             ' selected item's text and ProfileType.ScanProfile.
             UserProfInfoObject.SelectedScanProfileName = IIf(ServersRadio.Checked = True, String.Empty, cboScanprofiles.SelectedItem.ToString)
             UserProfInfoObject.ScanProfileMode = IIf(ServersRadio.Checked = True, UserProfileInfo.ProfileType.Server, UserProfileInfo.ProfileType.ScanProfile)
@@ -1611,6 +1612,27 @@ ErrorHandler:
 
             Exit Sub
         Catch ex As Exception
+            WriteToLogFile(UserProfInfoObject.ErrorLogFileName, Err.Number, Err.Description, ViewName, "AddNodes")
+            Try
+                If rs_Computers IsNot Nothing Then
+                    If ADConnectionManager.BackEndDatabase = 0 Then
+                        mGlob.CloseRecordset(rs_Computers)
+                    Else
+                        mGlob.CloseRecordsetEx(rs_Computers)
+                    End If
+                End If
+            Catch
+            End Try
+            Try
+                If ADOCon IsNot Nothing Then
+                    If ADConnectionManager.BackEndDatabase = 0 Then
+                        mGlob.CloseConnection(ADOCon)
+                    Else
+                        mGlob.CloseDBConnectionEx(ADOCon)
+                    End If
+                End If
+            Catch
+            End Try
             If ADOCon IsNot Nothing Then
                 ADOCon = Nothing
             End If
@@ -1799,7 +1821,7 @@ HandleError:
         EnterpriseTree.Nodes.Find(Trim("D" & strServerKey), True)(0).Checked = IIf(EnterpriseTree.Nodes.Find(Trim("D" & strServerKey), True)(0).Checked = True, False, True)
 
         'add to the context
-        tvwEnterprise_NodeMouseClick(EnterpriseTree, New System.Windows.Forms.TreeNodeMouseClickEventArgs(EnterpriseTree.Nodes.Find(Trim(strServerKey), True)(0), System.Windows.Forms.MouseButtons.None, 0, 0, 0))
+        tvwEnterprise_NodeMouseClick(EnterpriseTree, New System.Windows.Forms.TreeNodeMouseClickEventArgs(EnterpriseTree.Nodes.Find(Trim("D" & strServerKey), True)(0), System.Windows.Forms.MouseButtons.None, 0, 0, 0))
 
         LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
