@@ -160,7 +160,7 @@ Public Class ShareProfile
             Else
                 ' On SQL Server both stores share one database per machine. For a computer named
                 ' PC01 the name is "NTFSSecurityManager-PC01".
-                bResStatus = CheckProfileTableExistence("NTFSSecurityManager-" & My.Computer.Name, ErrorLogFileName, "SCPRUSERtblSavedProfiles")
+                bResStatus = CheckProfileTableExistence("NTFSSecurityManager-" & My.Computer.Name, ErrorLogFileName, "SCPRSHAREtblShareSavedProfileDetails")
             End If
 
             If bResStatus = False Then
@@ -173,6 +173,8 @@ Public Class ShareProfile
             Else
                 status = True
             End If
+
+            bInitStatus = status
 
             ' The enumeration store is checked and created after the profile store, using the same
             ' presence test.
@@ -191,6 +193,8 @@ Public Class ShareProfile
             Else
                 status = True
             End If
+
+            bInitStatus = bInitStatus AndAlso status
 
         Catch ex As Exception
             WriteToLogFile(ErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "InitializeShareProfileDB", "")
