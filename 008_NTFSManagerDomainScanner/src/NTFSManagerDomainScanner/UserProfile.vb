@@ -149,6 +149,7 @@ Public Class UserProfile
             obj.ReLoadProfiles()
 
             obj.ShowDialog()
+            obj.Dispose()
         Catch e As Exception
             ScanUtilities.WriteToLogFile(mErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "InvokeUserProfileDialog", Nothing)
         End Try
@@ -241,6 +242,7 @@ Public Class UserProfile
         Catch e As Exception
             ScanUtilities.WriteToLogFile(mErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "InitializeUserProfileDB", String.Empty)
         End Try
+        InitializeUserProfileDB = bln
     End Function
 
 #End Region
