@@ -210,16 +210,15 @@ Partial Public Class frmAccLoadDlg
 
             End If
 
-            If objNodes.Tag = ROOT_SCAN Then
-
-                TraverseEachServerNodeAndEnumerateUsers(objNodes)
-
-            End If
-
-
             Application.DoEvents()
 
             Me.Text = ""
+        End If
+
+        If objNodes.Tag = ROOT_SCAN Then
+
+            TraverseEachServerNodeAndEnumerateUsers(objNodes)
+
         End If
 
     End Sub
