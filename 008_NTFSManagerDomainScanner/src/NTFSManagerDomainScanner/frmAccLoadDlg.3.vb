@@ -102,11 +102,12 @@ Partial Public Class frmAccLoadDlg
     End Sub
 
     Private Sub AddOrUpdateListViewItem(ByRef o As ListView, ByVal strAccountName As String, ByVal strDescription As String, ByVal Type As String)
-        Dim objListItem As ListViewItem = o.Items.Add(strAccountName, strAccountName, "")
+        Dim objListItem As ListViewItem = o.Items(strAccountName)
+        If objListItem Is Nothing Then objListItem = o.Items.Add(strAccountName, strAccountName, "")
 
         If objListItem.SubItems.Count > 1 Then
-            objListItem.SubItems(0).Text = strDescription
-            objListItem.SubItems(0).Tag = Type
+            objListItem.SubItems(1).Text = strDescription
+            objListItem.SubItems(1).Tag = Type
         Else
 
             Dim objSubItem As New ListViewItem.ListViewSubItem
@@ -247,7 +248,7 @@ Partial Public Class frmAccLoadDlg
                     objDataSet.Tables("ResultTable").Merge(objDT)
                 End If
 
-                objgrdview.DataSource = objDataSet.Tables("ResultTable")
+                If objDataSet.Tables.Contains("ResultTable") Then objgrdview.DataSource = objDataSet.Tables("ResultTable")
 
             End If
 
@@ -266,7 +267,7 @@ Partial Public Class frmAccLoadDlg
                     objDataSet.Tables("ResultTable").Merge(objDT)
                 End If
 
-                objgrdview.DataSource() = objDataSet.Tables("ResultTable")
+                If objDataSet.Tables.Contains("ResultTable") Then objgrdview.DataSource() = objDataSet.Tables("ResultTable")
 
                 objDataAdapter = Nothing
 
@@ -348,6 +349,7 @@ Partial Public Class frmAccLoadDlg
                 End If
 
                 SearchSubNodes(objIteminTree, strItemText, blnIgnore)
+                If IsNodeHighlighted(objIteminTree) Then bIsitemfound = True
 
             Next
 
@@ -359,6 +361,14 @@ Partial Public Class frmAccLoadDlg
 
         FindTreeViewItem = bIsitemfound
 
+    End Function
+
+    Private Function IsNodeHighlighted(ByVal Node As TreeNode) As Boolean
+        If Node.BackColor = Color.Yellow Then Return True
+        For Each objChild As TreeNode In Node.Nodes
+            If IsNodeHighlighted(objChild) Then Return True
+        Next
+        Return False
     End Function
 
     Public Sub SearchSubNodes(ByRef Node As TreeNode, ByVal strSearchText As String, ByVal blnIgnore As Boolean)
