@@ -95,16 +95,16 @@ ERROR_HANDLER:
             If mvarCntr = -1 Then GoTo SUB_EXIT
             objARKReg = CreateObject("NTFSManagerSupport.ARKInfo")
             objARKReg.bstrInteractive = "Y"
-            objARKReg.ErrorLogFileName = CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
+            objARKReg.ErrorLogFileName = IIf(String.IsNullOrEmpty(ErrorLogFilePath), CurrentPath("NTFSSecurityManagerErrorLog.Log", True), ErrorLogFilePath)
             objARKReg.IsMDB = True
 
             If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 'Creating Recordset
-                If Not GetSQLRecordSet(objConnection, rsSQLConnct, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [EnumerationtblAllAccounts] where 1=2") Then GoTo SUB_EXIT
+                If Not GetSQLRecordSet(objConnection, rsSQLConnct, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [EnumerationtblAllAccounts] where 1=2") Then Collect = False : GoTo SUB_EXIT
 
-                If Not GetSQLRecordSet(objConnection, rsStatus, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [EnumerationtblStatus] where 1=2") Then GoTo SUB_EXIT
+                If Not GetSQLRecordSet(objConnection, rsStatus, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [EnumerationtblStatus] where 1=2") Then Collect = False : GoTo SUB_EXIT
 
-                If Not GetSQLRecordSet(objConnection, rsErrorInfo, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [EnumerationtblError] where 1=2") Then GoTo SUB_EXIT
+                If Not GetSQLRecordSet(objConnection, rsErrorInfo, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [EnumerationtblError] where 1=2") Then Collect = False : GoTo SUB_EXIT
 
                 ' IsMDB is True by default and is turned off only for SQL, where the enumerator
                 ' writes to the recordsets passed next.
