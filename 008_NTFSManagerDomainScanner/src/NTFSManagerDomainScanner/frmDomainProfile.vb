@@ -133,6 +133,11 @@ Public Class frmDomainProfile
             End With
             ' Cancelling the dialog leaves FileName empty, which clears any path chosen before.
             ' The dialog result is not checked.
+            ' Entries imported from a different file are dropped so they cannot be saved with this one.
+            If Not String.Equals(Trim(ofd.FileName), Trim(txtFileName.Text)) Then
+                dctImportedDomains.Clear()
+                dctErrorList.Clear()
+            End If
             txtFileName.Text = Trim(ofd.FileName)
 
         Catch ex As Exception
@@ -331,7 +336,7 @@ Public Class frmDomainProfile
         Dim strFileName As String = String.Empty
         Try
 
-            strProfileName = ProfileNameTextBox.Text
+            strProfileName = ProfileNameTextBox.Text.Trim()
             strFileName = txtFileName.Text
 
             ' make sure the name is not empty
@@ -500,7 +505,7 @@ ReturnLine:
         ''* Purpose      : To add the domain name from the network neighborhood.
         ''* Arguments    : 
         ''*********************************************************
-        Dim oDomain As frmBrowseDomains
+        Dim oDomain As frmBrowseDomains = Nothing
         Try
             oDomain = New frmBrowseDomains
             oDomain.StatusText = Me.AppPath
@@ -527,11 +532,14 @@ ReturnLine:
                     End If
                 Next
             End If
+            oDomain.Dispose()
             oDomain = Nothing
 
         Catch ex As Exception
             ScanUtilities.WriteToLogFile(ErrorLogFileName, Err.Number, Err.Description, cModuleFileName, "cmdAddFrom_Click", "")
 
+        Finally
+            If oDomain IsNot Nothing Then oDomain.Dispose()
         End Try
     End Sub
 
@@ -570,7 +578,7 @@ ReturnLine:
         End If
         For Each child_treeNode As TreeNode In tNode.Nodes
             ReadCheckedNodesInTreeNode(child_treeNode, blnOneNodeChecked, pList)
-            If blnOneNodeChecked Then
+            If child_treeNode.Checked Then
                 Dim strChildText As String = child_treeNode.Text
                 If Not String.Equals(strChildText, "Enterprise", StringComparison.InvariantCultureIgnoreCase) Then
                     If Not pList.Contains(strChildText) Then
