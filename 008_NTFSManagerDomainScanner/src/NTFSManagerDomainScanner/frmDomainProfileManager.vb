@@ -73,8 +73,8 @@ Public Class frmDomainProfileManager
                     ' The shared DomainProfile object is initialized with this form's paths again
                     ' before each delete.
                     m_objDomainProfile.Initialize(AppPath, ErrorLogFileName, "")
+                    intIndex = CShort(ProfilesListBox.SelectedIndex)
                     If m_objDomainProfile.DeleteProfile(strDelItem) Then
-                        intIndex = CShort(ProfilesListBox.SelectedIndex)
                         ProfilesListBox.Items.RemoveAt(intIndex)
                     End If
                     If ProfilesListBox.Items.Count = 0 Then
@@ -171,7 +171,7 @@ ErrHandler:
         ' Clearing first means every reload rebuilds the whole list; the callers add the
         ' placeholder back when nothing is loaded.
         ProfilesListBox.Items.Clear()
-        m_objDomainProfile.Initialize(AppPath, "NTFSSecurityManagerErrorLog.Log", "")
+        m_objDomainProfile.Initialize(AppPath, ErrorLogFileName, "")
         If m_objDomainProfile.GetSavedDomainProfiles(DomainProfilesList) Then
             If IsNothing(DomainProfilesList) = False Then
                 If m_EmptyProfile Then
@@ -212,6 +212,7 @@ ErrHandler:
                 frmPreview.ErrorLogFileName = ErrorLogFileName
                 frmPreview.ProfileName = strPreviewProfilePath
                 Dim dlg As DialogResult = frmPreview.ShowDialog
+                frmPreview.Dispose()
                 frmPreview = Nothing
             End If
         Catch
@@ -232,6 +233,7 @@ ErrHandler:
                 frmEdit.ProfileName = strEditProfilePath
                 frmEdit.ErrorLogFileName = ErrorLogFileName
                 frmEdit.ShowDialog()
+                frmEdit.Dispose()
                 frmEdit = Nothing
             End If
         End If
