@@ -368,7 +368,7 @@ Partial Friend Class BrowseComputersForm
                 ' between the hidden and visible trees must keep that case.
                 GetTreeNode(LCase(Domain), tvwComputers, LastTreeItem)
 				If LastTreeItem Is Nothing Then
-                    LastTreeItem = tvwComputers.Nodes.Find(iterator.Name, True)(0).Nodes.Add(LCase(Domain), UCase(Domain))
+                    LastTreeItem = iterator.Nodes.Add(LCase(Domain), UCase(Domain))
 				End If
 
 				If Not LastTreeItem Is Nothing Then
