@@ -50,7 +50,8 @@ Partial Friend Class ComputerTreeForm
                 End If
             ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 If mGlob.OpenDBConnectionEx(objConnection, ObjConnStringMain) = True Then
-                    If mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from " & "[" & strQueryPrefix & "tblShares] where [ServerName] in (" & strServerList & ")") = True Then
+                    blnRet = mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from " & "[" & strQueryPrefix & "tblShares] where [ServerName] in (" & strServerList & ")")
+                    If blnRet = True Then
                         While objRecordSet.EOF = False
                             AddSharesToRespectiveDomain(objRecordSet("DomainName").Value, objRecordSet("ServerName").Value, objRecordSet("Share Path").Value, aServerNode, RemoveAccessDeniedShares, UpdateDB)
                             objRecordSet.MoveNext()
@@ -62,7 +63,11 @@ Partial Friend Class ComputerTreeForm
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmEnterpriseWithShare", "LoadSharesToTreeView")
+            blnRet = False
+            mGlob.CloseRecordset(objRecordSet, True)
+            mGlob.CloseConnection(objConnection)
         End Try
+        Return blnRet
     End Function
 
     Public Sub TraverseEachServerNodeAndEnumerateShares(ByRef RootNode As TreeNode)
