@@ -19,6 +19,7 @@ Partial Friend Class ComputerTreeForm
         Optional ByRef ABWithRoot As Boolean = True)
 
         Cursor.Current = Cursors.WaitCursor
+        Try
 
         ATTreeView.Refresh()
 
@@ -104,6 +105,7 @@ Partial Friend Class ComputerTreeForm
         End If
 
 
+        Finally
         ATTreeView.FindForm.Enabled = True
 
         mGlob.Processing = False
@@ -112,6 +114,7 @@ Partial Friend Class ComputerTreeForm
         NTFSManagerCommon.mGlob.LockWindowUpdate(0)
 
         Cursor.Current = Cursors.Default
+        End Try
 
     End Sub
 
@@ -373,8 +376,15 @@ Partial Friend Class ComputerTreeForm
 
         Catch Ex As Exception
 
-            ' On error, the references are only dropped. The recordset and connection are not
-            ' closed here.
+            ' On error, the recordset and connection are closed where possible, then the
+            ' references are dropped.
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
+                mGlob.CloseRecordset(rs_, True)
+                mGlob.CloseConnection(cCon_Main)
+            Else
+                mGlob.CloseRecordsetEx(rs_)
+                mGlob.CloseDBConnectionEx(cCon_Main)
+            End If
             If cCon_Main IsNot Nothing Then
                 cCon_Main = Nothing
             End If
