@@ -107,8 +107,7 @@ Partial Friend Class ComputerTreeForm
         Dim objRecordset As Object
         Dim oDomainNode As New System.Windows.Forms.TreeNode
         Dim strBuffer As String = String.Empty
-        ' This is never set to False, so the function returns True after a logged error and after
-        ' the early exit below.
+        ' This is set to False after a logged error and at the early exit below.
         LoadDomains = True
         objSQLConnection = Nothing
         objSQLRecordset = Nothing
@@ -151,7 +150,8 @@ Partial Friend Class ComputerTreeForm
                 ' The "where 1=2" filter returns no rows. The recordset is opened only so ARKInfo
                 ' gets a live SQL Server recordset with the table's columns.
                 If mGlob.GetSQLRecordSet(objSQLConnection, objSQLRecordset, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [MainDBtblDomains] where 1=2") = False Then
-                    ' Leaving here still returns True, and no domains are added.
+                    ' Leaving here returns False, and no domains are added.
+                    LoadDomains = False
                     Exit Function
                 End If
                 objARKInfo.rsSQLConnct = objSQLRecordset
@@ -205,7 +205,7 @@ Partial Friend Class ComputerTreeForm
 
                     Else
                         If aTVWDomainsAndComputers.Nodes.ContainsKey(objRecordset.Item("Domain Name").Value) = False Then
-                            oDomainNode = aTVWDomainsAndComputers.Nodes.Add("", objRecordset.Item("Domain Name").Value, astr_SelPict, astr_SelPict)
+                            oDomainNode = aTVWDomainsAndComputers.Nodes.Add(objRecordset.Item("Domain Name").Value, objRecordset.Item("Domain Name").Value, astr_SelPict, astr_SelPict)
                         End If
                     End If
 
@@ -244,6 +244,7 @@ PROC_EXIT:
 PROC_ERR:
         ' Errors from this function are logged under "mGlob" and "GetDomainEx".
         mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "GetDomainEx")
+        LoadDomains = False
         Resume PROC_EXIT
     End Function
 
