@@ -9,7 +9,7 @@ Partial Friend Class ComputerTreeForm
 
     Private Function ValidateCheckedNodes(ByRef treeObject As Object, ByRef applyProfile As Boolean) As Boolean
         Dim isValid As Boolean = True
-        If applyProfile = False Then Exit Function
+        If applyProfile = False Then Return isValid
         Dim index As Short
         Dim lastIndex As Short
         lastIndex = treeObject.Nodes.Count - 1
