@@ -127,8 +127,10 @@ Partial Friend Class ComputerTreeForm
     ''' image.
     ''' </summary>
     Private Sub OnTreeNodeCheckStarting(ByVal eventSender As Object, ByVal eventArgs As TreeViewEventArgs) Handles tvwEnterprise.AfterCollapse
-        _afterCheckPending = True
-        _checkboxClicked = False
+        If eventArgs.Node.ImageKey = "unchecked1" Or eventArgs.Node.ImageKey = "checked1" Then
+            _afterCheckPending = True
+            _checkboxClicked = False
+        End If
     End Sub
 
     ''' <summary>
@@ -165,8 +167,11 @@ Partial Friend Class ComputerTreeForm
             If objTreeNode.Checked And (objTreeNode.Checked Or Not objTreeNode.Checked) Then
                 ' This is cleared so HandleNodeCheckClick does not exit early.
                 _isLoading = False
+                Dim lintCheckedCount = _checkedNodeCount
                 objTreeNode.Checked = IIf(objTreeNode.Checked, False, True)
                 HandleNodeCheckClick(tvwEnterprise, New System.Windows.Forms.TreeNodeMouseClickEventArgs(objTreeNode, MouseButtons.None, 0, 0, 0))
+                objTreeNode.Checked = IIf(objTreeNode.Checked, False, True)
+                _checkedNodeCount = lintCheckedCount
             End If
         End If
 
@@ -268,7 +273,7 @@ Partial Friend Class ComputerTreeForm
         ' Shares are fetched on demand. The placeholder children are removed first, so they are
         ' never counted or shown.
         If objCurSelection.Tag = "server" Or (objCurSelection.Tag = "scanserver" And objCurSelection.ImageKey = "checked1") Then
-            If objCurSelection.Tag = "server" And objCurSelection.FirstNode.Tag = "#SHARE#" Then
+            If objCurSelection.Tag = "server" AndAlso objCurSelection.FirstNode IsNot Nothing AndAlso objCurSelection.FirstNode.Tag = "#SHARE#" Then
                 If objCurSelection.Nodes.ContainsKey("#SHARE#") Then objCurSelection.Nodes("#SHARE#").Remove()
                 If objCurSelection.Nodes.ContainsKey("#USER_NAME#") Then objCurSelection.Nodes("#USER_NAME#").Remove()
 
@@ -277,7 +282,7 @@ Partial Friend Class ComputerTreeForm
                 Application.DoEvents()
             End If
 
-            If objCurSelection.Tag = "scanserver" And objCurSelection.FirstNode.Tag = "#USER_NAME#" Then
+            If objCurSelection.Tag = "scanserver" AndAlso objCurSelection.FirstNode IsNot Nothing AndAlso objCurSelection.FirstNode.Tag = "#USER_NAME#" Then
                 If objCurSelection.Nodes.ContainsKey("#SHARE#") Then objCurSelection.Nodes("#SHARE#").Remove()
                 If objCurSelection.Nodes.ContainsKey("#USER_NAME#") Then objCurSelection.Nodes("#USER_NAME#").Remove()
 
