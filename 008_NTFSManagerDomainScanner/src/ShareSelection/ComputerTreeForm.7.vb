@@ -77,6 +77,7 @@ Partial Friend Class ComputerTreeForm
                                             ' the host, e.g. "DSALES\HOST1".
                                             nodeKey = "D" & hostsRs("Domain Name").value & "\"
                                             nodeKey = nodeKey & hostsRs("Host Name").value
+                                            hostNode = Nothing
                                             hostNode = targetTree.Nodes.Find(nodeKey, True)(0)
                                             If Not hostNode Is Nothing Then
                                                 hostNode.Checked = False
@@ -111,9 +112,17 @@ Partial Friend Class ComputerTreeForm
                         Loop
                     End If
                 End If
-                CloseRecordset(scheduleRs, True)
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    CloseRecordset(scheduleRs, True)
+                Else
+                    CloseRecordsetEx(scheduleRs)
+                End If
             End If
-            CloseConnection(connection)
+            If ADConnectionManager.BackEndDatabase = 0 Then
+                CloseConnection(connection)
+            Else
+                CloseDBConnectionEx(connection)
+            End If
         End If
         LockWindowUpdate(0)
         Cursor.Current = Cursors.Default
@@ -166,9 +175,9 @@ Partial Friend Class ComputerTreeForm
                             ' which it rejects, and that error is skipped.
                             ExpandOrCheckDomainNode(Mid(scheduleRs("Src Name").value, 2, VB.InStr(scheduleRs("Src Name").value, "\") - 2), False)
                         End If
-                        ' Nothing is unchecked first here, so a node that is already checked ends
-                        ' up unchecked.
-                        tvwEnterprise.Nodes.Find(Trim(scheduleRs("Src Name").value), True)(0).Checked = VB.IIf(tvwEnterprise.Nodes.Find(Trim(scheduleRs("Src Name").value), True)(0).Checked = False, True, False)
+                        ' The node is set checked rather than toggled, so a host that is
+                        ' already checked stays checked.
+                        tvwEnterprise.Nodes.Find(Trim(scheduleRs("Src Name").value), True)(0).Checked = True
                         HandleNodeCheckClick(tvwEnterprise, New TreeNodeMouseClickEventArgs(tvwEnterprise.Nodes.Find(Trim(scheduleRs("Src Name").value), True)(0), Windows.Forms.MouseButtons.None, 0, 0, 0))
 
                         scheduleRs.MoveNext()
