@@ -76,21 +76,24 @@ Partial Friend Class ComputerTreeForm
                                     Dim strDomainname As String = String.Empty
                                     ' Takes the text between the first character and the first
                                     ' backslash. For "xCORP\PC01", InStr gives 6 and Mid(s, 2, 4)
-                                    ' gives "CORP". A host name with no backslash gives a length
-                                    ' of -2, which makes Mid throw, and the Catch below ends the
-                                    ' whole loop.
-                                    strDomainname = Mid(adoRs("Host Name").value, 2, InStr(adoRs("Host Name").value, "\") - 2)
-                                    Call Me.ExpandOrCheckDomainNode(strDomainname, False)
+                                    ' gives "CORP". A host name with no backslash has no domain
+                                    ' part, so no domain node is expanded for it.
+                                    If InStr(adoRs("Host Name").value, "\") > 1 Then
+                                        strDomainname = Mid(adoRs("Host Name").value, 2, InStr(adoRs("Host Name").value, "\") - 2)
+                                        Call Me.ExpandOrCheckDomainNode(strDomainname, False)
+                                    End If
                                 End If
-                                ' Flips the node's current Checked state rather than forcing it to
-                                ' True. A host already checked when the task is restored ends up
-                                ' unchecked. The lookup searches every tree level for a node keyed
-                                ' by the trimmed stored host name.
-                                tvwEnterprise.Nodes.Find(Trim(adoRs("Host Name").value), True)(0).Checked = (IIf(tvwEnterprise.Nodes.Find(Trim(adoRs("Host Name").value), True)(0).Checked = True, False, True))
+                                ' Sets the node's Checked state to True. A host that is not in the
+                                ' tree is skipped. The lookup searches every tree level for a node
+                                ' keyed by the trimmed stored host name.
+                                Dim objFoundNodes() As TreeNode = tvwEnterprise.Nodes.Find(Trim(adoRs("Host Name").value), True)
+                                If objFoundNodes.Length > 0 Then
+                                objFoundNodes(0).Checked = True
                                 ' Passes a synthetic click on the same node so that the ordinary
                                 ' click handling runs for a restored host, as it would for a user
                                 ' click.
-                                Call Me.HandleNodeCheckClick(tvwEnterprise, New TreeNodeMouseClickEventArgs(tvwEnterprise.Nodes.Find(Trim(adoRs("Host Name").value), True)(0), MouseButtons.None, 0, 0, 0))
+                                Call Me.HandleNodeCheckClick(tvwEnterprise, New TreeNodeMouseClickEventArgs(objFoundNodes(0), MouseButtons.None, 0, 0, 0))
+                                End If
                             End If
                             adoRs.MoveNext()
                         Loop
@@ -100,21 +103,40 @@ Partial Friend Class ComputerTreeForm
                     Else
                         Call CloseRecordsetEx(adoRs)
                     End If
+                    blnResult = False
                 End If
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     Call CloseConnection(adoCon)
                 Else
                     Call CloseDBConnectionEx(adoCon)
                 End If
+                blnConnectionOpen = False
             End If
-            ' Releases the redraw lock. This line sits inside the Try, so an exception jumps past
-            ' it.
+            ' Releases the redraw lock. An exception jumps past this line, so the Finally block
+            ' releases it as well.
             Call LockWindowUpdate(0)
             Cursor.Current = Cursors.Default
         Catch ex As Exception
             ' Logged under the name "SelectServersInTreeForSearchReport", so search the log for
             ' that name.
             Call WriteToLog(Err.Number, Err.Description(), "NTFSMANAGER-Main-frmEnterpriseWithShare", "SelectServersInTreeForSearchReport")
+        Finally
+            If blnResult = True Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    Call CloseRecordset(adoRs, True)
+                Else
+                    Call CloseRecordsetEx(adoRs)
+                End If
+            End If
+            If blnConnectionOpen = True Then
+                If ADConnectionManager.BackEndDatabase = 0 Then
+                    Call CloseConnection(adoCon)
+                Else
+                    Call CloseDBConnectionEx(adoCon)
+                End If
+            End If
+            Call LockWindowUpdate(0)
+            Cursor.Current = Cursors.Default
         End Try
 
     End Sub
@@ -243,7 +265,7 @@ Partial Friend Class ComputerTreeForm
                         objRootNodeSub2 = objRootNodeSub.FirstNode
                         ' When a parent's first child has the "torch" image, none of that parent's
                         ' children are examined.
-                        If objRootNodeSub2.ImageKey <> "torch" Then
+                        If Not objRootNodeSub2 Is Nothing AndAlso objRootNodeSub2.ImageKey <> "torch" Then
                             Do While Not objRootNodeSub2 Is Nothing
                                 booChecked = False
                                 ' With checkboxes shown, selection is Checked. Without them,
