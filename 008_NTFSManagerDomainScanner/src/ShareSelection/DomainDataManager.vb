@@ -607,7 +607,13 @@ ErrOut:
         If Not ISEmpty(Trim(strIPaddress)) Then
             varAddressSplit = Split(strIPaddress, ".")
             If Not IsNothing(varAddressSplit) Then
-                If (UBound(varAddressSplit) = 3 AndAlso (varAddressSplit(0).Length < 4 And varAddressSplit(1).Length < 4 And varAddressSplit(2).Length < 4)) Then
+                If UBound(varAddressSplit) = 3 Then
+                    Dim bytOctet As Byte
+                    For Each strOctet As String In varAddressSplit
+                        If strOctet.Length > 3 OrElse Not Byte.TryParse(strOctet, System.Globalization.NumberStyles.None, System.Globalization.CultureInfo.InvariantCulture, bytOctet) Then
+                            blnInvalid = True
+                        End If
+                    Next
                     If Not blnInvalid Then
                         blnResult = True
                     End If
@@ -710,6 +716,8 @@ ErrOut:
 
         If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             strTableName = "[tblDomains]"
+        Else
+            strTableName = "[SCPRCOMPtblDomains]"
         End If
 
         ' The domain list is loaded from the directory only when the count comes back as 0.
