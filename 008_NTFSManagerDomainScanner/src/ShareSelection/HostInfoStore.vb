@@ -104,10 +104,14 @@ Namespace ShareSelection
                         objHostInfo.DomainName = strDomainName
                         objHostInfo.HostName = strHostName
 
-                        ' The error count drops only when an entry that had an error is cleared.
+                        ' The error count drops when an entry's error is cleared and rises when one is set.
                         If ((lngErrorNumber = 0) And (Not (objHostInfo.ErrorNumber = 0))) Then
 
                             m_errorItemsCount -= 1
+
+                        ElseIf ((Not (lngErrorNumber = 0)) And (objHostInfo.ErrorNumber = 0)) Then
+
+                            m_errorItemsCount += 1
 
                         End If
 
