@@ -31,10 +31,8 @@ Friend Class ReportHostsForm
         Dim curRowCtr As Long
         Dim grpName As String
         Call LoadFlexGridCaursor(True, "Share Name", 1)
-        ' One row is made per list entry, empty names included, but empty names are skipped
-        ' without a row, so they leave blank rows at the end. Five entries with one empty fill
-        ' four rows and leave the fifth blank.
-        flxHosts.RowCount = SelectedShareAccounts.Count
+        ' One row is made per non-empty list entry; empty names are skipped without a row.
+        flxHosts.RowCount = SelectedShareAccounts.Where(Function(s) Not String.IsNullOrEmpty(s)).Count()
         curRowCtr = 0
         txtReporName.Text = strprofilename
         For Each grpName In SelectedShareAccounts
@@ -49,8 +47,8 @@ Friend Class ReportHostsForm
         Dim curRowCtr As Long
         Dim UserAccName As String
         Call LoadFlexGridCaursor(True, "Account Name" & vbTab & "Account Type", 2)
-        ' Same sizing as for shares, so empty keys leave blank rows at the bottom.
-        flxHosts.RowCount = SelectedUserAccounts.Count
+        ' Same sizing as for shares, so empty keys get no row.
+        flxHosts.RowCount = SelectedUserAccounts.Keys.Where(Function(s) Not String.IsNullOrEmpty(s)).Count()
         curRowCtr = 0
         txtReporName.Text = strprofilename
         Dim lst As List(Of String)
