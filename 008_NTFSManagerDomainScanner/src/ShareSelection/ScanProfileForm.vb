@@ -948,7 +948,7 @@ ERROR_HANDLER:
             End If
 
         ElseIf CriteriaType = ScanProfile.ScanProfileTypeEnum.spTypeImportedIPAddressList Then
-            If IsNothing(VB.Trim(Me.txtIPAddressListFileName.Text)) = True Then
+            If ISEmpty(VB.Trim(Me.txtIPAddressListFileName.Text)) = True Then
                 MsgBox("Specify file name to import IP addresses.", MsgBoxStyle.Exclamation, "Scan Profile (Computers)")
                 cmdBrowseFile(IMPORT_TAB_IPADDRESS).Focus()
             ElseIf m_objImportedComputerList Is Nothing Then
@@ -1087,6 +1087,9 @@ ERROR_HANDLER:
             If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 sHostList = "[tbldomains]"
                 sComputerListTable = "[tblServers]"
+            Else
+                sHostList = "[SCPRCOMPtblDomains]"
+                sComputerListTable = "[SCPRCOMPtblServers]"
             End If
 
             ' Get Domain count
