@@ -304,9 +304,17 @@ Imports Data
                     .bstrInteractive = N_Data_Handler.GStr_Interactive
                     .ErrorLogFileName = N_Data_Handler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                        If GetSQLRecordSet(Impl_DBConnection, Impl_RecordsetPermissions, "NTFSSecurityManager-" & System.Environment.MachineName, "Select * from [EnumerationtblShares] where 1=2") = False Then Exit Function
-                        If GetSQLRecordSet(Impl_DBConnection, Impl_StatusRecordsetPermissions, "NTFSSecurityManager-" & System.Environment.MachineName, "Select * from [EnumerationtblStatus] where 1=2") = False Then Exit Function
-                        If GetSQLRecordSet(Impl_DBConnection, Impl_ErrorRecordsetPermissions, "NTFSSecurityManager-" & System.Environment.MachineName, "Select * from  [EnumerationtblError] where 1=2") = False Then Exit Function
+                        ' If any open fails, whatever was opened is closed and False is returned.
+                        If GetSQLRecordSet(Impl_DBConnection, Impl_RecordsetPermissions, "NTFSSecurityManager-" & System.Environment.MachineName, "Select * from [EnumerationtblShares] where 1=2") = False _
+                            OrElse GetSQLRecordSet(Impl_DBConnection, Impl_StatusRecordsetPermissions, "NTFSSecurityManager-" & System.Environment.MachineName, "Select * from [EnumerationtblStatus] where 1=2") = False _
+                            OrElse GetSQLRecordSet(Impl_DBConnection, Impl_ErrorRecordsetPermissions, "NTFSSecurityManager-" & System.Environment.MachineName, "Select * from  [EnumerationtblError] where 1=2") = False Then
+                            CloseRecordsetEx(Impl_RecordsetPermissions)
+                            CloseRecordsetEx(Impl_StatusRecordsetPermissions)
+                            CloseRecordsetEx(Impl_ErrorRecordsetPermissions)
+                            CloseDBConnectionEx(Impl_DBConnection)
+                            CollectFolderWithDictionary = False
+                            Exit Function
+                        End If
                         .IsMDB = False
                         .rsSQLConnct = Impl_RecordsetPermissions
                         .rsStatus = Impl_StatusRecordsetPermissions
