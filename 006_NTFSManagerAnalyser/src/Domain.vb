@@ -433,9 +433,8 @@ Imports Data
                     Exit Function
                 End If
                 StrAnswer = MsgBox("The previous data collection was canceled." & vbCrLf & "Do you want to refresh data ?", MsgBoxStyle.OkCancel Or MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.Question, "NTFS Security Manager")
-                ' Once Collect has been set to True, this Cancel branch is the only place that
-                ' sets it to False. The error handler leaves the value as it was, so a runtime
-                ' error after that point still returns True.
+                ' Besides this Cancel branch, a failed recordset open or a runtime error sets
+                ' Collect to False, after closing what is open.
                 If StrAnswer = MsgBoxResult.Cancel Then
                     Collect = False
                     Exit Function
@@ -477,23 +476,23 @@ Imports Data
         If ADConnectionManager.BackEndDatabase = 1 Then
             'CHECKERROR
             If GetSQLRecordSet(Cnn_SQLCon, rsSQLConnct, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & GObj_Handler.Gstr_TableTimeStamp & "tblDisk] where 1=2") = False Then
-                Exit Function
+                GoTo CollectFailed
             End If
             'CHECKERROR
             If GetSQLRecordSet(Cnn_SQLCon, rsSQLConSec, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & GObj_Handler.Gstr_TableTimeStamp & "tblDiskSecurity] where 1=2") = False Then
-                Exit Function
+                GoTo CollectFailed
             End If
             'CHECKERROR
             If GetSQLRecordSet(Cnn_SQLCon, rsShareOthers, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & GObj_Handler.Gstr_TableTimeStamp & "tblOther] where 1=2") = False Then
-                Exit Function
+                GoTo CollectFailed
             End If
             'CHECKERROR
             If GetSQLRecordSet(Cnn_SQLCon, rsStatus, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & GObj_Handler.Gstr_TableTimeStamp & "tblStatus] where 1=2") = False Then
-                Exit Function
+                GoTo CollectFailed
             End If
             'CHECKERROR
             If GetSQLRecordSet(Cnn_SQLCon, rsErrorInfo, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & GObj_Handler.Gstr_TableTimeStamp & "tblError] where 1=2") = False Then
-                Exit Function
+                GoTo CollectFailed
             End If
 
             ' With AScanOption 0, rsEnumeration stays Nothing and the whole domain is scanned.
@@ -507,7 +506,7 @@ Imports Data
                 End If
                 'CHECKERROR
                 If GetSQLRecordSet(Cnn_SQLCon, rsEnumeration, "NTFSSecurityManager-" & My.Computer.Name, strEnumerationQuery) = False Then
-                    Exit Function
+                    GoTo CollectFailed
                 End If
             End If
             ' With SQL Server, the component writes through the recordsets handed over here. With
@@ -547,6 +546,17 @@ Imports Data
         Exit Function
 DomainDetailsError:
         MsgBox(Err.Description, MsgBoxStyle.OkOnly, "Domain - Collect")
+CollectFailed:
+        Collect = False
+        If ADConnectionManager.BackEndDatabase = 1 Then
+            CloseRecordsetEx(rsSQLConnct)
+            CloseRecordsetEx(rsSQLConSec)
+            CloseRecordsetEx(rsShareOthers)
+            CloseRecordsetEx(rsStatus)
+            CloseRecordsetEx(rsErrorInfo)
+            CloseRecordsetEx(rsEnumeration)
+            CloseDBConnectionEx(Cnn_SQLCon)
+        End If
     End Function
 
     ''' <summary>
