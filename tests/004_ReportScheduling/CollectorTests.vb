@@ -67,6 +67,30 @@ Public Class CollectorTests
         End Try
     End Sub
 
+    ' 006 Enumerator's folder collection, not forced: a host that already has its status row is not
+    ' enumerated again; only the pending one is.
+    <Fact>
+    Public Sub FolderCollectionEnumeratesOnlyThePendingHosts()
+        Dim folder = Path.Combine(Path.GetTempPath(), "c21-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(folder)
+        Try
+            NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB
+            Dim handler As New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder, .GStr_Resource = "Reports", .GStr_Tab = "Reports-Enumeration-Shares", .GStr_Interactive = "N"}
+            handler.CheckDb("Enumerator")
+            Dim ark As Object = CreateObject("NTFSManagerSupport.ARKInfo")
+            ark.EnumerateObjectsEx("HOST1", "Enumeration-Shares", handler.DbName("Enumerator"), "", "")
+            Dim hosts As New List(Of DomainUserNameandPasswordInfo)
+            For Each host As String In {"HOST1", "HOST2"}
+                hosts.Add(New DomainUserNameandPasswordInfo With {.ServerName = host})
+            Next
+            Dim enumerator As New NTFSManagerAnalyser.Enumerator With {.GObj_DataHandler = handler}
+            enumerator.CollectFolderWithDictionary(hosts, False)
+            Assert.Equal("\\HOST1|Enumeration-Shares|D;\\HOST2|Enumeration-Shares|D;", Rows(handler.DbName("Enumerator"), "Select Src, ReportName, ReportStatus from tblStatus order by Src"))
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
     ' 127.0.0.1 answers (status 0); a name that does not resolve gives WMI's Null, read as 11003.
     <Fact>
     Public Sub IsHostAvailableAnswersThroughThePing()
