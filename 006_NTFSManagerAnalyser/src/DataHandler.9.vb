@@ -158,6 +158,7 @@ Partial Public Class DataHandler
             PrintLine(sntTmpComboCol, "<br>")
         End If
         FileClose(sntTmpComboCol)
+        If VB.Err.Number <> 0 Then Exit Function
         ExportAsHtml = True
     End Function
 
