@@ -42,4 +42,38 @@ Public Class DataHandlerTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub CheckDbUpgradesASettingsFileOfAnOlderLayout()
+        Dim folder = Path.Combine(Path.GetTempPath(), "h006-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(folder)
+        Try
+            Dim handler As New DataHandler
+            handler.GStr_Path = folder
+            Assert.True(handler.CheckDb("DomainList"))
+            ' An older settings file: no criteria, domain summary or scheduled-report tables, and a
+            ' saved schedule with no printer.
+            Dim db = handler.DbName("Filter")
+            CreateObject("ADOX.Catalog").Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & db)
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & db)
+            For Each statement As String In {"Create Table [tblSchedules] ([TaskName] Text(255), [Src Name] Text(255), [RLevel] Text(25), [STab] Text(50), [Option] Text(50))",
+                             "Create Table [tblScheduleMast] ([TaskName] Text(255), [Src Name] Text(255), [Export] Text(1), [Export Path] Text(255), [Export Format] Text(25), [Print] Text(1), [Printer] Text(255), [File Name] Text(255), [Report Title] Text(255),[Email] text(6),[Email Format] text(6),[To Address] memo,[From Address] memo,[Mail Subject] Text(255),[Mail Body] memo,[SMTP Server] text(50),[Is Zip] text(6),[Display Name] memo)",
+                             "Create Table [tblScheduleMain] ([TaskName] Text(255), [TaskType] Text(50))",
+                             "Create table tblDomSummaryHostsList (TaskName Text(255),[Domain Name] Text(25), [Host Name] Text(25))",
+                             "Create table tblDomScanOption (TaskName Text(255),[Domain Name] Text(25), [Option Number] Integer)",
+                             "Insert into [tblSchedules] ([TaskName], [Src Name], [STab]) Values ('T1', 'Users', 'Users-General')",
+                             "Insert into [tblScheduleMast] ([TaskName], [Src Name], [Export], [File Name], [Report Title]) Values ('T1', 'Users', 'Y', 'users', 'Users')"}
+                cn.Execute(statement, , 128)
+            Next
+            cn.Close()
+            Assert.True(handler.CheckDb("Filter"))
+            ' The saved schedule is copied and the task gets its default export row; the upgrade
+            ' then goes on to create and seed the later tables.
+            Assert.Equal(2, RowCount(db, "Select * from [tblScheduledReports]"))
+            Assert.Equal(1, RowCount(db, "Select * from [tblTipSetting]"))
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
 End Class
