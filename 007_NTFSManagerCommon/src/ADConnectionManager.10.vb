@@ -294,7 +294,7 @@ Partial Public Class ADConnectionManager
                 Else
                     MessageBox.Show("Logon failure : unknown username or bad password", "NTFS Security Manager", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
-                If (String.IsNullOrEmpty(strDomainControllerName)) Then
+                If (Not String.IsNullOrEmpty(strDomainControllerName)) Then
                     Dim strExistingDomainControllerName As String = String.Empty
                     strExistingDomainControllerName = strDomainControllerName
                     If (Not String.IsNullOrEmpty(strExistingDomainControllerName)) Then

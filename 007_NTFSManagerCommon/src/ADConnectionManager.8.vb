@@ -545,7 +545,7 @@ L1:
         Catch ex As Exception
             If Err.Number <> -2147467259 Then
                 If Err.Number = -2147023677 Then
-                    If String.IsNullOrEmpty(strDC) Then
+                    If Not String.IsNullOrEmpty(strDC) Then
                         Dim DomainController As String
 
                         DomainController = String.Empty
