@@ -584,7 +584,7 @@ L1:
                         ' ServerBind is used because the path names a specific DC. If either the
                         ' user name or the password is empty, the bind falls back to the current
                         ' logon instead.
-                        dsEntry = New DirectoryEntry("LDAP://" & strDCName & "/RootDSE", Username, Password, AuthenticationTypes.ServerBind)
+                        dsEntry = New DirectoryEntry("LDAP://" & strDCName & "/RootDSE", Username, Password, AuthenticationTypes.Secure Or AuthenticationTypes.ServerBind)
                     Else
 
                         dsEntry = New DirectoryEntry("LDAP://" & strDCName & "/RootDSE")
