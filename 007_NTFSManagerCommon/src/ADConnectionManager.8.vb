@@ -49,6 +49,7 @@ Partial Public Class ADConnectionManager
                             'Mark this connection in the main connection table
                             UpdateForestConnectionTable(strDCName, "Connected")
                             fd = True
+                            EstablishLDAPForestConnection = True
 
                         Else
                             dgConnectEntries.SelectedRows(0).Cells("forestConnectionStatus").Value = "Not Connected"
