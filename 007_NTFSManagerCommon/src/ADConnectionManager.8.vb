@@ -184,6 +184,7 @@ Partial Public Class ADConnectionManager
                     ' The modal dialog blocks until it closes, and the grid is reloaded afterwards
                     ' to show any edits.
                     frmConnect.ShowDialog()
+                    frmConnect.Dispose()
 
                     frmConnect = Nothing
                     Exit For
@@ -194,6 +195,9 @@ Partial Public Class ADConnectionManager
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "EditExistingForestConnection")
         Finally
+            If frmConnect IsNot Nothing Then
+                frmConnect.Dispose()
+            End If
             frmConnect = Nothing
         End Try
 
