@@ -567,6 +567,10 @@ L1:
             ' Every exception ends with False being returned.
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "MakeBindingInvisibleMode for domain=" & strDomainName)
             blnStatus = False
+        Finally
+            If dsEntry IsNot Nothing Then
+                dsEntry.Dispose()
+            End If
         End Try
 
         'Return the status
