@@ -470,15 +470,16 @@ Public Class frmForestEnumeration
             Updater.OnProcessStatusUpdate("Contacting global catalog server:" + Space(1) + strForestName)
             If ADConnectionManager.MakeForestBinding(strForestName, strUserName, strPassword, isConnetUserSelected, Updater.UpdaterUI) = True Then
                 msgStatus = "Connected"
-                If bStoreappletSelected = True Then
+                If bStoreappletSelected = True AndAlso Not isConnetUserSelected Then
                     ProfileManagment.AddProfile(strUserName, strPassword)
                     ' Once the credentials live in a profile, the temporary per-forest entry is
                     ' removed; the profile lookup already takes precedence over it.
                     ADConnectionManager.RemoveEntryFromForestTempTable(strForestName)
                 Else
-                    ' An existing profile is overwritten with the password just used, even when
-                    ' storing was not requested, so it stays in step with the working credentials.
-                    If ProfileManagment.IsProfileExists(strUserName) = True Then
+                    ' For alternate credentials, an existing profile is overwritten with the password
+                    ' just used, even when storing was not requested, so it stays in step with the
+                    ' working credentials.
+                    If ProfileManagment.IsProfileExists(strUserName) = True AndAlso Not isConnetUserSelected Then
                         ProfileManagment.AddProfile(strUserName, strPassword)
                         ADConnectionManager.RemoveEntryFromForestTempTable(strForestName)
                     End If
