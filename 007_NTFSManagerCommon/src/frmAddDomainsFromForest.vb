@@ -401,8 +401,8 @@ Public Class frmAddDomainsFromForest
         Dim bReturn As Boolean = False
         Try
             ' When the current user is used, no user name or password is required. Otherwise the
-            ' trimmed user name must be non-blank and pass IsValidAccountName, and the trimmed
-            ' password must be non-blank, so a whitespace-only password is rejected.
+            ' trimmed user name must be non-blank and pass IsValidAccountName, and the password
+            ' must be non-empty; spaces count as password characters.
             If Not chkConnectas.Checked Then
                 If String.IsNullOrEmpty(cboUserName.Text.Trim.ToString) Then
                     ShowTip(StatusTip, "Enter a valid user name in domain\username format.", cboUserName, "NTFS Security Manager", ToolTipIcon.Info)
@@ -413,7 +413,7 @@ Public Class frmAddDomainsFromForest
 
                 If IsValidAccountName(cboUserName.Text.Trim.ToString) Then
                     bReturn = True
-                    If String.IsNullOrEmpty(txtPassword.Text.Trim.ToString) Then
+                    If String.IsNullOrEmpty(txtPassword.Text) Then
                         ShowTip(StatusTip, "Password field cannot be empty.", txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
                         ShowTip(StatusTip, "Password field cannot be empty.", txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
                         bReturn = False
@@ -563,7 +563,7 @@ Public Class frmAddDomainsFromForest
                 If CheckUsingAdmin Then
                     Password = System.Net.CredentialCache.DefaultNetworkCredentials.Password
                 Else
-                    Password = txtPassword.Text.Trim
+                    Password = txtPassword.Text
                 End If
 
 
@@ -1159,7 +1159,7 @@ Public Class frmAddDomainsFromForest
                 If CheckUsingAdmin Then
                     Password = System.Net.CredentialCache.DefaultNetworkCredentials.Password
                 Else
-                    Password = txtPassword.Text.Trim
+                    Password = txtPassword.Text
                 End If
 
 

@@ -333,7 +333,7 @@ Public Class frmForestEnumeration
                 End If
                 If IsValidAccountName(cboUserName.Text.Trim.ToString) = True Then
                     result = True
-                    If String.IsNullOrEmpty(txtPassword.Text.Trim.ToString) Then
+                    If String.IsNullOrEmpty(txtPassword.Text) Then
                         ShowTip(Me.StatusTip, "Password field cannot be empty.", Me.txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
                         ShowTip(Me.StatusTip, "Password field cannot be empty.", Me.txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
                         result = False
@@ -464,7 +464,7 @@ Public Class frmForestEnumeration
             If isConnetUserSelected = True Then
                 strPassword = System.Net.CredentialCache.DefaultNetworkCredentials.Password
             Else
-                strPassword = txtPassword.Text.Trim
+                strPassword = txtPassword.Text
             End If
             strForestName = txtDomainName.Text
             Updater.OnProcessStatusUpdate("Contacting global catalog server:" + Space(1) + strForestName)
