@@ -452,6 +452,7 @@ Partial Public Class ADConnectionManager
 								ServerEnumUserName = CStr(strUserName)
 								ServerEnumPassword = frmPwdConnect.txtPassword.Text.Trim()
 							End If
+							frmPwdConnect.Dispose()
 						End If
 					End If
 					' Without the prompt flag, ConnectToServer runs only when both user name and
