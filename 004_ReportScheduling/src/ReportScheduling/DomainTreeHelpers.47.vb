@@ -334,6 +334,7 @@ ErrorHandler:
             Exit Sub
 
         Catch ex As Exception
+            CloseReportDbObjects(lConnection, lrsConnection)
             If lConnection IsNot Nothing Then lConnection = Nothing
             If lrsConnection IsNot Nothing Then lrsConnection = Nothing
         Finally
