@@ -204,7 +204,7 @@ Partial Public Module mGlob
 	End Function
 
 	<DllImport("Netapi32.dll", EntryPoint:="NetApiBufferFree")> _
-	Private Function NetApiBufferFree(ByRef Buffer As IntPtr) As Integer
+	Private Function NetApiBufferFree(ByVal Buffer As IntPtr) As Integer
 	End Function
 
 	Public Property IsSearchReport() As Boolean
