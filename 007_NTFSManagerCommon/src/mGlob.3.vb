@@ -119,6 +119,7 @@ Partial Public Module mGlob
 
             connect_Renamed.open()
             CheckSQLExistence = True
+            connect_Renamed.Close()
         Catch exp As Exception
             Dim intErrNumber As Integer
             Dim strErrDescription As String
