@@ -35,8 +35,8 @@ Partial Public Module mGlob
         ' Print leaves the line open, so the label, date and time end up on one line, and the
         ' PrintLine that follows ends it.
         Print(intFileNo, "Date and Time:")
-        Print(intFileNo, (String.Format(CStr(Month(Now)), "0#") & "-" & String.Format(CStr(DateAndTime.Day(Now)), "0#") & "-" & String.Format(CStr(Year(Now)), "####")))
-        PrintLine(intFileNo, " " & String.Format(CStr(Hour(Now)), "0#") & ":" & String.Format(CStr(Minute(Now)), "0#") & ":" & String.Format(CStr(Second(Now)), "0#"))
+        Print(intFileNo, (Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####")))
+        PrintLine(intFileNo, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
         PrintLine(intFileNo, "Selected options:")
         For Each selectedoption As String In selectedoptions
             PrintLine(intFileNo, Space(3) & selectedoption)
@@ -93,8 +93,8 @@ errhand:
             PrintLine(intFileNo, "Report Name:" & Space(1) & Reportname)
         End If
         Print(intFileNo, "Date Time:")
-        Print(intFileNo, (String.Format(CStr(Month(Now)), "0#") & "-" & String.Format(CStr(DateAndTime.Day(Now)), "0#") & "-" & String.Format(CStr(Year(Now)), "####")))
-        PrintLine(intFileNo, " " & String.Format(CStr(Hour(Now)), "0#") & ":" & String.Format(CStr(Minute(Now)), "0#") & ":" & String.Format(CStr(Second(Now)), "0#"))
+        Print(intFileNo, (Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####")))
+        PrintLine(intFileNo, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
         PrintLine(intFileNo, "Folder\File path:")
         For Each path As String In pathlst
             PrintLine(intFileNo, Space(3) & path)
@@ -156,8 +156,8 @@ errhand:
                 PrintLine(intFileNo, "Template Name:" + Space(1) + Reportname)
             End If
             Print(intFileNo, "Date Time:")
-            Print(intFileNo, (String.Format(CStr(Month(Now)), "0#") & "-" & String.Format(CStr(DateAndTime.Day(Now)), "0#") & "-" & String.Format(CStr(Year(Now)), "####")))
-            PrintLine(intFileNo, " " & String.Format(CStr(Hour(Now)), "0#") & ":" & String.Format(CStr(Minute(Now)), "0#") & ":" & String.Format(CStr(Second(Now)), "0#"))
+            Print(intFileNo, (Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####")))
+            PrintLine(intFileNo, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
             PrintLine(intFileNo, "Selected options:")
             For Each selectedoptions As String In selectedoption
                 PrintLine(intFileNo, Space(3) + selectedoptions)
@@ -219,8 +219,8 @@ exithand:
         ' This fixed marker starts every inheritance record, whatever the task.
         PrintLine(intFileNo, "<Inheritance Change>")
         Print(intFileNo, "Date Time:")
-        Print(intFileNo, (String.Format(CStr(Month(Now)), "0#") & "-" & String.Format(CStr(DateAndTime.Day(Now)), "0#") & "-" & String.Format(CStr(Year(Now)), "####")))
-        PrintLine(intFileNo, " " & String.Format(CStr(Hour(Now)), "0#") & ":" & String.Format(CStr(Minute(Now)), "0#") & ":" & String.Format(CStr(Second(Now)), "0#"))
+        Print(intFileNo, (Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####")))
+        PrintLine(intFileNo, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
         PrintLine(intFileNo, "Folder\File path:" & Space(1) & path)
         ' With an inheritancetask of "Enable", this writes " Enable Was Applied".
         PrintLine(intFileNo, Space(1) & inheritancetask & " Was Applied")
