@@ -139,11 +139,11 @@ errhand:
     Public Sub Revokepermissionlognew(ByVal Managertask As String, ByVal pathlst As List(Of String), ByVal selectedAccountlist As List(Of String), ByVal permissions As List(Of String), ByVal ACEtypelst As List(Of String), ByVal Applyontotype As String, ByVal Reportname As String, ByVal selectedoption As List(Of String))
         ' Errors are caught here and sent to the error log, unlike the On Error handlers in the
         ' other routines.
+        Dim intFileNo As Short
         Try
 
             Dim ACEtype As String = String.Empty
             Call InitModifierLog()
-            Dim intFileNo As Short
             'Get a free file number
             intFileNo = FreeFile()
             'Open the file in append mode
@@ -200,6 +200,7 @@ exithand:
         Catch ex As Exception
             ' Visual Basic fills the Err object when an exception is caught, so Err.Number and
             ' Err.Description describe this exception.
+            If intFileNo <> 0 Then FileClose(intFileNo)
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "Revokepermissionlognew")
         End Try
     End Sub
