@@ -59,5 +59,17 @@ Namespace NTFSManagerCommonTests
             Assert.Equal(1, errors(0))
         End Sub
 
+        ' A revoke record that fails part way (no options list) closes the activity log, so the
+        ' record after it is still written.
+        <Fact>
+        Public Sub FailedRevokeRecordLeavesTheActivityLogWritable()
+            UseDataFolder(root)
+            Directory.CreateDirectory(Path.Combine(root, mGlob.APPDATA_FOLDER))
+            Dim none As New List(Of String)
+            mGlob.Revokepermissionlognew("<Revoke permissions>", none, none, none, none, "", "", Nothing)
+            mGlob.InheritanceLog("Enable", "C:\Share")
+            Assert.Contains("Enable Was Applied", File.ReadAllText(mGlob.CurrentPath("Activitylog.log", True)))
+        End Sub
+
     End Class
 End Namespace
