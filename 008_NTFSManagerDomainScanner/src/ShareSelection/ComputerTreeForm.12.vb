@@ -35,8 +35,8 @@ Partial Friend Class ComputerTreeForm
                 strconn = "Select * from [MainDBtblServers]"
             End If
         End If
-        ' The result is set to True before any work, and no path shown sets it back to False;
-        ' errors are only logged.
+        ' The result is set to True before any work and is set back to False when the scan
+        ' recordset cannot be opened or an error occurs.
         PopulateServerTree = True
         ' A domain with no stored computers is scanned before the tree is filled. Single quotes in
         ' the name are doubled for the SQL literal, so ab'c becomes ab''c. The second argument is
@@ -52,8 +52,9 @@ Partial Friend Class ComputerTreeForm
                 ' "where 1=2" matches no rows, so this opens the table's columns without reading
                 ' data. The open recordset is handed to the scanner below.
                 If Not mGlob.GetSQLRecordSet(AdoSqlConn, rsSQLConnct, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [MainDBtblServers] where 1=2") Then
-                    ' If the SQL recordset cannot be opened, the function ends here: no scan, no
-                    ' tree change, and CleanUp is skipped.
+                    ' If the SQL recordset cannot be opened, the function returns False here: no
+                    ' scan, no tree change, and CleanUp is skipped.
+                    PopulateServerTree = False
                     Exit Function
                 End If
 
@@ -225,6 +226,7 @@ ErrorHandler:
         ' The error is written to the log, then execution resumes at CleanUp to release the
         ' database objects.
         mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "GetComputersInDomainexForShares")
+        PopulateServerTree = False
         Resume CleanUp
     End Function
 
