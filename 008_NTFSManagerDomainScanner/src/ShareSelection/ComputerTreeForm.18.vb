@@ -135,7 +135,9 @@ Partial Friend Class ComputerTreeForm
                             bzmarkerLevel1.Text = bzmarkerLevel1.Text & ""
 						End If
 						If thistree.Nodes("Slash").Nodes.ContainsKey(rst("Domain Name").Value) = False Then
-							UsesThisDomain = thistree.Nodes("Slash").Nodes.Add("", rst("Domain Name").Value, runningprocessfrm, runningprocessfrm)
+							UsesThisDomain = thistree.Nodes("Slash").Nodes.Add(rst("Domain Name").Value, rst("Domain Name").Value, runningprocessfrm, runningprocessfrm)
+						Else
+							UsesThisDomain = thistree.Nodes("Slash").Nodes(CStr(rst("Domain Name").Value))
 						End If
 					End If
 					' The placeholder child gives each domain an expand sign before its computers
