@@ -121,6 +121,7 @@ Partial Friend Class ComputerTreeForm
             , Optional ByRef ABWithRoot As Boolean = True)
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
+        Try
         ATTreeView.Refresh()
         NTFSManagerCommon.mGlob.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
         mGlob.Processing = True
@@ -174,10 +175,12 @@ Partial Friend Class ComputerTreeForm
             End If
         End If
 
+        Finally
         ATTreeView.FindForm.Enabled = True
         mGlob.Processing = False
         NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = Cursors.Default
+        End Try
     End Sub
 
     Public Function SetChildNodes(ByRef ANode As TreeNode, ByRef blnCheck As Boolean) As Short
