@@ -93,10 +93,12 @@ Partial Friend Class ShareSelectionForm
     End Sub
 
     Private Sub OnTreeViewBeforeCheck(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.TreeViewEventArgs) Handles tvwEnterprise.AfterCollapse
-        ' Clicking a node's collapse glyph also raises NodeMouseClick, so the next click on a
-        ' checkbox-image node is swallowed instead of toggling its image.
-        _ignoreNextClick = True
-        _ignoreCheckChange = False
+        ' Clicking a checkbox-image node's collapse glyph also raises NodeMouseClick, so that
+        ' click is swallowed instead of toggling its image.
+        If eventArgs.Node.ImageKey = "unchecked1" Or eventArgs.Node.ImageKey = "checked1" Then
+            _ignoreNextClick = True
+            _ignoreCheckChange = False
+        End If
 
     End Sub
 
@@ -125,13 +127,17 @@ Partial Friend Class ShareSelectionForm
                 Application.DoEvents()
                 My.Forms.MainForm.MessageLabel.Text = ""
                 ' Once the servers are loaded under a checked domain, its check state is inverted
-                ' and the click handler is replayed with no mouse button. _isApplying is cleared
-                ' first because OnNodeMouseClick exits while it is set.
+                ' and the click handler is replayed with no mouse button; the check state and the
+                ' count are then restored. _isApplying is cleared first because OnNodeMouseClick
+                ' exits while it is set.
                 If nodTemp.Checked = True Then
                     If nodTemp.Checked = True Or nodTemp.Checked = False Then
                         _isApplying = False
+                        Dim lintCheckedCount = _checkedNodeCount
                         nodTemp.Checked = IIf(nodTemp.Checked = True, False, True)
                         OnNodeMouseClick(tvwEnterprise, New System.Windows.Forms.TreeNodeMouseClickEventArgs(nodTemp, System.Windows.Forms.MouseButtons.None, 0, 0, 0))
+                        nodTemp.Checked = IIf(nodTemp.Checked = True, False, True)
+                        _checkedNodeCount = lintCheckedCount
                     End If
                 End If
             End If
@@ -201,8 +207,7 @@ Partial Friend Class ShareSelectionForm
         Dim OneNode As System.Windows.Forms.TreeNode
         nodTemp = eventArgs.Node
 
-        ' Any error, such as reading Tag from a FirstNode that is Nothing on a childless node, is
-        ' skipped and the next statement runs.
+        ' Any error is skipped and the next statement runs.
         On Error Resume Next
         'Remember that event can be handled by either Event OR KeyDown!!!
         If _isApplying = True Then Exit Sub
@@ -232,7 +237,7 @@ Partial Friend Class ShareSelectionForm
         End If
         ''Trigger Expanding event once checked is enabled again...
         If (nodTemp.Tag = "server") Or (nodTemp.Tag = "scanserver" And nodTemp.ImageKey = "checked1") Then
-            If (nodTemp.Tag = "server") And (nodTemp.FirstNode.Tag = "#SHARE#") Then
+            If (nodTemp.Tag = "server") AndAlso nodTemp.FirstNode IsNot Nothing AndAlso (nodTemp.FirstNode.Tag = "#SHARE#") Then
                 If (nodTemp.Nodes.ContainsKey("#SHARE#")) Then nodTemp.Nodes("#SHARE#").Remove()
                 If nodTemp.Nodes.ContainsKey("#USER_NAME#") Then nodTemp.Nodes("#USER_NAME#").Remove()
                 My.Forms.MainForm.MessageLabel.Text = "Searching shares inServers/Workstations '" & nodTemp.Text & "' ..."
@@ -240,7 +245,7 @@ Partial Friend Class ShareSelectionForm
                 Application.DoEvents()
                 My.Forms.MainForm.MessageLabel.Text = ""
             End If
-            If (nodTemp.Tag = "scanserver") And (nodTemp.FirstNode.Tag = "#USER_NAME#") Then
+            If (nodTemp.Tag = "scanserver") AndAlso nodTemp.FirstNode IsNot Nothing AndAlso (nodTemp.FirstNode.Tag = "#USER_NAME#") Then
                 If (nodTemp.Nodes.ContainsKey("#SHARE#")) Then nodTemp.Nodes("#SHARE#").Remove()
                 If nodTemp.Nodes.ContainsKey("#USER_NAME#") Then nodTemp.Nodes("#USER_NAME#").Remove()
                 My.Forms.MainForm.MessageLabel.Text = "Searching shares inServers/Workstations '" & nodTemp.Text & "' ..."
