@@ -401,11 +401,14 @@ Partial Public Class frmAccLoadDlg
 
     ''' <summary>
     ''' Despite its name, this handler is wired only to AfterCollapse, not AfterExpand. Each
-    ''' collapse sets _ignoreCheckChange and clears _skipNextCheck.
+    ''' collapse of a node drawn with "checked1" or "unchecked1" sets _ignoreCheckChange and clears
+    ''' _skipNextCheck.
     ''' </summary>
     Private Sub TreeView_AfterExpandOrCollapse(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwUserListServers.AfterCollapse
-        _ignoreCheckChange = True
-        _skipNextCheck = False
+        If e.Node.ImageKey = "unchecked1" Or e.Node.ImageKey = "checked1" Then
+            _ignoreCheckChange = True
+            _skipNextCheck = False
+        End If
     End Sub
 End Class
 End Namespace
