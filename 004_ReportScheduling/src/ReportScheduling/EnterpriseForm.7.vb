@@ -66,10 +66,10 @@ Partial Friend Class EnterpriseForm
                         End If
 
                         ' Find searches all levels and uses the first match; with no match, (0)
-                        ' raises and the row is skipped. The check state is flipped rather than
-                        ' set, so a name listed twice ends up unchecked again.
-                        tvwEnterprise.Nodes.Find(Trim(oRs("Src Name").value), True)(0).Checked = IIf(tvwEnterprise.Nodes.Find(Trim(oRs("Src Name").value), True)(0).Checked, False, True)
-                        ' Sends the toggled node through the same handler a mouse click uses, so
+                        ' raises and the row is skipped. The check state is set rather than
+                        ' flipped, so a name listed twice stays checked.
+                        tvwEnterprise.Nodes.Find(Trim(oRs("Src Name").value), True)(0).Checked = True
+                        ' Sends the checked node through the same handler a mouse click uses, so
                         ' the check logic runs as if the user had clicked.
                         HandleNodeCheck(tvwEnterprise, New  _
                                 TreeNodeMouseClickEventArgs(tvwEnterprise.Nodes.Find(Trim(oRs("Src Name").value), _
