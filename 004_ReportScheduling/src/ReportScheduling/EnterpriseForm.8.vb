@@ -325,10 +325,10 @@ ErrHandler_Error:
                                 CheckNodeByName(Mid(adoRs("Host Name").value, 2, (InStr(adoRs("Host Name").value, "\") - 2)), False)
                             End If
 
-                            ' Flips the node's Checked state, then runs the same handler a user
+                            ' Sets the node's Checked state, then runs the same handler a user
                             ' click would, so dependent nodes and images are updated. Find matches
                             ' the trimmed node name at any depth and uses the first match.
-                            tvwEnterprise.Nodes.Find(Trim(adoRs("Host Name").value), True)(0).Checked = IIf(tvwEnterprise.Nodes.Find(Trim(adoRs("Host Name").value), True)(0).Checked, False, True)
+                            tvwEnterprise.Nodes.Find(Trim(adoRs("Host Name").value), True)(0).Checked = True
                             HandleNodeCheck(tvwEnterprise, New System.Windows.Forms.TreeNodeMouseClickEventArgs(tvwEnterprise.Nodes.Find(Trim(adoRs("Host Name").value), True)(0), Nothing, Nothing, Nothing, Nothing))
                         End If
                         adoRs.MoveNext()
