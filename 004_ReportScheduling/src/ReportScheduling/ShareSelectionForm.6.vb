@@ -170,8 +170,9 @@ Partial Class ShareSelectionForm
                             SelectNodeByText(domainName, False)
                         End If
                         ' Looks the node up by the trimmed "Src Name", so stored keys may carry
-                        ' surrounding spaces.
-                        tvwEnterprise.Nodes.Find(Trim(schedules("Src Name").value), True)(0).Checked = IIf(tvwEnterprise.Nodes.Find(Trim(schedules("Src Name").value), True)(0).Checked = False, True, False)
+                        ' surrounding spaces. The node is set checked, not toggled, so a host that
+                        ' is already checked stays checked.
+                        tvwEnterprise.Nodes.Find(Trim(schedules("Src Name").value), True)(0).Checked = True
                         OnNodeMouseClick(tvwEnterprise, New TreeNodeMouseClickEventArgs(tvwEnterprise.Nodes.Find(Trim(schedules("Src Name").value), True)(0), MouseButtons.None, 0, 0, 0)) 'Treeview Node (Node) Selected View
                         schedules.MoveNext()
                     End While
