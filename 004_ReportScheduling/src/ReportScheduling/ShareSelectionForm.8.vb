@@ -72,9 +72,9 @@ Partial Friend Class ShareSelectionForm
 								' "DOM".
 								SelectNodeByText(Mid(CStr(objRecordset("Host Name").value), 2, InStr(CStr(objRecordset("Host Name").value), "\") - 2), False)
 							End If
-							' This flips the node's current state rather than forcing it on, so a
-							' host already checked before loading becomes unchecked.
-							tvwEnterprise.Nodes.Find(Trim(CStr(objRecordset("Host Name").value)), True)(0).Checked = IIf(tvwEnterprise.Nodes.Find(Trim(CStr(objRecordset("Host Name").value)), True)(0).Checked, False, True)
+							' This forces the node's state on rather than flipping it, so a host
+							' already checked before loading stays checked.
+							tvwEnterprise.Nodes.Find(Trim(CStr(objRecordset("Host Name").value)), True)(0).Checked = True
 							' A synthetic click with no mouse button runs the form's normal click
 							' handling for the restored node.
 							OnNodeMouseClick(tvwEnterprise, New System.Windows.Forms.TreeNodeMouseClickEventArgs(tvwEnterprise.Nodes.Find(Trim(CStr(objRecordset("Host Name").value)), True)(0), System.Windows.Forms.MouseButtons.None, 0, 0, 0))
