@@ -85,6 +85,21 @@ Namespace DomainScannerTests
             Assert.False(profile.ScanProfileExists("Lab"))
         End Sub
 
+        ' The host tree: collapsing a domain node, which has no checkbox image, leaves the next click
+        ' on a checkbox-image node to tick it.
+        <Fact>
+        Public Sub CollapsingADomainDoesNotSwallowTheNextCheckboxClick()
+            Dim form As Form = Activator.CreateInstance(GetType(ScanProfile).Assembly.GetType("ShareSelection.ComputerTreeForm"), True)
+            Dim tree As TreeView = CType(form.Controls.Find("tvwEnterprise", True)(0), TreeView)
+            Dim domain As TreeNode = tree.Nodes.Add("CORP", "CORP", "computers", "computers")
+            Dim account As TreeNode = tree.Nodes.Add("PC01", "PC01", "unchecked1", "unchecked1")
+            Dim flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+            form.GetType().GetMethod("OnTreeNodeCheckStarting", flags).Invoke(form, {tree, New TreeViewEventArgs(domain, TreeViewAction.Collapse)})
+            form.GetType().GetMethod("HandleNodeCheckClick", flags).Invoke(form, {tree, New TreeNodeMouseClickEventArgs(account, MouseButtons.Left, 1, 0, 0)})
+            Assert.Equal("checked1", account.ImageKey)
+            form.Dispose()
+        End Sub
+
         ' New and Edit in the scan profile manager dispose their ScanProfileForm once it has closed. Under
         ' Mono one left to the finalizer is laid out there with fonts already freed, and the process dies.
         <Fact>
