@@ -333,7 +333,7 @@ Friend Class ProgressDialogController
             'dialog is no longer shown
             Exit Sub
         End If
-        objProgressDlg.ProgressControl.Style = ProgressBarStyle.Marquee
+        objProgressDlg.ProgressControl.Style = If(blnShow, ProgressBarStyle.Marquee, ProgressBarStyle.Blocks)
     End Sub
 
     ''' <summary>
