@@ -134,6 +134,7 @@ Public Class ShareProfile
             End If
             objfrmProfManager = New frmShareProfileManager(objshareprofileinfo)
             objfrmProfManager.ShowDialog()
+            objfrmProfManager.Dispose()
 
         Catch ex As Exception
             WriteToLogFile(ErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "InvokeUserProfileManager", Nothing)
