@@ -882,7 +882,7 @@ ERROR_HANDLER:
 			MsgBox("Select a profile type.", MsgBoxStyle.Exclamation, "Scan Profile (Computers)")
 			optProfileType(PROFILE_CRITERIA_SELECTED_COMPUTERS).Focus()
 		ElseIf CriteriaType = ScanProfile.ScanProfileTypeEnum.spTypeImportedComputerList Then
-			If IsNothing(VB.Trim(Me.txtComputerListFileName.Text)) = True Then
+			If ISEmpty(VB.Trim(Me.txtComputerListFileName.Text)) = True Then
 				MsgBox("Specify file name to import computer list.", MsgBoxStyle.Exclamation, "Scan Profile (Computers)")
 				cmdBrowseFile(IMPORT_TAB_COMPUTER).Focus()
 			ElseIf m_objImportedComputerList Is Nothing Then
