@@ -480,7 +480,7 @@ ErrorHandler:
                 Err.Raise(ScanProfileErrorConstants.spErrorObjectNotInitialized, CLASS_NAME, strErrDescription)
             End If
 
-            If IsNothing(Trim(strProfileName)) Then
+            If ISEmpty(Trim(strProfileName)) Then
                 strErrDescription = ERR_MSG_INVALIDPROFILENAME
                 Err.Raise(ScanProfileErrorConstants.spErrorInvalidArgument, CLASS_NAME, strErrDescription)
             End If
