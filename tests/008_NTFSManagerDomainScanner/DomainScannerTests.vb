@@ -40,6 +40,46 @@ Namespace DomainScannerTests
             Assert.False(CBool(find.Invoke(New FindData, {"domain admins", "*admins*domain*"})))
         End Sub
 
+        ' Find in a report window: an empty cell is no match, whatever the cell before it held.
+        <Fact>
+        Public Sub FindCountsNoEmptyCell()
+            Using grid As New DataGridView With {.ColumnCount = 2, .AllowUserToAddRows = False}
+                grid.Rows.Add("Domain Admins", Nothing)
+                Dim find As New FindData
+                Dim field As Func(Of String, FieldInfo) = Function(name) GetType(FindData).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)
+                field("objDataGrid").SetValue(find, grid)
+                field("strSearchStr").SetValue(find, "*admins*")
+                find.SearchGrid()
+                Assert.Equal(1, CInt(field("lngOccurCount").GetValue(find)))
+            End Using
+        End Sub
+
+        ' Add from network: only the domains ticked in the browse tree join the domain profile.
+        <Fact>
+        Public Sub BrowsedDomainsAreOnlyTheTickedOnes()
+            Using form As New frmDomainProfile, tree As New TreeView
+                Dim enterprise As TreeNode = tree.Nodes.Add("Enterprise")
+                enterprise.Nodes.Add("CORP").Checked = True
+                enterprise.Nodes.Add("SALES")
+                Dim picked As New List(Of String)
+                GetType(frmDomainProfile).GetMethod("ReadCheckedNodesInTreeView", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {tree, picked})
+                Assert.Equal({"CORP"}, picked)
+            End Using
+        End Sub
+
+        ' A computer listed straight under its domain (enumeration mode 0) keeps that domain in its
+        ' "domain\host" key, which the account collection and the restored selection read.
+        <Fact>
+        Public Sub ServerUnderItsDomainIsKeyedWithTheDomain()
+            Using view As New ServerSelection("Servers", New UserProfileInfo), tree As New TreeView
+                Dim server As TreeNode = tree.Nodes.Add("DCORP", "CORP").Nodes.Add("DCORP\PC1", "PC1")
+                server.Tag = "server"
+                Dim picked As New Dictionary(Of String, String)
+                view.AddSelecetedPermisisonstoDictionary(server, picked)
+                Assert.Equal({"CORP\PC1"}, picked.Keys)
+            End Using
+        End Sub
+
         <Fact>
         Public Sub ImportDomainNamesFromTextFileSortsEntriesAndKeepsTheFirstOfDuplicates()
             Dim file As String = Path.Combine(root, "domains.txt")
