@@ -251,6 +251,7 @@ EventErrHandler:
                 .Cursor = Cursors.Default
             End If
         End With
+        objGraphics.Dispose()
     End Sub
     ''' <summary>
     ''' Reads only the first row of tblScheduledReports, because the loop always exits after one

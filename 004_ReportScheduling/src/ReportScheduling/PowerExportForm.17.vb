@@ -573,6 +573,7 @@ ErrorHandler:
                 .Cursor = Cursors.Default
             End If
         End With
+        objGraphics.Dispose()
     End Sub
 #End Region
 

@@ -1059,6 +1059,7 @@ ErrHandler:
                 End If
             End If
         End With
+        g.Dispose()
         Err.Clear()
     End Sub
 	
