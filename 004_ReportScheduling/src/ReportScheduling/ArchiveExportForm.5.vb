@@ -91,6 +91,7 @@ Partial Friend Class ArchiveExportForm
 			gTaskSettings.TaskError = Not saved
 			If gTaskSettings.Mode = "Create" Then
 				SaveTaskToDatabase(Trim(TxtTaskName.Text), _isStandardReport)
+				saved = saved And Not gTaskSettings.TaskError
 			End If
 			' Only an existing task passes its name here. A new task passes an empty name.
 			If Not (gTaskSettings.Mode = "Create") Then

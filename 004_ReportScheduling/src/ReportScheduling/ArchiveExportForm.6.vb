@@ -61,6 +61,7 @@ Partial Friend Class ArchiveExportForm
             ' DeleteStaleSchedules, while a new task passes an empty string.
             If gTaskSettings.Mode = "Create" Then
                 Me.SaveTaskToDatabase(Trim(TxtTaskName.Text), _isStandardReport)
+                blnValidate = blnValidate And Not gTaskSettings.TaskError
             End If
             If gTaskSettings.Mode <> "Create" Then
                 Me.DeleteStaleSchedules(cboReports, _isStandardReport, Trim(TxtTaskName.Text), gTaskSettings.HasCustomData)
@@ -263,11 +264,14 @@ Partial Friend Class ArchiveExportForm
             ' 128 is adExecuteNoRecords; the insert returns no recordset.
             objCmd.Execute(, , 128)
             CloseConnection(objConn)
+        Else
+            gTaskSettings.TaskError = True
         End If
 ExitSub:
         CloseConnection(objConn)
         Exit Sub
 errH:
+        gTaskSettings.TaskError = True
         mGlob.WriteToLog(Err.Number, Err.Description, "frmArchiveExport", "SaveTaskInDB")
         Resume ExitSub
     End Sub

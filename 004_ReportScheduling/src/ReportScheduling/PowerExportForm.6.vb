@@ -331,12 +331,13 @@ Partial Friend Class PowerExportForm
             gTaskSettings.HasCustomData = _customDataIndex >= 0
             _scheduleSettings.m_strTaskParameters = Trim(TxtTaskName.Text)
             My.Forms.MainForm.MessageLabel.Text = "Saving task details..."
-            ' The schedule save result decides only TaskError and the success message. The
-            ' database and tree saves below run either way.
+            ' The schedule save result, and for a new task its database row, decide TaskError and
+            ' the success message. The database and tree saves below run either way.
             bTaskSaved = SaveTaskSchedule((gTaskSettings.Mode))
             gTaskSettings.TaskError = Not bTaskSaved
             If gTaskSettings.Mode = "Create" Then
                 Call SaveTaskToDatabase(Trim(TxtTaskName.Text), _isStandardReport)
+                bTaskSaved = bTaskSaved And Not gTaskSettings.TaskError
             End If
             ' An edited task passes its name so its old rows can be matched. A new task passes an
             ' empty string.
