@@ -298,9 +298,8 @@ Partial Friend Class ComputerTreeForm
         ' OK is enabled only while some server is checked.
         cmdOK.Enabled = HasCheckedServer()
 
-        ' A "greencomputer" node resets the count to 1. Leaf nodes add or subtract 1. For nodes
-        ' with children, lintKeyCodeVal is never assigned here, so it stays 0 and the count does
-        ' not change.
+        ' A "greencomputer" node resets the count to 1. Leaf nodes, and nodes with children, add
+        ' or subtract 1.
         If objCurSelection.ImageKey <> "unchecked" And objCurSelection.ImageKey <> "checked" And objCurSelection.Tag <> "DC" And objCurSelection.Tag <> "WKC" And objCurSelection.Tag <> "scanserver" And objCurSelection.ImageKey <> "unchecked1" And objCurSelection.ImageKey <> "checked1" Then
             If objCurSelection.ImageKey = "greencomputer" Then
                 _checkedNodeCount = 1
@@ -342,6 +341,7 @@ Partial Friend Class ComputerTreeForm
                 End If
             End If
 
+            lintKeyCodeVal = 1
             If objCurSelection.Checked Then
 
                 _checkedNodeCount = _checkedNodeCount + lintKeyCodeVal
