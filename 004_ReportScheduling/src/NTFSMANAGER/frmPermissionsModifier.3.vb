@@ -127,6 +127,7 @@ Partial Public Class frmPermissionsModifier
                                         AddSharesToDomain(rsracecondition("DomainName").Value, rsracecondition("ServerName").Value, rsracecondition("Share Path").Value, ReferenceNode, IsStatusShouldbeChecked, IsProfile)
                                         rsracecondition.MoveNext()
                                     Loop
+                                    BoolValue = True
                                 Finally
                                     CloseRecordset(rsracecondition, True)
                                 End Try
@@ -144,6 +145,7 @@ Partial Public Class frmPermissionsModifier
                                         AddSharesToDomain(rsracecondition("DomainName").Value, rsracecondition("ServerName").Value, rsracecondition("Share Path").Value, ReferenceNode, IsStatusShouldbeChecked, IsProfile)
                                         rsracecondition.MoveNext()
                                     Loop
+                                    BoolValue = True
                                 Finally
                                     CloseRecordsetEx(rsracecondition)
                                 End Try
