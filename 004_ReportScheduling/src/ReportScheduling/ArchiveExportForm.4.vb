@@ -246,8 +246,10 @@ Partial Friend Class ArchiveExportForm
                     If rsTaskInfo("FldCount").Value = 0 Then
                         IsNodeNameAvailable = False
                         varNode.SelectedNode = varNode.nodes(i)
+                        rsTaskInfo.Close()
                         Exit For
                     End If
+                    rsTaskInfo.Close()
                 End If
 
             Next
