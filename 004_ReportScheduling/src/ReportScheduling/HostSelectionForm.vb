@@ -70,7 +70,7 @@ Partial Friend Class HostSelectionForm
         ElseIf optScanOption1.Checked = True Then
             cmdOK.Enabled = True
         ElseIf optScanOption2.Checked = True Then
-            If cboScanProfiles.Items.Count > 0 Then
+            If cboScanProfiles.Items.Count > 0 AndAlso cboScanProfiles.SelectedIndex >= 0 Then
                 If GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) = -1 Then
                     cmdOK.Enabled = False
                     cmdEditProfile.Enabled = False

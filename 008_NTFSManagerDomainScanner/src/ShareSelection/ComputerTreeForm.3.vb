@@ -29,7 +29,7 @@ Partial Friend Class ComputerTreeForm
     Private Sub UpdateButtonStates()
         If optScanOption0.Checked Then
             cmdOK.Enabled = True
-        ElseIf optScanOption1.Checked = True AndAlso cboScanProfiles.Items.Count > 0 Then
+        ElseIf optScanOption1.Checked = True AndAlso cboScanProfiles.Items.Count > 0 AndAlso cboScanProfiles.SelectedIndex >= 0 Then
             ' Item data -1 marks an entry that is not a usable profile, so OK and Edit are
             ' disabled for it.
             If VB6.GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) = -1 Then
