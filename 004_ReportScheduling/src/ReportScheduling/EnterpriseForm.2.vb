@@ -365,8 +365,8 @@ ErrHandler:
     Private Function AllNodesSupportProfile(ByRef vTreeView As Object, ByRef vRootselected As Boolean) As Boolean
         Dim bValid As Boolean = True
 
-        ' When the root is not selected, this returns the Boolean default False, not bValid.
-        If vRootselected = False Then Exit Function
+        ' When the root is not selected, no node is checked and the result is True.
+        If vRootselected = False Then Return bValid
         Dim iCount As Short
 
         ' The loop does not stop at the first trust report, so the message appears once for each
