@@ -168,7 +168,7 @@ Partial Friend Class ComputerTreeForm
                             FillTreeWithComputersEX(tvwEnterprise, currentNode, False, "unchecked", "", True)
                             SetChildNodes(currentNode, currentNode.Checked)
                         End If
-                        AddCheckedHosts(currentNode, applyProfile)
+                        If currentNode.GetNodeCount(False) > 0 Then AddCheckedHosts(currentNode, applyProfile)
                     ElseIf currentNode.GetNodeCount(False) > 0 Then
                         ' An unchecked node whose first child is "torch" is skipped.
                         If currentNode.FirstNode.ImageKey <> "torch" Then AddCheckedHosts(currentNode, applyProfile)
