@@ -14,5 +14,22 @@ Namespace ReportSchedulingTests
             End Using
         End Sub
 
+        ' With domain and server reports, coming to the schedule step with a schedule picked keeps
+        ' that schedule's settings (here its password).
+        <Fact>
+        Public Sub ScheduleStepKeepsThePickedSchedule()
+            Using wizard As New PowerExportForm
+                Dim settings As New TaskSchedule With {.m_strPassword = "secret"}
+                Dim values As New Dictionary(Of String, Object) From {{"_currentStep", CShort(5)}, {"_highestStep", CShort(6)},
+                    {"_domainReportsSelected", True}, {"_includeServerReports", True}, {"_scheduleSettings", settings}}
+                For Each v In values
+                    GetType(PowerExportForm).GetField(v.Key, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(wizard, v.Value)
+                Next
+                wizard.cboScheduleTask.SelectedIndex = 1
+                GetType(PowerExportForm).GetMethod("NavigateWizard", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, Nothing)
+                Assert.Same(settings, GetType(PowerExportForm).GetField("_scheduleSettings", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(wizard))
+            End Using
+        End Sub
+
     End Class
 End Namespace

@@ -95,5 +95,18 @@ Namespace ReportSchedulingTests
             End Using
         End Sub
 
+        ' Share selection for a server report: a ticked node without children is passed over and
+        ' the hosts ticked under the next node are still listed.
+        <Fact>
+        Public Sub TickedNodeWithoutChildrenLeavesTheOtherHostsListed()
+            Using dialog As New ShareSelectionForm
+                dialog.gobjReportInfo = New NTFSMANAGER.SearchInfo With {.IsDomainReport = False, .MaximumServerSelection = -1}
+                dialog.tvwEnterprise.Nodes.Add("SRV0", "SRV0").Checked = True
+                dialog.tvwEnterprise.Nodes.Add("CORP", "CORP").Nodes.Add("DC", "Servers").Nodes.Add("CORP\SRV1", "SRV1").Checked = True
+                dialog.GetType().GetMethod("PopulateSelectedTree", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, {dialog.tvwEnterprise, False})
+                Assert.Equal("SRV1", dialog.tvwSelected.Nodes(0).Text)
+            End Using
+        End Sub
+
     End Class
 End Namespace
