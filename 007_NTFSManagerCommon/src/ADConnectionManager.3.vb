@@ -450,7 +450,7 @@ Partial Public Class ADConnectionManager
 							Dim frmPwdConnect As New frmPasswordConnect(strDomainList, strUserName)
 							If frmPwdConnect.ShowDialog(processupdater.UpdaterUI) = System.Windows.Forms.DialogResult.OK Then
 								ServerEnumUserName = CStr(strUserName)
-								ServerEnumPassword = frmPwdConnect.txtPassword.Text.Trim()
+								ServerEnumPassword = frmPwdConnect.txtPassword.Text
 							End If
 							frmPwdConnect.Dispose()
 						End If

@@ -89,7 +89,7 @@ Partial Public Class ADConnectionManager
                             frm.IsForestEnum = True
                             If (frm.ShowDialog(processupdater.UpdaterUI) = DialogResult.OK) Then
                                 ForestEnumUserName = strUserName
-                                ForestEnumPassword = frm.txtPassword.Text.Trim()
+                                ForestEnumPassword = frm.txtPassword.Text
                             End If
                         End If
                         'If the binding is not saved then the values will be supplied from the temp profile or through dlg

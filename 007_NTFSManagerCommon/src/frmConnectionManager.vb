@@ -155,8 +155,7 @@ Public Class frmConnectionManager
                                 Dim objReturn As DialogResult = objPassword.ShowDialog(statusupdater.UpdaterUI)
                                 If objReturn = Windows.Forms.DialogResult.OK Then
                                     ADConnectionManager.ServerEnumUserName = strLogonID
-                                    ' Leading and trailing spaces typed in the password are dropped.
-                                    ADConnectionManager.ServerEnumPassword = objPassword.txtPassword.Text.Trim
+                                    ADConnectionManager.ServerEnumPassword = objPassword.txtPassword.Text
                                 End If
                             End Using
                         End If
@@ -465,7 +464,7 @@ Public Class frmConnectionManager
                                 Dim objReturn As DialogResult = objPassword.ShowDialog(statusupdater.UpdaterUI)
                                 If objReturn = Windows.Forms.DialogResult.OK Then
                                     ADConnectionManager.ServerEnumUserName = strLogonID
-                                    ADConnectionManager.ServerEnumPassword = objPassword.txtPassword.Text.Trim
+                                    ADConnectionManager.ServerEnumPassword = objPassword.txtPassword.Text
                                 End If
                             End Using
                         End If
@@ -587,7 +586,7 @@ Public Class frmConnectionManager
                                 Dim objReturn As DialogResult = objPassword.ShowDialog(statusupdater.UpdaterUI)
                                 If objReturn = Windows.Forms.DialogResult.OK Then
                                     ADConnectionManager.ServerEnumUserName = strLogonID
-                                    ADConnectionManager.ServerEnumPassword = objPassword.txtPassword.Text.Trim
+                                    ADConnectionManager.ServerEnumPassword = objPassword.txtPassword.Text
                                 End If
                             End Using
                         End If

@@ -199,9 +199,7 @@ Public Class frmForestManager
 
                                 If (frmPassConct.ShowDialog(Me.statusupdater.UpdaterUI) = DialogResult.OK) Then
                                     ADConnectionManager.ForestEnumUserName = strLogonUserName
-                                    ' Leading and trailing spaces typed in the password box are
-                                    ' dropped.
-                                    ADConnectionManager.ForestEnumPassword = frmPassConct.txtPassword.Text.Trim
+                                    ADConnectionManager.ForestEnumPassword = frmPassConct.txtPassword.Text
                                 End If
 
                             End If
@@ -588,7 +586,7 @@ Public Class frmForestManager
 
                                 If (frmPassConct.ShowDialog(Me.statusupdater.UpdaterUI) = DialogResult.OK) Then
                                     ADConnectionManager.ForestEnumUserName = strLogonUserName
-                                    ADConnectionManager.ForestEnumPassword = frmPassConct.txtPassword.Text.Trim
+                                    ADConnectionManager.ForestEnumPassword = frmPassConct.txtPassword.Text
                                 End If
 
                             End If

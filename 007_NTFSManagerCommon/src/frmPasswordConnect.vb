@@ -59,9 +59,9 @@ Public Class frmPasswordConnect
 
     Private Sub OK_Button_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OkButton.Click
         Try
-            ' Trim rejects a whitespace-only password, but the caller reads txtPassword.Text
-            ' untrimmed. On rejection the dialog stays open with no DialogResult set.
-            If Not String.IsNullOrEmpty(txtPassword.Text.Trim()) Then
+            ' Only an empty password is rejected; the dialog then stays open with no DialogResult
+            ' set.
+            If Not String.IsNullOrEmpty(txtPassword.Text) Then
                 Me.DialogResult = Windows.Forms.DialogResult.OK
                 Me.Close()
             Else
