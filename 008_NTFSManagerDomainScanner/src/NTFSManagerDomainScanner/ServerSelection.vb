@@ -1815,10 +1815,10 @@ HandleError:
         End If
 
         ' Computer nodes are keyed "D" & domain & "\" & host by AddNodes and
-        ' GetComputersInDomainEx. This flips the found node's Checked state. When no node has the
+        ' GetComputersInDomainEx. This sets the found node checked. When no node has the
         ' key, indexing the empty result raises, and On Error Resume Next moves on with nothing
         ' changed.
-        EnterpriseTree.Nodes.Find(Trim("D" & strServerKey), True)(0).Checked = IIf(EnterpriseTree.Nodes.Find(Trim("D" & strServerKey), True)(0).Checked = True, False, True)
+        EnterpriseTree.Nodes.Find(Trim("D" & strServerKey), True)(0).Checked = True
 
         'add to the context
         tvwEnterprise_NodeMouseClick(EnterpriseTree, New System.Windows.Forms.TreeNodeMouseClickEventArgs(EnterpriseTree.Nodes.Find(Trim("D" & strServerKey), True)(0), System.Windows.Forms.MouseButtons.None, 0, 0, 0))
