@@ -129,6 +129,12 @@ ERROR_HANDLER:
         Finally
             objARKReg = Nothing
             Erase arrMachines
+
+            'close recordsets and connection
+            If Not rsSQLConnct Is Nothing Then CloseRecordsetEx(rsSQLConnct)
+            If Not rsStatus Is Nothing Then CloseRecordsetEx(rsStatus)
+            If Not rsErrorInfo Is Nothing Then CloseRecordsetEx(rsErrorInfo)
+            If Not objConnection Is Nothing Then CloseDBConnectionEx(objConnection)
         End Try
 SUB_EXIT:
     End Function
