@@ -49,6 +49,7 @@ Partial Public Class ADConnectionManager
                             'Mark this connection in the main connection table
                             UpdateForestConnectionTable(strDCName, "Connected")
                             fd = True
+                            EstablishLDAPForestConnection = True
 
                         Else
                             dgConnectEntries.SelectedRows(0).Cells("forestConnectionStatus").Value = "Not Connected"
@@ -88,7 +89,7 @@ Partial Public Class ADConnectionManager
                             frm.IsForestEnum = True
                             If (frm.ShowDialog(processupdater.UpdaterUI) = DialogResult.OK) Then
                                 ForestEnumUserName = strUserName
-                                ForestEnumPassword = frm.txtPassword.Text.Trim()
+                                ForestEnumPassword = frm.txtPassword.Text
                             End If
                         End If
                         'If the binding is not saved then the values will be supplied from the temp profile or through dlg
@@ -183,6 +184,7 @@ Partial Public Class ADConnectionManager
                     ' The modal dialog blocks until it closes, and the grid is reloaded afterwards
                     ' to show any edits.
                     frmConnect.ShowDialog()
+                    frmConnect.Dispose()
 
                     frmConnect = Nothing
                     Exit For
@@ -193,6 +195,9 @@ Partial Public Class ADConnectionManager
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "EditExistingForestConnection")
         Finally
+            If frmConnect IsNot Nothing Then
+                frmConnect.Dispose()
+            End If
             frmConnect = Nothing
         End Try
 
@@ -545,7 +550,7 @@ L1:
         Catch ex As Exception
             If Err.Number <> -2147467259 Then
                 If Err.Number = -2147023677 Then
-                    If String.IsNullOrEmpty(strDC) Then
+                    If Not String.IsNullOrEmpty(strDC) Then
                         Dim DomainController As String
 
                         DomainController = String.Empty
@@ -562,6 +567,10 @@ L1:
             ' Every exception ends with False being returned.
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "MakeBindingInvisibleMode for domain=" & strDomainName)
             blnStatus = False
+        Finally
+            If dsEntry IsNot Nothing Then
+                dsEntry.Dispose()
+            End If
         End Try
 
         'Return the status
@@ -584,7 +593,7 @@ L1:
                         ' ServerBind is used because the path names a specific DC. If either the
                         ' user name or the password is empty, the bind falls back to the current
                         ' logon instead.
-                        dsEntry = New DirectoryEntry("LDAP://" & strDCName & "/RootDSE", Username, Password, AuthenticationTypes.ServerBind)
+                        dsEntry = New DirectoryEntry("LDAP://" & strDCName & "/RootDSE", Username, Password, AuthenticationTypes.Secure Or AuthenticationTypes.ServerBind)
                     Else
 
                         dsEntry = New DirectoryEntry("LDAP://" & strDCName & "/RootDSE")

@@ -135,7 +135,7 @@ Public Class frmForestEnumeration
     End Sub
 
     Public Sub LoadDomains(ByRef objCombo As ComboBox)
-        Dim oRootDSE As DirectoryEntry
+        Dim oRootDSE As DirectoryEntry = Nothing
         Dim oEntry As DirectoryEntry
         Try
             objCombo.Items.Clear()
@@ -146,9 +146,13 @@ Public Class frmForestEnumeration
             ' Entries with an empty name are skipped.
             oRootDSE = New DirectoryEntry("WinNT:")
             For Each oEntry In oRootDSE.Children
-                If Not String.IsNullOrEmpty(oEntry.Name.ToString) Then
-                    objCombo.Items.Add(oEntry.Name)
-                End If
+                Try
+                    If Not String.IsNullOrEmpty(oEntry.Name.ToString) Then
+                        objCombo.Items.Add(oEntry.Name)
+                    End If
+                Finally
+                    oEntry.Dispose()
+                End Try
             Next
             If objCombo.Items.Count > 0 Then
                 objCombo.SelectedIndex = 0
@@ -156,6 +160,7 @@ Public Class frmForestEnumeration
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadDomains")
         Finally
+            If oRootDSE IsNot Nothing Then oRootDSE.Dispose()
             oRootDSE = Nothing
         End Try
     End Sub
@@ -328,7 +333,7 @@ Public Class frmForestEnumeration
                 End If
                 If IsValidAccountName(cboUserName.Text.Trim.ToString) = True Then
                     result = True
-                    If String.IsNullOrEmpty(txtPassword.Text.Trim.ToString) Then
+                    If String.IsNullOrEmpty(txtPassword.Text) Then
                         ShowTip(Me.StatusTip, "Password field cannot be empty.", Me.txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
                         ShowTip(Me.StatusTip, "Password field cannot be empty.", Me.txtPassword, "NTFS Security Manager", ToolTipIcon.Info)
                         result = False
@@ -459,21 +464,22 @@ Public Class frmForestEnumeration
             If isConnetUserSelected = True Then
                 strPassword = System.Net.CredentialCache.DefaultNetworkCredentials.Password
             Else
-                strPassword = txtPassword.Text.Trim
+                strPassword = txtPassword.Text
             End If
             strForestName = txtDomainName.Text
             Updater.OnProcessStatusUpdate("Contacting global catalog server:" + Space(1) + strForestName)
             If ADConnectionManager.MakeForestBinding(strForestName, strUserName, strPassword, isConnetUserSelected, Updater.UpdaterUI) = True Then
                 msgStatus = "Connected"
-                If bStoreappletSelected = True Then
+                If bStoreappletSelected = True AndAlso Not isConnetUserSelected Then
                     ProfileManagment.AddProfile(strUserName, strPassword)
                     ' Once the credentials live in a profile, the temporary per-forest entry is
                     ' removed; the profile lookup already takes precedence over it.
                     ADConnectionManager.RemoveEntryFromForestTempTable(strForestName)
                 Else
-                    ' An existing profile is overwritten with the password just used, even when
-                    ' storing was not requested, so it stays in step with the working credentials.
-                    If ProfileManagment.IsProfileExists(strUserName) = True Then
+                    ' For alternate credentials, an existing profile is overwritten with the password
+                    ' just used, even when storing was not requested, so it stays in step with the
+                    ' working credentials.
+                    If ProfileManagment.IsProfileExists(strUserName) = True AndAlso Not isConnetUserSelected Then
                         ProfileManagment.AddProfile(strUserName, strPassword)
                         ADConnectionManager.RemoveEntryFromForestTempTable(strForestName)
                     End If

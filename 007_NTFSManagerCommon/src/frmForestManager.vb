@@ -144,6 +144,7 @@ Public Class frmForestManager
 
                             'connected successfully
                             Me.dgConnectEntries.SelectedRows(0).Cells("forestConnectionStatus").Value = "Connected"
+                            Me.dgConnectEntries.SelectedRows(0).Cells("forestConnectionStatus").Style.ForeColor = System.Drawing.Color.Green
                             ADConnectionManager.ForestEnumUserName = strLogonUserName
                             ADConnectionManager.ForestEnumPassword = strLogonPassword
                             ADConnectionManager.UpdateForestConnectionTable(strOrgName, "Connected")
@@ -198,9 +199,7 @@ Public Class frmForestManager
 
                                 If (frmPassConct.ShowDialog(Me.statusupdater.UpdaterUI) = DialogResult.OK) Then
                                     ADConnectionManager.ForestEnumUserName = strLogonUserName
-                                    ' Leading and trailing spaces typed in the password box are
-                                    ' dropped.
-                                    ADConnectionManager.ForestEnumPassword = frmPassConct.txtPassword.Text.Trim
+                                    ADConnectionManager.ForestEnumPassword = frmPassConct.txtPassword.Text
                                 End If
 
                             End If
@@ -587,7 +586,7 @@ Public Class frmForestManager
 
                                 If (frmPassConct.ShowDialog(Me.statusupdater.UpdaterUI) = DialogResult.OK) Then
                                     ADConnectionManager.ForestEnumUserName = strLogonUserName
-                                    ADConnectionManager.ForestEnumPassword = frmPassConct.txtPassword.Text.Trim
+                                    ADConnectionManager.ForestEnumPassword = frmPassConct.txtPassword.Text
                                 End If
 
                             End If

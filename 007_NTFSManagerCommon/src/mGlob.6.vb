@@ -35,8 +35,8 @@ Partial Public Module mGlob
         ' Print leaves the line open, so the label, date and time end up on one line, and the
         ' PrintLine that follows ends it.
         Print(intFileNo, "Date and Time:")
-        Print(intFileNo, (String.Format(CStr(Month(Now)), "0#") & "-" & String.Format(CStr(DateAndTime.Day(Now)), "0#") & "-" & String.Format(CStr(Year(Now)), "####")))
-        PrintLine(intFileNo, " " & String.Format(CStr(Hour(Now)), "0#") & ":" & String.Format(CStr(Minute(Now)), "0#") & ":" & String.Format(CStr(Second(Now)), "0#"))
+        Print(intFileNo, (Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####")))
+        PrintLine(intFileNo, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
         PrintLine(intFileNo, "Selected options:")
         For Each selectedoption As String In selectedoptions
             PrintLine(intFileNo, Space(3) & selectedoption)
@@ -93,8 +93,8 @@ errhand:
             PrintLine(intFileNo, "Report Name:" & Space(1) & Reportname)
         End If
         Print(intFileNo, "Date Time:")
-        Print(intFileNo, (String.Format(CStr(Month(Now)), "0#") & "-" & String.Format(CStr(DateAndTime.Day(Now)), "0#") & "-" & String.Format(CStr(Year(Now)), "####")))
-        PrintLine(intFileNo, " " & String.Format(CStr(Hour(Now)), "0#") & ":" & String.Format(CStr(Minute(Now)), "0#") & ":" & String.Format(CStr(Second(Now)), "0#"))
+        Print(intFileNo, (Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####")))
+        PrintLine(intFileNo, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
         PrintLine(intFileNo, "Folder\File path:")
         For Each path As String In pathlst
             PrintLine(intFileNo, Space(3) & path)
@@ -139,11 +139,11 @@ errhand:
     Public Sub Revokepermissionlognew(ByVal Managertask As String, ByVal pathlst As List(Of String), ByVal selectedAccountlist As List(Of String), ByVal permissions As List(Of String), ByVal ACEtypelst As List(Of String), ByVal Applyontotype As String, ByVal Reportname As String, ByVal selectedoption As List(Of String))
         ' Errors are caught here and sent to the error log, unlike the On Error handlers in the
         ' other routines.
+        Dim intFileNo As Short
         Try
 
             Dim ACEtype As String = String.Empty
             Call InitModifierLog()
-            Dim intFileNo As Short
             'Get a free file number
             intFileNo = FreeFile()
             'Open the file in append mode
@@ -156,8 +156,8 @@ errhand:
                 PrintLine(intFileNo, "Template Name:" + Space(1) + Reportname)
             End If
             Print(intFileNo, "Date Time:")
-            Print(intFileNo, (String.Format(CStr(Month(Now)), "0#") & "-" & String.Format(CStr(DateAndTime.Day(Now)), "0#") & "-" & String.Format(CStr(Year(Now)), "####")))
-            PrintLine(intFileNo, " " & String.Format(CStr(Hour(Now)), "0#") & ":" & String.Format(CStr(Minute(Now)), "0#") & ":" & String.Format(CStr(Second(Now)), "0#"))
+            Print(intFileNo, (Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####")))
+            PrintLine(intFileNo, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
             PrintLine(intFileNo, "Selected options:")
             For Each selectedoptions As String In selectedoption
                 PrintLine(intFileNo, Space(3) + selectedoptions)
@@ -200,6 +200,7 @@ exithand:
         Catch ex As Exception
             ' Visual Basic fills the Err object when an exception is caught, so Err.Number and
             ' Err.Description describe this exception.
+            If intFileNo <> 0 Then FileClose(intFileNo)
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "Revokepermissionlognew")
         End Try
     End Sub
@@ -219,8 +220,8 @@ exithand:
         ' This fixed marker starts every inheritance record, whatever the task.
         PrintLine(intFileNo, "<Inheritance Change>")
         Print(intFileNo, "Date Time:")
-        Print(intFileNo, (String.Format(CStr(Month(Now)), "0#") & "-" & String.Format(CStr(DateAndTime.Day(Now)), "0#") & "-" & String.Format(CStr(Year(Now)), "####")))
-        PrintLine(intFileNo, " " & String.Format(CStr(Hour(Now)), "0#") & ":" & String.Format(CStr(Minute(Now)), "0#") & ":" & String.Format(CStr(Second(Now)), "0#"))
+        Print(intFileNo, (Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####")))
+        PrintLine(intFileNo, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
         PrintLine(intFileNo, "Folder\File path:" & Space(1) & path)
         ' With an inheritancetask of "Enable", this writes " Enable Was Applied".
         PrintLine(intFileNo, Space(1) & inheritancetask & " Was Applied")

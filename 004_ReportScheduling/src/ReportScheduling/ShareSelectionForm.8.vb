@@ -72,9 +72,9 @@ Partial Friend Class ShareSelectionForm
 								' "DOM".
 								SelectNodeByText(Mid(CStr(objRecordset("Host Name").value), 2, InStr(CStr(objRecordset("Host Name").value), "\") - 2), False)
 							End If
-							' This flips the node's current state rather than forcing it on, so a
-							' host already checked before loading becomes unchecked.
-							tvwEnterprise.Nodes.Find(Trim(CStr(objRecordset("Host Name").value)), True)(0).Checked = IIf(tvwEnterprise.Nodes.Find(Trim(CStr(objRecordset("Host Name").value)), True)(0).Checked, False, True)
+							' This forces the node's state on rather than flipping it, so a host
+							' already checked before loading stays checked.
+							tvwEnterprise.Nodes.Find(Trim(CStr(objRecordset("Host Name").value)), True)(0).Checked = True
 							' A synthetic click with no mouse button runs the form's normal click
 							' handling for the restored node.
 							OnNodeMouseClick(tvwEnterprise, New System.Windows.Forms.TreeNodeMouseClickEventArgs(tvwEnterprise.Nodes.Find(Trim(CStr(objRecordset("Host Name").value)), True)(0), System.Windows.Forms.MouseButtons.None, 0, 0, 0))
@@ -487,12 +487,12 @@ lhErr:
 				objResource = String.Empty
 			End If
 			For Each strSelectedServer In objSelectedServers
-				' "DOM\SRV" gives "SRV". A name without a backslash loses its first character,
-				' e.g. "XSRV" gives "SRV". The result is matched as "\\SRV" in Src.
+				' "DOM\SRV" gives "SRV". A name without a backslash is used as it is,
+				' e.g. "SRV" gives "SRV". The result is matched as "\\SRV" in Src.
 				If Not InStr(strSelectedServer, "\") = 0 Then
 					strLocalServerName = Mid(strSelectedServer, InStr(strSelectedServer, "\") + 1)
 				Else
-					strLocalServerName = Mid(strSelectedServer, 2)
+					strLocalServerName = strSelectedServer
 				End If
 				strSqlQuery = "Select * from [" & objResource & "tblStatus]" & "where [Src] = " & mGlob.Quotes("\\" & strLocalServerName) & "  And [ReportName] = " & mGlob.Quotes(strReportName)
 				' Returns True as soon as one server has no status row for this report. An empty

@@ -50,7 +50,8 @@ Partial Friend Class ComputerTreeForm
                 End If
             ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 If mGlob.OpenDBConnectionEx(objConnection, ObjConnStringMain) = True Then
-                    If mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from " & "[" & strQueryPrefix & "tblShares] where [ServerName] in (" & strServerList & ")") = True Then
+                    blnRet = mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from " & "[" & strQueryPrefix & "tblShares] where [ServerName] in (" & strServerList & ")")
+                    If blnRet = True Then
                         While objRecordSet.EOF = False
                             AddSharesToRespectiveDomain(objRecordSet("DomainName").Value, objRecordSet("ServerName").Value, objRecordSet("Share Path").Value, aServerNode, RemoveAccessDeniedShares, UpdateDB)
                             objRecordSet.MoveNext()
@@ -62,7 +63,11 @@ Partial Friend Class ComputerTreeForm
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmEnterpriseWithShare", "LoadSharesToTreeView")
+            blnRet = False
+            mGlob.CloseRecordset(objRecordSet, True)
+            mGlob.CloseConnection(objConnection)
         End Try
+        Return blnRet
     End Function
 
     Public Sub TraverseEachServerNodeAndEnumerateShares(ByRef RootNode As TreeNode)
@@ -116,6 +121,7 @@ Partial Friend Class ComputerTreeForm
             , Optional ByRef ABWithRoot As Boolean = True)
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
+        Try
         ATTreeView.Refresh()
         NTFSManagerCommon.mGlob.LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
         mGlob.Processing = True
@@ -169,10 +175,12 @@ Partial Friend Class ComputerTreeForm
             End If
         End If
 
+        Finally
         ATTreeView.FindForm.Enabled = True
         mGlob.Processing = False
         NTFSManagerCommon.mGlob.LockWindowUpdate(0)
         System.Windows.Forms.Cursor.Current = Cursors.Default
+        End Try
     End Sub
 
     Public Function SetChildNodes(ByRef ANode As TreeNode, ByRef blnCheck As Boolean) As Short

@@ -9,7 +9,7 @@ Partial Friend Class ComputerTreeForm
 
     Private Function ValidateCheckedNodes(ByRef treeObject As Object, ByRef applyProfile As Boolean) As Boolean
         Dim isValid As Boolean = True
-        If applyProfile = False Then Exit Function
+        If applyProfile = False Then Return isValid
         Dim index As Short
         Dim lastIndex As Short
         lastIndex = treeObject.Nodes.Count - 1
@@ -29,7 +29,7 @@ Partial Friend Class ComputerTreeForm
     Private Sub UpdateButtonStates()
         If optScanOption0.Checked Then
             cmdOK.Enabled = True
-        ElseIf optScanOption1.Checked = True AndAlso cboScanProfiles.Items.Count > 0 Then
+        ElseIf optScanOption1.Checked = True AndAlso cboScanProfiles.Items.Count > 0 AndAlso cboScanProfiles.SelectedIndex >= 0 Then
             ' Item data -1 marks an entry that is not a usable profile, so OK and Edit are
             ' disabled for it.
             If VB6.GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) = -1 Then
@@ -168,7 +168,7 @@ Partial Friend Class ComputerTreeForm
                             FillTreeWithComputersEX(tvwEnterprise, currentNode, False, "unchecked", "", True)
                             SetChildNodes(currentNode, currentNode.Checked)
                         End If
-                        AddCheckedHosts(currentNode, applyProfile)
+                        If currentNode.GetNodeCount(False) > 0 Then AddCheckedHosts(currentNode, applyProfile)
                     ElseIf currentNode.GetNodeCount(False) > 0 Then
                         ' An unchecked node whose first child is "torch" is skipped.
                         If currentNode.FirstNode.ImageKey <> "torch" Then AddCheckedHosts(currentNode, applyProfile)
