@@ -286,6 +286,25 @@ errhappened:
         WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "CloseRecordsetEx")
         Resume Next
     End Sub
+    ' Closes a recordset, then its connection, with the helpers of the chosen back end:
+    ' CloseRecordset/CloseConnection for Access, CloseRecordsetEx/CloseDBConnectionEx for SQL
+    ' Server. blnOpenExec = False skips the recordset, blnResult = False the connection.
+    Public Sub CloseReportDbObjects(ByRef objConn As Object, ByRef objRs As Object, Optional ByVal blnResult As Boolean = True, Optional ByVal blnOpenExec As Boolean = True)
+        If blnOpenExec = True Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                CloseRecordset(objRs, True) 'CloseRecordset
+            Else
+                CloseRecordsetEx(objRs)
+            End If
+        End If
+        If blnResult = True Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                CloseConnection(objConn) 'Close connection 
+            Else
+                CloseDBConnectionEx(objConn) 'Close connection 
+            End If
+        End If
+    End Sub
     '------------------------------------------------------------------------------------------------------------
     'Function Name            : OpenRecordsetEx
     'Properties               : objRsSrc

@@ -246,7 +246,7 @@ ErrHandler:
 
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "AddHostsForPermissionsReportsInDBInteractiveScanProfile")
-            Call DomainTreeHelpers.CloseReportDbObjects(objADOCmd, objADORs)
+            Call mGlob.CloseReportDbObjects(objADOCmd, objADORs)
         End Try
 
     End Sub
@@ -331,7 +331,7 @@ ErrHandler:
 
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "AddAccountProfileToDBUserEnumeration")
-            Call DomainTreeHelpers.CloseReportDbObjects(objADOCmd, objADORs)
+            Call mGlob.CloseReportDbObjects(objADOCmd, objADORs)
         End Try
 
     End Sub
@@ -425,7 +425,7 @@ ErrHandler:
 
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "AddServersForPermissionsReportsInDBInteractive")
-            Call DomainTreeHelpers.CloseReportDbObjects(objADOCmd, objADORs)
+            Call mGlob.CloseReportDbObjects(objADOCmd, objADORs)
         End Try
 
     End Sub

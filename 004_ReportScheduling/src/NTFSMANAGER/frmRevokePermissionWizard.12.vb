@@ -184,7 +184,7 @@ Partial Public Class frmRevokePermissionWizard
         Catch Ex As Exception
             ' This catch logs under the name passed here, so search the log for that string.
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER" & "-" & "Main" & "-" & "frmRevokePermissionWizard", "AddHostsForPermissionsReportsInDBInteractiveScanProfile")
-            DomainTreeHelpers.CloseReportDbObjects(objConn, objRs)
+            mGlob.CloseReportDbObjects(objConn, objRs)
         End Try
     End Sub
 
@@ -279,7 +279,7 @@ Partial Public Class frmRevokePermissionWizard
             End If
         Catch Ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER" & "-" & "Main" & "-" & "frmRevokePermissionWizard", "AddAccountProfileToDBUserEnumeration")
-            DomainTreeHelpers.CloseReportDbObjects(objConn, objRs)
+            mGlob.CloseReportDbObjects(objConn, objRs)
         End Try
 
     End Sub
@@ -386,7 +386,7 @@ Partial Public Class frmRevokePermissionWizard
             End If
         Catch Ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER" & "-" & "Main" & "-" & "frmRevokePermissionWizard", "AddServersForPermissionsReportsInDBInteractive")
-            DomainTreeHelpers.CloseReportDbObjects(objConn, objRs)
+            mGlob.CloseReportDbObjects(objConn, objRs)
         End Try
     End Sub
 

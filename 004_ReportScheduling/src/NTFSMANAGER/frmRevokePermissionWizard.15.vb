@@ -150,7 +150,7 @@ Partial Public Class frmRevokePermissionWizard
             Cursor.Current = Cursors.Default
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "LoadSelectedProfileForObjectEnum")
-            DomainTreeHelpers.CloseReportDbObjects(l_connection, l_recordset)
+            mGlob.CloseReportDbObjects(l_connection, l_recordset)
             Cursor.Current = Cursors.Default
         End Try
     End Sub

@@ -247,7 +247,7 @@ Err:
         Catch ex As Exception
             ' Any exception is logged and swallowed, so a failed rename does not stop the caller.
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "UpdateServersForSearchReports")
-            DomainTreeHelpers.CloseReportDbObjects(dbCon, rsDB)
+            mGlob.CloseReportDbObjects(dbCon, rsDB)
         End Try
     End Sub
     ''' <summary>
@@ -304,7 +304,7 @@ Err:
         Catch ex As Exception
             ' Any exception is logged and swallowed, so a failed rename does not stop the caller.
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "UpdateServersForSearchReports")
-            DomainTreeHelpers.CloseReportDbObjects(dbCon, rsDB)
+            mGlob.CloseReportDbObjects(dbCon, rsDB)
         End Try
     End Sub
     ''' <summary>
@@ -342,7 +342,7 @@ Err:
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "UpdateHostSettingsForSearchReports")
-            DomainTreeHelpers.CloseReportDbObjects(dbCon, rsDB)
+            mGlob.CloseReportDbObjects(dbCon, rsDB)
         End Try
     End Sub
     ''' <summary>

@@ -402,23 +402,6 @@ Namespace ReportScheduling
             End Try
         End Sub
 
-        Friend Sub CloseReportDbObjects(ByRef objConn As Object, ByRef objRs As Object, Optional ByVal blnResult As Boolean = True, Optional ByVal blnOpenExec As Boolean = True)
-            If blnOpenExec = True Then
-                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    CloseRecordset(objRs, True) 'CloseRecordset
-                Else
-                    CloseRecordsetEx(objRs)
-                End If
-            End If
-            If blnResult = True Then
-                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    CloseConnection(objConn) 'Close connection 
-                Else
-                    CloseDBConnectionEx(objConn) 'Close connection 
-                End If
-            End If
-        End Sub
-
 #End Region
 
     End Module
