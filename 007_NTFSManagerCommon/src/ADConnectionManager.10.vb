@@ -549,13 +549,7 @@ L1:
             End If
         Catch ex As Exception
             WriteToLog(Microsoft.VisualBasic.Err.Number, Microsoft.VisualBasic.Err.Description, MODULE_NAME, "SaveADComputerListToDB")
-            If BackEndDatabase = 0 Then 'ACCESS DB
-                CloseRecordset(sqlAdoRst, True)
-                CloseConnection(sqlAdoConn)
-            Else
-                CloseRecordsetEx(sqlAdoRst)
-                CloseDBConnectionEx(sqlAdoConn)
-            End If
+            CloseReportDbObjects(sqlAdoConn, sqlAdoRst)
         Finally
             ' Setting Nothing only drops the references; closing happens in the Try body or the
             ' Catch, before this point.

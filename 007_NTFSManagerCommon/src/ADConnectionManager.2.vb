@@ -456,13 +456,7 @@ L1:
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "SaveADComputerListToDB")
-            If BackEndDatabase = 0 Then
-                CloseRecordset(ADORecordset, True)
-                CloseConnection(ADO_Connection)
-            Else
-                CloseRecordsetEx(ADORecordset)
-                CloseDBConnectionEx(ADO_Connection)
-            End If
+            CloseReportDbObjects(ADO_Connection, ADORecordset)
         Finally
             'Make it Nothing to reclaim its memory space.
             If Not ADO_Connection Is Nothing Then

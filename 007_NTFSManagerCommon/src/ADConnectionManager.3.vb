@@ -568,20 +568,7 @@ Partial Public Class ADConnectionManager
 		Catch ex As Exception
 			WriteToLog(Err.Number, Err.Description, MODULE_NAME, "SaveADComputersInDomainToDB")
 		Finally
-			If blnIsOpen Then
-				If 0 = BackEndDatabase
-					CloseRecordset(objTmpRs, True)
-				Else
-					CloseRecordsetEx(objTmpRs)
-				End If
-			End If
-			If blnSucess Then
-				If 0 = BackEndDatabase
-					CloseConnection(objTmpCn)
-				Else
-					CloseDBConnectionEx(objTmpCn)
-				End If
-			End If
+			CloseReportDbObjects(objTmpCn, objTmpRs, blnSucess, blnIsOpen)
 			If objTmpCn IsNot Nothing Then
 				objTmpCn = Nothing
 			End If

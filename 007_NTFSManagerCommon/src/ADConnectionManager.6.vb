@@ -140,19 +140,8 @@ Partial Public Class ADConnectionManager
             Call WriteToLog(Err().Number, Err().Description, MODULE_NAME, "LoadADDomainList")
         Finally
             ' Closes the recordset and connection on every path, then drops the references.
-            If lngState = True Then
-                If BackEndDatabase = 0 Then
-                    CloseRecordset(RS, True)
-                Else
-                    CloseRecordsetEx(RS)
-                End If
-            End If
+            CloseReportDbObjects(Conn, RS, True, lngState)
             If Conn Is Nothing = False Then
-                If BackEndDatabase = 0 Then
-                    CloseConnection(Conn)
-                Else
-                    CloseDBConnectionEx(Conn)
-                End If
                 Conn = Nothing
             End If
             If RS Is Nothing = False Then
@@ -215,19 +204,8 @@ Partial Public Class ADConnectionManager
         Catch ex As Exception
             Call WriteToLog(Err().Number, Err().Description, MODULE_NAME, "LoadADDomainList")
         Finally
-            If lngState = True Then
-                If BackEndDatabase = 0 Then
-                    CloseRecordset(RS, True)
-                Else
-                    CloseRecordsetEx(RS)
-                End If
-            End If
+            CloseReportDbObjects(Conn, RS, True, lngState)
             If Conn Is Nothing = False Then
-                If BackEndDatabase = 0 Then
-                    CloseConnection(Conn)
-                Else
-                    CloseDBConnectionEx(Conn)
-                End If
                 Conn = Nothing
             End If
             If RS Is Nothing = False Then
@@ -302,19 +280,8 @@ Partial Public Class ADConnectionManager
         Catch ex As Exception
             Call WriteToLog(Err().Number, Err().Description, MODULE_NAME, "GetADDomainListUsingContext")
         Finally
-            If lngState = True Then
-                If BackEndDatabase = 0 Then
-                    CloseRecordset(RS, True)
-                Else
-                    CloseRecordsetEx(RS)
-                End If
-            End If
+            CloseReportDbObjects(Conn, RS, True, lngState)
             If Conn Is Nothing = False Then
-                If BackEndDatabase = 0 Then
-                    CloseConnection(Conn)
-                Else
-                    CloseDBConnectionEx(Conn)
-                End If
                 Conn = Nothing
             End If
             If RS Is Nothing = False Then

@@ -675,13 +675,7 @@ L1:
             End If
         Catch exp As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadADDomainList_temp")
-            If BackEndDatabase = 0 Then     'then 0 == MDB
-                mGlob.CloseRecordset(adoRS, True)
-                mGlob.CloseConnection(adoConn)
-            Else
-                mGlob.CloseRecordsetEx(adoRS)
-                mGlob.CloseDBConnectionEx(adoConn)
-            End If
+            CloseReportDbObjects(adoConn, adoRS)
         Finally
             de.Dispose()
             If adoConn IsNot Nothing Then

@@ -134,13 +134,7 @@ Partial Public Module mGlob
 ' Both the normal path and the error path end here, so the closers matching the back end always
 ' run.
 L0:
-        If ADConnectionManager.BackEndDatabase = 0 Then
-            CloseRecordset(objRS, True)
-            CloseConnection(objConnectionForDom)
-            Exit Function
-        End If
-        CloseRecordsetEx(objRS)
-        CloseDBConnectionEx(objConnectionForDom)
+        CloseReportDbObjects(objConnectionForDom, objRS)
         CloseRecordsetEx(objRecSQL)
         CloseDBConnectionEx(objConnectionSQL)
         Exit Function

@@ -167,19 +167,8 @@ Partial Public Module mGlob
                 CloseDBConnectionEx(LConn_Child)
             End If
         Catch exp As Exception
-            If LBOpnSuccess = True And Not LRs_Child Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    CloseRecordset(LRs_Child, True)
-                Else
-                    CloseRecordsetEx(LRs_Child)
-                End If
-            End If
+            CloseReportDbObjects(LConn_Child, LRs_Child, True, LBOpnSuccess)
             If Not LConn_Child Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    CloseConnection(LConn_Child)
-                Else
-                    CloseDBConnectionEx(LConn_Child)
-                End If
                 LConn_Child = Nothing
             End If
             If Not LRs_Child Is Nothing Then
