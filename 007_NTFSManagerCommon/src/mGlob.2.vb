@@ -469,12 +469,6 @@ ErrHandler:
             ' enumeration status is shown.
             ADConnectionManager.ShowStatusForDomainEnumeration()
         End If
-        If (ADConnectionManager.BackEndDatabase = DatabaseOption.SQL) Then
-            If (ADConnectionManager.EnumerationMode = ServerEnumeration.BrowserService) Then
-                CloseRecordsetEx(objRs)
-                CloseDBConnectionEx(objConn)
-            End If
-        End If
         GetDomainList = True
 
 

@@ -401,10 +401,7 @@ Friend Class EmailReportForm
                     client = New SmtpClient(serverName)
                     client.Send(mail)
                     isSent = True
-                    ' Disposing the attachment releases its file so the caller can delete the
-                    ' export folder.
                     mail.Attachments.Clear()
-                    mailAttachment.Dispose()
                 Catch sfrException As SmtpFailedRecipientsException
 
                     isSent = False
@@ -431,6 +428,8 @@ Friend Class EmailReportForm
                     DirectoryServiceHelper.WriteToLogFile(ModuleName, "SendEmail", ex.Message, m_ErrorLogFileName, 0)
 
                 Finally
+                    ' Disposing the attachment releases its file so the caller can delete the
+                    ' export folder.
                     mailAttachment.Dispose()
                     If client IsNot Nothing Then
                         client.Dispose()

@@ -499,8 +499,6 @@ Partial Class CleanupWizardView
             End If
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("TaskCleaner.Startup", "CleanSQLExistence", ex.Message)
-
-            Me.CloseSQLConnection(sqlconnection)
         Finally
             Me.CloseSQLConnection(sqlconnection)
             sqlconnection = Nothing

@@ -427,7 +427,6 @@ Namespace Pelvera.DirectoryServices
                         objSMTP.Send(objMail)
                         SendEmail = True
                         objMail.Attachments.Clear()
-                        objAttachment.Dispose()
                     Catch ex As SmtpFailedRecipientsException
                         SendEmail = False
                         DirectoryServiceHelper.WriteToLogFile(ClassName, "SendEmail - SMTPException", ex.Message, ErrorLogFileName, 0)
