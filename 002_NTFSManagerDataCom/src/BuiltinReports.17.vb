@@ -76,8 +76,8 @@ Partial Public Class BuiltinReports
                     bReturn = AppConstants.DataAccessHelpers.OpenRecordsetEx(SQLCmdDB, SQLRsDB, tempSQLRsDB)
                 End If
 
-                ' When the recordset cannot be opened, nothing is stored, and the closes below
-                ' still run.
+                ' When the recordset cannot be opened, nothing is stored, and the closes in the
+                ' Finally still run.
                 If bReturn = True Then
                     ' SQLRsDB is late bound, so the column names below must match the table
                     ' exactly. A misspelt name fails only at run time, and the Catch then logs
@@ -114,35 +114,19 @@ Partial Public Class BuiltinReports
                         Status = True
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    AppConstants.DataAccessHelpers.CloseRecordset(SQLRsDB, True)
-                Else
-                    AppConstants.DataAccessHelpers.CloseRecordsetEx(SQLRsDB)
-                End If
-
-            End If
-            ' The connection close runs whether or not the open succeeded, and it uses the
-            ' same BackEndDatabase choice as the open.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                AppConstants.DataAccessHelpers.CloseConnection(SQLCmdDB)
-            Else
-                AppConstants.DataAccessHelpers.CloseDBConnectionEx(SQLCmdDB)
             End If
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "StoreSearchBasicPermission")
-            If SQLRsDB IsNot Nothing Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    AppConstants.DataAccessHelpers.CloseRecordset(SQLRsDB, True)
-                Else
-                    AppConstants.DataAccessHelpers.CloseRecordsetEx(SQLRsDB)
-                End If
-            End If
-            If SQLCmdDB IsNot Nothing Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    AppConstants.DataAccessHelpers.CloseConnection(SQLCmdDB)
-                Else
-                    AppConstants.DataAccessHelpers.CloseDBConnectionEx(SQLCmdDB)
-                End If
+        Finally
+            ' Runs on both paths, after the Catch has logged. The recordset (still Nothing when
+            ' the connection did not open) is closed before the connection, whether or not the
+            ' open succeeded, with the same BackEndDatabase choice as the open.
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                AppConstants.DataAccessHelpers.CloseRecordset(SQLRsDB, True)
+                AppConstants.DataAccessHelpers.CloseConnection(SQLCmdDB)
+            Else
+                AppConstants.DataAccessHelpers.CloseRecordsetEx(SQLRsDB)
+                AppConstants.DataAccessHelpers.CloseDBConnectionEx(SQLCmdDB)
             End If
         End Try
     End Sub
