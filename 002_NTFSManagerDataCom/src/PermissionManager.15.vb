@@ -427,42 +427,8 @@ Partial Public Class PermissionManager
         Me.ShareDescentdetails.Clear()
         Try
             For Each Sharepath In Me.SharedFolderList
-                Try
-
-                    If System.IO.Directory.Exists(Sharepath) Then
-                        Dim objDirInfo As String() = System.IO.Directory.GetDirectories(Sharepath)
-                        Dim objFileInfo As String() = System.IO.Directory.GetFiles(Sharepath)
-
-                        ' True when the folder has at least one subfolder or file; an empty
-                        ' folder is stored as False.
-                        If objDirInfo.Length > 0 Then
-                            Me.ShareDescentdetails.add(True, Sharepath)
-
-                        ElseIf objFileInfo.Length > 0 Then
-                            Me.ShareDescentdetails.add(True, Sharepath)
-
-                        Else
-                            Me.ShareDescentdetails.add(False, Sharepath)
-
-                        End If
-
-                    ElseIf System.IO.File.Exists(Sharepath) Then
-
-                    Else
-                        Me.IsErrorFreeStatus = False
-                        If Not ErrorDescription.Contains(Sharepath & " not found") Then
-                            ErrorDescription.Add(Sharepath & " not found")
-                        End If
-
-                        mGlob.WriteToLog(Err.Number, Sharepath & " not found", "DataCom-Permission Manager", "collectShareDescendentDetails")
-                    End If
-                Catch ex As Exception
-                    Me.IsErrorFreeStatus = False
-                    If Not ErrorDescription.Contains(Err.Description) Then
-                        ErrorDescription.Add(Err.Description)
-                    End If
-                    mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "collectShareDescendentDetails")
-                End Try
+                ' A share that fails is recorded and the next share is still checked.
+                CollectDescendantDetails(Sharepath, "collectShareDescendentDetails")
             Next
 
         Catch ex As Exception
@@ -474,6 +440,14 @@ Partial Public Class PermissionManager
     ''' Appends without clearing, so calling it twice for one folder stores two entries.
     ''' </summary>
     Public Sub CollectFolderDescendantDetails(ByVal Folderpath As String)
+        CollectDescendantDetails(Folderpath, "CollectFolderDescendantDetails")
+    End Sub
+
+    ''' <summary>
+    ''' Stores whether Folderpath has descendants. A missing path or a failure is recorded in
+    ''' IsErrorFreeStatus and ErrorDescription and logged under strRoutine.
+    ''' </summary>
+    Private Sub CollectDescendantDetails(ByVal Folderpath As String, ByVal strRoutine As String)
 
         Try
 
@@ -481,6 +455,8 @@ Partial Public Class PermissionManager
                 Dim objDirInfo As String() = System.IO.Directory.GetDirectories(Folderpath)
                 Dim objFileInfo As String() = System.IO.Directory.GetFiles(Folderpath)
 
+                ' True when the folder has at least one subfolder or file; an empty folder is
+                ' stored as False.
                 If objDirInfo.Length > 0 Then
                     Me.ShareDescentdetails.add(True, Folderpath)
 
@@ -504,7 +480,7 @@ Partial Public Class PermissionManager
                 If Not ErrorDescription.Contains(Folderpath & " not found") Then
                     ErrorDescription.Add(Folderpath & " not found")
                 End If
-                mGlob.WriteToLog(Err.Number, Folderpath & " not found", "DataCom-Permission Manager", "CollectFolderDescendantDetails")
+                mGlob.WriteToLog(Err.Number, Folderpath & " not found", "DataCom-Permission Manager", strRoutine)
 
             End If
 
@@ -514,7 +490,7 @@ Partial Public Class PermissionManager
                 ErrorDescription.Add(Err.Description)
             End If
 
-            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "CollectFolderDescendantDetails")
+            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", strRoutine)
         End Try
     End Sub
 
