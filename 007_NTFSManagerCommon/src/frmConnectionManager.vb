@@ -149,15 +149,7 @@ Public Class frmConnectionManager
                     ' the dialog stays open without a status change.
                     If IsProfileAdmin = False Then
                         If String.IsNullOrEmpty(ADConnectionManager.ServerEnumPassword) Then
-                            Using objPassword As New frmPasswordConnect(strDomainName, strLogonID)
-                                ' The prompt is owned by the status updater's window so it appears
-                                ' above the progress display.
-                                Dim objReturn As DialogResult = objPassword.ShowDialog(statusupdater.UpdaterUI)
-                                If objReturn = Windows.Forms.DialogResult.OK Then
-                                    ADConnectionManager.ServerEnumUserName = strLogonID
-                                    ADConnectionManager.ServerEnumPassword = objPassword.txtPassword.Text
-                                End If
-                            End Using
+                            PromptForPassword(strDomainName, strLogonID)
                         End If
                     End If
 
@@ -176,6 +168,22 @@ Public Class frmConnectionManager
             Call WriteToLog(Err.Number, Err.Description, MODULE_NAME, "ConnectWithStatusUpdater")
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' Asks for the password of strLogonID on strDomainName. On OK the logon and the password as
+    ''' typed become ServerEnumUserName and ServerEnumPassword; on Cancel both stay as they are.
+    ''' </summary>
+    Private Sub PromptForPassword(ByVal strDomainName As String, ByVal strLogonID As String)
+        Using objPassword As New frmPasswordConnect(strDomainName, strLogonID)
+            ' The prompt is owned by the status updater's window so it appears above the
+            ' progress display.
+            Dim objReturn As DialogResult = objPassword.ShowDialog(statusupdater.UpdaterUI)
+            If objReturn = Windows.Forms.DialogResult.OK Then
+                ADConnectionManager.ServerEnumUserName = strLogonID
+                ADConnectionManager.ServerEnumPassword = objPassword.txtPassword.Text
+            End If
+        End Using
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
@@ -460,13 +468,7 @@ Public Class frmConnectionManager
                     End If
                     If IsProfileAdmin = False Then
                         If String.IsNullOrEmpty(ADConnectionManager.ServerEnumPassword) Then
-                            Using objPassword As New frmPasswordConnect(strDomainName, strLogonID)
-                                Dim objReturn As DialogResult = objPassword.ShowDialog(statusupdater.UpdaterUI)
-                                If objReturn = Windows.Forms.DialogResult.OK Then
-                                    ADConnectionManager.ServerEnumUserName = strLogonID
-                                    ADConnectionManager.ServerEnumPassword = objPassword.txtPassword.Text
-                                End If
-                            End Using
+                            PromptForPassword(strDomainName, strLogonID)
                         End If
                     End If
 
@@ -582,13 +584,7 @@ Public Class frmConnectionManager
                     End If
                     If IsProfileAdmin = False Then
                         If String.IsNullOrEmpty(ADConnectionManager.ServerEnumPassword) Then
-                            Using objPassword As New frmPasswordConnect(strDomainName, strLogonID)
-                                Dim objReturn As DialogResult = objPassword.ShowDialog(statusupdater.UpdaterUI)
-                                If objReturn = Windows.Forms.DialogResult.OK Then
-                                    ADConnectionManager.ServerEnumUserName = strLogonID
-                                    ADConnectionManager.ServerEnumPassword = objPassword.txtPassword.Text
-                                End If
-                            End Using
+                            PromptForPassword(strDomainName, strLogonID)
                         End If
                     End If
 
