@@ -446,27 +446,9 @@ Err1:
 
         Finally
 
-            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
-
-                'close connection and recordset
-                mGlob.CloseRecordset(xRecordset, True)
-                mGlob.CloseConnection(xConnection)
-                xConnection = Nothing
-                xRecordset = Nothing
-
-            End If
-
-            ' The SQL Server close helpers run here as well, so they fire even when an exception
-            ' skipped the closes above. On a normal path they are therefore called a second time.
-            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL) Then
-
-                'close connections/recordsets
-                mGlob.CloseRecordsetEx(xRecordset)
-
-                'close connections/recordsets
-                mGlob.CloseDBConnectionEx(xConnection)
-
-            End If
+            ' The close helpers run here as well, so they fire even when an exception skipped the
+            ' closes above. On a normal path they are therefore called a second time.
+            mGlob.CloseReportDbObjects(xConnection, xRecordset)
 
         End Try
 

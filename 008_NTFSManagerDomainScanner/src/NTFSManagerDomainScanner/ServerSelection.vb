@@ -1613,26 +1613,7 @@ ErrorHandler:
             Exit Sub
         Catch ex As Exception
             WriteToLogFile(UserProfInfoObject.ErrorLogFileName, Err.Number, Err.Description, ViewName, "AddNodes")
-            Try
-                If rs_Computers IsNot Nothing Then
-                    If ADConnectionManager.BackEndDatabase = 0 Then
-                        mGlob.CloseRecordset(rs_Computers)
-                    Else
-                        mGlob.CloseRecordsetEx(rs_Computers)
-                    End If
-                End If
-            Catch
-            End Try
-            Try
-                If ADOCon IsNot Nothing Then
-                    If ADConnectionManager.BackEndDatabase = 0 Then
-                        mGlob.CloseConnection(ADOCon)
-                    Else
-                        mGlob.CloseDBConnectionEx(ADOCon)
-                    End If
-                End If
-            Catch
-            End Try
+            mGlob.CloseReportDbObjects(ADOCon, rs_Computers)
             If ADOCon IsNot Nothing Then
                 ADOCon = Nothing
             End If

@@ -378,13 +378,7 @@ Partial Friend Class ComputerTreeForm
 
             ' On error, the recordset and connection are closed where possible, then the
             ' references are dropped.
-            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                mGlob.CloseRecordset(rs_, True)
-                mGlob.CloseConnection(cCon_Main)
-            Else
-                mGlob.CloseRecordsetEx(rs_)
-                mGlob.CloseDBConnectionEx(cCon_Main)
-            End If
+            mGlob.CloseReportDbObjects(cCon_Main, rs_)
             If cCon_Main IsNot Nothing Then
                 cCon_Main = Nothing
             End If

@@ -112,17 +112,9 @@ Partial Friend Class ComputerTreeForm
                         Loop
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    CloseRecordset(scheduleRs, True)
-                Else
-                    CloseRecordsetEx(scheduleRs)
-                End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
-                CloseConnection(connection)
-            Else
-                CloseDBConnectionEx(connection)
-            End If
+            ' The recordset is closed only if it opened; the connection is closed either way.
+            CloseReportDbObjects(connection, scheduleRs, True, isScheduleOpen)
         End If
         LockWindowUpdate(0)
         Cursor.Current = Cursors.Default
@@ -183,18 +175,10 @@ Partial Friend Class ComputerTreeForm
                         scheduleRs.MoveNext()
                     Loop
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    CloseRecordset(scheduleRs, True)
-                Else
-                    CloseRecordsetEx(scheduleRs)
-                End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
-                CloseConnection(connection)
-            Else
-                CloseDBConnectionEx(connection)
-            End If
+            ' The recordset is closed only if it opened; the connection is closed either way.
+            CloseReportDbObjects(connection, scheduleRs, True, isScheduleOpen)
 
         End If
 

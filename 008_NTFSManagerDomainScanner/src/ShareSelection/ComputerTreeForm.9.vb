@@ -121,20 +121,7 @@ Partial Friend Class ComputerTreeForm
             ' that name.
             Call WriteToLog(Err.Number, Err.Description(), "NTFSMANAGER-Main-frmEnterpriseWithShare", "SelectServersInTreeForSearchReport")
         Finally
-            If blnResult = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call CloseRecordset(adoRs, True)
-                Else
-                    Call CloseRecordsetEx(adoRs)
-                End If
-            End If
-            If blnConnectionOpen = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call CloseConnection(adoCon)
-                Else
-                    Call CloseDBConnectionEx(adoCon)
-                End If
-            End If
+            Call CloseReportDbObjects(adoCon, adoRs, blnConnectionOpen, blnResult)
             Call LockWindowUpdate(0)
             Cursor.Current = Cursors.Default
         End Try
