@@ -140,27 +140,17 @@ Partial Public Class DataHandler
                     objConn.execute("insert into tblPrimaryKeyList values ('List of applications installed in a machine','Built-in','Domain/Server','Application Name','Version','Path','Installed Date','','','','','')", , 128S)
 
                 End If
-                ' Only reached when the connection opened. It runs whether or not
-                ' OpenRecordSet succeeded or the inserts were made.
-                Data.DatabaseModule.CloseRecordset(objRs, True)
             End If
-            ' Called even when OpenConnection returned False. An exception skips both close
-            ' calls; the Finally block then closes whatever is still open.
-            Data.DatabaseModule.CloseConnection(objConn)
         Catch ex As Exception
             ' Err.Number and Err.Description come from the caught exception. The inserts are
             ' not wrapped in a transaction, so an error part way through leaves the rows
             ' already written. The next call clears the table again before re-inserting.
             WriteToLog(Err.Number, Err.Description, "DataHandler", "UpdateNewPrimaryKeys")
         Finally
+            ' Runs on every path, also when OpenConnection returned False or an exception was
+            ' raised. Both helpers clear the references.
             Data.DatabaseModule.CloseRecordset(objRs, True)
             Data.DatabaseModule.CloseConnection(objConn)
-            If Not (objConn Is Nothing) Then
-                objConn = Nothing
-            End If
-            If Not (objRs Is Nothing) Then
-                objRs = Nothing
-            End If
         End Try
     End Sub
 

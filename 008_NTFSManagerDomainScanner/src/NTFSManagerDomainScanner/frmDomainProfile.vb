@@ -532,8 +532,6 @@ ReturnLine:
                     End If
                 Next
             End If
-            oDomain.Dispose()
-            oDomain = Nothing
 
         Catch ex As Exception
             ScanUtilities.WriteToLogFile(ErrorLogFileName, Err.Number, Err.Description, cModuleFileName, "cmdAddFrom_Click", "")

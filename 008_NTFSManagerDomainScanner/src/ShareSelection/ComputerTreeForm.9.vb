@@ -98,29 +98,15 @@ Partial Friend Class ComputerTreeForm
                             adoRs.MoveNext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
-                        Call CloseRecordset(adoRs, True)
-                    Else
-                        Call CloseRecordsetEx(adoRs)
-                    End If
-                    blnResult = False
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call CloseConnection(adoCon)
-                Else
-                    Call CloseDBConnectionEx(adoCon)
-                End If
-                blnConnectionOpen = False
             End If
-            ' Releases the redraw lock. An exception jumps past this line, so the Finally block
-            ' releases it as well.
-            Call LockWindowUpdate(0)
-            Cursor.Current = Cursors.Default
         Catch ex As Exception
             ' Logged under the name "SelectServersInTreeForSearchReport", so search the log for
             ' that name.
             Call WriteToLog(Err.Number, Err.Description(), "NTFSMANAGER-Main-frmEnterpriseWithShare", "SelectServersInTreeForSearchReport")
         Finally
+            ' On every path, the recordset and connection are closed if they opened, and the
+            ' redraw lock is released.
             Call CloseReportDbObjects(adoCon, adoRs, blnConnectionOpen, blnResult)
             Call LockWindowUpdate(0)
             Cursor.Current = Cursors.Default
