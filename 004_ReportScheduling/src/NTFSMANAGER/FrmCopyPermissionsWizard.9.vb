@@ -310,11 +310,7 @@ Partial Public Class FrmCopyPermissionsWizard
       Catch ex As Exception
          mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmCopyPermissionWizard", "UpdateServersForSearchReports")
          If bSuccess Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
-               mGlob.CloseConnection(cnDB)
-            Else
-               mGlob.CloseDBConnectionEx(cnDB)
-            End If
+            mGlob.CloseReportDbObjects(cnDB, Nothing, True, False)
          End If
       End Try
    End Sub
@@ -350,11 +346,7 @@ Partial Public Class FrmCopyPermissionsWizard
       Catch ex As Exception
          mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmCopyPermissionWizard", "UpdateHostSettingsForSearchReports")
          If bSuccess Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
-               mGlob.CloseConnection(cnDB)
-            Else
-               mGlob.CloseDBConnectionEx(cnDB)
-            End If
+            mGlob.CloseReportDbObjects(cnDB, Nothing, True, False)
          End If
       End Try
    End Sub

@@ -416,11 +416,7 @@ ErrHandler:
             StatusLabel.Text = "Status: Canceled"
             txtStatus.Text = "Canceling..."
             If blnConnected Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    CloseConnection(objAccessConnection)
-                Else
-                    CloseDBConnectionEx(objAccessConnection)
-                End If
+                CloseReportDbObjects(objAccessConnection, Nothing, True, False)
             End If
             CollectAccess()
             Exit Sub

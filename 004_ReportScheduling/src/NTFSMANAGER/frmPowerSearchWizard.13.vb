@@ -315,13 +315,7 @@ Partial Public Class frmPowerSearchWizard
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "LoadSelectedProfileForObjectEnum")
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-            If ADConnectionManager.BackEndDatabase = 0 Then
-                CloseRecordset(objHostsList, True)
-                CloseConnection(objConnection)
-            Else
-                CloseRecordsetEx(objHostsList)
-                CloseDBConnectionEx(objConnection)
-            End If
+            mGlob.CloseReportDbObjects(objConnection, objHostsList)
         End Try
 
     End Sub
@@ -486,11 +480,7 @@ Partial Public Class frmPowerSearchWizard
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "IsValidSearchReport")
-            If ADConnectionManager.BackEndDatabase = 0 Then
-                CloseConnection(objConnection)
-            Else
-                CloseDBConnectionEx(objConnection)
-            End If
+            mGlob.CloseReportDbObjects(objConnection, Nothing, True, False)
         End Try
 
     End Function

@@ -145,16 +145,7 @@ Partial Public Class frmRevokePermissionWizard
         Finally
             ' These closes run on every path, including when an exception is raised and when the
             ' connection or recordset did not open.
-            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                CloseRecordset(rs, True)
-            Else
-                CloseRecordsetEx(rs)
-            End If
-            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                CloseConnection(cn)
-            Else
-                CloseDBConnectionEx(cn)
-            End If
+            mGlob.CloseReportDbObjects(cn, rs)
         End Try
     End Sub
 

@@ -318,16 +318,6 @@ Partial Public Class frmRevokePermissionWizard
                         End If
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call CloseRecordset(Recordset, True)
-                Else
-                    Call CloseRecordsetEx(Recordset)
-                End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call CloseConnection(ConnectADO)
-                Else
-                    Call CloseDBConnectionEx(ConnectADO)
-                End If
             Else
                 ' Every back end other than 0 comes through this branch, and the table name
                 ' carries the prefix from GetTableResName.
@@ -344,17 +334,8 @@ Partial Public Class frmRevokePermissionWizard
                         End If
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call CloseRecordset(Recordset, True)
-                Else
-                    Call CloseRecordsetEx(Recordset)
-                End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call CloseConnection(ConnectADO)
-                Else
-                    Call CloseDBConnectionEx(ConnectADO)
-                End If
             End If
+            Call mGlob.CloseReportDbObjects(ConnectADO, Recordset)
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "IsValidSearchReport")
         End Try

@@ -360,13 +360,7 @@ Public Class frmShareFolderSelection
 
         Catch ex As Exception
             mGlob.WriteToLog(Err().Number, Err().Description, C_MODULE, "")
-            If ADConnectionManager.BackEndDatabase = 0 Then
-                CloseRecordset(rsSharedFoldersList, True)
-                CloseConnection(PowerSearchRecordset)
-            Else
-                CloseRecordsetEx(rsSharedFoldersList)
-                CloseDBConnectionEx(PowerSearchRecordset)
-            End If
+            mGlob.CloseReportDbObjects(PowerSearchRecordset, rsSharedFoldersList)
         End Try
     End Function
 

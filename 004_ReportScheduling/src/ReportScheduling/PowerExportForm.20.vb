@@ -213,21 +213,7 @@ Partial Friend Class PowerExportForm
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerExport", "AddAccountProfileToDBUserEnumeration")
         Finally
-            If blnSuccess Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    CloseRecordset(objRecSet, True)
-                Else
-                    CloseRecordsetEx(objRecSet)
-                End If
-            End If
-
-            If blnout Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    CloseConnection(objConn)
-                Else
-                    CloseDBConnectionEx(objConn)
-                End If
-            End If
+            CloseReportDbObjects(objConn, objRecSet, blnout, blnSuccess)
         End Try
     End Sub
 
