@@ -90,7 +90,7 @@ Partial Public Class frmGrantPermissionWizard
             ' VB sets Err from the caught exception, so its number and description are what get
             ' logged.
             Call NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveSelectedAceList")
-            CloseObjectsQuietly(rs, cn, NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB)
+            mGlob.CloseReportDbObjects(cn, rs)
         End Try
 
     End Sub
@@ -386,7 +386,7 @@ Partial Public Class frmGrantPermissionWizard
 
         Catch ex As Exception
             Call NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveReportDetails")
-            CloseObjectsQuietly(rs, cn, NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB)
+            mGlob.CloseReportDbObjects(cn, rs)
         End Try
 
     End Sub

@@ -176,7 +176,8 @@ Partial Public Class frmGrantPermissionWizard
         Exit Sub
 ErrHandler:
         NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveAccountsListForScanProfileSQLSearch")
-        CloseObjectsQuietly(objRS, objConnection, False)
+        mGlob.CloseRecordsetEx(objRS)
+        mGlob.CloseDBConnectionEx(objConnection)
     End Sub
 
     ''' <summary>
@@ -325,7 +326,8 @@ ErrHandler:
         Exit Sub
 ErrHandler:
         NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveAccountsListForScanProfileGrant")
-        CloseObjectsQuietly(objRS, objConnection, True)
+        mGlob.CloseRecordset(objRS, True)
+        mGlob.CloseConnection(objConnection)
     End Sub
 
     ''' <summary>
@@ -371,7 +373,8 @@ ErrHandler:
         Exit Sub
 ErrHandler:
         NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "SaveAccountsListForScanProfileSQLGrant")
-        CloseObjectsQuietly(objRS, objConnection, False)
+        mGlob.CloseRecordsetEx(objRS)
+        mGlob.CloseDBConnectionEx(objConnection)
     End Sub
 
 End Class

@@ -80,7 +80,7 @@ Partial Public Class frmGrantPermissionWizard
             ' Errors are logged and swallowed, so the caller cannot tell whether the rows were
             ' saved.
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "AddHostsForPermissionsReportsInDBInteractiveScanProfile")
-            CloseObjectsQuietly(HostRS, objHostConnection, NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB)
+            mGlob.CloseReportDbObjects(objHostConnection, HostRS)
         End Try
     End Sub
 
@@ -145,7 +145,7 @@ Partial Public Class frmGrantPermissionWizard
 
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "AddAccountProfileToDBUserEnumeration")
-            CloseObjectsQuietly(HostRS, objHostConnection, NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB)
+            mGlob.CloseReportDbObjects(objHostConnection, HostRS)
         End Try
     End Sub
 
@@ -225,7 +225,7 @@ Partial Public Class frmGrantPermissionWizard
 
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "AddServersForPermissionsReportsInDBInteractive")
-            CloseObjectsQuietly(HostRS, objHostConnection, NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB)
+            mGlob.CloseReportDbObjects(objHostConnection, HostRS)
         End Try
     End Sub
 
@@ -320,7 +320,8 @@ Partial Public Class frmGrantPermissionWizard
                 Call CloseConnection(objAccountsConnection)
             End If
         Catch ex As Exception
-            CloseObjectsQuietly(AccountsRS, objAccountsConnection, True)
+            Call CloseRecordset(AccountsRS, True)
+            Call CloseConnection(objAccountsConnection)
             Throw
         End Try
     End Sub
@@ -398,21 +399,9 @@ Partial Public Class frmGrantPermissionWizard
                 End If
             End If
         Catch ex As Exception
-            CloseObjectsQuietly(HostRS, objHostConnection, NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB)
+            mGlob.CloseReportDbObjects(objHostConnection, HostRS)
             Throw
         End Try
-    End Sub
-
-    Private Sub CloseObjectsQuietly(ByRef objRS As Object, ByRef objConnection As Object, ByVal blnAccess As Boolean)
-        On Error Resume Next
-        Dim blnOpen As Boolean = True
-        If blnAccess Then
-            If objRS IsNot Nothing Then Call CloseRecordset(objRS, blnOpen)
-            If objConnection IsNot Nothing Then Call CloseConnection(objConnection)
-        Else
-            If objRS IsNot Nothing Then Call CloseRecordsetEx(objRS)
-            If objConnection IsNot Nothing Then Call CloseDBConnectionEx(objConnection)
-        End If
     End Sub
 
     ''' <summary>

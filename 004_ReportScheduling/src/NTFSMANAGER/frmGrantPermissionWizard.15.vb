@@ -262,7 +262,8 @@ Partial Public Class frmGrantPermissionWizard
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "IsValidSearchReport")
             ' The Access close helpers release the objects on either back end.
-            CloseObjectsQuietly(mobjRs, mobjConnection, True)
+            mGlob.CloseRecordset(mobjRs, True)
+            mGlob.CloseConnection(mobjConnection)
         End Try
         Return malreadyexists
     End Function

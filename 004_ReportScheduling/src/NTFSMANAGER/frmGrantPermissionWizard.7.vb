@@ -188,7 +188,7 @@ Partial Public Class frmGrantPermissionWizard
         Catch ex As Exception
 
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmGrantPermissionWizard", "PrepareSelectedServersListForShareEnum")
-            CloseObjectsQuietly(objRecordset, objConnection, ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB)
+            mGlob.CloseReportDbObjects(objConnection, objRecordset)
 
         End Try
 
