@@ -330,10 +330,6 @@ Partial Public Class frmArchiveComparisonwizard
             End If
             If (Not objConn Is Nothing) Then
                 CloseConnection(objConn)
-                objConn = Nothing
-            End If
-            If (Not objRs Is Nothing) Then
-                objRs = Nothing
             End If
         End Try
     End Sub
@@ -407,10 +403,6 @@ Partial Public Class frmArchiveComparisonwizard
             End If
             If (Not objConn Is Nothing) Then
                 CloseConnection(objConn)
-                objConn = Nothing
-            End If
-            If (Not objRs Is Nothing) Then
-                objRs = Nothing
             End If
         End Try
     End Sub

@@ -797,13 +797,8 @@ ExitHandler:
             End If
 
         ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            If Not objRecordSet Is Nothing Then
-                CloseRecordsetEx(objRecordSet)
-            End If
-
-            If Not objConnection Is Nothing Then
-                CloseDBConnectionEx(objConnection)
-            End If
+            CloseRecordsetEx(objRecordSet)
+            CloseDBConnectionEx(objConnection)
 
         End If
         Exit Sub

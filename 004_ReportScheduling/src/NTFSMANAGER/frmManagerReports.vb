@@ -1085,10 +1085,8 @@ err_Handler:
                     End If
                 End If
                 Call CloseRecordsetEx(objRecordset)
-                objRecordset = Nothing
             End If
             CloseDBConnectionEx(objConnection)
-            objConnection = Nothing
         End If
 
 CleanUp:
@@ -1100,12 +1098,8 @@ CleanUp:
                 Call CloseRecordset(objRecordset, True)
             End If
         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-            If objRecordset IsNot Nothing Then
-                Call CloseRecordsetEx(objRecordset)
-            End If
-            If objConnection IsNot Nothing Then
-                CloseDBConnectionEx(objConnection)
-            End If
+            Call CloseRecordsetEx(objRecordset)
+            CloseDBConnectionEx(objConnection)
         End If
         Exit Sub
 

@@ -233,9 +233,9 @@ Partial Module DomainTreeHelpers
 ' Both the normal path and the error handler reach this cleanup, so the recordset and connection
 ' are always closed.
 L0:
-        ' The scan objects are still set only when the scan did not reach its own cleanup.
-        If Not Rs_Oracle Is Nothing Then CloseRecordsetEx(Rs_Oracle)
-        If Not Conn_Oracle Is Nothing Then CloseDBConnectionEx(Conn_Oracle)
+        ' The scan objects are still open here only when the scan did not reach its own cleanup.
+        CloseRecordsetEx(Rs_Oracle)
+        CloseDBConnectionEx(Conn_Oracle)
         ' The close helpers are chosen by backend to match the helpers that opened Rs and Conn.
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(Rs, True)

@@ -228,8 +228,8 @@ Partial Module DomainTreeHelpers
             End If
         End If
 CleanUp:
-        If objSQLRs IsNot Nothing Then CloseRecordsetEx(objSQLRs)
-        If objSQLConn IsNot Nothing Then CloseDBConnectionEx(objSQLConn)
+        CloseRecordsetEx(objSQLRs)
+        CloseDBConnectionEx(objSQLConn)
         ' The close helpers must match the back end that opened the objects.
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
             CloseRecordset(objRs, True)

@@ -206,8 +206,8 @@ CloseAllObjects:
         Else
             CloseRecordsetEx(mdbRst)
             CloseDBConnectionEx(mdbConct)
-            If Not rst Is Nothing Then CloseRecordsetEx(rst)
-            If Not clcn Is Nothing Then CloseDBConnectionEx(clcn)
+            CloseRecordsetEx(rst)
+            CloseDBConnectionEx(clcn)
         End If
         Return retStatus
     End Function

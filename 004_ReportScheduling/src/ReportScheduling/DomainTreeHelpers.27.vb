@@ -287,13 +287,8 @@ L0:
                 CloseRecordset(objRecordset, True)
             End If
         ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            If Not objRecordset Is Nothing Then
-                CloseRecordsetEx(objRecordset)
-            End If
-
-            If Not objConnection Is Nothing Then
-                CloseDBConnectionEx(objConnection)
-            End If
+            CloseRecordsetEx(objRecordset)
+            CloseDBConnectionEx(objConnection)
         End If
         Exit Sub
 L1:

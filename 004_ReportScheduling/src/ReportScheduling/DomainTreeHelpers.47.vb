@@ -335,8 +335,6 @@ ErrorHandler:
 
         Catch ex As Exception
             CloseReportDbObjects(lConnection, lrsConnection)
-            If lConnection IsNot Nothing Then lConnection = Nothing
-            If lrsConnection IsNot Nothing Then lrsConnection = Nothing
         Finally
 
         End Try

@@ -164,8 +164,8 @@ Partial Module DomainTreeHelpers
 lbl_FunctionExit:
 
         'close recordset and db
-        If Not lobj_Rs_DSN Is Nothing Then CloseRecordsetEx(lobj_Rs_DSN)
-        If Not lobj_Con_DSN Is Nothing Then CloseDBConnectionEx(lobj_Con_DSN)
+        CloseRecordsetEx(lobj_Rs_DSN)
+        CloseDBConnectionEx(lobj_Con_DSN)
 
         If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             CloseRecordset(lobj_MainRecordSet, True)
@@ -386,8 +386,6 @@ lbl_Function_Exit:
             ' keeps whatever nodes were added before the failure.
             mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "AddNodes_OnlyWORKSTATIONS")
             CloseReportDbObjects(lobj_MainConn, lobj_MainRecordSet)
-            If Not lobj_MainConn Is Nothing Then lobj_MainConn = Nothing
-            If Not lobj_MainRecordSet Is Nothing Then lobj_MainRecordSet = Nothing
         Finally
 
         End Try

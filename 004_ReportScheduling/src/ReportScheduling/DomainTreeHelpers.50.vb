@@ -187,12 +187,8 @@ L0:
         Else
             CloseRecordsetEx(rsMainSQL)
             CloseDBConnectionEx(rsSQLMain)
-            If rsSQLConnct IsNot Nothing Then
-                CloseRecordsetEx(rsSQLConnct)
-            End If
-            If cnSQLConnct IsNot Nothing Then
-                CloseDBConnectionEx(cnSQLConnct)
-            End If
+            CloseRecordsetEx(rsSQLConnct)
+            CloseDBConnectionEx(cnSQLConnct)
         End If
         Return bRet
 L1:

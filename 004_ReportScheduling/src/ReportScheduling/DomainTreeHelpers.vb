@@ -145,8 +145,8 @@ Error_Handler_Exit:
         Else
             CloseRecordsetEx(RecordSet)
             CloseDBConnectionEx(Connection)
-            If rs IsNot Nothing Then CloseRecordsetEx(rs)
-            If rsq IsNot Nothing Then CloseDBConnectionEx(rsq)
+            CloseRecordsetEx(rs)
+            CloseDBConnectionEx(rsq)
         End If
         Exit Function
 
