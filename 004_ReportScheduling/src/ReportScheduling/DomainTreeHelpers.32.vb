@@ -201,16 +201,6 @@ ErrHandler:
                         objADORecordSet("ReportID").Value = strReportID
                         objADORecordSet.Update()
                     Next
-                    If ADConnectionManager.BackEndDatabase = 0 Then
-                        CloseRecordset(objADORecordSet, True)
-                    Else
-                        CloseRecordsetEx(objADORecordSet)
-                    End If
-                End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    CloseConnection(objADOConnection)
-                Else
-                    CloseDBConnectionEx(objADOConnection)
                 End If
             End If
         Catch ex As Exception
