@@ -122,17 +122,14 @@ Partial Public Class frmPermissionsModifier
                         Try
                             rsracecondition = CreateObject("ADODB.Recordset")
                             If OpenRecordSet(rsracecondition, "Select * from [tblShares] where [ServerName] in (" + strracestring + ")", strracecondtion, CursorType.adOpenForwardOnly, LockType.adLockReadOnly) Then
-                                Try
-                                    Do While Not rsracecondition.EOF
-                                        AddSharesToDomain(rsracecondition("DomainName").Value, rsracecondition("ServerName").Value, rsracecondition("Share Path").Value, ReferenceNode, IsStatusShouldbeChecked, IsProfile)
-                                        rsracecondition.MoveNext()
-                                    Loop
-                                    BoolValue = True
-                                Finally
-                                    CloseRecordset(rsracecondition, True)
-                                End Try
+                                Do While Not rsracecondition.EOF
+                                    AddSharesToDomain(rsracecondition("DomainName").Value, rsracecondition("ServerName").Value, rsracecondition("Share Path").Value, ReferenceNode, IsStatusShouldbeChecked, IsProfile)
+                                    rsracecondition.MoveNext()
+                                Loop
+                                BoolValue = True
                             End If
                         Finally
+                            CloseRecordset(rsracecondition, True)
                             CloseConnection(strracecondtion)
                         End Try
                     End If
@@ -140,17 +137,14 @@ Partial Public Class frmPermissionsModifier
                     If OpenDBConnectionEx(strracecondtion, prDbPath) Then
                         Try
                             If OpenRecordsetEx(strracecondtion, rsracecondition, "Select * from [" + strTableResName + "tblShares] where [ServerName] in (" + strracestring + ")") Then
-                                Try
-                                    Do While Not rsracecondition.EOF
-                                        AddSharesToDomain(rsracecondition("DomainName").Value, rsracecondition("ServerName").Value, rsracecondition("Share Path").Value, ReferenceNode, IsStatusShouldbeChecked, IsProfile)
-                                        rsracecondition.MoveNext()
-                                    Loop
-                                    BoolValue = True
-                                Finally
-                                    CloseRecordsetEx(rsracecondition)
-                                End Try
+                                Do While Not rsracecondition.EOF
+                                    AddSharesToDomain(rsracecondition("DomainName").Value, rsracecondition("ServerName").Value, rsracecondition("Share Path").Value, ReferenceNode, IsStatusShouldbeChecked, IsProfile)
+                                    rsracecondition.MoveNext()
+                                Loop
+                                BoolValue = True
                             End If
                         Finally
+                            CloseRecordsetEx(rsracecondition)
                             CloseDBConnectionEx(strracecondtion)
                         End Try
                     End If

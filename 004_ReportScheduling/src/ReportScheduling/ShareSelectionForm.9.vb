@@ -90,17 +90,14 @@ Partial Friend Class ShareSelectionForm
                         Try
                         rsRecorset = CreateObject("ADODB.Recordset")
                         If OpenRecordSet(rsRecorset, "Select * from [tblShares]" & " where [ServerName] in (" & strServerList & ")", cnMainConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly) Then
-                            Try
                             Do While Not rsRecorset.EOF
                                 AddShareToDomainNode(rsRecorset("DomainName").Value, rsRecorset("ServerName").Value, rsRecorset("Share Path").Value, nParentNode, blnIsCurrentDomain, IsUserMgtAvailable)
                                 rsRecorset.MoveNext()
                             Loop
                             blnFlag = True
-                            Finally
-                            CloseRecordset(rsRecorset, True)
-                            End Try
                         End If
                         Finally
+                        CloseRecordset(rsRecorset, True)
                         CloseConnection(cnMainConnection)
                         End Try
                     End If
@@ -110,17 +107,14 @@ Partial Friend Class ShareSelectionForm
                         Try
                         If OpenRecordsetEx(cnMainConnection, rsRecorset, "Select * from [" & strTableNamePrefix & "tblShares]" & _
                         " where [ServerName] in (" & strServerList & ")") Then
-                            Try
                             Do While Not rsRecorset.EOF
                                 AddShareToDomainNode(rsRecorset("DomainName").Value, rsRecorset("ServerName").Value, rsRecorset("Share Path").Value, nParentNode, blnIsCurrentDomain, IsUserMgtAvailable)
                                 rsRecorset.MoveNext()
                             Loop
                             blnFlag = True
-                            Finally
-                            CloseRecordsetEx(rsRecorset)
-                            End Try
                         End If
                         Finally
+                        CloseRecordsetEx(rsRecorset)
                         CloseDBConnectionEx(cnMainConnection)
                         End Try
                     End If
