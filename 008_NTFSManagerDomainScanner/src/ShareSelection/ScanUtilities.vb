@@ -339,10 +339,10 @@ ErrMsg:
         End If
 
         'Update the images for node and child node as error
-        If varRootHostFlag = False Then
+        If varRootHostFlag = False AndAlso domainNode.FirstNode.ImageKey = "torch" Then
 
-            ' This runs whenever no host was added in this call, including when the first child
-            ' was not the placeholder.
+            ' This runs whenever no host was added in this call and the placeholder is still the
+            ' first child.
             domainNode.ImageKey = "domainerror"
             domainNode.SelectedImageKey = "domainerror"
 
@@ -724,6 +724,7 @@ End_IsItemPresentInList:
                         End If
                         mrdsDB.MoveNext()
                     End While
+                    varReturnValue = True
 
                     'Frees the memory used by the Db recordset object
                     If ADConnectionManager.BackEndDatabase = 0 Then
@@ -1013,6 +1014,7 @@ ErrorHandler:
                     End If
                     mrdsDB.MoveNext()
                 End While
+                varReturnValue_1 = True
 
                 'Frees the memory used by the Db recordset object
                 If ADConnectionManager.BackEndDatabase = 0 Then
@@ -1279,9 +1281,8 @@ ErrorHandler:
                 'Store the Value of the Cell in the String Variable
                 Dim strCellData As String = LCase(objSourceGrid.Rows(varRowCount).Cells(varColumnCount).Value.ToString)
 
-                ' The cell text is lowered before matching, while the search string is passed as
-                ' given.
-                If FindSubString(strCellData, strStringToFind) Then
+                ' The cell text and the search string are both lowered before matching.
+                If FindSubString(strCellData, LCase(strStringToFind)) Then
 
                     'Highlight the matching cell
                     objSourceGrid.Rows(varRowCount).Cells(varColumnCount).Style.BackColor = Color.Yellow
@@ -1330,6 +1331,8 @@ ErrorHandler:
 
         Dim nCount, nInnerCount As Int16
 
+        Dim nStartAt As Integer = 1
+
         ' Splitting on "+" gives literal parts and "*" markers. For example "ab*cd" becomes
         ' "ab+*+cd", then the parts "ab", "*" and "cd". A plus sign typed in the search text also
         ' splits it, so "c+d" is read as the two parts "c" and "d".
@@ -1348,7 +1351,9 @@ ErrorHandler:
 
             'Fill the CharToFindIndex
             If varSearchStringList(nCount) <> "*" And Not IsNothing(varSearchStringList(nCount)) Then
-                chrCharToFindIndex(nCount) = InStr(strParentString, varSearchStringList(nCount))
+                ' Each part is looked for after the end of the part found before it.
+                chrCharToFindIndex(nCount) = InStr(nStartAt, strParentString, varSearchStringList(nCount))
+                If chrCharToFindIndex(nCount) > 0 Then nStartAt = chrCharToFindIndex(nCount) + Len(varSearchStringList(nCount))
 
                 ' Without a leading wildcard the first part must be a prefix of the cell text. A
                 ' value of -1 records that failure, and the check further down rejects it.
@@ -1377,8 +1382,8 @@ ErrorHandler:
         'Check that no two parts were found at the same index
         bIsMatched = True
 
-        ' InStr records only the first occurrence of each part. The match is rejected when two
-        ' literal parts report the same position.
+        ' Each part is searched for after the end of the one before, so "*ab*ab*" matches "xabyab"
+        ' but not "xaby". The match is rejected when two literal parts report the same position.
         For nCount = 0 To UBound(chrCharToFindIndex, 1)
             For nInnerCount = 0 To UBound(chrCharToFindIndex, 1)
                 If CStr(chrCharToFindIndex(nInnerCount)) <> "*" AndAlso nInnerCount <> nCount Then
@@ -1437,8 +1442,9 @@ ErrorHandler:
             End If
         Catch ex As Exception
             ' Errors are not logged here, and the result stays False.
-            CloseSQLConnection(slqConn)
         Finally
+            ' The master connection is closed on every path.
+            CloseSQLConnection(slqConn)
         End Try
         'Return the value
 CheckSQLExistence_Exit:
@@ -1464,12 +1470,14 @@ CheckSQLExistence_Exit:
                     objCreateQuery.ExecuteNonQuery()
                     varReturnValue = True
                 End If
-                CloseSQLConnection(slqConn)
             End If
         Catch ex As Exception
             If Not ISEmpty(ErrorLogFileName) Then
                 WriteToLogFile(ErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "CreateSQLDatabase", "")
             End If
+        Finally
+            ' The connection is closed also when the Create statement fails.
+            CloseSQLConnection(slqConn)
         End Try
         Return varReturnValue
     End Function
@@ -1560,6 +1568,11 @@ Exit_OpenSQLConnection:
             End If
         Catch ex As Exception
             WriteToLogFile(ErrorLogFile, Err.Number, Err.Description, MODULE_NAME, "ResourceTableExistsSQL", "")
+        Finally
+            ' The count recordset is closed once it was opened.
+            If Not adorsCount Is Nothing AndAlso adorsCount.State <> 0 Then
+                adorsCount.Close()
+            End If
         End Try
         ResourceTableExistsSQL = varReturnValue
     End Function
@@ -1600,8 +1613,9 @@ Exit_OpenSQLConnection:
                 End If
             End If
         Catch ex As Exception
-            CloseSQLConnection(slqConn)
         Finally
+            ' The master connection is closed on every path.
+            CloseSQLConnection(slqConn)
         End Try
         'Return the value
 CheckProfileTableExistence_Exit:
@@ -1643,7 +1657,7 @@ CheckProfileTableExistence_Exit:
         End If
 
         'Update the images for node and child node as error
-        If varRootHostFlag = False Then
+        If varRootHostFlag = False AndAlso domainNode.FirstNode.ImageKey = "torch" Then
 
             domainNode.ImageKey = "domainerror"
             domainNode.SelectedImageKey = "domainerror"
