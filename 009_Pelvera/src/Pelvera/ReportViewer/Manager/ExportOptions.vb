@@ -219,7 +219,7 @@ Partial Friend Class ExportOptions
                 ' because ":" is not allowed in folder names. This subfolder is not created here,
                 ' and its name changes every second, so the existence check below normally finds
                 ' nothing when this option is on.
-                exportPath = exportPath & "\" & DateTime.Now.Year.ToString("00") & "-" & DateTime.Now.Month.ToString("00") & "-" & DateTime.Now.Day.ToString("00") & " " & DateTime.Now.Hour.ToString("00") & "." & DateTime.Now.Minute.ToString("00") & "." & DateTime.Now.Second.ToString("00")
+                exportPath = exportPath & "\" & DateTime.Now.ToString("yyyy-MM-dd HH.mm.ss", Globalization.CultureInfo.InvariantCulture)
 
             End If
 
@@ -263,8 +263,9 @@ Partial Friend Class ExportOptions
                 End Select
             End If
 
-            ' The flag is set only for the duration of Export. If Export throws, the catch below
-            ' only logs, so the flag, the wait cursor and the open dialog are left as they are.
+            ' The flag is set only for the duration of Export. Export catches its own errors and
+            ' throws only when its error log cannot be written. The catch below then restores the
+            ' flag and the cursor, shows the error before logging it and leaves the dialog open.
             m_ReportManager.InstRdlGenerator.IsExportViaExportDialog = True
 
             Me.Cursor = Cursors.WaitCursor
@@ -283,6 +284,10 @@ Partial Friend Class ExportOptions
 
 
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
+            m_ReportManager.InstRdlGenerator.IsExportViaExportDialog = False
+            MessageBox.Show(ex.Message, m_ReportManager.InstRdlGenerator.ComponentName,
+                            MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             m_ReportManager.WriteToLog(ModuleName, MethodInfo.GetCurrentMethod.Name,
                                      Err.Number.ToString, ex.Message)
         End Try
@@ -497,6 +502,7 @@ Partial Friend Class ExportOptions
         Finally
             'Dispose the objects
             If Not ado_conn Is Nothing Then
+                If ado_conn.state = 1 Then ado_conn.close()
                 ado_conn = Nothing
             End If
             If Not ado_tbl Is Nothing Then
