@@ -100,16 +100,16 @@ Partial Public Class Main
                 End If
                 _instRdlGenerator.DisplayedRecordCount = _instRdlGenerator.ProcessedRecordCount
 
-                ' Decimals are joined in the current culture. Under en-US, the defaults give
+                ' Decimals are joined in the invariant culture. The defaults give
                 ' "<PageWidth>8.5in</PageWidth>" and "<MarginTop>0.25in</MarginTop>".
                 Dim deviceInfo As String = "<DeviceInfo>" & _
                           "  <OutputFormat>EMF</OutputFormat>" & _
-                          "  <PageWidth>" & pageWidth_ & "in</PageWidth>" & _
-                          "  <PageHeight>" & pageHeight_ & "in</PageHeight>" & _
-                          "  <MarginTop>" & pageTopMargin_ & "in</MarginTop>" & _
-                          "  <MarginLeft>" & pageLeftMargin_ & "in</MarginLeft>" & _
-                          "  <MarginRight>" & pageRightMargin_ & "in</MarginRight>" & _
-                          "  <MarginBottom>" & pageBottomMargin_ & "in</MarginBottom></DeviceInfo>"
+                          "  <PageWidth>" & pageWidth_.ToString(System.Globalization.CultureInfo.InvariantCulture) & "in</PageWidth>" & _
+                          "  <PageHeight>" & pageHeight_.ToString(System.Globalization.CultureInfo.InvariantCulture) & "in</PageHeight>" & _
+                          "  <MarginTop>" & pageTopMargin_.ToString(System.Globalization.CultureInfo.InvariantCulture) & "in</MarginTop>" & _
+                          "  <MarginLeft>" & pageLeftMargin_.ToString(System.Globalization.CultureInfo.InvariantCulture) & "in</MarginLeft>" & _
+                          "  <MarginRight>" & pageRightMargin_.ToString(System.Globalization.CultureInfo.InvariantCulture) & "in</MarginRight>" & _
+                          "  <MarginBottom>" & pageBottomMargin_.ToString(System.Globalization.CultureInfo.InvariantCulture) & "in</MarginBottom></DeviceInfo>"
                 Dim warnings As Microsoft.Reporting.WinForms.Warning() = Nothing
 
                 'The following code initializes the Stream object "resultStream" to be used for the export.
@@ -127,9 +127,9 @@ Partial Public Class Main
                     Next
 
                 Catch exp As Exception
-                    ' Only inner exception messages are logged. Printing then continues with
-                    ' whatever streams were created.
-                    Dim inner_exp As Exception = exp.InnerException
+                    ' The exception and its inner exception messages are logged. Printing then
+                    ' continues with whatever streams were created.
+                    Dim inner_exp As Exception = exp
                     Do While inner_exp IsNot Nothing
                         WriteToLog(objectName_, System.Reflection.MethodBase.GetCurrentMethod().Name & " - Render exception handler", Err.Number.ToString, inner_exp.Message)
                         inner_exp = inner_exp.InnerException
