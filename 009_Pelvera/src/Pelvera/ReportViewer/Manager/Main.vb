@@ -1071,6 +1071,9 @@ Partial Public Class Main
                     _frmManager.rvMain.RefreshReport()
                     LoadReportWithReportLdl = True
                 Else
+                    If _instLocalReport IsNot Nothing Then
+                        _instLocalReport.Dispose()
+                    End If
                     _instLocalReport = New LocalReport
                     _instLocalReport.LoadReportDefinition(reportDefinition)
                     _instLocalReport.DataSources.Add(New ReportDataSource(_instRdlGenerator.DatasetName, reportData))
@@ -1739,6 +1742,7 @@ Partial Public Class Main
                         _externalLabelExpression = ""
                         _strFieldInternalExpression = ""
                         _strLabelInternalExpression = ""
+                        ReplaceUserSpecificChartAxisPropertiesFieldNameWithInternalExpressionForV4 = False
 
                     End If
 
@@ -1869,6 +1873,10 @@ Partial Public Class Main
             e.HasMorePages = printPageNumber_ < resultStreams_.Count
         Catch ex As Exception
             WriteToLog(objectName_, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString, ex.Message)
+        Finally
+            If thisMetaFile IsNot Nothing Then
+                thisMetaFile.Dispose()
+            End If
         End Try
     End Sub
 
@@ -1879,7 +1887,7 @@ Partial Public Class Main
     Private Sub PrintStreams()
         Dim printDocument As PrintDocument
         Try
-            If (resultStreams_ Is Nothing Or resultStreams_.Count = 0) Then
+            If (resultStreams_ Is Nothing OrElse resultStreams_.Count = 0) Then
                 WriteToLog(objectName_, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString, "Empty stream during print")
             Else
 
