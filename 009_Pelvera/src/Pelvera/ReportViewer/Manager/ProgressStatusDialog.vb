@@ -48,8 +48,10 @@ Class ProgressStatusDialog
         ' dialog cannot repaint until that call returns.
         Me.Refresh()
         Try
-            ' Name matching ignores case. If no name matches, or a call throws, Close is never
+            ' Name matching ignores case. If no name matches, Close is never
             ' reached and the dialog stays open. ControlBox is False, so the user cannot close it.
+            ' The Use* calls log their own errors, so the catch below is reached when a log write
+            ' throws; it closes the dialog before its own log call.
             If String.Compare(callingMethodName, "CreateReportUsingRecordSet", True) = 0 Then
                 g_reportManager.UseRecordSet(sourceRecordSet)
                 Me.Close()
@@ -70,6 +72,7 @@ Class ProgressStatusDialog
                 Me.Close()
             End If
         Catch ex As Exception
+            Me.Close()
             g_reportManager.WriteToLog(m_errorString, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString, ex.Message)
         End Try
     End Sub
