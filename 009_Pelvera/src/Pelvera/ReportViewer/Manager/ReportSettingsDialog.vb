@@ -109,10 +109,9 @@ Partial Friend Class ReportSettingsDialog
                 ' lists with SelectedIndex, which is -1 after the items are replaced.
                 grpColumnSettings.Enabled = False
                 grpSorting.Enabled = False
-                ' When the new selection covers every column, edits held in the old final list are
-                ' copied into the initial list first. The rebuild below clears the final list, so
-                ' this step must come before it.
-                If SelectedColumnNamesCount = lstCacheTableInitialProperties.Count Then
+                ' Edits held in the old final list are copied into the initial list first. The
+                ' rebuild below clears the final list, so this step must come before it.
+                If lstCacheTableFinalProperties.Count >= 1 Then
                     UpdateInitialPropertiesFromFinalProperties()
                 End If
 
