@@ -48,7 +48,9 @@ Namespace ReportDefinition
                     blnHasAllData = False
                 End If
 
-                If lstChartCategoryProperties.Count > 0 Then
+                ' The category is checked only when the data value passed, so a chart without a
+                ' data value stays invalid whatever its category.
+                If blnHasAllData AndAlso lstChartCategoryProperties.Count > 0 Then
                     ' As with the data value above, a Nothing category group name is treated like
                     ' "" here, and only the first category entry of the list is inspected.
                     If lstChartCategoryProperties(0).CategoryGroupInternalExpressionName <> "" Then
