@@ -1058,10 +1058,10 @@ eeClose:
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "CheckSQLExistence")
 
-            NTFSManagerCommon.CloseSQLConnection(sqlconObj, False)
-
         Finally
 
+            ' The master connection is closed on every path.
+            NTFSManagerCommon.CloseSQLConnection(sqlconObj, False)
             sqlconObj = Nothing
             sqlCMD = Nothing
 
