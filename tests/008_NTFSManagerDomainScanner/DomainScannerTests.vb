@@ -54,6 +54,24 @@ Namespace DomainScannerTests
             End Using
         End Sub
 
+        ' Expanding a domain whose computers are already listed, from the stored list or from Active
+        ' Directory, leaves the domain and its first computer as they are.
+        <Fact>
+        Public Sub ExpandingALoadedDomainAgainKeepsItsComputers()
+            Dim utilities As Type = GetType(ScanProfile).Assembly.GetType("ShareSelection.ScanUtilities")
+            Using tree As New TreeView
+                For Each expand As Action(Of TreeNode) In {
+                        Sub(domain) utilities.GetMethod("LoadComputersToTree").Invoke(Nothing, {"Hosts.lst", domain, Nothing, tree, "", "SCPRCOMP"}),
+                        Sub(domain) utilities.GetMethod("LoadComputersToTreeForAD").Invoke(Nothing, {domain, tree, "", "SCPRCOMP"})}
+                    Dim corp As TreeNode = tree.Nodes.Add("corp", "CORP", "aunchecked", "aunchecked")
+                    corp.Nodes.Add("corp\pc1", "PC1", "aunchecked", "aunchecked")
+                    expand(corp)
+                    Assert.Equal({"aunchecked", "PC1"}, {corp.ImageKey, corp.FirstNode.Text})
+                    corp.Remove()
+                Next
+            End Using
+        End Sub
+
         ' Add from network: only the domains ticked in the browse tree join the domain profile.
         <Fact>
         Public Sub BrowsedDomainsAreOnlyTheTickedOnes()
