@@ -43,6 +43,25 @@ Public Class ReportViewerTests
         Assert.Equal(2, items.OfType(Of Rdl.TextboxType)().Count())
     End Sub
 
+    ' A chart with a category group but no data value (its field names no column) fails the settings check: the
+    ' body holds the warning textbox instead of a chart.
+    <Fact>
+    Public Sub ChartWithACategoryButNoDataValueShowsTheInvalidSettingsMessage()
+        Dim dir = Path.Combine(Path.GetTempPath(), "rvmtest")
+        Directory.CreateDirectory(dir)
+        Dim m As New Main("Test Product", "1.0", "TP", dir, Path.Combine(dir, "err.log"), False, "", 0, False, False, False, True)
+        m.SetChartGeneralProperties("C1", "Rights", "Column")
+        m.AddChartValueAxisProperties("C1", "Size")
+        m.AddChartCategoryAxisProperties("C1", "G1", "Account")
+        m.SetActiveChart("C1")
+        Assert.True(m.CreateReportUsingDataTable(Table()))
+        Dim stream = DirectCast(GetType(Main).GetField("reportStream_", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(m), MemoryStream)
+        Dim report = DirectCast(New XmlSerializer(GetType(Rdl.Report)).Deserialize(stream), Rdl.Report)
+        Dim items = report.Items.OfType(Of Rdl.BodyType)().Single().Items.OfType(Of Rdl.ReportItemsType)().Single().Items
+        Assert.Empty(items.OfType(Of Rdl.ChartType)())
+        Assert.Equal("TextboxForUserMessage", items.OfType(Of Rdl.TextboxType)().Single().Name)
+    End Sub
+
     Private Shared Function ExportText(ByVal m As Main, ByVal format As String) As String
         Dim dir = Path.Combine(Path.GetTempPath(), "rvmtest", Guid.NewGuid().ToString("N"))
         Assert.True(m.Export(dir, "rights", format))
