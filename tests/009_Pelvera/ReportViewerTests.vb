@@ -12,10 +12,10 @@ Public Class ReportViewerTests
         Return dt
     End Function
 
-    Private Shared Function NewManager(Optional ByVal isEval As Boolean = False, Optional ByVal evalRows As Integer = 0) As Main
+    Private Shared Function NewManager(Optional ByVal isEval As Boolean = False, Optional ByVal evalRows As Integer = 0, Optional ByVal isChartEnabled As Boolean = False) As Main
         Dim dir = Path.Combine(Path.GetTempPath(), "rvmtest")
         Directory.CreateDirectory(dir)
-        Dim m As New Main("Test Product", "1.0", "TP", dir, Path.Combine(dir, "err.log"), isEval, "", evalRows, False, False, False)
+        Dim m As New Main("Test Product", "1.0", "TP", dir, Path.Combine(dir, "err.log"), isEval, "", evalRows, False, False, False, isChartEnabled)
         m.AddReportHeader("Report Name", "Rights")
         Return m
     End Function
@@ -24,7 +24,7 @@ Public Class ReportViewerTests
     Public Sub DefinitionForATableIsRdl2005WithOneColumnPerField()
         Dim m = NewManager()
         Assert.True(m.CreateReportUsingDataTable(Table()))
-        Dim stream = DirectCast(GetType(Main).GetField("reportStream_", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(m), MemoryStream)
+        Dim stream = DirectCast(GetType(Main).GetField("reportStream_", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m), MemoryStream)
         Dim xml = Text.Encoding.UTF8.GetString(stream.ToArray())
         Assert.Contains("xmlns=""http://schemas.microsoft.com/sqlserver/reporting/2005/01/reportdefinition""", xml)
 
@@ -47,19 +47,33 @@ Public Class ReportViewerTests
     ' body holds the warning textbox instead of a chart.
     <Fact>
     Public Sub ChartWithACategoryButNoDataValueShowsTheInvalidSettingsMessage()
-        Dim dir = Path.Combine(Path.GetTempPath(), "rvmtest")
-        Directory.CreateDirectory(dir)
-        Dim m As New Main("Test Product", "1.0", "TP", dir, Path.Combine(dir, "err.log"), False, "", 0, False, False, False, True)
+        Dim m = NewManager(isChartEnabled:=True)
         m.SetChartGeneralProperties("C1", "Rights", "Column")
         m.AddChartValueAxisProperties("C1", "Size")
         m.AddChartCategoryAxisProperties("C1", "G1", "Account")
         m.SetActiveChart("C1")
         Assert.True(m.CreateReportUsingDataTable(Table()))
-        Dim stream = DirectCast(GetType(Main).GetField("reportStream_", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(m), MemoryStream)
+        Dim stream = DirectCast(GetType(Main).GetField("reportStream_", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m), MemoryStream)
         Dim report = DirectCast(New XmlSerializer(GetType(Rdl.Report)).Deserialize(stream), Rdl.Report)
         Dim items = report.Items.OfType(Of Rdl.BodyType)().Single().Items.OfType(Of Rdl.ReportItemsType)().Single().Items
         Assert.Empty(items.OfType(Of Rdl.ChartType)())
-        Assert.Equal("TextboxForUserMessage", items.OfType(Of Rdl.TextboxType)().Single().Name)
+        Assert.Contains(items.OfType(Of Rdl.TextboxType)(), Function(t) t.Name = "TextboxForUserMessage")
+    End Sub
+
+    ' A chart's category entries each become a grouping, also one whose group and label are different
+    ' columns and that follows another entry.
+    <Fact>
+    Public Sub EveryChartCategoryEntryBecomesAGrouping()
+        Dim m = NewManager(isChartEnabled:=True)
+        m.SetChartGeneralProperties("Chart1", "Rights", "Column")
+        m.AddChartValueAxisProperties("Chart1", "Rights", "Rights")
+        m.AddChartCategoryAxisProperties("Chart1", "ByAccount", "Account")
+        m.AddChartCategoryAxisProperties("Chart1", "ByFolder", "Folder", "Rights")
+        Assert.True(m.CreateReportUsingDataTable(Table()))
+        Dim stream = DirectCast(GetType(Main).GetField("reportStream_", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m), MemoryStream)
+        Dim groupings = XDocument.Parse(Text.Encoding.UTF8.GetString(stream.ToArray())).Descendants().
+            Where(Function(e) e.Name.LocalName = "Grouping" AndAlso e.Ancestors().Any(Function(a) a.Name.LocalName = "CategoryGroupings"))
+        Assert.Equal({"ByAccount", "ByFolder"}, groupings.Select(Function(g) CStr(g.Attribute("Name"))).ToArray())
     End Sub
 
     Private Shared Function ExportText(ByVal m As Main, ByVal format As String) As String
