@@ -968,11 +968,13 @@ Public Class frmComparison
     Public Function MakeTimeStampedSubfolder(ByVal inputpath As String) As String
         Dim outpath As String = String.Empty
         Dim Timestamped As String = String.Empty
+        ' The clock is read once, so every part of the name is from the same moment.
+        Dim dtNow As Date = Now
         Try
             ' Parts are not zero-padded and the time has one-second resolution. Hour 9, minute 5,
             ' second 7 give "9.5.7".
-            Timestamped = CStr(Now.Year) & CStr("-") & CStr(Now.Month) & CStr("-") & CStr(Now.Day) & Space(1) & CStr(Now.Hour) & CStr(".") _
-            & CStr(Now.Minute) & CStr(".") & CStr(Now.Second)
+            Timestamped = CStr(dtNow.Year) & CStr("-") & CStr(dtNow.Month) & CStr("-") & CStr(dtNow.Day) & Space(1) & CStr(dtNow.Hour) & CStr(".") _
+            & CStr(dtNow.Minute) & CStr(".") & CStr(dtNow.Second)
             outpath = inputpath & "\" & Timestamped
             ' CreateDirectory does nothing if the folder already exists, so calls within the same
             ' second share one folder. If creation fails, the path is still returned.
