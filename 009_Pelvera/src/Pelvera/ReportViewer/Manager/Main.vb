@@ -598,6 +598,9 @@ Partial Public Class Main
             Catch ioEx As IO.IOException
                 _isSuccess = False
                 WriteToLog(objectName_, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString, ioEx.Message)
+                If _instRdlGenerator.IsExportViaExportDialog = True Then
+                    MessageBox.Show("Failed to export the report.", _instRdlGenerator.ComponentName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End If
                 Return False
             End Try
             ' Example: directory "Reports", name "Sales" and format "pdf" give
@@ -700,6 +703,9 @@ Partial Public Class Main
         Catch ex As Exception
             _isSuccess = False
             WriteToLog(objectName_, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString, ex.Message)
+            If _instRdlGenerator.IsExportViaExportDialog = True Then
+                MessageBox.Show("Failed to export the report.", _instRdlGenerator.ComponentName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
         End Try
 
         Return _isSuccess
