@@ -171,4 +171,40 @@ Public Class ReportViewerTests
         End Using
     End Sub
 
+    ' Report Settings: a width set while a column subset is shown is kept when a smaller subset is chosen.
+    <Fact>
+    Public Sub ColumnWidthSetUnderASubsetIsKeptByTheNextSubset()
+        Dim m As Main = Nothing
+        Using form = ViewerForm(m)
+            Using dialog = DirectCast(Activator.CreateInstance(GetType(Main).Assembly.GetType("Pelvera.ReportViewer.Manager.ReportSettingsDialog"), m), Form)
+                dialog.Show()
+                Dim tabs = DirectCast(dialog.Controls.Find("tbsReportSettings", True)(0), TabControl)
+                tabs.SelectedTab = tabs.TabPages("tabTable")
+                Dim columns = DirectCast(dialog.Controls.Find("cmbColumnNames", True)(0), ComboBox)
+                Dim width = dialog.Controls.Find("txtColumnWidth", True)(0)
+                Dim pick = Sub(names As String())
+                               Using chooser As New System.Windows.Forms.Timer With {.Interval = 100}
+                                   AddHandler chooser.Tick, Sub()
+                                                                Dim list = Application.OpenForms.OfType(Of Form)().Where(Function(f) f.Modal).SelectMany(Function(f) f.Controls.OfType(Of CheckedListBox)()).FirstOrDefault()
+                                                                If list Is Nothing Then Return
+                                                                chooser.Stop()
+                                                                For i = 0 To list.Items.Count - 1
+                                                                    list.SetItemChecked(i, names.Contains(CStr(list.Items(i))))
+                                                                Next
+                                                                list.FindForm().AcceptButton.PerformClick()
+                                                            End Sub
+                                   chooser.Start()
+                                   DirectCast(dialog.Controls.Find("btnSelectColumns", True)(0), Button).PerformClick()
+                               End Using
+                           End Sub
+                pick({"Account", "Folder"})
+                columns.SelectedIndex = 0
+                width.Text = "3"
+                pick({"Account"})
+                columns.SelectedIndex = 0
+                Assert.Equal("3", width.Text)
+            End Using
+        End Using
+    End Sub
+
 End Class
