@@ -172,7 +172,7 @@ Partial Module DomainTreeHelpers
                 Else
                     Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(strdomainName))
                     AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-                If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
+                    If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
                         ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                         ANodeDomain.ImageKey = "domainerror"
                         ANodeDomain.FirstNode.ImageKey = "computererror"
@@ -181,7 +181,7 @@ Partial Module DomainTreeHelpers
                 End If
             Else
                 AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-            If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
+                If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
                     ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                     ANodeDomain.ImageKey = "domainerror"
                     ANodeDomain.FirstNode.ImageKey = "computererror"

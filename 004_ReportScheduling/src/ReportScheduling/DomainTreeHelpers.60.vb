@@ -146,7 +146,7 @@ Partial Module DomainTreeHelpers
                     AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
                     ' The error marking is applied again after the fill. It relies on the domain node
                     ' still having a first child.
-                If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
+                    If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
                         ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                         ANodeDomain.ImageKey = "domainerror"
                         ANodeDomain.FirstNode.ImageKey = "computererror"
@@ -156,7 +156,7 @@ Partial Module DomainTreeHelpers
 
             Else
                 AddNodesForEnterprise(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-            If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
+                If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
                     ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                     ANodeDomain.ImageKey = "domainerror"
                     ANodeDomain.FirstNode.ImageKey = "computererror"
