@@ -33,12 +33,10 @@ Partial Public Class BuiltinReports
         Dim userPermissionReportDictionary As New Dictionary(Of String, String)
 
         Try
-            ' Start: 4.0.1.4: Bug id: 6506
             localServerName = GetServerNameFromUNCPath(Directory)
             ' This is set before anything is stored, because every later translation and row uses
             ' AssignedServerName.
             AssignedServerName = localServerName
-            ' End: 4.0.1.4: Bug id: 6506
             directorySecurity = System.IO.Directory.GetAccessControl(Directory)
             ' Both inherited and explicit rules are requested with identities as
             ' SecurityIdentifier, so each IdentityReference.Value is a SID string and the cast in
