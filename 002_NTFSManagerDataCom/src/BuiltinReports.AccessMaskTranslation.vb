@@ -520,8 +520,7 @@ Partial Public Class BuiltinReports
             ' "List Folder / Read Data#Read Attributes#Read Extended Attributes#Read
             ' Permissions#"; Synchronize has no label, so it adds nothing.
             If String.IsNullOrEmpty(rType.ToString()) Then
-                Dim oRights As System.Security.AccessControl.FileSystemRights = MapGenericRightsToFileSystemRights(mask)
-                rType.Append(TranslateAccessMask(oRights))
+                rType.Append(TranslateAccessMask(MapGenericRightsToFileSystemRights(mask)))
             End If
             strRet = rType.ToString()
 
@@ -552,7 +551,6 @@ Partial Public Class BuiltinReports
         Dim sbAccessMaskVal As StringBuilder = New StringBuilder
         Dim sep As String = "#"
         'Full Control
-        Dim strAccMaskVal As String
         Try
             If (mask And System.Security.AccessControl.FileSystemRights.FullControl) = System.Security.AccessControl.FileSystemRights.FullControl Then
                 sbAccessMaskVal.Append("Full Control").Append(sep)
@@ -628,8 +626,7 @@ Partial Public Class BuiltinReports
             mGlob.WriteToLog(Err.Number, Err.Description, "Built-in Reports", "TranslateAccessmask")
         End Try
         ' This runs after the Try block, so a partial list survives a logged exception.
-        strAccMaskVal = sbAccessMaskVal.ToString()
-        Return strAccMaskVal
+        Return sbAccessMaskVal.ToString()
     End Function
 
     ''' <summary>
