@@ -396,7 +396,7 @@ Partial Public Class BuiltinReports
         Dim assignedTo As String = String.Empty
         Dim ExplicitPermission As String = String.Empty
         Dim mAccount As String = String.Empty
-        Dim OAL As New List(Of String)
+        Dim inheritedFromNames As New List(Of String)
         Dim inheritedList As New List(Of String)
         Dim sb As New StringBuilder
         Try
@@ -411,7 +411,7 @@ Partial Public Class BuiltinReports
                             ' group that matches adds one "Inherited from" line and passes its
                             ' entries to AddPermissionToList together with the user's dictionary.
                             If CheckNestedGroupMembership(UserId, groupId, mAccount) = True Then
-                                OAL.Add(mAccount)
+                                inheritedFromNames.Add(mAccount)
                                 AddPermissionToList(groupId, UserId, groupAllowDenyList, userAllowDenyList)
                             End If
                         Next groupId
@@ -421,7 +421,7 @@ Partial Public Class BuiltinReports
                             ' Authenticated Users is skipped for guest accounts. Everyone is
                             ' applied to every user but is never named in the inherited-from text.
                             If IsGuestAccount(UserId) = False AndAlso wellKnownSid = "S-1-5-11" Then
-                                OAL.Add("Authenticated Users")
+                                inheritedFromNames.Add("Authenticated Users")
                                 'ACE for well known sid authenticated user exist. We need to calculate for that too.
                                 AddPermissionToList(wellKnownSid, UserId, wellKnownSidAllowDenyList, userAllowDenyList)
                             End If
@@ -433,7 +433,7 @@ Partial Public Class BuiltinReports
                     Else
                         For Each wellKnownSid As String In explicitWellKnownSidList.Keys
                             If IsGuestAccount(UserId) = False AndAlso wellKnownSid = "S-1-5-11" Then
-                                OAL.Add("Authenticated Users")
+                                inheritedFromNames.Add("Authenticated Users")
                                 AddPermissionToList(wellKnownSid, UserId, wellKnownSidAllowDenyList, userAllowDenyList)
                             End If
                             If wellKnownSid = "S-1-1-0" Then
@@ -442,8 +442,8 @@ Partial Public Class BuiltinReports
                         Next wellKnownSid
                     End If
 
-                    ' Write the OAL value after calculating the values
-                    For Each grpMem As String In OAL
+                    ' Write the inheritedFromNames value after calculating the values
+                    For Each grpMem As String In inheritedFromNames
                         ' Each group adds the line "Inherited from: <name>" and the text ends with
                         ' "Explicitly assigned". For a member of groups A and B the result is
                         ' "Inherited from: A", "Inherited from: B" and then "Explicitly assigned",
@@ -461,7 +461,7 @@ Partial Public Class BuiltinReports
                     StoreEffectivePermissionForUser2(userAllowDenyList, UserId, ServerName, Domain, Directory, sb.ToString())
                     ' Both are reset for each user. Without this, the group names of earlier users
                     ' would show up in the text of later ones.
-                    OAL.Clear()
+                    inheritedFromNames.Clear()
                     sb.Length = 0
                 Next UserId
             End If

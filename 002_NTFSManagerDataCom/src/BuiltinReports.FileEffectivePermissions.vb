@@ -23,7 +23,7 @@ Partial Public Class BuiltinReports
         Dim strTempUsers As New Dictionary(Of String, String)
         Dim strTempGroups As New Dictionary(Of String, String)
         Dim strTempWellknownSid As New Dictionary(Of String, String)
-        Dim SeOj As New Dictionary(Of String, String)
+        Dim resolvedSids As New Dictionary(Of String, String)
         Try
             ' Each SID is translated against the server taken from the UNC path, and that server
             ' name is also kept in AssignedServerName.
@@ -352,10 +352,10 @@ Partial Public Class BuiltinReports
 
                         Select Case Translateacnt
                             Case "User"
-                                ' SeOj collects every requested SID that resolved, whether or not
-                                ' it appears on the ACL.
-                                If Not SeOj.ContainsKey(actSID) Then
-                                    SeOj.Add(actSID, actSID)
+                                ' resolvedSids collects every requested SID that resolved, whether
+                                ' or not it appears on the ACL.
+                                If Not resolvedSids.ContainsKey(actSID) Then
+                                    resolvedSids.Add(actSID, actSID)
                                 End If
 
                                 ' An account with no entry on this file is added with "NEXP" and
@@ -371,8 +371,8 @@ Partial Public Class BuiltinReports
                                 End If
 
                             Case "Group", "Alias"
-                                If Not SeOj.ContainsKey(actSID) Then
-                                    SeOj.Add(actSID, actSID)
+                                If Not resolvedSids.ContainsKey(actSID) Then
+                                    resolvedSids.Add(actSID, actSID)
                                 End If
 
                                 If Not strTempGroups.ContainsKey(actSID) Then
@@ -382,8 +382,8 @@ Partial Public Class BuiltinReports
                                 End If
 
                             Case "Well Known Sid"
-                                If Not SeOj.ContainsKey(actSID) Then
-                                    SeOj.Add(actSID, actSID)
+                                If Not resolvedSids.ContainsKey(actSID) Then
+                                    resolvedSids.Add(actSID, actSID)
                                 End If
 
                                 If Not strTempWellknownSid.ContainsKey(actSID) Then
@@ -399,9 +399,9 @@ Partial Public Class BuiltinReports
                     End If
 
                 Next
-                ' Unlike the other path, this call also receives SeOj. The dictionaries still hold
-                ' every ACL trustee as well as the added accounts.
-                GetUsersSpecificEffectivePermissionFromDictionary(strTempUsers, strUserPermissions, strTempGroups, strGroupPermissions, strTempWellknownSid, strWellKnownSidPermissions, resource, intAceCount, strCurrResource, SeOj)
+                ' Unlike the other path, this call also receives resolvedSids. The dictionaries
+                ' still hold every ACL trustee as well as the added accounts.
+                GetUsersSpecificEffectivePermissionFromDictionary(strTempUsers, strUserPermissions, strTempGroups, strGroupPermissions, strTempWellknownSid, strWellKnownSidPermissions, resource, intAceCount, strCurrResource, resolvedSids)
 
             End If
         Catch ex As Exception

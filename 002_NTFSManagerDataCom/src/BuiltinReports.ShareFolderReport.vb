@@ -317,7 +317,7 @@ Partial Public Class BuiltinReports
         Dim itemobjPath As String
         Dim connectionstatus As Object
         Dim retconstatus As Object
-        Dim Dontassigpwddomain As Boolean = False
+        Dim isSameDomain As Boolean = False
         Dim objConMGROptions As Object = Nothing
         Dim conMgrConMgrConObj As AppConstants.AppDefinitions.ConnectionStatus
         Dim ConmgrRetStatus As Boolean = False
@@ -336,7 +336,7 @@ Partial Public Class BuiltinReports
             ' comparison must run before AssignedDomainName is overwritten below.
             If Not String.IsNullOrEmpty(AssignedDomainName) Then
                 If String.Equals(lDomainName, AssignedDomainName, StringComparison.InvariantCultureIgnoreCase) Then
-                    Dontassigpwddomain = True
+                    isSameDomain = True
                 End If
             End If
 
@@ -349,7 +349,7 @@ Partial Public Class BuiltinReports
             If IncludeMembership Then
                 If Not String.IsNullOrEmpty(lDomainName) Then
                     'for password validation
-                    If Not Dontassigpwddomain Then
+                    If Not isSameDomain Then
 
                         Dim declarationARKStandardReports = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
                         declarationARKStandardReports.WndHandle = 0

@@ -10,7 +10,7 @@ Partial Public Class BuiltinReports
     Public Function GetAccountSid(ByVal username As String, ByVal systemname As String) As String
         Dim cbSid As Integer
         Dim cchReferencedDomainName As Integer
-        Dim snu As Integer
+        Dim sidUse As Integer
         Dim Sid As IntPtr
         Dim strSID As IntPtr
         Dim sid_string As String
@@ -22,11 +22,11 @@ Partial Public Class BuiltinReports
         Try
             ' First call passes no buffer, only to learn the required SID size and domain name
             ' length in cbSid and cchReferencedDomainName.
-            success = LookupAccountName(systemname, username, IntPtr.Zero, cbSid, Nothing, cchReferencedDomainName, snu)
+            success = LookupAccountName(systemname, username, IntPtr.Zero, cbSid, Nothing, cchReferencedDomainName, sidUse)
             ' Sized from the first call, so the second call can fill the SID.
             Sid = Marshal.AllocHGlobal(cbSid)
             sidSB.EnsureCapacity(cchReferencedDomainName)
-            success = LookupAccountName(systemname, username, Sid, cbSid, sidSB, cchReferencedDomainName, snu)
+            success = LookupAccountName(systemname, username, Sid, cbSid, sidSB, cchReferencedDomainName, sidUse)
             If success Then
                 If ConvertSidToStringSid(Sid, strSID) Then
                     sid_string = Marshal.PtrToStringAuto(strSID)
@@ -43,10 +43,10 @@ Partial Public Class BuiltinReports
                 If SidString = "" Then
                     If AppConstants.DataAccessHelpers.CheckSessionStatus(systemname, IsInteractive) Then
                         If AppConstants.DataAccessHelpers.IsRegistryAccessAllowed(systemname, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") Then
-                            success = LookupAccountName(systemname, username, IntPtr.Zero, cbSid, Nothing, cchReferencedDomainName, snu)
+                            success = LookupAccountName(systemname, username, IntPtr.Zero, cbSid, Nothing, cchReferencedDomainName, sidUse)
                             Sid = Marshal.AllocHGlobal(cbSid)
                             sidSB.EnsureCapacity(cchReferencedDomainName)
-                            success = LookupAccountName(systemname, username, Sid, cbSid, sidSB, cchReferencedDomainName, snu)
+                            success = LookupAccountName(systemname, username, Sid, cbSid, sidSB, cchReferencedDomainName, sidUse)
                             If success Then
                                 If ConvertSidToStringSid(Sid, strSID) Then
                                     sid_string = Marshal.PtrToStringAuto(strSID)
@@ -83,7 +83,7 @@ Partial Public Class BuiltinReports
         Dim NonInheritanceAllowedPermission As String = String.Empty
         Dim NonInheritanceNotAllowedPermission As String = String.Empty
         Dim ReadPermission As String = String.Empty
-        Dim Whozname As String
+        Dim strAccountName As String
         Dim objsid As System.Security.Principal.SecurityIdentifier
         Dim objtype As String
         Try
@@ -115,11 +115,11 @@ Partial Public Class BuiltinReports
             AdditionalInfo = AdditionalInfo & ReadPermission
             AdditionalInfo = RemoveRepeatedPermissionsFromString(AdditionalInfo)
             objsid = New System.Security.Principal.SecurityIdentifier(UserSid)
-            Whozname = String.Empty
+            strAccountName = String.Empty
             objtype = String.Empty
-            TranslateAccountSid(objsid, Me.AssignedServerName, Whozname, objtype)
+            TranslateAccountSid(objsid, Me.AssignedServerName, strAccountName, objtype)
             If objtype = "User" Then
-                If IsMemberOfAdminstrator(Whozname) Then
+                If IsMemberOfAdminstrator(strAccountName) Then
                     ' Users in Administrators are reported with Read Permissions and Change
                     ' Permissions added. The dedupe that follows collapses them if they were
                     ' already granted.
@@ -134,17 +134,17 @@ Partial Public Class BuiltinReports
             ' An account with no rights still gets one row with a blank permission, so it appears
             ' in the report.
             If IsEmptyList(PermissionChar) Then
-                StoreFolderSecurity(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, Whozname, "", _
+                StoreFolderSecurity(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, strAccountName, "", _
                     "", "", InheritedFrom)
             End If
             ' Full control is stored as a single row instead of one row per listed right.
             If HasFullControl(PermissionChar) Then
-                StoreFolderSecurity(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, Whozname, "Full control", _
+                StoreFolderSecurity(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, strAccountName, "Full control", _
                                            "", "", InheritedFrom)
             Else
                 For i As Integer = 0 To PermissionChar.Length - 1
                     If Not PermissionChar(i) = "" Then
-                        StoreFolderSecurity(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, Whozname, PermissionChar(i), "", _
+                        StoreFolderSecurity(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, strAccountName, PermissionChar(i), "", _
                                        "", InheritedFrom)
                     End If
                 Next
@@ -168,7 +168,7 @@ Partial Public Class BuiltinReports
         Dim NonInheritanceAllowedPermission As String = String.Empty
         Dim NonInheritanceNotAllowedPermission As String = String.Empty
         Dim ReadPermission As String = String.Empty
-        Dim Whozname As String
+        Dim strAccountName As String
         Dim objsid As System.Security.Principal.SecurityIdentifier
         Dim objtype As String
 
@@ -199,29 +199,29 @@ Partial Public Class BuiltinReports
                     ReadPermission = ReadPermission & NotAllowedPermission
                     ReadPermission = RemoveRepeatedPermissionsFromString(ReadPermission)
                     objsid = New System.Security.Principal.SecurityIdentifier(key)
-                    Whozname = String.Empty
+                    strAccountName = String.Empty
                     objtype = String.Empty
-                    TranslateAccountSid(objsid, Me.AssignedServerName, Whozname, objtype)
+                    TranslateAccountSid(objsid, Me.AssignedServerName, strAccountName, objtype)
                     If objtype = "User" Then
-                        If IsMemberOfAdminstrator(Whozname) Then
+                        If IsMemberOfAdminstrator(strAccountName) Then
                             ReadPermission = ReadPermission & "Read Permissions#Change Permissions#"
                         End If
                     End If
                     ReadPermission = RemoveRepeatedPermissionsFromString(ReadPermission)
                     PermissionChar = Split(ReadPermission, "#")
                     If IsEmptyList(PermissionChar) Then
-                        StoreFolderSecurity(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, Whozname, "", _
+                        StoreFolderSecurity(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, strAccountName, "", _
                             "", "", "Explicitly assigned group")
                     End If
                     If HasFullControl(PermissionChar) Then
-                        StoreFolderSecurity(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, Whozname, "Full control", _
+                        StoreFolderSecurity(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, strAccountName, "Full control", _
                                                    "", "", "Explicitly assigned group")
                     Else
 
 
                         For i As Integer = 0 To PermissionChar.Length - 1
                             If Not PermissionChar(i) = String.Empty Then
-                                StoreFolderSecurity(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, Whozname, PermissionChar(i), "", _
+                                StoreFolderSecurity(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, strAccountName, PermissionChar(i), "", _
                                                "", "Explicitly assigned group")
                             End If
                         Next
@@ -354,7 +354,7 @@ Partial Public Class BuiltinReports
         Dim NonInheritanceAllowedPermission As String = String.Empty
         Dim NonInheritanceNotAllowedPermission As String = String.Empty
         Dim ReadPermission As String = String.Empty
-        Dim Whozname As String
+        Dim strAccountName As String
         Dim objsid As System.Security.Principal.SecurityIdentifier
         Dim objtype As String
 
@@ -381,11 +381,11 @@ Partial Public Class BuiltinReports
             AdditionalInfo = AdditionalInfo & ReadPermission
             AdditionalInfo = RemoveRepeatedPermissionsFromString(AdditionalInfo)
             objsid = New System.Security.Principal.SecurityIdentifier(UserSid)
-            Whozname = String.Empty
+            strAccountName = String.Empty
             objtype = String.Empty
-            TranslateAccountSid(objsid, Me.AssignedServerName, Whozname, objtype)
+            TranslateAccountSid(objsid, Me.AssignedServerName, strAccountName, objtype)
             If objtype = "User" Then
-                If IsMemberOfAdminstrator(Whozname) Then
+                If IsMemberOfAdminstrator(strAccountName) Then
                     AdditionalInfo = AdditionalInfo & "Read Permissions#Change Permissions#"
                 End If
             End If
@@ -394,16 +394,16 @@ Partial Public Class BuiltinReports
             AdditionalInfo = RemoveRepeatedPermissionsFromString(AdditionalInfo)
             PermissionChar = Split(AdditionalInfo, "#")
             If IsEmptyList(PermissionChar) Then
-                StoreFileSecurity2(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, Whozname, "", _
+                StoreFileSecurity2(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, strAccountName, "", _
                     "", "", InheritedFrom)
             End If
             If HasFullControl(PermissionChar) Then
-                StoreFileSecurity2(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, Whozname, "Full control", _
+                StoreFileSecurity2(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, strAccountName, "Full control", _
                                            "", "", InheritedFrom)
             Else
                 For i As Integer = 0 To PermissionChar.Length - 1
                     If Not PermissionChar(i) = "" Then
-                        StoreFileSecurity2(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, Whozname, PermissionChar(i), "", _
+                        StoreFileSecurity2(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, strAccountName, PermissionChar(i), "", _
                                     "", InheritedFrom)
                     End If
                 Next
@@ -426,7 +426,7 @@ Partial Public Class BuiltinReports
         Dim NonInheritanceAllowedPermission As String = String.Empty
         Dim NonInheritanceNotAllowedPermission As String = String.Empty
         Dim ReadPermission As String = String.Empty
-        Dim Whozname As String
+        Dim strAccountName As String
         Dim objsid As System.Security.Principal.SecurityIdentifier
         Try
             ' Every key in Users is stored here, with no ParentUsersSid filter and no
@@ -451,22 +451,22 @@ Partial Public Class BuiltinReports
                 ReadPermission = ReadPermission & NotAllowedPermission
                 ReadPermission = RemoveRepeatedPermissionsFromString(ReadPermission)
                 objsid = New System.Security.Principal.SecurityIdentifier(key)
-                Whozname = String.Empty
-                TranslateAccountSidWithoutType(objsid.Value, Me.AssignedServerName, Whozname)
+                strAccountName = String.Empty
+                TranslateAccountSidWithoutType(objsid.Value, Me.AssignedServerName, strAccountName)
                 PermissionChar = Split(ReadPermission, "#")
                 If IsEmptyList(PermissionChar) Then
-                    StoreFileSecurity2(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, Whozname, "", _
+                    StoreFileSecurity2(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, strAccountName, "", _
                         "", "", "Explicitly assigned group")
                 End If
                 If HasFullControl(PermissionChar) Then
-                    StoreFileSecurity2(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, Whozname, "Full control", _
+                    StoreFileSecurity2(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, strAccountName, "Full control", _
                                                "", "", "Explicitly assigned group")
                 Else
 
 
                     For i As Integer = 0 To PermissionChar.Length - 1
                         If Not PermissionChar(i) = "" Then
-                            StoreFileSecurity2(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, Whozname, PermissionChar(i), "", _
+                            StoreFileSecurity2(Me._secondTableName, Me.AssignedServerName, Folderpath, ButtonName, siteName, strAccountName, PermissionChar(i), "", _
                                            "", "Explicitly assigned group")
                         End If
                     Next
