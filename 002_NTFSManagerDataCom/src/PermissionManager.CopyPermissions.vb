@@ -63,7 +63,7 @@ Partial Public Class PermissionManager
                         ApplyPermissions.Add(index)
                         Dim length As Integer = rightsstr.Length
                         For i As Integer = 1 To length - 1
-                            ApplyPermissions.Add(CStr(rightsstr(i)))
+                            ApplyPermissions.Add(rightsstr(i))
                         Next
                         CollectPermissionsforCopy()
                         ' File rules always use no inheritance or propagation flags, since a file
@@ -182,7 +182,7 @@ Partial Public Class PermissionManager
                         ApplyPermissions.Add(index)
                         Dim length As Integer = rightsstr.Length
                         For i As Integer = 1 To length - 1
-                            ApplyPermissions.Add(CStr(rightsstr(i)))
+                            ApplyPermissions.Add(rightsstr(i))
                         Next
                         CollectPermissionsforCopy()
                         Dim oAccessRule As New FileSystemAccessRule _
