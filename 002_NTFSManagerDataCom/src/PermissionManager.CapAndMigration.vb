@@ -209,7 +209,6 @@ Partial Public Class PermissionManager
     ''' </summary>
     Public Function RunScript(ByVal foldername As String, ByVal policyname As String) As String
         Dim scriptText As String = String.Empty
-        Dim returnString As String = String.Empty
         Dim provisionPages As StringBuilder = New StringBuilder()
         Dim extrahead As String = String.Empty
         Dim rspace As Runspace = Nothing
@@ -290,8 +289,7 @@ Partial Public Class PermissionManager
         End Try
 
 
-        returnString = provisionPages.ToString()
-        Return returnString
+        Return provisionPages.ToString()
 
     End Function
 
@@ -301,7 +299,6 @@ Partial Public Class PermissionManager
     ''' </summary>
     Public Function RunScriptToRevokeCAP(ByVal foldername As String) As String
         Dim scriptText As String = String.Empty
-        Dim returnString As String = String.Empty
         Dim provisionPages As StringBuilder = New StringBuilder()
         Dim extrahead As String = String.Empty
         Dim rspace As Runspace = Nothing
@@ -351,8 +348,7 @@ Partial Public Class PermissionManager
         Finally
             If rspace IsNot Nothing Then rspace.Close()
         End Try
-        returnString = provisionPages.ToString()
-        Return returnString
+        Return provisionPages.ToString()
     End Function
 
 #End Region

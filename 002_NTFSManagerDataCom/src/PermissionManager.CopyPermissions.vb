@@ -59,8 +59,7 @@ Partial Public Class PermissionManager
                         ' CollectPermissionsforCopy. For example, "Read, Write" becomes " Read"
                         ' and " Write". "Read,Write" would give " Read" and "Write", and Write
                         ' would not be matched.
-                        Dim index As String = " " & rightsstr(0)
-                        ApplyPermissions.Add(index)
+                        ApplyPermissions.Add(" " & rightsstr(0))
                         Dim length As Integer = rightsstr.Length
                         For i As Integer = 1 To length - 1
                             ApplyPermissions.Add(rightsstr(i))
@@ -178,8 +177,7 @@ Partial Public Class PermissionManager
                         Dim rightsstr As String()
                         ApplyPermissions.Clear()
                         rightsstr = permission.Split(","c)
-                        Dim index As String = " " & rightsstr(0)
-                        ApplyPermissions.Add(index)
+                        ApplyPermissions.Add(" " & rightsstr(0))
                         Dim length As Integer = rightsstr.Length
                         For i As Integer = 1 To length - 1
                             ApplyPermissions.Add(rightsstr(i))

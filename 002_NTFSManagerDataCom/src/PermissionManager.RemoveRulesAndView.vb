@@ -202,8 +202,7 @@ Partial Public Class PermissionManager
             Dim filesys As New IO.DirectoryInfo(Folderpath)
             Dim fList As IO.FileInfo() = filesys.GetFiles()
             For Each fi As IO.FileInfo In fList
-                Dim FilePath As String = fi.FullName
-                CollectFileAccounts(FilePath, IncludeDescendants)
+                CollectFileAccounts(fi.FullName, IncludeDescendants)
             Next
         Catch ex As Exception
             IsErrorFreeStatus = False

@@ -718,7 +718,6 @@ Partial Public Class PermissionManager
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function GetSidValue(ByVal username As String, ByVal path As String) As String
-        Dim GetAccountsidstring As String
         Dim AccountSID As String = String.Empty
         Dim foundSid As String = String.Empty
 
@@ -763,9 +762,7 @@ Partial Public Class PermissionManager
         End Try
 
 
-        GetAccountsidstring = AccountSID
-
-        GetSidValue = GetAccountsidstring
+        GetSidValue = AccountSID
     End Function
 
     ''' <summary>
