@@ -49,7 +49,7 @@ Partial Public Class PermissionManager
     ''' </summary>
     Private Sub RemoveBasicAllowRightsForDirectory(ByVal strSharedFolder As String)
         Dim ObjFSRIntegerAllow As FileSystemRights = CType(0, FileSystemRights)
-        Dim intIssueAllow As Integer
+        Dim selectedPosition As Integer
         Dim objFSAccessAllowRule As FileSystemAccessRule
         Try
             _directoryInfo = New DirectoryInfo(strSharedFolder)
@@ -71,11 +71,11 @@ Partial Public Class PermissionManager
             _accountSid = SelectedAccountSid.ToString()
             ' Chk Index Pos
 
-            For intIssueAllow = 0 To lstSelectedIndex.Count - 1
+            For selectedPosition = 0 To lstSelectedIndex.Count - 1
                 ' AccessType 0 marks allow entries here, matching AccessControlType.Allow below.
                 ' The deny helpers use 1.
-                If shareEnum.Shares(lstSelectedIndex.Item(intIssueAllow)).AccessType = 0 Then
-                    ObjFSRIntegerAllow = shareEnum.Shares(lstSelectedIndex.Item(intIssueAllow)).Permissions
+                If shareEnum.Shares(lstSelectedIndex.Item(selectedPosition)).AccessType = 0 Then
+                    ObjFSRIntegerAllow = shareEnum.Shares(lstSelectedIndex.Item(selectedPosition)).Permissions
                     If (ObjFSRIntegerAllow And FileSystemRights.FullControl = FileSystemRights.FullControl Or ObjFSRIntegerAllow And FileSystemRights.ReadAndExecute = FileSystemRights.ReadAndExecute Or ObjFSRIntegerAllow And FileSystemRights.Write = FileSystemRights.Write Or ObjFSRIntegerAllow And FileSystemRights.Delete = FileSystemRights.Delete Or ObjFSRIntegerAllow And 0) Then
                         ' ContainerInherit Or ObjectInherit equals &H3, the same flag value the
                         ' Persist helpers test for. The rule must carry the same flags as the
@@ -109,7 +109,7 @@ Partial Public Class PermissionManager
     ''' </summary>
     Private Sub RemoveBasicAllowRightsForFile(ByVal strSharedFolder As String)
         Dim ObjFSRIntegerAllow As FileSystemRights = CType(0, FileSystemRights)
-        Dim intIssueAllow As Integer
+        Dim selectedPosition As Integer
         Dim objFSAccessAllowRule As FileSystemAccessRule
         Try
             _fileInfo = New FileInfo(strSharedFolder)
@@ -123,9 +123,9 @@ Partial Public Class PermissionManager
 
             SetStausTextnew(strSharedFolder, SelectedAccountname, "Updating allow permissions for the selected account...", "")
             _accountSid = SelectedAccountSid.ToString()
-            For intIssueAllow = 0 To lstSelectedIndex.Count - 1
-                If shareEnum.Shares(lstSelectedIndex.Item(intIssueAllow)).AccessType = 0 Then
-                    ObjFSRIntegerAllow = shareEnum.Shares(lstSelectedIndex.Item(intIssueAllow)).Permissions
+            For selectedPosition = 0 To lstSelectedIndex.Count - 1
+                If shareEnum.Shares(lstSelectedIndex.Item(selectedPosition)).AccessType = 0 Then
+                    ObjFSRIntegerAllow = shareEnum.Shares(lstSelectedIndex.Item(selectedPosition)).Permissions
                     If (ObjFSRIntegerAllow And FileSystemRights.FullControl = FileSystemRights.FullControl Or ObjFSRIntegerAllow And FileSystemRights.ReadAndExecute = FileSystemRights.ReadAndExecute Or ObjFSRIntegerAllow And FileSystemRights.Write = FileSystemRights.Write Or ObjFSRIntegerAllow And FileSystemRights.Delete = FileSystemRights.Delete Or ObjFSRIntegerAllow And 0) Then
                         ' A file rule has no container or object inheritance, so None is the only
                         ' flag value that matches entries stored on a file.
@@ -154,7 +154,7 @@ Partial Public Class PermissionManager
     ''' </summary>
     Private Sub RemoveBasicDenyRightsForDirectory(ByVal strSharedFolder As String)
         Dim ObjFSRIntegerDeny As FileSystemRights = CType(0, FileSystemRights)
-        Dim intIssueDeny As Integer
+        Dim selectedPosition As Integer
         Dim objFSAccessDenyRule As FileSystemAccessRule
         Try
             _directoryInfo = New DirectoryInfo(strSharedFolder)
@@ -170,10 +170,10 @@ Partial Public Class PermissionManager
 
             _accountSid = SelectedAccountSid.ToString()
             ' Chk Index Pos
-            For intIssueDeny = 0 To lstSelectedIndex.Count - 1
+            For selectedPosition = 0 To lstSelectedIndex.Count - 1
                 ' AccessType 1 marks deny entries, matching AccessControlType.Deny below.
-                If shareEnum.Shares(lstSelectedIndex.Item(intIssueDeny)).AccessType = 1 Then
-                    ObjFSRIntegerDeny = shareEnum.Shares(lstSelectedIndex.Item(intIssueDeny)).Permissions
+                If shareEnum.Shares(lstSelectedIndex.Item(selectedPosition)).AccessType = 1 Then
+                    ObjFSRIntegerDeny = shareEnum.Shares(lstSelectedIndex.Item(selectedPosition)).Permissions
                     If (ObjFSRIntegerDeny And FileSystemRights.FullControl = FileSystemRights.FullControl Or ObjFSRIntegerDeny And FileSystemRights.ReadAndExecute = FileSystemRights.ReadAndExecute Or ObjFSRIntegerDeny And FileSystemRights.Write = FileSystemRights.Write Or ObjFSRIntegerDeny And FileSystemRights.Delete = FileSystemRights.Delete Or ObjFSRIntegerDeny And 0) Then
                         ' Uses the same &H3 inheritance and no-propagation flags as the allow
                         ' removal, so only rules stored with those flags are matched.
@@ -201,7 +201,7 @@ Partial Public Class PermissionManager
     ''' </summary>
     Private Sub RemoveBasicDenyRightsForFile(ByVal strSharedFolder As String)
         Dim ObjFSRIntegerDeny As FileSystemRights = CType(0, FileSystemRights)
-        Dim intIssueDeny As Integer
+        Dim selectedPosition As Integer
         Dim objFSAccessDenyRule As FileSystemAccessRule
         Try
             _fileInfo = New FileInfo(strSharedFolder)
@@ -215,9 +215,9 @@ Partial Public Class PermissionManager
 
             SetStausTextnew(strSharedFolder, SelectedAccountname, "Updating deny permissions for the selected account...", "")
             _accountSid = SelectedAccountSid.ToString()
-            For intIssueDeny = 0 To lstSelectedIndex.Count - 1
-                If shareEnum.Shares(lstSelectedIndex.Item(intIssueDeny)).AccessType = 1 Then
-                    ObjFSRIntegerDeny = shareEnum.Shares(lstSelectedIndex.Item(intIssueDeny)).Permissions
+            For selectedPosition = 0 To lstSelectedIndex.Count - 1
+                If shareEnum.Shares(lstSelectedIndex.Item(selectedPosition)).AccessType = 1 Then
+                    ObjFSRIntegerDeny = shareEnum.Shares(lstSelectedIndex.Item(selectedPosition)).Permissions
                     If (ObjFSRIntegerDeny And FileSystemRights.FullControl = FileSystemRights.FullControl Or ObjFSRIntegerDeny And FileSystemRights.ReadAndExecute = FileSystemRights.ReadAndExecute Or ObjFSRIntegerDeny And FileSystemRights.Write = FileSystemRights.Write Or ObjFSRIntegerDeny And FileSystemRights.Delete = FileSystemRights.Delete Or ObjFSRIntegerDeny And 0) Then
                         objFSAccessDenyRule = New FileSystemAccessRule(New SecurityIdentifier(_accountSid), ObjFSRIntegerDeny, InheritanceFlags.None, PropagationFlags.None, AccessControlType.Deny)
                         _fileSecurity.RemoveAccessRule(objFSAccessDenyRule)
@@ -354,7 +354,7 @@ Partial Public Class PermissionManager
     ''' </summary>
     Private Sub PersistSpecialAllowForDirectory(ByVal strSharedFolder As String)
 
-        Dim intIssueAllow As Integer = 0
+        Dim shareIndex As Integer = 0
         Dim idx As Integer
         Dim objFSAccessAllowRule, objFSAccessAllowRule1 As FileSystemAccessRule
         Try
@@ -362,11 +362,11 @@ Partial Public Class PermissionManager
             ' lstSelectedIndex holds indexes into shareEnum.Shares. One bad index or failing write
             ' ends the whole loop, because the Catch is outside it.
             For idx = 0 To lstSelectedIndex.Count - 1
-                intIssueAllow = lstSelectedIndex.Item(idx)
+                shareIndex = lstSelectedIndex.Item(idx)
                 ' Inherited entries are skipped: they come from a parent and cannot be written on
                 ' this path.
-                If shareEnum.Shares(intIssueAllow).AccessType = 0 And shareEnum.Shares(intIssueAllow).Isinherited = False Then
-                    If shareEnum.Shares(intIssueAllow).inheritanceflag <> &H3 Or shareEnum.Shares(intIssueAllow).Propagationflag <> &H0 Then
+                If shareEnum.Shares(shareIndex).AccessType = 0 And shareEnum.Shares(shareIndex).Isinherited = False Then
+                    If shareEnum.Shares(shareIndex).inheritanceflag <> &H3 Or shareEnum.Shares(shareIndex).Propagationflag <> &H0 Then
                         ' The descriptor is read again for every entry, so each add starts from
                         ' the rules currently on disk, including those written by earlier
                         ' iterations.
@@ -383,14 +383,14 @@ Partial Public Class PermissionManager
 
                         ' An entry whose rights mask equals one of these three raw values is never
                         ' re-added.
-                        If shareEnum.Shares(intIssueAllow).Permissions <> CType(&H10000000, FileSystemRights) And _
-                         shareEnum.Shares(intIssueAllow).Permissions <> CType(&HE0010000, FileSystemRights) And _
-                         shareEnum.Shares(intIssueAllow).Permissions <> CType(&HA0000000, FileSystemRights) Then
+                        If shareEnum.Shares(shareIndex).Permissions <> CType(&H10000000, FileSystemRights) And _
+                         shareEnum.Shares(shareIndex).Permissions <> CType(&HE0010000, FileSystemRights) And _
+                         shareEnum.Shares(shareIndex).Permissions <> CType(&HA0000000, FileSystemRights) Then
 
 
                             ' The rule keeps the entry's own inheritance and propagation flags, so
                             ' it goes back exactly as it was stored.
-                            objFSAccessAllowRule = New FileSystemAccessRule(New SecurityIdentifier(_accountSid), shareEnum.Shares(intIssueAllow).Permissions, shareEnum.Shares(intIssueAllow).inheritanceflag, shareEnum.Shares(intIssueAllow).Propagationflag, AccessControlType.Allow)
+                            objFSAccessAllowRule = New FileSystemAccessRule(New SecurityIdentifier(_accountSid), shareEnum.Shares(shareIndex).Permissions, shareEnum.Shares(shareIndex).inheritanceflag, shareEnum.Shares(shareIndex).Propagationflag, AccessControlType.Allow)
                             ' AddAccessRule merges with an existing allow rule for the same
                             ' account and flags rather than adding a second entry.
                             _directorySecurity.AddAccessRule(objFSAccessAllowRule)
@@ -404,10 +404,10 @@ Partial Public Class PermissionManager
                     Else
                         ' The same three raw masks are excluded in this branch as in the one
                         ' above.
-                        If shareEnum.Shares(intIssueAllow).Permissions <> CType(&H10000000, FileSystemRights) And _
-                        shareEnum.Shares(intIssueAllow).Permissions <> CType(&HE0010000, FileSystemRights) And _
-                        shareEnum.Shares(intIssueAllow).Permissions <> CType(&HA0000000, FileSystemRights) Then
-                            If Not (shareEnum.Shares(intIssueAllow).Permissions And FileSystemRights.FullControl = FileSystemRights.FullControl Or shareEnum.Shares(intIssueAllow).Permissions And FileSystemRights.ReadAndExecute = FileSystemRights.ReadAndExecute Or shareEnum.Shares(intIssueAllow).Permissions And FileSystemRights.Write = FileSystemRights.Write Or shareEnum.Shares(intIssueAllow).Permissions And FileSystemRights.Delete = FileSystemRights.Delete Or shareEnum.Shares(intIssueAllow).Permissions And 0 = 0) Then
+                        If shareEnum.Shares(shareIndex).Permissions <> CType(&H10000000, FileSystemRights) And _
+                        shareEnum.Shares(shareIndex).Permissions <> CType(&HE0010000, FileSystemRights) And _
+                        shareEnum.Shares(shareIndex).Permissions <> CType(&HA0000000, FileSystemRights) Then
+                            If Not (shareEnum.Shares(shareIndex).Permissions And FileSystemRights.FullControl = FileSystemRights.FullControl Or shareEnum.Shares(shareIndex).Permissions And FileSystemRights.ReadAndExecute = FileSystemRights.ReadAndExecute Or shareEnum.Shares(shareIndex).Permissions And FileSystemRights.Write = FileSystemRights.Write Or shareEnum.Shares(shareIndex).Permissions And FileSystemRights.Delete = FileSystemRights.Delete Or shareEnum.Shares(shareIndex).Permissions And 0 = 0) Then
                                 ' The descriptor is read again here for the same reason as above:
                                 ' each add must start from the current rules on disk.
                                 _directoryInfo = New DirectoryInfo(strSharedFolder)
@@ -422,7 +422,7 @@ Partial Public Class PermissionManager
                                 _accountSid = SelectedAccountSid.ToString()
                                 ' Uses the entry's stored flags, which in this branch are &H3 and
                                 ' &H0.
-                                objFSAccessAllowRule1 = New FileSystemAccessRule(New SecurityIdentifier(_accountSid), shareEnum.Shares(intIssueAllow).Permissions, shareEnum.Shares(intIssueAllow).inheritanceflag, shareEnum.Shares(intIssueAllow).Propagationflag, AccessControlType.Allow)
+                                objFSAccessAllowRule1 = New FileSystemAccessRule(New SecurityIdentifier(_accountSid), shareEnum.Shares(shareIndex).Permissions, shareEnum.Shares(shareIndex).inheritanceflag, shareEnum.Shares(shareIndex).Propagationflag, AccessControlType.Allow)
                                 _directorySecurity.AddAccessRule(objFSAccessAllowRule1)
                                 _directoryInfo.SetAccessControl(_directorySecurity)
                                 If IslocalDrive = False Then
@@ -445,18 +445,18 @@ Partial Public Class PermissionManager
     ''' &amp;H0 and the same three excluded masks, and adds rules with AccessControlType.Deny.
     ''' </summary>
     Private Sub PersistSpecialDenyForDirectory(ByVal strSharedFolder As String)
-        Dim intIssueDeny As Integer = 0
+        Dim shareIndex As Integer = 0
         Dim idx As Integer
         Dim objFSAccessDenyRule, objFSAccessDenyRule1 As FileSystemAccessRule
         Try
             For idx = 0 To lstSelectedIndex.Count - 1
-                intIssueDeny = lstSelectedIndex.Item(idx)
+                shareIndex = lstSelectedIndex.Item(idx)
                 ' Only non-inherited deny entries (AccessType 1) are re-added.
-                If shareEnum.Shares(intIssueDeny).AccessType = 1 And shareEnum.Shares(intIssueDeny).Isinherited = False Then
-                    If shareEnum.Shares(intIssueDeny).inheritanceflag <> &H3 Or shareEnum.Shares(intIssueDeny).Propagationflag <> &H0 Then
-                        If shareEnum.Shares(intIssueDeny).Permissions <> CType(&H10000000, FileSystemRights) And _
-                        shareEnum.Shares(intIssueDeny).Permissions <> CType(&HE0010000, FileSystemRights) And _
-                        shareEnum.Shares(intIssueDeny).Permissions <> CType(&HA0000000, FileSystemRights) Then
+                If shareEnum.Shares(shareIndex).AccessType = 1 And shareEnum.Shares(shareIndex).Isinherited = False Then
+                    If shareEnum.Shares(shareIndex).inheritanceflag <> &H3 Or shareEnum.Shares(shareIndex).Propagationflag <> &H0 Then
+                        If shareEnum.Shares(shareIndex).Permissions <> CType(&H10000000, FileSystemRights) And _
+                        shareEnum.Shares(shareIndex).Permissions <> CType(&HE0010000, FileSystemRights) And _
+                        shareEnum.Shares(shareIndex).Permissions <> CType(&HA0000000, FileSystemRights) Then
                             ' The current rules are read for each entry, so earlier adds in this
                             ' loop are kept.
                             _directoryInfo = New DirectoryInfo(strSharedFolder)
@@ -469,7 +469,7 @@ Partial Public Class PermissionManager
                             End If
 
                             _accountSid = SelectedAccountSid.ToString()
-                            objFSAccessDenyRule = New FileSystemAccessRule(New SecurityIdentifier(_accountSid), shareEnum.Shares(intIssueDeny).Permissions, shareEnum.Shares(intIssueDeny).inheritanceflag, shareEnum.Shares(intIssueDeny).Propagationflag, AccessControlType.Deny)
+                            objFSAccessDenyRule = New FileSystemAccessRule(New SecurityIdentifier(_accountSid), shareEnum.Shares(shareIndex).Permissions, shareEnum.Shares(shareIndex).inheritanceflag, shareEnum.Shares(shareIndex).Propagationflag, AccessControlType.Deny)
                             ' AddAccessRule merges with an existing deny rule for the same account
                             ' and flags.
                             _directorySecurity.AddAccessRule(objFSAccessDenyRule)
@@ -479,7 +479,7 @@ Partial Public Class PermissionManager
                             End If
                         End If
                     Else
-                        If Not (shareEnum.Shares(intIssueDeny).Permissions And FileSystemRights.FullControl = FileSystemRights.FullControl Or shareEnum.Shares(intIssueDeny).Permissions And FileSystemRights.ReadAndExecute = FileSystemRights.ReadAndExecute Or shareEnum.Shares(intIssueDeny).Permissions And FileSystemRights.Write = FileSystemRights.Write Or shareEnum.Shares(intIssueDeny).Permissions And FileSystemRights.Delete = FileSystemRights.Delete Or shareEnum.Shares(intIssueDeny).Permissions And 0 = 0) Then
+                        If Not (shareEnum.Shares(shareIndex).Permissions And FileSystemRights.FullControl = FileSystemRights.FullControl Or shareEnum.Shares(shareIndex).Permissions And FileSystemRights.ReadAndExecute = FileSystemRights.ReadAndExecute Or shareEnum.Shares(shareIndex).Permissions And FileSystemRights.Write = FileSystemRights.Write Or shareEnum.Shares(shareIndex).Permissions And FileSystemRights.Delete = FileSystemRights.Delete Or shareEnum.Shares(shareIndex).Permissions And 0 = 0) Then
                             ' The descriptor is read before the mask test in this branch. An entry
                             ' that is then excluded causes a read but no write.
                             _directoryInfo = New DirectoryInfo(strSharedFolder)
@@ -494,10 +494,10 @@ Partial Public Class PermissionManager
                             _accountSid = SelectedAccountSid.ToString()
 
                             ' The same three raw masks are skipped here as elsewhere.
-                            If shareEnum.Shares(intIssueDeny).Permissions <> CType(&H10000000, FileSystemRights) And _
-                            shareEnum.Shares(intIssueDeny).Permissions <> CType(&HE0010000, FileSystemRights) And _
-                            shareEnum.Shares(intIssueDeny).Permissions <> CType(&HA0000000, FileSystemRights) Then
-                                objFSAccessDenyRule1 = New FileSystemAccessRule(New SecurityIdentifier(_accountSid), shareEnum.Shares(intIssueDeny).Permissions, shareEnum.Shares(intIssueDeny).inheritanceflag, shareEnum.Shares(intIssueDeny).Propagationflag, AccessControlType.Deny)
+                            If shareEnum.Shares(shareIndex).Permissions <> CType(&H10000000, FileSystemRights) And _
+                            shareEnum.Shares(shareIndex).Permissions <> CType(&HE0010000, FileSystemRights) And _
+                            shareEnum.Shares(shareIndex).Permissions <> CType(&HA0000000, FileSystemRights) Then
+                                objFSAccessDenyRule1 = New FileSystemAccessRule(New SecurityIdentifier(_accountSid), shareEnum.Shares(shareIndex).Permissions, shareEnum.Shares(shareIndex).inheritanceflag, shareEnum.Shares(shareIndex).Propagationflag, AccessControlType.Deny)
                                 _directorySecurity.AddAccessRule(objFSAccessDenyRule1)
                                 _directoryInfo.SetAccessControl(_directorySecurity)
                                 If IslocalDrive = False Then
@@ -520,19 +520,19 @@ Partial Public Class PermissionManager
     ''' inheritance flags here, and each entry is written with its stored flags.
     ''' </summary>
     Private Sub PersistSpecialAllowForFile(ByVal strSharedFolder As String)
-        Dim intIssueAllow As Integer = 0
+        Dim shareIndex As Integer = 0
         Dim idx As Integer
         Dim objFSAccessAllowRule As FileSystemAccessRule
 
         Try
             For idx = 0 To lstSelectedIndex.Count - 1
-                intIssueAllow = lstSelectedIndex.Item(idx)
-                If shareEnum.Shares(intIssueAllow).AccessType = 0 And shareEnum.Shares(intIssueAllow).Isinherited = False Then
-                    If shareEnum.Shares(intIssueAllow).Permissions <> CType(&H10000000, FileSystemRights) And _
-                        shareEnum.Shares(intIssueAllow).Permissions <> CType(&HE0010000, FileSystemRights) And _
-                        shareEnum.Shares(intIssueAllow).Permissions <> CType(&HA0000000, FileSystemRights) Then
+                shareIndex = lstSelectedIndex.Item(idx)
+                If shareEnum.Shares(shareIndex).AccessType = 0 And shareEnum.Shares(shareIndex).Isinherited = False Then
+                    If shareEnum.Shares(shareIndex).Permissions <> CType(&H10000000, FileSystemRights) And _
+                        shareEnum.Shares(shareIndex).Permissions <> CType(&HE0010000, FileSystemRights) And _
+                        shareEnum.Shares(shareIndex).Permissions <> CType(&HA0000000, FileSystemRights) Then
 
-                        If Not (shareEnum.Shares(intIssueAllow).Permissions And FileSystemRights.FullControl = FileSystemRights.FullControl Or shareEnum.Shares(intIssueAllow).Permissions And FileSystemRights.ReadAndExecute = FileSystemRights.ReadAndExecute Or shareEnum.Shares(intIssueAllow).Permissions And FileSystemRights.Write = FileSystemRights.Write Or shareEnum.Shares(intIssueAllow).Permissions And FileSystemRights.Delete = FileSystemRights.Delete Or shareEnum.Shares(intIssueAllow).Permissions And 0 = 0) Then
+                        If Not (shareEnum.Shares(shareIndex).Permissions And FileSystemRights.FullControl = FileSystemRights.FullControl Or shareEnum.Shares(shareIndex).Permissions And FileSystemRights.ReadAndExecute = FileSystemRights.ReadAndExecute Or shareEnum.Shares(shareIndex).Permissions And FileSystemRights.Write = FileSystemRights.Write Or shareEnum.Shares(shareIndex).Permissions And FileSystemRights.Delete = FileSystemRights.Delete Or shareEnum.Shares(shareIndex).Permissions And 0 = 0) Then
                             ' The file rules are read again for each entry, so earlier adds in
                             ' this loop are kept.
                             _fileInfo = New FileInfo(strSharedFolder)
@@ -545,7 +545,7 @@ Partial Public Class PermissionManager
                             End If
 
                             _accountSid = SelectedAccountSid.ToString()
-                            objFSAccessAllowRule = New FileSystemAccessRule(New SecurityIdentifier(_accountSid), shareEnum.Shares(intIssueAllow).Permissions, shareEnum.Shares(intIssueAllow).inheritanceflag, shareEnum.Shares(intIssueAllow).Propagationflag, AccessControlType.Allow)
+                            objFSAccessAllowRule = New FileSystemAccessRule(New SecurityIdentifier(_accountSid), shareEnum.Shares(shareIndex).Permissions, shareEnum.Shares(shareIndex).inheritanceflag, shareEnum.Shares(shareIndex).Propagationflag, AccessControlType.Allow)
                             _fileSecurity.AddAccessRule(objFSAccessAllowRule)
                             ' Each add is persisted immediately. A failure on a later entry leaves
                             ' the earlier adds in place.

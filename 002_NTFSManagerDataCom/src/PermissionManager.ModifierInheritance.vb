@@ -501,7 +501,7 @@ Partial Public Class PermissionManager
     Private Function IsDescendentExist(ByVal sharepath As String) As Boolean
         Try
 
-            Dim dummyIsdescendentExist As Boolean = False
+            Dim descendentExists As Boolean = False
 
             For indxRef As Integer = 0 To Me.ShareDescentdetails.Descendentdetails.Length - 1
                 ' A False match does not stop the loop, so a later True entry for the same path
@@ -509,16 +509,16 @@ Partial Public Class PermissionManager
                 If String.Equals(sharepath, Me.ShareDescentdetails.Descendentdetails(indxRef).path) Then
 
                     If Me.ShareDescentdetails.Descendentdetails(indxRef).iscontaindescendents = True Then
-                        dummyIsdescendentExist = True
+                        descendentExists = True
                         Exit For
                     Else
-                        dummyIsdescendentExist = False
+                        descendentExists = False
                     End If
 
                 End If
             Next indxRef
 
-            Return dummyIsdescendentExist
+            Return descendentExists
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "IsdescendentExist")
