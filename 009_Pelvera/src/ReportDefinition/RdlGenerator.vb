@@ -253,7 +253,7 @@ Namespace ReportDefinition
         Private Function CreateReportBodyReportItems() As Pelvera.ReportViewer.Manager.Rdl.ReportItemsType
             Dim objReportBodyReportItems As New Pelvera.ReportViewer.Manager.Rdl.ReportItemsType
 
-            Dim objReportBodyReportItemsTable As a.z = New a.z(Me)
+            Dim objReportBodyReportItemsTable As Pelvera.ReportViewer.Manager.TableRdlGenerator = New Pelvera.ReportViewer.Manager.TableRdlGenerator(Me)
             Dim intIsColumnHeaderStringEmpty As Integer
             Dim flagHeaderFields As Integer
 

@@ -1,7 +1,7 @@
 ' The XML and CSV file sources of the report (Main.UseXmlFile / UseCsvFile): the file is read into a
 ' DataTable, which then goes the DataTable way (Main.UseDataTable). Written from the callers.
 
-Namespace a
+Namespace Pelvera.ReportViewer.Manager
 Partial Friend Class DataTableReader
 
     Friend Shared Function DesignRdlFromXMLFile(ByVal sourceXMLFilePath As String, ByVal objRvm As Main) As Boolean

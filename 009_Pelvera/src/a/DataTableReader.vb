@@ -1,7 +1,7 @@
 Imports Microsoft.Reporting.WinForms
 Imports Pelvera.ReportViewer.Manager
 
-Namespace a
+Namespace Pelvera.ReportViewer.Manager
 ''' <summary>
 ''' datatable to report viewer integration
 ''' </summary>

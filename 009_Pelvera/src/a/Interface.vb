@@ -1,13 +1,13 @@
 Imports Microsoft.Reporting.WinForms
 
-Namespace a
+Namespace Pelvera.ReportViewer.Manager
 
 ''' <summary>
 ''' Supplies the texts the report viewer shows on its toolbar, menus, prompts and parameter area.
 ''' Every text is "?" except ProgressText, so a question mark appears wherever one of the other
 ''' texts would be shown.
 ''' </summary>
-Friend Class [Interface]
+Friend Class ReportViewerMessages
     Implements IReportViewerMessages
 
     ''' <summary>

@@ -1,4 +1,4 @@
-Namespace a
+Namespace Pelvera.ReportViewer.Manager
     ''' <summary>
     ''' Builds the Table element of a report definition, one column per entry of
     ''' SetTablePropertiesStructureSt. Column i always reads the dataset field named Field{i}, so
@@ -6,7 +6,7 @@ Namespace a
     ''' a Try log errors through clsReportGenerator.ReportManager and return what was built so far
     ''' instead of throwing.
     ''' </summary>
-    Friend Class z
+    Friend Class TableRdlGenerator
 
         ' Get the table properties from array list which stores the dataset rows.
         Public TablePropertiesStructure As ReportStructures.TableProperties

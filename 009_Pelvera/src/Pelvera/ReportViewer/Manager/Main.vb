@@ -1339,7 +1339,7 @@ Partial Public Class Main
                 dataTable_ = srcDataTable.Copy()
                 dataTable_.TableName = "Properties"
 
-                a.DataTableReader.PrepareDtSettings(srcDataTable, Me)
+                DataTableReader.PrepareDtSettings(srcDataTable, Me)
                 ' This flag makes the next AddReportHeader call clear the previous report's
                 ' headers.
                 _instRdlGenerator.IsSingleInstanceMultipleReports = True
@@ -1361,7 +1361,7 @@ Partial Public Class Main
         UseXmlFile = False
         Try
 
-            a.DataTableReader.DesignRdlFromXMLFile(sourceXMLFilePath, Me)
+            DataTableReader.DesignRdlFromXMLFile(sourceXMLFilePath, Me)
             _instRdlGenerator.IsSingleInstanceMultipleReports = True
             Return True
 
@@ -1377,7 +1377,7 @@ Partial Public Class Main
 
         UseCsvFile = False
         Try
-            a.DataTableReader.DesignRdlFromCSVFile(sourceCSVFilePath, Me)
+            DataTableReader.DesignRdlFromCSVFile(sourceCSVFilePath, Me)
             _instRdlGenerator.IsSingleInstanceMultipleReports = True
             Return True
         Catch ex As Exception
@@ -1406,7 +1406,7 @@ Partial Public Class Main
                     sourceRecordSet = Nothing
                 End If
                 If Not dataTable_ Is Nothing Then
-                    a.DataTableReader.PrepareDtSettings(dataTable_, Me)
+                    DataTableReader.PrepareDtSettings(dataTable_, Me)
                     _instRdlGenerator.IsSingleInstanceMultipleReports = True
                 End If
                 Return True
