@@ -90,7 +90,7 @@ Namespace ADODB
             Return Convert.ToString(Value, CultureInfo.CurrentCulture)
         End Function
 
-        Private Function V() As IConvertible
+        Private Function ConvertibleValue() As IConvertible
             Dim o As Object = Value
             If TypeOf o Is IConvertible Then Return DirectCast(o, IConvertible)
             Throw New InvalidCastException()
@@ -100,52 +100,52 @@ Namespace ADODB
             Return Convert.GetTypeCode(Value)
         End Function
         Public Function ToBoolean(ByVal p As IFormatProvider) As Boolean Implements IConvertible.ToBoolean
-            Return V().ToBoolean(p)
+            Return ConvertibleValue().ToBoolean(p)
         End Function
         Public Function ToByte(ByVal p As IFormatProvider) As Byte Implements IConvertible.ToByte
-            Return V().ToByte(p)
+            Return ConvertibleValue().ToByte(p)
         End Function
         Public Function ToChar(ByVal p As IFormatProvider) As Char Implements IConvertible.ToChar
-            Return V().ToChar(p)
+            Return ConvertibleValue().ToChar(p)
         End Function
         Public Function ToDateTime(ByVal p As IFormatProvider) As Date Implements IConvertible.ToDateTime
-            Return V().ToDateTime(p)
+            Return ConvertibleValue().ToDateTime(p)
         End Function
         Public Function ToDecimal(ByVal p As IFormatProvider) As Decimal Implements IConvertible.ToDecimal
-            Return V().ToDecimal(p)
+            Return ConvertibleValue().ToDecimal(p)
         End Function
         Public Function ToDouble(ByVal p As IFormatProvider) As Double Implements IConvertible.ToDouble
-            Return V().ToDouble(p)
+            Return ConvertibleValue().ToDouble(p)
         End Function
         Public Function ToInt16(ByVal p As IFormatProvider) As Short Implements IConvertible.ToInt16
-            Return V().ToInt16(p)
+            Return ConvertibleValue().ToInt16(p)
         End Function
         Public Function ToInt32(ByVal p As IFormatProvider) As Integer Implements IConvertible.ToInt32
-            Return V().ToInt32(p)
+            Return ConvertibleValue().ToInt32(p)
         End Function
         Public Function ToInt64(ByVal p As IFormatProvider) As Long Implements IConvertible.ToInt64
-            Return V().ToInt64(p)
+            Return ConvertibleValue().ToInt64(p)
         End Function
         Public Function ToSByte(ByVal p As IFormatProvider) As SByte Implements IConvertible.ToSByte
-            Return V().ToSByte(p)
+            Return ConvertibleValue().ToSByte(p)
         End Function
         Public Function ToSingle(ByVal p As IFormatProvider) As Single Implements IConvertible.ToSingle
-            Return V().ToSingle(p)
+            Return ConvertibleValue().ToSingle(p)
         End Function
         Public Function ToString1(ByVal p As IFormatProvider) As String Implements IConvertible.ToString
-            Return V().ToString(p)
+            Return ConvertibleValue().ToString(p)
         End Function
         Public Function ToType(ByVal t As System.Type, ByVal p As IFormatProvider) As Object Implements IConvertible.ToType
-            Return V().ToType(t, p)
+            Return ConvertibleValue().ToType(t, p)
         End Function
         Public Function ToUInt16(ByVal p As IFormatProvider) As UShort Implements IConvertible.ToUInt16
-            Return V().ToUInt16(p)
+            Return ConvertibleValue().ToUInt16(p)
         End Function
         Public Function ToUInt32(ByVal p As IFormatProvider) As UInteger Implements IConvertible.ToUInt32
-            Return V().ToUInt32(p)
+            Return ConvertibleValue().ToUInt32(p)
         End Function
         Public Function ToUInt64(ByVal p As IFormatProvider) As ULong Implements IConvertible.ToUInt64
-            Return V().ToUInt64(p)
+            Return ConvertibleValue().ToUInt64(p)
         End Function
 
     End Class
