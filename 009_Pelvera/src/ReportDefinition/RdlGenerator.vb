@@ -1309,8 +1309,7 @@ Namespace ReportDefinition
         Public ReadOnly Property DatasetName() As String
             Get
                 ' Constant on every read.
-                Dim strDatasetName As String = "MyDataSet"
-                Return strDatasetName
+                Return "MyDataSet"
             End Get
         End Property
 
