@@ -691,21 +691,17 @@ Namespace Pelvera.ReportViewer.Manager
         ''' Returns the string surrounded by single quotes.
         ''' </summary>
         Function Quotes(ByVal data As Object) As String
-            Dim Scribe As String
             ' Each single quote inside the value is doubled, as in SQL string literals; for
             ' example, it's becomes 'it''s'. data must not be Nothing.
-            Scribe = "'" & Replace(data.ToString, "'", "''") & "'"
-            Quotes = Scribe
+            Quotes = "'" & Replace(data.ToString, "'", "''") & "'"
         End Function
 
         ''' <summary>
         ''' Returns the string surrounded by double quotes.
         ''' </summary>
         Function DblQuotes(ByVal data As Object) As String
-            Dim Scribe As String
             ' The value is placed between the quotes unchanged. data must not be Nothing.
-            Scribe = Chr(34) & data.ToString & Chr(34)
-            DblQuotes = Scribe
+            DblQuotes = Chr(34) & data.ToString & Chr(34)
         End Function
 
         ''' <summary>
