@@ -673,9 +673,9 @@ Namespace Pelvera.ReportViewer.Manager
             Dim lngGroupParamIndex As Integer
             Dim blnCanGrow As Boolean
             blnCanGrow = True
-            Dim slf As String
+            Dim strFieldValueExpression As String
             ' The plain field reference, used when repeated values are shown.
-            slf = "=Fields!Field" & intTextBoxIndex & ".Value"
+            strFieldValueExpression = "=Fields!Field" & intTextBoxIndex & ".Value"
             stTextBox.Name = "FieldValue" & intTextBoxIndex
             ' In VB, Nothing = "" is True, so the first pass takes the first branch and no leading
             ' "and" is written.
@@ -702,7 +702,7 @@ Namespace Pelvera.ReportViewer.Manager
                 End With
             Else
                 With stTextBox
-                    .Items = New Object() {slf, TableCellDetailsTableCellTextboxStyle(intTextBoxIndex, blnHideRepeatedValueColumn, blnMergeCell), blnCanGrow}
+                    .Items = New Object() {strFieldValueExpression, TableCellDetailsTableCellTextboxStyle(intTextBoxIndex, blnHideRepeatedValueColumn, blnMergeCell), blnCanGrow}
                     .ItemsElementName = New Pelvera.ReportViewer.Manager.Rdl.ItemsChoiceType14() {Pelvera.ReportViewer.Manager.Rdl.ItemsChoiceType14.Value, Pelvera.ReportViewer.Manager.Rdl.ItemsChoiceType14.Style, Pelvera.ReportViewer.Manager.Rdl.ItemsChoiceType14.CanGrow}
                 End With
             End If
