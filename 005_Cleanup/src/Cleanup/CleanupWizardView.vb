@@ -690,9 +690,9 @@ Partial Class CleanupWizardView
 
             ' Mode 1 builds a SQL login string and mode 0 uses integrated security. Any other mode
             ' leaves the string empty, so Open throws and the function returns False.
-            If NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = 1 Then
+            If NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = NTFSManagerCommon.mGlob.AuthenticationMode.SQLAuthentication Then
                 StrODBCString = "Data Source=" & NTFSManagerCommon.ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDatabaseName & ";User ID=" & NTFSManagerCommon.ADConnectionManager.SQLServerUserName & ";Password=" & NTFSManagerCommon.ADConnectionManager.SQLServerUserPassword
-            ElseIf NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = 0 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = NTFSManagerCommon.mGlob.AuthenticationMode.WindowsAuthentication Then
                 StrODBCString = "Data Source=" & NTFSManagerCommon.ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDatabaseName & ";Integrated Security=SSPI"
             End If
             objConnectionObject = New SqlClient.SqlConnection(StrODBCString)
@@ -807,13 +807,13 @@ Partial Class CleanupWizardView
             ' If no server name is configured, the function returns False without attempting a
             ' connection.
             If String.IsNullOrEmpty(NTFSManagerCommon.ADConnectionManager.SQLServerName) = False Then
-                If NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = 1 Then
+                If NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = NTFSManagerCommon.mGlob.AuthenticationMode.SQLAuthentication Then
                     ' MultipleActiveResultSets lets several readers stay open on this one
                     ' connection.
                     SQLCn = New SqlClient.SqlConnection("Data Source=" & NTFSManagerCommon.ADConnectionManager.SQLServerName & ";Initial catalog=" & databaseName & ";MultipleActiveResultSets= TRUE;uid=" & NTFSManagerCommon.ADConnectionManager.SQLServerUserName & ";pwd=" & NTFSManagerCommon.ADConnectionManager.SQLServerUserPassword)
                     SQLCn.Open()
                     retValue = True
-                ElseIf NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = 0 Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = NTFSManagerCommon.mGlob.AuthenticationMode.WindowsAuthentication Then
                     SQLCn = New SqlClient.SqlConnection("Data Source=" & NTFSManagerCommon.ADConnectionManager.SQLServerName & ";Initial catalog=" & databaseName & ";MultipleActiveResultSets= TRUE;Integrated Security=True")
                     SQLCn.Open()
                     retValue = True
