@@ -303,7 +303,7 @@ Namespace Contacts
 
                     If Directory.GetFiles(itemToZip).Length > 0 Then
                         For Each Ccurrent In Directory.GetFiles(itemToZip)
-                            Dim strSourceFilePath As String = CStr(Ccurrent)
+                            Dim strSourceFilePath As String = Ccurrent
 
                             strFileName = System.IO.Path.GetFileName(strSourceFilePath)
                             Call AddFileToZip(strFileName, strSourceFilePath, zip, strErrorLogFileName)
