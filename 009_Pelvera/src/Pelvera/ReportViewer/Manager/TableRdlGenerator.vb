@@ -491,7 +491,7 @@ Namespace Pelvera.ReportViewer.Manager
             CellTextboxIndex = CellTextboxIndex + 1
             stTextBox.Name = "FooterTextbox" & CellTextboxIndex
             With stTextBox
-                .Items = New Object() {" ", blnCanGrow, TableCellTextBoxStyle2()}
+                .Items = New Object() {" ", blnCanGrow, TableCellFooterTextBoxStyle()}
                 .ItemsElementName = New Pelvera.ReportViewer.Manager.Rdl.ItemsChoiceType14() {Pelvera.ReportViewer.Manager.Rdl.ItemsChoiceType14.Value, Pelvera.ReportViewer.Manager.Rdl.ItemsChoiceType14.CanGrow, Pelvera.ReportViewer.Manager.Rdl.ItemsChoiceType14.Style}
             End With
             Return stTextBox
@@ -502,7 +502,7 @@ Namespace Pelvera.ReportViewer.Manager
         ''' </summary>
         ''' <returns>RDL Object</returns>
         ''' <remarks></remarks>
-        Friend Function TableCellTextBoxStyle2() As Pelvera.ReportViewer.Manager.Rdl.StyleType
+        Friend Function TableCellFooterTextBoxStyle() As Pelvera.ReportViewer.Manager.Rdl.StyleType
             Dim stTextBoxStyle As New Pelvera.ReportViewer.Manager.Rdl.StyleType
             Dim strFontWeight As String
             Dim strFontSize As String
