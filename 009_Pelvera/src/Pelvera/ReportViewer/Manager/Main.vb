@@ -1943,7 +1943,7 @@ Partial Public Class Main
             If IsReplaceSpecialChars = True Then
                 For i = 0 To UBound(SpecialChars)
                     If strFileName.Contains(SpecialChars(i)) Then
-                        strFileName = strFileName.Replace(CStr(SpecialChars(i)), "_")
+                        strFileName = strFileName.Replace(SpecialChars(i), "_")
                     End If
                 Next
             End If
