@@ -1948,8 +1948,7 @@ Partial Public Class Main
                 Next
             End If
         Catch ex As Exception
-            Dim exp As Integer = Err.Number
-            WriteToLog(objectName_, "CheckOrReplaceSpecialCharacters()", exp.ToString, ex.Message & "-" & strFileName)
+            WriteToLog(objectName_, "CheckOrReplaceSpecialCharacters()", Err.Number.ToString, ex.Message & "-" & strFileName)
 
         End Try
 
