@@ -382,9 +382,7 @@ Public Class ActiveDirectory
 
                     If (SearchResultsCollection.Count > 0) Then
                         Results = SearchResultsCollection.Item(0)
-                        Dim DisplayName As String
-                        DisplayName = Results.Properties("cn")(0).ToString
-                        GetDisplayNameofEmailAddress = DisplayName
+                        GetDisplayNameofEmailAddress = Results.Properties("cn")(0).ToString
                         bIsSearchResultExists = True
                     End If
                 End If
