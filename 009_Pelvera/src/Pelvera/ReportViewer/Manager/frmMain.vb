@@ -1424,9 +1424,7 @@ Namespace Pelvera.ReportViewer.Manager
             ' not in the list, such as 120, returns 0, the 25% entry.
             SetComboBoxIndex = 0
             Try
-                Dim selectedItem As Integer = numberValue
-
-                Select Case selectedItem
+                Select Case numberValue
                     Case 25
                         'Set the Combobox value to 0
                         SetComboBoxIndex = 0
