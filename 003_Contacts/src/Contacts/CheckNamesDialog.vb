@@ -6,7 +6,7 @@ Friend Partial Class CheckNamesDialog
     Private freshName As String
     Private ISDeleteThisListValue As Boolean = False
     Private ResultCollection As SearchResultCollection
-    Private DisplayName_Renamed As String
+    Private ToAddressNameValue As String
     Private FreshFormFlagValue As Boolean
     Private FModuleName As String = "CheckNamesDialog"
 
@@ -20,7 +20,7 @@ Friend Partial Class CheckNamesDialog
 
     Public WriteOnly Property ToAddressName() As String
         Set(ByVal value As String)
-            DisplayName_Renamed = value
+            ToAddressNameValue = value
         End Set
     End Property
 
@@ -104,13 +104,13 @@ Friend Partial Class CheckNamesDialog
         Me.PropertiesButton.Enabled = False
         ' Load runs before the first Activated, so this replaces the "found more than one" text
         ' that Load sets.
-        Me.DescriptionLabel.Text = DirectoryServiceHelper.gProductLongName + " does not recognize " + Chr(34) + DisplayName_Renamed + Chr(34)
+        Me.DescriptionLabel.Text = DirectoryServiceHelper.gProductLongName + " does not recognize " + Chr(34) + ToAddressNameValue + Chr(34)
     End Sub
 
     Private Sub CheckNamesDialog_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         FreshFormFlagValue = False
         Me.UserTree.ImageList = Me.Icons
-        Me.DescriptionLabel.Text = DirectoryServiceHelper.gProductLongName + " found more than one " + Chr(34) + DisplayName_Renamed + Chr(34)
+        Me.DescriptionLabel.Text = DirectoryServiceHelper.gProductLongName + " found more than one " + Chr(34) + ToAddressNameValue + Chr(34)
     End Sub
 
 
