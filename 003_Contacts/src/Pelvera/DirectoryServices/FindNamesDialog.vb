@@ -11,7 +11,7 @@ Public Class FindNamesDialog
     Private rchCCRichText As RichTextBox
     Private rchBCCRichText As RichTextBox
     'Array to store the combo values
-    Private arr() As String = {"All Global Address List", "All Users", "All Groups", "All Contacts"}
+    Private searchScopeNames() As String = {"All Global Address List", "All Users", "All Groups", "All Contacts"}
 #End Region
 
 
@@ -21,7 +21,7 @@ Public Class FindNamesDialog
         ' shown.
         InitialiseFormToDefault()
         ' These entries must match the strings compared in FindButton_Click.
-        SearchScopeComboBox.Items.AddRange(arr)
+        SearchScopeComboBox.Items.AddRange(searchScopeNames)
         If SearchScopeComboBox.Items.Count > 0 Then
             SearchScopeComboBox.SelectedIndex = 0
         End If
