@@ -15,7 +15,7 @@ Class ProgressStatusDialog
 
 #End Region
 
-    Private Declare Function LockWindowUpdate Lib "user32" (ByVal p0 As Integer) As Long
+    Private Declare Function LockWindowUpdate Lib "user32" (ByVal hwndLock As Integer) As Long
 
 #Region " Constructors "
     ''' <summary>
