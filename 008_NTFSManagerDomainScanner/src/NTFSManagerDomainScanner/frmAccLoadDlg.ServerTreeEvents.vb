@@ -242,7 +242,7 @@ Partial Public Class frmAccLoadDlg
 
         If _isDirty = True Then Exit Sub
 
-        ' ticket 10807 - checkbox code near the root node
+        ' Checkbox code near the root node
         If objNodes.ImageKey = "unchecked1" Or objNodes.ImageKey = "checked1" Then
             If _skipNextCheck = True Then _skipNextCheck = False : _ignoreCheckChange = False : Exit Sub
             If _ignoreCheckChange = True Then _ignoreCheckChange = False : _skipNextCheck = False : Exit Sub
@@ -355,7 +355,7 @@ Partial Public Class frmAccLoadDlg
         End If
     End Sub
 
-    Public Sub ProcessManualUserServerInput(ByVal strServerName As String, ByVal blnIsRefresh As Boolean, ByVal ReferenceNode As TreeNode) ' Ticket #20101229.021
+    Public Sub ProcessManualUserServerInput(ByVal strServerName As String, ByVal blnIsRefresh As Boolean, ByVal ReferenceNode As TreeNode)
 
             Dim SPAccountList As List(Of String)
 
