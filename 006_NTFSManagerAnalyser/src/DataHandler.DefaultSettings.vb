@@ -14,7 +14,7 @@ Partial Public Class DataHandler
 
         Dim rs As Object = Nothing
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             rs = CreateObject("ADODB.Recordset")
             rs.Open("Select * from [tblTipSetting]", oADOConnection, Data.DatabaseModule.CursorKind.adOpenForwardOnly, Data.DatabaseModule.LockKind.adLockOptimistic)
         Else
@@ -31,7 +31,7 @@ Partial Public Class DataHandler
         ' still open.
         rs.Close()
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             rs.Open("Select * from [tblCustomPropertySettings]", oADOConnection, Data.DatabaseModule.CursorKind.adOpenForwardOnly, Data.DatabaseModule.LockKind.adLockOptimistic)
         Else
             Call mGlob.OpenRecordsetEx(oADOConnection, rs, "Select * from tblCustomPropertySettings")

@@ -178,9 +178,9 @@ ErrHandler:
 
         ARKInfo.ErrorLogFileName = CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ARKInfo.IsMDB = True
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             ARKInfo.IsMDB = False
             ' The 1=2 filter returns no rows, so this call is only used for its connection. If it
             ' fails, no servers are loaded.
@@ -190,7 +190,7 @@ ErrHandler:
 
         ARKInfo.GetComputersInDomain(DomainName, DbName("ServerList"))
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             CloseRecordsetEx(rsSQLConnct)
             CloseDBConnectionEx(rsServer)
         End If

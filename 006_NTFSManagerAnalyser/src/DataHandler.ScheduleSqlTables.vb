@@ -15,7 +15,7 @@ Partial Public Class DataHandler
 
             ' The upgrade runs only when BackEndDatabase is 1; for any other value the method does
             ' nothing.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If Not mGlob.OpenDBConnectionEx(objSqlConnection, strDBName) Then Exit Sub
                 ' The DomainList and ServerList databases hold only the server and domain tables,
                 ' so they get just those changes and return before the schedule upgrade below.

@@ -25,7 +25,7 @@ Partial Public Class DataHandler
 
         ' With no path and this back end setting there is nothing to probe, so the column is
         ' assumed present.
-        If ADConnectionManager.BackEndDatabase = 0 AndAlso Len(DBPath) = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB AndAlso Len(DBPath) = 0 Then
             Exit Function
         End If
 

@@ -24,7 +24,7 @@ Partial Public Class DataHandler
             ' returns before a connection is opened.
             strPrefix = GetTableResName(strDBFileName)
             If String.IsNullOrEmpty(strPrefix) Then Exit Sub
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL) Then
                 ' A failed open returns silently; nothing is logged.
                 If (NTFSManagerCommon.mGlob.OpenDBConnectionEx(objConnection, strConnectionString) = False) Then Exit Sub
 

@@ -57,7 +57,7 @@ Partial Public Class DataHandler
                     ' would add no rows.
                     If Not objRecordsetViews.EOF Then
                         'Check if data exists in the Domains table
-                        If Not DatabaseModule.HasData("Select * from [" & DomainName & "tblDomains]", IIf(ADConnectionManager.BackEndDatabase = 0, DbName("DomainList"), SingleSQLDbName("DomainList"))) Then
+                        If Not DatabaseModule.HasData("Select * from [" & DomainName & "tblDomains]", IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, DbName("DomainList"), SingleSQLDbName("DomainList"))) Then
                             Call RefreshDomainList(True)
                         End If
                     End If
@@ -135,7 +135,7 @@ Partial Public Class DataHandler
                                 'If there is no schema tab given then get the servers of the domain
                                 'Check if the domain name exists in the database or not
                                 'If the domain name does not exist in the database then load its servers
-                                If Not DatabaseModule.HasData("Select * from [" & DomainName & "tblServers] where [Domain name]=" & DatabaseModule.Quotes(strName), IIf(ADConnectionManager.BackEndDatabase = 0, DbName("ServerList"), SQLDbName("ServerList"))) Then
+                                If Not DatabaseModule.HasData("Select * from [" & DomainName & "tblServers] where [Domain name]=" & DatabaseModule.Quotes(strName), IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, DbName("ServerList"), SQLDbName("ServerList"))) Then
                                     Call LoadServersForDomain(strName)
                                 End If
 
