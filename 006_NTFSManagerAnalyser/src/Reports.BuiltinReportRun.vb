@@ -68,7 +68,7 @@ Partial Public Class Reports
             ' tables untouched.
             If pBln_IsFromMenu Then
 
-                If ADConnectionManager.BackEndDatabase = 0 Then 'Access
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then 'Access
                     ' Both tests are always evaluated, and IsArray alone already rejects Nothing.
                     If Not IsNothing(vTVObject) And IsArray(vTVObject) Then
                         For lInt_tableIndex = 0 To UBound(vTVObject)
@@ -105,13 +105,13 @@ Partial Public Class Reports
 
                 ' The include-child-permission flag is read once for the report, before the loop.
                 ' That one value is then used for every selected folder.
-                Call GetReportLevelOptionsForFolderPermissions(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), pstr_ReportName, lbln_includechildpermission, lbln_Cancel, False, False)
+                Call GetReportLevelOptionsForFolderPermissions(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")), pstr_ReportName, lbln_includechildpermission, lbln_Cancel, False, False)
 
                 For lInt_tableIndex = 0 To UBound(vTVObject)
 
                     If Trim(vTVObject(lInt_tableIndex)) <> "" Then
 
-                        Call GetFolderOptionsForSharedFolder(vTVObject(lInt_tableIndex), IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), pstr_ReportName, lbln_IncludeChild, lInt_InheritMode, lstr_CollectionDate)
+                        Call GetFolderOptionsForSharedFolder(vTVObject(lInt_tableIndex), IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")), pstr_ReportName, lbln_IncludeChild, lInt_InheritMode, lstr_CollectionDate)
 
                         ' The key has the form
                         ' path|includeChild|inheritMode|includeChildPermission, for example
@@ -119,7 +119,7 @@ Partial Public Class Reports
                         ' status matches this lookup.
                         lstr_CollectionParameter = vTVObject(lInt_tableIndex) & "|" & lbln_IncludeChild & "|" & lInt_InheritMode & "|" & lbln_includechildpermission
 
-                        Call GetBuiltinReportStatus(lstr_CollectionParameter, pstr_ReportName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), lstr_ReportStatus, .GetTableResName("Power Search"))
+                        Call GetBuiltinReportStatus(lstr_CollectionParameter, pstr_ReportName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")), lstr_ReportStatus, .GetTableResName("Power Search"))
 
                         ' lDlgResult is not reset between folders, so an answer given for one
                         ' cancelled folder also decides the branch taken for every later folder in
@@ -183,7 +183,7 @@ Partial Public Class Reports
                 strTables = VB6.CopyArray(Tables)
 
                 If Not (IsSearchReport) And pstr_ReportName <> "Report214" And pstr_ReportName <> "Report224" And pstr_ReportName <> "Report215" And pstr_ReportName <> "Report225" And pstr_ReportName <> "Report255" Then
-                    If ADConnectionManager.BackEndDatabase = 1 Then 'SQL Server
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then 'SQL Server
                         ' "Where 1=2" returns no rows, only the table layout. This needs at least
                         ' two entries in Tables. A failed open ends the run before
                         ' ClearReportData, so older report data stays.
@@ -195,14 +195,14 @@ Partial Public Class Reports
                             Exit Sub
                         End If
 
-                    ElseIf ADConnectionManager.BackEndDatabase = 0 Then 'Access
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then 'Access
                     End If
 
                 End If
 
                 ' Earlier results for the queued folders are cleared before the new collection
                 ' writes to the tables.
-                Call ClearReportData(pstr_ReportName, str_BuiltinRepInh, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
+                Call ClearReportData(pstr_ReportName, str_BuiltinRepInh, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")))
 
                 If pobjSelection = ObjectTypeEnum.ObjectTypeFolders Then
                     If Not (IsSearchReport) And pstr_ReportName <> "Report214" And pstr_ReportName <> "Report224" And pstr_ReportName <> "Report255" Then
@@ -310,7 +310,7 @@ Partial Public Class Reports
                 End If
 
                 ' Closes the empty recordsets and the connection opened for the layout lookup.
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                     If Not (pstr_ReportName = "Report214" Or pstr_ReportName = "Report224" Or pstr_ReportName = "Report215" Or pstr_ReportName = "Report225") Then
                         CloseRecordsetEx(lrst_UserAndPermFile)
@@ -345,7 +345,7 @@ Partial Public Class Reports
                             ' the marker follow the current culture.
                             lstr_ScheduleDateString = ldate_ScheduleDate.ToString("dd MMM, yyyy hh:mm:ss tt")
 
-                            Call SetFolderPermissionReportStatus(lstr_CollectionParameter, pstr_ReportName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), _cancelTextBox.Text, CurrentWindowHandle, lstr_ScheduleDateString)
+                            Call SetFolderPermissionReportStatus(lstr_CollectionParameter, pstr_ReportName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")), _cancelTextBox.Text, CurrentWindowHandle, lstr_ScheduleDateString)
 
                             Exit For
 
@@ -354,7 +354,7 @@ Partial Public Class Reports
                             ldate_ScheduleDateFile = Date.Now
                             lstr_ScheduleDateStringFile = ldate_ScheduleDateFile.ToString("dd MMM, yyyy hh:mm:ss tt")
 
-                            Call SetFolderPermissionReportStatus(lstr_CollectionParameter, pstr_ReportName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, lstr_ScheduleDateStringFile)
+                            Call SetFolderPermissionReportStatus(lstr_CollectionParameter, pstr_ReportName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, lstr_ScheduleDateStringFile)
 
                         End If
 

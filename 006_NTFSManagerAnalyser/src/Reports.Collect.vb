@@ -63,7 +63,7 @@ Partial Public Class Reports
 
             If ABForced = True Then
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                     '------------------------------------------------------------
 
@@ -97,7 +97,7 @@ Partial Public Class Reports
 
                     End If
                     '------------------------------------------------------------
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     '------------------------------------------------------------
 
                     If Not IsNothing(varServers) And IsArray(varServers) Then
@@ -566,7 +566,7 @@ Partial Public Class Reports
                 If strReportID <> "Report114" Then
                     For i = 0 To ix - 1
                         If Not Trim(varServerVariant(i)) = "" Then
-                            Call SetStatus(varServerVariant(i), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("."), _dataHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                            Call SetStatus(varServerVariant(i), strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _dataHandler.DbName("."), _dataHandler.SingleSQLDbName(".")), Nothing, Nothing)
                         End If
                     Next i
                 End If
@@ -575,7 +575,7 @@ Partial Public Class Reports
                 If strReportID <> "Report114" Then
                     For i = 0 To switch - 1
                         If Not Trim(varDomainVariant(i)) = "" Then
-                            Call SetStatus(varDomainVariant(i), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("."), _dataHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                            Call SetStatus(varDomainVariant(i), strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _dataHandler.DbName("."), _dataHandler.SingleSQLDbName(".")), Nothing, Nothing)
                         End If
                     Next i
                 End If
@@ -589,7 +589,7 @@ Partial Public Class Reports
                     If strReportID <> "Report114" Then
                         For i = 0 To lngcount - 1
                             If Not Trim(varComputer(i)) = "" Then
-                                Call SetStatus(varComputer(i), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("."), _dataHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                                Call SetStatus(varComputer(i), strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _dataHandler.DbName("."), _dataHandler.SingleSQLDbName(".")), Nothing, Nothing)
                             End If
 
                         Next i
@@ -600,7 +600,7 @@ Partial Public Class Reports
                     If strReportID <> "Report114" Then
                         For i = 0 To ix - 1
                             If Not Trim(varServerVariant(i)) = "" Then
-                                Call SetStatus(varServerVariant(i), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("."), _dataHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                                Call SetStatus(varServerVariant(i), strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _dataHandler.DbName("."), _dataHandler.SingleSQLDbName(".")), Nothing, Nothing)
                             End If
                         Next i
                     End If
@@ -610,7 +610,7 @@ Partial Public Class Reports
                     If strReportID <> "Report114" Then
                         For i = 0 To switch - 1
                             If Not Trim(varDomainVariant(i)) = "" Then
-                                Call SetStatus(varDomainVariant(i), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("."), _dataHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                                Call SetStatus(varDomainVariant(i), strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _dataHandler.DbName("."), _dataHandler.SingleSQLDbName(".")), Nothing, Nothing)
                             End If
                         Next i
                     End If

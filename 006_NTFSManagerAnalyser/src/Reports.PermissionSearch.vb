@@ -63,7 +63,7 @@ Partial Public Class Reports
         'we need to clear the reports status tables. When the Users refreshes the data we have to 
         'clear the builtin reports stauts tables
         If ABForced = True Then
-            If ADConnectionManager.BackEndDatabase = 0 Then 'Access BackEnd
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then 'Access BackEnd
                 If Not (IsNothing(AuditReportInfoSelection)) Then
                     If AuditReportInfoSelection.ShareWrapper.Count > 0 Then
                         For Each accessShare In AuditReportInfoSelection.ShareWrapper
@@ -97,18 +97,18 @@ Partial Public Class Reports
         If (Not IsNothing(AuditReportInfoSelection)) Then
             If AuditReportInfoSelection.ShareWrapper.Count > 0 Then
                 ' Set status tables.
-                Call GetReportLevelOptionsForFolderPermissions(IIf(ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), strReportID,
+                Call GetReportLevelOptionsForFolderPermissions(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), strReportID,
                     bOwnerUsingLongName, bSetTablesFlag, False, False)
 
                 For Each share In AuditReportInfoSelection.ShareWrapper
                     If Trim(share.ShareName) <> "" Then
-                        Call GetFolderOptionsForSharedFolder(share.ShareName, IIf(ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), strReportID, bOwnerUsingLongPath, iPathType, share.DomainName)
+                        Call GetFolderOptionsForSharedFolder(share.ShareName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), strReportID, bOwnerUsingLongPath, iPathType, share.DomainName)
                         ' This status key has the form ShareName|True|1|False, and Booleans
                         ' concatenate as True or False. The same format is rebuilt after the
                         ' search, so a change to either place must be made to both.
                         strParam = share.ShareName & "|" & bOwnerUsingLongPath & "|" & iPathType & "|" & bOwnerUsingLongName
 
-                        DatabaseModule.GetBuiltinReportStatus(strParam, strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), strStatus, dataHandler.GetTableResName("Power Search"))
+                        DatabaseModule.GetBuiltinReportStatus(strParam, strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), strStatus, dataHandler.GetTableResName("Power Search"))
                         If strStatus = "C" Then
                             msgResult = MessageBox.Show("The previous data collection was canceled." & vbCrLf & _
                          "Do you want to refresh data ?", "NTFS Security Manager", MessageBoxButtons.YesNo,
@@ -155,7 +155,7 @@ Partial Public Class Reports
             ' arrTables(0) and arrTables(1) are passed below, so Tables needs at least two
             ' entries.
             arrTables = VB6.Support.CopyArray(Tables)
-            Call ClearReportData(strReportID, arrShares, IIf(ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")))
+            Call ClearReportData(strReportID, arrShares, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")))
             ' Only search audit reports are handed to the built-in component. Status rows below
             ' are still written for every queued share.
             If IsSearchReport = True And IsAuditReport = True Then
@@ -209,7 +209,7 @@ Partial Public Class Reports
                         ' The timestamp uses a day, an abbreviated month name, a four-digit year
                         ' and a 12-hour clock with an AM/PM suffix.
                         Dim timeStamp As String = time.ToString("dd MMM, yyyy hh:mm:ss tt")
-                        Call SetFolderPermissionReportStatus(strParam, strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), _cancelTextBox.Text,
+                        Call SetFolderPermissionReportStatus(strParam, strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), _cancelTextBox.Text,
                            CurrentWindowHandle, timeStamp)
                         Exit For
                     Else
@@ -217,7 +217,7 @@ Partial Public Class Reports
                         Dim timeStamp As String = time1.ToString("dd MMM, yyyy hh:mm:ss tt")
                         ' Shares handled when no cancel text is present are recorded with status
                         ' "D".
-                        Call SetFolderPermissionReportStatus(strParam, strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), "D",
+                        Call SetFolderPermissionReportStatus(strParam, strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), "D",
                             CurrentWindowHandle, timeStamp)
                     End If
                 End If
@@ -264,12 +264,12 @@ ErrorHandler:
         ' And evaluates both operands, so IsArray is checked even when varSharedFolders is
         ' Nothing.
         If (Not IsNothing(varSharedFolders)) And IsArray(varSharedFolders) Then
-            Call GetReportLevelOptionsForFolderPermissions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")),
+            Call GetReportLevelOptionsForFolderPermissions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")),
                 strReportID, bCurFileOwnerUsingLongName, False, IncludeMembership, IncludeSID)
             'Build Params for each selected share from Reports Main Dialog
             For lArrayElement = 0 To UBound(varSharedFolders)
                 If Trim(varSharedFolders(lArrayElement)) <> "" Then
-                    Call GetFolderOptionsForSharedFolder(varSharedFolders(lArrayElement), IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")),
+                    Call GetFolderOptionsForSharedFolder(varSharedFolders(lArrayElement), IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")),
                         strReportID, bCurFileOwnerUsingLongPath, iPathType, strFinalTest)
 
                     strSQLDefaultCondition = varSharedFolders(lArrayElement) & "|" & bCurFileOwnerUsingLongPath & "|" & iPathType & "|" & bCurFileOwnerUsingLongName

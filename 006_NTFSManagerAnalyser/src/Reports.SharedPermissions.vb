@@ -65,7 +65,7 @@ Partial Public Class Reports
 
             If bClearTables Then
                 ' clean up permission tables
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     If Not IsNothing(tableList) And IsArray(tableList) Then
                         ' Any non-blank entry in tableList clears every table in Tables plus this
                         ' report's rows in tblStatus.
@@ -101,19 +101,19 @@ Partial Public Class Reports
             If Not IsNothing(tableList) And IsArray(tableList) Then
 
                 ' delete previous report records
-                GetReportLevelOptionsForFolderPermissions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), sReportID, bSkip, False, IncludeMembership, IncludeSID)
+                GetReportLevelOptionsForFolderPermissions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")), sReportID, bSkip, False, IncludeMembership, IncludeSID)
 
                 For lcVar = 0 To UBound(tableList)
                     If Trim(tableList(lcVar)) <> "" Then
 
-                        GetFolderOptionsForSharedFolder(tableList(lcVar), IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), sReportID, bShareGroup, iShareAccess, sAuditing)
+                        GetFolderOptionsForSharedFolder(tableList(lcVar), IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")), sReportID, bShareGroup, iShareAccess, sAuditing)
 
                         ' Key layout is name|shareGroup|shareAccess|skip, with Booleans written as
                         ' True or False, for example "Shares|True|3|False". It must match the key
                         ' rebuilt before SetFolderPermissionReportStatus.
                         sTableInfo = tableList(lcVar) & "|" & bShareGroup & "|" & iShareAccess & "|" & bSkip
 
-                        DatabaseModule.GetBuiltinReportStatus(sTableInfo, sReportID, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), sStatus, _dataHandler.Gstr_TableTimeStamp)
+                        DatabaseModule.GetBuiltinReportStatus(sTableInfo, sReportID, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")), sStatus, _dataHandler.Gstr_TableTimeStamp)
 
                         If sStatus = "C" Then
                             iMB = MessageBox.Show("The previous data collection was canceled." & Chr(13) & Chr(10) & "Do you want to refresh data ?", "NTFS Security Manager", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
@@ -182,7 +182,7 @@ Partial Public Class Reports
                 ' table, so Tables needs at least two entries.
                 tableNames = VB6.CopyArray(Tables)
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
 
                     rptResources.IsMDB = False
 
@@ -199,12 +199,12 @@ Partial Public Class Reports
 
                     rptResources.rsShareProp = rsShareProp
                     rptResources.rsShareSecurity = rsShareSecurity
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     rptResources.IsMDB = True
                 End If
 
                 ' Earlier rows for the queued shares are removed before new ones are written.
-                ClearReportData(sReportID, Share_Folder_PermissionArray, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
+                ClearReportData(sReportID, Share_Folder_PermissionArray, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")))
 
                 If objType = ObjectTypeEnum.ObjectTypeFolders Then
                     ' These four IDs go to the built-in engine, which also receives the auditing
@@ -299,7 +299,7 @@ Partial Public Class Reports
 
                 ' Report211, Report222, Report212 and Report223 also use the built-in engine, yet
                 ' their recordsets are closed here.
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                     ' only builtin report 4,5
                     If Not (sReportID = "Report214" Or sReportID = "Report224" Or sReportID = "Report215" Or sReportID = "Report225") Then
                         Call NTFSManagerCommon.mGlob.CloseRecordsetEx(rsShareProp)
@@ -332,19 +332,19 @@ Partial Public Class Reports
                                 ' follows the current culture.
                                 Dim sTime As String = cancelTime.ToString("dd MMM, yyyy hh:mm:ss tt")
 
-                                SetFolderPermissionReportStatus(sTableInfo, sReportID, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), _cancelTextBox.Text, CurrentWindowHandle, sTime)
+                                SetFolderPermissionReportStatus(sTableInfo, sReportID, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")), _cancelTextBox.Text, CurrentWindowHandle, sTime)
 
                                 Exit For
                             Else
                                 logTime = DateTime.Now
                                 Dim sTime As String = logTime.ToString("dd MMM, yyyy hh:mm:ss tt")
 
-                                SetFolderPermissionReportStatus(sTableInfo, sReportID, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, sTime)
+                                SetFolderPermissionReportStatus(sTableInfo, sReportID, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, sTime)
                             End If
                         Else
                             logTime = DateTime.Now
                             Dim sTime As String = logTime.ToString("dd MMM, yyyy hh:mm:ss tt")
-                            SetFolderPermissionReportStatus(sTableInfo, sReportID, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, sTime)
+                            SetFolderPermissionReportStatus(sTableInfo, sReportID, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, sTime)
 
                         End If
                     End If
