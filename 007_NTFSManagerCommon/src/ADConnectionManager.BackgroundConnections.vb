@@ -422,39 +422,39 @@ Partial Public Class ADConnectionManager
         ' A forced refresh first empties both the domain and server tables, so the HasData check
         ' below finds no rows and LoadADDomainList refills them.
         If ABForced Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 Zap("tblADDomains", CurrentPath("NTFSManagerMain.lst", True), "")
                 Zap("tblADServers", CurrentPath("NTFSManagerMain.lst", True), "")
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 ZapSQLTable("[MainDBtblADDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 ZapSQLTable("[MainDBtblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
             End If
         End If
         ' With the SQL back end, table names take the MainDB prefix, for example
         ' [MainDBtblADDomains].
-        If BackEndDatabase = 1 Then dlGetDatabase = "MainDB"
+        If BackEndDatabase = DatabaseOption.SQL Then dlGetDatabase = "MainDB"
 
         strSQLQuery = "Select * from " & "[" & dlGetDatabase & "tblADDomains]"
         ' The AD domain list is only loaded when the table is empty, so a stored list is reused
         ' unless ABForced cleared it.
-        If Not HasData(strSQLQuery, IIf(BackEndDatabase = 0, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) Then
+        If Not HasData(strSQLQuery, IIf(BackEndDatabase = DatabaseOption.MDB, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) Then
             LoadADDomainList()
         End If
 
         ' If BackEndDatabase is neither 0 nor 1, no connection opens, boolStatus stays False and
         ' DomainList is left unchanged.
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             objConn = CreateObject("ADODB.Connection")
             objRs = CreateObject("ADODB.Recordset")
             boolStatus = OpenConnection(objConn, CurrentPath("NTFSManagerMain.lst", True))
-        ElseIf BackEndDatabase = 1 Then
+        ElseIf BackEndDatabase = DatabaseOption.SQL Then
             boolStatus = OpenDBConnectionEx(objConn, "NTFSSecurityManager-" & My.Computer.Name)
         End If
 
         If boolStatus = True Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 boolRsStatus = OpenRecordSet(objRs, "Select distinct * from tblADDomains", objConn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 boolRsStatus = OpenRecordsetEx(objConn, objRs, "Select distinct * from [" & dlGetDatabase & "tblADDomains]")
             End If
 
@@ -478,12 +478,12 @@ Partial Public Class ADConnectionManager
 ' This block runs after success and after any error, through Resume L0, so the recordset and
 ' connection are closed on every path.
 L0:
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             CloseRecordset(objRs, True)
         Else
             CloseRecordsetEx(objRs)
         End If
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             CloseConnection(objConn)
         Else
             CloseDBConnectionEx(objConn)

@@ -32,30 +32,30 @@ Partial Public Class ADConnectionManager
             ProcessUpdater.OnProcessStatusUpdate("Enumerating servers...")
             ProcessUpdater.OnProcessStatusUpdate("Enumerating servers for:" & Space(1) & strDomainName)
             strDatabase = String.Empty
-            If BackEndDatabase = 1 Then
+            If BackEndDatabase = DatabaseOption.SQL Then
                 strDatabase = "MainDB"
             End If
             If (GetBindingOptions(strDomainName, blnIsBind, ProcessUpdater.UpdaterUI)) Then
                 ' An empty cache row set for the domain means a live directory enumeration;
                 ' otherwise the cached host names are read. Doubling single quotes keeps a domain
                 ' such as O'Neil valid inside the SQL literal as O''Neil.
-                If mGlob.HasData("Select * from [" & strDatabase & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'", IIf(BackEndDatabase = 0, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
+                If mGlob.HasData("Select * from [" & strDatabase & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'", IIf(BackEndDatabase = DatabaseOption.MDB, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
                     ProcessUpdater.OnProcessStatusUpdate("Enumerating servers for:" & Space(1) & strDomainName)
                     dctGroupTree = EnumerateComputersTreeNode(strDomainName, ServerEnumUserName, ServerEnumPassword, blnIsBind)
                 Else
-                    If BackEndDatabase = 0 Then
+                    If BackEndDatabase = DatabaseOption.MDB Then
                         ' Only the file backend creates the ADODB objects here. Backend 1 hands
                         ' objConn to OpenDBConnectionEx as Nothing.
                         objConn = CreateObject("ADODB.Connection")
                         objRst = CreateObject("ADODB.Recordset")
                         blnIsOpenConn = mGlob.OpenConnection(objConn, mGlob.CurrentPath("NTFSManagerMain.lst", True))
-                    ElseIf BackEndDatabase = 1 Then
+                    ElseIf BackEndDatabase = DatabaseOption.SQL Then
                         blnIsOpenConn = mGlob.OpenDBConnectionEx(objConn, "NTFSSecurityManager-" & My.Computer.Name)
                     End If
                     If blnIsOpenConn Then
-                        If BackEndDatabase = 0 Then
+                        If BackEndDatabase = DatabaseOption.MDB Then
                             blnIsData = mGlob.OpenRecordSet(objRst, "Select * from tblADServers where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'", objConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
-                        ElseIf BackEndDatabase = 1 Then
+                        ElseIf BackEndDatabase = DatabaseOption.SQL Then
                             blnIsData = mGlob.OpenRecordsetEx(objConn, objRst, "Select * from [MainDBtblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'")
                         End If
                         If blnIsData Then
@@ -69,13 +69,13 @@ Partial Public Class ADConnectionManager
                         End If
                         ' The recordset is closed only when the connection opened, but the
                         ' connection close below runs either way.
-                        If BackEndDatabase = 0 Then
+                        If BackEndDatabase = DatabaseOption.MDB Then
                             mGlob.CloseRecordset(objRst, True)
                         Else
                             mGlob.CloseRecordsetEx(objRst)
                         End If
                     End If
-                    If BackEndDatabase = 0 Then
+                    If BackEndDatabase = DatabaseOption.MDB Then
                         mGlob.CloseConnection(objConn)
                     Else
                         mGlob.CloseDBConnectionEx(objConn)
@@ -84,9 +84,9 @@ Partial Public Class ADConnectionManager
             Else
                 ' When binding options cannot be obtained, the cached servers for this domain are
                 ' deleted and an empty dictionary is returned.
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = DatabaseOption.MDB Then
                     Call mGlob.Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & mGlob.Quotes(strDomainName))
-                ElseIf BackEndDatabase = 1 Then
+                ElseIf BackEndDatabase = DatabaseOption.SQL Then
                     mGlob.ZapSQLTable("[MainDBtblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "[Domain Name]=" & mGlob.Quotes(strDomainName))
                 End If
             End If
@@ -242,11 +242,11 @@ Partial Public Class ADConnectionManager
             If (GetBindingOptions(strDomainName, blnIsBind, ProcessUpdater.UpdaterUI)) Then
                 ' Backend 1 stores the servers in a table named MainDBtblADServers; backend 0 uses
                 ' tblADServers in the local .lst file.
-                If BackEndDatabase = 1 Then
+                If BackEndDatabase = DatabaseOption.SQL Then
                     strDatabase = "MainDB"
                 End If
                 Dim selectQuery As String = "Select * from [" & strDatabase & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'"
-                Dim condition As Boolean = BackEndDatabase = 0
+                Dim condition As Boolean = BackEndDatabase = DatabaseOption.MDB
                 Dim source As String = "NTFSManagerMain.lst"
                 ' IIf evaluates both arms, so CurrentPath is called even when BackEndDatabase is 1
                 ' and its result is discarded.
@@ -255,17 +255,17 @@ Partial Public Class ADConnectionManager
                     ProcessUpdater.OnProcessStatusUpdate("Enumerating servers for:" & Space(1) & strDomainName)
                     dctGroupTree = EnumerateComputersTreeNode(strDomainName, ServerEnumUserName, ServerEnumPassword, blnIsBind)
                 Else
-                    If BackEndDatabase = 0 Then
+                    If BackEndDatabase = DatabaseOption.MDB Then
                         objConn = CreateObject("ADODB.Connection")
                         objRst = CreateObject("ADODB.Recordset")
                         blnIsOpenConn = mGlob.OpenConnection(objConn, mGlob.CurrentPath("NTFSManagerMain.lst", True))
-                    ElseIf BackEndDatabase = 1 Then
+                    ElseIf BackEndDatabase = DatabaseOption.SQL Then
                         blnIsOpenConn = mGlob.OpenDBConnectionEx(objConn, "NTFSSecurityManager-" & My.Computer.Name)
                     End If
                     If blnIsOpenConn Then
-                        If BackEndDatabase = 0 Then
+                        If BackEndDatabase = DatabaseOption.MDB Then
                             blnIsData = mGlob.OpenRecordSet(objRst, "Select * from tblADServers where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'", objConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
-                        ElseIf BackEndDatabase = 1 Then
+                        ElseIf BackEndDatabase = DatabaseOption.SQL Then
                             blnIsData = mGlob.OpenRecordsetEx(objConn, objRst, "Select * from [MainDBtblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'")
                         End If
                         If blnIsData Then
@@ -275,22 +275,22 @@ Partial Public Class ADConnectionManager
                                 objRst.MoveNext()
                             Loop
                         End If
-                        If BackEndDatabase = 0 Then
+                        If BackEndDatabase = DatabaseOption.MDB Then
                             mGlob.CloseRecordset(objRst, True)
                         Else
                             mGlob.CloseRecordsetEx(objRst)
                         End If
                     End If
-                    If BackEndDatabase = 0 Then
+                    If BackEndDatabase = DatabaseOption.MDB Then
                         mGlob.CloseConnection(objConn)
                     Else
                         mGlob.CloseDBConnectionEx(objConn)
                     End If
                 End If
             Else
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = DatabaseOption.MDB Then
                     Call mGlob.Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & mGlob.Quotes(strDomainName))
-                ElseIf BackEndDatabase = 1 Then
+                ElseIf BackEndDatabase = DatabaseOption.SQL Then
                     mGlob.ZapSQLTable("[MainDBtblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "[Domain Name]=" & mGlob.Quotes(strDomainName))
                 End If
             End If

@@ -501,7 +501,7 @@ Partial Public Class ADConnectionManager
 				Else
 					' When no credentials are obtained, any rows for the domain are removed from
 					' tblADServers.
-					If BackEndDatabase <>1
+					If BackEndDatabase <> DatabaseOption.SQL
 						Call Zap("tblADServers", strDatabaseName, "[Domain Name]=" & Quotes(strDomainName))
 					Else
 						Call ZapSQLTable("[" & strTableNamePref & "tblADServers]", strDatabaseName, "[Domain Name]=" & Quotes(strDomainName))

@@ -37,12 +37,12 @@ Partial Public Class ADConnectionManager
         'Deleting the Temp tables if the Forced=True
         If ABForced Then
             'Binding to Hidden Text File that contains ADO Connection String
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 ' A forced refresh clears both caches, so computers are enumerated again on
                 ' the next load, not only domains.
                 Zap("tblADDomains", CurrentPath("NTFSManagerMain.lst", True), "")
                 Zap("tblADServers", CurrentPath("NTFSManagerMain.lst", True), "")
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 ZapSQLTable("[MainDBtblADDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 ZapSQLTable("[MainDBtblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
 
@@ -51,30 +51,30 @@ Partial Public Class ADConnectionManager
         ' With the server back end, table names carry the MainDB prefix, e.g.
         ' [MainDBtblADDomains]. The local file uses bare names.
         Dim DBName As Object = String.Empty
-        If BackEndDatabase = 1 Then
+        If BackEndDatabase = DatabaseOption.SQL Then
             DBName = "MainDB"
         End If
         'Loading the Domains into the Temp Table
         LoadADDomainList()
 
         ' A BackEndDatabase other than 0 or 1 opens no connection, so no domains are listed.
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             ADO_Connection = CreateObject("ADODB.Connection")
 
             'Creating ADO Recordset OBJECT.
             ADO_RecordSet = CreateObject("ADODB.Recordset")
             'Open the Connection
             RetVal = OpenConnection(ADO_Connection, CurrentPath("NTFSManagerMain.lst", True))
-        ElseIf BackEndDatabase = 1 Then
+        ElseIf BackEndDatabase = DatabaseOption.SQL Then
             RetVal = OpenDBConnectionEx(ADO_Connection, "NTFSSecurityManager-" & My.Computer.Name)
 
         End If
         'If Opened, Proceed
         If RetVal Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 'Open the Recordset for the tblDomains Table
                 toftblADDomains = OpenRecordSet(ADO_RecordSet, "Select distinct * from tblADDomains", ADO_Connection, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 toftblADDomains = OpenRecordsetEx(ADO_Connection, ADO_RecordSet, "Select distinct * from [" & DBName & "tblADDomains]")
             End If
 
@@ -125,14 +125,14 @@ Partial Public Class ADConnectionManager
 ' Reached both after normal flow and through Resume from L1, so the recordset and connection are
 ' closed on every path.
 L0:
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             CloseRecordset(ADO_RecordSet, True)
         Else
             CloseRecordsetEx(ADO_RecordSet)
         End If
 
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             CloseConnection(ADO_Connection)
             Return GetADDomainsEX
         Else
@@ -193,13 +193,13 @@ L1:
             processupdater.OnProcessStatusUpdate("Enumerating servers....")
             processupdater.OnProcessStatusUpdate("Enumerating servers in domain" & Space(1) & LDomainName)
             Dim DBName As Object = String.Empty
-            If BackEndDatabase = 1 Then
+            If BackEndDatabase = DatabaseOption.SQL Then
                 DBName = "MainDB"
             End If
             ' The directory is queried only when the cache has no rows for the domain. An
             ' empty or cancelled result writes nothing, so the next call queries the directory
             ' again. Single quotes are doubled for the SQL literal, e.g. a'b becomes 'a''b'.
-            If Not HasData("Select * from [" & DBName & "tblADServers] where [Domain Name]='" & Replace(LDomainName, "'", "''") & "'", IIf(BackEndDatabase = 0, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) Then
+            If Not HasData("Select * from [" & DBName & "tblADServers] where [Domain Name]='" & Replace(LDomainName, "'", "''") & "'", IIf(BackEndDatabase = DatabaseOption.MDB, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) Then
 
                 '------Binding the Computers from the Net and saving them into the file----
                 DictionaryComputerList = EnumerateComputersTreeNode(LDomainName, UserName, Password, LocalBinding)
@@ -398,22 +398,22 @@ L1:
         Dim strCompName, CompType As String
         Try
             ' Create the connection string and open the connection 
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 'Create The Connection Object
                 ADO_Connection = CreateObject("ADODB.Connection")
                 'Create Recordset Object
                 ADORecordset = CreateObject("ADODB.Recordset")
                 retVal = OpenConnection(ADO_Connection, CurrentPath("NTFSManagerMain.lst", True))
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 retVal = OpenDBConnectionEx(ADO_Connection, "NTFSSecurityManager-" & My.Computer.Name)
             End If
 
             If retVal Then 'Open Connection
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = DatabaseOption.MDB Then
                     ' The 1=2 condition opens an empty recordset just for its columns, so
                     ' AddNew appends rows without loading the table.
                     flag = OpenRecordSet(ADORecordset, "Select * from [tblADServers] where 1=2", ADO_Connection, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic)
-                ElseIf BackEndDatabase = 1 Then
+                ElseIf BackEndDatabase = DatabaseOption.SQL Then
                     flag = OpenRecordsetEx(ADO_Connection, ADORecordset, "Select * from [MainDBtblADServers] where 1=2")
                 End If
                 If flag Then
@@ -440,7 +440,7 @@ L1:
                     'Close the RecordSet
                 End If 'Recordset Selection
                 ' The recordset is closed before its connection on both back ends.
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = DatabaseOption.MDB Then
                     CloseRecordset(ADORecordset, True)
                 Else
                     CloseRecordsetEx(ADORecordset)
@@ -448,7 +448,7 @@ L1:
 
 
             End If
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 CloseConnection(ADO_Connection)
             Else
                 CloseDBConnectionEx(ADO_Connection)
@@ -497,13 +497,13 @@ L1:
         processupdater.OnProcessStatusUpdate("Enumerating servers....")
         processupdater.OnProcessStatusUpdate("Enumerating servers in" & Space(1) & LDomainName)
         Dim DBName As Object = String.Empty
-        If BackEndDatabase = 1 Then
+        If BackEndDatabase = DatabaseOption.SQL Then
             DBName = "MainDB"
         End If
 
         ' Same cache check as GetADComputersInDomain: the directory is queried only when no
         ' rows exist for this domain.
-        If Not HasData("Select * from [" & DBName & "tblADServers] where [Domain Name]='" & Replace(LDomainName, "'", "''") & "'", IIf(BackEndDatabase = 0, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) Then
+        If Not HasData("Select * from [" & DBName & "tblADServers] where [Domain Name]='" & Replace(LDomainName, "'", "''") & "'", IIf(BackEndDatabase = DatabaseOption.MDB, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) Then
 
             '------Binding the Computers from the Net and saving them into the file----
             ComputerColl = EnumerateComputersTreeNode(LDomainName, UserName, Password, LocalBinding)

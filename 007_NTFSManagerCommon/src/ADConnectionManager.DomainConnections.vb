@@ -36,7 +36,7 @@ Partial Public Class ADConnectionManager
 
         ' The "MainDB" prefix applies only to the SQL backend. For backend 0 the table name stays
         ' plain [tblADServers].
-        If BackEndDatabase = 1 Then
+        If BackEndDatabase = DatabaseOption.SQL Then
             DBName = "MainDB"
         End If
 
@@ -47,7 +47,7 @@ Partial Public Class ADConnectionManager
             ' becomes 'O''Brien'.
             WHR = "Select * from [" & DBName & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'"
             ' For backend 0 this is a file path. For backend 1 it is a connection name.
-            TempTabName = IIf(BackEndDatabase = 0, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)
+            TempTabName = IIf(BackEndDatabase = DatabaseOption.MDB, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)
             ' Cached rows in tblADServers are used before enumerating the directory again.
             If mGlob.HasData(WHR, TempTabName) Then
                 StoredADComputersForDomain(strDomainName, hashADServerList)
@@ -55,14 +55,14 @@ Partial Public Class ADConnectionManager
                 hashADServerList = EnumerateComputersTreeNode(strDomainName, ServerEnumUserName, ServerEnumPassword, IsLocalBind)
             End If
         Else
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 mGlob.Zap("tblADServers", strDatabaseName, "[Domain Name]=" & mGlob.Quotes(strDomainName))
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 mGlob.ZapSQLTable("[" & DBName & "tblADServers]", strDatabaseName, "[Domain Name]=" & mGlob.Quotes(strDomainName))
             End If
         End If
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             AStrSQL1 = "tblDomainSummaryHostsList"
             ' Both sides are lowercased, so the delete ignores the case of the domain name.
             LocalWhere = "lcase([Domain Name]) = " & LCase(mGlob.Quotes(strDomainName))
@@ -73,7 +73,7 @@ Partial Public Class ADConnectionManager
             LocalWhere = LocalWhere & " And TaskName is null"
             Param = AStrSQL1
             mGlob.Zap(Param, mGlob.CurrentPath("NTFSManagerInfo.src", True), LocalWhere)
-        ElseIf BackEndDatabase = 1 Then
+        ElseIf BackEndDatabase = DatabaseOption.SQL Then
             AStrSQL1 = "[" & strResName & "tblDomainSummaryHostsList]"
             LocalWhere = "LOWER([Domain Name]) = " & LCase(mGlob.Quotes(strDomainName))
             mGlob.ZapSQLTable(AStrSQL1, "NTFSSecurityManager-" & My.Computer.Name, LocalWhere)
@@ -81,26 +81,26 @@ Partial Public Class ADConnectionManager
             mGlob.ZapSQLTable("[InfotblDomainSummaryHostsList]", "NTFSSecurityManager-" & My.Computer.Name, LocalWhere)
         End If
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             Info_ADOSource = CreateObject("ADODB.Connection")
             Info_SourceOpened = mGlob.OpenConnection(Info_ADOSource, mGlob.CurrentPath("NTFSManagerInfo.src", True))
-        ElseIf BackEndDatabase = 1 Then
+        ElseIf BackEndDatabase = DatabaseOption.SQL Then
             Info_SourceOpened = mGlob.OpenDBConnectionEx(Info_ADOSource, "NTFSSecurityManager-" & My.Computer.Name)
         End If
         If Info_SourceOpened = True Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 Info_ADOServerEnum = CreateObject("ADODB.Connection")
                 flg_RRServerEnumOpened = mGlob.OpenConnection(Info_ADOServerEnum, mGlob.CurrentPath("ArkDom.ark", True))
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 flg_RRServerEnumOpened = mGlob.OpenDBConnectionEx(Info_ADOServerEnum, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If flg_RRServerEnumOpened = True Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = DatabaseOption.MDB Then
                     Info_RR = CreateObject("ADODB.Recordset")
                     ' WHERE 1=2 opens an empty recordset only so rows can be appended, without
                     ' loading the rows already in the table.
                     Info_IsOpened = mGlob.OpenRecordSet(Info_RR, "SELECT * FROM " & AStrSQL1 & " WHERE 1=2", Info_ADOSource, mGlob.CursorTypeEnum.adOpenDynamic, mGlob.LockTypeEnum.adLockPessimistic)
-                ElseIf BackEndDatabase = 1 Then
+                ElseIf BackEndDatabase = DatabaseOption.SQL Then
                     Info_IsOpened = mGlob.OpenRecordsetEx(Info_ADOSource, Info_RR, "SELECT * FROM [InfotblDomainSummaryHostsList] WHERE 1=2")
                 End If
                 If Info_IsOpened = True Then
@@ -116,7 +116,7 @@ Partial Public Class ADConnectionManager
                         ' longer holds "MainDB", and on backend 1 every insert goes to
                         ' [DomtblDomainSummaryHostsList].
                         DBName = String.Empty
-                        If BackEndDatabase = 1 Then
+                        If BackEndDatabase = DatabaseOption.SQL Then
                             DBName = "Dom"
                         End If
                         ' A State of zero means the connection is closed. The INSERT is then
@@ -128,37 +128,37 @@ Partial Public Class ADConnectionManager
                                                                 & "values " & "(" & mGlob.Quotes(strDomainName) & "," & mGlob.Quotes(StrHostName) & ")", , 128S)
                         End If
                     Next
-                    If BackEndDatabase = 0 Then
+                    If BackEndDatabase = DatabaseOption.MDB Then
                         mGlob.CloseRecordset(Info_RR, True)
                     Else
                         mGlob.CloseRecordsetEx(Info_RR)
                     End If
                 End If
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = DatabaseOption.MDB Then
                     mGlob.CloseConnection(Info_ADOServerEnum)
                 Else
                     mGlob.CloseDBConnectionEx(Info_ADOServerEnum)
                 End If
             End If
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 mGlob.CloseConnection(Info_ADOSource)
             Else
                 mGlob.CloseDBConnectionEx(Info_ADOSource)
             End If
         End If
 L0:
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             mGlob.CloseRecordset(Info_RR, True)
         Else
             mGlob.CloseRecordsetEx(Info_RR)
         End If
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             mGlob.CloseConnection(Info_ADOServerEnum)
         Else
             mGlob.CloseDBConnectionEx(Info_ADOServerEnum)
         End If
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             mGlob.CloseConnection(Info_ADOSource)
         Else
             mGlob.CloseDBConnectionEx(Info_ADOSource)
@@ -408,14 +408,14 @@ L1:
         Dim IsDomainInDB As Boolean = False
         Dim DBName As Object = String.Empty
 
-        If BackEndDatabase = 1 Then
+        If BackEndDatabase = DatabaseOption.SQL Then
             DBName = "MainDB"
         End If
 
         Try
             ' Only an exact name in tblADDomains counts. Errors give False.
             Dim MainWHR As String = "Select [Domain Name] from [" & DBName & "tblADDomains] where [Domain Name]=" & mGlob.Quotes(DomainName)
-            Dim TempTabName As String = IIf(BackEndDatabase = 0, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)
+            Dim TempTabName As String = IIf(BackEndDatabase = DatabaseOption.MDB, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)
             If mGlob.HasData(MainWHR, TempTabName) Then
                 IsDomainInDB = True
             End If
@@ -434,13 +434,13 @@ L1:
         Dim IsDomainInDB As Boolean = False
         Dim DBName As Object = String.Empty
 
-        If BackEndDatabase = 1 Then
+        If BackEndDatabase = DatabaseOption.SQL Then
             DBName = "MainDB"
         End If
 
         Try
             Dim MainWHR As String = "Select [Domain Name] from [" & DBName & "tblADDomains] where [Domain Name]=" & mGlob.Quotes(DomainName)
-            Dim TempTabName As String = IIf(BackEndDatabase = 0, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)
+            Dim TempTabName As String = IIf(BackEndDatabase = DatabaseOption.MDB, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)
             If mGlob.HasData(MainWHR, TempTabName) Then
                 IsDomainInDB = True
             End If
@@ -465,39 +465,39 @@ L1:
         ' Forcing clears both domains and cached servers. HasData then fails and LoadADDomainList
         ' refills the domains.
         If ABForced Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 mGlob.Zap("tblADDomains", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
                 mGlob.Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 mGlob.ZapSQLTable("[MainDBtblADDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 mGlob.ZapSQLTable("[MainDBtblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
             End If
         End If
 
         ' DBName is set after the forced block because that block uses full table names.
-        If BackEndDatabase = 1 Then
+        If BackEndDatabase = DatabaseOption.SQL Then
             DBName = "MainDB"
         End If
 
         Dim MainWHR As String = "Select * from [" & DBName & "tblADDomains]"
 
-        Dim TempTabName As String = IIf(BackEndDatabase = 0, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)
+        Dim TempTabName As String = IIf(BackEndDatabase = DatabaseOption.MDB, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)
 
         If mGlob.HasData(MainWHR, TempTabName) = False Then
             LoadADDomainList()
         End If
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             Info_ADOSource = CreateObject("ADODB.Connection")
             Info_RR = CreateObject("ADODB.Recordset")
             Info_SourceOpened = mGlob.OpenConnection(Info_ADOSource, mGlob.CurrentPath("NTFSManagerMain.lst", True))
-        ElseIf BackEndDatabase = 1 Then
+        ElseIf BackEndDatabase = DatabaseOption.SQL Then
             Info_SourceOpened = mGlob.OpenDBConnectionEx(Info_ADOSource, "NTFSSecurityManager-" & My.Computer.Name)
         End If
         If Info_SourceOpened = True Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 Info_RROpened = mGlob.OpenRecordSet(Info_RR, "Select distinct * from tblADDomains", Info_ADOSource, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 Info_RROpened = mGlob.OpenRecordsetEx(Info_ADOSource, Info_RR, "Select distinct * from [" & DBName & "tblADDomains]")
             End If
             If Info_RROpened = True Then
@@ -513,13 +513,13 @@ L1:
         End If
 
 L0:
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             mGlob.CloseRecordset(Info_RR, True)
         Else
             mGlob.CloseRecordsetEx(Info_RR)
         End If
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             mGlob.CloseConnection(Info_ADOSource)
         Else
             mGlob.CloseDBConnectionEx(Info_ADOSource)

@@ -31,12 +31,12 @@ Partial Public Class ADConnectionManager
             Call processupdater.OnProcessStatusUpdate("Enumerating servers....")
             Call processupdater.OnProcessStatusUpdate("Enumerating servers in domain" + Space(1) + strTemp)
             Dim AStr_Database As String = String.Empty
-            If (BackEndDatabase = 1) Then
+            If (BackEndDatabase = DatabaseOption.SQL) Then
                 AStr_Database = "MainDB"
             End If
             ' Single quotes are doubled so the name stays one SQL literal, e.g. a'b becomes
             ' 'a''b'.
-            If HasData("Select * from [" & AStr_Database & "tblADServers] where [Domain Name]='" & Replace(strTemp, "'", "''") & "'", IIf(BackEndDatabase = 0, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
+            If HasData("Select * from [" & AStr_Database & "tblADServers] where [Domain Name]='" & Replace(strTemp, "'", "''") & "'", IIf(BackEndDatabase = DatabaseOption.MDB, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
                 colComputerList = EnumerateComputersTreeNode(strTemp, UserName, Password, LocalBinding)
                 ' A cancelled enumeration is not saved. Once rows exist for a domain, the HasData
                 ' check above skips enumeration on later calls, so a partial list would stay
@@ -67,19 +67,19 @@ Partial Public Class ADConnectionManager
         Try
             Dim strXMLFilePath As String = IO.Path.Combine(CurrentPath("Settings", True), "ConnectionDetails.xml")
 
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 Conn = CreateObject("ADODB.Connection")
                 RS = CreateObject("ADODB.Recordset")
                 lngState = OpenConnection(Conn, CurrentPath("NTFSManagerMain.lst", True))
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 lngState = OpenDBConnectionEx(Conn, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If lngState = True Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = DatabaseOption.MDB Then
                     ' The "where 1=2" filter matches no rows. The recordset opens empty but keeps
                     ' the table's columns, so it serves only as a target for AddNew.
                     blnOpenRecords = OpenRecordSet(RS, "select * from [tblADDomains] where 1=2", Conn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic)
-                ElseIf BackEndDatabase = 1 Then
+                ElseIf BackEndDatabase = DatabaseOption.SQL Then
                     blnOpenRecords = OpenRecordsetEx(Conn, RS, "select * from [MainDBtblADDomains] where 1=2")
                 End If
                 If blnOpenRecords = True Then
@@ -88,12 +88,12 @@ Partial Public Class ADConnectionManager
                     For Each objDom As DirectoryServices.ActiveDirectory.Domain In objDomCol
                         Dim strDomName As String = String.Empty
                         strDomName = GetNetBiosDomainName(objDom.Name.ToString(), String.Empty, String.Empty, String.Empty)
-                        If BackEndDatabase = 0 Then
+                        If BackEndDatabase = DatabaseOption.MDB Then
                             strQuery = "Select * from [tblADDomains] where [Domain Name]=" & Quotes(strDomName.ToUpper)
                         Else
                             strQuery = "Select * from [MainDBtblADDomains] where [Domain Name]=" & Quotes(strDomName.ToUpper)
                         End If
-                        AStr_DataFilePath = IIf(BackEndDatabase = 0, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)
+                        AStr_DataFilePath = IIf(BackEndDatabase = DatabaseOption.MDB, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)
                         If HasData(strQuery, AStr_DataFilePath) = False Then
                             ' An empty name means the NetBIOS lookup failed, so no row is written
                             ' for that domain.
@@ -117,12 +117,12 @@ Partial Public Class ADConnectionManager
                         drRows = ConnectionTable.Select("[Domain Name]<>''")
                         For Each row As DataRow In drRows
                             Dim strDomainName As String = row("Domain Name")
-                            If BackEndDatabase = 0 Then
+                            If BackEndDatabase = DatabaseOption.MDB Then
                                 strQuery = "Select * from [tblADDomains] where [Domain Name]=" & Quotes(strDomainName.ToUpper)
                             Else
                                 strQuery = "Select * from [MainDBtblADDomains] where [Domain Name]=" & Quotes(strDomainName.ToUpper)
                             End If
-                            AStr_DataFilePath = IIf(BackEndDatabase = 0, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)
+                            AStr_DataFilePath = IIf(BackEndDatabase = DatabaseOption.MDB, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)
                             If HasData(strQuery, AStr_DataFilePath) = False Then
                                 If String.IsNullOrEmpty(strDomainName) = False Then
                                     RS.Addnew()
@@ -161,17 +161,17 @@ Partial Public Class ADConnectionManager
         Dim blnOpenRecords As Boolean = False
         Dim strQuery As String = String.Empty
         Try
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 Conn = CreateObject("ADODB.Connection")
                 RS = CreateObject("ADODB.Recordset")
                 lngState = OpenConnection(Conn, CurrentPath("NTFSManagerMain.lst", True))
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 lngState = OpenDBConnectionEx(Conn, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If lngState = True Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = DatabaseOption.MDB Then
                     blnOpenRecords = OpenRecordSet(RS, "select * from [tblADDomains] where 1=2", Conn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic)
-                ElseIf BackEndDatabase = 1 Then
+                ElseIf BackEndDatabase = DatabaseOption.SQL Then
                     blnOpenRecords = OpenRecordsetEx(Conn, RS, "select * from [MainDBtblADDomains] where 1=2")
                 End If
                 If blnOpenRecords = True Then
@@ -180,12 +180,12 @@ Partial Public Class ADConnectionManager
                     For Each objDom As DirectoryServices.ActiveDirectory.Domain In objDomCol
                         Dim strDomName As String = String.Empty
                         strDomName = GetNetBiosDomainName(objDom.Name.ToString(), String.Empty, String.Empty, String.Empty)
-                        If BackEndDatabase = 0 Then
+                        If BackEndDatabase = DatabaseOption.MDB Then
                             strQuery = "Select * from [tblADDomains] where [Domain Name]=" & Quotes(strDomName)
                         Else
                             strQuery = "Select * from [MainDBtblADDomains] where [Domain Name]=" & Quotes(strDomName)
                         End If
-                        If HasData(strQuery, IIf(BackEndDatabase = 0, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
+                        If HasData(strQuery, IIf(BackEndDatabase = DatabaseOption.MDB, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
                             If String.IsNullOrEmpty(strDomName) = False Then
                                 RS.Addnew()
                                 RS("Domain Name") = strDomName
@@ -228,23 +228,23 @@ Partial Public Class ADConnectionManager
             ' The table is emptied before the connection is opened, so it is cleared even when
             ' opening or the forest lookup fails.
             If blnCleanUp = True Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = DatabaseOption.MDB Then
                     Zap("tblADDomains", CurrentPath("NTFSManagerMain.lst", True), "")
                 Else
                     ZapSQLTable("[MainDBtblADDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 End If
             End If
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 Conn = CreateObject("ADODB.Connection")
                 RS = CreateObject("ADODB.Recordset")
                 lngState = OpenConnection(Conn, CurrentPath("NTFSManagerMain.lst", True))
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 lngState = OpenDBConnectionEx(Conn, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If lngState = True Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = DatabaseOption.MDB Then
                     blnOpenRecords = OpenRecordSet(RS, "select * from [tblADDomains] where 1=2", Conn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic)
-                ElseIf BackEndDatabase = 1 Then
+                ElseIf BackEndDatabase = DatabaseOption.SQL Then
                     blnOpenRecords = OpenRecordsetEx(Conn, RS, "select * from [MainDBtblADDomains] where 1=2")
                 End If
                 If blnOpenRecords = True Then

@@ -30,21 +30,21 @@ Partial Public Class ADConnectionManager
             ' Back end 0 opens the list file through ADODB and back end 1 opens the connection
             ' named after this machine. Any other value leaves Result False, and nothing is
             ' read or written.
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 objADODBConnection = CreateObject("ADODB.Connection")
                 objADODBRecordSet = CreateObject("ADODB.Recordset")
                 Result = OpenConnection(objADODBConnection, CurrentPath("NTFSManagerMain.lst", True))
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 Result = OpenDBConnectionEx(objADODBConnection, "NTFSSecurityManager-" & System.Environment.MachineName)
             End If
             If Result Then
                 Dim blsnecessary As Boolean = False
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = DatabaseOption.MDB Then
                     ' The "where 1=2" condition returns no rows. The recordset is opened only
                     ' to get an updatable, empty cursor with the table's columns, so AddNew
                     ' can append rows. The optimistic lock is what allows Update.
                     blsnecessary = OpenRecordSet(objADODBRecordSet, "select * from [tblADDomains] where 1=2", objADODBConnection, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic)
-                ElseIf BackEndDatabase = 1 Then
+                ElseIf BackEndDatabase = DatabaseOption.SQL Then
                     blsnecessary = OpenRecordsetEx(objADODBConnection, objADODBRecordSet, "select * from [MainDBtblADDomains] where 1=2")
                 End If
                 If blsnecessary Then
@@ -60,7 +60,7 @@ Partial Public Class ADConnectionManager
                         NetBiosDomainName = String.Empty
                         NetBiosDomainName = GetNetBiosDomainName(DomForest.Name.ToString, String.Empty, String.Empty, String.Empty, Nothing)
 
-                        If BackEndDatabase = 0 Then
+                        If BackEndDatabase = DatabaseOption.MDB Then
                             strFilter = "Select * from [tblADDomains] where [Domain Name]=" & Quotes(NetBiosDomainName)
 
                         Else
@@ -71,7 +71,7 @@ Partial Public Class ADConnectionManager
                         ' back end 0 or by the machine-specific name for back end 1. A NetBIOS
                         ' name that is already stored is not inserted again, so repeated runs
                         ' add only new domains.
-                        If Not HasData(strFilter, IIf(BackEndDatabase = 0, _
+                        If Not HasData(strFilter, IIf(BackEndDatabase = DatabaseOption.MDB, _
                                                         CurrentPath("NTFSManagerMain.lst", True), _
                                                          "NTFSSecurityManager-" & System.Environment.MachineName)) Then
 
@@ -96,13 +96,13 @@ Partial Public Class ADConnectionManager
 
                 ' The recordset is closed before its connection, and each back end uses its
                 ' own close helpers.
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = DatabaseOption.MDB Then
                     CloseRecordset(objADODBRecordSet, True)
                 Else
                     CloseRecordsetEx(objADODBRecordSet)
                 End If
             End If
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 CloseConnection(objADODBConnection)
             Else
                 CloseDBConnectionEx(objADODBConnection)
@@ -203,12 +203,12 @@ Partial Public Class ADConnectionManager
         ' A forced refresh empties both the domain and the server tables. The HasData check
         ' below then finds no rows and reloads the list from the directory.
         If ABForced Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
 
                 Zap("tblADDomains", CurrentPath("NTFSManagerMain.lst", True), "")
                 Zap("tblADServers", CurrentPath("NTFSManagerMain.lst", True), "")
 
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 ZapSQLTable("[MainDBtblADDomains]", "NTFSSecurityManager-" & System.Environment.MachineName, "")
                 ZapSQLTable("[MainDBtblADServers]", "NTFSSecurityManager-" & System.Environment.MachineName, "")
             End If
@@ -216,30 +216,30 @@ Partial Public Class ADConnectionManager
         End If
         ' The table name prefix is empty for back end 0 and "MainDB" for back end 1. For
         ' example, [tblADDomains] becomes [MainDBtblADDomains].
-        If BackEndDatabase = 1 Then
+        If BackEndDatabase = DatabaseOption.SQL Then
             strFilter = "MainDB"
         End If
 
-        If Not HasData("Select * from [" & strFilter & "tblADDomains]", IIf(BackEndDatabase = 0, _
+        If Not HasData("Select * from [" & strFilter & "tblADDomains]", IIf(BackEndDatabase = DatabaseOption.MDB, _
                                                                                 CurrentPath("NTFSManagerMain.lst", True), _
                                                                                  "NTFSSecurityManager-" & System.Environment.MachineName)) Then
 
             LoadADDomainList()
         End If
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             objADODBConnection = CreateObject("ADODB.Connection")
             objADODBRecordSet = CreateObject("ADODB.Recordset")
             Result = OpenConnection(objADODBConnection, CurrentPath("NTFSManagerMain.lst", True))
-        ElseIf BackEndDatabase = 1 Then
+        ElseIf BackEndDatabase = DatabaseOption.SQL Then
             Result = OpenDBConnectionEx(objADODBConnection, "NTFSSecurityManager-" & System.Environment.MachineName)
         End If
 
         If Result Then
 
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 boolData = OpenRecordSet(objADODBRecordSet, "Select distinct * from tblADDomains", objADODBConnection, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 boolData = OpenRecordsetEx(objADODBConnection, objADODBRecordSet, "Select distinct * from [" & strFilter & "tblADDomains]")
             End If
             If boolData Then
@@ -262,12 +262,12 @@ Partial Public Class ADConnectionManager
 ' Both the normal path and the error handler (through Resume L0) reach this cleanup, so the
 ' recordset and connection are closed either way.
 L0:
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             CloseRecordset(objADODBRecordSet, True)
         Else
             CloseRecordsetEx(objADODBRecordSet)
         End If
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             CloseConnection(objADODBConnection)
         Else
             CloseDBConnectionEx(objADODBConnection)
@@ -297,21 +297,21 @@ L1:
 
         If ABForced Then
 
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
 
                 Zap("tblADDomains", CurrentPath("NTFSManagerMain.lst", True), "")
                 Zap("tblADServers", CurrentPath("NTFSManagerMain.lst", True), "")
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 ZapSQLTable("[MainDBtblADDomains]", "NTFSSecurityManager-" & System.Environment.MachineName, "")
                 ZapSQLTable("[MainDBtblADServers]", "NTFSSecurityManager-" & System.Environment.MachineName, "")
             End If
 
         End If
-        If BackEndDatabase = 1 Then
+        If BackEndDatabase = DatabaseOption.SQL Then
             strFilter = "MainDB"
         End If
 
-        If Not HasData("Select * from [" & strFilter & "tblADDomains]", IIf(BackEndDatabase = 0, _
+        If Not HasData("Select * from [" & strFilter & "tblADDomains]", IIf(BackEndDatabase = DatabaseOption.MDB, _
                                                                                 CurrentPath("NTFSManagerMain.lst", True), _
                                                                                  "NTFSSecurityManager-" & System.Environment.MachineName)) Then
 
@@ -319,21 +319,21 @@ L1:
             LoadADDomainList()
         End If
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             objADODBConnection = CreateObject("ADODB.Connection")
             objADODBRecordSet = CreateObject("ADODB.Recordset")
             Result = OpenConnection(objADODBConnection, CurrentPath("NTFSManagerMain.lst", True))
-        ElseIf BackEndDatabase = 1 Then
+        ElseIf BackEndDatabase = DatabaseOption.SQL Then
             Result = OpenDBConnectionEx(objADODBConnection, "NTFSSecurityManager-" & System.Environment.MachineName)
         End If
 
         If Result Then
 
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 ' The forest name is wrapped by Quotes and compared exactly. A forest with no
                 ' stored domains leaves the combo box unchanged.
                 boolData = OpenRecordSet(objADODBRecordSet, "Select distinct * from tblADDomains where [Forest Name]=" & Quotes(strForestName), objADODBConnection, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 boolData = OpenRecordsetEx(objADODBConnection, objADODBRecordSet, "Select distinct * from [" & strFilter & "tblADDomains] where [Forest Name]=" & Quotes(strForestName))
             End If
             If boolData Then
@@ -350,12 +350,12 @@ L1:
         End If
 
 L0:
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             CloseRecordset(objADODBRecordSet, True)
         Else
             CloseRecordsetEx(objADODBRecordSet)
         End If
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             CloseConnection(objADODBConnection)
         Else
             CloseDBConnectionEx(objADODBConnection)
@@ -577,7 +577,7 @@ L1:
             ' Clean-up empties only the domain table. The server table is left as it is.
             If blnCleanUp Then
 
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = DatabaseOption.MDB Then
 
                     Zap("tblADDomains", CurrentPath("NTFSManagerMain.lst", True), "")
                 Else
@@ -591,19 +591,19 @@ L1:
             Result = False
 
 
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 objADODBConnection = CreateObject("ADODB.Connection")
                 objADODBRecordSet = CreateObject("ADODB.Recordset")
                 Result = OpenConnection(objADODBConnection, CurrentPath("NTFSManagerMain.lst", True))
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 Result = OpenDBConnectionEx(objADODBConnection, "NTFSSecurityManager-" & System.Environment.MachineName)
             End If
 
             If Result Then
                 Dim blsnecessary As Boolean = False
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = DatabaseOption.MDB Then
                     blsnecessary = OpenRecordSet(objADODBRecordSet, "select * from [tblADDomains] where 1=2", objADODBConnection, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic)
-                ElseIf BackEndDatabase = 1 Then
+                ElseIf BackEndDatabase = DatabaseOption.SQL Then
                     blsnecessary = OpenRecordsetEx(objADODBConnection, objADODBRecordSet, "select * from [MainDBtblADDomains] where 1=2")
                 End If
                 If blsnecessary Then
@@ -656,13 +656,13 @@ L1:
                 End If
 
 
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = DatabaseOption.MDB Then
                     CloseRecordset(objADODBRecordSet, True)
                 Else
                     CloseRecordsetEx(objADODBRecordSet)
                 End If
             End If
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 CloseConnection(objADODBConnection)
             Else
                 CloseDBConnectionEx(objADODBConnection)

@@ -366,10 +366,10 @@ Partial Public Class ADConnectionManager
         ' A forced load clears both the stored domain and server tables first, so rows from
         ' earlier loads are not read back.
         If ABForced Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 Zap("tblADDomains", CurrentPath("NTFSManagerMain.lst", True), "")
                 Zap("tblADServers", CurrentPath("NTFSManagerMain.lst", True), "")
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 ZapSQLTable("[MainDBtblADDomains]", "NTFSSecurityManager" & "-" & My.Computer.Name, "")
                 ZapSQLTable("[MainDBtblADServers]", "NTFSSecurityManager" & "-" & My.Computer.Name, "")
             End If
@@ -380,25 +380,25 @@ Partial Public Class ADConnectionManager
         StrTableExt = ""
         ' On the SQL back end table names carry the MainDB prefix, so tblADDomains is read as
         ' MainDBtblADDomains.
-        If BackEndDatabase = 1 Then StrTableExt = "MainDB"
+        If BackEndDatabase = DatabaseOption.SQL Then StrTableExt = "MainDB"
 
         'Write to dataset
         LoadADDomainList()
 
         ' BackEndDatabase 0 reads the local NTFSManagerMain.lst file and 1 the SQL database named
         ' NTFSSecurityManager plus this computer's name; other values open nothing.
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             ADOCon = CreateObject("ADODB.Connection")
             ADORs = CreateObject("ADODB.Recordset")
             BOK = OpenConnection(ADOCon, CurrentPath("NTFSManagerMain.lst", True))
-        ElseIf BackEndDatabase = 1 Then
+        ElseIf BackEndDatabase = DatabaseOption.SQL Then
             BOK = OpenDBConnectionEx(ADOCon, "NTFSSecurityManager" & "-" & My.Computer.Name)
         End If
 
         If BOK = True Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = DatabaseOption.MDB Then
                 BTemp = OpenRecordSet(ADORs, "Select distinct * from tblADDomains", ADOCon, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 BTemp = OpenRecordsetEx(ADOCon, ADORs, "Select distinct * from [" & StrTableExt & "tblADDomains]")
             End If
 
@@ -466,12 +466,12 @@ Partial Public Class ADConnectionManager
 
         End If
 L0:
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             CloseRecordset(ADORs, True)
         Else
             CloseRecordsetEx(ADORs)
         End If
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             CloseConnection(ADOCon)
         Else
             CloseDBConnectionEx(ADOCon)
@@ -503,14 +503,14 @@ L1:
 
             ' Only the local file back end opens a connection here; for any other BackEndDatabase
             ' value bOK stays False and no rows are written.
-            If BackEndDatabase = 0 Then 'ACCESS DB
+            If BackEndDatabase = DatabaseOption.MDB Then 'ACCESS DB
                 sqlAdoConn = CreateObject("ADODB.Connection")
                 sqlAdoRst = CreateObject("ADODB.Recordset")
                 bOK = OpenConnection(sqlAdoConn, CurrentPath("Hosts.lst", True))
             End If
 
             If bOK = True Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = DatabaseOption.MDB Then
                     ' The where 1=2 filter opens the table with no rows, giving a recordset that
                     ' only appends; existing rows are not read, so the same host can be stored
                     ' more than once for a domain.
@@ -535,13 +535,13 @@ L1:
                         End If
                     Next
                 End If
-                If BackEndDatabase = 0 Then 'ACCESS DB
+                If BackEndDatabase = DatabaseOption.MDB Then 'ACCESS DB
                     CloseRecordset(sqlAdoRst, True)
                 Else
                     CloseRecordsetEx(sqlAdoRst)
                 End If
             End If
-            If BackEndDatabase = 0 Then 'ACCESS DB
+            If BackEndDatabase = DatabaseOption.MDB Then 'ACCESS DB
                 CloseConnection(sqlAdoConn)
             Else
                 CloseDBConnectionEx(sqlAdoConn)
