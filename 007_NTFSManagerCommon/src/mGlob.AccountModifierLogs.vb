@@ -31,9 +31,9 @@ Partial Public Module mGlob
 
         GetComputersInDomainOnlyDC = True
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = DatabaseOption.MDB Then
             strQuery = NTFS_MDB_COMPUTER_QUERY
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = DatabaseOption.SQL Then
             strQuery = "Select * from [MainDBtblServers]"
         End If
         ' Single quotes are doubled so a name containing one stays inside the SQL string literal.
@@ -41,7 +41,7 @@ Partial Public Module mGlob
 
         ' With BackEndDatabase 0 this is the local database file path. Otherwise it is the
         ' per-computer connection name.
-        Dim DBPath As String = IIf(ADConnectionManager.BackEndDatabase = 0, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)
+        Dim DBPath As String = IIf(ADConnectionManager.BackEndDatabase = DatabaseOption.MDB, CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)
 
         ' The domain is queried only when no row of any server type is stored for this domain
         ' name. Stored lists are reused, and the DC filter is applied only when reading back
@@ -53,9 +53,9 @@ Partial Public Module mGlob
                 .ErrorLogFileName = CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
             End With
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = DatabaseOption.MDB Then
                 objDomain.IsMDB = True
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = DatabaseOption.SQL Then
                 objDomain.IsMDB = False
 
                 ' The always-false condition opens the servers table with its columns but no rows.
@@ -70,7 +70,7 @@ Partial Public Module mGlob
 
             ' Only the SQL mode opened a recordset and connection for the fetch, so only that mode
             ' closes them here.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = DatabaseOption.SQL Then
                 CloseRecordsetEx(objRecSQL)
                 CloseDBConnectionEx(objConnectionSQL)
             End If
@@ -80,12 +80,12 @@ Partial Public Module mGlob
         End If
         ' The table is read again after any fetch, so rows just stored by the support object are
         ' listed here.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = DatabaseOption.MDB Then
             objConnectionForDom = CreateObject("ADODB.Connection")
             objRS = CreateObject("ADODB.Recordset")
             OpenConnection(objConnectionForDom, CurrentPath("NTFSManagerMain.lst", True))
             OpenRecordSet(objRS, "Select * from tblServers where [Domain Name]='" & Replace(strDomainName, "'", "''") & "' and [Server Type]='DC'", objConnectionForDom, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = DatabaseOption.SQL Then
             If OpenDBConnectionEx(objConnectionForDom, "NTFSSecurityManager-" & My.Computer.Name) Then
                 OpenRecordsetEx(objConnectionForDom, objRS, "Select * from [MainDBtblServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "' and [Server Type]='DC'")
             End If

@@ -134,7 +134,7 @@ Partial Public Module mGlob
         Dim connectionString As String = String.Empty
         OpenSQLConnection = False
         Try
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = DatabaseOption.SQL Then
                 If ADConnectionManager.CurrentAuthMode = 1 Then
                     connectionString = "Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDatabaseName & ";User ID=" & ADConnectionManager.SQLServerUserName & ";Password=" & ADConnectionManager.SQLServerUserPassword
                 ElseIf ADConnectionManager.CurrentAuthMode = 0 Then
@@ -214,7 +214,7 @@ Partial Public Module mGlob
         OpenDBConnectionEx = False
         objCnSrc = Nothing
         Try
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = DatabaseOption.SQL Then
 
                 objCnSrc = CreateObject("ADODB.Connection")
                 If ADConnectionManager.CurrentAuthMode = 1 Then
@@ -243,7 +243,7 @@ Partial Public Module mGlob
     Public Sub CloseDBConnectionEx(ByRef objCnSrc As Object)
         On Error GoTo errhappened
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = DatabaseOption.SQL Then
 
             Err.Clear()
             If objCnSrc IsNot Nothing Then
@@ -269,7 +269,7 @@ errhappened:
     '------------------------------------------------------------------------------------------------------------
     Public Sub CloseRecordsetEx(ByRef objRsSrc As Object)
         On Error GoTo errhappened
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = DatabaseOption.SQL Then
 
             Err.Clear()
             If objRsSrc IsNot Nothing Then
@@ -316,7 +316,7 @@ errhappened:
     Public Function OpenRecordsetEx(ByRef objCnSrc As Object, ByRef objRsSrc As Object, ByVal strQuery As String) As Boolean
         OpenRecordsetEx = False
         Try
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = DatabaseOption.SQL Then
 
                 If objRsSrc Is Nothing Then
                     objRsSrc = CreateObject("ADODB.Recordset")
@@ -344,7 +344,7 @@ errhappened:
     Public Function OpenRecordsetExWithLocation(ByRef objCnSrc As Object, ByRef objRsSrc As Object, ByVal strQuery As String, ByVal Location As CursorLocationEnum) As Boolean
         OpenRecordsetExWithLocation = False
         Try
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = DatabaseOption.SQL Then
                 If objRsSrc Is Nothing Then
                     objRsSrc = CreateObject("ADODB.Recordset")
                     objRsSrc.CursorLocation = Location

@@ -28,7 +28,7 @@ Partial Public Module mGlob
             ' BackEndDatabase 0 reads the local list file through ADO, and any other value uses
             ' the shared database. Each side has its own table name and its own open and close
             ' calls, so both branches below must stay matched.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = DatabaseOption.MDB Then
                 LConn_Child = CreateObject("ADODB.Connection")
                 LRs_Child = CreateObject("ADODB.Recordset")
                 LBOpnSuccess = OpenConnection(LConn_Child, CurrentPath("NTFSManagerMain.lst", True))
@@ -36,7 +36,7 @@ Partial Public Module mGlob
                 LBOpnSuccess = OpenDBConnectionEx(LConn_Child, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If LBOpnSuccess = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = DatabaseOption.MDB Then
                     ' Single quotes are doubled so a domain name with an apostrophe stays inside
                     ' the SQL literal: O'Neil is sent as O''Neil.
                     LROpenSuccess = OpenRecordSet(LRs_Child, "Select distinct * from tblADServers where [Domain Name]='" & Replace(LStr_TGet, "'", "''") & "'", LConn_Child, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
@@ -153,7 +153,7 @@ Partial Public Module mGlob
                         End If
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = DatabaseOption.MDB Then
                     CloseRecordset(LRs_Child, True)
                 Else
                     CloseRecordsetEx(LRs_Child)
@@ -161,7 +161,7 @@ Partial Public Module mGlob
             End If
             ' The connection is closed even when opening it failed. The recordset is closed only
             ' when the connection opened.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = DatabaseOption.MDB Then
                 CloseConnection(LConn_Child)
             Else
                 CloseDBConnectionEx(LConn_Child)

@@ -94,7 +94,7 @@ Partial Public Module mGlob
         GetRecordCount = 0
         ' A BackEndDatabase of 0 uses ADODB objects with OpenConnection and CloseRecordset. Any
         ' other value goes through the Ex helpers.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = DatabaseOption.MDB Then
             cnNTFS = CreateObject("ADODB.Connection")
             rsCount = CreateObject("ADODB.RecordSet")
 
@@ -131,7 +131,7 @@ Partial Public Module mGlob
 ' This cleanup is reached both after a normal run and after an error, through Resume L0.
 L0:
         If cnNTFS Is Nothing = False Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = DatabaseOption.MDB Then
                 CloseConnection(cnNTFS)
             Else
                 CloseDBConnectionEx(cnNTFS)
@@ -139,7 +139,7 @@ L0:
         End If
 
         If cnNTFS Is Nothing = False Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = DatabaseOption.MDB Then
                 CloseRecordset(rsCount, True)
             Else
                 CloseRecordsetEx(rsCount)
