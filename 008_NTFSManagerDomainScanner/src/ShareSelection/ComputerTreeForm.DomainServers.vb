@@ -35,21 +35,21 @@ Partial Class ComputerTreeForm
 
         ' Backend 0 is the local file cache (IsMDB True) and backend 1 is SQL Server. Each uses
         ' its own table name and its own open and close helpers.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             strQuery = "Select * from [tblServers]"
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
             strQuery = "Select * from [MainDBtblServers]"
         End If
         PopulateDomainServers = True
 
         ' An empty cache for this domain is filled through ARKInfo before it is read below. Single
         ' quotes are doubled so a domain name containing one stays inside the SQL literal.
-        If mGlob.HasData(strQuery & " where [Domain Name]='" & Replace(strDomain, "'", "''") & "'", IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
+        If mGlob.HasData(strQuery & " where [Domain Name]='" & Replace(strDomain, "'", "''") & "'", IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
             Dim objARKInfo As Object = CreateObject("NTFSManagerSupport.ARKInfo")
             objARKInfo.ErrorLogFileName = mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 objARKInfo.IsMDB = True
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 objARKInfo.IsMDB = False
                 ' The condition 1=2 matches no rows, so this only opens an empty recordset on the
                 ' servers table for ARKInfo to write into. If it cannot be opened, the function
@@ -61,19 +61,19 @@ Partial Class ComputerTreeForm
             End If
             objARKInfo.GetComputersInDomain(strDomain, mGlob.CurrentPath("NTFSManagerMain.lst", True), 0)
             ' Only the SQL Server path opened these objects, so only that path closes them here.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 mGlob.CloseRecordsetEx(rsSQLConnct)
                 mGlob.CloseDBConnectionEx(cnSQLConnct)
             End If
             objARKInfo = Nothing
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             cnDomainComputers = CreateObject("ADODB.Connection")
             rsDomainComputers = CreateObject("ADODB.Recordset")
             mGlob.OpenConnection(cnDomainComputers, mGlob.CurrentPath("NTFSManagerMain.lst", True))
             mGlob.OpenRecordSet(rsDomainComputers, "Select * from tblServers where [Domain Name]='" & Replace(strDomain, "'", "''") & "'", cnDomainComputers, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
             If mGlob.OpenDBConnectionEx(cnDomainComputers, "NTFSSecurityManager-" & My.Computer.Name) Then
                 mGlob.OpenRecordsetEx(cnDomainComputers, rsDomainComputers, "Select * from [MainDBtblServers] where [Domain Name]='" & Replace(strDomain, "'", "''") & "'")
             End If
@@ -189,7 +189,7 @@ Partial Class ComputerTreeForm
 ' connection are closed either way. Backend 0 uses the plain close helpers and any other value
 ' uses the Ex helpers, matching how they were opened.
 CleanUp:
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             mGlob.CloseRecordset(rsDomainComputers, True)
             mGlob.CloseConnection(cnDomainComputers)
         Else

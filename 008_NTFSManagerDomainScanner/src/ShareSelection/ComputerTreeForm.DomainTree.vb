@@ -26,26 +26,26 @@ Partial Friend Class ComputerTreeForm
 		If ToInclude Then
 			' BackEndDatabase 0 is the .lst file database. 1 is the SQL database named per
 			' machine, e.g. "NTFSSecurityManager-PC01". Any other value leaves strt3 empty.
-			If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+			If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 				NTFSManagerCommon.mGlob.Zap("tblDomains", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
 				NTFSManagerCommon.mGlob.Zap("tblServers", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
                 strt3 = "Select * from [tblDomains]"
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 NTFSManagerCommon.mGlob.ZapSQLTable("[MainDBtblDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 NTFSManagerCommon.mGlob.ZapSQLTable("[MainDBtblServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 strt3 = "Select * from [MainDBtblDomains]"
             End If
 		Else
 			
-			If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+			If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 				strt3 = "Select * from [tblDomains]"
-			ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then 
+			ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then 
 				strt3 = "Select * from [MainDBtblDomains]"
 			End If
 			
 		End If
         ' IIf evaluates both branches, so CurrentPath runs on the SQL back end too.
-        If NTFSManagerCommon.mGlob.HasData(strt3, CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1, "NTFSSecurityManager-" & My.Computer.Name, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True)))) = False Then
+        If NTFSManagerCommon.mGlob.HasData(strt3, CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL, "NTFSSecurityManager-" & My.Computer.Name, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True)))) = False Then
 			If runningprocessfrm = "greencomputer" Then
                 ' Only the "greencomputer" caller records the refresh time, and only when the list
                 ' is re-enumerated.
@@ -55,7 +55,7 @@ Partial Friend Class ComputerTreeForm
 			' the log-and-exit handler.
 			FirstDomainEnumerate = CreateObject("NTFSManagerSupport.ARKInfo")
             FirstDomainEnumerate.ErrorLogFileName = NTFSManagerCommon.mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-			If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+			If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 				FirstDomainEnumerate.IsMDB = True
 			Else
 				FirstDomainEnumerate.IsMDB = False
@@ -70,7 +70,7 @@ Partial Friend Class ComputerTreeForm
 			End If
 			
 			FirstDomainEnumerate.GetDomainList(NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True))
-			If NTFSManagerCommon.ADConnectionManager.BackEndDatabase <> 0 Then
+			If NTFSManagerCommon.ADConnectionManager.BackEndDatabase <> NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 				NTFSManagerCommon.mGlob.CloseRecordsetEx(tempCon)
 				NTFSManagerCommon.mGlob.CloseDBConnectionEx(temprst)
 			End If
@@ -81,7 +81,7 @@ Partial Friend Class ComputerTreeForm
 		con = CreateObject("ADODB.Connection")
 		rst = CreateObject("ADODB.Recordset")
 		
-		If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+		If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 			con = CreateObject("ADODB.Connection")
 			rst = CreateObject("ADODB.Recordset")
 			ok = NTFSManagerCommon.mGlob.OpenConnection(con, _dataHandler.DbName("DomainList"))
@@ -89,7 +89,7 @@ Partial Friend Class ComputerTreeForm
 				connected = NTFSManagerCommon.mGlob.OpenRecordSet(rst, "Select * from [tblDomains]", con, NTFSManagerCommon.mGlob.CursorTypeEnum.adOpenForwardOnly, NTFSManagerCommon.mGlob.LockTypeEnum.adLockReadOnly)
 			End If
 			
-		ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then 
+		ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then 
 			
 			ok = NTFSManagerCommon.mGlob.OpenDBConnectionEx(con, _dataHandler.SingleSQLDbName("DomainList"))
 			If ok = True Then
@@ -165,7 +165,7 @@ Partial Friend Class ComputerTreeForm
 		bzmarkerLevel1.Expand()
 Exit_Renamed: 
 		' This cleanup runs after the loop and also after a logged error, through Resume.
-		If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+		If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 			NTFSManagerCommon.mGlob.CloseRecordset(rst, True)
 			NTFSManagerCommon.mGlob.CloseConnection(con)
 		Else

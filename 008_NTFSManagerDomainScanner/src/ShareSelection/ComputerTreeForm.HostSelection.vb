@@ -44,7 +44,7 @@ Partial Friend Class ComputerTreeForm
             ' Backend 0 opens a separate database per name through ADO, and strTableResName stays
             ' empty. Any other backend uses one SQL database whose table names carry the resource
             ' prefix.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 adoCon = CreateObject("ADODB.Connection")
                 blnConnectionOpen = OpenConnection(adoCon, _dataHandler.DbName("TempScheduleInfo"))
             Else
@@ -54,7 +54,7 @@ Partial Friend Class ComputerTreeForm
 
             If blnConnectionOpen = True Then
                 Dim strSQL As String = "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(ReportName)
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     adoRs = CreateObject("ADODB.Recordset")
                     blnResult = OpenRecordSet(adoRs, strSQL, adoCon, mGlob.CursorTypeEnum.adOpenDynamic, mGlob.LockTypeEnum.adLockPessimistic)
                 Else
@@ -379,13 +379,13 @@ ErrRoutine:
             If blnIsRefresh = False Then
                 ' A non-refresh call collects folders only when some server has no status row yet.
                 ' A refresh always collects again.
-                If HasUncollectedServers(objList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("Enumerator"), _dataHandler.SingleSQLDbName("Enumerator")), _dataHandler.GetTableResName("Enumerator")) Then
+                If HasUncollectedServers(objList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, _dataHandler.DbName("Enumerator"), _dataHandler.SingleSQLDbName("Enumerator")), _dataHandler.GetTableResName("Enumerator")) Then
                     CollectFoldersForEnumeration(objList, False)
                 End If
             Else
                 Call CollectFoldersForEnumeration(objList, True)
             End If
-            Call LoadSharesToTreeView(objList, ReferenceNode, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("Enumerator"), _dataHandler.SingleSQLDbName("Enumerator")), _dataHandler.GetTableResName("Enumerator"), True, ISProfile)
+            Call LoadSharesToTreeView(objList, ReferenceNode, IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, _dataHandler.DbName("Enumerator"), _dataHandler.SingleSQLDbName("Enumerator")), _dataHandler.GetTableResName("Enumerator"), True, ISProfile)
 
             ' OK stays disabled until at least one shared folder is selected in the tree.
             cmdOK.Enabled = IsAnySharedFolderSelectedInTreeview(tvwEnterprise)
@@ -407,7 +407,7 @@ ErrRoutine:
         If objList.Count > 0 Then
             ' strTableResName is passed ByVal, so clearing it only affects the query text built in
             ' this call.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 strTableResName = String.Empty
             End If
 
@@ -478,9 +478,9 @@ ErrRoutine:
 
             ' Prepares the Enumerator store for the active backend before the enumerator runs. A
             ' backend value other than 0 or 1 skips this step.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 _dataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 _dataHandler.CheckSQLDBTables("Enumerator")
             End If
             objEnumTasks.CollectFolderWithDictionary(objUserList, blnIsRefresh)

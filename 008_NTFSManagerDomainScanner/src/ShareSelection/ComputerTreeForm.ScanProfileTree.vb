@@ -117,25 +117,25 @@ Partial Friend Class ComputerTreeForm
         ' A forced load empties the domain and server tables first. HasData then finds nothing,
         ' and the list is rebuilt through ARKInfo instead of being read from the stored rows.
         If (aBForced = True) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 Call mGlob.Zap("tblDomains", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
                 Call mGlob.Zap("tblServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
                 strBuffer = "Select * from [tblDomains]"
-            ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL) Then
                 Call mGlob.ZapSQLTable("[MainDBtblDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 Call mGlob.ZapSQLTable("[MainDBtblServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 strBuffer = "Select * from [MainDBtblDomains]"
             End If
         Else
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 strBuffer = "Select * from [tblDomains]"
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 strBuffer = "Select * from [MainDBtblDomains]"
             End If
         End If
 
         'Check first if we have already data first....
-        If (mGlob.HasData(strBuffer, IIf(ADConnectionManager.BackEndDatabase = 1, "NTFSSecurityManager-" & My.Computer.Name, mGlob.CurrentPath("NTFSManagerMain.lst", True))) = False) Then
+        If (mGlob.HasData(strBuffer, IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL, "NTFSSecurityManager-" & My.Computer.Name, mGlob.CurrentPath("NTFSManagerMain.lst", True))) = False) Then
             ' Only a tree drawn with the "greencomputer" image records its refresh time.
             If (astr_SelPict = "greencomputer") Then
                 mGlob.TreeLastRefreshed = Now()
@@ -143,7 +143,7 @@ Partial Friend Class ComputerTreeForm
             'create object 
             objARKInfo = CreateObject("NTFSManagerSupport.ARKInfo")
             objARKInfo.ErrorLogFileName = mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 objARKInfo.IsMDB = True
             Else
                 objARKInfo.IsMDB = False
@@ -160,7 +160,7 @@ Partial Friend Class ComputerTreeForm
             objARKInfo.GetDomainList(mGlob.CurrentPath("NTFSManagerMain.lst", True))
             ' The SQL Server connection was needed only for GetDomainList, so it is closed before
             ' the domain list is read back.
-            If (ADConnectionManager.BackEndDatabase <> 0) Then
+            If (ADConnectionManager.BackEndDatabase <> NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 Call mGlob.CloseRecordsetEx(objSQLRecordset)
                 Call mGlob.CloseDBConnectionEx(objSQLConnection)
             End If
@@ -170,14 +170,14 @@ Partial Friend Class ComputerTreeForm
         objConnection = CreateObject("ADODB.Connection")
         objRecordset = CreateObject("ADODB.Recordset")
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
             objRecordset = CreateObject("ADODB.Recordset")
             blnConnected = mGlob.OpenConnection(objConnection, _dataHandler.DbName("DomainList"))
             If blnConnected = True Then
                 boolExistsAlready = mGlob.OpenRecordSet(objRecordset, "Select * from [tblDomains]", objConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
             blnConnected = mGlob.OpenDBConnectionEx(objConnection, _dataHandler.SingleSQLDbName("DomainList"))
             If blnConnected = True Then
                 boolExistsAlready = mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [MainDBtblDomains]")
@@ -231,7 +231,7 @@ Partial Friend Class ComputerTreeForm
         End If
 PROC_EXIT:
         ' Each back end is closed with the same family of helpers that opened it.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             Call mGlob.CloseRecordset(objRecordset, True)
             Call mGlob.CloseConnection(objConnection)
         Else
@@ -258,7 +258,7 @@ PROC_ERR:
         Dim strResName As String = String.Empty
         Dim strConnString As String
         'Delete from the table which ever info for the report
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             If (blnFromSchedule = True) Then
                 strConnString = _dataHandler.DbName("TempScheduleInfo")
             Else
@@ -296,7 +296,7 @@ PROC_ERR:
 
         ' Existing rows are deleted first, so at most one set of settings remains for the report
         ' and task.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             Call mGlob.Zap(strReportHostInputSettingsTable,
                            strConnString,
                            strSqlCriteria)

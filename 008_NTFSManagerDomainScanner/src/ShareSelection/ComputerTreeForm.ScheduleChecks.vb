@@ -35,7 +35,7 @@ Partial Friend Class ComputerTreeForm
         ' This stops the window redrawing while many nodes change. The LockWindowUpdate(0) at the
         ' end must follow, or the window stays frozen.
         LockWindowUpdate(Me.Handle.ToInt32)
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             connection = CreateObject("ADODB.Connection")
             isConnected = OpenConnection(connection, _dataHandler.DbName("TempScheduleInfo"))
         Else
@@ -46,7 +46,7 @@ Partial Friend Class ComputerTreeForm
         End If
         If isConnected Then
             sqlQuery = "Select * from [" & tablePrefix & "tblSchedules] where [STab] = " & Quotes(scheduleTab)
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 scheduleRs = CreateObject("ADODB.Recordset")
                 isScheduleOpen = OpenRecordSet(scheduleRs, sqlQuery, connection, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
             Else
@@ -65,7 +65,7 @@ Partial Friend Class ComputerTreeForm
                                     ExpandOrCheckDomainNode(scheduleRs("Src Name").value, True)
                                     Exit Select
                                 Case Else
-                                    If ADConnectionManager.BackEndDatabase = 0 Then
+                                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                                         hostsRs = CreateObject("ADODB.Recordset")
                                         isHostsOpen = OpenRecordSet(hostsRs, "Select [Domain Name], [Host Name] from tblDomainSummaryHostsList where [Domain Name] = " & Quotes(scheduleRs("Src Name").value), connection, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
                                     Else
@@ -95,7 +95,7 @@ Partial Friend Class ComputerTreeForm
                                             HandleNodeCheckClick(tvwEnterprise, New TreeNodeMouseClickEventArgs(tvwEnterprise.Nodes.Find(nodeKey, True)(0), Windows.Forms.MouseButtons.None, 0, 0, 0))
                                             hostsRs.MoveNext()
                                         Loop
-                                        If ADConnectionManager.BackEndDatabase = 0 Then
+                                        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                                             CloseRecordset(hostsRs, True)
                                         Else
                                             CloseRecordsetEx(hostsRs)
@@ -135,7 +135,7 @@ Partial Friend Class ComputerTreeForm
         tablePrefix = String.Empty
         Cursor.Current = Cursors.WaitCursor
         LockWindowUpdate(Me.Handle.ToInt32)
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             connection = CreateObject("ADODB.Connection")
             isConnected = OpenConnection(connection, _dataHandler.DbName("TempScheduleInfo"))
         Else
@@ -145,7 +145,7 @@ Partial Friend Class ComputerTreeForm
         If isConnected Then
             sqlQuery = "Select * from [" & tablePrefix & "tblSchedules] where [STab] = " & Quotes(scheduleTab)
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 scheduleRs = CreateObject("ADODB.Recordset")
                 isScheduleOpen = OpenRecordSet(scheduleRs, sqlQuery, connection, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
             Else
@@ -205,10 +205,10 @@ Partial Friend Class ComputerTreeForm
         ' Only 0 and 1 are handled. Any other value leaves isConnected False, and nothing is
         ' deleted or saved. There is no On Error here, so a failing statement raises to the
         ' caller.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             connection = CreateObject("ADODB.Connection")
             isConnected = OpenConnection(connection, _dataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
             isConnected = NTFSManagerCommon.mGlob.OpenDBConnectionEx(connection, _dataHandler.SingleSQLDbName("TempScheduleInfo"))
             tablePrefix = _dataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -220,12 +220,12 @@ Partial Friend Class ComputerTreeForm
                 ' written, so saving twice does not duplicate hosts. Option 128 is
                 ' adExecuteNoRecords.
                 connection.Execute("Delete from [" & tablePrefix & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(reportName) & " and [Enum Object Type] = " & Quotes(enumObjectType), , CShort(128))
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     hostsRs = CreateObject("ADODB.Recordset")
                     ' The condition "where 1=2" returns no rows. This gives an empty recordset
                     ' with the table's columns, used only for AddNew.
                     isHostsOpen = OpenRecordSet(hostsRs, "Select * from tblHostsListForObjectEnum where 1=2", connection, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                     isHostsOpen = OpenRecordsetEx(connection, hostsRs, "Select * from [" & tablePrefix & "tblHostsListForObjectEnum] where 1=2")
                 End If
                 If isHostsOpen Then
@@ -241,7 +241,7 @@ Partial Friend Class ComputerTreeForm
                         hostsRs.Update()
                     Next
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         CloseRecordset(hostsRs, True)
                     Else
                         CloseRecordsetEx(hostsRs)
@@ -249,7 +249,7 @@ Partial Friend Class ComputerTreeForm
                 End If
             Next
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(connection)
             Else
                 CloseDBConnectionEx(connection)

@@ -93,10 +93,10 @@ ErrorHandler:
 		bAllowed = ValidateTrustNodes(tvwApplyToReports, gobjReportInfo.IsDomainReport)
 		' 0 is Access and 1 is SQL Server; only SQL Server prefixes table names. With any other
 		' value bReturn stays False and nothing is written.
-		If ADConnectionManager.BackEndDatabase = 0 Then
+		If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 			objConn = CreateObject("ADODB.Connection")
 			bReturn = OpenConnection(objConn, _dataHandler.DbName("TempScheduleInfo"))
-		ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+		ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
 			bReturn = OpenDBConnectionEx(objConn, _dataHandler.SingleSQLDbName("TempScheduleInfo"))
 			strTempDatabaseName = _dataHandler.GetTableResName("TempScheduleInfo")
 		End If
@@ -117,13 +117,13 @@ ErrorHandler:
 				' below.
 				SaveReportHostInputOption(strSelServer, Nothing, True, HostInputOption, m_ReportName, m_ScanProfileType)
 				
-				If ADConnectionManager.BackEndDatabase = 0 Then
+				If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 					objRs = CreateObject("ADODB.Recordset")
 					
 					' "where 1=2" opens an empty recordset with the table's columns, used only for
 					' AddNew.
 					bOpenRes = OpenRecordSet(objRs, "Select * from tblSchedules" & " where 1=2", objConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic)
-				ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+				ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
 					bOpenRes = OpenRecordsetEx(objConn, objRs, "Select * from [" & strTempDatabaseName & "tblSchedules]" & " where 1=2")
 				End If
 				If bOpenRes Then
@@ -162,7 +162,7 @@ ErrorHandler:
 						End If
 						
 					Next 
-					If ADConnectionManager.BackEndDatabase = 0 Then
+					If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 						bOpen = True
 						CloseRecordset(objRs, bOpen)
 					Else
@@ -171,7 +171,7 @@ ErrorHandler:
 				End If
 				
 			Next 
-			If ADConnectionManager.BackEndDatabase = 0 Then
+			If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 				CloseConnection(objConn)
 			Else
 				CloseDBConnectionEx(objConn)
@@ -194,10 +194,10 @@ ErrorHandler:
 		Dim bReturn As Boolean = False
 		Dim bOpenRes As Boolean = False
 		Dim strTempDatabaseName As String = String.Empty
-		If ADConnectionManager.BackEndDatabase = 0 Then
+		If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 			objConn = CreateObject("ADODB.Connection")
 			bReturn = OpenConnection(objConn, _dataHandler.DbName("TempScheduleInfo"))
-		ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+		ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
 			bReturn = OpenDBConnectionEx(objConn, _dataHandler.SingleSQLDbName("TempScheduleInfo"))
 			strTempDatabaseName = _dataHandler.GetTableResName("TempScheduleInfo")
 		End If
@@ -209,11 +209,11 @@ ErrorHandler:
 				
 				SaveReportHostInputOption(strSelServer, Nothing, True, HostInputOption, m_ReportName, m_ScanProfileType)
 				
-				If ADConnectionManager.BackEndDatabase = 0 Then
+				If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 					objRs = CreateObject("ADODB.Recordset")
 					
 					bOpenRes = OpenRecordSet(objRs, "Select * from tblSchedules" & " where 1=2", objConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic)
-				ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+				ElseIf ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
 					bOpenRes = OpenRecordsetEx(objConn, objRs, "Select * from [" & strTempDatabaseName & "tblSchedules]" & " where 1=2")
 				End If
 				If bOpenRes Then
@@ -237,7 +237,7 @@ ErrorHandler:
 							objRs.Update()
 						End If
 					Next 
-					If ADConnectionManager.BackEndDatabase = 0 Then
+					If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 						bOpen = True
 						CloseRecordset(objRs, bOpen)
 					Else
@@ -246,7 +246,7 @@ ErrorHandler:
 				End If
 				
 			Next 
-			If ADConnectionManager.BackEndDatabase = 0 Then
+			If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 				CloseConnection(objConn)
 			Else
 				CloseDBConnectionEx(objConn)
