@@ -48,7 +48,7 @@ Partial Public Class DataHandler
                 ' are read from the client-side copy.
                 objRecordsetView = CreateObject("ADODB.Recordset")
                 objRecordsetView.CursorLocation = 3
-                OpenRecordsetExWithLocation(objConnection, objRecordsetViews, "Select * from [" & DomainName & "tblSchedules] where [Option] = " & DatabaseModule.Quotes("All"), CType(3, CursorLocationEnum))
+                OpenRecordsetExWithLocation(objConnection, objRecordsetViews, "Select * from [" & DomainName & "tblSchedules] where [Option] = " & DatabaseModule.Quotes("All"), CursorLocationEnum.adUseClient)
 
                 If objRecordsetViews.State Then
 
@@ -96,7 +96,7 @@ Partial Public Class DataHandler
                 objConnectionDomain.Close()
 
                 'Open the schedules that are not meant for all domains
-                OpenRecordsetExWithLocation(objConnection, objRecordsetViews, "Select * from [" & DomainName & "tblSchedules] where [Option] <> " & DatabaseModule.Quotes("All"), CType(3, CursorLocationEnum))
+                OpenRecordsetExWithLocation(objConnection, objRecordsetViews, "Select * from [" & DomainName & "tblSchedules] where [Option] <> " & DatabaseModule.Quotes("All"), CursorLocationEnum.adUseClient)
 
                 If objRecordsetViews.State Then
 
