@@ -118,9 +118,9 @@ Partial Public Class Reports
 
                                     strcond = "DomainName = ' ' And ServerName = " & DatabaseModule.Quotes(Replace(strServerName, "\", "")) & BuildReportIdCondition(strReportID)
 
-                                    DatabaseModule.ZapSQLTable(Tables(newSharedPathIndex), "NTFSSecurityManager" & CStr("-") & System.Environment.MachineName, strcond)
+                                    DatabaseModule.ZapSQLTable(Tables(newSharedPathIndex), "NTFSSecurityManager-" & System.Environment.MachineName, strcond)
 
-                                    DatabaseModule.ZapSQLTable(CStr("[BRtblStatus]"), "NTFSSecurityManager" & CStr("-") & System.Environment.MachineName, "Src=" & DatabaseModule.Quotes(varServers(serverscount)) & " And ReportName Like " & DatabaseModule.Quotes(strReportID & "%"))
+                                    DatabaseModule.ZapSQLTable("[BRtblStatus]", "NTFSSecurityManager-" & System.Environment.MachineName, "Src=" & DatabaseModule.Quotes(varServers(serverscount)) & " And ReportName Like " & DatabaseModule.Quotes(strReportID & "%"))
 
                                 Next 'newSharedPathIndex
 
@@ -148,7 +148,7 @@ Partial Public Class Reports
 
         ElseIf strReportID = "Report16" Or strReportID = "Report17" Then
             UnionServername = String.Empty
-            UnionServername = CStr(VB6.Format(Today(), " dd mmm yyyy") & " " & TimeOfDay())
+            UnionServername = VB6.Format(Today(), " dd mmm yyyy") & " " & TimeOfDay()
             Call GatherReportShares(strReportID, WndHandle, UnionServername, varDomains, varServers, Nothing, Nothing, Nothing, Nothing)
             Exit Sub
         Else
