@@ -323,7 +323,7 @@ Partial Public Class ADConnectionManager
 					dgStore.Rows(i).Cells("DomainName").Value = dr("Domain Name").ToString()
 					dgStore.Rows(i).Cells("UserName").Value = dr("User Name").ToString()
 					Dim strPassword As String = String.Empty
-					Call SetPassWordChar(CStr(dr("User Name").ToString()), strPassword, dr("Domain Name").ToString())
+					Call SetPassWordChar(dr("User Name").ToString(), strPassword, dr("Domain Name").ToString())
 					dgStore.Rows(i).Cells("Password").Value = strPassword
 					dgStore.Rows(i).Cells("ConnectionStatus").Value = dr("Connection Status").ToString()
 					If string.Equals(dr("Connection Status").ToString(), "Connected")
@@ -449,7 +449,7 @@ Partial Public Class ADConnectionManager
 						If String.IsNullOrEmpty(ServerEnumPassword) Then
 							Dim frmPwdConnect As New frmPasswordConnect(strDomainList, strUserName)
 							If frmPwdConnect.ShowDialog(processupdater.UpdaterUI) = System.Windows.Forms.DialogResult.OK Then
-								ServerEnumUserName = CStr(strUserName)
+								ServerEnumUserName = strUserName
 								ServerEnumPassword = frmPwdConnect.txtPassword.Text
 							End If
 							frmPwdConnect.Dispose()
