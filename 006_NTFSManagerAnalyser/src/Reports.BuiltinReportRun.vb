@@ -49,10 +49,8 @@ Partial Public Class Reports
         lrst_UserAndPermFile = Nothing
         lrst_UserAndPerFolder = Nothing
 
-        Dim ldate_ScheduleDate As Date
         Dim lstr_ScheduleDateString As String
 
-        Dim ldate_ScheduleDateFile As Date
         Dim lstr_ScheduleDateStringFile As String
 
         With _dataHandler
@@ -340,10 +338,9 @@ Partial Public Class Reports
                         ' folder is marked "D".
                         If Not (_cancelTextBox Is Nothing) AndAlso _cancelTextBox.Text <> "" Then
 
-                            ldate_ScheduleDate = Date.Now
                             ' hh gives a 12-hour clock with an AM/PM marker. The month name and
                             ' the marker follow the current culture.
-                            lstr_ScheduleDateString = ldate_ScheduleDate.ToString("dd MMM, yyyy hh:mm:ss tt")
+                            lstr_ScheduleDateString = Date.Now.ToString("dd MMM, yyyy hh:mm:ss tt")
 
                             Call SetFolderPermissionReportStatus(lstr_CollectionParameter, pstr_ReportName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")), _cancelTextBox.Text, CurrentWindowHandle, lstr_ScheduleDateString)
 
@@ -351,8 +348,7 @@ Partial Public Class Reports
 
                         Else
 
-                            ldate_ScheduleDateFile = Date.Now
-                            lstr_ScheduleDateStringFile = ldate_ScheduleDateFile.ToString("dd MMM, yyyy hh:mm:ss tt")
+                            lstr_ScheduleDateStringFile = Date.Now.ToString("dd MMM, yyyy hh:mm:ss tt")
 
                             Call SetFolderPermissionReportStatus(lstr_CollectionParameter, pstr_ReportName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, lstr_ScheduleDateStringFile)
 

@@ -205,16 +205,14 @@ Partial Public Class Reports
                     ' current share and the loop stops. Shares after it get no status row from
                     ' this run.
                     If Not _cancelTextBox Is Nothing AndAlso _cancelTextBox.Text <> "" Then
-                        Dim time As DateTime = DateTime.Now
                         ' The timestamp uses a day, an abbreviated month name, a four-digit year
                         ' and a 12-hour clock with an AM/PM suffix.
-                        Dim timeStamp As String = time.ToString("dd MMM, yyyy hh:mm:ss tt")
+                        Dim timeStamp As String = DateTime.Now.ToString("dd MMM, yyyy hh:mm:ss tt")
                         Call SetFolderPermissionReportStatus(strParam, strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), _cancelTextBox.Text,
                            CurrentWindowHandle, timeStamp)
                         Exit For
                     Else
-                        Dim time1 As DateTime = DateTime.Now
-                        Dim timeStamp As String = time1.ToString("dd MMM, yyyy hh:mm:ss tt")
+                        Dim timeStamp As String = DateTime.Now.ToString("dd MMM, yyyy hh:mm:ss tt")
                         ' Shares handled when no cancel text is present are recorded with status
                         ' "D".
                         Call SetFolderPermissionReportStatus(strParam, strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), "D",
