@@ -115,49 +115,49 @@ Partial Public Class DataHandler
         Dim sntCntCol As Short
         Dim strCell As String
         Dim arrCell() As Short
-        Dim sntTmpComboCol As Short
+        Dim sntFileNo As Short
         Dim StrFileName As String
         ReDim arrCell(ParentForm.grd1.Cols - 1)
         ExportAsHtml = False
 
-        sntTmpComboCol = FreeFile()
+        sntFileNo = FreeFile()
 
         StrFileName = Gstr_ExportPath & "\" & GStr_FileName & "." & Gstr_ExportFormat
 
         VB.Err.Clear()
 
         ' Append mode adds this table after what the report page already holds.
-        FileOpen(sntTmpComboCol, StrFileName, OpenMode.Append)
+        FileOpen(sntFileNo, StrFileName, OpenMode.Append)
         If VB.Err.Number <> 0 Then Exit Function
 
 
         If GStr_Resource <> "Reports" Then
-            PrintLine(sntTmpComboCol, "       <b>" & IIf(Len(GStr_Domain) <> 0, GStr_Domain, GStr_Host) & "</b><br>")
+            PrintLine(sntFileNo, "       <b>" & IIf(Len(GStr_Domain) <> 0, GStr_Domain, GStr_Host) & "</b><br>")
         End If
         ' A single row is only the header, so there is no data to show.
         If ParentForm.grd1.Rows = 1 Then
-            PrintLine(sntTmpComboCol, "     <Font Color='Red'>Report collection was either canceled/no data is available</Font><br><br>")
+            PrintLine(sntFileNo, "     <Font Color='Red'>Report collection was either canceled/no data is available</Font><br><br>")
         Else
-            PrintLine(sntTmpComboCol, "       <Table border=1 cellspacing=1 Style='Margin-Top:5;Border-Collapse:Collapse'>")
-            PrintLine(sntTmpComboCol, "       <Tr>")
+            PrintLine(sntFileNo, "       <Table border=1 cellspacing=1 Style='Margin-Top:5;Border-Collapse:Collapse'>")
+            PrintLine(sntFileNo, "       <Tr>")
             For sntCntCol = 1 To ParentForm.grd1.Cols - 1
-                PrintLine(sntTmpComboCol, "       <Td align=center style='background-color:#d4d0c8;border-style:outset;'>" & ParentForm.grd1.Get_TextMatrix(0, sntCntCol) & "</Td>")
+                PrintLine(sntFileNo, "       <Td align=center style='background-color:#d4d0c8;border-style:outset;'>" & ParentForm.grd1.Get_TextMatrix(0, sntCntCol) & "</Td>")
             Next
-            PrintLine(sntTmpComboCol, "       </Tr>")
+            PrintLine(sntFileNo, "       </Tr>")
             For lngCntRow = 1 To IIf(blnCurAll, ParentForm.grd1.Rows - 1, IIf((ParentForm.grd1.Rows - 1) < 10, ParentForm.grd1.Rows - 1, 10))
-                PrintLine(sntTmpComboCol, "       <Tr>")
+                PrintLine(sntFileNo, "       <Tr>")
                 For sntCntCol = 1 To ParentForm.grd1.Cols - 1
                     ' Angle brackets are escaped so cell text is not read as markup.
                     strCell = Replace(Replace(ParentForm.grd1.Get_TextMatrix(lngCntRow, sntCntCol), "<", "&lt;"), ">", "&gt;")
                     If strCell = "" Then strCell = "&nbsp;"
-                    PrintLine(sntTmpComboCol, "       <Td style='background-color:White;'>" & strCell & "</Td>")
+                    PrintLine(sntFileNo, "       <Td style='background-color:White;'>" & strCell & "</Td>")
                 Next
-                PrintLine(sntTmpComboCol, "       </Tr>")
+                PrintLine(sntFileNo, "       </Tr>")
             Next
-            PrintLine(sntTmpComboCol, "       </Table>")
-            PrintLine(sntTmpComboCol, "<br>")
+            PrintLine(sntFileNo, "       </Table>")
+            PrintLine(sntFileNo, "<br>")
         End If
-        FileClose(sntTmpComboCol)
+        FileClose(sntFileNo)
         If VB.Err.Number <> 0 Then Exit Function
         ExportAsHtml = True
     End Function

@@ -126,11 +126,11 @@ Partial Public Class DataHandler
 
     Private Function TableExistsForResource(ByVal ConC As Object, ByRef ByStrResourceName As String) As Boolean
         Dim RS As Object = Nothing
-        Dim F As Boolean
+        Dim blnExists As Boolean
         Dim strSQL As String
         Try
 
-            F = False
+            blnExists = False
 
             RS = CreateObject("ADODB.Recordset")
             ' The prefix match counts every object whose name starts with the resource name, so
@@ -142,9 +142,9 @@ Partial Public Class DataHandler
             ' also does after a logged error.
             If RS.state Then
                 If RS("FldCount").Value = 0 Then
-                    F = False    'Record not exists
+                    blnExists = False    'Record not exists
                 ElseIf RS("FldCount").Value > 0 Then
-                    F = True    'Record exists
+                    blnExists = True    'Record exists
                 End If
                 RS.Close()
             End If
@@ -153,7 +153,7 @@ Partial Public Class DataHandler
         Catch ex As Exception
             Call NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "ResourceTableExistsSQL")
         End Try
-        TableExistsForResource = F
+        TableExistsForResource = blnExists
     End Function
 
 End Class

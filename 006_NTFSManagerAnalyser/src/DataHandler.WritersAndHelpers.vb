@@ -73,7 +73,7 @@ Partial Public Class DataHandler
         On Error Resume Next
         Dim lI_i As Short, lI_j As Short
 
-        Dim lStr_FilePath As String, lStr_s As String
+        Dim lStr_FilePath As String, lStr_Field As String
         Dim lI_lCount As Integer
         Dim lStr_HostNameDomain As String = ""
 
@@ -101,15 +101,15 @@ Partial Public Class DataHandler
                 For lI_j = 0 To CShort(ParentForm.grd1.Cols - 1)
                     If lI_j = 0 Then
                         If (GStr_Resource <> "Reports") And (GStr_Resource <> "Registrys") Then
-                            lStr_s = lStr_HostNameDomain
-                            Print(lI_i, DatabaseModule.DoubleQuotes(Replace(lStr_s, ",", ";")) & ",")
+                            lStr_Field = lStr_HostNameDomain
+                            Print(lI_i, DatabaseModule.DoubleQuotes(Replace(lStr_Field, ",", ";")) & ",")
                         End If
                     Else
                         ' Line breaks become spaces and commas become semicolons, so each grid row
                         ' stays one CSV line. Every field, including the last, is followed by a
                         ' comma.
-                        lStr_s = Replace(CStr(ParentForm.grd1.Get_TextMatrix(lI_lCount, lI_j)), vbCrLf, " ")
-                        Print(lI_i, DatabaseModule.DoubleQuotes(Replace(lStr_s, ",", ";")) & ",")
+                        lStr_Field = Replace(CStr(ParentForm.grd1.Get_TextMatrix(lI_lCount, lI_j)), vbCrLf, " ")
+                        Print(lI_i, DatabaseModule.DoubleQuotes(Replace(lStr_Field, ",", ";")) & ",")
                     End If
                 Next
                 PrintLine(lI_i, "")
@@ -131,7 +131,7 @@ Partial Public Class DataHandler
         'Output   : a - Number of consecutive rows holding the value
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         Dim lI_i As Integer
-        Dim l_SearchKey As String, lI_a As Integer
+        Dim l_SearchKey As String, lI_Count As Integer
 
         l_SearchKey = CStr(pobj_GetThis.Get_TextMatrix(pint_GetRow, pint_GetCol))
 
@@ -142,9 +142,9 @@ Partial Public Class DataHandler
             If pobj_GetThis.Get_TextMatrix(lI_i, pint_GetCol) <> l_SearchKey Then
                 Exit For
             End If
-            lI_a = lI_a + 1
+            lI_Count = lI_Count + 1
         Next
-        FindRowIndex = lI_a
+        FindRowIndex = lI_Count
     End Function
 
     Private Sub InitializeDefaults()
@@ -162,30 +162,30 @@ Partial Public Class DataHandler
         'Input    : GStr_Resource,GStr_Tab
         'Output   : a - Collection
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-        Dim lStr_s As String
+        Dim lStr_Key As String
         If GStr_Resource = "Services" Then
-            lStr_s = "Services"
+            lStr_Key = "Services"
         ElseIf GStr_Resource = "Applications" Then
             ' This overwrites GStr_Tab as a side effect.
             GStr_Tab = "Applications-Installed"
-            lStr_s = "Applications"
+            lStr_Key = "Applications"
         Else
             Select Case GStr_Tab
                 Case "Users-General", "Users-Status", "Users-Logon"
-                    lStr_s = "General"
+                    lStr_Key = "General"
                 Case "Users-User-Groups", "Users-Group-Members"
-                    lStr_s = "Groups"
+                    lStr_Key = "Groups"
                 Case "Resources-Shares", "Resources-Disks", "Resources-Others"
-                    lStr_s = "Resources"
+                    lStr_Key = "Resources"
                 Case "SystemInfos-Components-Audio Codecs", "SystemInfos-Components-Video Codecs"
-                    lStr_s = "Components-Codecs"
+                    lStr_Key = "Components-Codecs"
                 Case Else
                     ' Takes the text after the first hyphen, so "SystemInfos-Components-Drivers"
                     ' gives "Components-Drivers". A tab with no hyphen is returned whole.
-                    lStr_s = Mid(GStr_Tab, InStr(GStr_Tab, "-") + 1)
+                    lStr_Key = Mid(GStr_Tab, InStr(GStr_Tab, "-") + 1)
             End Select
         End If
-        CollectionKey = lStr_s
+        CollectionKey = lStr_Key
     End Function
 
     Public Sub MakeDefaultTables(ByRef AObj_Cn As Object)
@@ -255,7 +255,7 @@ Partial Public Class DataHandler
         'Output   : True - if table exists in db
         '           fasle - otherwise
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-        Dim locCat_TableDB, locTbl_Table As Object, lobj_a As Object
+        Dim locCat_TableDB, locTbl_Table As Object, lobj_Connection As Object
         Const l_Table = "TABLE"
 
         TableExists = False
@@ -268,11 +268,11 @@ Partial Public Class DataHandler
 
         locCat_TableDB = CreateObject("ADOX.Catalog")
         locTbl_Table = CreateObject("ADOX.Table")
-        lobj_a = CreateObject("ADODB.Connection")
+        lobj_Connection = CreateObject("ADODB.Connection")
 
-        lobj_a.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & pstr_TableDBPath)
+        lobj_Connection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & pstr_TableDBPath)
 
-        locCat_TableDB.ActiveConnection = lobj_a
+        locCat_TableDB.ActiveConnection = lobj_Connection
 
         For Each locTbl_Table In locCat_TableDB.Tables
             ' Only entries of type TABLE count, so views and system tables are never matched.
@@ -283,8 +283,8 @@ Partial Public Class DataHandler
 
         locCat_TableDB = Nothing
         locTbl_Table = Nothing
-        lobj_a.Close()
-        lobj_a = Nothing
+        lobj_Connection.Close()
+        lobj_Connection = Nothing
 
     End Function
 
