@@ -16,8 +16,7 @@ Partial Public Class Reports
         Dim m_ConReports As Object = Nothing
         Dim m_RecReports As Object = Nothing
         Try
-            Dim f As String = "NTFSManagerMain.lst"
-            If DatabaseModule.OpenConnection(m_ConReports, CurrentPath(f, True)) = True Then
+            If DatabaseModule.OpenConnection(m_ConReports, CurrentPath("NTFSManagerMain.lst", True)) = True Then
                 ' The domain name is wrapped in single quotes with each embedded quote doubled, so
                 ' a name like O'Neil becomes 'O''Neil' and cannot end the string literal early.
                 strDomainName = "'" & Replace(strDomainName, "'", "''") & "'"
