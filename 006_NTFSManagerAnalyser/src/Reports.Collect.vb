@@ -31,7 +31,7 @@ Partial Public Class Reports
             .ColumnCount = 0
         End With
 
-        Dim dlgTmp As Object
+        Dim objCollector As Object
 
         ix = 0
         switch = 0
@@ -248,315 +248,315 @@ Partial Public Class Reports
 
             Case "Report1"
 
-                dlgTmp = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
-                dlgTmp.WndHandle = WndHandle
-                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                objCollector = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
+                objCollector.WndHandle = WndHandle
+                objCollector.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                objCollector.DBFileName = _dataHandler.DbName(".")
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then
-                    Call dlgTmp.GetTrustDetails(varDomainVariant)
+                    Call objCollector.GetTrustDetails(varDomainVariant)
                 End If
-                dlgTmp = Nothing
+                objCollector = Nothing
 
             Case "Report2"
 
-                dlgTmp = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
-                dlgTmp.WndHandle = WndHandle
-                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                objCollector = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
+                objCollector.WndHandle = WndHandle
+                objCollector.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                objCollector.DBFileName = _dataHandler.DbName(".")
 
                 If EnumMode = 1 Then
                     If Not IsNothing(varServers) And IsArray(varServers) Then
-                        Call dlgTmp.GetADHostInfo(varComputer, varComputerDomain, False)
+                        Call objCollector.GetADHostInfo(varComputer, varComputerDomain, False)
                     End If
                 End If
 
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then
-                    Call dlgTmp.GetHostsInfo(varDomainVariant)
+                    Call objCollector.GetHostsInfo(varDomainVariant)
                 End If
 
-                dlgTmp = Nothing
+                objCollector = Nothing
 
             Case "Report3"
 
-                dlgTmp = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
-                dlgTmp.WndHandle = WndHandle
-                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                objCollector = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
+                objCollector.WndHandle = WndHandle
+                objCollector.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                objCollector.DBFileName = _dataHandler.DbName(".")
 
                 If EnumMode = 1 Then
                     If Not IsNothing(varServers) And IsArray(varServers) Then
-                        Call dlgTmp.GetADOSType(varComputer, varComputerDomain, False)
+                        Call objCollector.GetADOSType(varComputer, varComputerDomain, False)
                     End If
                 End If
 
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then
-                    Call dlgTmp.GetOSType(varDomainVariant)
+                    Call objCollector.GetOSType(varDomainVariant)
                 End If
 
-                dlgTmp = Nothing
+                objCollector = Nothing
 
             Case "Report4"
 
-                dlgTmp = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
-                dlgTmp.WndHandle = WndHandle
-                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                objCollector = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
+                objCollector.WndHandle = WndHandle
+                objCollector.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                objCollector.DBFileName = _dataHandler.DbName(".")
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then
-                    Call dlgTmp.GetDomainInfo(varDomainVariant)
+                    Call objCollector.GetDomainInfo(varDomainVariant)
                 End If
-                dlgTmp = Nothing
+                objCollector = Nothing
 
             Case "Report5"
 
-                dlgTmp = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
-                dlgTmp.WndHandle = WndHandle
-                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                objCollector = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
+                objCollector.WndHandle = WndHandle
+                objCollector.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                objCollector.DBFileName = _dataHandler.DbName(".")
 
                 If EnumMode = 1 Then
                     If Not IsNothing(varServers) And IsArray(varServers) Then
-                        Call dlgTmp.GetADApplicationServers(varComputer, varComputerDomain, False)
+                        Call objCollector.GetADApplicationServers(varComputer, varComputerDomain, False)
                     End If
                 End If
 
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then
-                    Call dlgTmp.GetApplicationServers(varDomainVariant)
+                    Call objCollector.GetApplicationServers(varDomainVariant)
                 End If
-                dlgTmp = Nothing
+                objCollector = Nothing
 
             Case "Report6"
 
-                dlgTmp = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
-                dlgTmp.WndHandle = WndHandle
-                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                objCollector = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
+                objCollector.WndHandle = WndHandle
+                objCollector.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                objCollector.DBFileName = _dataHandler.DbName(".")
 
                 If EnumMode = 1 Then
                     If Not IsNothing(varServers) And IsArray(varServers) Then
-                        Call dlgTmp.GetADServiceInfo(varComputer, varComputerDomain, False)
+                        Call objCollector.GetADServiceInfo(varComputer, varComputerDomain, False)
                     End If
                 End If
 
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then
-                    Call dlgTmp.GetServiceInfo(varDomainVariant)
+                    Call objCollector.GetServiceInfo(varDomainVariant)
                 End If
 
-                dlgTmp = Nothing
+                objCollector = Nothing
 
             Case "Report7"
 
-                dlgTmp = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
-                dlgTmp.WndHandle = WndHandle
-                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                objCollector = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
+                objCollector.WndHandle = WndHandle
+                objCollector.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                objCollector.DBFileName = _dataHandler.DbName(".")
 
                 If EnumMode = 1 Then
                     If Not IsNothing(varServers) And IsArray(varServers) Then
-                        Call dlgTmp.GetADAuditStatus(varComputer, varComputerDomain, False)
+                        Call objCollector.GetADAuditStatus(varComputer, varComputerDomain, False)
                     End If
                 End If
 
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then
-                    Call dlgTmp.GetAuditStatus(varDomainVariant)
+                    Call objCollector.GetAuditStatus(varDomainVariant)
                 End If
 
-                dlgTmp = Nothing
+                objCollector = Nothing
 
             Case "Report8"
 
-                dlgTmp = CreateObject("ARKRpt70.UsersGroups")
-                dlgTmp.WndHandle = WndHandle
-                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                dlgTmp.DBFileName = _dataHandler.DbName(".")
-                dlgTmp.ReportID = strReportID
+                objCollector = CreateObject("ARKRpt70.UsersGroups")
+                objCollector.WndHandle = WndHandle
+                objCollector.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                objCollector.DBFileName = _dataHandler.DbName(".")
+                objCollector.ReportID = strReportID
 
                 If Not IsNothing(varServers) And IsArray(varServers) Then
-                    Call dlgTmp.GetServerUsers(varServerVariant, False)
-                    Call dlgTmp.GetServerGroups(varServerVariant, False)
+                    Call objCollector.GetServerUsers(varServerVariant, False)
+                    Call objCollector.GetServerGroups(varServerVariant, False)
                 End If
 
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then
-                    Call dlgTmp.GetServerUsers(varDomainVariant, True)
-                    Call dlgTmp.GetServerGroups(varDomainVariant, True)
+                    Call objCollector.GetServerUsers(varDomainVariant, True)
+                    Call objCollector.GetServerGroups(varDomainVariant, True)
                 End If
 
-                dlgTmp = Nothing
+                objCollector = Nothing
 
             Case "Report9", "Report11", "Report12"
 
-                dlgTmp = CreateObject("ARKRpt70.UsersGroups")
-                dlgTmp.WndHandle = WndHandle
-                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                dlgTmp.DBFileName = _dataHandler.DbName(".")
-                dlgTmp.ReportID = strReportID
+                objCollector = CreateObject("ARKRpt70.UsersGroups")
+                objCollector.WndHandle = WndHandle
+                objCollector.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                objCollector.DBFileName = _dataHandler.DbName(".")
+                objCollector.ReportID = strReportID
 
                 If Not IsNothing(varServers) And IsArray(varServers) Then
-                    Call dlgTmp.GetServerUsers(varServerVariant, False)
+                    Call objCollector.GetServerUsers(varServerVariant, False)
                 End If
 
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then
-                    Call dlgTmp.GetServerUsers(varDomainVariant, True)
+                    Call objCollector.GetServerUsers(varDomainVariant, True)
                 End If
 
-                dlgTmp = Nothing
+                objCollector = Nothing
 
             Case "Report13"
 
-                dlgTmp = CreateObject("ARKRpt70.UsersGroups")
-                dlgTmp.WndHandle = WndHandle
-                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                dlgTmp.DBFileName = _dataHandler.DbName(".")
-                dlgTmp.ReportID = strReportID
+                objCollector = CreateObject("ARKRpt70.UsersGroups")
+                objCollector.WndHandle = WndHandle
+                objCollector.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                objCollector.DBFileName = _dataHandler.DbName(".")
+                objCollector.ReportID = strReportID
 
                 If Not IsNothing(varServers) And IsArray(varServers) Then
-                    Call dlgTmp.GetPasswordSettings(varServerVariant, False)
+                    Call objCollector.GetPasswordSettings(varServerVariant, False)
                 End If
 
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then
-                    Call dlgTmp.GetPasswordSettings(varDomainVariant, True)
+                    Call objCollector.GetPasswordSettings(varDomainVariant, True)
                 End If
 
 
-                dlgTmp = Nothing
+                objCollector = Nothing
 
             Case "Report10"
 
-                dlgTmp = CreateObject("ARKRpt70.UsersGroups")
-                dlgTmp.WndHandle = WndHandle
-                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                dlgTmp.DBFileName = _dataHandler.DbName(".")
-                dlgTmp.ReportID = strReportID
+                objCollector = CreateObject("ARKRpt70.UsersGroups")
+                objCollector.WndHandle = WndHandle
+                objCollector.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                objCollector.DBFileName = _dataHandler.DbName(".")
+                objCollector.ReportID = strReportID
 
                 If Not IsNothing(varServers) And IsArray(varServers) Then
-                    Call dlgTmp.GetServerGroups(varServerVariant, False)
+                    Call objCollector.GetServerGroups(varServerVariant, False)
                 End If
 
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then
-                    Call dlgTmp.GetServerGroups(varDomainVariant, True)
+                    Call objCollector.GetServerGroups(varDomainVariant, True)
                 End If
 
-                dlgTmp = Nothing
+                objCollector = Nothing
 
             Case "Report15"
 
-                dlgTmp = CreateObject("ARKRpt70.UsersGroups")
-                dlgTmp.WndHandle = WndHandle
-                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                dlgTmp.DBFileName = _dataHandler.DbName(".")
-                dlgTmp.ReportID = strReportID
+                objCollector = CreateObject("ARKRpt70.UsersGroups")
+                objCollector.WndHandle = WndHandle
+                objCollector.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                objCollector.DBFileName = _dataHandler.DbName(".")
+                objCollector.ReportID = strReportID
 
                 If Not IsNothing(varServers) And IsArray(varServers) Then
-                    Call dlgTmp.GetSplLogonUsers(varServerVariant, False)
+                    Call objCollector.GetSplLogonUsers(varServerVariant, False)
                 End If
 
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then
-                    Call dlgTmp.GetSplLogonUsers(varDomainVariant, True)
+                    Call objCollector.GetSplLogonUsers(varDomainVariant, True)
                 End If
 
-                dlgTmp = Nothing
+                objCollector = Nothing
 
             Case "Report301"
 
-                dlgTmp = CreateObject("ARKRpt70.UsersGroups")
-                dlgTmp.WndHandle = WndHandle
-                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                dlgTmp.DBFileName = _dataHandler.DbName(".")
-                dlgTmp.ReportID = strReportID
+                objCollector = CreateObject("ARKRpt70.UsersGroups")
+                objCollector.WndHandle = WndHandle
+                objCollector.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                objCollector.DBFileName = _dataHandler.DbName(".")
+                objCollector.ReportID = strReportID
 
                 If Not IsNothing(varServers) And IsArray(varServers) Then
-                    Call dlgTmp.GetLoggedOnUsers(varServerVariant, False)
+                    Call objCollector.GetLoggedOnUsers(varServerVariant, False)
                 End If
 
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then
-                    Call dlgTmp.GetLoggedOnUsers(varDomainVariant, True)
+                    Call objCollector.GetLoggedOnUsers(varDomainVariant, True)
                 End If
 
-                dlgTmp = Nothing
+                objCollector = Nothing
 
             Case "Report302"
 
-                dlgTmp = CreateObject("NTFSSecurityManagerRPT.Resources")
-                dlgTmp.WndHandle = WndHandle
-                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                objCollector = CreateObject("NTFSSecurityManagerRPT.Resources")
+                objCollector.WndHandle = WndHandle
+                objCollector.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                objCollector.DBFileName = _dataHandler.DbName(".")
 
                 If Not IsNothing(varServers) And IsArray(varServers) Then
-                    Call dlgTmp.GetPrinters(varServerVariant, False)
+                    Call objCollector.GetPrinters(varServerVariant, False)
                 End If
 
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then
-                    Call dlgTmp.GetPrinters(varDomainVariant, True)
+                    Call objCollector.GetPrinters(varDomainVariant, True)
                 End If
 
-                dlgTmp = Nothing
+                objCollector = Nothing
 
             Case "Report303"
 
-                dlgTmp = CreateObject("NTFSSecurityManagerRPT.Resources")
-                dlgTmp.WndHandle = WndHandle
-                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                objCollector = CreateObject("NTFSSecurityManagerRPT.Resources")
+                objCollector.WndHandle = WndHandle
+                objCollector.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                objCollector.DBFileName = _dataHandler.DbName(".")
 
                 If Not IsNothing(varServers) And IsArray(varServers) Then
-                    Call dlgTmp.GetDrives(varServerVariant, False)
+                    Call objCollector.GetDrives(varServerVariant, False)
                 End If
 
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then
-                    Call dlgTmp.GetDrives(varDomainVariant, True)
+                    Call objCollector.GetDrives(varDomainVariant, True)
                 End If
 
-                dlgTmp = Nothing
+                objCollector = Nothing
 
             Case "Report304"
 
-                dlgTmp = CreateObject("NTFSSecurityManagerRPT.Resources")
-                dlgTmp.WndHandle = WndHandle
-                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                objCollector = CreateObject("NTFSSecurityManagerRPT.Resources")
+                objCollector.WndHandle = WndHandle
+                objCollector.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                objCollector.DBFileName = _dataHandler.DbName(".")
 
                 If Not IsNothing(varServers) And IsArray(varServers) Then
-                    Call dlgTmp.GetScheduledTasks(varServerVariant, False)
+                    Call objCollector.GetScheduledTasks(varServerVariant, False)
                 End If
 
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then
-                    Call dlgTmp.GetScheduledTasks(varDomainVariant, True)
+                    Call objCollector.GetScheduledTasks(varDomainVariant, True)
                 End If
 
-                dlgTmp = Nothing
+                objCollector = Nothing
 
             Case "Report305"
 
-                dlgTmp = CreateObject("ARKRpt70.SystemInfo")
-                dlgTmp.WndHandle = WndHandle
-                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                objCollector = CreateObject("ARKRpt70.SystemInfo")
+                objCollector.WndHandle = WndHandle
+                objCollector.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                objCollector.DBFileName = _dataHandler.DbName(".")
 
                 If Not IsNothing(varServers) And IsArray(varServers) Then
-                    Call dlgTmp.GetApplications(varServerVariant, False)
+                    Call objCollector.GetApplications(varServerVariant, False)
                 End If
 
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then
-                    Call dlgTmp.GetApplications(varDomainVariant, True)
+                    Call objCollector.GetApplications(varDomainVariant, True)
                 End If
 
-                dlgTmp = Nothing
+                objCollector = Nothing
 
             Case "Report318"
 
-                dlgTmp = CreateObject("ARKRpt70.UsersGroups")
-                dlgTmp.WndHandle = WndHandle
-                dlgTmp.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
-                dlgTmp.DBFileName = _dataHandler.DbName(".")
+                objCollector = CreateObject("ARKRpt70.UsersGroups")
+                objCollector.WndHandle = WndHandle
+                objCollector.ErrorLogFileName = _dataHandler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
+                objCollector.DBFileName = _dataHandler.DbName(".")
 
                 If Not IsNothing(varServers) And IsArray(varServers) Then
-                    Call dlgTmp.GetPrivileges(varServerVariant, False)
+                    Call objCollector.GetPrivileges(varServerVariant, False)
                 End If
 
                 If Not IsNothing(varDomains) And IsArray(varDomains) Then
-                    Call dlgTmp.GetPrivileges(varDomainVariant, True)
+                    Call objCollector.GetPrivileges(varDomainVariant, True)
                 End If
 
-                dlgTmp = Nothing
+                objCollector = Nothing
 
 
         End Select
