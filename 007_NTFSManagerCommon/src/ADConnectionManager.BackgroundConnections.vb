@@ -2,10 +2,10 @@ Imports System.DirectoryServices
 Imports System.Windows.Forms
 
 Partial Public Class ADConnectionManager
-    Private Shared q As String
+    Private Shared _NoPassword As String
 
     Public Shared Function EstablishLDAPForestConnection(ByVal dgConnectEntries As DataGridView) As Boolean
-        Dim fd As Boolean = False
+        Dim blnConnected As Boolean = False
         Dim blnHasSavedCreds As Boolean = False
         Dim strDCName As String = String.Empty
         Try
@@ -48,7 +48,7 @@ Partial Public Class ADConnectionManager
                             processupdater.OnProcessStatusUpdate("Updating connection information....")
                             'Mark this connection in the main connection table
                             UpdateForestConnectionTable(strDCName, "Connected")
-                            fd = True
+                            blnConnected = True
                             EstablishLDAPForestConnection = True
 
                         Else
@@ -235,7 +235,7 @@ Partial Public Class ADConnectionManager
                             'This means that the record connected in connection window has to be maintained
                             'so all the info are going to be fetched from the datagrid
                             'do the binding in Invisible mode with saved profile & password
-                            MakeBindingInvisibleMode(strUserName, strProfileName, q, True, processupdater.UpdaterUI)
+                            MakeBindingInvisibleMode(strUserName, strProfileName, _NoPassword, True, processupdater.UpdaterUI)
                         Else
                             'This means that this connection not connected from the connection window and has
                             'stored creds credentials, so try to use them & get it done without prompt user again
@@ -319,7 +319,7 @@ Partial Public Class ADConnectionManager
 
                         If ConnStatus = True Then
                             'do the binding in Invisible mode with saved profile & password
-                            MakeForestBindingInvisibleMode(strUserName, strProfileName, q, True, processupdater.UpdaterUI)
+                            MakeForestBindingInvisibleMode(strUserName, strProfileName, _NoPassword, True, processupdater.UpdaterUI)
                         Else
                             'This means that this connection not connected from the connection window and has
                             'stored creds credentials, so try to use them & get it done without prompt user again

@@ -11,7 +11,7 @@ Partial Public Class ADConnectionManager
     ''' Holds the server list from the last EnumerateADComputersForDomain call;
     ''' StoredADComputersForDomain never updates it.
     ''' </summary>
-    Private Shared w As Generic.Dictionary(Of String, String)
+    Private Shared _LastEnumeratedServers As Generic.Dictionary(Of String, String)
 
     Public Shared Sub EnumerateADComputersForDomain(ByVal strDomainName As String, ByRef dctServerItems As Generic.Dictionary(Of String, String))
         Dim blnIsBind As Boolean
@@ -91,7 +91,7 @@ Partial Public Class ADConnectionManager
                 End If
             End If
 
-            w = dctGroupTree
+            _LastEnumeratedServers = dctGroupTree
             dctServerItems = dctGroupTree
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "EnumerateADComputersForDomain")
@@ -215,8 +215,8 @@ Partial Public Class ADConnectionManager
     End Sub
 
     ''' <summary>
-    ''' Same lookup as EnumerateADComputersForDomain, but it leaves w untouched and drops its ADODB
-    ''' references in Finally.
+    ''' Same lookup as EnumerateADComputersForDomain, but it leaves _LastEnumeratedServers
+    ''' untouched and drops its ADODB references in Finally.
     ''' </summary>
     Public Shared Sub StoredADComputersForDomain(ByVal strDomainName As String, ByRef dctServerItems As Generic.Dictionary(Of String, String))
         Dim blnIsBind As Boolean
@@ -333,7 +333,7 @@ Partial Public Class ADConnectionManager
                 Case "enumerateex"
                     GetADComputersInDomainsEx(UserName, Password, LocalBinding, ATree, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
                 Case "AllDomains"
-                    EnumerateADComputersForDomain(BuiltDomainName, w)
+                    EnumerateADComputersForDomain(BuiltDomainName, _LastEnumeratedServers)
                 Case "LDAPCONNECTION"
                     EstablishLDAPConnection(CommonGrid)
                 Case "BIND"
