@@ -108,18 +108,18 @@ Partial Public Module mGlob
         Dim strMDF As String = String.Empty
         Dim strLDF As String = String.Empty
         CheckSQLExistence = False
-        Dim connect_Renamed As Object = Nothing
+        Dim objConnection As Object = Nothing
         Try
-            connect_Renamed = CreateObject("ADODB.Connection")
+            objConnection = CreateObject("ADODB.Connection")
             If iAuthMode = 1 Then
-                connect_Renamed.ConnectionString = "Provider=sqloledb;Data Source=" & strServerName & ";Initial Catalog=Master;User ID=" & strUserName & ";Password=" & strPassword
+                objConnection.ConnectionString = "Provider=sqloledb;Data Source=" & strServerName & ";Initial Catalog=Master;User ID=" & strUserName & ";Password=" & strPassword
             ElseIf iAuthMode = 0 Then
-                connect_Renamed.ConnectionString = "Provider=sqloledb;Data Source=" & strServerName & ";Initial Catalog=Master;Integrated Security=SSPI"
+                objConnection.ConnectionString = "Provider=sqloledb;Data Source=" & strServerName & ";Initial Catalog=Master;Integrated Security=SSPI"
             End If
 
-            connect_Renamed.open()
+            objConnection.open()
             CheckSQLExistence = True
-            connect_Renamed.Close()
+            objConnection.Close()
         Catch exp As Exception
             Dim intErrNumber As Integer
             Dim strErrDescription As String
