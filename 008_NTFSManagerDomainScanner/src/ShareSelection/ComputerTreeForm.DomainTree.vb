@@ -4,14 +4,14 @@ Partial Friend Class ComputerTreeForm
 
 	Private Function LoadDomainTree(ByRef thistree As TreeView, ByRef AddSingleNode As Boolean, ByRef IsChooserTree As Boolean, ByRef runningprocessfrm As String, ByRef ToInclude As Boolean) As Boolean
 		On Error GoTo Err_Renamed
-		Dim bzmarkerLevel1, UsesThisDomain As System.Windows.Forms.TreeNode
+		Dim domainsMarkerNode, UsesThisDomain As System.Windows.Forms.TreeNode
 		UsesThisDomain = New System.Windows.Forms.TreeNode
-		bzmarkerLevel1 = New System.Windows.Forms.TreeNode
-		Dim temprst As Object
-		Dim tempCon As Object
-		Dim strt3 As String = String.Empty
-		temprst = Nothing
-		tempCon = Nothing
+		domainsMarkerNode = New System.Windows.Forms.TreeNode
+		Dim enumConnection As Object
+		Dim enumRecordset As Object
+		Dim domainsQuery As String = String.Empty
+		enumConnection = Nothing
+		enumRecordset = Nothing
 		
 		Dim FirstDomainEnumerate As Object
 		Dim rst, con As Object
@@ -25,27 +25,27 @@ Partial Friend Class ComputerTreeForm
 		' makes the enumeration below run again.
 		If ToInclude Then
 			' BackEndDatabase 0 is the .lst file database. 1 is the SQL database named per
-			' machine, e.g. "NTFSSecurityManager-PC01". Any other value leaves strt3 empty.
+			' machine, e.g. "NTFSSecurityManager-PC01". Any other value leaves domainsQuery empty.
 			If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 				NTFSManagerCommon.mGlob.Zap("tblDomains", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
 				NTFSManagerCommon.mGlob.Zap("tblServers", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
-                strt3 = "Select * from [tblDomains]"
+                domainsQuery = "Select * from [tblDomains]"
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 NTFSManagerCommon.mGlob.ZapSQLTable("[MainDBtblDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 NTFSManagerCommon.mGlob.ZapSQLTable("[MainDBtblServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
-                strt3 = "Select * from [MainDBtblDomains]"
+                domainsQuery = "Select * from [MainDBtblDomains]"
             End If
 		Else
 			
 			If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-				strt3 = "Select * from [tblDomains]"
+				domainsQuery = "Select * from [tblDomains]"
 			ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then 
-				strt3 = "Select * from [MainDBtblDomains]"
+				domainsQuery = "Select * from [MainDBtblDomains]"
 			End If
 			
 		End If
         ' IIf evaluates both branches, so CurrentPath runs on the SQL back end too.
-        If NTFSManagerCommon.mGlob.HasData(strt3, CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL, "NTFSSecurityManager-" & My.Computer.Name, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True)))) = False Then
+        If NTFSManagerCommon.mGlob.HasData(domainsQuery, CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL, "NTFSSecurityManager-" & My.Computer.Name, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True)))) = False Then
 			If runningprocessfrm = "greencomputer" Then
                 ' Only the "greencomputer" caller records the refresh time, and only when the list
                 ' is re-enumerated.
@@ -60,19 +60,19 @@ Partial Friend Class ComputerTreeForm
 			Else
 				FirstDomainEnumerate.IsMDB = False
 				
-				' The query matches no rows. It only opens tempCon so the enumerator can be handed
+				' The query matches no rows. It only opens enumRecordset so the enumerator can be handed
 				' a live connection. If it fails, the function returns True and the tree is
 				' unchanged.
-				If NTFSManagerCommon.mGlob.GetSQLRecordSet(temprst, tempCon, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [MainDBtblDomains] where 1=2") = False Then
+				If NTFSManagerCommon.mGlob.GetSQLRecordSet(enumConnection, enumRecordset, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [MainDBtblDomains] where 1=2") = False Then
 					Exit Function
 				End If
-				FirstDomainEnumerate.rsSQLConnct = tempCon
+				FirstDomainEnumerate.rsSQLConnct = enumRecordset
 			End If
 			
 			FirstDomainEnumerate.GetDomainList(NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True))
 			If NTFSManagerCommon.ADConnectionManager.BackEndDatabase <> NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-				NTFSManagerCommon.mGlob.CloseRecordsetEx(tempCon)
-				NTFSManagerCommon.mGlob.CloseDBConnectionEx(temprst)
+				NTFSManagerCommon.mGlob.CloseRecordsetEx(enumRecordset)
+				NTFSManagerCommon.mGlob.CloseDBConnectionEx(enumConnection)
 			End If
 			
 			FirstDomainEnumerate = Nothing
@@ -105,22 +105,22 @@ Partial Friend Class ComputerTreeForm
 							' A chooser tree must already have a root at Nodes(0). The "Slash"
 							' marker and the domains are both added under that root.
 							If thistree.Nodes(0).Nodes.ContainsKey("Slash") = False Then
-								bzmarkerLevel1 = thistree.Nodes(0).Nodes.Add("Slash", "Domains", runningprocessfrm, runningprocessfrm)
-								bzmarkerLevel1.ImageKey = "dots"
-								bzmarkerLevel1.SelectedImageKey = "dots"
-								bzmarkerLevel1.NodeFont = New Font("Tahoma", 8, FontStyle.Bold)
-                                bzmarkerLevel1.Text = bzmarkerLevel1.Text & ""
+								domainsMarkerNode = thistree.Nodes(0).Nodes.Add("Slash", "Domains", runningprocessfrm, runningprocessfrm)
+								domainsMarkerNode.ImageKey = "dots"
+								domainsMarkerNode.SelectedImageKey = "dots"
+								domainsMarkerNode.NodeFont = New Font("Tahoma", 8, FontStyle.Bold)
+                                domainsMarkerNode.Text = domainsMarkerNode.Text & ""
 							End If
 							If thistree.Nodes(0).Nodes.ContainsKey(rst("Domain Name").Value) = False Then
 								UsesThisDomain = thistree.Nodes(0).Nodes.Add(rst("Domain Name").Value, rst("Domain Name").Value, runningprocessfrm, runningprocessfrm)
 							End If
 						Else
 							If thistree.Nodes.ContainsKey("Slash") = False Then
-								bzmarkerLevel1 = thistree.Nodes.Add("Slash", "Domains", runningprocessfrm, runningprocessfrm)
-								bzmarkerLevel1.ImageKey = "dots"
-								bzmarkerLevel1.SelectedImageKey = "dots"
-								bzmarkerLevel1.NodeFont = New Font("Tahoma", 8, FontStyle.Bold)
-                                bzmarkerLevel1.Text = bzmarkerLevel1.Text & ""
+								domainsMarkerNode = thistree.Nodes.Add("Slash", "Domains", runningprocessfrm, runningprocessfrm)
+								domainsMarkerNode.ImageKey = "dots"
+								domainsMarkerNode.SelectedImageKey = "dots"
+								domainsMarkerNode.NodeFont = New Font("Tahoma", 8, FontStyle.Bold)
+                                domainsMarkerNode.Text = domainsMarkerNode.Text & ""
 							End If
 							If thistree.Nodes("Slash").Nodes.ContainsKey(rst("Domain Name").Value) = False Then
 								UsesThisDomain = thistree.Nodes("Slash").Nodes.Add("", rst("Domain Name").Value, runningprocessfrm, runningprocessfrm)
@@ -128,11 +128,11 @@ Partial Friend Class ComputerTreeForm
 						End If
 					Else
 						If thistree.Nodes.ContainsKey("Slash") = False Then
-							bzmarkerLevel1 = thistree.Nodes.Add("Slash", "Domains", runningprocessfrm, runningprocessfrm)
-							bzmarkerLevel1.ImageKey = "dots"
-							bzmarkerLevel1.SelectedImageKey = "dots"
-							bzmarkerLevel1.NodeFont = New Font("Tahoma", 8, FontStyle.Bold)
-                            bzmarkerLevel1.Text = bzmarkerLevel1.Text & ""
+							domainsMarkerNode = thistree.Nodes.Add("Slash", "Domains", runningprocessfrm, runningprocessfrm)
+							domainsMarkerNode.ImageKey = "dots"
+							domainsMarkerNode.SelectedImageKey = "dots"
+							domainsMarkerNode.NodeFont = New Font("Tahoma", 8, FontStyle.Bold)
+                            domainsMarkerNode.Text = domainsMarkerNode.Text & ""
 						End If
 						If thistree.Nodes("Slash").Nodes.ContainsKey(rst("Domain Name").Value) = False Then
 							UsesThisDomain = thistree.Nodes("Slash").Nodes.Add(rst("Domain Name").Value, rst("Domain Name").Value, runningprocessfrm, runningprocessfrm)
@@ -160,9 +160,9 @@ Partial Friend Class ComputerTreeForm
 			End If
 		End If
 		
-		' bzmarkerLevel1 starts as a detached node, so if "Slash" was already in the tree before
+		' domainsMarkerNode starts as a detached node, so if "Slash" was already in the tree before
 		' this call, or no row was read, this expands nothing that is shown.
-		bzmarkerLevel1.Expand()
+		domainsMarkerNode.Expand()
 Exit_Renamed: 
 		' This cleanup runs after the loop and also after a logged error, through Resume.
 		If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
@@ -171,8 +171,8 @@ Exit_Renamed:
 		Else
 			NTFSManagerCommon.mGlob.CloseRecordsetEx(rst)
 			NTFSManagerCommon.mGlob.CloseDBConnectionEx(con)
-			NTFSManagerCommon.mGlob.CloseRecordsetEx(tempCon)
-			NTFSManagerCommon.mGlob.CloseDBConnectionEx(temprst)
+			NTFSManagerCommon.mGlob.CloseRecordsetEx(enumRecordset)
+			NTFSManagerCommon.mGlob.CloseDBConnectionEx(enumConnection)
 		End If
 		
 		Exit Function   'BUG: This line of code was added to prevent code from incorrectly running into error handling code.
