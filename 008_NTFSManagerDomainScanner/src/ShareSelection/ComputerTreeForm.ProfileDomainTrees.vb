@@ -20,8 +20,8 @@ Partial Friend Class ComputerTreeForm
         Dim LI_server As Integer
         Dim LRS_domains As Object
         Dim LRS_server As Object
-        Dim LDV_value1 As Object
-        Dim LDV_value2 As Object
+        Dim LDV_ComputersRead As Object
+        Dim LDV_DomainsRead As Object
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         ATTreeView.Refresh()
         ' Stops the form from repainting while nodes are added. The LockWindowUpdate(0) call at
@@ -69,14 +69,14 @@ Partial Friend Class ComputerTreeForm
                     ' when the lookup does not assign them.
                     LRS_domains = Nothing
                     LRS_server = Nothing
-                    LDV_value1 = Nothing
-                    LDV_value2 = Nothing
+                    LDV_ComputersRead = Nothing
+                    LDV_DomainsRead = Nothing
                     LStr_CurrentProfile = String.Empty
                     LStr_CurrentProfile = LRS_Profiles(LI_profile)
-                    If GetDomainListForScanProfile(LStr_CurrentProfile, LRS_domains, LDV_value2) Then
+                    If GetDomainListForScanProfile(LStr_CurrentProfile, LRS_domains, LDV_DomainsRead) Then
                         If Not IsNothing(LRS_domains) Then
                             For LI_domain = 0 To UBound(LRS_domains)
-                                If GetComputerListForScanProfile(LStr_CurrentProfile, LRS_domains(LI_domain), LRS_server, LDV_value1) Then
+                                If GetComputerListForScanProfile(LStr_CurrentProfile, LRS_domains(LI_domain), LRS_server, LDV_ComputersRead) Then
                                     If Not IsNothing(LRS_server) Then
                                         For LI_server = 0 To UBound(LRS_server)
                                             ' Profile, domain and computer nodes are added only when

@@ -142,7 +142,7 @@ Partial Friend Class ComputerTreeForm
         Dim rNode As TreeNode
         Dim rNodeT As TreeNode = Nothing
         Dim buff As String
-        Dim TD As Boolean = False ''if connected to Main db
+        Dim blnConnected As Boolean = False ''if connected to Main db
         Dim lsServType As String
         Dim lsDomainName As String = String.Empty
         Dim bIsToBeEnumerated As Boolean = False
@@ -161,15 +161,15 @@ Partial Friend Class ComputerTreeForm
 
                 cCon_Main = CreateObject("ADODB.Connection")
                 rs_ = CreateObject("ADODB.Recordset")
-                TD = mGlob.OpenConnection(cCon_Main, mGlob.CurrentPath("NTFSManagerMain.lst", True))
+                blnConnected = mGlob.OpenConnection(cCon_Main, mGlob.CurrentPath("NTFSManagerMain.lst", True))
 
             Else
-                TD = mGlob.OpenDBConnectionEx(cCon_Main, _
+                blnConnected = mGlob.OpenDBConnectionEx(cCon_Main, _
                     "NTFSSecurityManager-" & My.Computer.Name)
 
             End If
 
-            If TD Then
+            If blnConnected Then
 
                 If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     ' Each single quote is doubled so the domain name stays inside the SQL string
