@@ -9,7 +9,7 @@ Partial Friend Class ComputerTreeForm
 
     Public Sub SetReportHostInputOption(ByVal strReportName As String, ByVal strTaskName As String, ByVal blnFromSchedule As Boolean, ByVal HostInputOption As NTFSManagerCommon.mVariables.ReportHostInputOptionEnum, ByVal strProfileName As String, ByVal ProfileType As NTFSManagerCommon.mVariables.ScanProfileTypeEnum)
         On Error GoTo GTRERR
-        Dim lngReturnValue As Object
+        Dim objConnection As Object
         Dim RecordSetObject As Object
         Dim blnIsRecordSetOpen As Boolean
         Dim blnIsConnectionOpen As Boolean
@@ -18,7 +18,7 @@ Partial Friend Class ComputerTreeForm
         Dim strTableName As String
         Dim strDBResName As String = String.Empty
 
-        lngReturnValue = Nothing
+        objConnection = Nothing
         RecordSetObject = Nothing
         blnIsConnectionOpen = False
         blnIsRecordSetOpen = False
@@ -52,19 +52,19 @@ Partial Friend Class ComputerTreeForm
 
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             'Start a ADO connection in access
-            lngReturnValue = CreateObject("ADODB.Connection")
-            blnIsConnectionOpen = NTFSManagerCommon.mGlob.OpenConnection(lngReturnValue, strDBName)
+            objConnection = CreateObject("ADODB.Connection")
+            blnIsConnectionOpen = NTFSManagerCommon.mGlob.OpenConnection(objConnection, strDBName)
             If blnIsConnectionOpen = True Then
                 RecordSetObject = CreateObject("ADODB.Recordset")
                 ' "WHERE 1=2" opens an empty, updatable recordset, so AddNew can insert without
                 ' reading any existing rows.
-                blnIsRecordSetOpen = NTFSManagerCommon.mGlob.OpenRecordSet(RecordSetObject, "SELECT * FROM " & strTableName & " WHERE 1=2", lngReturnValue, NTFSManagerCommon.mGlob.CursorTypeEnum.adOpenForwardOnly, NTFSManagerCommon.mGlob.LockTypeEnum.adLockOptimistic)
+                blnIsRecordSetOpen = NTFSManagerCommon.mGlob.OpenRecordSet(RecordSetObject, "SELECT * FROM " & strTableName & " WHERE 1=2", objConnection, NTFSManagerCommon.mGlob.CursorTypeEnum.adOpenForwardOnly, NTFSManagerCommon.mGlob.LockTypeEnum.adLockOptimistic)
             End If
         Else
             'Start a ADO connection in SQL
-            blnIsConnectionOpen = NTFSManagerCommon.mGlob.OpenDBConnectionEx(lngReturnValue, strDBName)
+            blnIsConnectionOpen = NTFSManagerCommon.mGlob.OpenDBConnectionEx(objConnection, strDBName)
             If blnIsConnectionOpen = True Then
-                blnIsRecordSetOpen = NTFSManagerCommon.mGlob.OpenRecordsetEx(lngReturnValue, RecordSetObject, "SELECT * FROM " & strTableName & " WHERE 1=2")
+                blnIsRecordSetOpen = NTFSManagerCommon.mGlob.OpenRecordsetEx(objConnection, RecordSetObject, "SELECT * FROM " & strTableName & " WHERE 1=2")
             End If
         End If
 
@@ -73,7 +73,7 @@ Partial Friend Class ComputerTreeForm
             ' the new one is added. This keeps one row per key, which GetReportHostInputOption
             ' relies on because it reads only the first match. With no task name, rows for every
             ' task of the report are removed.
-            lngReturnValue.Execute(strSQL, , CShort(128))
+            objConnection.Execute(strSQL, , CShort(128))
             If blnIsRecordSetOpen Then
                 RecordSetObject.AddNew()
                 RecordSetObject("Report Name") = strReportName
@@ -92,9 +92,9 @@ Partial Friend Class ComputerTreeForm
                 End If
             End If
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                NTFSManagerCommon.mGlob.CloseConnection(lngReturnValue)
+                NTFSManagerCommon.mGlob.CloseConnection(objConnection)
             Else
-                NTFSManagerCommon.mGlob.CloseDBConnectionEx(lngReturnValue)
+                NTFSManagerCommon.mGlob.CloseDBConnectionEx(objConnection)
             End If
         End If
 ' Reached both after the normal path and through Resume after an error. On the error path, this is
@@ -106,9 +106,9 @@ LABEL:
             NTFSManagerCommon.mGlob.CloseRecordsetEx(RecordSetObject)
         End If
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-            NTFSManagerCommon.mGlob.CloseConnection(lngReturnValue)
+            NTFSManagerCommon.mGlob.CloseConnection(objConnection)
         Else
-            NTFSManagerCommon.mGlob.CloseDBConnectionEx(lngReturnValue)
+            NTFSManagerCommon.mGlob.CloseDBConnectionEx(objConnection)
         End If
         Exit Sub
 GTRERR:
@@ -165,7 +165,7 @@ GTRERR:
 
     Public Sub SetPermissionReportHostInputOption(ByVal strReportName As String, ByVal HostInputOption As NTFSManagerCommon.mVariables.ReportHostInputOptionEnum, ByVal strProfileName As String, ByVal ProfileType As NTFSManagerCommon.mVariables.ScanProfileTypeEnum, ByVal strSearchReportName As String)
         On Error GoTo GTRERR
-        Dim lngReturnValue As Object
+        Dim objConnection As Object
         Dim RecordSetObject As Object
         Dim blnIsRecordSetOpen As Boolean
         Dim blnIsConnectionOpen As Boolean
@@ -174,7 +174,7 @@ GTRERR:
         Dim strTableName As String
         Dim strDBResName As String = String.Empty
 
-        lngReturnValue = Nothing
+        objConnection = Nothing
         RecordSetObject = Nothing
         blnIsConnectionOpen = False
         blnIsRecordSetOpen = False
@@ -194,22 +194,22 @@ GTRERR:
 
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             'Start a ADO connection in access
-            lngReturnValue = CreateObject("ADODB.Connection")
-            blnIsConnectionOpen = NTFSManagerCommon.mGlob.OpenConnection(lngReturnValue, strDBName)
+            objConnection = CreateObject("ADODB.Connection")
+            blnIsConnectionOpen = NTFSManagerCommon.mGlob.OpenConnection(objConnection, strDBName)
         Else
             'Start a ADO connection in SQL
-            blnIsConnectionOpen = NTFSManagerCommon.mGlob.OpenDBConnectionEx(lngReturnValue, strDBName)
+            blnIsConnectionOpen = NTFSManagerCommon.mGlob.OpenDBConnectionEx(objConnection, strDBName)
         End If
 
         If blnIsConnectionOpen Then
             ' Deletes by report name only, so at most one row per report remains after the insert.
-            lngReturnValue.Execute(strSQL, , CShort(128))
+            objConnection.Execute(strSQL, , CShort(128))
 
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 RecordSetObject = CreateObject("ADODB.Recordset")
-                blnIsRecordSetOpen = NTFSManagerCommon.mGlob.OpenRecordSet(RecordSetObject, "SELECT * FROM " & strTableName & " WHERE 1=2", lngReturnValue, NTFSManagerCommon.mGlob.CursorTypeEnum.adOpenForwardOnly, NTFSManagerCommon.mGlob.LockTypeEnum.adLockOptimistic)
+                blnIsRecordSetOpen = NTFSManagerCommon.mGlob.OpenRecordSet(RecordSetObject, "SELECT * FROM " & strTableName & " WHERE 1=2", objConnection, NTFSManagerCommon.mGlob.CursorTypeEnum.adOpenForwardOnly, NTFSManagerCommon.mGlob.LockTypeEnum.adLockOptimistic)
             Else
-                blnIsRecordSetOpen = NTFSManagerCommon.mGlob.OpenRecordsetEx(lngReturnValue, RecordSetObject, "SELECT * FROM " & strTableName & " WHERE 1=2")
+                blnIsRecordSetOpen = NTFSManagerCommon.mGlob.OpenRecordsetEx(objConnection, RecordSetObject, "SELECT * FROM " & strTableName & " WHERE 1=2")
             End If
 
             If blnIsRecordSetOpen Then
@@ -228,9 +228,9 @@ GTRERR:
             End If
 
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                NTFSManagerCommon.mGlob.CloseConnection(lngReturnValue)
+                NTFSManagerCommon.mGlob.CloseConnection(objConnection)
             Else
-                NTFSManagerCommon.mGlob.CloseDBConnectionEx(lngReturnValue)
+                NTFSManagerCommon.mGlob.CloseDBConnectionEx(objConnection)
             End If
         End If
 LABEL:
@@ -241,9 +241,9 @@ LABEL:
         End If
 
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-            NTFSManagerCommon.mGlob.CloseConnection(lngReturnValue)
+            NTFSManagerCommon.mGlob.CloseConnection(objConnection)
         Else
-            NTFSManagerCommon.mGlob.CloseDBConnectionEx(lngReturnValue)
+            NTFSManagerCommon.mGlob.CloseDBConnectionEx(objConnection)
         End If
         Exit Sub
 GTRERR:
@@ -418,7 +418,7 @@ GTRERR:
     Public Function GetReportHostInputOption(ByVal strReportName As String, ByVal strTaskName As String, ByVal blnFromSchedule As Boolean, ByRef strProfileName As String, ByRef ProfileType As NTFSManagerCommon.mVariables.ScanProfileTypeEnum) As Short
         On Error GoTo GTRERR
         Dim blnResult As Boolean
-        Dim lngReturnValue As Object
+        Dim objConnection As Object
         Dim RecordSetObject As Object
         Dim blnIsRecordSetOpen As Boolean
         Dim blnIsConnectionOpen As Boolean
@@ -429,7 +429,7 @@ GTRERR:
         Dim HostInputOption As Short
         Dim strDBResName As String = String.Empty
 
-        lngReturnValue = Nothing
+        objConnection = Nothing
         RecordSetObject = Nothing
         blnIsConnectionOpen = False
         blnIsRecordSetOpen = False
@@ -466,19 +466,19 @@ GTRERR:
 
         If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             'Start a ADO connection in access
-            lngReturnValue = CreateObject("ADODB.Connection")
-            blnIsConnectionOpen = mGlob.OpenConnection(lngReturnValue, strDBName)
+            objConnection = CreateObject("ADODB.Connection")
+            blnIsConnectionOpen = mGlob.OpenConnection(objConnection, strDBName)
             If (blnIsConnectionOpen = True) Then
                 'Get all the result fields
                 RecordSetObject = CreateObject("ADODB.Recordset")
                 ' Read-only, forward-only cursor: only the first matching row is read.
-                blnIsRecordSetOpen = mGlob.OpenRecordSet(RecordSetObject, "SELECT [Host Input Option], [Profile Name], [Profile Type] FROM " & strTableName & strCriteria, lngReturnValue, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
+                blnIsRecordSetOpen = mGlob.OpenRecordSet(RecordSetObject, "SELECT [Host Input Option], [Profile Name], [Profile Type] FROM " & strTableName & strCriteria, objConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
             End If
         Else
             'Start a ADO connection in SQL
-            blnIsConnectionOpen = mGlob.OpenDBConnectionEx(lngReturnValue, strDBName)
+            blnIsConnectionOpen = mGlob.OpenDBConnectionEx(objConnection, strDBName)
             If (blnIsConnectionOpen = True) Then
-                blnIsRecordSetOpen = mGlob.OpenRecordsetEx(lngReturnValue, RecordSetObject, "SELECT [Host Input Option], [Profile Name], [Profile Type] FROM " & strTableName & strCriteria)
+                blnIsRecordSetOpen = mGlob.OpenRecordsetEx(objConnection, RecordSetObject, "SELECT [Host Input Option], [Profile Name], [Profile Type] FROM " & strTableName & strCriteria)
             End If
         End If
 
@@ -503,9 +503,9 @@ GTRERR:
                 End If
             End If
             If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                mGlob.CloseConnection(lngReturnValue)
+                mGlob.CloseConnection(objConnection)
             Else
-                mGlob.CloseDBConnectionEx(lngReturnValue)
+                mGlob.CloseDBConnectionEx(objConnection)
             End If
         End If
 LABEL:
@@ -518,9 +518,9 @@ LABEL:
             mGlob.CloseRecordsetEx(RecordSetObject)
         End If
         If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-            mGlob.CloseConnection(lngReturnValue)
+            mGlob.CloseConnection(objConnection)
         Else
-            mGlob.CloseDBConnectionEx(lngReturnValue)
+            mGlob.CloseDBConnectionEx(objConnection)
         End If
         Exit Function
 GTRERR:
