@@ -438,7 +438,7 @@ GTRERR:
         strProfileName = Nothing
 
         'Force the Default Profile Type to 0
-        ProfileType = 0
+        ProfileType = NTFSManagerCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown
 
         If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             If blnFromSchedule = True Then
