@@ -410,28 +410,28 @@ Partial Public Class frmAccLoadDlg
     ''' carries the account name, with its SID data in the Tag.
     ''' </summary>
     Private Sub MergeListItems(ByRef lvwlst As ListView, ByRef tlv As ListView)
-        Dim objlvItem As New ListViewItem
+        Dim objNewItem As New ListViewItem
         Dim strName As String = String.Empty
-        Dim objlvitem1 As ListViewItem
+        Dim objSourceItem As ListViewItem
         Dim strSIDData As String
         Dim objListSub As ListViewItem.ListViewSubItem
 
         strSIDData = String.Empty
         Try
 
-            For Each objlvitem1 In lvwlst.Items
-                If Not ListItemPresent(tlv, objlvitem1.Text) Then
+            For Each objSourceItem In lvwlst.Items
+                If Not ListItemPresent(tlv, objSourceItem.Text) Then
 
 
-                    objlvItem = tlv.Items.Add(objlvitem1.Text, objlvitem1.Text, "")
+                    objNewItem = tlv.Items.Add(objSourceItem.Text, objSourceItem.Text, "")
 
-                    If objlvItem.SubItems.Count > 2 Then
-                        strName = objlvitem1.SubItems(1).Text
+                    If objNewItem.SubItems.Count > 2 Then
+                        strName = objSourceItem.SubItems(1).Text
 
-                        strSIDData = CStr(objlvitem1.SubItems(1).Tag)
+                        strSIDData = CStr(objSourceItem.SubItems(1).Tag)
 
-                        objlvItem.SubItems.Item(0).Text = strName
-                        objlvItem.SubItems.Item(0).Tag = strSIDData
+                        objNewItem.SubItems.Item(0).Text = strName
+                        objNewItem.SubItems.Item(0).Tag = strSIDData
 
 
                     Else
@@ -439,10 +439,10 @@ Partial Public Class frmAccLoadDlg
                         ' Items.Add gives the new item only its main subitem, so the name and SID
                         ' data go in as a new column 1.
                         objListSub = New System.Windows.Forms.ListViewItem.ListViewSubItem
-                        strName = objlvitem1.SubItems(1).Text
+                        strName = objSourceItem.SubItems(1).Text
                         objListSub.Text = strName
-                        objListSub.Tag = objlvitem1.SubItems(1).Tag
-                        objlvItem.SubItems.Insert(1, objListSub)
+                        objListSub.Tag = objSourceItem.SubItems(1).Tag
+                        objNewItem.SubItems.Insert(1, objListSub)
 
                     End If
 
