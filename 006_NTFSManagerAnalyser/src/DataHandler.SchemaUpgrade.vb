@@ -264,7 +264,6 @@ ErrHandler:
                 command.Execute("ALTER TABLE tblSchedules ADD [Host Input Option] Number", , 128S)
             End If
 
-            'Fix For CSI_NTFS_9
             If TableExists(DBPath, "tblFilter") Then
                 command.Execute("ALTER TABLE [tblFilter] ALTER COLUMN [Host Name] Text(255)")
 
