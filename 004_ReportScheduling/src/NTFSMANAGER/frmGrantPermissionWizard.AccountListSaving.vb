@@ -27,7 +27,7 @@ Partial Public Class frmGrantPermissionWizard
         Dim bResult As Boolean = False
         ' A BackEndDatabase of 0 selects the Access tables. Any other value selects the SQL Server
         ' tables, whose names carry a prefix.
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             ' The task's old rows are deleted before the connection opens, so saving replaces the
             ' list rather than adding to it. If the open fails afterwards, the task is left with
             ' no accounts.
@@ -40,7 +40,7 @@ Partial Public Class frmGrantPermissionWizard
         End If
         If (bResult = True) Then
             Dim blnOpenRecordset As Boolean = False
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 objRS = CreateObject("ADODB.Recordset")
                 ' The condition 1=2 matches no row, so the recordset holds only the table's
                 ' columns for AddNew and no existing rows are fetched.
@@ -65,14 +65,14 @@ Partial Public Class frmGrantPermissionWizard
                     ' the table.
                     objRS.Update()
                 Next
-                If (ADConnectionManager.BackEndDatabase = 0) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     mGlob.CloseRecordset(objRS, True)
                 Else
                     mGlob.CloseRecordsetEx(objRS)
                 End If
 
             End If
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(objConnection)
             Else
                 mGlob.CloseDBConnectionEx(objConnection)
@@ -80,13 +80,13 @@ Partial Public Class frmGrantPermissionWizard
         End If
 
         ' This runs on every path, including when the connection or recordset never opened.
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             mGlob.CloseRecordset(objRS, True)
         Else
             mGlob.CloseRecordsetEx(objRS)
         End If
 
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             mGlob.CloseConnection(objConnection)
         Else
             mGlob.CloseDBConnectionEx(objConnection)
@@ -189,7 +189,7 @@ ErrHandler:
         Dim objConnection As Object = Nothing
         Dim iCount As Integer
         Dim bResult As Boolean = False
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             mGlob.Zap("tblGrantAccountsList", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
             objConnection = CreateObject("ADODB.Connection")
             bResult = mGlob.OpenConnection(objConnection, strDBName)
@@ -199,7 +199,7 @@ ErrHandler:
         End If
         If (bResult = True) Then
             Dim blnOpenRecordset As Boolean = False
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 objRS = CreateObject("ADODB.Recordset")
                 blnOpenRecordset = mGlob.OpenRecordSet(objRS, "Select * from [tblGrantAccountsList] where 1=2", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             Else
@@ -216,24 +216,24 @@ ErrHandler:
                     objRS!ReportID.Value = strReportID
                     objRS.Update()
                 Next
-                If (ADConnectionManager.BackEndDatabase = 0) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     mGlob.CloseRecordset(objRS, True)
                 Else
                     mGlob.CloseRecordsetEx(objRS)
                 End If
             End If
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(objConnection)
             Else
                 mGlob.CloseDBConnectionEx(objConnection)
             End If
         End If
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             mGlob.CloseRecordset(objRS, True)
         Else
             mGlob.CloseRecordsetEx(objRS)
         End If
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             mGlob.CloseConnection(objConnection)
         Else
             mGlob.CloseDBConnectionEx(objConnection)

@@ -188,7 +188,7 @@ Partial Public Class frmGrantPermissionWizard
                         BuildAccountTypeList(strDCQuery, _
                                               lvwSelectedAccounts, _
                                               strValue, _
-                                              IIf(ADConnectionManager.BackEndDatabase = 0, _
+                                              IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
                                                  ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _
                                                  ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), _
                                               IsUser, _
@@ -215,7 +215,7 @@ Partial Public Class frmGrantPermissionWizard
 
                         CollectServersMissingStatus(lstComputers, _
                                           "Reports-Enumeration-UserGroups", _
-                                          IIf(ADConnectionManager.BackEndDatabase = 0, _
+                                          IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
                                              ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _
                                              ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), _
                                           lstPrinciples, _
@@ -237,7 +237,7 @@ Partial Public Class frmGrantPermissionWizard
                     BuildAccountTypeList(strDCQuery, _
                                           lvwSelectedAccounts, _
                                           strValue, _
-                                          IIf(ADConnectionManager.BackEndDatabase = 0, _
+                                          IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
                                              ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _
                                              ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), _
                                           IsUser, _
@@ -249,7 +249,7 @@ Partial Public Class frmGrantPermissionWizard
 
                     BuildAccountTypeFilter(lvwSelectedAccounts, _
                                           lstComputers, _
-                                          IIf(ADConnectionManager.BackEndDatabase = 0, _
+                                          IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
                                              ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _
                                              ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), _
                                           IsUser, _
@@ -299,9 +299,9 @@ Partial Public Class frmGrantPermissionWizard
 
 
             'Check whether the table is already present or not
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ReportScheduling.StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ReportScheduling.StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -422,7 +422,7 @@ Partial Public Class frmGrantPermissionWizard
     End Sub
 
     Private Sub txtAccountSearch_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
 
         End If
     End Sub
@@ -602,16 +602,16 @@ Partial Public Class frmGrantPermissionWizard
 
         lvwSelectedAccount.Items.Clear()
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConn = CreateObject("ADODB.Connection")
             blnOpen = mGlob.OpenConnection(objConn, ServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnOpen = mGlob.OpenDBConnectionEx(objConn, ServerName)
         End If
 
         If blnOpen = True Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 objRS = CreateObject("ADODB.Recordset")
                 ' A forward-only, read-only recordset is enough because rows are read once, front
@@ -620,7 +620,7 @@ Partial Public Class frmGrantPermissionWizard
                                             mGlob.Quotes(TaskName), objConn, _
                                             ReportScheduling.DomainTreeHelpers.CursorType.adOpenForwardOnly, _
                                             ReportScheduling.DomainTreeHelpers.LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 blnOpenRecordset = mGlob.OpenRecordsetEx(objConn, objRS, "Select * from [PowerSearchtblAccountsList] where [TaskName] = " & _
                                             mGlob.Quotes(TaskName))
@@ -638,7 +638,7 @@ Partial Public Class frmGrantPermissionWizard
 
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(objRS, True)
                 Else
                     mGlob.CloseRecordsetEx(objRS)
@@ -647,7 +647,7 @@ Partial Public Class frmGrantPermissionWizard
 
             ' The connection is closed only when it opened, and the recordset only when it opened,
             ' each by the close call matching its backend.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(objConn)
             Else
                 mGlob.CloseDBConnectionEx(objConn)

@@ -596,18 +596,18 @@ ErrorHandler:
         Dim blnRecordsetOpened As Boolean = False
         Dim strTablePrefix As String = String.Empty
         Dim strHostName As String
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
             blnConnected = OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnConnected = OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             strTablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
         End If
         If blnConnected Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objRecordset = CreateObject("ADODB.Recordset")
                 blnRecordsetOpened = OpenRecordSet(objRecordset, "Select * from tblHostsListForObjectEnum where [TaskName] = " & Quotes(strTaskName), objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnRecordsetOpened = OpenRecordsetEx(objConnection, objRecordset, "Select * from [" & strTablePrefix & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName))
             End If
             If blnRecordsetOpened Then
@@ -623,13 +623,13 @@ ErrorHandler:
                 Loop
                 ' Each back end closes its recordset and connection with its own helper pair. The
                 ' recordset is closed only if it opened, and the connection only if it connected.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(objRecordset, True)
                 Else
                     CloseRecordsetEx(objRecordset)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)
@@ -650,7 +650,7 @@ ErrorHandler:
         ' used.
         Dim strReportName As String = Mid(strReportKey, InStr(strReportKey, "-") + 1)
         If colSources.Count > 0 Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' The ADO back end uses table names without a prefix.
                 strTablePrefix = String.Empty
             End If

@@ -102,19 +102,19 @@ Partial Public Class frmGrantPermissionWizard
             ReplaceCheckBox.Checked = False
             ' BackEndDatabase selects the table check: 0 uses CheckDb and 1 uses CheckSQLDBTables.
             ' With any other value no tables are checked.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 GObj_DataHandler.CheckDb("Enumerator")
                 GObj_DataHandler.CheckDb("ViewReport")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
                 GObj_DataHandler.CheckSQLDBTables("ViewReport")
             End If
             ' PermissionInfo must already be set through ManagerSelectionInfoObject. Load,
             ' Activated and FormClosing all dereference it.
             PermissionInfo.ReportKey = REPORT_ID
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 GObj_DataHandler.CheckDb("Permission Manager")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 GObj_DataHandler.CheckSQLDBTables("Permission Manager")
             End If
             ' The folder list view is set up before the modify branch below adds the share to it.
@@ -127,7 +127,7 @@ Partial Public Class frmGrantPermissionWizard
             Text = "Grant Permissions Wizard"
             ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called whatever
             ' the backend is.
-            GetFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), ModelReportId, Iscustom, GObj_DataHandler.GetTableResName("Power Search"), "")
+            GetFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), ModelReportId, Iscustom, GObj_DataHandler.GetTableResName("Power Search"), "")
             ' The date is formatted as year-month-day. The time's colons become dots, so
             ' "10:05:30" turns into "10.05.30". The resulting name has no colons.
             TempReportName = VB6.Format(Today, "yyyy-mm-dd") & " " & Replace(TimeOfDay, ":", ".")

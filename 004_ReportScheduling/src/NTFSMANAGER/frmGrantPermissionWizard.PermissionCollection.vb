@@ -200,24 +200,24 @@ Partial Public Class frmGrantPermissionWizard
 
         ' BackEndDatabase values 0 and 1 each use their own helper set. Any other value opens
         ' nothing, blnOK stays False and nothing is deleted or written.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
             ' The task's existing rows are deleted before the connection is opened. If opening
             ' then fails, the old rows are already gone.
             Call mGlob.Zap("tblGrantSharedFoldersList", strSearchDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
             blnOK = mGlob.OpenConnection(objConnection, strSearchDBFullPath)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             Call mGlob.ZapSQLTable("[" + PrefixforTableName + "tblGrantSharedFoldersList]", strSearchDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
             blnOK = mGlob.OpenDBConnectionEx(objConnection, strSearchDBFullPath)
         End If
 
         If blnOK = True Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objRecordSet = CreateObject("ADODB.Recordset")
                 ' The "where 1=2" filter returns no rows. It opens the table's columns only, for
                 ' AddNew.
                 blnRecordSet = mGlob.OpenRecordSet(objRecordSet, "Select * from [tblGrantSharedFoldersList] where 1=2", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnRecordSet = mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [" + PrefixforTableName + "tblGrantSharedFoldersList] where 1=2")
             End If
 
@@ -261,13 +261,13 @@ Partial Public Class frmGrantPermissionWizard
 
                     objRecordSet.Update()
                 Next
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call mGlob.CloseRecordset(objRecordSet, True)
                 Else
                     Call mGlob.CloseRecordsetEx(objRecordSet)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Call mGlob.CloseConnection(objConnection)
             Else
                 Call mGlob.CloseDBConnectionEx(objConnection)
@@ -295,7 +295,7 @@ Partial Public Class frmGrantPermissionWizard
         If mGlob.ISEmpty(strDBFullPath) Then Exit Sub
         If mGlob.ISEmpty(strReportID) Then Exit Sub
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConn = CreateObject("ADODB.Connection")
             blnOK = mGlob.OpenConnection(objConn, strDBFullPath)
         Else
@@ -306,7 +306,7 @@ Partial Public Class frmGrantPermissionWizard
 
         If blnOK = True Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objRS = CreateObject("ADODB.Recordset")
                 ' The "WHERE 1=2" filter gives an empty recordset, used only for AddNew.
                 blnRSFlag = mGlob.OpenRecordSet(objRS, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE 1=2", objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
@@ -326,21 +326,21 @@ Partial Public Class frmGrantPermissionWizard
                 objRS("Include Files").Value = strIncludeFiles
                 objRS("Show Exact Permissions").Value = strShowExactPermissions
                 ' The task's old row is deleted only now, when the new one is ready to be written.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call mGlob.Zap("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
                 Else
                     Call mGlob.ZapSQLTable("[PowerSearchtblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & mGlob.Quotes(strTaskName))
                 End If
                 objRS.Update()
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call mGlob.CloseRecordset(objRS, True)
                 Else
                     Call mGlob.CloseRecordsetEx(objRS)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Call mGlob.CloseConnection(objConn)
             Else
                 Call mGlob.CloseDBConnectionEx(objConn)
@@ -351,14 +351,14 @@ Partial Public Class frmGrantPermissionWizard
 ' This cleanup is also reached after normal completion, not only from ErrHandler.
 LineExit:
         If objRS IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Call mGlob.CloseRecordset(objRS, True)
             Else
                 Call mGlob.CloseRecordsetEx(objRS)
             End If
         End If
         If objConn IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Call mGlob.CloseConnection(objConn)
             Else
                 Call mGlob.CloseDBConnectionEx(objConn)
@@ -388,13 +388,13 @@ ErrHandler:
         Dim strSQL As String = String.Empty
 
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objADOConnection = CreateObject("ADODB.Connection")
                 blnOK = mGlob.OpenConnection(objADOConnection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
                 ' The Access table name has no prefix. The SQL Server name below is prefixed with
                 ' the resource name from GetTableResName.
                 strSQL = "Update [tblGrantHostsListForObjectEnum] Set [TaskName]=" + mGlob.Quotes(strTaskName) + "where [TaskName]=" + mGlob.Quotes(Me._currentDomain)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnOK = mGlob.OpenDBConnectionEx(objADOConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 strTableName = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
                 strSQL = "Update [" + strTableName + "tblGrantHostsListForObjectEnum] Set [TaskName]=" + mGlob.Quotes(strTaskName) + "where [TaskName]=" + mGlob.Quotes(Me._currentDomain)
@@ -404,7 +404,7 @@ ErrHandler:
                 ' Every row whose TaskName equals _currentDomain is renamed. If no row matches,
                 ' the statement changes nothing.
                 objADOConnection.Execute(strSQL)
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call mGlob.CloseConnection(objADOConnection)
                 Else
                     Call mGlob.CloseDBConnectionEx(objADOConnection)

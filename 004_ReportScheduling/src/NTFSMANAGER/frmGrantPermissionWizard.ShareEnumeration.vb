@@ -135,18 +135,18 @@ ErrHandle:
         ' Backend 0 uses an ADODB connection to a local database. Backend 1 uses the SQL helpers
         ' plus a table-name prefix. Any other value leaves sqlres False, and the function returns
         ' False.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             myConn = CreateObject("ADODB.Connection")
             sqlres = OpenConnection(myConn, GObj_DataHandler.DbName("Power Search"))
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             sqlres = OpenDBConnectionEx(myConn, GObj_DataHandler.SingleSQLDbName("Power Search"))
             reportResName = GObj_DataHandler.GetTableResName("Power Search")
         End If
         If sqlres Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rs = CreateObject("ADODB.Recordset")
                 hasFoundentry = OpenRecordSet(rs, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & Quotes(taskName) & " And [Enum Object Type] = " & Quotes(objectType), myConn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 hasFoundentry = OpenRecordsetEx(myConn, rs, "Select * from [" & reportResName & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(taskName) & " And [Enum Object Type] = " & Quotes(objectType))
             End If
             If hasFoundentry Then
@@ -167,13 +167,13 @@ ErrHandle:
                     End If
                     rs.MoveNext()
                 End While
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(rs, True)
                 Else
                     CloseRecordsetEx(rs)
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(myConn)
             Else
                 CloseDBConnectionEx(myConn)
@@ -242,9 +242,9 @@ ErrHandle:
                 infoList.Add(DomainNamePassword)
             Next
             ' The enumerator tables are checked before CollectFolderWithDictionary writes to them.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -275,22 +275,22 @@ ErrHandle:
         boolValue = False
         trow = False
         _BackEndDBResName = String.Empty
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             pConn = CreateObject("ADODB.Connection")
             boolValue = OpenConnection(pConn, GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             boolValue = OpenDBConnectionEx(pConn, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             _BackEndDBResName = GObj_DataHandler.GetTableResName("Permission Manager")
         End If
         clsEnum = New Enumerator()
         If boolValue Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rs = CreateObject("ADODB.Recordset")
                 ' A client-side cursor is needed so that rs.RecordCount below gives the real row
                 ' count. A forward-only server cursor reports -1, which would break the ReDim.
                 rs.CursorLocation = CursorLocationEnum.adUseClient
                 trow = OpenRecordSet(rs, "Select * from [tblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(taskName) & " And [Enum Object Type] = " & Quotes("Reports-Enumeration-Shares"), pConn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 trow = OpenRecordsetExWithLocation(pConn, rs, "Select * from [" & _BackEndDBResName & "tblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(taskName) & " And [Enum Object Type] = " & Quotes("Reports-Enumeration-Shares"), CursorLocationEnum.adUseClient)
             End If
             If trow Then
@@ -302,9 +302,9 @@ ErrHandle:
                     GObj_DataHandler.GStr_Resource = "Reports"
                     GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
                     clsEnum.GObj_DataHandler = GObj_DataHandler
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         GObj_DataHandler.CheckDb("Enumerator")
-                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         GObj_DataHandler.CheckSQLDBTables("Enumerator")
                     End If
 
@@ -335,13 +335,13 @@ ErrHandle:
                     rs.MoveNext()
                 End While
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(rs, True)
                 Else
                     CloseRecordsetEx(rs)
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(pConn)
             Else
                 CloseDBConnectionEx(pConn)
@@ -371,18 +371,18 @@ ErrHandle:
         ' quoted names for the query to parse.
         strHosts = GetHostListForTask(StrTaskName)
         If Not ISEmpty(strHosts) Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objCon = CreateObject("ADODB.Connection")
                 blnSQL = OpenConnection(objCon, dbName)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 blnSQL = OpenDBConnectionEx(objCon, dbName)
             End If
             If blnSQL Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRs = CreateObject("ADODB.Recordset")
                     blnSQLRes = OpenRecordSet(objRs, "Select * from [tblShares] where [ServerName] in " & strHosts, objCon, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ' On the SQL backend, FrmEnumTypeCaption serves as the table-name prefix, not
                     ' as a caption.
                     blnSQLRes = OpenRecordsetEx(objCon, objRs, "Select * from [" & FrmEnumTypeCaption & "tblShares] where [ServerName] in " & strHosts)
@@ -394,14 +394,14 @@ ErrHandle:
                         Call AddSharedFolderItem(lvwFolders, objRs("Share Path").Value, sharesCollection, objRs("DomainName").value)
                         objRs.MoveNext()
                     End While
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objRs, True)
                     Else
                         CloseRecordsetEx(objRs)
                     End If
                 End If
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objCon)
                 Else
                     CloseDBConnectionEx(objCon)

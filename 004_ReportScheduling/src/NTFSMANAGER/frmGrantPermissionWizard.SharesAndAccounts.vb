@@ -49,7 +49,7 @@ Partial Public Class frmGrantPermissionWizard
             ' A value of 0 selects the Access path through late-bound ADODB, and 1 selects the SQL
             ' Server path, whose table name carries strEnumerationTab as a prefix. Any other value
             ' loads nothing.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 'Step 1: Create New ADODB database connection object
                 objDBConnection = CreateObject("ADODB.Connection")
                 'Step 2: Open the connection with the help of objDBConnection
@@ -68,7 +68,7 @@ Partial Public Class frmGrantPermissionWizard
                     'Step 6: Close the connection object
                     Call CloseConnection(objDBConnection)
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If OpenDBConnectionEx(objDBConnection, DB_Name) = True Then
                     If OpenRecordsetEx(objDBConnection, objRs, "Select * from [" & strEnumerationTab & "tblShares] where [ServerName] in " & strServers) = True Then
                         'Step 5: Fill the contents from recordset to list view
@@ -219,7 +219,7 @@ Partial Public Class frmGrantPermissionWizard
             ' afterwards.
             Cursor.Current = Windows.Forms.Cursors.WaitCursor
             strReportName = "Reports-Enumeration-Shares"
-            strDBName = IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))
+            strDBName = IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))
             ' A True result from CheckReportExists leads to enumerating shares for the listed
             ' hosts.
             CancelLoadingData = CheckReportExists(colServerNames, strReportName, strDBName, GObj_DataHandler.GetTableResName("Enumerator"))
@@ -256,7 +256,7 @@ Partial Public Class frmGrantPermissionWizard
             End If
             Cursor.Current = Windows.Forms.Cursors.WaitCursor
             strReportName = "Reports-Enumeration-Shares"
-            strDBName = IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))
+            strDBName = IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))
             CancelLoadingData = CheckReportExists(colServerNames, strReportName, strDBName, GObj_DataHandler.GetTableResName("Enumerator"))
             If CancelLoadingData = True Then
                 EnumerateSharesForHosts(colServerNames)
@@ -285,7 +285,7 @@ Partial Public Class frmGrantPermissionWizard
         Dim db As System.Data.SqlClient.SqlDataAdapter
         Dim db1 As System.Data.SqlClient.SqlDataAdapter
         Dim strSqlQuery As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If ISEmpty(strFilter) = True Then
                 strSqlQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = @ServerName"
             Else
@@ -294,7 +294,7 @@ Partial Public Class frmGrantPermissionWizard
                 strSqlQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = @ServerName" & " And [Account Type] in (" & strFilter & ")" + " order by [Account Name]"
             End If
         Else
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If ISEmpty(strFilter) = True Then
                     strSqlQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] = @ServerName"
                 Else
@@ -309,7 +309,7 @@ Partial Public Class frmGrantPermissionWizard
         ' The grid is unbound first, so a failed open or query leaves it empty rather than showing
         ' old rows.
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' OLE DB binds parameters by position, not by name, so the single value added below
             ' fills the only placeholder in the query.
             If OpenOLEDBConnection(objOLEDBConnection, strDBName) = True Then
@@ -326,7 +326,7 @@ Partial Public Class frmGrantPermissionWizard
             End If
             Call CloseOLEDBConnection(objOLEDBConnection)
         Else
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' The SQL Server query qualifies its table with strDBName and dbo, so the
                 ' connection opened here needs no database name.
                 If OpenSQLConnection(objSqlConnection, "") = True Then
@@ -366,7 +366,7 @@ Partial Public Class frmGrantPermissionWizard
             blnStatusMissing = False
             ' With the Access back end, tables carry no enumeration prefix, so any prefix passed
             ' in is dropped.
-            If ADConnectionManager.BackEndDatabase = 0 Then strEnumerationTab = String.Empty
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then strEnumerationTab = String.Empty
             ' The report name is the text after the first "-". For example,
             ' "Reports-Enumeration-Shares" gives "Enumeration-Shares". With no "-", InStr returns
             ' 0 and the whole task name is kept.
@@ -430,9 +430,9 @@ Partial Public Class frmGrantPermissionWizard
                 iCount = iCount + 1
             Next
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
         End If
@@ -490,14 +490,14 @@ Partial Public Class frmGrantPermissionWizard
         If Not ISEmpty(strServers) Then
             strServers = Strings.Left(strServers, Len(strServers) - 1)
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If ISEmpty(strFilter) = True Then
                 strSqlQuery = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in ( " & strServers & ")"
             Else
                 strSqlQuery = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in (" & strServers & ")  And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
         Else
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If ISEmpty(strFilter) = True Then
                     strSqlQuery = "Select distinct [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] in ( " & strServers & ")"
                 Else
@@ -509,7 +509,7 @@ Partial Public Class frmGrantPermissionWizard
         objOLEDBAdapter = Nothing
         objSqlConnection = Nothing
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If OpenOLEDBConnection(objOLEDBConnection, strDBName) = True Then
                 objOLEDBAdapter = New System.Data.OleDb.OleDbDataAdapter(strSqlQuery, objOLEDBConnection)
                 ' Values are added in index order, @Server0 first, which matches the order of the
@@ -524,7 +524,7 @@ Partial Public Class frmGrantPermissionWizard
             End If
             Call CloseOLEDBConnection(objOLEDBConnection)
         Else
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If OpenSQLConnection(objSqlConnection, "") = True Then
                     db = New System.Data.SqlClient.SqlDataAdapter(strSqlQuery, objSqlConnection)
                     For intParam = 0 To colServerValues.Count - 1
