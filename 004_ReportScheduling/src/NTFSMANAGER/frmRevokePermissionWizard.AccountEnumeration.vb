@@ -24,7 +24,7 @@ Partial Public Class frmRevokePermissionWizard
             ScanHostsForReports = False
             ' Access tables take no database prefix, so the prefix is cleared. dbname is ByVal, so
             ' the caller's value is unchanged.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 dbname = String.Empty
             End If
             ' The report name is the text after the first "-", e.g. "Host-Report1" gives
@@ -94,9 +94,9 @@ Partial Public Class frmRevokePermissionWizard
             Next s
             ' Makes sure the "Enumerator" tables exist for the active back end: 0 is the Access
             ' database, 1 is SQL Server.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -138,7 +138,7 @@ Partial Public Class frmRevokePermissionWizard
         End If
 
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' strFilter goes into the query as it is, so it must already be a comma list of quoted
             ' literals, e.g. 'User','Global Group'. Without a filter the rows are not ordered.
             If mGlob.ISEmpty(strFilter) = True Then
@@ -146,7 +146,7 @@ Partial Public Class frmRevokePermissionWizard
             Else
                 wsSelectText = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in (" & strServerNames & ")  And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If mGlob.ISEmpty(strFilter) = True Then
                 ' SQL Server reads EnumerationtblAllAccounts in strDBName through a three-part
                 ' name. Access reads tblAllAccounts in the database opened from strDBName.
@@ -160,7 +160,7 @@ Partial Public Class frmRevokePermissionWizard
         SqlDbCon = Nothing
         ' Cleared before loading so a failed open does not leave earlier results showing.
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If DomainTreeHelpers.OpenOLEDBConnection(OleDbCon, strDBName) = True Then
                 OleDb_DataAdap = New OleDb.OleDbDataAdapter(wsSelectText, OleDbCon)
                 Dim DatasetObj As New DataSet
@@ -169,7 +169,7 @@ Partial Public Class frmRevokePermissionWizard
             End If
             ' Close is called whether or not the open succeeded.
             DomainTreeHelpers.CloseOLEDBConnection(OleDbCon)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             ' The connection is opened with no database name. The database comes from the
             ' three-part table name in the query.
             If mGlob.OpenSQLConnection(SqlDbCon, "") = True Then
@@ -247,7 +247,7 @@ Partial Public Class frmRevokePermissionWizard
         FolderToolTip2.RemoveAll()
     End Sub
     Private Sub OnAccountNameKeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles AccountSearchTextBox.KeyDown
-        If eventArgs.KeyValue = 13 Then
+        If eventArgs.KeyValue = Keys.Enter Then
         End If
     End Sub
     Private Sub OnAccountNameMouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles AccountSearchTextBox.MouseDown
@@ -316,10 +316,10 @@ Partial Public Class frmRevokePermissionWizard
         Dim strObjPrefix As String = String.Empty
 
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objxADOCon = CreateObject("ADODB.Connection", "")
                 blnWorkObjectServer = mGlob.OpenConnection(objxADOCon, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnWorkObjectServer = mGlob.OpenDBConnectionEx(objxADOCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 ' SQL Server table names carry the prefix from GetTableResName. Access names have
                 ' none.
@@ -327,10 +327,10 @@ Partial Public Class frmRevokePermissionWizard
             End If
             If blnWorkObjectServer = True Then
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objADOComRs = CreateObject("ADODB.Recordset", "")
                     blnStatus = mGlob.OpenRecordSet(objADOComRs, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName), objxADOCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     blnStatus = mGlob.OpenRecordsetEx(objxADOCon, objADOComRs, "Select * from [" & strObjPrefix & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName))
                 End If
                 If blnStatus = True Then
@@ -345,13 +345,13 @@ Partial Public Class frmRevokePermissionWizard
                         objADOComRs.MoveNext()
 
                     Loop
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(objADOComRs, True)
                     Else
                         mGlob.CloseRecordsetEx(objADOComRs)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objxADOCon)
                 Else
                     mGlob.CloseDBConnectionEx(objxADOCon)
@@ -391,13 +391,13 @@ Partial Public Class frmRevokePermissionWizard
         blnHideIdenticalPermissions = False
         ' At least one of the report ID and the task name is needed to build a WHERE clause.
         If mGlob.ISEmpty(strReportID) = False Or mGlob.ISEmpty(strTaskName) = False Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objADOCon = CreateObject("ADODB.Connection", "")
                 blnWorkObjectServer = mGlob.OpenConnection(objADOCon, strDBFullPath)
                 ' Access tables have no prefix, so any given prefix is ignored.
                 strResName = ""
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnWorkObjectServer = mGlob.OpenDBConnectionEx(objADOCon, strDBFullPath)
             End If
             If (blnWorkObjectServer = True) Then
@@ -425,7 +425,7 @@ Partial Public Class frmRevokePermissionWizard
                 strfullTEXT = strfullTEXT & strCommandText
 
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objADORs = CreateObject("ADODB.Recordset", "")
                     blnStatus = mGlob.OpenRecordSet(objADORs, _
                         strfullTEXT, objADOCon, _
@@ -441,7 +441,7 @@ Partial Public Class frmRevokePermissionWizard
                     If objADORs.EOF = False Then
                         blnHideIdenticalPermissions = IIf(objADORs("Hide Identical Permissions").Value = "Y", True, False)
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(objADORs, True)
                     Else
                         mGlob.CloseRecordsetEx(objADORs)
@@ -449,7 +449,7 @@ Partial Public Class frmRevokePermissionWizard
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objADOCon)
                 Else
                     mGlob.CloseDBConnectionEx(objADOCon)
@@ -460,14 +460,14 @@ Partial Public Class frmRevokePermissionWizard
 ' opened before a failure is still closed.
 L0:
         If objADORs IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseRecordset(objADORs, True)
             Else
                 mGlob.CloseRecordsetEx(objADORs)
             End If
         End If
         If objADOCon IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(objADOCon)
             Else
                 mGlob.CloseDBConnectionEx(objADOCon)

@@ -261,19 +261,19 @@ Partial Public Class frmRevokePermissionWizard
             HelpButton.Visible = False
             ' BackEndDatabase 0 checks the local database and 1 checks SQL tables. Any other value
             ' skips the checks without an error.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ReportScheduling.StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
                 ReportScheduling.StartupHelpers.GObj_DataHandler.CheckDb("ViewReport")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ReportScheduling.StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                 ReportScheduling.StartupHelpers.GObj_DataHandler.CheckSQLDBTables("ViewReport")
             End If
             ' ReportKey has to be set before any banner or help text is built. SetHelpBanner reads
             ' the number from it, and OnFormActivated matches it against REPORT_ID.
             _managerSelectionInfo.ReportKey = REPORT_ID
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ReportScheduling.StartupHelpers.GObj_DataHandler.CheckDb("Permission Manager")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ReportScheduling.StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Permission Manager")
             End If
             InitFolderList(lvwFolders)
@@ -284,7 +284,7 @@ Partial Public Class frmRevokePermissionWizard
 
             ' initialize the page for all other settings here
             Me.Text = "Revoke Permissions Wizard"
-            GetFolderPermBuiltinReportLevelOptions(CStr(IIf(ADConnectionManager.BackEndDatabase = 0, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Power Search"), ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))), strTemplateName, blnReportExist, ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"), "")
+            GetFolderPermBuiltinReportLevelOptions(CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Power Search"), ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))), strTemplateName, blnReportExist, ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"), "")
             ' Colons from the time string become dots, so the name holds only the date, a space
             ' and the time with dot separators.
             TempReportName = VB6.Format(Today, "yyyy-mm-dd") + " " + Replace(CStr(TimeOfDay), ":", ".")

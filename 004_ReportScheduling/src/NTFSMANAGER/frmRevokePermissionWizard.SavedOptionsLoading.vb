@@ -88,10 +88,10 @@ Partial Public Class frmRevokePermissionWizard
             ' For back end 0 strTableRes stays empty, so the table name has no prefix. Any other
             ' value leaves the connection unopened and the method does nothing beyond releasing
             ' the window lock and resetting the cursor.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 l_connection = CreateObject("ADODB.Connection")
                 l_bOpen = OpenConnection(l_connection, GObj_DataHandler.DbName("Power Search"))
-            ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 l_bOpen = OpenDBConnectionEx(l_connection, GObj_DataHandler.SingleSQLDbName("Power Search"))
                 strTableRes = GObj_DataHandler.GetTableResName("Power Search")
             End If
@@ -99,10 +99,10 @@ Partial Public Class frmRevokePermissionWizard
             l_strSQLQuery = "Select distinct * from [" & strTableRes & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(m_strTaskName) & " And [Enum Object Type] = " & Quotes(m_strEnumObjType)
 
             If l_bOpen = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     l_recordset = CreateObject("ADODB.Recordset")
                     l_bState = OpenRecordSet(l_recordset, l_strSQLQuery, l_connection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-                ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
+                ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                     l_bState = OpenRecordsetEx(l_connection, l_recordset, l_strSQLQuery)
                 End If
                 If l_bState = True Then
@@ -133,13 +133,13 @@ Partial Public Class frmRevokePermissionWizard
                         End If
                         l_recordset.MoveNext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Call CloseRecordset(l_recordset, True)
                     Else
                         Call CloseRecordsetEx(l_recordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call CloseConnection(l_connection)
                 Else
                     Call CloseDBConnectionEx(l_connection)
@@ -304,7 +304,7 @@ Partial Public Class frmRevokePermissionWizard
         Dim bEOF As Boolean = False
         Dim strtableres As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ConnectADO = CreateObject("ADODB.Connection")
                 bOpen = OpenConnection(ConnectADO, GObj_DataHandler.DbName("Permission Manager"))
                 If bOpen = True Then
@@ -355,9 +355,9 @@ Partial Public Class frmRevokePermissionWizard
             objEnumerator.PermissionsReportFolderNameWindowHandle = Me.Handle.ToInt32
             ' Enumerator storage is checked for the active back end before any accounts are
             ' collected.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             Dim strDomainUserName As String = String.Empty
@@ -380,9 +380,9 @@ Partial Public Class frmRevokePermissionWizard
         Dim objSqlConnection As SqlConnection
         Dim objdataset As DataSet
         Dim objSqlDataAdapter As SqlDataAdapter
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             strSqlStmt = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = ?"
-        ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
             ' Doubling "]" keeps the database name inside the bracketed identifier. The SQL Server
             ' connection below is opened without a database name, so this three-part name selects
             ' the database.
@@ -394,7 +394,7 @@ Partial Public Class frmRevokePermissionWizard
         objSqlConnection = Nothing
         ' Cleared first so a previous server's rows are not left showing after a failed load.
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If OpenOLEDBConnection(objConnection, strDBName) = True Then
                 objDataAdapter = New OleDbDataAdapter(strSqlStmt, objConnection)
                 ' OLE DB placeholders are positional: the "@ServerName" name is ignored and only
@@ -406,7 +406,7 @@ Partial Public Class frmRevokePermissionWizard
                 objgrdview.DataSource = objdataset.Tables("ResultTable")
             End If
             Call CloseOLEDBConnection(objConnection)
-        ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
             If OpenSQLConnection(objSqlConnection, "") = True Then
                 objSqlDataAdapter = New SqlDataAdapter(strSqlStmt, objSqlConnection)
                 ' Same UNC prefix as the Access branch; here the parameter is bound by its name.
@@ -440,10 +440,10 @@ Partial Public Class frmRevokePermissionWizard
                         ' IIf evaluates both of its arguments, so DbName and SingleSQLDbName are
                         ' both called for every server whichever back end is active; only the
                         ' chosen result is passed on.
-                        Call AddDCAllAccountsListToListView(strDCServerName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        Call AddDCAllAccountsListToListView(strDCServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
                     For Each strWksName In SelectedWk.Keys
-                        Call AddAllWksAccountsListToListView(strWksName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        Call AddAllWksAccountsListToListView(strWksName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
             End Select
         Catch ex As Exception

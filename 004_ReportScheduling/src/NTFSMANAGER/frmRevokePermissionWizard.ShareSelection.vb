@@ -170,18 +170,18 @@ L1:
             Dim isOpened As Boolean = False
             Dim tablePrefix As String = String.Empty
             Dim hostName As String
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 connection = CreateObject("ADODB.Connection")
                 isConnected = mGlob.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 isConnected = mGlob.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 tablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
             End If
             If isConnected Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     recordset = CreateObject("ADODB.Recordset")
                     isOpened = mGlob.OpenRecordSet(recordset, "Select * from tblHostsListForObjectEnum where [TaskName] = " & mGlob.Quotes(taskName), connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     isOpened = mGlob.OpenRecordsetEx(connection, recordset, "Select * from [" & tablePrefix & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(taskName))
                 End If
                 If isOpened Then
@@ -195,13 +195,13 @@ L1:
                     Loop
                     ' Recordset and connection must be closed by the helper that matches the
                     ' backend that opened them.
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(recordset, True)
                     Else
                         mGlob.CloseRecordsetEx(recordset)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(connection)
                 Else
                     mGlob.CloseDBConnectionEx(connection)
@@ -224,7 +224,7 @@ L1:
             Dim reportName As String = Mid(enumerationName, InStr(enumerationName, "-") + 1)
             If hostNames.Count > 0 Then
                 ' Access tables have no prefix, so any passed prefix is dropped.
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then tablePrefix = String.Empty
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then tablePrefix = String.Empty
                 For Each host As String In hostNames
                     ' "CORP\SRV01" gives "SRV01". Without a backslash the whole name is kept.
                     If InStr(host, "\") <> 0 Then
@@ -269,7 +269,7 @@ L1:
                 ' Drops the trailing comma and wraps the list. For example "\\SRV01","\\SRV02",
                 ' becomes ("\\SRV01","\\SRV02").
                 serverList = "(" & Strings.Left(serverList, Len(serverList) - 1) & ")"
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     connection = CreateObject("ADODB.Connection")
                     If mGlob.OpenConnection(connection, databaseName) Then
                         recordset = CreateObject("ADODB.Recordset")
@@ -282,7 +282,7 @@ L1:
                         End If
                         mGlob.CloseConnection(connection)
                     End If
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     If mGlob.OpenDBConnectionEx(connection, databaseName) Then
                         If mGlob.OpenRecordsetEx(connection, recordset, "Select * from [" & tablePrefix & "tblShares] where [ServerName] in " & serverList) Then
                             Do While Not recordset.EOF
@@ -407,7 +407,7 @@ L1:
                 ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called
                 ' whatever the backend. Shares are enumerated only when some host has no status
                 ' row.
-                If AnyHostMissingStatus(hostNames, "Reports-Enumeration-Shares", IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupHelpers.GObj_DataHandler.GetTableResName("Enumerator")) Then EnumerateSharedFolders(hostNames)
+                If AnyHostMissingStatus(hostNames, "Reports-Enumeration-Shares", IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupHelpers.GObj_DataHandler.GetTableResName("Enumerator")) Then EnumerateSharedFolders(hostNames)
                 UpdateButtonStates()
                 cmdCancel.Enabled = lvwFolders.Items.Count > 0 Or DomainTreeHelpers.IsAnySharedFolderSelectedInListview(lvwFolders)
                 Cursor.Current = Cursors.Default
@@ -431,7 +431,7 @@ L1:
                     LoadTaskHostNames(SearchReportName, hostNames)
                 End If
                 Cursor.Current = Cursors.WaitCursor
-                If AnyHostMissingStatus(hostNames, "Reports-Enumeration-Shares", IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupHelpers.GObj_DataHandler.GetTableResName("Enumerator")) Then EnumerateSharedFolders(hostNames)
+                If AnyHostMissingStatus(hostNames, "Reports-Enumeration-Shares", IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupHelpers.GObj_DataHandler.GetTableResName("Enumerator")) Then EnumerateSharedFolders(hostNames)
                 UpdateButtonStates()
                 cmdCancel.Enabled = lvwFolders.Items.Count > 0 Or DomainTreeHelpers.IsAnySharedFolderSelectedInListview(lvwFolders)
                 Cursor.Current = Cursors.Default
@@ -451,13 +451,13 @@ L1:
             Dim resultSet As DataSet
             Dim sqlAccountsAdapter, sqlDcAdapter As SqlDataAdapter
             Dim query As String = String.Empty
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 If mGlob.ISEmpty(strFilter) Then
                     query = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " & mGlob.Quotes("\\" & ServerName)
                 Else
                     query = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " & mGlob.Quotes("\\" & ServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
                 End If
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If mGlob.ISEmpty(strFilter) Then
                     query = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] = " & mGlob.Quotes("\\" & ServerName)
                 Else
@@ -471,7 +471,7 @@ L1:
             ' Cleared first so that, under On Error Resume Next, a failed load leaves an empty
             ' grid instead of stale rows.
             objgrdview.DataSource = Nothing
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 If DomainTreeHelpers.OpenOLEDBConnection(oleConn, strDBName) Then
                     accountsAdapter = New OleDbDataAdapter(query, oleConn)
                     dcAdapter = New OleDbDataAdapter(dcQuery, oleConn)
@@ -483,7 +483,7 @@ L1:
                     objgrdview.DataSource = resultSet.Tables("ResultTable")
                 End If
                 DomainTreeHelpers.CloseOLEDBConnection(oleConn)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' The database is named in the query's three-part table name, so no database is
                 ' passed to the connection.
                 If mGlob.OpenSQLConnection(sqlConn, "") Then

@@ -62,9 +62,9 @@ Partial Public Class frmRevokePermissionWizard
             Next
             ' Backend 0 checks the database through CheckDb, backend 1 checks the SQL tables; any
             ' other value skips the check.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             enumerator.CollectFolderWithDictionary(credentials, False)
@@ -93,23 +93,23 @@ Partial Public Class frmRevokePermissionWizard
         Dim domainName As String
         Dim credential As DomainUserNameandPasswordInfo
         Dim fullHostName As String
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             connection = CreateObject("ADODB.Connection")
             isConnected = mGlob.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             isConnected = mGlob.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             tablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
         End If
         enumerator = New Enumerator()
         If isConnected Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 recordset = CreateObject("ADODB.Recordset")
                 ' CursorLocation 3 is the ADO client-side cursor; it keeps RecordCount accurate,
                 ' which sizes the servers array below.
                 recordset.CursorLocation = 3
                 ' Only hosts stored for this task under the share enumeration type are read.
                 isRecordsetOpen = mGlob.OpenRecordSet(recordset, "Select * from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(taskName) & " And [Enum Object Type] = " & mGlob.Quotes("Reports-Enumeration-Shares"), connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 isRecordsetOpen = mGlob.OpenRecordsetExWithLocation(connection, recordset, "Select * from [" & tablePrefix & "tblRevokeHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(taskName) & " And [Enum Object Type] = " & mGlob.Quotes("Reports-Enumeration-Shares"), mGlob.CursorLocationEnum.adUseClient)
             End If
             If isRecordsetOpen Then
@@ -118,9 +118,9 @@ Partial Public Class frmRevokePermissionWizard
                     StartupHelpers.GObj_DataHandler.GStr_Resource = "Reports"
                     StartupHelpers.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
                     enumerator.GObj_DataHandler = StartupHelpers.GObj_DataHandler
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                     End If
                     ' Sized from RecordCount, so one slot per host row; index starts at -1 and is
@@ -144,13 +144,13 @@ Partial Public Class frmRevokePermissionWizard
                     credentials.Add(credential)
                     recordset.MoveNext()
                 Loop
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(recordset, True)
                 Else
                     mGlob.CloseRecordsetEx(recordset)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(connection)
             Else
                 mGlob.CloseDBConnectionEx(connection)
@@ -174,17 +174,17 @@ Partial Public Class frmRevokePermissionWizard
         ' SQL IN clause expects.
         Dim serverList As String = PrepareSelectedServersListForShareEnum(selectedServers)
         If Not mGlob.ISEmpty(serverList) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 connection = CreateObject("ADODB.Connection")
                 isConnected = mGlob.OpenConnection(connection, databaseName)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 isConnected = mGlob.OpenDBConnectionEx(connection, databaseName)
             End If
             If isConnected Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     recordset = CreateObject("ADODB.Recordset")
                     isRecordsetOpen = mGlob.OpenRecordSet(recordset, "Select * from [tblShares] where [ServerName] in " & serverList, connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     isRecordsetOpen = mGlob.OpenRecordsetEx(connection, recordset, "Select * from [" & tablePrefix & "tblShares] where [ServerName] in " & serverList)
                 End If
                 If isRecordsetOpen Then
@@ -193,13 +193,13 @@ Partial Public Class frmRevokePermissionWizard
                         AddFolderToList(lvwFolders, recordset("Share Path").Value, sharedFolders, recordset("DomainName").value)
                         recordset.MoveNext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(recordset, True)
                     Else
                         mGlob.CloseRecordsetEx(recordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(connection)
                 Else
                     mGlob.CloseDBConnectionEx(connection)

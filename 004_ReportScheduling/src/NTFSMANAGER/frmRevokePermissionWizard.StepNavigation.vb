@@ -561,10 +561,10 @@ ErrHandler:
         ' returns 0, and the whole value is kept.
         ShareFileName = Mid(EnumObjectType, InStr(EnumObjectType, "-") + 1)
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             DbConnection = CreateObject("ADODB.Connection")
             NoError = mGlob.OpenConnection(DbConnection, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             NoError = mGlob.OpenDBConnectionEx(DbConnection, ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             ' Only backend 1 prefixes table names. For backend 0 the prefix stays empty and plain
             ' table names are used.
@@ -575,10 +575,10 @@ ErrHandler:
         ' function returns False.
         If NoError = True Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 DbRecordset = CreateObject("ADODB.Recordset")
                 Resultflag = mGlob.OpenRecordSet(DbRecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(TaskName) & " And [Enum Object Type] = " & mGlob.Quotes(EnumObjectType), DbConnection, ReportScheduling.DomainTreeHelpers.CursorType.adOpenForwardOnly, ReportScheduling.DomainTreeHelpers.LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 Resultflag = mGlob.OpenRecordsetEx(DbConnection, DbRecordset, "Select * from [" & ReportResStatusTableName & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(TaskName) & " And [Enum Object Type] = " & mGlob.Quotes(EnumObjectType))
             End If
 
@@ -599,14 +599,14 @@ ErrHandler:
                     DbRecordset.MoveNext()
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(DbRecordset, True)
                 Else
                     mGlob.CloseRecordsetEx(DbRecordset)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(DbConnection)
             Else
                 mGlob.CloseDBConnectionEx(DbConnection)
