@@ -448,7 +448,7 @@ ErrHandler:
     End Sub
 
     Private Sub txtAccountEnter_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs)
-        If eventArgs.KeyValue = 13 Then 'ENTER
+        If eventArgs.KeyValue = Keys.Enter Then 'ENTER
         End If
     End Sub
 

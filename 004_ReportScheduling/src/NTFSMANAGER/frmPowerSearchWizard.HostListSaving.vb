@@ -176,11 +176,11 @@ ErrHandler:
 
             ' 0 selects the Access database and 1 selects SQL Server, each with its own table
             ' name. Any other value leaves blnOpen False, so nothing is deleted or written.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 'Open Connection
                 objADOCmd = CreateObject("ADODB.Connection")
                 blnOpen = mGlob.OpenConnection(objADOCmd, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnOpen = mGlob.OpenDBConnectionEx(objADOCmd, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
@@ -188,7 +188,7 @@ ErrHandler:
             If blnOpen = True Then
 
                 strRepName = strTaskName
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ' The delete is limited to this task and object type, so rows of other object
                     ' types for the same task remain. Option 128 is adExecuteNoRecords, which
                     ' means no result set is built.
@@ -198,7 +198,7 @@ ErrHandler:
                     blnOpenRs = mGlob.OpenRecordSet(objADORs, "Select * from tblHostsListForObjectEnum where 1=2", objADOCmd, _
                     DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     objADOCmd.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName) & _
                                       " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , 128S)
                     blnOpenRs = mGlob.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
@@ -228,7 +228,7 @@ ErrHandler:
 
                     ' The recordset and connection have to be closed with the helper that matches
                     ' the back end that opened them.
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Call mGlob.CloseRecordset(objADORs, True)
                     Else
                         Call mGlob.CloseRecordsetEx(objADORs)
@@ -236,7 +236,7 @@ ErrHandler:
 
                 End If
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call mGlob.CloseConnection(objADOCmd)
                 Else
                     Call mGlob.CloseDBConnectionEx(objADOCmd)
@@ -269,7 +269,7 @@ ErrHandler:
         Try
 
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 'Open Connection
                 objADOCmd = CreateObject("ADODB.Connection")
                 blnOpen = mGlob.OpenConnection(objADOCmd, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
@@ -285,7 +285,7 @@ ErrHandler:
                 ' The strHostName argument is used as the task key, and the delete and insert
                 ' below are keyed on it. Here any non-zero BackEndDatabase takes the SQL Server
                 ' path, whereas the other methods require exactly 1.
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objADOCmd.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName) & _
                                            " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , 128S)
                     objADORs = CreateObject("ADODB.Recordset")
@@ -313,7 +313,7 @@ ErrHandler:
 
                     objADORs.Update()
 
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Call mGlob.CloseRecordset(objADORs, True)
                     Else
                         Call mGlob.CloseRecordsetEx(objADORs)
@@ -321,7 +321,7 @@ ErrHandler:
 
                 End If
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call mGlob.CloseConnection(objADOCmd)
                 Else
                     Call mGlob.CloseDBConnectionEx(objADOCmd)
@@ -356,11 +356,11 @@ ErrHandler:
         Try
 
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 'Open Connection
                 objADOCmd = CreateObject("ADODB.Connection")
                 blnOpen = mGlob.OpenConnection(objADOCmd, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnOpen = mGlob.OpenDBConnectionEx(objADOCmd, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
 
@@ -371,7 +371,7 @@ ErrHandler:
                 ' added.
                 strTaskName = strReportName
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objADOCmd.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strReportName) & _
                                             " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , 128S)
 
@@ -379,7 +379,7 @@ ErrHandler:
                     blnOpenRs = mGlob.OpenRecordSet(objADORs, "Select * from tblHostsListForObjectEnum where 1=2", objADOCmd, _
                     DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                     objADOCmd.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strReportName) & _
                                             " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , 128S)
@@ -402,7 +402,7 @@ ErrHandler:
                     objADORs("ProfileName") = strProfileName
                     objADORs.Update()
 
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Call mGlob.CloseRecordset(objADORs, True)
                     Else
                         Call mGlob.CloseRecordsetEx(objADORs)
@@ -410,7 +410,7 @@ ErrHandler:
 
                 End If
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call mGlob.CloseConnection(objADOCmd)
                 Else
                     Call mGlob.CloseDBConnectionEx(objADOCmd)

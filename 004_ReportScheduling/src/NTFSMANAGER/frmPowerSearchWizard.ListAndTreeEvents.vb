@@ -71,18 +71,18 @@ Partial Public Class frmPowerSearchWizard
         If Not mGlob.ISEmpty(strServerList) Then
             ' Backend 0 uses late-bound ADO objects created here; backend 1 lets the helpers open
             ' the connection; any other value leaves it unconnected.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objSharesConn = CreateObject("ADODB.Connection")
                 blnConnected = mGlob.OpenConnection(objSharesConn, sDBPath)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnConnected = mGlob.OpenDBConnectionEx(objSharesConn, sDBPath)
             End If
 
             If blnConnected Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objSharesRS = CreateObject("ADODB.Recordset")
                     blnSharesExists = mGlob.OpenRecordSet(objSharesRS, "Select * from [tblShares] where [ServerName] in " & strServerList, objSharesConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ' Backend 1 tables carry a name prefix.
                     blnSharesExists = mGlob.OpenRecordsetEx(objSharesConn, objSharesRS, "Select * from [" & strTableName & "tblShares] where [ServerName] in " & strServerList)
                 End If
@@ -95,14 +95,14 @@ Partial Public Class frmPowerSearchWizard
                         objSharesRS.MoveNext()
                     Loop
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(objSharesRS, True)
                     Else
                         mGlob.CloseRecordsetEx(objSharesRS)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objSharesConn)
                 Else
                     mGlob.CloseDBConnectionEx(objSharesConn)
@@ -652,21 +652,21 @@ errhandler:
         Dim blnRecordsExist As Boolean = False
         Dim strTableName As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConn = CreateObject("ADODB.Connection")
             blnConnected = mGlob.OpenConnection(objConn, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnConnected = mGlob.OpenDBConnectionEx(objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             ' Backend 1 tables carry a name prefix.
             strTableName = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
         End If
 
         If blnConnected Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objRS = CreateObject("ADODB.Recordset")
                 ' The task name goes through Quotes before it is placed in the query text.
                 blnRecordsExist = mGlob.OpenRecordSet(objRS, "Select * from tblHostsListForObjectEnum where [TaskName] = " & mGlob.Quotes(strTaskName), objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnRecordsExist = mGlob.OpenRecordsetEx(objConn, objRS, "Select * from [" & strTableName & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName))
             End If
 
@@ -683,14 +683,14 @@ errhandler:
                 Loop
 
                 ' The recordset is closed before its connection.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(objRS, True)
                 Else
                     mGlob.CloseRecordsetEx(objRS)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(objConn)
             Else
                 mGlob.CloseDBConnectionEx(objConn)

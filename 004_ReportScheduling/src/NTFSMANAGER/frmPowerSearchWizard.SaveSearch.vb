@@ -132,9 +132,9 @@ Partial Public Class frmPowerSearchWizard
                                 ' BackEndDatabase 0 uses the file database for "Power Search", 1
                                 ' the SQL Server database named "NTFSSecurityManager-" plus this
                                 ' computer's name; any other value saves no accounts here.
-                                If ADConnectionManager.BackEndDatabase = 0 Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                     Me.SaveAccountsListForScanProfileSearch(lvwSelectedAccounts, strProfileName, REPORT_ID, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-                                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                                     Me.SaveAccountsListForScanProfileSQLSearch(lvwSelectedAccounts, strProfileName, REPORT_ID, "NTFSSecurityManager-" & My.Computer.Name)
                                 End If
 
@@ -144,9 +144,9 @@ Partial Public Class frmPowerSearchWizard
                                     SelectedUserEnumMode.TryGetValue(k, strDomain)
                                     AddServersForPermissionsReportsInDB(strDomain, "Reports-Enumeration-UserGroups", strProfileName, 0, "")
                                     ValidateProfileAndStoreServers(strProfileName)
-                                    If ADConnectionManager.BackEndDatabase = 0 Then
+                                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                         Me.SaveAccountsListForSearch(lvwSelectedAccounts, strProfileName, REPORT_ID, strDomain, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-                                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                                         Me.SaveAccountsListSQLSearch(lvwSelectedAccounts, strProfileName, REPORT_ID, strDomain, "NTFSSecurityManager-" & My.Computer.Name)
                                     End If
                                 End If
@@ -158,19 +158,19 @@ Partial Public Class frmPowerSearchWizard
                     Else
                         ' With no enumeration mode the accounts are still saved, with an empty
                         ' domain.
-                        If ADConnectionManager.BackEndDatabase = 0 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             Me.SaveAccountsListForSearch(lvwSelectedAccounts, strProfileName, REPORT_ID, "", StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-                        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                             Me.SaveAccountsListSQLSearch(lvwSelectedAccounts, strProfileName, REPORT_ID, "", "NTFSSecurityManager-" & My.Computer.Name)
                         End If
                     End If
 
                     ' IIf evaluates both branches, so DbName and SingleSQLDbName are both called
                     ' whichever back end is active.
-                    Call SaveSharedFolders(lvwFolders, REPORT_ID, strProfileName, _collectedFolders, IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"))
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    Call SaveSharedFolders(lvwFolders, REPORT_ID, strProfileName, _collectedFolders, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"))
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Call SaveFolderPermBuiltinReportLevelOptionsForSearch(strProfileName, StartupHelpers.GObj_DataHandler.DbName("Power Search"), REPORT_ID, chkHideIdenticalPermissions.CheckState = CheckState.Checked, _chkIncludeSubfolders.CheckState = CheckState.Checked, _chkIncludeSystem.CheckState = CheckState.Checked)
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         Call SaveFolderPermBuiltinReportLevelOptionsSQLForSearch(strProfileName, "NTFSSecurityManager-" & My.Computer.Name, REPORT_ID, chkHideIdenticalPermissions.CheckState = CheckState.Checked, _chkIncludeSubfolders.CheckState = CheckState.Checked, _chkIncludeSystem.CheckState = CheckState.Checked)
                     End If
 
@@ -210,7 +210,7 @@ Partial Public Class frmPowerSearchWizard
                         strDCValue = String.Empty
                         SelectedDC.TryGetValue(strDCName, strDCValue)
                         ' Domain controller rows leave the two workstation fields empty.
-                        Call DomainTreeHelpers.SaveSelectedServerForAccountEnumeration(strProfileName, IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"), strDCName, strDCValue, DCOption, "", "")
+                        Call DomainTreeHelpers.SaveSelectedServerForAccountEnumeration(strProfileName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"), strDCName, strDCValue, DCOption, "", "")
 
                     Next
 
@@ -219,7 +219,7 @@ Partial Public Class frmPowerSearchWizard
                     For Each k1 In SelectedWk.Keys
                         Dim strWkValue As String = String.Empty
                         SelectedWk.TryGetValue(k1, strWkValue)
-                        Call DomainTreeHelpers.SaveSelectedServerForAccountEnumeration(strProfileName, IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"), "", "", DCOption, k1, strWkValue)
+                        Call DomainTreeHelpers.SaveSelectedServerForAccountEnumeration(strProfileName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"), "", "", DCOption, k1, strWkValue)
 
                     Next
 
@@ -281,25 +281,25 @@ Partial Public Class frmPowerSearchWizard
         If lvwFol Is Nothing Then Exit Sub
         If lvwFol.Items.Count = 0 Then Exit Sub
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objCon = CreateObject("ADODB.Connection")
             ' Existing rows for this task are removed first, so saving twice does not duplicate
             ' folders.
             Call mGlob.Zap("tblSharedFoldersList", strDBName, "[TaskName] = " & mGlob.Quotes(strProfileName))
             blnOpenConnection = mGlob.OpenConnection(objCon, strDBName)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             Call mGlob.ZapSQLTable("[" & strTableRes & "tblSharedFoldersList" & "]", strDBName, "[TaskName] = " & mGlob.Quotes(strProfileName))
             blnOpenConnection = mGlob.OpenDBConnectionEx(objCon, strDBName)
         End If
 
         If blnOpenConnection = True Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objRST = CreateObject("ADODB.Recordset")
                 ' The 1=2 condition matches no rows, giving an empty recordset with the table's
                 ' columns that is used only to add rows.
                 blnOpenRecordSet = mGlob.OpenRecordSet(objRST, "Select * from [tblSharedFoldersList] where 1=2", objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnOpenRecordSet = mGlob.OpenRecordsetEx(objCon, objRST, "Select * from [" & strTableRes & "tblSharedFoldersList] where 1=2")
             End If
 
@@ -344,7 +344,7 @@ Partial Public Class frmPowerSearchWizard
 
                 ' Recordset and connection are closed through the helper that matches the back end
                 ' used to open them.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call mGlob.CloseRecordset(objRST, True)
                 Else
                     Call mGlob.CloseRecordsetEx(objRST)
@@ -352,7 +352,7 @@ Partial Public Class frmPowerSearchWizard
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Call mGlob.CloseConnection(objCon)
             Else
                 Call mGlob.CloseDBConnectionEx(objCon)

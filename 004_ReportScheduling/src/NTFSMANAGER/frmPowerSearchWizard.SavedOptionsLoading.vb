@@ -56,10 +56,10 @@ Partial Public Class frmPowerSearchWizard
         ' Back end 0 opens the store through ADODB by file name, with no table prefix. Back end 1
         ' opens the SQL Server store and prefixes every table name. With any other value blnRes
         ' stays False and nothing is loaded.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
             blnRes = OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
             blnRes = OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             strprofiletbl = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
@@ -72,10 +72,10 @@ Partial Public Class frmPowerSearchWizard
 
         If blnRes Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objRECONNreport = CreateObject("ADODB.Recordset")
                 blnFlag = OpenRecordSet(objRECONNreport, strSQL, objConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnFlag = OpenRecordsetEx(objConnection, objRECONNreport, strSQL)
             End If
 
@@ -179,7 +179,7 @@ Partial Public Class frmPowerSearchWizard
                     objRECONNreport.MoveNext()
                 End While
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(objRECONNreport, True)
                 Else
                     CloseRecordsetEx(objRECONNreport)
@@ -187,7 +187,7 @@ Partial Public Class frmPowerSearchWizard
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)
@@ -231,10 +231,10 @@ Partial Public Class frmPowerSearchWizard
 
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConnection = CreateObject("ADODB.Connection")
                 blnRes = OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 blnRes = OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 strprofiletbl = StartupHelpers.GObj_DataHandler.GetTableResName("Power Search")
@@ -245,10 +245,10 @@ Partial Public Class frmPowerSearchWizard
 
             If blnRes Then
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objHostsList = CreateObject("ADODB.Recordset")
                     blnFlag = OpenRecordSet(objHostsList, strSQL, objConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     blnFlag = OpenRecordsetEx(objConnection, objHostsList, strSQL)
                 End If
 
@@ -293,7 +293,7 @@ Partial Public Class frmPowerSearchWizard
                         objHostsList.MoveNext()
                     End While
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objHostsList, True)
                     Else
                         CloseRecordsetEx(objHostsList)
@@ -301,7 +301,7 @@ Partial Public Class frmPowerSearchWizard
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)
@@ -438,7 +438,7 @@ Partial Public Class frmPowerSearchWizard
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConnection = CreateObject("ADODB.Connection")
                 blnRes = OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
@@ -464,13 +464,13 @@ Partial Public Class frmPowerSearchWizard
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(objRECONNReport, True)
                 Else
                     CloseRecordsetEx(objRECONNReport)
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)
@@ -505,9 +505,9 @@ Partial Public Class frmPowerSearchWizard
 
             ' The enumerator's database or SQL tables are checked before collection begins,
             ' matching the active back end.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -550,11 +550,11 @@ Partial Public Class frmPowerSearchWizard
 
         Dim strSql As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' Access uses a positional "?" parameter. OLE DB binds by position, so the name given
             ' to AddWithValue is ignored.
             strSql = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = ?"
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             ' Doubling "]" keeps the database name one bracketed identifier. For example, a]b
             ' becomes [a]]b].dbo.[EnumerationtblDCAllAccounts].
             strSql = "Select [Account Name],[Account Type],[ServerName] from [" & Replace(strDBName, "]", "]]") & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = @ServerName"
@@ -568,7 +568,7 @@ Partial Public Class frmPowerSearchWizard
         ' The grid is cleared first, so it stays empty if the connection or query fails.
         objgrdview.DataSource = Nothing
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
             If OpenOLEDBConnection(objOleConn, strDBName) Then
                 objOleDBAdapter = New OleDb.OleDbDataAdapter(strSql, objOleConn)
@@ -582,7 +582,7 @@ Partial Public Class frmPowerSearchWizard
             CloseOLEDBConnection(objOleConn)
 
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
             ' No database is named on the connection. The three-part table name in the query
             ' selects it instead.

@@ -58,18 +58,18 @@ Partial Public Class frmPowerSearchWizard
 
         ' Backend 0 reads the local database through ADO COM objects. Backend 1 uses the SQL
         ' Server helpers, whose table names carry the "PowerSearch" prefix.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
             blnResult = mGlob.OpenConnection(objConnection, DatabaseName)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnResult = mGlob.OpenDBConnectionEx(objConnection, DatabaseName)
         End If
 
         If blnResult Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objRecordset = CreateObject("ADODB.Recordset")
                 blnGotRecord = mGlob.OpenRecordSet(objRecordset, "Select * from [tblAccountsList] where [TaskName] = " + mGlob.Quotes(strReportName), objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnGotRecord = mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [PowerSearchtblAccountsList] where [TaskName] = " + mGlob.Quotes(strReportName))
             End If
 
@@ -80,7 +80,7 @@ Partial Public Class frmPowerSearchWizard
                     list.Items.Add(LCase(objRecordset("Account Name").Value), objRecordset("Account Name").Value, "").Tag = objRecordset("ServerName").Value
                     objRecordset.MoveNext()
                 Loop
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(objRecordset, True)
                 Else
                     mGlob.CloseRecordsetEx(objRecordset)
@@ -89,7 +89,7 @@ Partial Public Class frmPowerSearchWizard
 
             ' The connection is closed only when it opened; the recordset is closed only when the
             ' query succeeded.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(objConnection)
             Else
                 mGlob.CloseDBConnectionEx(objConnection)
@@ -263,13 +263,13 @@ Partial Public Class frmPowerSearchWizard
                 SelectedUserEnumMode = GetPrincipalSelectionInputs(strReportName)
                 ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called
                 ' whichever backend is active.
-                Call LoadSelectedAccounts(lvwSelectedAccounts, strReportName, IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")))
+                Call LoadSelectedAccounts(lvwSelectedAccounts, strReportName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")))
 
             End If
             ' Overwritten below by the stored value. With no stored row the flag stays False, so
             ' the box ends unchecked.
             chkHideIdenticalPermissions.CheckState = CheckState.Checked
-            GetSearchPermReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), strReportName, IsHideIdenticalPermissionEnabled, IsFilesSelectionEnabled, IsExactPermissionSelectionEnabled)
+            GetSearchPermReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), strReportName, IsHideIdenticalPermissionEnabled, IsFilesSelectionEnabled, IsExactPermissionSelectionEnabled)
 
             chkHideIdenticalPermissions.Checked = IsHideIdenticalPermissionEnabled
             _chkIncludeSubfolders.Checked = IsFilesSelectionEnabled
@@ -280,7 +280,7 @@ Partial Public Class frmPowerSearchWizard
             End If
             ' When IsReportStale returns True, shares are reloaded from the database before the
             ' folder list is filled.
-            If IsReportStale(strReportName, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
+            If IsReportStale(strReportName, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
                 LoadHostSharesFromDatabase(strReportName)
             End If
 
@@ -341,7 +341,7 @@ Partial Public Class frmPowerSearchWizard
         ' Only the hide flag is reset. With no row, blnIncludeFiles and blnExactpermissions keep
         ' the caller's values.
         blnHideIdenticalPermissions = False
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
             objRecordset = CreateObject("ADODB.Recordset")
             If mGlob.OpenConnection(objConnection, strDBFullPath) = True Then
@@ -356,7 +356,7 @@ Partial Public Class frmPowerSearchWizard
                 End If
                 mGlob.CloseConnection(objConnection)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If mGlob.OpenDBConnectionEx(objConnection, strDBFullPath) Then
                 If mGlob.OpenRecordsetEx(objConnection, objRecordset, "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] WHERE [TaskName] = " + mGlob.Quotes(strReportID)) Then
                     If Not objRecordset.EOF Then
@@ -370,7 +370,7 @@ Partial Public Class frmPowerSearchWizard
             End If
         End If
 Err_GetPermReportLevelOptions:
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If Not objRecordset Is Nothing Then
                 ' ADO State is 0 when closed, so any nonzero state is treated as open and closed
                 ' here.
@@ -386,7 +386,7 @@ Err_GetPermReportLevelOptions:
             objConnection = Nothing
             objRecordset = Nothing
         Else
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 mGlob.CloseRecordsetEx(objRecordset)
                 mGlob.CloseDBConnectionEx(sqlCon)
                 objsqlCmd = Nothing
