@@ -33,19 +33,19 @@ Partial Public Class FrmCopyPermissionsWizard
         ' Backend 0 uses locally created ADODB objects and unprefixed table names; backend 1 uses
         ' the Ex helpers and a table prefix. Any other value opens no connection and leaves the
         ' list unchanged.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             connection = CreateObject("ADODB.Connection")
             isConnected = mGlob.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             isConnected = mGlob.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             tablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
         End If
         If isConnected Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 recordset = CreateObject("ADODB.Recordset")
                 sql = "Select * from [tblCopyAccountIndex] where [TaskName] = " & mGlob.Quotes(taskName)
                 isOpen = mGlob.OpenRecordSet(recordset, sql, connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 sql = "Select * from [" & tablePrefix & "tblCopyAccountIndex] where [TaskName] = " & mGlob.Quotes(taskName)
                 isOpen = mGlob.OpenRecordsetEx(connection, recordset, sql)
             End If
@@ -61,13 +61,13 @@ Partial Public Class FrmCopyPermissionsWizard
                     itemIndex = 0
                     recordset.MoveNext()
                 Loop
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(recordset, True)
                 Else
                     mGlob.CloseRecordsetEx(recordset)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(connection)
             Else
                 mGlob.CloseDBConnectionEx(connection)
@@ -91,19 +91,19 @@ Partial Public Class FrmCopyPermissionsWizard
         Cursor.Current = Cursors.WaitCursor
         mGlob.LockWindowUpdate(shareList.Handle.ToInt32())
         _isUpdating = False
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             connection = CreateObject("ADODB.Connection")
             isConnected = mGlob.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             isConnected = mGlob.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             tablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
         End If
         If isConnected Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 recordset = CreateObject("ADODB.Recordset")
                 sql = "Select * from [tblCopyShareIndex] where [TaskName] = " & mGlob.Quotes(taskName)
                 isOpen = mGlob.OpenRecordSet(recordset, sql, connection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 sql = "Select * from [" & tablePrefix & "tblCopyShareIndex] where [TaskName] = " & mGlob.Quotes(taskName)
                 isOpen = mGlob.OpenRecordsetEx(connection, recordset, sql)
             End If
@@ -117,13 +117,13 @@ Partial Public Class FrmCopyPermissionsWizard
                     shareList.Items(itemIndex).Checked = True
                     recordset.MoveNext()
                 Loop
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(recordset, True)
                 Else
                     mGlob.CloseRecordsetEx(recordset)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(connection)
             Else
                 mGlob.CloseDBConnectionEx(connection)
@@ -141,7 +141,7 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim recordset As Object = Nothing
         isConnected = False
         Dim isOpen As Boolean = False
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' Rows already saved for this task are deleted first, so a save replaces the task's
             ' checked set rather than adding to it.
             mGlob.Zap("tblCopyCheckedAccounts", dbName, "[TaskName] = " & mGlob.Quotes(taskName))
@@ -152,7 +152,7 @@ Partial Public Class FrmCopyPermissionsWizard
             isConnected = mGlob.OpenDBConnectionEx(connection, dbName)
         End If
         If isConnected Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 recordset = CreateObject("ADODB.Recordset")
                 ' The "1=2" filter returns no rows; the recordset is opened only so new rows can
                 ' be appended with AddNew.
@@ -193,13 +193,13 @@ Partial Public Class FrmCopyPermissionsWizard
                 Next
                 ' Recordset and connection are closed with the helpers that match how they were
                 ' opened.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(recordset, True)
                 Else
                     mGlob.CloseRecordsetEx(recordset)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(connection)
             Else
                 mGlob.CloseDBConnectionEx(connection)

@@ -96,23 +96,23 @@ Partial Public Class FrmCopyPermissionsWizard
       ' Value 0 uses the unprefixed table and the plain helpers. Value 1 uses the SQL helpers and
       ' a table name prefixed with strProductName. Any other value leaves bsuccess False and
       ' nothing is written.
-      If ADConnectionManager.BackEndDatabase = 0 Then
+      If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
          cnDB = CreateObject("ADODB.Connection")
          ' Delete this task's old rows before appending, so a re-save replaces them.
          mGlob.Zap("tblCopySourceFoldersList", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
          bsuccess = mGlob.OpenConnection(cnDB, strDBName)
 
-      ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+      ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
          mGlob.ZapSQLTable("[" & strProductName & "tblCopySourceFoldersList]", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
          bsuccess = mGlob.OpenDBConnectionEx(cnDB, strDBName)
       End If
       If bsuccess Then
-         If ADConnectionManager.BackEndDatabase = 0 Then
+         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             rec = CreateObject("ADODB.Recordset")
             ' Empty recordset with the table's columns, opened only to append rows.
             bResult = mGlob.OpenRecordSet(rec, "Select * from [tblCopySourceFoldersList] where 1=2", cnDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
-         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             bResult = mGlob.OpenRecordsetEx(cnDB, rec, "Select * from [" & strProductName & "tblCopySourceFoldersList] where 1=2")
          End If
          If bResult Then
@@ -162,13 +162,13 @@ Partial Public Class FrmCopyPermissionsWizard
             Next
 
             ' Each backend closes the recordset with its own helper, matching how it was opened.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                mGlob.CloseRecordset(rec, True)
             Else
                mGlob.CloseRecordsetEx(rec)
             End If
          End If
-         If ADConnectionManager.BackEndDatabase = 0 Then
+         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             mGlob.CloseConnection(cnDB)
          Else
             mGlob.CloseDBConnectionEx(cnDB)
@@ -201,20 +201,20 @@ Partial Public Class FrmCopyPermissionsWizard
       If objListTreeView Is Nothing Then Exit Sub
       If objListTreeView.Items.Count = 0 Then Exit Sub
 
-      If ADConnectionManager.BackEndDatabase = 0 Then
+      If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
          cnDB = CreateObject("ADODB.Connection")
          mGlob.Zap("tblCopyTargetFoldersList", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
          bsuccess = mGlob.OpenConnection(cnDB, strDBName)
-      ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+      ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
          mGlob.ZapSQLTable("[" & strProductName & "tblCopyTargetFoldersList]", strDBName, "[TaskName] = " & mGlob.Quotes(strTaskName))
          bsuccess = mGlob.OpenDBConnectionEx(cnDB, strDBName)
       End If
 
       If bsuccess Then
-         If ADConnectionManager.BackEndDatabase = 0 Then
+         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             rec = CreateObject("ADODB.Recordset")
             bResult = mGlob.OpenRecordSet(rec, "Select * from [tblCopyTargetFoldersList] where 1=2", cnDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
-         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             bResult = mGlob.OpenRecordsetEx(cnDB, rec, "Select * from [" & strProductName & "tblCopyTargetFoldersList] where 1=2")
          End If
 
@@ -259,13 +259,13 @@ Partial Public Class FrmCopyPermissionsWizard
                rec.Update()
             Next
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                mGlob.CloseRecordset(rec, True)
             Else
                mGlob.CloseRecordsetEx(rec)
             End If
          End If
-         If ADConnectionManager.BackEndDatabase = 0 Then
+         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             mGlob.CloseConnection(cnDB)
          Else
             mGlob.CloseDBConnectionEx(cnDB)
@@ -288,11 +288,11 @@ Partial Public Class FrmCopyPermissionsWizard
       Dim strQuery As String = String.Empty
       Dim strProductName As String = String.Empty
       Try
-         If ADConnectionManager.BackEndDatabase = 0 Then
+         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             cnDB = CreateObject("ADODB.Connection")
             bSuccess = mGlob.OpenConnection(cnDB, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
             strQuery = "Update [tblCopyHostsListForObjectEnum] Set [TaskName]=" & mGlob.Quotes(strOldTaskName) & "where [TaskName]=" & mGlob.Quotes(ReportPath)
-         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             bSuccess = mGlob.OpenDBConnectionEx(cnDB, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             ' On SQL Server the table name carries the product prefix returned here.
             strProductName = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
@@ -301,7 +301,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
          If bSuccess Then
             cnDB.Execute(strQuery)
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                mGlob.CloseConnection(cnDB)
             Else
                mGlob.CloseDBConnectionEx(cnDB)
@@ -325,11 +325,11 @@ Partial Public Class FrmCopyPermissionsWizard
       Dim strQuery As String = String.Empty
       Dim strProductName As String = String.Empty
       Try
-         If ADConnectionManager.BackEndDatabase = 0 Then
+         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             cnDB = CreateObject("ADODB.Connection")
             bSuccess = mGlob.OpenConnection(cnDB, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
             strQuery = "Update [tblCopyReportHostInputSettings] Set [TaskName]=" & mGlob.Quotes(strOldTaskName) & "where [TaskName]=" & mGlob.Quotes(ReportPath)
-         ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             bSuccess = mGlob.OpenDBConnectionEx(cnDB, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             strProductName = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
             strQuery = "Update [" & strProductName & "tblCopyReportHostInputSettings] Set [TaskName]=" & mGlob.Quotes(strOldTaskName) & "where [TaskName]=" & mGlob.Quotes(ReportPath)
@@ -337,7 +337,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
          If bSuccess Then
             cnDB.Execute(strQuery)
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                mGlob.CloseConnection(cnDB)
             Else
                mGlob.CloseDBConnectionEx(cnDB)

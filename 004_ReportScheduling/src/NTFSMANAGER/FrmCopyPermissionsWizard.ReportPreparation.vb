@@ -21,7 +21,7 @@ Partial Public Class FrmCopyPermissionsWizard
         Try
             ' BackEndDatabase 0 uses the DbName database and the unprefixed table. Any other value
             ' uses SingleSQLDbName and the PermissionManager-prefixed table.
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 mGlob.Zap("tblCopySearchReports", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(sTaskName))
                 objCon = CreateObject("ADODB.Connection")
                 bConnectionState = mGlob.OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
@@ -30,7 +30,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 bConnectionState = mGlob.OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If bConnectionState = True Then
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     objRS = CreateObject("ADODB.Recordset")
                     ' The 1=2 filter returns no rows, only the table's columns, so AddNew can
                     ' append to an empty recordset.
@@ -55,13 +55,13 @@ Partial Public Class FrmCopyPermissionsWizard
                         objRS("GlobalGroup") = IIf(bCopySharesToGlobalGroup = True, "Y", "N")
                         objRS.Update()
                     End If
-                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                         mGlob.CloseRecordset(objRS, True)
                     Else
                         mGlob.CloseRecordsetEx(objRS)
                     End If
                 End If
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     mGlob.CloseConnection(objCon)
                 Else
                     mGlob.CloseDBConnectionEx(objCon)
@@ -85,7 +85,7 @@ Partial Public Class FrmCopyPermissionsWizard
         Dim sArchDb As String = String.Empty
 
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objCon = CreateObject("ADODB.Connection")
                 bConnectionState = mGlob.OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
 
@@ -105,12 +105,12 @@ Partial Public Class FrmCopyPermissionsWizard
                     End If
                 End If
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(objRecordset, True)
                 Else
                     mGlob.CloseRecordsetEx(objRecordset)
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objCon)
                 Else
                     mGlob.CloseDBConnectionEx(objCon)
@@ -131,12 +131,12 @@ Partial Public Class FrmCopyPermissionsWizard
                         End If
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     mGlob.CloseRecordset(objRecordset, True)
                 Else
                     mGlob.CloseRecordsetEx(objRecordset)
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     mGlob.CloseConnection(objCon)
                 Else
                     mGlob.CloseDBConnectionEx(objCon)

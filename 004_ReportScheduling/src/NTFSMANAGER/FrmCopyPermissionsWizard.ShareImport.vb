@@ -33,7 +33,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
             ' With backend 0 the table name carries no enum-type prefix, so the query always reads
             ' the plain tblStatus table.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 p_strEnumType = String.Empty
             End If
 
@@ -134,9 +134,9 @@ Partial Public Class FrmCopyPermissionsWizard
 
             ' The enumeration tables are checked or created before collection starts; only backend
             ' values 0 and 1 get a check, and any other value goes straight to collection.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 

@@ -702,24 +702,24 @@ ErrorHandler:
 
             Try
                 ' Back-end values other than 0 and 1 skip the table checks.
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ReportScheduling.StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ReportScheduling.StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                 End If
 
                 ' Set here because the Activated handler compares it against REPORT_ID after Load.
                 _permissionManagerInfo.ReportKey = REPORT_ID
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ReportScheduling.StartupHelpers.GObj_DataHandler.CheckDb("Permission Manager")
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ReportScheduling.StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Permission Manager")
                 End If
 
                 ' IIf is an ordinary function, so both DbName and SingleSQLDbName are always
                 ' called whichever back end is active; only the result is chosen by the condition.
-                GetFolderPermBuiltinReportLevelOptions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Power Search"), ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), levelOptions, levelOptionFlag, ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"), "")
+                GetFolderPermBuiltinReportLevelOptions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Power Search"), ReportScheduling.StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), levelOptions, levelOptionFlag, ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"), "")
 
                 ' Colons in the current-culture time text become dots, e.g. 14:05:09 becomes
                 ' "14.05.09".
