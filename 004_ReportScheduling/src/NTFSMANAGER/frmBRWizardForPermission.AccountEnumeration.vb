@@ -22,7 +22,7 @@ Partial Public Class frmBRWizardForPermission
 
         ' A value of 0 selects OLE DB with a positional "?" parameter and 1 selects SqlClient with
         ' @ServerName. Any other value builds no query, and the grid is only cleared.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' Without a type filter there is no ORDER BY, so rows come back in store order. With a
             ' filter they are sorted by account name.
             If ISEmpty(strFilter) Then
@@ -32,7 +32,7 @@ Partial Public Class frmBRWizardForPermission
                 "where [ServerName] = ? And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If ISEmpty(strFilter) Then
                 ' Doubling "]" keeps the database name a single bracketed identifier: "My]DB"
                 ' becomes [My]]DB].
@@ -51,7 +51,7 @@ Partial Public Class frmBRWizardForPermission
         cnSQLCustomer = Nothing
 
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If OpenOLEDBConnection(cnCustomer, strDBName) Then
                 adpCustomer = New System.Data.OleDb.OleDbDataAdapter(strQuery, cnCustomer)
                 ' Stored ServerName values carry the UNC prefix, so "FS01" is matched as "\\FS01".
@@ -64,7 +64,7 @@ Partial Public Class frmBRWizardForPermission
             End If
             ' This call sits outside the If, so it runs whether or not the open succeeded.
             CloseOLEDBConnection(cnCustomer)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             ' No database name is passed because the query names the database itself through the
             ' three-part [db].dbo.table form.
             If OpenSQLConnection(cnSQLCustomer, "") Then
@@ -182,7 +182,7 @@ Partial Public Class frmBRWizardForPermission
                     If Not String.IsNullOrEmpty(server) Then
                         ' Access tables have no prefix, while SQL Server tables carry "BR", for
                         ' example tblStatus against BRtblStatus.
-                        If ADConnectionManager.BackEndDatabase = 0 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             StrDBPrefix = ""
                         Else : StrDBPrefix = "BR"
                         End If
@@ -238,9 +238,9 @@ Partial Public Class frmBRWizardForPermission
 
             ' The database check runs only when there is at least one name, and uses the check
             ' that matches the backend.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
         End If
@@ -290,7 +290,7 @@ Partial Public Class frmBRWizardForPermission
         ' and the grid is left with no data source.
         If Not ISEmpty(strserverlist) Then strserverlist = Strings.Left(strserverlist, Len(strserverlist) - 1)
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If ISEmpty(strFilter) Then
                 strQuery = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] " & _
                 "where [ServerName] in ( " & strserverlist & ")"
@@ -298,7 +298,7 @@ Partial Public Class frmBRWizardForPermission
                 "where [ServerName] in (" & strserverlist & ") " & _
                 " And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If ISEmpty(strFilter) Then
                 strQuery = "Select distinct [Account Name],[Account Type],[ServerName] from [" & _
                 Replace(strDBName, "]", "]]") & "].dbo.[EnumerationtblAllAccounts] " & _
@@ -316,7 +316,7 @@ Partial Public Class frmBRWizardForPermission
         cnSQLCustomer = Nothing
 
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If OpenOLEDBConnection(cnCustomer, strDBName) Then
                 adpCustomer = New System.Data.OleDb.OleDbDataAdapter(strQuery, cnCustomer)
                 dtsCustomer = New DataSet
@@ -324,7 +324,7 @@ Partial Public Class frmBRWizardForPermission
                 objgrdview.DataSource = dtsCustomer.Tables("ResultTable")
             End If
             CloseOLEDBConnection(cnCustomer)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If OpenSQLConnection(cnSQLCustomer, "") Then
                 Dim adpSQLCustomer As SqlClient.SqlDataAdapter
                 adpSQLCustomer = New SqlClient.SqlDataAdapter(strQuery, cnSQLCustomer)
@@ -411,8 +411,8 @@ Partial Public Class frmBRWizardForPermission
     End Sub
 
     Private Sub OnAccountKeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles FileNameTextBox.KeyDown
-        ' KeyValue 13 is Enter, which adds the account just as the button does.
-        If eventArgs.KeyValue = 13 Then
+        ' Enter adds the account just as the button does.
+        If eventArgs.KeyValue = Keys.Enter Then
             AddAccount_Click(ShowPermissionsButton, New System.EventArgs())
         End If
     End Sub

@@ -174,7 +174,7 @@ Partial Public Class frmBRWizardForPermission
                         ' Enumeration runs only when some selected server has no status row for
                         ' this tab. Backend 0 checks the file path from DbName, and other backends
                         ' check the name from SingleSQLDbName.
-                        If NeedsEnumeration(tvwSelected.Nodes("dc"), "Reports-Enumeration-UserGroups", CStr(IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))) Then
+                        If NeedsEnumeration(tvwSelected.Nodes("dc"), "Reports-Enumeration-UserGroups", CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))) Then
                             If Not tvwSelected.Nodes("dc").FirstNode Is Nothing Then EnumerateUserGroups()
                         End If
                         BuildAccountFilter(lvwAccountsList, domainName, StartupHelpers.GObj_DataHandler.DbName("Enumerator"))
@@ -186,7 +186,7 @@ Partial Public Class frmBRWizardForPermission
                         End If
                     Else
                         Cursor.Current = Cursors.WaitCursor
-                        If NeedsEnumeration(tvwSelected.Nodes("shares"), "Reports-Enumeration-Shares", CStr(IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))) Then EnumerateShares()
+                        If NeedsEnumeration(tvwSelected.Nodes("shares"), "Reports-Enumeration-Shares", CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))) Then EnumerateShares()
                         PopulateFoldersFromDatabase(lvwFolders, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _sharedFolderCollection)
                         UpdateFolderButtons()
                         cmdCancel.Enabled = DomainTreeHelpers.IsAnySharedFolderSelectedInListview(lvwFolders)
@@ -225,7 +225,7 @@ Partial Public Class frmBRWizardForPermission
                 If reportNumber > 200 And reportNumber < 300 Then
                     If reportNumber > 220 Then
                         Cursor.Current = Cursors.WaitCursor
-                        If NeedsEnumeration(tvwSelected.Nodes("shares"), "Reports-Enumeration-Shares", CStr(IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))) Then EnumerateShares()
+                        If NeedsEnumeration(tvwSelected.Nodes("shares"), "Reports-Enumeration-Shares", CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))) Then EnumerateShares()
                         PopulateFoldersFromDatabase(lvwFolders, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _sharedFolderCollection)
                         UpdateFolderButtons()
                         cmdCancel.Enabled = DomainTreeHelpers.IsAnySharedFolderSelectedInListview(lvwFolders)
@@ -354,11 +354,11 @@ L1:
                 Else
                     serverName = Mid(node.Text, 2)
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ' The status table depends on the backend: 0 uses tblStatus and 1 uses
                     ' BRtblStatus. Any other value leaves sql empty.
                     sql = "Select * from tblStatus where [Src] = " & mGlob.Quotes("\\" & serverName) & "  And [ReportName] = " & mGlob.Quotes(reportName)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     sql = "Select * from [BRtblStatus] where [Src] = " & mGlob.Quotes("\\" & serverName) & "  And [ReportName] = " & mGlob.Quotes(reportName)
                 End If
                 ' Stops at the first server with no status row, because one missing server is
@@ -400,9 +400,9 @@ L1:
                 node = node.NextNode
                 index = index + 1
             Loop
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
         End If
@@ -464,9 +464,9 @@ L1:
             Next
             ' The enumerator store is checked for the current backend before shares are collected
             ' into it.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             shareEnumerator.CollectFolderWithDictionary(credentials, False)

@@ -680,7 +680,7 @@ Partial Public Class frmBRWizardForPermission
 
 
             ' BackEndDatabase 0 selects DbName, any other value SingleSQLDbName.
-            Call BuildAccountFilter(Me.lvwAccountsList, ComputerName, IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+            Call BuildAccountFilter(Me.lvwAccountsList, ComputerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))
          End If
       ElseIf Me.UserRadioButton.Checked Then
 
@@ -691,7 +691,7 @@ Partial Public Class frmBRWizardForPermission
             GetComputerListView(Me.ServerComboBox.SelectedItem.ToString(), domainnamelist)
 
             Dim lstUsersGroupSIDString As New List(Of String)
-            CheckReportStatusForHosts(domainnamelist, "Reports-Enumeration-UserGroups", IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), lstUsersGroupSIDString)
+            CheckReportStatusForHosts(domainnamelist, "Reports-Enumeration-UserGroups", IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), lstUsersGroupSIDString)
             ' User and group reports are prepared only when the status check returned SIDs.
             If lstUsersGroupSIDString.Count > 0 Then
                PrepareUserGroupReports(lstUsersGroupSIDString)
@@ -703,9 +703,9 @@ Partial Public Class frmBRWizardForPermission
       ' In group mode this runs even with no DC selected, with ComputerName empty; with a DC it is
       ' the second BuildAccountFilter call.
       If Me.GroupRadioButton.Checked Then
-         Call BuildAccountFilter(Me.lvwAccountsList, ComputerName, IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+         Call BuildAccountFilter(Me.lvwAccountsList, ComputerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))
       Else
-         Call BuildAccountTypeFilter(Me.lvwAccountsList, domainnamelist, IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+         Call BuildAccountTypeFilter(Me.lvwAccountsList, domainnamelist, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))
       End If
 
    End Sub

@@ -84,23 +84,23 @@ Partial Public Class frmBRWizardForPermission
                     ' Accounts are saved only for keys above 220, the same reports that showed the
                     ' account panel in step 2.
                     If lngObjectType > 220 Then
-                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             ReportScheduling.DomainTreeHelpers.SaveAccountsListForScanProfile(lvwSelectedAccounts, "", _reportSelection.ReportKey, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Reports"))
-                        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                             ReportScheduling.DomainTreeHelpers.SaveAccountsListForScanProfileSQL(lvwSelectedAccounts, "", _reportSelection.ReportKey, "NTFSSecurityManager-" & My.Computer.Name)
                         End If
                     End If
 
                     ' With a back end of 0, each save gets the Access store path. With 1, it gets
                     ' a name built from this computer's name.
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         SaveSharedFolders(lvwFolders, _reportSelection.ReportKey, _sharedFolderCollection, ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Reports"))
-                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         SaveSharedFolders2(lvwFolders, _reportSelection.ReportKey, _sharedFolderCollection, "NTFSSecurityManager-" & My.Computer.Name)
                     End If
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         ReportScheduling.DomainTreeHelpers.SaveFolderPermBuiltinReportLevelOptions(ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Reports"), _reportSelection.ReportKey, (chkHideIdenticalPermissions.CheckState = CheckState.Checked), ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Reports"), (chkIncludeMembership.CheckState = CheckState.Checked), (chkIncludeSID.CheckState = CheckState.Checked))
-                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         ReportScheduling.DomainTreeHelpers.SaveFolderPermBuiltinReportLevelOptionsSQL("NTFSSecurityManager-" & My.Computer.Name, _reportSelection.ReportKey, (chkHideIdenticalPermissions.CheckState = CheckState.Checked), ReportScheduling.StartupHelpers.GObj_DataHandler.GetTableResName("Reports"), (chkIncludeMembership.CheckState = CheckState.Checked), (chkIncludeSID.CheckState = CheckState.Checked))
                     End If
 
@@ -176,9 +176,9 @@ Partial Public Class frmBRWizardForPermission
                         ' prepared.
                         If Len(Dir(strDtstorePath, FileAttribute.ReadOnly + FileAttribute.Hidden + FileAttribute.System)) = 0 Then
 
-                            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                 ReportScheduling.StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-                            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                                 ReportScheduling.StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                             End If
 
