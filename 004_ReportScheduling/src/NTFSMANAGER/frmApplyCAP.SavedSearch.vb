@@ -35,13 +35,13 @@ Partial Public Class frmApplyCAP
 
         ' Backend 0 and 1 each take their own helpers. For any other value bFlag stays False and
         ' nothing is written.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objCon = CreateObject("ADODB.Connection")
             ' Removes the task's existing rows so the inserts below replace the folder list
             ' instead of adding to it.
             Call Zap("tblApplyCAPSharedFoldersList", ConnectionStr, "[TaskName] = " & Quotes(tasname))
             bFlag = OpenConnection(objCon, ConnectionStr)
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             ' For SQL Server the table name carries the ODBCName prefix, and the same prefix must
             ' be used when reopening the table.
             Call ZapSQLTable("[" & ODBCName & "tblApplyCAPSharedFoldersList]", ConnectionStr, "[TaskName] = " & Quotes(tasname))
@@ -49,13 +49,13 @@ Partial Public Class frmApplyCAP
         End If
         If bFlag = False Then Exit Sub
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objRec = CreateObject("ADODB.Recordset")
             ' The condition matches no rows. The result is an empty recordset with the table's
             ' columns, used only as a target for AddNew.
             blnRetVal = OpenRecordSet(objRec, "Select * from [tblApplyCAPSharedFoldersList] where 1=2", objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnRetVal = OpenRecordsetEx(objCon, objRec, "Select * from [" & ODBCName & "tblApplyCAPSharedFoldersList] where 1=2")
         End If
 
@@ -80,13 +80,13 @@ Partial Public Class frmApplyCAP
                 objRec.update()
 
             Next
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseRecordset(objRec, True)
             Else
                 CloseRecordsetEx(objRec)
             End If
         End If
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseConnection(objCon)
         Else
             CloseDBConnectionEx(objCon)
@@ -112,23 +112,23 @@ Partial Public Class frmApplyCAP
         ' An empty list exits before the delete, so the task's earlier policy rows stay.
         If listbox.Items.Count = 0 Then Exit Sub
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objCon = CreateObject("ADODB.Connection")
             ' Clears this task's policy rows before rewriting the whole list.
             Call Zap("tblCentralPolicyDetails", ConnectionStr, "[TaskName] = " & Quotes(reportDesc))
             bFlag = OpenConnection(objCon, ConnectionStr)
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             Call ZapSQLTable("[" & ODBCName & "tblCentralPolicyDetails]", ConnectionStr, "[TaskName] = " & Quotes(reportDesc))
             bFlag = OpenDBConnectionEx(objCon, ConnectionStr)
         End If
         If bFlag = False Then Exit Sub
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objRec = CreateObject("ADODB.Recordset")
             ' Opened empty, only to append rows.
             blnRetVal = OpenRecordSet(objRec, "Select * from [tblCentralPolicyDetails] where 1=2", objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnRetVal = OpenRecordsetEx(objCon, objRec, "Select * from [" & ODBCName & "tblCentralPolicyDetails] where 1=2")
         End If
         If blnRetVal = True Then
@@ -142,13 +142,13 @@ Partial Public Class frmApplyCAP
                 objRec("Selected Policy").Value = policyName
                 objRec.update()
             Next
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseRecordset(objRec, True)
             Else
                 CloseRecordsetEx(objRec)
             End If
         End If
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseConnection(objCon)
         Else
             CloseDBConnectionEx(objCon)
@@ -223,21 +223,21 @@ Partial Public Class frmApplyCAP
         bFlag = False
         blnRecordsetOpenStat = False
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objCon = CreateObject("ADODB.Connection")
             bFlag = OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             bFlag = OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
         End If
         If bFlag = True Then
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objRec = CreateObject("ADODB.Recordset")
                 strSQLStr = "Select * from [tblCentralPolicyDetails] where [TaskName] = " & Quotes(ReportName)
                 blnRecordsetOpenStat = OpenRecordSet(objRec, strSQLStr, objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
 
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 strSQLStr = "Select * from [" & strTableResName & "tblCentralPolicyDetails] where [TaskName] = " & Quotes(ReportName)
                 blnRecordsetOpenStat = OpenRecordsetEx(objCon, objRec, strSQLStr)
             End If
@@ -255,13 +255,13 @@ Partial Public Class frmApplyCAP
                     End If
                     objRec.movenext
                 End While
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(objRec, True)
                 Else
                     CloseRecordsetEx(objRec)
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objCon)
             Else
                 CloseDBConnectionEx(objCon)
@@ -303,21 +303,21 @@ Partial Public Class frmApplyCAP
 
         End If
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objCon = CreateObject("ADODB.Connection")
             bFlag = OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             bFlag = OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("Permission Manager")
         End If
 
         If bFlag = True Then
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objRec = CreateObject("ADODB.Recordset")
                 sqlstr = "Select * from [tblApplyCAPSharedFoldersList] where [TaskName] = " & Quotes(Reportname)
                 blnRetVal = OpenRecordSet(objRec, sqlstr, objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 sqlstr = "Select * from [" & strTableResName & "tblApplyCAPSharedFoldersList] where [TaskName] = " & Quotes(Reportname)
                 blnRetVal = OpenRecordsetEx(objCon, objRec, sqlstr)
             End If
@@ -376,14 +376,14 @@ Partial Public Class frmApplyCAP
 
                     objRec.moveNext()
                 End While
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(objRec, True)
                 Else
                     CloseRecordsetEx(objRec)
                 End If
             End If
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objCon)
             Else
                 CloseDBConnectionEx(objCon)

@@ -293,7 +293,7 @@ Partial Public Class frmApplyCAP
             Cursor.Current = Cursors.WaitCursor
 
             'If any host has no status data for the report then collect the shares of the hosts
-            If Me.AnyReportMissing(arrHostsOrBookMarksList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
+            If Me.AnyReportMissing(arrHostsOrBookMarksList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
 
                 ProcessHostList(arrHostsOrBookMarksList)
 
@@ -364,9 +364,9 @@ Partial Public Class frmApplyCAP
             Next
 
             ' Only back ends 0 and 1 get a check; any other value goes straight to collection.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -392,12 +392,12 @@ Partial Public Class frmApplyCAP
         Dim strTable As String = String.Empty
         Dim strHostName As String
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             'Open the Connection object
             objDataConnectionCmd = CreateObject("ADODB.Connection")
             bln = OpenConnection(objDataConnectionCmd, GObj_DataHandler.DbName("Power Search"))
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             '''Open the Connection object
             bln = OpenDBConnectionEx(objDataConnectionCmd, GObj_DataHandler.SingleSQLDbName("Power Search"))
 
@@ -408,14 +408,14 @@ Partial Public Class frmApplyCAP
         ' when it opened, and the connection whenever it opened.
         If bln = True Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 'Make a recordset object
                 objDataConnectionRs = CreateObject("ADODB.Recordset")
 
                 '''open the recordset for the search criterai
                 isOpen = OpenRecordSet(objDataConnectionRs, "Select * from tblHostsListForObjectEnum where [TaskName] = " & Quotes(p_strTaskName), objDataConnectionCmd, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 'Make a recordset object
                 isOpen = OpenRecordsetEx(objDataConnectionCmd, objDataConnectionRs, "Select * from [" & strTable & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(p_strTaskName))
             End If
@@ -442,14 +442,14 @@ Partial Public Class frmApplyCAP
 
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     'close the recordset
                     CloseRecordset(objDataConnectionRs)
                 Else
                     CloseRecordsetEx(objDataConnectionRs)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objDataConnectionCmd)
             Else
                 CloseDBConnectionEx(objDataConnectionCmd)
@@ -481,7 +481,7 @@ Partial Public Class frmApplyCAP
         If p_Hostcriteria.Count > 0 Then
 
             ' Back end 0 queries tblStatus with no table prefix.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 strResource = String.Empty
             End If
 

@@ -32,7 +32,7 @@ Partial Public Class frmApplyCAP
         Try
 
             'Sets a Connection Object With Connection String
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 'ACCESS
                 Call mGlob.Zap("tblApplyCAPSearchReports", StartupHelpers.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & mGlob.Quotes(sTaskName))
                 cnnADO = CreateObject("ADODB.Connection")
@@ -45,7 +45,7 @@ Partial Public Class frmApplyCAP
 
             If bConnection = True Then
                 'Checks for the Connection to take place
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     'ACCESS
                     rsADO = CreateObject("ADODB.Recordset")
                     'Opens a Recordset Object
@@ -77,7 +77,7 @@ Partial Public Class frmApplyCAP
                         rsADO.Update()
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         'ACCESS
                         Call mGlob.CloseRecordset(rsADO, True)
                         Call mGlob.CloseConnection(cnnADO)
@@ -87,7 +87,7 @@ Partial Public Class frmApplyCAP
                         Call mGlob.CloseDBConnectionEx(cnnADO)
                     End If
                 Else
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         'ACCESS
                         Call mGlob.CloseConnection(cnnADO)
                     Else
@@ -454,7 +454,7 @@ Partial Public Class frmApplyCAP
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 'ACCESS
                 cnnADO = CreateObject("ADODB.Connection")
                 bConnection = mGlob.OpenConnection(cnnADO, StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
@@ -473,13 +473,13 @@ Partial Public Class frmApplyCAP
                     End If
                 End If
                 ' In this Access branch the Access close helpers always run.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call mGlob.CloseRecordset(rsADO, True)
                 Else
                     Call mGlob.CloseRecordsetEx(rsADO)
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     'ACCESS
                     Call mGlob.CloseConnection(cnnADO)
                 Else
@@ -504,13 +504,13 @@ Partial Public Class frmApplyCAP
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     Call mGlob.CloseRecordset(rsADO, True)
                 Else
                     Call mGlob.CloseRecordsetEx(rsADO)
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     'ACCESS
                     Call mGlob.CloseConnection(cnnADO)
                 Else
