@@ -314,7 +314,7 @@ Partial Public Class frmPowerSearchWizard
                                         strErrDesc = objComputerDetails(1)
                                         objComputerDetails = Nothing
                                     End If
-                                    MsgBox("Unable to determine domain name to which the computer belongs." & vbCrLf & vbCrLf & "The following error occurred while connecting to " & Trim(CStr(strComputerName)) & ":" & vbCrLf & strErrDesc, MsgBoxStyle.Exclamation, "NTFS Security Manager")
+                                    MsgBox("Unable to determine domain name to which the computer belongs." & vbCrLf & vbCrLf & "The following error occurred while connecting to " & Trim(strComputerName) & ":" & vbCrLf & strErrDesc, MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                     _cboSortOrder.Text = "--Select a Profile--"
                                     Exit Sub
                                 End If
@@ -338,7 +338,7 @@ Partial Public Class frmPowerSearchWizard
                                     strErrDesc = objComputerDetails(1)
                                     objComputerDetails = Nothing
                                 End If
-                                MsgBox("Unable to determine domain name to which the computer belongs." & vbCrLf & vbCrLf & "The following error occurred while connecting to " & Trim(CStr(strComputerName)) & ":" & vbCrLf & strErrDesc, MsgBoxStyle.Exclamation, "NTFS Security Manager")
+                                MsgBox("Unable to determine domain name to which the computer belongs." & vbCrLf & vbCrLf & "The following error occurred while connecting to " & Trim(strComputerName) & ":" & vbCrLf & strErrDesc, MsgBoxStyle.Exclamation, "NTFS Security Manager")
                                 _cboSortOrder.Text = "--Select a Profile--"
                                 Exit Sub
                             End If
