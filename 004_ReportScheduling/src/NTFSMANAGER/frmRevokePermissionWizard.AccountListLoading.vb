@@ -391,8 +391,8 @@ Partial Public Class frmRevokePermissionWizard
         Dim litem As ListViewItem
         Dim lPrevIndex As Integer = 0
         Try
-            If CInt(lvwSelectedAccounts.Items.Count) > 0 Then
-                If CInt(lvwSelectedAccounts.SelectedItems.Count) > 0 Then
+            If lvwSelectedAccounts.Items.Count > 0 Then
+                If lvwSelectedAccounts.SelectedItems.Count > 0 Then
                     For Each litem In lvwSelectedAccounts.SelectedItems
                         ' The index is captured before removal so the row that moves into that
                         ' slot can be selected next.
