@@ -585,22 +585,19 @@ PermissionUpdation:
       Dim builder As New System.Text.StringBuilder
       Dim domainname As String
       Try
-         Dim pdmin As IntPtr = ptrSid
          ' The first LookupAccountName call passes no SID buffer, so it fails and reports the
          ' sizes needed in cbSid and sDomain. The second call fills the buffer allocated from that
          ' size.
-         Dim isallowed As Boolean = LookupAccountName(systemname, username, pdmin, cbSid, domainname, sDomain, peUse)
+         Dim isallowed As Boolean = LookupAccountName(systemname, username, ptrSid, cbSid, domainname, sDomain, peUse)
          sid = Marshal.AllocHGlobal(cbSid)
          builder.EnsureCapacity(sDomain)
-         Dim pddmin As IntPtr = sid
          domainname = sDomain
-         isallowed = LookupAccountName(systemname, username, pddmin, cbSid, domainname, sDomain, peUse)
+         isallowed = LookupAccountName(systemname, username, sid, cbSid, domainname, sDomain, peUse)
          If isallowed Then
             ' ConvertSidToStringSid allocates the string form of the SID, so it is freed here
             ' after being copied into a managed string.
             If ConvertSidToStringSid(sid, sidstring) Then
-               Dim str As String = Marshal.PtrToStringAuto(sidstring)
-               strSid = str
+               strSid = Marshal.PtrToStringAuto(sidstring)
                Marshal.FreeHGlobal(sidstring)
             End If
          End If
@@ -612,18 +609,15 @@ PermissionUpdation:
                fisession = CheckSessionStatus(systemname, connectionprocessflag)
                If fisession = True Then
                   If IsRegistryAccessAllowed(systemname, DEFAULT_REGISTRY_PATH) Then
-                     Dim pdmindd As IntPtr = ptrSid
                      domainname = Nothing
-                     isallowed = LookupAccountName(systemname, username, pdmindd, cbSid, domainname, sDomain, peUse)
+                     isallowed = LookupAccountName(systemname, username, ptrSid, cbSid, domainname, sDomain, peUse)
                      sid = Marshal.AllocHGlobal(cbSid)
                      builder.EnsureCapacity(sDomain)
-                     Dim pddmindd As IntPtr = sid
                      domainname = sDomain
-                     isallowed = LookupAccountName(systemname, username, pddmindd, cbSid, domainname, sDomain, peUse)
+                     isallowed = LookupAccountName(systemname, username, sid, cbSid, domainname, sDomain, peUse)
                      If isallowed Then
                         If ConvertSidToStringSid(sid, sidstring) Then
-                           Dim str As String = Marshal.PtrToStringAuto(sidstring)
-                           strSid = str
+                           strSid = Marshal.PtrToStringAuto(sidstring)
                            Marshal.FreeHGlobal(sidstring)
                         End If
                      End If
