@@ -137,16 +137,16 @@ Partial Public Class frmPermissionsModifier
     End Function
 
     Public Function GetselectedPropagationflag(ByVal applyonto As String, ByVal ImmediateDir As Boolean) As Integer
-        Dim PropagationENOTR As PropagationFlags
+        Dim selectedPropagation As PropagationFlags
         If ImmediateDir = False Or GetselectedInheritenceflag(applyonto) = 0 Then
-            PropagationENOTR = CollectPropagationflag(applyonto)
+            selectedPropagation = CollectPropagationflag(applyonto)
         Else
             ' Adding 1 sets NoPropagateInherit on top of the chosen propagation, so inheriting
             ' children do not pass the entry further down. For example, "Subfolders only" gives
             ' InheritOnly (2) + 1 = 3. "This folder only" has no inheritance and keeps 0.
-            PropagationENOTR = CollectPropagationflag(applyonto) + 1
+            selectedPropagation = CollectPropagationflag(applyonto) + 1
         End If
-        Return PropagationENOTR
+        Return selectedPropagation
     End Function
 
 

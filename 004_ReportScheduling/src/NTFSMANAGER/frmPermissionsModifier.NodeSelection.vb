@@ -342,14 +342,14 @@ Partial Public Class frmPermissionsModifier
 
                                 ' Only direct children are cascaded, and only ImageKey is changed;
                                 ' SelectedImageKey and Checked are left as they were.
-                                Dim objArkNode As TreeNode
+                                Dim objChildNode As TreeNode
                                 'Itrate each and every nodes in the selected node collection
-                                For Each objArkNode In tvwClickedNode.Nodes
+                                For Each objChildNode In tvwClickedNode.Nodes
                                     'The condition checks there in the selected child nodes if there is any imagekey 
                                     'that matches with the imagekey "unchecked1"
-                                    If objArkNode.ImageKey = "unchecked1" Then
+                                    If objChildNode.ImageKey = "unchecked1" Then
                                         'If yes then the corresponding child nodes imagekey is changed as "checked1"
-                                        objArkNode.ImageKey = "checked1"
+                                        objChildNode.ImageKey = "checked1"
                                     End If
 
                                 Next
@@ -360,13 +360,13 @@ Partial Public Class frmPermissionsModifier
                             If tvwClickedNode.Nodes.Count > 0 Then
                                 ' The uncheck cascade mirrors the check cascade above: direct
                                 ' children only, ImageKey only.
-                                Dim objArkNode As TreeNode
+                                Dim objChildNode As TreeNode
                                 'iterate each and every node in the selected node and add it to objark node variable
-                                For Each objArkNode In tvwClickedNode.Nodes
+                                For Each objChildNode In tvwClickedNode.Nodes
                                     'check whether the current nodes imagekey is "checked1"
-                                    If objArkNode.ImageKey = "checked1" Then
+                                    If objChildNode.ImageKey = "checked1" Then
                                         'if yes change its imagekey as "unchecked1"
-                                        objArkNode.ImageKey = "unchecked1"
+                                        objChildNode.ImageKey = "unchecked1"
                                     End If
                                 Next
                             End If

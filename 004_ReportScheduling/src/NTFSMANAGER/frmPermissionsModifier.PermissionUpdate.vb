@@ -25,11 +25,11 @@ Partial Public Class frmPermissionsModifier
          Else
             SubfolderCheckBox.Checked = True
          End If
-         Dim empoyeeaccountname As String = GetServerNameFromUNCPath(filepath)
+         Dim strServerName As String = GetServerNameFromUNCPath(filepath)
          ' Both explicit and inherited rules are listed, with identities as SIDs, so each one can
          ' be resolved against the server that holds the item.
          For Each objfilesystemaccessrule As System.Security.AccessControl.FileSystemAccessRule In objfilesecurity.GetAccessRules(True, True, GetType(System.Security.Principal.SecurityIdentifier))
-            Dim userrights As String = DomainTreeHelpers.TranslateAccountSid(objfilesystemaccessrule.IdentityReference, empoyeeaccountname, _ownerSid, _ownerName)
+            Dim userrights As String = DomainTreeHelpers.TranslateAccountSid(objfilesystemaccessrule.IdentityReference, strServerName, _ownerSid, _ownerName)
             shareEnum.Add(filepath, userrights, objfilesystemaccessrule.FileSystemRights, objfilesystemaccessrule.AccessControlType, objfilesystemaccessrule.InheritanceFlags, objfilesystemaccessrule.PropagationFlags, objfilesystemaccessrule.IsInherited, objfilesystemaccessrule.IdentityReference)
          Next
          FillAccountGridWithDelegate(SecondaryGrid, ResultsGrid)

@@ -90,11 +90,11 @@ Partial Public Class frmPermissionsModifier
         Dim BoolValue As Boolean
         Dim AccountType As Boolean = False
         Try
-            Dim strracecondtion As Object = Nothing
-            Dim rsracecondition As Object = Nothing
+            Dim objShareConn As Object = Nothing
+            Dim objShareRS As Object = Nothing
             Dim strsystemrecord As String = String.Empty
             Dim sharePath As String = String.Empty
-            Dim strracestring As String = String.Empty
+            Dim strQuotedServers As String = String.Empty
             Dim strresult As String
             If Not ComputerNameList Is Nothing Then
 
@@ -105,47 +105,47 @@ Partial Public Class frmPermissionsModifier
                         If InStr(sharePath, "\") <> 0 Then
                             sharePath = Mid(sharePath, InStr(sharePath, "\") + 1)
                         End If
-                        strracestring = strracestring + Quotes("\\" + sharePath) & ","
+                        strQuotedServers = strQuotedServers + Quotes("\\" + sharePath) & ","
                     Next
                 End If
             End If
-            If Len(strracestring) <> 0 Then
+            If Len(strQuotedServers) <> 0 Then
 
-                If (strracestring.EndsWith(",")) Then
-                    strracestring = strracestring.Remove(Len(strracestring) - 1, 1)
+                If (strQuotedServers.EndsWith(",")) Then
+                    strQuotedServers = strQuotedServers.Remove(Len(strQuotedServers) - 1, 1)
                 End If
 
                 colSharedFoldersInfo = New Microsoft.VisualBasic.Collection
                 If ADConnectionManager.BackEndDatabase() = mGlob.DatabaseOption.MDB Then
-                    strracecondtion = CreateObject("ADODB.Connection")
-                    If OpenConnection(strracecondtion, prDbPath) Then
+                    objShareConn = CreateObject("ADODB.Connection")
+                    If OpenConnection(objShareConn, prDbPath) Then
                         Try
-                            rsracecondition = CreateObject("ADODB.Recordset")
-                            If OpenRecordSet(rsracecondition, "Select * from [tblShares] where [ServerName] in (" + strracestring + ")", strracecondtion, CursorType.adOpenForwardOnly, LockType.adLockReadOnly) Then
-                                Do While Not rsracecondition.EOF
-                                    AddSharesToDomain(rsracecondition("DomainName").Value, rsracecondition("ServerName").Value, rsracecondition("Share Path").Value, ReferenceNode, IsStatusShouldbeChecked, IsProfile)
-                                    rsracecondition.MoveNext()
+                            objShareRS = CreateObject("ADODB.Recordset")
+                            If OpenRecordSet(objShareRS, "Select * from [tblShares] where [ServerName] in (" + strQuotedServers + ")", objShareConn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly) Then
+                                Do While Not objShareRS.EOF
+                                    AddSharesToDomain(objShareRS("DomainName").Value, objShareRS("ServerName").Value, objShareRS("Share Path").Value, ReferenceNode, IsStatusShouldbeChecked, IsProfile)
+                                    objShareRS.MoveNext()
                                 Loop
                                 BoolValue = True
                             End If
                         Finally
-                            CloseRecordset(rsracecondition, True)
-                            CloseConnection(strracecondtion)
+                            CloseRecordset(objShareRS, True)
+                            CloseConnection(objShareConn)
                         End Try
                     End If
                 ElseIf ADConnectionManager.BackEndDatabase() = DatabaseType.SQL Then
-                    If OpenDBConnectionEx(strracecondtion, prDbPath) Then
+                    If OpenDBConnectionEx(objShareConn, prDbPath) Then
                         Try
-                            If OpenRecordsetEx(strracecondtion, rsracecondition, "Select * from [" + strTableResName + "tblShares] where [ServerName] in (" + strracestring + ")") Then
-                                Do While Not rsracecondition.EOF
-                                    AddSharesToDomain(rsracecondition("DomainName").Value, rsracecondition("ServerName").Value, rsracecondition("Share Path").Value, ReferenceNode, IsStatusShouldbeChecked, IsProfile)
-                                    rsracecondition.MoveNext()
+                            If OpenRecordsetEx(objShareConn, objShareRS, "Select * from [" + strTableResName + "tblShares] where [ServerName] in (" + strQuotedServers + ")") Then
+                                Do While Not objShareRS.EOF
+                                    AddSharesToDomain(objShareRS("DomainName").Value, objShareRS("ServerName").Value, objShareRS("Share Path").Value, ReferenceNode, IsStatusShouldbeChecked, IsProfile)
+                                    objShareRS.MoveNext()
                                 Loop
                                 BoolValue = True
                             End If
                         Finally
-                            CloseRecordsetEx(rsracecondition)
-                            CloseDBConnectionEx(strracecondtion)
+                            CloseRecordsetEx(objShareRS)
+                            CloseDBConnectionEx(objShareConn)
                         End Try
                     End If
                 End If
@@ -237,7 +237,7 @@ Partial Public Class frmPermissionsModifier
                 val = ComputerlistReport.Item(Enumerator).ToString()
                 Dim valfull As String = String.Empty
                 valfull = val
-                Dim cubemember As New DomainUserNameandPasswordInfo
+                Dim objDomainInfo As New DomainUserNameandPasswordInfo
                 If InStr(val, "\") <> 0 Then
                     val = Mid(val, InStr(val, "\") + 1)
                 End If
@@ -247,8 +247,8 @@ Partial Public Class frmPermissionsModifier
                     strDomainName = Mid(valfull, 1, InStr(valfull, "\") - 1)
                 End If
 
-                cubemember = GetComputerDomainNameUserNamePasswordList(val, Handle.ToInt32, strDomainName)
-                arrDomainUserNamePassword.Add(cubemember)
+                objDomainInfo = GetComputerDomainNameUserNamePasswordList(val, Handle.ToInt32, strDomainName)
+                arrDomainUserNamePassword.Add(objDomainInfo)
 
             Next
 
@@ -312,25 +312,25 @@ Partial Public Class frmPermissionsModifier
             Dim flag As Boolean = False
             Dim item As Object()
             Dim items As Object()
-            Dim Nti As Integer
-            Dim Ntc As Integer
+            Dim nameRowIndex As Integer
+            Dim sidRowIndex As Integer
 
             If mGlob.shareEnum.ShareCount > 0 Then
 
 
-                For Eti As Integer = 0 To mGlob.shareEnum.Shares.Length - 1
+                For shareIndex As Integer = 0 To mGlob.shareEnum.Shares.Length - 1
                     items = New Object(4) {}
 
-                    items(0) = mGlob.shareEnum.Shares(Eti).AccountName
-                    items(1) = FormatAccessType(mGlob.shareEnum.Shares(Eti).AccessType)
-                    items(2) = FormatInherited(mGlob.shareEnum.Shares(Eti).Isinherited)
-                    items(3) = mGlob.shareEnum.Shares(Eti).Index
-                    items(4) = mGlob.shareEnum.Shares(Eti).Sidvalue.ToString
+                    items(0) = mGlob.shareEnum.Shares(shareIndex).AccountName
+                    items(1) = FormatAccessType(mGlob.shareEnum.Shares(shareIndex).AccessType)
+                    items(2) = FormatInherited(mGlob.shareEnum.Shares(shareIndex).Isinherited)
+                    items(3) = mGlob.shareEnum.Shares(shareIndex).Index
+                    items(4) = mGlob.shareEnum.Shares(shareIndex).Sidvalue.ToString
 
                     item = New Object(1) {}
 
-                    item(0) = mGlob.shareEnum.Shares(Eti).AccountName
-                    item(1) = mGlob.shareEnum.Shares(Eti).Index
+                    item(0) = mGlob.shareEnum.Shares(shareIndex).AccountName
+                    item(1) = mGlob.shareEnum.Shares(shareIndex).Index
 
 
                     SharedGrid.Invoke(New AddAdvancedAccountGridRow(AddressOf AddGridRow), New Object() {SharedGrid, items})
@@ -339,26 +339,26 @@ Partial Public Class frmPermissionsModifier
                         UserGrid.Invoke(New AddBasicAccountGridRow(AddressOf AddGridRow), New Object() {UserGrid, item})
                     Else
 
-                        Dim unknownaccounttype As Boolean = String.Equals(mGlob.shareEnum.Shares(Eti).AccountName, "Unknown Account", StringComparison.InvariantCultureIgnoreCase)
+                        Dim unknownaccounttype As Boolean = String.Equals(mGlob.shareEnum.Shares(shareIndex).AccountName, "Unknown Account", StringComparison.InvariantCultureIgnoreCase)
                         If unknownaccounttype = False Then
-                            For Nti = 0 To UserGrid.Rows.Count - 1
-                                If Object.Equals(UserGrid(0, Nti).Value, mGlob.shareEnum.Shares(Eti).AccountName) Then
+                            For nameRowIndex = 0 To UserGrid.Rows.Count - 1
+                                If Object.Equals(UserGrid(0, nameRowIndex).Value, mGlob.shareEnum.Shares(shareIndex).AccountName) Then
                                     flag = True
                                     Exit For
                                 Else
                                     flag = False
                                 End If
-                            Next Nti
+                            Next nameRowIndex
                         Else
 
-                            For Ntc = 0 To UserGrid.Rows.Count - 1
-                                If (mGlob.shareEnum.Shares(CInt(UserGrid(1, Ntc).Value)).Sidvalue = mGlob.shareEnum.Shares(Eti).Sidvalue) Then
+                            For sidRowIndex = 0 To UserGrid.Rows.Count - 1
+                                If (mGlob.shareEnum.Shares(CInt(UserGrid(1, sidRowIndex).Value)).Sidvalue = mGlob.shareEnum.Shares(shareIndex).Sidvalue) Then
                                     flag = True
                                     Exit For
                                 Else
                                     flag = False
                                 End If
-                            Next Ntc
+                            Next sidRowIndex
                         End If
                         If flag = False Then
 
@@ -369,7 +369,7 @@ Partial Public Class frmPermissionsModifier
                     End If
                     UserGrid.CurrentCell.Selected = False
                     SharedGrid.CurrentCell.Selected = False
-                Next Eti
+                Next shareIndex
 
             End If
         Catch ex As Exception
@@ -391,27 +391,27 @@ Partial Public Class frmPermissionsModifier
         SecondaryGrid.Rows.Clear()
         ResultsGrid.Rows.Clear()
         Dim flag As Boolean = False
-        Dim Eti As Integer
-        Dim Nti As Integer
+        Dim shareIndex As Integer
+        Dim rowIndex As Integer
 
-        For Eti = 0 To mGlob.shareEnum.Shares.Length - 1
+        For shareIndex = 0 To mGlob.shareEnum.Shares.Length - 1
             If SecondaryGrid.Rows.Count = 0 Then
-                SecondaryGrid.Rows.Add(New Object() {mGlob.shareEnum.Shares(Eti).AccountName})
+                SecondaryGrid.Rows.Add(New Object() {mGlob.shareEnum.Shares(shareIndex).AccountName})
             Else
-                For Nti = 0 To SecondaryGrid.Rows.Count - 1
-                    If Object.Equals(SecondaryGrid(0, Nti).Value, mGlob.shareEnum.Shares(Eti).AccountName) Then
+                For rowIndex = 0 To SecondaryGrid.Rows.Count - 1
+                    If Object.Equals(SecondaryGrid(0, rowIndex).Value, mGlob.shareEnum.Shares(shareIndex).AccountName) Then
                         flag = True
                         Exit For
                     Else
                         flag = False
                     End If
-                Next Nti
+                Next rowIndex
                 If flag = False Then
-                    SecondaryGrid.Rows.Add(New Object() {mGlob.shareEnum.Shares(Eti).AccountName, mGlob.shareEnum.Shares(Eti).Index})
+                    SecondaryGrid.Rows.Add(New Object() {mGlob.shareEnum.Shares(shareIndex).AccountName, mGlob.shareEnum.Shares(shareIndex).Index})
                 End If
             End If
-            ResultsGrid.Rows.Add(New Object() {mGlob.shareEnum.Shares(Eti).AccountName, FormatAccessType(mGlob.shareEnum.Shares(Eti).AccessType), FormatInherited(mGlob.shareEnum.Shares(Eti).Isinherited), mGlob.shareEnum.Shares(Eti).Index})
-        Next Eti
+            ResultsGrid.Rows.Add(New Object() {mGlob.shareEnum.Shares(shareIndex).AccountName, FormatAccessType(mGlob.shareEnum.Shares(shareIndex).AccessType), FormatInherited(mGlob.shareEnum.Shares(shareIndex).Isinherited), mGlob.shareEnum.Shares(shareIndex).Index})
+        Next shareIndex
     End Sub
 
     Private Function FormatInherited(ByVal isInherited As Boolean) As String
