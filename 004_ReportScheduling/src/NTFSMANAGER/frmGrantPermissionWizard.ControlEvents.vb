@@ -177,8 +177,8 @@ Partial Public Class frmGrantPermissionWizard
     Private Sub ShowPermissionReport(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _cmdApply.Click
         Try
             Dim objBRPInfo As frmManagerReport = Nothing
-            Dim objMG As NTFSManagerCommon.PermissionManagerinfo = Nothing
-            Dim objTPC As NTFSManagerAnalyser.PermissionAnalyser = Nothing
+            Dim objPermissionInfo As NTFSManagerCommon.PermissionManagerinfo = Nothing
+            Dim objAnalyser As NTFSManagerAnalyser.PermissionAnalyser = Nothing
             Dim objArr As List(Of String) = New List(Of String)()
             Dim i As Integer
             ' The report covers exactly the listed folders in list order. An empty list still runs
@@ -186,15 +186,15 @@ Partial Public Class frmGrantPermissionWizard
             For i = 0 To lvwFolders.Items.Count - 1
                 objArr.Add(lvwFolders.Items(i).Text)
             Next
-            objMG = New NTFSManagerCommon.PermissionManagerinfo
-            objTPC = New NTFSManagerAnalyser.PermissionAnalyser
-            objMG.SharedFolderList = objArr
-            objTPC.BRSelectionInfoObject = objMG
+            objPermissionInfo = New NTFSManagerCommon.PermissionManagerinfo
+            objAnalyser = New NTFSManagerAnalyser.PermissionAnalyser
+            objPermissionInfo.SharedFolderList = objArr
+            objAnalyser.BRSelectionInfoObject = objPermissionInfo
             ' IIf returns Object, so the check state is converted back to Boolean on assignment.
-            objMG.IncludeDescendants = IIf(InheritCheckBox.Checked, True, False)
-            objTPC.Collect("GrantReport")
+            objPermissionInfo.IncludeDescendants = IIf(InheritCheckBox.Checked, True, False)
+            objAnalyser.Collect("GrantReport")
             'Shows the report
-            objTPC = Nothing
+            objAnalyser = Nothing
             objBRPInfo = New frmManagerReport
             objBRPInfo.FillDataReportonGrid()
             objBRPInfo.Show()

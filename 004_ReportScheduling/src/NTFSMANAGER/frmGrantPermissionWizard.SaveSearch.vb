@@ -322,7 +322,7 @@ L1:
     ''' This parameter decides whether the data collection method is called</param>
     ''' <remarks>This is called when we are done building our search out of options provided</remarks>
     Public Sub SaveSearch(ByVal blnProceedDataCollection As Boolean, Optional ByRef strSearchReportName As String = Nothing)
-        Dim intRustJobID As Short = 255
+        Dim intReportNumber As Short = 255
         Dim strSearchNameToSave As String = String.Empty
         Dim strFolderList As String = String.Empty
         Dim strExcludeEmptyGroups As String = String.Empty
@@ -330,7 +330,7 @@ L1:
         Dim strUserProfileName As String = String.Empty
         Try
 
-            If intRustJobID > 200 And intRustJobID < 300 Then
+            If intReportNumber > 200 And intReportNumber < 300 Then
 
                 If cmdOK.Text = "&Generate" And cmdOK.Enabled = True Then
 
@@ -349,16 +349,16 @@ L1:
                 'Turned off the following call to WSXML for now - We will do this within the Task Scheduler Utility.
             End If
 
-            intRustJobID = 255
+            intReportNumber = 255
 
             LockWindowUpdate(Me.Handle.ToInt32)
             LockWindowUpdate(0)
-            intRustJobID = 255
-            ' With intRustJobID set to 255 above, this check and the > 220 check below both pass,
+            intReportNumber = 255
+            ' With intReportNumber set to 255 above, this check and the > 220 check below both pass,
             ' so the save steps run.
-            If intRustJobID > 200 And intRustJobID < 300 Then
+            If intReportNumber > 200 And intReportNumber < 300 Then
 
-                If intRustJobID > 220 Then
+                If intReportNumber > 220 Then
                     strSearchNameToSave = strSearchReportName
                     ' An unnamed search is saved under this placeholder name, and the same name is
                     ' handed back through strSearchReportName.

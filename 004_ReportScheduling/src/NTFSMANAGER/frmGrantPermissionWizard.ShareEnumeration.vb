@@ -151,17 +151,17 @@ ErrHandle:
             End If
             If hasFoundentry Then
                 While Not rs.EOF
-                    Dim bkl As String = rs("Host Name").Value
+                    Dim strHost As String = rs("Host Name").Value
                     ' Any "DOMAIN\" prefix is dropped: "CORP\SRV01" becomes "SRV01".
-                    If InStr(bkl, "\") <> 0 Then
-                        bkl = Mid(bkl, InStr(bkl, "\") + 1)
+                    If InStr(strHost, "\") <> 0 Then
+                        strHost = Mid(strHost, InStr(strHost, "\") + 1)
                     End If
 
-                    Dim mApp As String = "Select * from [" & reportResName & "tblStatus] where [Src] = " & Quotes("\\" & bkl) & "  And [ReportName] = " & Quotes(reportname)
+                    Dim strStatusQuery As String = "Select * from [" & reportResName & "tblStatus] where [Src] = " & Quotes("\\" & strHost) & "  And [ReportName] = " & Quotes(reportname)
                     ' This returns True as soon as one saved host has no tblStatus row for this
                     ' report. False means every host has a row, no hosts are saved, or the
                     ' connection failed.
-                    If Not HasData(mApp, strResName) Then
+                    If Not HasData(strStatusQuery, strResName) Then
                         retVal = True
                         Exit While
                     End If
@@ -260,7 +260,7 @@ ErrHandle:
     ''' and collects their folders.
     ''' </summary>
     Private Sub LoadGrantHostsForTask(ByRef taskName As String)
-        Dim grant_Reenum As Boolean
+        Dim blnNoSavedHosts As Boolean
         Dim boolValue As Boolean
         Dim intIndex As Short
         Dim pConn As Object = Nothing
@@ -294,11 +294,11 @@ ErrHandle:
                 trow = OpenRecordsetExWithLocation(pConn, rs, "Select * from [" & _BackEndDBResName & "tblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(taskName) & " And [Enum Object Type] = " & Quotes("Reports-Enumeration-Shares"), CursorLocationEnum.adUseClient)
             End If
             If trow Then
-                ' When no rows come back, grant_Reenum is True, the loop below does not run, and
-                ' enumeration is skipped. If the connection or query fails, grant_Reenum keeps its
+                ' When no rows come back, blnNoSavedHosts is True, the loop below does not run, and
+                ' enumeration is skipped. If the connection or query fails, blnNoSavedHosts keeps its
                 ' default of False, so enumeration still runs with an empty host list.
-                grant_Reenum = rs.EOF
-                If Not grant_Reenum Then
+                blnNoSavedHosts = rs.EOF
+                If Not blnNoSavedHosts Then
                     GObj_DataHandler.GStr_Resource = "Reports"
                     GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
                     clsEnum.GObj_DataHandler = GObj_DataHandler
@@ -319,18 +319,18 @@ ErrHandle:
                 While Not rs.EOF
                     Dim strComputerName As String
                     strComputerName = String.Empty
-                    Dim bkl As String = rs("Host Name").Value
-                    strComputerName = bkl
-                    If InStr(bkl, "\") <> 0 Then bkl = Mid(bkl, InStr(bkl, "\") + 1)
+                    Dim strHost As String = rs("Host Name").Value
+                    strComputerName = strHost
+                    If InStr(strHost, "\") <> 0 Then strHost = Mid(strHost, InStr(strHost, "\") + 1)
                     intIndex = intIndex + 1
-                    strHosts(intIndex) = bkl
+                    strHosts(intIndex) = strHost
                     Dim strHostName As String
                     strHostName = String.Empty
                     If InStr(strComputerName, "\") <> 0 Then
                         strHostName = Mid(strComputerName, 1, InStr(strComputerName, "\") - 1)
                     End If
                     DomainNamePassword = New DomainUserNameandPasswordInfo()
-                    DomainNamePassword = GetComputerDomainNameUserNamePasswordList(bkl, Me.Handle.ToInt32, strHostName)
+                    DomainNamePassword = GetComputerDomainNameUserNamePasswordList(strHost, Me.Handle.ToInt32, strHostName)
                     infoList.Add(DomainNamePassword)
                     rs.MoveNext()
                 End While
@@ -347,7 +347,7 @@ ErrHandle:
                 CloseDBConnectionEx(pConn)
             End If
         End If
-        If grant_Reenum = False Then
+        If blnNoSavedHosts = False Then
             clsEnum.CollectFolderWithDictionary(infoList, False)
         End If
         clsEnum = Nothing
