@@ -63,7 +63,7 @@ Partial Public Class frmRevokePermissionWizard
     ''' </summary>
     Private Sub LoadUserGroupHostsForEnumeration(ByVal arrAccount As List(Of String))
         Dim i As Short
-        Dim nostra As NTFSManagerAnalyser.Enumerator
+        Dim objEnumerator As NTFSManagerAnalyser.Enumerator
         Dim s As String, strServerName As String
         Dim strTemp As String
         Dim arrHosts() As String = Nothing
@@ -72,8 +72,8 @@ Partial Public Class frmRevokePermissionWizard
         ' that handler.
         StartupHelpers.GObj_DataHandler.GStr_Resource = "Reports"
         StartupHelpers.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-UserGroups"
-        nostra = New NTFSManagerAnalyser.Enumerator
-        nostra.GObj_DataHandler = StartupHelpers.GObj_DataHandler
+        objEnumerator = New NTFSManagerAnalyser.Enumerator
+        objEnumerator.GObj_DataHandler = StartupHelpers.GObj_DataHandler
         i = 0
         ' The array is sized only for a non-empty list, because ReDim to -1 would not give a
         ' usable array.
@@ -101,7 +101,7 @@ Partial Public Class frmRevokePermissionWizard
             End If
 
         End If
-        nostra = Nothing
+        objEnumerator = Nothing
         Erase arrHosts
     End Sub
     Private Sub BuildAccountTypeFilter(ByRef objAcc As ListView, ByRef strAccounts As List(Of String), ByRef strFilter As String, ByVal blnUserCheck As Boolean, ByVal blnLocalGroupCheck As Boolean, ByVal blnGlobalGroupCheck As Boolean)

@@ -42,9 +42,9 @@ Partial Public Class frmRevokePermissionWizard
             If (mnCurrentMenuID > 200 And mnCurrentMenuID < 300) Then
                 If cmdOK.Text = "&Generate" And cmdOK.Enabled = True Then
                     If _includeFilesWithParentPermissions Then
-                        Dim respnose As Short
-                        respnose = VB.MsgBox("You have chosen to include files that have the same permissions as that of the parent folder for viewing. This may consume significantly high memory resources depending on the number of files processed." & vbCrLf & vbCrLf & "Do you wish to proceed?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "NTFS Security Manager")
-                        If respnose = MsgBoxResult.No Then Return
+                        Dim response As Short
+                        response = VB.MsgBox("You have chosen to include files that have the same permissions as that of the parent folder for viewing. This may consume significantly high memory resources depending on the number of files processed." & vbCrLf & vbCrLf & "Do you wish to proceed?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "NTFS Security Manager")
+                        If response = MsgBoxResult.No Then Return
                         _includeFilesWithParentPermissions = False
                     End If
                 End If

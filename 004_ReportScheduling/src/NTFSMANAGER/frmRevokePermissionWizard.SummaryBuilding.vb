@@ -426,15 +426,15 @@ Partial Public Class frmRevokePermissionWizard
     '   Returns           :   string.
     Public Function GetServerNameFromUNCPath(ByVal ShareFolderUNCPath As String) As String
         Dim dwShareNameArray() As String
-        Dim dwShareDB As String
+        Dim strHostAndPath As String
         GetServerNameFromUNCPath = String.Empty
         Try
             ' For example, "\\srv01\share\dir" gives "srv01". A path without a leading "\\" gives
             ' an empty string, and so does Nothing, since the exception is caught and the initial
             ' value is returned.
             If ShareFolderUNCPath.StartsWith("\\") Then
-                dwShareDB = ShareFolderUNCPath.Remove(0, 2)
-                dwShareNameArray = Split(dwShareDB, "\")
+                strHostAndPath = ShareFolderUNCPath.Remove(0, 2)
+                dwShareNameArray = Split(strHostAndPath, "\")
                 GetServerNameFromUNCPath = dwShareNameArray(0)
             End If
         Catch ex As Exception
