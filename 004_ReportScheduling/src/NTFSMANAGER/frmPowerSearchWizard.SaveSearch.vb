@@ -14,7 +14,7 @@ Partial Public Class frmPowerSearchWizard
     Public Sub SaveSearch(ByVal blnProceedDataCollection As Boolean, Optional ByRef strSearchReportName As String = Nothing)
 
         Try
-            Dim intVerCulture As Short
+            Dim intReportNumber As Short
             Dim strProfileName As String = String.Empty
             Dim strSearchFilter As String = String.Empty
             Dim strAllAccounts As String = String.Empty
@@ -26,7 +26,7 @@ Partial Public Class frmPowerSearchWizard
             Dim enmEnumType As NTFSManagerCommon.ScanProfileTypeEnum
 
             'Save search
-            If intVerCulture > 200 And intVerCulture < 300 Then
+            If intReportNumber > 200 And intReportNumber < 300 Then
                 If cmdOK.Text = "&Generate" And cmdOK.Enabled = True Then
                     If _showParentPermissionWarning Then
 
@@ -50,9 +50,9 @@ Partial Public Class frmPowerSearchWizard
 
             'Save search
 
-            intVerCulture = 255
-            If intVerCulture > 200 And intVerCulture < 300 Then
-                If intVerCulture > 220 Then
+            intReportNumber = 255
+            If intReportNumber > 200 And intReportNumber < 300 Then
+                If intReportNumber > 220 Then
 
                     'In NTFS SM 4.1 Version Search name becomes optional
                     strProfileName = strSearchReportName
@@ -270,7 +270,7 @@ Partial Public Class frmPowerSearchWizard
         Dim blnOpenRecordSet As Boolean
         Dim strFolderPath As String = String.Empty
         Dim strComputerName As String = String.Empty
-        Dim ffObject As SharedFolderOptions
+        Dim objFolderOptions As SharedFolderOptions
         Dim strSubFolderLevel As Short = 0
 
         blnOpenConnection = False
@@ -314,11 +314,11 @@ Partial Public Class frmPowerSearchWizard
                     strTrusteeDomain = lvwFol.Items(i).ImageKey
                     ' Options held in the folder collection take precedence over the list's
                     ' subitem columns.
-                    ffObject = Nothing
-                    ffObject = colTemp(LCase(strFolderPath))
-                    If Not ffObject Is Nothing Then
-                        strSubFoldersFlag = ffObject.IncludeSubFolders
-                        strSubFolderLevel = ffObject.SubFolderLevel
+                    objFolderOptions = Nothing
+                    objFolderOptions = colTemp(LCase(strFolderPath))
+                    If Not objFolderOptions Is Nothing Then
+                        strSubFoldersFlag = objFolderOptions.IncludeSubFolders
+                        strSubFolderLevel = objFolderOptions.SubFolderLevel
                     Else
                         If lvwFol.Items(i).SubItems.Count > 2 Then strSubFoldersFlag = lvwFol.Items(i).SubItems(1).Text
                         If lvwFol.Items(i).SubItems.Count > 2 Then
