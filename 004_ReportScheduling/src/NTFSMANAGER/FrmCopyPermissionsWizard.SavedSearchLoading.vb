@@ -393,7 +393,7 @@ Err_GetFolderPermBuiltinReportLevelOptions:
         Dim ArrProfileNames() As String = Nothing
         Dim ReportEnumeratorObj As NTFSManagerAnalyser.Enumerator
         Dim strVal As String
-        Dim structuser As NTFSManagerCommon.DomainUserNameandPasswordInfo
+        Dim objDomainInfo As NTFSManagerCommon.DomainUserNameandPasswordInfo
         Dim i As Int16
         Dim strCompName As String
         Dim strDomainName As String
@@ -470,11 +470,11 @@ Err_GetFolderPermBuiltinReportLevelOptions:
                     If (InStr(strCompName, "\") <> 0) Then
                         strDomainName = Mid(strCompName, 1, InStr(strCompName, "\") - 1)
                     End If
-                    structuser = New NTFSManagerCommon.DomainUserNameandPasswordInfo
+                    objDomainInfo = New NTFSManagerCommon.DomainUserNameandPasswordInfo
                     ' Credentials are looked up per host, using its domain part when one is
                     ' present.
-                    structuser = GetComputerDomainNameUserNamePasswordList(strVal, Me.Handle.ToInt32, strDomainName)
-                    lstNames.Add(structuser)
+                    objDomainInfo = GetComputerDomainNameUserNamePasswordList(strVal, Me.Handle.ToInt32, strDomainName)
+                    lstNames.Add(objDomainInfo)
                     objRecordset.MoveNext()
                 End While
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then

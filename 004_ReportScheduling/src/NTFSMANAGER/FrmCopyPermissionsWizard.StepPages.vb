@@ -96,9 +96,9 @@ Namespace NTFSMANAGER
             ' Both names are needed for the image key, e.g. domain "CORP" and member "SRV01" give
             ' "DCORP\SRV01"; otherwise the item gets an empty image key.
             If Not mGlob.ISEmpty(domainName) And Not mGlob.ISEmpty(memberName) Then
-                Dim ACEpath1 As String
-                ACEpath1 = String.Empty
-                ACEpath1 = "D" & domainName & "\" & memberName
+                Dim strImageKey As String
+                strImageKey = String.Empty
+                strImageKey = "D" & domainName & "\" & memberName
                 ' The path must exist as a folder or a file; System.IO returns False rather than
                 ' throwing when the path cannot be reached.
                 If System.IO.Directory.Exists(targetPath) = False And System.IO.File.Exists(targetPath) = False Then
@@ -107,7 +107,7 @@ Namespace NTFSMANAGER
                     ' correction.
                     GoTo Exit_Line
                 End If
-                AddSharePathToList(TargetPermissionsList, targetPath, SearchCollection, ACEpath1)
+                AddSharePathToList(TargetPermissionsList, targetPath, SearchCollection, strImageKey)
             Else
                 If System.IO.Directory.Exists(targetPath) = False And System.IO.File.Exists(targetPath) = False Then
                     MsgBox("The share/folder UNC path is incorrect.", CType(MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, MsgBoxStyle), "NTFS Security Manager")
