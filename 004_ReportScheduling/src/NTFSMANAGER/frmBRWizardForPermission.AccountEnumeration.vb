@@ -14,10 +14,10 @@ Partial Public Class frmBRWizardForPermission
     Public Sub LoadAllAccountsListToListView(ByRef objgrdview As DataGridView, ByRef strServerName As String, ByRef strFilter As String, ByRef strDBName As String)
         On Error Resume Next
         'call the generic routine to fill datagrid
-        Dim adpCustomer As System.Data.OleDb.OleDbDataAdapter
-        Dim cnCustomer As System.Data.OleDb.OleDbConnection
-        Dim cnSQLCustomer As SqlClient.SqlConnection
-        Dim dtsCustomer As DataSet
+        Dim adpAccounts As System.Data.OleDb.OleDbDataAdapter
+        Dim cnAccounts As System.Data.OleDb.OleDbConnection
+        Dim cnSQLAccounts As SqlClient.SqlConnection
+        Dim dtsAccounts As DataSet
         Dim strQuery As String = String.Empty
 
         ' A value of 0 selects OLE DB with a positional "?" parameter and 1 selects SqlClient with
@@ -46,37 +46,37 @@ Partial Public Class frmBRWizardForPermission
             End If
         End If
 
-        cnCustomer = Nothing
-        adpCustomer = Nothing
-        cnSQLCustomer = Nothing
+        cnAccounts = Nothing
+        adpAccounts = Nothing
+        cnSQLAccounts = Nothing
 
         objgrdview.DataSource = Nothing
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-            If OpenOLEDBConnection(cnCustomer, strDBName) Then
-                adpCustomer = New System.Data.OleDb.OleDbDataAdapter(strQuery, cnCustomer)
+            If OpenOLEDBConnection(cnAccounts, strDBName) Then
+                adpAccounts = New System.Data.OleDb.OleDbDataAdapter(strQuery, cnAccounts)
                 ' Stored ServerName values carry the UNC prefix, so "FS01" is matched as "\\FS01".
                 ' OLE DB binds parameters by position and ignores the "?" name, so the query must
                 ' keep exactly one placeholder.
-                adpCustomer.SelectCommand.Parameters.AddWithValue("?", "\\" & strServerName)
-                dtsCustomer = New DataSet
-                adpCustomer.Fill(dtsCustomer, "ResultTable")
-                objgrdview.DataSource = dtsCustomer.Tables("ResultTable")
+                adpAccounts.SelectCommand.Parameters.AddWithValue("?", "\\" & strServerName)
+                dtsAccounts = New DataSet
+                adpAccounts.Fill(dtsAccounts, "ResultTable")
+                objgrdview.DataSource = dtsAccounts.Tables("ResultTable")
             End If
             ' This call sits outside the If, so it runs whether or not the open succeeded.
-            CloseOLEDBConnection(cnCustomer)
+            CloseOLEDBConnection(cnAccounts)
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             ' No database name is passed because the query names the database itself through the
             ' three-part [db].dbo.table form.
-            If OpenSQLConnection(cnSQLCustomer, "") Then
-                Dim adpSQLCustomer As SqlClient.SqlDataAdapter
-                adpSQLCustomer = New SqlClient.SqlDataAdapter(strQuery, cnSQLCustomer)
-                adpSQLCustomer.SelectCommand.Parameters.AddWithValue("@ServerName", "\\" & strServerName)
-                dtsCustomer = New DataSet
-                adpSQLCustomer.Fill(dtsCustomer, "ResultTable")
-                objgrdview.DataSource = dtsCustomer.Tables("ResultTable")
-                adpSQLCustomer = Nothing
+            If OpenSQLConnection(cnSQLAccounts, "") Then
+                Dim adpSQLAccounts As SqlClient.SqlDataAdapter
+                adpSQLAccounts = New SqlClient.SqlDataAdapter(strQuery, cnSQLAccounts)
+                adpSQLAccounts.SelectCommand.Parameters.AddWithValue("@ServerName", "\\" & strServerName)
+                dtsAccounts = New DataSet
+                adpSQLAccounts.Fill(dtsAccounts, "ResultTable")
+                objgrdview.DataSource = dtsAccounts.Tables("ResultTable")
+                adpSQLAccounts = Nothing
             End If
-            CloseSQLConnection(cnSQLCustomer, False)
+            CloseSQLConnection(cnSQLAccounts, False)
         End If
 
     End Sub
@@ -274,10 +274,10 @@ Partial Public Class frmBRWizardForPermission
     Public Sub LoadAllAccountsListToListView_Profile(ByRef objgrdview As DataGridView, ByRef Servernames As List(Of String), ByRef strFilter As String, ByRef strDBName As String)
         On Error Resume Next
         'call the generic routine to fill datagrid
-        Dim adpCustomer As System.Data.OleDb.OleDbDataAdapter
-        Dim cnCustomer As System.Data.OleDb.OleDbConnection
-        Dim cnSQLCustomer As SqlClient.SqlConnection
-        Dim dtsCustomer As DataSet
+        Dim adpAccounts As System.Data.OleDb.OleDbDataAdapter
+        Dim cnAccounts As System.Data.OleDb.OleDbConnection
+        Dim cnSQLAccounts As SqlClient.SqlConnection
+        Dim dtsAccounts As DataSet
         Dim strQuery As String = String.Empty
         Dim strserverlist As String = String.Empty
 
@@ -311,29 +311,29 @@ Partial Public Class frmBRWizardForPermission
             End If
         End If
 
-        cnCustomer = Nothing
-        adpCustomer = Nothing
-        cnSQLCustomer = Nothing
+        cnAccounts = Nothing
+        adpAccounts = Nothing
+        cnSQLAccounts = Nothing
 
         objgrdview.DataSource = Nothing
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-            If OpenOLEDBConnection(cnCustomer, strDBName) Then
-                adpCustomer = New System.Data.OleDb.OleDbDataAdapter(strQuery, cnCustomer)
-                dtsCustomer = New DataSet
-                adpCustomer.Fill(dtsCustomer, "ResultTable")
-                objgrdview.DataSource = dtsCustomer.Tables("ResultTable")
+            If OpenOLEDBConnection(cnAccounts, strDBName) Then
+                adpAccounts = New System.Data.OleDb.OleDbDataAdapter(strQuery, cnAccounts)
+                dtsAccounts = New DataSet
+                adpAccounts.Fill(dtsAccounts, "ResultTable")
+                objgrdview.DataSource = dtsAccounts.Tables("ResultTable")
             End If
-            CloseOLEDBConnection(cnCustomer)
+            CloseOLEDBConnection(cnAccounts)
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            If OpenSQLConnection(cnSQLCustomer, "") Then
-                Dim adpSQLCustomer As SqlClient.SqlDataAdapter
-                adpSQLCustomer = New SqlClient.SqlDataAdapter(strQuery, cnSQLCustomer)
-                dtsCustomer = New DataSet
-                adpSQLCustomer.Fill(dtsCustomer, "ResultTable")
-                objgrdview.DataSource = dtsCustomer.Tables("ResultTable")
-                adpSQLCustomer = Nothing
+            If OpenSQLConnection(cnSQLAccounts, "") Then
+                Dim adpSQLAccounts As SqlClient.SqlDataAdapter
+                adpSQLAccounts = New SqlClient.SqlDataAdapter(strQuery, cnSQLAccounts)
+                dtsAccounts = New DataSet
+                adpSQLAccounts.Fill(dtsAccounts, "ResultTable")
+                objgrdview.DataSource = dtsAccounts.Tables("ResultTable")
+                adpSQLAccounts = Nothing
             End If
-            CloseSQLConnection(cnSQLCustomer, False)
+            CloseSQLConnection(cnSQLAccounts, False)
         End If
     End Sub
 

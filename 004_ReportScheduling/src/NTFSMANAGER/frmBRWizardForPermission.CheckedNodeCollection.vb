@@ -35,14 +35,14 @@ Partial Public Class frmBRWizardForPermission
     ''' grandparent's text as value. A root-level server is skipped.
     ''' </summary>
     Public Sub AddSelecetedServerstoDictionary(ByVal CurrentNode As TreeNode)
-        Dim wkc As String = String.Empty
+        Dim strServerName As String = String.Empty
         Dim NodeTag As String = String.Empty
         Dim ParentNodeTag As String = String.Empty
         Dim ParentDomainNode As String = String.Empty
         Try
             NodeTag = CStr(CurrentNode.Tag)
             If (String.Equals("server", NodeTag, StringComparison.InvariantCultureIgnoreCase)) Then
-                wkc = CurrentNode.Text
+                strServerName = CurrentNode.Text
                 If (Not CurrentNode.Parent Is Nothing) Then
                     ParentNodeTag = CStr(CurrentNode.Parent.Tag)
                     ' Read before the parent tag is tested, so any server node with a parent needs
@@ -50,12 +50,12 @@ Partial Public Class frmBRWizardForPermission
                     ParentDomainNode = CurrentNode.Parent.Parent.Text
                     If (String.Equals(ParentNodeTag, "DC", StringComparison.InvariantCultureIgnoreCase)) Then
                         ' The first domain seen for a server name is kept.
-                        If Not _accountProfiles.ContainsKey(wkc) Then
-                            _accountProfiles.Add(wkc, ParentDomainNode)
+                        If Not _accountProfiles.ContainsKey(strServerName) Then
+                            _accountProfiles.Add(strServerName, ParentDomainNode)
                         End If
                     ElseIf (String.Equals(ParentNodeTag, "WKC", StringComparison.InvariantCultureIgnoreCase)) Then
-                        If Not _folderProfiles.ContainsKey(wkc) Then
-                            _folderProfiles.Add(wkc, ParentDomainNode)
+                        If Not _folderProfiles.ContainsKey(strServerName) Then
+                            _folderProfiles.Add(strServerName, ParentDomainNode)
                         End If
                     End If
                 End If
