@@ -9,7 +9,7 @@ Partial Public Class frmArchiveComparisonwizard
 #Region "Variables"
 
     Private Sub OnArchiveListItemChecked(sender As Object, e As System.Windows.Forms.ItemCheckedEventArgs) Handles ArchiveListView.ItemChecked
-        Dim setters As New List(Of String)
+        Dim archiveReports As New List(Of String)
         Dim reportlist As New List(Of String)
         Dim objbrush As Color
         ' The reference archive is recognised by its ImageKey. The same key is used as the archive
@@ -22,12 +22,12 @@ Partial Public Class frmArchiveComparisonwizard
             e.Item.Selected = False
             MessageBox.Show("Please select archive(s) other than reference archive for comparison", "Archive comparison", MessageBoxButtons.OK, MessageBoxIcon.Information)
         ElseIf e.Item.Checked Or e.Item.Checked = False Then
-            ShowFilteredReports(setters)
-            GetRootCategories(setters, reportlist)
+            ShowFilteredReports(archiveReports)
+            GetRootCategories(archiveReports, reportlist)
             If Not trvArchiveNameCompSelByArchives.SelectedNode Is Nothing Then
-                LoadTreeViewItemsByCategory(reportlist, setters, trvArchiveNameCompSelByArchives.SelectedNode.Text, ReportTreeView)
+                LoadTreeViewItemsByCategory(reportlist, archiveReports, trvArchiveNameCompSelByArchives.SelectedNode.Text, ReportTreeView)
             Else
-                LoadTreeViewItemsByCategory(reportlist, setters, "Archive reports", ReportTreeView)
+                LoadTreeViewItemsByCategory(reportlist, archiveReports, "Archive reports", ReportTreeView)
             End If
 
             ReportTreeView.ExpandAll()
@@ -163,18 +163,18 @@ Partial Public Class frmArchiveComparisonwizard
     End Sub
 
     Private Sub OnArchiveSelectionChanged(sender As Object, e As System.Windows.Forms.ItemCheckedEventArgs) Handles lstRefArchiveNameSelectionByArchives.ItemChecked
-        Dim setters As New List(Of String)
+        Dim archiveReports As New List(Of String)
         Dim reportlist As New List(Of String)
         Try
             If (e.Item.Checked) Then
-                Call DomainTreeHelpers.LoadFiles(e.Item.ImageKey, setters)
+                Call DomainTreeHelpers.LoadFiles(e.Item.ImageKey, archiveReports)
                 Call GetRootItemsForReports(e.Item.ImageKey, reportlist)
                 ' Archives that contain any of these four categories get the category tree. All
                 ' others get the archive names tree.
                 If reportlist.Contains("Permission") Or reportlist.Contains("Domains") Or reportlist.Contains("Shares and Resources") Or reportlist.Contains("User and Groups") Then
-                    LoadTreeViewItemsByCategory(reportlist, setters, trvRefNameSelByArchives.SelectedNode.Text, trvReportlistRefSeleByArchives)
+                    LoadTreeViewItemsByCategory(reportlist, archiveReports, trvRefNameSelByArchives.SelectedNode.Text, trvReportlistRefSeleByArchives)
                 Else
-                    LoadArchiveNamesTree(reportlist, setters, trvRefNameSelByArchives.SelectedNode.Text, trvReportlistRefSeleByArchives)
+                    LoadArchiveNamesTree(reportlist, archiveReports, trvRefNameSelByArchives.SelectedNode.Text, trvReportlistRefSeleByArchives)
                 End If
 
                 CheckOnlyItem(lstRefArchiveNameSelectionByArchives, e.Item)

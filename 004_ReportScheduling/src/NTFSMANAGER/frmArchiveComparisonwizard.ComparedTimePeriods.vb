@@ -275,10 +275,10 @@ ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles trvCompTime
                 If selectednode.Name = "Comptimeperiodreport" + selectednode.Text Then
                     For Each subnode As TreeNode In trvCompTimeSelection.Nodes("Comptimeperiodreport" + selectednode.Text).Nodes()
                         Dim objlisttimeperiods As New List(Of String)
-                        Dim reftimeslt As String = String.Empty
-                        reftimeslt = subnode.Text + "-" + selectednode.Text
+                        Dim serverReportKey As String = String.Empty
+                        serverReportKey = subnode.Text + "-" + selectednode.Text
                         ' Uses the same "server-report" key form as the single-node path.
-                        objlisttimeperiods = GetExportedTimeperiods(reftimeslt)
+                        objlisttimeperiods = GetExportedTimeperiods(serverReportKey)
                         For Each base As String In itemtoapply
                             If ISItemPresent_InList(base, objlisttimeperiods) = False Then
                                 If Not comparedtimenodes.Contains(subnode.Text) Then
