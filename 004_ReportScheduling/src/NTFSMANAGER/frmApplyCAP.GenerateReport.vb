@@ -14,12 +14,12 @@ Partial Public Class frmApplyCAP
     ''' catches it.
     ''' </summary>
     Function checkwindows(ByVal computername As String) As Boolean
-        Dim movers As ManagementScope = New ManagementScope("\\" + computername + "\root\cimv2")
-        movers.Connect()
-        Dim qu As ObjectQuery _
+        Dim objScope As ManagementScope = New ManagementScope("\\" + computername + "\root\cimv2")
+        objScope.Connect()
+        Dim objQuery As ObjectQuery _
             = New ObjectQuery("SELECT * FROM Win32_OperatingSystem")
         Dim searchOSName As ManagementObjectSearcher = New _
-            ManagementObjectSearcher(movers, qu)
+            ManagementObjectSearcher(objScope, objQuery)
         Dim queryCollection As ManagementObjectCollection = searchOSName.Get()
         Dim m As ManagementObject
         For Each m In queryCollection
@@ -38,23 +38,23 @@ Partial Public Class frmApplyCAP
     Private Sub OnGenerateReportClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CloseButton.Click
         Dim rptforcap As frmManagerReport = Nothing
         Dim clsanalyser As PermissionAnalyser = Nothing
-        Dim pmoject As PermissionManagerinfo = Nothing
+        Dim objPermissionInfo As PermissionManagerinfo = Nothing
         clsanalyser = Nothing
-        pmoject = Nothing
+        objPermissionInfo = Nothing
         Dim templist As New List(Of String)
         clsanalyser = New PermissionAnalyser
-        pmoject = New PermissionManagerinfo
+        objPermissionInfo = New PermissionManagerinfo
         ' Takes the text of every row, checked or not.
         For i As Integer = 0 To ItemListView.Items.Count - 1
             templist.Add(ItemListView.Items(i).Text)
         Next
-        pmoject.SharedFolderList = templist
+        objPermissionInfo.SharedFolderList = templist
         ' SelectedItem must be set; if no policy is chosen, this line throws.
-        pmoject.PolicyName = TypeComboBox.SelectedItem.ToString()
+        objPermissionInfo.PolicyName = TypeComboBox.SelectedItem.ToString()
 
-        pmoject.ApplySubDirs = IIf(EnableCheckBox.CheckState = CheckState.Checked, True, False)
-        pmoject.ApplySubFiles = IIf(OptionCheckBox.CheckState = CheckState.Checked, True, False)
-        clsanalyser.BRSelectionInfoObject = pmoject
+        objPermissionInfo.ApplySubDirs = IIf(EnableCheckBox.CheckState = CheckState.Checked, True, False)
+        objPermissionInfo.ApplySubFiles = IIf(OptionCheckBox.CheckState = CheckState.Checked, True, False)
+        clsanalyser.BRSelectionInfoObject = objPermissionInfo
         clsanalyser.Collect("CAPReport")
         clsanalyser = Nothing
 

@@ -197,12 +197,12 @@ PROC_ERR:
             ' "CollectAvailableCAP".
             Call GetComputerNameFromUncPath(ItemListView.Items(0).Text, _computerName)
 
-            Dim oBFC As Object
-            oBFC = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
-            oBFC.WndHandle = 0
+            Dim objStandardReports As Object
+            objStandardReports = CreateObject("NTFSSecurityManagerRPT.ARKStandardReports")
+            objStandardReports.WndHandle = 0
 
-            oBFC.GetDCName(ItemListView.Items(0).SubItems(1).Text, ItemListView.Items(0).Text, AssignedDomainController)
-            oBFC = Nothing
+            objStandardReports.GetDCName(ItemListView.Items(0).SubItems(1).Text, ItemListView.Items(0).Text, AssignedDomainController)
+            objStandardReports = Nothing
 
             ' Strips backslashes and spaces, so "\\DC01 " becomes "DC01".
             AssignedDomainController = AssignedDomainController.Replace("\\", "").Trim

@@ -282,7 +282,7 @@ Partial Public Class frmApplyCAP
         Dim folderPath As String
         Dim objitm As ListViewItem
         Dim strTableResName As String = String.Empty
-        Dim objDviece As SharedFolderOptions
+        Dim objFolderOptions As SharedFolderOptions
 
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
         objCon = Nothing
@@ -345,7 +345,7 @@ Partial Public Class frmApplyCAP
                         CheckBox1.Checked = False
                     End If
                     Err.Clear()
-                    objDviece = cols.Item(LCase(folderPath))
+                    objFolderOptions = cols.Item(LCase(folderPath))
                     If _isEvaluationMode = False Then
                         ' Items are keyed by the lowercased path, so paths that differ only in
                         ' case collapse into one entry. The displayed text keeps the stored

@@ -263,31 +263,31 @@ Partial Public Class frmApplyCAP
         ''' </summary>
         Public Function doParse(ByVal subSDDL As String, ByVal Seperator As String, ByVal Seperator2 As String) As String
 
-            Dim tmps As String = ""
+            Dim parsedText As String = ""
             ' An empty subSDDL throws here because there is no first character.
             Dim m As Char = subSDDL.ToCharArray()(0)
             Dim tempstrings As List(Of String) = New List(Of String)
             Select Case m
                 Case "D"c, "S"c
-                    If m = "D"c Then tmps = tmps & "DACL" & Seperator Else tmps = tmps & "SACL" & Seperator
+                    If m = "D"c Then parsedText = parsedText & "DACL" & Seperator Else parsedText = parsedText & "SACL" & Seperator
                     ' Element 0 holds the tag and any ACL flags such as "PAI", so the loop starts
                     ' at 1.
                     Dim aceStrings() As String = subSDDL.Split("("c)
                     For k As Integer = 1 To aceStrings.Length - 1
-                        tmps = tmps & "# " & k.ToString() & " of " & (aceStrings.Length - 1).ToString() & Seperator
+                        parsedText = parsedText & "# " & k.ToString() & " of " & (aceStrings.Length - 1).ToString() & Seperator
                         ' ACE fields by position: 0 type, 1 flags, 2 rights, 3 object GUID, 4
                         ' inherited object GUID, 5 trustee SID.
                         Dim subSplit() As String = aceStrings(k).TrimEnd(")"c).Split(New Char() {";"c})
-                        tmps = tmps & ""
+                        parsedText = parsedText & ""
 
                         If _aceTypeNames.ContainsKey(subSplit(0)) Then
-                            tmps = tmps & Seperator2 + "Type" + ": " & _aceTypeNames.Item(subSplit(0)) & Seperator
+                            parsedText = parsedText & Seperator2 + "Type" + ": " & _aceTypeNames.Item(subSplit(0)) & Seperator
                         End If
 
                         ' A flags field is shown only when it is exactly one known code. A
                         ' combination such as "OICI" gives no Inheritance line.
                         If _aceFlagNames.ContainsKey(subSplit(1)) Then
-                            tmps = tmps & Seperator2 + "Inheritance" + ": " & _aceFlagNames.Item(subSplit(1)) & Seperator
+                            parsedText = parsedText & Seperator2 + "Inheritance" + ": " & _aceFlagNames.Item(subSplit(1)) & Seperator
                         End If
                         Dim rights As String
                         ' A two-character field, or a run of two-letter codes such as "GRGX", is
@@ -299,10 +299,10 @@ Partial Public Class frmApplyCAP
                                 If _genericRightNames.ContainsKey(rights) Then
                                     If i = 0 Then
 
-                                        tmps = tmps & Seperator2 + "Permissions" + ": " & _genericRightNames.Item(rights)
+                                        parsedText = parsedText & Seperator2 + "Permissions" + ": " & _genericRightNames.Item(rights)
 
                                     Else
-                                        tmps = tmps & "|" & _genericRightNames.Item(rights)
+                                        parsedText = parsedText & "|" & _genericRightNames.Item(rights)
                                     End If
 
                                 End If
@@ -345,29 +345,29 @@ Partial Public Class frmApplyCAP
                                     Perms = Perms & righstr
                                 End If
                             Next
-                            tmps = tmps & Seperator2 + "Permissions" + ": " & Perms
+                            parsedText = parsedText & Seperator2 + "Permissions" + ": " & Perms
                         End If
-                        tmps = tmps + Seperator
+                        parsedText = parsedText + Seperator
                         ' Well-known two-letter aliases are looked up first; anything else is
                         ' treated as a SID string.
                         If _trusteeNames.ContainsKey(subSplit(5)) Then
-                            tmps = tmps & Seperator2 + "Trustee" + ": " & _trusteeNames.Item(subSplit(5)) & Seperator
+                            parsedText = parsedText & Seperator2 + "Trustee" + ": " & _trusteeNames.Item(subSplit(5)) & Seperator
                         Else
 
                             Try
                                 ' Invalid SID text throws in the constructor, and an unmapped SID
                                 ' throws in Translate. Either way, the raw field is printed.
                                 Dim sid As New System.Security.Principal.SecurityIdentifier(subSplit(5))
-                                tmps = tmps & Seperator2 + "Trustee" + ": " & sid.Translate(GetType(System.Security.Principal.NTAccount)).ToString & Seperator
+                                parsedText = parsedText & Seperator2 + "Trustee" + ": " & sid.Translate(GetType(System.Security.Principal.NTAccount)).ToString & Seperator
                             Catch ex As Exception
-                                tmps = tmps & Seperator2 + "Trustee" + ": " & subSplit(5) & Seperator
+                                parsedText = parsedText & Seperator2 + "Trustee" + ": " & subSplit(5) & Seperator
                             End Try
                         End If
 
                     Next
             End Select
 
-            Return tmps
+            Return parsedText
         End Function
 
         ''' <summary>
