@@ -425,7 +425,7 @@ Partial Public Class frmPermissionsModifier
 
     Private Function FormatAccessType(ByVal accessType As Short) As String
         Dim result As String = String.Empty
-        If accessType <> 0 Then
+        If accessType <> AccessControlType.Allow Then
             result = "Deny"
         Else
             result = "Allow"
