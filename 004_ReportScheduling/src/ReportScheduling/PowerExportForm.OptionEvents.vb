@@ -250,10 +250,10 @@ Partial Friend Class PowerExportForm
         clnHeader = lvwAccountsList.Columns.Item(eventArgs.Column)
         If lvwAccountsList.Sorting = SortOrder.Ascending Then
             lvwAccountsList.Sorting = SortOrder.Descending
-            lvwAccountsList.ListViewItemSorter = New ListViewItemComparer(eventArgs.Column, CType(SortOrder.Descending, System.Windows.Forms.SortOrder))
+            lvwAccountsList.ListViewItemSorter = New ListViewItemComparer(eventArgs.Column, SortOrder.Descending)
         ElseIf lvwAccountsList.Sorting = SortOrder.Descending Then
             lvwAccountsList.Sorting = SortOrder.Ascending
-            lvwAccountsList.ListViewItemSorter = New ListViewItemComparer(eventArgs.Column, CType(SortOrder.Ascending, System.Windows.Forms.SortOrder))
+            lvwAccountsList.ListViewItemSorter = New ListViewItemComparer(eventArgs.Column, SortOrder.Ascending)
         End If
     End Sub
 
@@ -269,10 +269,10 @@ Partial Friend Class PowerExportForm
         clnHeader = lvwFolders.Columns.Item(eventArgs.Column)
         If lvwFolders.Sorting = SortOrder.Ascending Then
             lvwFolders.Sorting = SortOrder.Descending
-            lvwFolders.ListViewItemSorter = New ListViewItemComparer(eventArgs.Column, CType(SortOrder.Descending, System.Windows.Forms.SortOrder))
+            lvwFolders.ListViewItemSorter = New ListViewItemComparer(eventArgs.Column, SortOrder.Descending)
         ElseIf lvwFolders.Sorting = SortOrder.Descending Then
             lvwFolders.Sorting = SortOrder.Ascending
-            lvwFolders.ListViewItemSorter = New ListViewItemComparer(eventArgs.Column, CType(SortOrder.Ascending, System.Windows.Forms.SortOrder))
+            lvwFolders.ListViewItemSorter = New ListViewItemComparer(eventArgs.Column, SortOrder.Ascending)
         End If
     End Sub
 
@@ -283,10 +283,10 @@ Partial Friend Class PowerExportForm
         clnHeader = lvwSelectedAccounts.Columns.Item(eventArgs.Column)
         If lvwSelectedAccounts.Sorting = SortOrder.Ascending Then
             lvwSelectedAccounts.Sorting = SortOrder.Descending
-            lvwSelectedAccounts.ListViewItemSorter = New ListViewItemComparer(eventArgs.Column, CType(SortOrder.Descending, System.Windows.Forms.SortOrder))
+            lvwSelectedAccounts.ListViewItemSorter = New ListViewItemComparer(eventArgs.Column, SortOrder.Descending)
         ElseIf lvwSelectedAccounts.Sorting = SortOrder.Descending Then
             lvwSelectedAccounts.Sorting = SortOrder.Ascending
-            lvwSelectedAccounts.ListViewItemSorter = New ListViewItemComparer(eventArgs.Column, CType(SortOrder.Ascending, System.Windows.Forms.SortOrder))
+            lvwSelectedAccounts.ListViewItemSorter = New ListViewItemComparer(eventArgs.Column, SortOrder.Ascending)
         End If
     End Sub
 

@@ -35,7 +35,7 @@ Partial Friend Class PowerExportForm
 
         ' Window redraw for the list stays frozen until the LockWindowUpdate(0) call near the end.
         ' On Error Resume Next lets every path reach that release, so it must stay the last step.
-        mGlob.LockWindowUpdate(CType(objListView.Handle, System.IntPtr).ToInt32)
+        mGlob.LockWindowUpdate(objListView.Handle.ToInt32)
 
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
