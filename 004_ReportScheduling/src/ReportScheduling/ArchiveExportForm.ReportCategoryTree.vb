@@ -254,7 +254,7 @@ Partial Friend Class ArchiveExportForm
                 tvwReports.SelectedNode = tvwReports.Nodes.Item(0)
                 ' A synthetic click (no button, zero clicks, at 0,0) runs the same selection
                 ' handling as a user click on the first node.
-                OnTreeViewMouseClick(tvwReports, New System.Windows.Forms.TreeNodeMouseClickEventArgs(CType(tvwReports.SelectedNode, System.Windows.Forms.TreeNode), System.Windows.Forms.MouseButtons.None, 0, 0, 0))
+                OnTreeViewMouseClick(tvwReports, New System.Windows.Forms.TreeNodeMouseClickEventArgs(tvwReports.SelectedNode, System.Windows.Forms.MouseButtons.None, 0, 0, 0))
             End If
 
         End If
