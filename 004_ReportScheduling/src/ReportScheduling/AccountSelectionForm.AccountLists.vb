@@ -391,9 +391,9 @@ Partial Friend Class AccountSelectionForm
             Loop
             ' The enumerator tables are checked for the active back end before Collect runs.
             ' Back-end values other than 0 and 1 skip this check.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             objEnumerator.Collect(strServers, False)
@@ -502,9 +502,9 @@ Partial Friend Class AccountSelectionForm
                 nodChild = nodChild.NextNode
                 nodeLoop = nodeLoop + 1
             Loop
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             objEnumerator.Collect(strServers, False)
