@@ -125,9 +125,9 @@ NextPart:
                     enumerator = New NTFSManagerAnalyser.Enumerator()
                     enumerator.GObj_DataHandler = StartupHelpers.GObj_DataHandler
                     ' Only back-end values 0 and 1 run a table check; any other value skips it.
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                     End If
 

@@ -197,9 +197,9 @@ Partial Friend Class ArchiveExportForm
                     folderEnumerator = New Enumerator()
                     folderEnumerator.GObj_DataHandler = StartupHelpers.GObj_DataHandler
                     ' Only 0 and 1 select a table check; any other value checks neither.
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-                    ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
+                    ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                         StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                     End If
                     ReDim hostNames(recordset.recordcount - 1)

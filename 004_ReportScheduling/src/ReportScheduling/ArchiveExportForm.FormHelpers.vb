@@ -387,7 +387,7 @@ Partial Friend Class ArchiveExportForm
             Me.Refresh()
             Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             ' A BackEndDatabase of 0 selects DbName, and any other value selects SingleSQLDbName.
-            If CheckReportStatus(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
+            If CheckReportStatus(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
                 LoadReportFolders(tvwReports.SelectedNode.Name)
             End If
             LoadSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _folderCollection)

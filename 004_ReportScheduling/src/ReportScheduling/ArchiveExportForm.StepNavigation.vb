@@ -239,7 +239,7 @@ Partial Friend Class ArchiveExportForm
 								DomainTreeHelpers.GetComputerListView(_cboAccountType.SelectedItem.ToString(), hostList)
 								unscannedHosts = New List(Of String)
 								' Backend type 0 uses DbName; any other type uses SingleSQLDbName.
-								CollectUnscannedHosts(hostList, "Reports-Enumeration-UserGroups", CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))), unscannedHosts)
+								CollectUnscannedHosts(hostList, "Reports-Enumeration-UserGroups", CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))), unscannedHosts)
 								' Only hosts missing from the enumeration data are collected
 								' again. The selected list is cleared first.
 								If unscannedHosts.Count > 0 Then
@@ -302,7 +302,7 @@ Partial Friend Class ArchiveExportForm
 						_isExportStepActive = True
 					ElseIf _isPasswordSet Then
 						SaveSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), _folderCollection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
-						DomainTreeHelpers.SaveFolderPermBuiltinReportLevelOptions(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = CheckState.Checked, "", False, False)
+						DomainTreeHelpers.SaveFolderPermBuiltinReportLevelOptions(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = CheckState.Checked, "", False, False)
 						RefreshSummary()
 						fraSummary.Visible = True
 						txtSchedule.Focus()
@@ -325,7 +325,7 @@ Partial Friend Class ArchiveExportForm
 				Case 7
 					If _includeUserGroupColumn Then
 						SaveSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), _folderCollection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
-						DomainTreeHelpers.SaveFolderPermBuiltinReportLevelOptions(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = CheckState.Checked, "", False, False)
+						DomainTreeHelpers.SaveFolderPermBuiltinReportLevelOptions(CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = CheckState.Checked, "", False, False)
 						SaveSelectedAccounts(Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 						RefreshSummary()
 						fraSummary.Visible = True
