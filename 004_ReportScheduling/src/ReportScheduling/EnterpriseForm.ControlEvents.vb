@@ -246,7 +246,7 @@ Partial Friend Class EnterpriseForm
         Dim blnIsTablePopulated As Boolean
         Dim strDatabaseObject As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objJetConDBase = CreateObject("ADODB.Connection")
             blnIsDBConnectOpen = mGlob.OpenConnection(objJetConDBase, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
             If blnIsDBConnectOpen Then
@@ -256,7 +256,7 @@ Partial Friend Class EnterpriseForm
                 blnIsTablePopulated = mGlob.OpenRecordSet(objDBRecordset, "Select * from tblDomainSummaryHostsList where 1=2", objJetConDBase, _
                                                     DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnIsDBConnectOpen = mGlob.OpenDBConnectionEx(objJetConDBase, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             ' The SQL Server back end prefixes the table with this resource name. On the Jet path
             ' the prefix stays empty, so the later delete uses the bare table name.
@@ -286,13 +286,13 @@ Partial Friend Class EnterpriseForm
                     byvar_objHostsList.Remove(1)
                 Loop
                 ' The recordset is closed by the helper that matches the back end that opened it.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(objDBRecordset, True)
                 Else
                     mGlob.CloseRecordsetEx(objDBRecordset)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(objJetConDBase)
             Else
                 mGlob.CloseDBConnectionEx(objJetConDBase)
@@ -308,7 +308,7 @@ Partial Friend Class EnterpriseForm
         Dim blnIsTablePopulated As Boolean
         Dim strDatabaseObject As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objJetConDBase = CreateObject("ADODB.Connection")
             blnIsDBConnectOpen = mGlob.OpenConnection(objJetConDBase, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
             If blnIsDBConnectOpen Then
@@ -316,7 +316,7 @@ Partial Friend Class EnterpriseForm
                 blnIsTablePopulated = mGlob.OpenRecordSet(objDBRecordset, "Select * from tblDomainSummaryHostsList where 1=2", objJetConDBase, _
                                                     DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnIsDBConnectOpen = mGlob.OpenDBConnectionEx(objJetConDBase, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strDatabaseObject = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
             If blnIsDBConnectOpen Then
@@ -338,13 +338,13 @@ Partial Friend Class EnterpriseForm
                     objDBRecordset.Update()
                     byvar_objHostsList.RemoveAt(0)
                 Loop
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(objDBRecordset, True)
                 Else
                     mGlob.CloseRecordsetEx(objDBRecordset)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(objJetConDBase)
             Else
                 mGlob.CloseDBConnectionEx(objJetConDBase)

@@ -418,7 +418,7 @@ Partial Friend Class EnterpriseForm
         ' releases it.
         LockWindowUpdate(Me.Handle.ToInt32)
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConnection = VB.CreateObject("ADODB.Connection")
             blnScheduleSourceStatus = OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
         Else
@@ -434,7 +434,7 @@ Partial Friend Class EnterpriseForm
             strQuery = "Select * from [" & strTablePrefix & "tblSchedules]" & " where [STab] = " & Quotes(strScheduleTab)
 
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objSchedRecordSet = VB.CreateObject("ADODB.Recordset")
                 blnScheduleDestinationStatus = OpenRecordSet(objSchedRecordSet, strQuery, objConnection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
             Else
@@ -464,7 +464,7 @@ Partial Friend Class EnterpriseForm
 
                                 Case Else
 
-                                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                         objRecordSet = VB.CreateObject("ADODB.Recordset")
                                         blnOpenRecordsetStatus = OpenRecordSet(objRecordSet, "Select [Domain Name], [Host Name] from tblDomainSummaryHostsList where [Domain Name] = " & _
                                                         Quotes(objSchedRecordSet("Src Name").Value), objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
@@ -508,7 +508,7 @@ Partial Friend Class EnterpriseForm
                                             objRecordSet.MoveNext()
                                         Loop
 
-                                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                                        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                             CloseRecordset(objRecordSet, True)
                                         Else
                                             CloseRecordsetEx(objRecordSet)

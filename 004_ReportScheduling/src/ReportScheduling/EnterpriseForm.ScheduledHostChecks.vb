@@ -30,7 +30,7 @@ Partial Friend Class EnterpriseForm
 
         ' 0 selects the local database; any other value uses SQL Server, whose table names need
         ' the prefix from GetTableResName.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             oConn = CreateObject("ADODB.Connection")
             bFlag = OpenConnection(oConn, GObj_DataHandler.DbName("TempScheduleInfo"))
         Else
@@ -41,7 +41,7 @@ Partial Friend Class EnterpriseForm
         If bFlag Then
             strSQL = "Select * from [" & strTempResQueryItem & "tblSchedules] where [STab] = " & Quotes(strTableName)
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 oRs = CreateObject("ADODB.Recordset")
                 bRecordSetOpen = OpenRecordSet(oRs, strSQL, oConn, CursorType.adOpenDynamic, LockType.adLockPessimistic)
             Else
@@ -80,14 +80,14 @@ Partial Friend Class EnterpriseForm
                     End While
                 End If
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(oRs, True)
                 Else
                     CloseRecordsetEx(oRs)
                 End If
             End If
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(oConn)
             Else
                 CloseDBConnectionEx(oConn)
@@ -120,10 +120,10 @@ Partial Friend Class EnterpriseForm
         bRecordSetExists = False
 
         ' Any value other than 0 or 1 leaves bFlag False, and nothing is deleted or saved.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             oConn = CreateObject("ADODB.Connection")
             bFlag = OpenConnection(oConn, GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             bFlag = OpenDBConnectionEx(oConn, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strTempResQueryItem = GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -137,12 +137,12 @@ Partial Friend Class EnterpriseForm
                 ' is opened, and this is not undone if that open fails.
                 oConn.Execute("Delete from [" & strTempResQueryItem & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strNode) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , 128S)
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     oRs = CreateObject("ADODB.Recordset")
                     ' "where 1=2" returns no rows and only gives the table layout that AddNew
                     ' needs.
                     bRecordSetExists = OpenRecordSet(oRs, "Select * from tblHostsListForObjectEnum where 1=2", oConn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     bRecordSetExists = OpenRecordsetEx(oConn, oRs, "Select * from [" & strTempResQueryItem & "tblHostsListForObjectEnum] where 1=2")
                 End If
 
@@ -165,7 +165,7 @@ Partial Friend Class EnterpriseForm
 
                     Next
 
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(oRs, True)
                     Else
                         CloseRecordsetEx(oRs)
@@ -174,7 +174,7 @@ Partial Friend Class EnterpriseForm
 
             Next
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(oConn)
             Else
                 CloseDBConnectionEx(oConn)
@@ -205,10 +205,10 @@ Partial Friend Class EnterpriseForm
         bFlag = False
         bRecordsetExists = False
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             oConn = CreateObject("ADODB.Connection")
             bFlag = OpenConnection(oConn, GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             bFlag = OpenDBConnectionEx(oConn, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strTempResQueryItem = GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -219,10 +219,10 @@ Partial Friend Class EnterpriseForm
 
                 oConn.Execute("Delete from [" & strTempResQueryItem & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strNode) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , 128S)
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     oRs = CreateObject("ADODB.Recordset")
                     bRecordsetExists = OpenRecordSet(oRs, "Select * from tblHostsListForObjectEnum where 1=2", oConn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     bRecordsetExists = OpenRecordsetEx(oConn, oRs, "Select * from [" & strTempResQueryItem & "tblHostsListForObjectEnum] where 1=2")
                 End If
 
@@ -243,7 +243,7 @@ Partial Friend Class EnterpriseForm
 
                     Next
 
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(oRs, True)
                     Else
                         CloseRecordsetEx(oRs)
@@ -252,7 +252,7 @@ Partial Friend Class EnterpriseForm
 
             Next
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(oConn)
             Else
                 CloseDBConnectionEx(oConn)
