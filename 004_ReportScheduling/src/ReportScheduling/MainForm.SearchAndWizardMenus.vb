@@ -425,11 +425,11 @@ ErrorHandler:
             objenumerator = New Enumerator
             objenumerator.GObj_DataHandler = StartupHelpers.GObj_DataHandler
             'Check the DB tables to avoid the Error...
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' Only these two back-end values trigger a table check. Any other value goes
                 ' straight to enumeration.
                 StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
