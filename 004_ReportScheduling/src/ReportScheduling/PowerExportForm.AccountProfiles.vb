@@ -166,7 +166,7 @@ Partial Friend Class PowerExportForm
 
             ' With BackEndDatabase = 0, strTableName stays empty, so the bracketed table names
             ' resolve to the plain tblHostsListForObjectEnum.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 objConn = CreateObject("ADODB.Connection")
                 blnout = OpenConnection(objConn, GObj_DataHandler.DbName("TempScheduleInfo"))
@@ -188,7 +188,7 @@ Partial Friend Class PowerExportForm
                 ' no recordset.
                 objConn.Execute("Delete from [" & strTableName & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strReportName) & " and [Enum Object Type] = " & Quotes(SourceType), , CShort(128))
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRecSet = CreateObject("ADODB.Recordset")
                     ' "where 1=2" matches no rows. It opens an empty recordset carrying the
                     ' table's columns, so AddNew can append one row without reading existing data.
@@ -451,11 +451,11 @@ Partial Friend Class PowerExportForm
                     ' Domain controllers are listed before workstations. The database name depends
                     ' on the back end: DbName when BackEndDatabase = 0, SingleSQLDbName otherwise.
                     For Each key As String In SelectedDC.Keys
-                        AddDCAllAccountsListToListView(key, CStr(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
+                        AddDCAllAccountsListToListView(key, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
                     Next
 
                     For Each wksKey As String In SelectedWk.Keys
-                        AddAllWksAccountsListToListView(wksKey, CStr(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
+                        AddAllWksAccountsListToListView(wksKey, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
                     Next
             End Select
         Catch ex As Exception

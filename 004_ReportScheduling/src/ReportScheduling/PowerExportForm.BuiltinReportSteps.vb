@@ -368,9 +368,9 @@ Partial Friend Class PowerExportForm
                 Dim mgrTypeOfTask As String
                 mgrTypeOfTask = String.Empty
                 ' Backend 0 maps to "MDB" and 1 to "SQL". Any other value leaves the type empty.
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mgrTypeOfTask = "MDB"
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     mgrTypeOfTask = "SQL"
                 End If
                 If gTaskSettings.Mode = "Create" Then
@@ -711,8 +711,8 @@ Partial Friend Class PowerExportForm
 				lblAction.Text = SummarySuffix
 				lblDescription.Text = FinishHint
 				' The folders and their options go to the temporary store, which Finish moves to the task.
-				Call SaveSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), _addedShares, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"))
-				Call SaveFolderPermBuiltinReportLevelOptions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked, GObj_DataHandler.GetTableResName("TempScheduleInfo"), chkIncludeMembership.Checked, chkIncludeSid.Checked)
+				Call SaveSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), _addedShares, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"))
+				Call SaveFolderPermBuiltinReportLevelOptions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked, GObj_DataHandler.GetTableResName("TempScheduleInfo"), chkIncludeMembership.Checked, chkIncludeSid.Checked)
 				Call RefreshSummary()
 				fraSummary.Visible = True
 		End Select

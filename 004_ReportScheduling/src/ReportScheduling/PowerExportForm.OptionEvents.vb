@@ -167,7 +167,7 @@ Partial Friend Class PowerExportForm
         If OptFilterActive.Checked = True Then
             ' The Active filter reads tvwReports.SelectedNode, so a report node must be selected.
             Call LoadHostNames(tvwReports.SelectedNode.Name, "Reports-Enumeration-UserGroups")
-            Call LoadHostsByGroup(lvwAccountsList, tvwReports.SelectedNode.Name, CType(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), String))
+            Call LoadHostsByGroup(lvwAccountsList, tvwReports.SelectedNode.Name, CType(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), String))
         ElseIf OptFilterAll.Checked = True Then
             ' The placeholder profile entry means no profile, so the list is left unchanged.
             If SortOrderComboBox.SelectedItem.ToString() <> "--Select a Profile--" Then
@@ -176,12 +176,12 @@ Partial Friend Class PowerExportForm
                 ' Hosts without enumeration data are collected first. When any are found, the
                 ' selected accounts are cleared and those hosts are enumerated before the account
                 ' list is built.
-                Call CollectUnreportedHosts(strDCList, "Reports-Enumeration-UserGroups", CType(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), String), strSelectedServerlist, GObj_DataHandler.GetTableResName("Enumerator"))
+                Call CollectUnreportedHosts(strDCList, "Reports-Enumeration-UserGroups", CType(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), String), strSelectedServerlist, GObj_DataHandler.GetTableResName("Enumerator"))
                 If strSelectedServerlist.Count > 0 Then
                     lvwSelectedAccounts.Items.Clear()
                     Call InitializeEnumerator(strSelectedServerlist)
                 End If
-                Call BuildAccountTypeFilter(lvwAccountsList, strDCList, CType(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), String))
+                Call BuildAccountTypeFilter(lvwAccountsList, strDCList, CType(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), String))
 
             End If
         End If
@@ -459,10 +459,10 @@ Partial Friend Class PowerExportForm
         ' Backend 0 uses an ADODB connection created through COM, and backend 1 also needs the
         ' resolved table name. Any other value leaves IsComparerOpened False, so nothing is
         ' written.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             cnADO = CreateObject("ADODB.Connection")
             IsComparerOpened = OpenConnection(cnADO, GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             IsComparerOpened = OpenDBConnectionEx(cnADO, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strtempTableName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -497,7 +497,7 @@ Partial Friend Class PowerExportForm
             Erase strCustomGroupsList
 
             ' Close with the call that matches the backend that opened the connection.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(cnADO)
             Else
                 CloseDBConnectionEx(cnADO)

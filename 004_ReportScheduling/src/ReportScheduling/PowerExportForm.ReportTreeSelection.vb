@@ -196,11 +196,11 @@ Partial Class PowerExportForm
 
         ' Values 0 and 1 pick the two back ends, and only 1 uses a table prefix. Any other value
         ' leaves CriteriaRetOK False, so nothing is saved.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             DBConn = CreateObject("ADODB.Connection")
             CriteriaRetOK = OpenConnection(DBConn, GObj_DataHandler.DbName("TempScheduleInfo"))
 
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             CriteriaRetOK = OpenDBConnectionEx(DBConn, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             TabPrefix = GObj_DataHandler.GetTableResName("TempScheduleInfo")
 
@@ -224,7 +224,7 @@ Partial Class PowerExportForm
                 If (ReportNo < 300) Then
                     GObj_DataHandler.GStr_Tab = "Reports-" & RID
                     QryC1 = "Select * from [" & TabPrefix & "tblCriteria1] where [ReportID] = " & Quotes(RID)
-                    TStr = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+                    TStr = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                     IDC1 = HasData(QryC1, TStr)
 
 
@@ -263,7 +263,7 @@ Partial Class PowerExportForm
 
                 End If
             Next Echelon
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 CloseConnection(DBConn)
             Else
                 CloseDBConnectionEx(DBConn)
@@ -294,7 +294,7 @@ Partial Class PowerExportForm
         End If
 
         Dim QriC1 As String = "Select [Criteria1] from [" & TabPrefix & "tblCriteria1] where ReportID = " & Quotes(RID)
-        Dim WRT As String = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+        Dim WRT As String = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
         Dim WC As Boolean = HasData(QriC1, WRT)
         If Not WC Then
             For WCnt1 = 0 To WCount1
@@ -307,7 +307,7 @@ Partial Class PowerExportForm
             ' An empty first entry means no domain is enabled, so no criteria2 rows are written.
             If (RSTMultiDomName(0) <> "") Then '' Check for first enabled domain
                 QriC1 = "Select [Criteria2] from [" & TabPrefix & "tblCriteria2] where ReportID = " & Quotes(RID)
-                WRT = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+                WRT = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                 WC = HasData(QriC1, WRT)
                 If Not WC Then
                     For WCnt2 = 0 To WCount2

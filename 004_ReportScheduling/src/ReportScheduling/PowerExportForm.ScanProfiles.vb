@@ -152,10 +152,10 @@ Partial Friend Class PowerExportForm
         Dim myAconnection As Boolean = False
         Dim strHostName As String, strComputerName As String
         Dim strTableResName As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             cnScannedItems = CreateObject("ADODB.Connection")
             Ret = mGlob.OpenConnection(cnScannedItems, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             Ret = mGlob.OpenDBConnectionEx(cnScannedItems, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -167,13 +167,13 @@ Partial Friend Class PowerExportForm
             ' duplicate hosts. 128 is adExecuteNoRecords, so no recordset is built for the delete.
             cnScannedItems.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(strHostName) & " and [Enum Object Type] = " & mGlob.Quotes(strTabName), , 128S)
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 tScannedItems = CreateObject("ADODB.Recordset")
                 ' "where 1=2" returns no rows; the empty recordset is only used to add new rows
                 ' with the table's columns.
                 myAconnection = mGlob.OpenRecordSet(tScannedItems, "Select * from tblHostsListForObjectEnum where 1=2", cnScannedItems, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 myAconnection = mGlob.OpenRecordsetEx(cnScannedItems, tScannedItems, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2")
 
             End If
@@ -193,7 +193,7 @@ Partial Friend Class PowerExportForm
                     tScannedItems.Update()
                 Next
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call mGlob.CloseRecordset(tScannedItems, True)
                 Else
                     Call mGlob.CloseRecordsetEx(tScannedItems)
@@ -203,7 +203,7 @@ Partial Friend Class PowerExportForm
 
             ' The connection is closed only when it was opened, because this block is inside the
             ' Ret check.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Call mGlob.CloseConnection(cnScannedItems)
             Else
                 Call mGlob.CloseDBConnectionEx(cnScannedItems)
@@ -221,7 +221,7 @@ Partial Friend Class PowerExportForm
         Dim strReportName As String, strHost As String
         Try
             Dim strQuery As String
-            If ADConnectionManager.BackEndDatabase = 0 Then strTableResName = ""
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then strTableResName = ""
             blnFound = False
             ' The report name is the part after the first "-". For example,
             ' "Reports-Enumeration-UserGroups" gives "Enumeration-UserGroups". With no "-", InStr
@@ -297,9 +297,9 @@ Partial Friend Class PowerExportForm
                 intIndex = intIndex + 1
             Next
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
         End If
@@ -357,7 +357,7 @@ Partial Friend Class PowerExportForm
             StrComputerNames = Strings.Left(StrComputerNames, Len(StrComputerNames) - 1)
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If mGlob.ISEmpty(strFilter) Then
                 ' Rows are sorted by account name only when a type filter is applied.
                 strQuery = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in ( " & StrComputerNames & ")"
@@ -380,7 +380,7 @@ Partial Friend Class PowerExportForm
         End If
 
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             cnDb = Nothing
             cmdDataAdapter = Nothing
             ' The grid is unbound before reloading, so if the open fails it shows nothing rather
@@ -395,7 +395,7 @@ Partial Friend Class PowerExportForm
             End If
             ' Close is called whether or not the open succeeded.
             DomainTreeHelpers.CloseOLEDBConnection(cnDb)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             cnsqlDb = New SqlConnection
             mycmdDataAdapter = Nothing
             objgrdview.DataSource = Nothing
@@ -426,20 +426,20 @@ Partial Friend Class PowerExportForm
         Dim strTableResName As String = String.Empty
         Try
             Cursor.Current = Cursors.WaitCursor
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 cnADO = CreateObject("ADODB.Connection")
                 blnConnAD = mGlob.OpenConnection(cnADO, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnConnAD = mGlob.OpenDBConnectionEx(cnADO, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                 strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
             End If
 
             StrProfileQuery = "Select distinct * from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(strReportName) & " And [Enum Object Type] = " & mGlob.Quotes(CurrentProfileName)
             If blnConnAD Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     rsTempSchedInfo = CreateObject("ADODB.Recordset")
                     blnRec = mGlob.OpenRecordSet(rsTempSchedInfo, StrProfileQuery, cnADO, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     blnRec = mGlob.OpenRecordsetEx(cnADO, rsTempSchedInfo, StrProfileQuery)
                 End If
                 If blnRec = True Then
@@ -459,7 +459,7 @@ Partial Friend Class PowerExportForm
                         rsTempSchedInfo.MoveNext()
                     Loop
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         Call mGlob.CloseRecordset(rsTempSchedInfo, True)
                     Else
                         Call mGlob.CloseRecordsetEx(rsTempSchedInfo)
@@ -467,7 +467,7 @@ Partial Friend Class PowerExportForm
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Call mGlob.CloseConnection(cnADO)
                 Else
                     Call mGlob.CloseDBConnectionEx(cnADO)

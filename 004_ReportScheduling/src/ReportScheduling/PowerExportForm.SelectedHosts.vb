@@ -19,20 +19,20 @@ Partial Friend Class PowerExportForm
 
         ' 0 selects the local store and 1 selects SQL Server. With any other value no query is
         ' built and nothing is read.
-        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
             ' The store keeps ServerName with a leading "\\", so the bare name passed in is
             ' prefixed before matching. For example, SRV01 is matched as \\SRV01.
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & mGlob.Quotes("\\" & strServerName)
 
-        ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
+        ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
 
             ' On SQL Server the table is qualified with the database name and the dbo schema.
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & mGlob.Quotes("\\" & strServerName)
 
         End If
 
-        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
             objConn = CreateObject("ADODB.Connection")
             objRs = CreateObject("ADODB.Recordset")
@@ -59,7 +59,7 @@ Partial Friend Class PowerExportForm
             ' runs only after a successful open.
             mGlob.CloseConnection(objConn)
 
-        ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
+        ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
 
             If mGlob.OpenDBConnectionEx(objConn, strDBName) Then
                 If mGlob.OpenRecordsetEx(objConn, objRs, strQuery) Then
@@ -104,19 +104,19 @@ Partial Friend Class PowerExportForm
         objConn = Nothing
         objRs = Nothing
 
-        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
             ' The store keeps ServerName with a leading "\\", so the bare name passed in is
             ' prefixed before matching. For example, SRV01 is matched as \\SRV01.
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & mGlob.Quotes("\\" & ServerName)
 
-        ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
+        ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
 
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName]= " & mGlob.Quotes("\\" & ServerName)
 
         End If
 
-        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
             objConn = CreateObject("ADODB.Connection")
             objRs = CreateObject("ADODB.Recordset")
@@ -134,7 +134,7 @@ Partial Friend Class PowerExportForm
             End If
             mGlob.CloseConnection(objConn)
 
-        ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
+        ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
 
             If mGlob.OpenDBConnectionEx(objConn, strDBName) Then
                 If mGlob.OpenRecordsetEx(objConn, objRs, strQuery) Then
@@ -215,12 +215,12 @@ Partial Friend Class PowerExportForm
         Dim strAllHosts As String = String.Empty
         Dim strRes As String = String.Empty
 
-        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
             objROMDB = CreateObject("ADODB.Connection")
             bTableOpen = mGlob.OpenConnection(objROMDB, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 
-        ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
+        ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
 
             ' For SQL Server, strRes is a prefix placed before the table name. For the local store
             ' it stays empty and the bare table name is used.
@@ -244,7 +244,7 @@ Partial Friend Class PowerExportForm
                 Dim strDomain As String = String.Empty
                 Me.SelectedDC.TryGetValue(StrSN, strDomain)
 
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
                     ' A new recordset is opened and closed for each host.
                     objRs = CreateObject("ADODB.Recordset")
@@ -252,7 +252,7 @@ Partial Friend Class PowerExportForm
                     ' without reading existing data.
                     bRecordSetOpen = mGlob.OpenRecordSet(objRs, "Select * from tblHostsListForObjectEnum where 1=2", objROMDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
-                ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
+                ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
 
                     bRecordSetOpen = mGlob.OpenRecordsetEx(objROMDB, objRs, "Select * from [" & strRes & "tblHostsListForObjectEnum] where 1=2")
 
@@ -272,7 +272,7 @@ Partial Friend Class PowerExportForm
                     ' and SelectedWk.
                     objRs("ProfileName") = "DC"
                     objRs.Update()
-                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
                         mGlob.CloseRecordset(objRs, True)
 
@@ -292,12 +292,12 @@ Partial Friend Class PowerExportForm
                 Dim strDomain As String = String.Empty
                 Me.SelectedWk.TryGetValue(StrSN, strDomain)
 
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
                     objRs = CreateObject("ADODB.Recordset")
                     bRecordSetOpen = mGlob.OpenRecordSet(objRs, "Select * from tblHostsListForObjectEnum where 1=2", objROMDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
-                ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
+                ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
 
                     bRecordSetOpen = mGlob.OpenRecordsetEx(objROMDB, objRs, "Select * from [" & strRes & "tblHostsListForObjectEnum] where 1=2")
                 End If
@@ -312,7 +312,7 @@ Partial Friend Class PowerExportForm
                     objRs("HostOption") = 0
                     objRs("ProfileName") = "WKC"
                     objRs.Update()
-                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+                    If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
                         mGlob.CloseRecordset(objRs, True)
 
@@ -324,7 +324,7 @@ Partial Friend Class PowerExportForm
                 End If
             Next
 
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
                 mGlob.CloseConnection(objROMDB)
 
@@ -356,12 +356,12 @@ Partial Friend Class PowerExportForm
         Dim strRes As String = String.Empty
 
         Cursor.Current = Cursors.WaitCursor
-        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+        If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
             objROMDB = CreateObject("ADODB.Connection")
             bTableOpen = mGlob.OpenConnection(objROMDB, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
 
-        ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
+        ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
 
             bTableOpen = mGlob.OpenDBConnectionEx(objROMDB, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strRes = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
@@ -373,12 +373,12 @@ Partial Friend Class PowerExportForm
         Dim strQuery As String = "Select * from [" & strRes & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(strReportName)
         If (bTableOpen) Then
 
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
                 objRs = CreateObject("ADODB.Recordset")
                 bRecordsetOpen = mGlob.OpenRecordSet(objRs, strQuery, objROMDB, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
 
-            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1) Then
+            ElseIf (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
 
                 bRecordsetOpen = mGlob.OpenRecordsetEx(objROMDB, objRs, strQuery)
 
@@ -414,7 +414,7 @@ Partial Friend Class PowerExportForm
 
                 Loop
 
-                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+                If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
                     mGlob.CloseRecordset(objRs, True)
 
@@ -425,7 +425,7 @@ Partial Friend Class PowerExportForm
                 End If
             End If
 
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
 
                 mGlob.CloseConnection(objROMDB)
 

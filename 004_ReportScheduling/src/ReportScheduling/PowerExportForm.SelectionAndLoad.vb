@@ -128,10 +128,10 @@ Partial Friend Class PowerExportForm
                 ' every time. BackEndDatabase 0 picks DbName; any other value picks
                 ' SingleSQLDbName.
                 If Not tvwReports.SelectedNode Is Nothing Then
-                If HasMissingHostStatus(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
+                If HasMissingHostStatus(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
 					CollectHostShares(tvwReports.SelectedNode.Name)
 				End If
-                LoadServerShares(lvwFolders, tvwReports.SelectedNode.Name, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), _addedShares, GObj_DataHandler.GetTableResName("Enumerator"))
+                LoadServerShares(lvwFolders, tvwReports.SelectedNode.Name, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), _addedShares, GObj_DataHandler.GetTableResName("Enumerator"))
                 End If
                 UpdateControlStates()
                 ' Reset and Next stay disabled until at least one share is listed, so the wizard
@@ -233,10 +233,10 @@ Partial Friend Class PowerExportForm
 
         ' BackEndDatabase 0 checks databases with CheckDb and 1 checks SQL tables. Any other value
         ' skips both checks.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             GObj_DataHandler.CheckDb("TempScheduleInfo")
             GObj_DataHandler.CheckDb("Enumerator")
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             GObj_DataHandler.CheckSQLDBTables("TempScheduleInfo")
             GObj_DataHandler.CheckSQLDBTables("Enumerator")
         End If
@@ -345,7 +345,7 @@ Partial Friend Class PowerExportForm
                     tvwReports.Enabled = False
                     ' The saved options come back through the ByRef flags. The stored
                     ' hide-identical value replaces the Checked default set above.
-                    GetFolderPermBuiltinReportLevelOptions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), Nothing, blnHideIdentical, GObj_DataHandler.GetTableResName("TempScheduleInfo"), blnIncludeMembership, blnIncludeSid, gTaskSettings.TaskName)
+                    GetFolderPermBuiltinReportLevelOptions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), Nothing, blnHideIdentical, GObj_DataHandler.GetTableResName("TempScheduleInfo"), blnIncludeMembership, blnIncludeSid, gTaskSettings.TaskName)
                     chkHideIdenticalPermissions.CheckState = IIf(blnHideIdentical, System.Windows.Forms.CheckState.Checked, System.Windows.Forms.CheckState.Unchecked)
                     chkIncludeMembership.CheckState = IIf(blnIncludeMembership, System.Windows.Forms.CheckState.Checked, System.Windows.Forms.CheckState.Unchecked)
                     chkIncludeSid.CheckState = IIf(blnIncludeSid, System.Windows.Forms.CheckState.Checked, System.Windows.Forms.CheckState.Unchecked)

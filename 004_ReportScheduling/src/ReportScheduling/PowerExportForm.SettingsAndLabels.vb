@@ -30,19 +30,19 @@ Partial Friend Class PowerExportForm
             ' Backend 0 opens a new ADODB connection on the file from DbName. Backend 1 uses the
             ' shared SQL database, whose table names need the prefix from GetTableResName. With
             ' any other value, connected stays False and nothing is read.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 connection = CreateObject("ADODB.Connection")
                 connected = mGlob.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 connected = mGlob.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                 tablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
             End If
 
             If connected Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     recordset = CreateObject("ADODB.Recordset")
                     opened = mGlob.OpenRecordSet(recordset, "select Distinct [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address],[Mail Subject], [Mail Body], [SMTP Server], [Is Zip], [Display Name] from tblscheduledreports Where [TaskName] =  " & mGlob.Quotes(taskName), connection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     opened = mGlob.OpenRecordsetEx(connection, recordset, "select Distinct [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address],[Mail Subject], [Mail Body], [SMTP Server], [Is Zip], [Display Name] from [" & tablePrefix & "tblscheduledreports] Where [TaskName] =  " & mGlob.Quotes(taskName))
                 End If
 
@@ -75,7 +75,7 @@ Partial Friend Class PowerExportForm
                         mGlob.strmailserver = recordset("SMTP Server").value
                     End If
 
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(recordset, True)
                     Else
                         mGlob.CloseRecordsetEx(recordset)
@@ -84,7 +84,7 @@ Partial Friend Class PowerExportForm
             End If
 
             ' Runs whenever the name is not blank, even if the open above failed.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(connection)
             Else
                 mGlob.CloseDBConnectionEx(connection)
@@ -109,13 +109,13 @@ Partial Friend Class PowerExportForm
         allFound = True
         fieldName = "[STab]"
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             connection = CreateObject("ADODB.Connection")
             connected = mGlob.OpenConnection(connection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
             ' This Recordset is replaced by the result of connection.Execute on each pass of the
             ' loop.
             recordset = CreateObject("ADODB.Recordset")
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             connected = mGlob.OpenDBConnectionEx(connection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             tablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -139,7 +139,7 @@ Partial Friend Class PowerExportForm
 
             ' The connection is closed only when it was opened, and the close call must match the
             ' backend that opened it.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(connection)
             Else
                 mGlob.CloseDBConnectionEx(connection)

@@ -50,20 +50,20 @@ Partial Friend Class PowerExportForm
 
         bConnActive = False
         bRSActive = False
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             m_objAddConnection = CreateObject("ADODB.Connection")
             bConnActive = OpenConnection(m_objAddConnection, GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             bConnActive = OpenDBConnectionEx(m_objAddConnection, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strSQLTableResName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
         If bConnActive Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 m_objAddRs = CreateObject("ADODB.Recordset")
                 ' The "where 1=2" filter opens an empty recordset: no rows are fetched, and it is
                 ' only used to call AddNew.
                 bRSActive = OpenRecordSet(m_objAddRs, "Select * from tblScheduledReports where 1=2", m_objAddConnection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 bRSActive = OpenRecordsetEx(m_objAddConnection, m_objAddRs, "Select * from [" & strSQLTableResName & "tblScheduledReports] where 1=2")
             End If
             If bRSActive Then
@@ -75,7 +75,7 @@ Partial Friend Class PowerExportForm
                     strcheck = "Select [Report Name] from [" & strSQLTableResName & "tblScheduledReports] where [Report Name] = " & Quotes(strTaskName)
                     ' HasData must query the same database this backend wrote to, so the name is
                     ' chosen per backend.
-                    If Not HasData(strcheck, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))) Then
+                    If Not HasData(strcheck, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))) Then
                         m_objAddRs.AddNew()
                         m_objAddRs("Report Name") = strTaskName
                         m_objAddRs("Export") = "Y"
@@ -153,14 +153,14 @@ Partial Friend Class PowerExportForm
                 End If
                 ' The recordset is closed before its connection, each with the closer for its
                 ' backend. The connection is closed even when the recordset failed to open.
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     bCloseRecordset = True
                     CloseRecordset(m_objAddRs, bCloseRecordset)
                 Else
                     CloseRecordsetEx(m_objAddRs)
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(m_objAddConnection)
             Else
                 CloseDBConnectionEx(m_objAddConnection)
