@@ -177,7 +177,7 @@ Partial Friend Class ShareSelectionForm
         Dim lstrTablePrefix As String = String.Empty
         ' Only backends 0 and 1 are handled. Any other value leaves lblnConnected False and writes
         ' nothing. The table prefix is only set for backend 1.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             lobjConnection = CreateObject("ADODB.Connection")
             lblnConnected = mGlob.OpenConnection(lobjConnection, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
             If lblnConnected Then
@@ -186,7 +186,7 @@ Partial Friend Class ShareSelectionForm
                 ' rows.
                 lblnRecordsetOpened = mGlob.OpenRecordSet(lobjRecordset, "Select * from tblDomainSummaryHostsList where 1=2", lobjConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
             End If
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             lblnConnected = mGlob.OpenDBConnectionEx(lobjConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             lstrTablePrefix = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
             If lblnConnected Then lblnRecordsetOpened = mGlob.OpenRecordsetEx(lobjConnection, lobjRecordset, "Select * from [" & lstrTablePrefix & "tblDomainSummaryHostsList] where 1=2")
@@ -216,13 +216,13 @@ Partial Friend Class ShareSelectionForm
                     lobjRecordset.Update()
                     pcolHosts.Remove(1)
                 End While
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(lobjRecordset, True)
                 Else
                     mGlob.CloseRecordsetEx(lobjRecordset)
                 End If
             End If
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(lobjConnection)
             Else
                 mGlob.CloseDBConnectionEx(lobjConnection)

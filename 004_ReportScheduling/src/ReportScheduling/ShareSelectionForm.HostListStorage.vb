@@ -23,10 +23,10 @@ Partial Friend Class ShareSelectionForm
         Dim blnCloseRecordset As Boolean
         ' Only the values 0 and 1 open a connection. Any other BackEndDatabase value leaves
         ' blnConnection False, and the method does nothing.
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             rsReport = CreateObject("ADODB.Connection")
             blnConnection = mGlob.OpenConnection(rsReport, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
             blnConnection = mGlob.OpenDBConnectionEx(rsReport, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -40,7 +40,7 @@ Partial Friend Class ShareSelectionForm
 
                 'Remove the Report List
                 rsReport.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(strNodeName) & " and [Enum Object Type] = " & mGlob.Quotes(pstrReportListName), , CShort(128))
-                If (ADConnectionManager.BackEndDatabase = 0) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     adRecordSet = CreateObject("ADODB.Recordset")
                     ' The "where 1=2" clause matches no rows. It opens an empty recordset that
                     ' carries the table's columns, used only to AddNew rows. On this path
@@ -48,7 +48,7 @@ Partial Friend Class ShareSelectionForm
                     blnOpenRecordset = _
                         mGlob.OpenRecordSet(adRecordSet, "Select * from tblHostsListForObjectEnum where 1=2", _
                                        rsReport, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
-                ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
+                ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                     blnOpenRecordset = mGlob.OpenRecordsetEx(rsReport, adRecordSet, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2")
                 End If
                 ' If the recordset fails to open, the delete above has already run, so this node
@@ -65,7 +65,7 @@ Partial Friend Class ShareSelectionForm
                         adRecordSet("Enum Object Type") = pstrReportListName
                         adRecordSet.Update()
                     Next
-                    If (ADConnectionManager.BackEndDatabase = 0) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                         blnCloseRecordset = True
                         mGlob.CloseRecordset(adRecordSet, blnCloseRecordset)
                     Else
@@ -73,7 +73,7 @@ Partial Friend Class ShareSelectionForm
                     End If
                 End If
             Next iNodeCount
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(rsReport)
             Else
                 mGlob.CloseDBConnectionEx(rsReport)
@@ -147,7 +147,7 @@ ErrHandler:
         Dim strReportName As String = String.Empty
         Dim strHostNameOnly As String
         Dim blnCloseRecordset As Boolean
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             rsReport = CreateObject("ADODB.Connection")
             ' Search reports are stored in the Power Search database and all other reports in
             ' Reports.
@@ -156,7 +156,7 @@ ErrHandler:
             Else
                 blnConnection = mGlob.OpenConnection(rsReport, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If gobjReportInfo.IsSearchReport = False Then
                 blnConnection = mGlob.OpenDBConnectionEx(rsReport, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Reports"))
                 strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("Reports")
@@ -177,11 +177,11 @@ ErrHandler:
                 ' TaskName written below is what lets the next save delete them.
                 rsReport.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & mGlob.Quotes(pstrReportListName), , CShort(128))
             End If
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 adRecordSet = CreateObject("ADODB.Recordset")
                 blnOpenRecordset = mGlob.OpenRecordSet(adRecordSet, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2", _
                                    rsReport, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
-            ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 blnOpenRecordset = mGlob.OpenRecordsetEx(rsReport, adRecordSet, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2")
             End If
             If (blnOpenRecordset = True) Then
@@ -199,14 +199,14 @@ ErrHandler:
                     adRecordSet("Enum Object Type") = pstrReportListName
                     adRecordSet.Update()
                 Next iNodeCount
-                If (ADConnectionManager.BackEndDatabase = 0) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     blnCloseRecordset = True
                     mGlob.CloseRecordset(adRecordSet, blnCloseRecordset)
                 Else
                     mGlob.CloseRecordsetEx(adRecordSet)
                 End If
             End If
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(rsReport)
             Else
                 mGlob.CloseDBConnectionEx(rsReport)
@@ -234,14 +234,14 @@ ErrHandler:
         Dim strTableResName As String = String.Empty
         Dim strHostNameOnly As String
         Dim blnCloseRecordset As Boolean
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             rsReport = CreateObject("ADODB.Connection")
             If gobjReportInfo.IsSearchReport = False Then
                 blnConnection = mGlob.OpenConnection(rsReport, StartupHelpers.GObj_DataHandler.DbName("Reports"))
             Else
                 blnConnection = mGlob.OpenConnection(rsReport, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             End If
-        ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
+        ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
             If gobjReportInfo.IsSearchReport = False Then
                 blnConnection = mGlob.OpenDBConnectionEx(rsReport, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Reports"))
                 strTableResName = StartupHelpers.GObj_DataHandler.GetTableResName("Reports")
@@ -259,11 +259,11 @@ ErrHandler:
             Else
                 rsReport.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & mGlob.Quotes(pstrReportListName), , CShort(128))
             End If
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 adRecordSet = CreateObject("ADODB.Recordset")
                 blnOpenRecordset = mGlob.OpenRecordSet(adRecordSet, "Select * from tblHostsListForObjectEnum where 1=2", _
                                    rsReport, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
-            ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
                 blnOpenRecordset = mGlob.OpenRecordsetEx(rsReport, adRecordSet, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2")
             End If
             If (blnOpenRecordset = True) Then
@@ -281,14 +281,14 @@ ErrHandler:
                     adRecordSet("Enum Object Type") = pstrReportListName
                     adRecordSet.Update()
                 Next
-                If (ADConnectionManager.BackEndDatabase = 0) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     blnCloseRecordset = True
                     mGlob.CloseRecordset(adRecordSet, blnCloseRecordset)
                 Else
                     mGlob.CloseRecordsetEx(adRecordSet)
                 End If
             End If
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(rsReport)
             Else
                 mGlob.CloseDBConnectionEx(rsReport)

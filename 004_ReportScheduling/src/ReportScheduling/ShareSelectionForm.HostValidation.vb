@@ -35,7 +35,7 @@ Partial Friend Class ShareSelectionForm
 		
 		' BackEndDatabase 0 uses an ADO connection with no table prefix. Any other value uses the
 		' SQL path, where every table name gets the resource prefix.
-		If ADConnectionManager.BackEndDatabase = 0 Then
+		If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 			objConnection = CreateObject("ADODB.Connection")
 			blnConnected = mGlob.OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
 		Else
@@ -45,7 +45,7 @@ Partial Friend Class ShareSelectionForm
 		
 		If blnConnected Then
 			strSqlQuery = "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName)
-			If ADConnectionManager.BackEndDatabase = 0 Then
+			If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 				objRecordset = CreateObject("ADODB.Recordset")
 				blnRecordsetOpened = mGlob.OpenRecordSet(objRecordset, strSqlQuery, objConnection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
 			Else
@@ -83,14 +83,14 @@ Partial Friend Class ShareSelectionForm
 					Loop
 				End If
 				
-				If ADConnectionManager.BackEndDatabase = 0 Then
+				If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 					mGlob.CloseRecordset(objRecordset, True)
 				Else
 					mGlob.CloseRecordsetEx(objRecordset)
 				End If
 			End If
 			
-			If ADConnectionManager.BackEndDatabase = 0 Then
+			If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 				mGlob.CloseConnection(objConnection)
 			Else
 				mGlob.CloseDBConnectionEx(objConnection)
@@ -457,13 +457,13 @@ lhErr:
 			' A first load only collects credentials when some server lacks a status row. A
 			' refresh always recollects and asks for existing data to be removed.
 			If blnIsRefresh = False Then
-				If CheckShareReportStatus(objServerList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupHelpers.GObj_DataHandler.GetTableResName("Enumerator")) = True Then
+				If CheckShareReportStatus(objServerList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupHelpers.GObj_DataHandler.GetTableResName("Enumerator")) = True Then
 					CollectDomainCredentialsForShares(objServerList, False)
 				End If
 			Else
 				CollectDomainCredentialsForShares(objServerList, True)
 			End If
-			LoadSharesForServers(objServerList, ReferenceNode, IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupHelpers.GObj_DataHandler.GetTableResName("Enumerator"), True, ISProfile)
+			LoadSharesForServers(objServerList, ReferenceNode, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupHelpers.GObj_DataHandler.GetTableResName("Enumerator"), True, ISProfile)
 			' OK stays disabled until at least one shared folder is selected in the tree.
 			cmdOK.Enabled = DomainTreeHelpers.IsAnySharedFolderSelectedInTreeview(tvwEnterprise)
 			System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
@@ -482,7 +482,7 @@ lhErr:
 		Dim strReportName As String = Mid(strResoureceName, InStr(strResoureceName, "-") + 1)
 		If intServerCount > 0 Then
 			Dim strLocalServerName As String
-			If ADConnectionManager.BackEndDatabase = 0 Then
+			If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 				' The ADO backend uses unprefixed table names, so the passed prefix is dropped.
 				objResource = String.Empty
 			End If
@@ -550,9 +550,9 @@ lhErr:
 			Next
 			' The Enumerator tables are checked or created for the active backend before folders
 			' are collected into them.
-			If ADConnectionManager.BackEndDatabase = 0 Then
+			If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 				StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-			ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+			ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 				StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
 			End If
 			
