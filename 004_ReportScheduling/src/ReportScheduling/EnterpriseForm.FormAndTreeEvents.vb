@@ -96,7 +96,7 @@ Partial Friend Class EnterpriseForm
 
         ' Shown only in enumeration mode 1 with the tree option chosen; OnScanOptionChanged later
         ' changes only Enabled.
-        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = 1 And optScanOption0.Checked = True Then
+        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory And optScanOption0.Checked = True Then
             addstrip.Visible = True
         Else
             addstrip.Visible = False
@@ -156,7 +156,7 @@ Partial Friend Class EnterpriseForm
 
         End If
 
-        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = 1 And optScanOption0.Checked = True Then
+        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory And optScanOption0.Checked = True Then
             addstrip.Enabled = True
         Else
             addstrip.Enabled = False
