@@ -44,7 +44,7 @@ Partial Friend Class ShareSelectionForm
         Else
             strNickName = gobjReportInfo.TempReportName
         End If
-        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = 1 Then
+        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
             addstrip.Visible = True
         Else
             addstrip.Visible = False
@@ -85,7 +85,7 @@ Partial Friend Class ShareSelectionForm
         End If
         ' This runs for both buttons, including the one being unchecked. The add toolbar shows
         ' only in enumeration mode 1 with the tree option chosen.
-        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = 1 And optScanOption0.Checked = True Then
+        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory And optScanOption0.Checked = True Then
             addstrip.Visible = True
         Else
             addstrip.Visible = False
