@@ -17,7 +17,7 @@ Partial Friend Class PowerExportForm
             RefreshButton.Enabled = OptFilterAll.Checked
             ' OpenButton depends only on the enumeration mode and ignores which filter option is
             ' checked.
-            OpenButton.Enabled = IIf(ADConnectionManager.EnumerationMode = 1, True, False)
+            OpenButton.Enabled = IIf(ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory, True, False)
 
 
             ExportFormatComboBox.Enabled = OptFilterFailed.Checked

@@ -133,7 +133,7 @@ Private Function LoadTaskSettings(ByRef strTaskName As String, ByRef m_Temp As T
             Case "Monthly"
                 ' Type 2 means a fixed day of the month; type 3, sharing the same entry, means a
                 ' week and weekday.
-                If m_Temp.m_lScheduleType = 2 Then
+                If m_Temp.m_lScheduleType = CScheduleType.CScheduleType_Monthly Then
                     OptDay.Checked = True
                     ' Called directly because setting Checked raises no event when the option is
                     ' already checked.
