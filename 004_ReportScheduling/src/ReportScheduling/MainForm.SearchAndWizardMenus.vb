@@ -264,7 +264,7 @@ Partial Friend Class MainForm
         Dim blnResult As Boolean
         Dim dlgResult As NTFSManagerCommon.ScanProfileDialogResultEnum
 
-        blnResult = DomainTreeHelpers.InvokeScanProfileMgr(CType(2, NTFSManagerCommon.ScanProfileDialogStyleEnum), dlgResult, Nothing, "IsMissing", "IsMissing")
+        blnResult = DomainTreeHelpers.InvokeScanProfileMgr(NTFSManagerCommon.ScanProfileDialogStyleEnum.spDialogStyleClose, dlgResult, Nothing, "IsMissing", "IsMissing")
     End Sub
 
     Private Sub OpenScanProfilesMenu(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem2.Click
@@ -272,7 +272,7 @@ Partial Friend Class MainForm
 
         On Error GoTo ErrorHandler
 
-        DomainTreeHelpers.InvokeScanProfileMgr(CType(2, NTFSManagerCommon.ScanProfileDialogStyleEnum), dlgResult, Nothing, "IsMissing", "IsMissing")
+        DomainTreeHelpers.InvokeScanProfileMgr(NTFSManagerCommon.ScanProfileDialogStyleEnum.spDialogStyleClose, dlgResult, Nothing, "IsMissing", "IsMissing")
         ' Without this exit, a successful call would fall through into the handler and log an
         ' error.
         Exit Sub
