@@ -213,7 +213,7 @@ Partial Friend Class PowerExportForm
     ''' </summary>
     Public Sub CollectSelectedShares_org(ByRef trvShareFolder As TreeView, ByVal blnIsCanelled As Boolean, ByVal blnCollect As Boolean)
 
-        Dim objYVNCC As SharedFolderOptions = Nothing
+        Dim objShareOptions As SharedFolderOptions = Nothing
         Dim mainnode As TreeNode
         Dim tagValue As String = String.Empty
         Dim ImageValue As String = String.Empty
@@ -228,14 +228,14 @@ Partial Friend Class PowerExportForm
 
                     tagValue = mainnode.Tag
                     If blnCollect AndAlso Not String.IsNullOrEmpty(tagValue) AndAlso tagValue = "#SHARE#" Then
-                        objYVNCC = New SharedFolderOptions
-                        objYVNCC.SharedFolderName = mainnode.Text
-                        Includesubfolders = objYVNCC.IncludeSubFolders
-                        Subfolderlevel = objYVNCC.SubFolderLevel
+                        objShareOptions = New SharedFolderOptions
+                        objShareOptions.SharedFolderName = mainnode.Text
+                        Includesubfolders = objShareOptions.IncludeSubFolders
+                        Subfolderlevel = objShareOptions.SubFolderLevel
                         If (_addedShares.Contains(LCase(mainnode.Text)) = False) Then
-                            _addedShares.Add(objYVNCC, LCase(mainnode.Text))
+                            _addedShares.Add(objShareOptions, LCase(mainnode.Text))
                         End If
-                        objYVNCC = Nothing
+                        objShareOptions = Nothing
                     End If
                 End If
 
@@ -264,7 +264,7 @@ Partial Friend Class PowerExportForm
         Dim neededNode As TreeNode
         Dim tagValue As String = String.Empty
         Dim imageValue As String = String.Empty
-        Dim objYVNCC As SharedFolderOptions = Nothing
+        Dim objShareOptions As SharedFolderOptions = Nothing
         Dim Includesubfolders As Boolean = False
         Dim Subfolderlevel As Integer = 0
 
@@ -273,14 +273,14 @@ Partial Friend Class PowerExportForm
 
                 tagValue = PresentNode.Tag
                 If blnCollect AndAlso Not String.IsNullOrEmpty(tagValue) AndAlso tagValue.StartsWith("*$^&@") Then
-                    objYVNCC = New SharedFolderOptions
-                    objYVNCC.SharedFolderName = PresentNode.Text
-                    Includesubfolders = objYVNCC.IncludeSubFolders
-                    Subfolderlevel = objYVNCC.SubFolderLevel
+                    objShareOptions = New SharedFolderOptions
+                    objShareOptions.SharedFolderName = PresentNode.Text
+                    Includesubfolders = objShareOptions.IncludeSubFolders
+                    Subfolderlevel = objShareOptions.SubFolderLevel
                     If (_addedShares.Contains(LCase(PresentNode.Text)) = False) Then
-                        _addedShares.Add(objYVNCC, LCase(PresentNode.Text))
+                        _addedShares.Add(objShareOptions, LCase(PresentNode.Text))
                     End If
-                    objYVNCC = Nothing
+                    objShareOptions = Nothing
                 End If
             End If
 
@@ -303,14 +303,14 @@ Partial Friend Class PowerExportForm
 
                         tagValue = neededNode.Tag
                         If blnCollect AndAlso Not String.IsNullOrEmpty(tagValue) AndAlso tagValue.StartsWith("*$^&@") Then
-                            objYVNCC = New SharedFolderOptions
-                            objYVNCC.SharedFolderName = neededNode.Text
-                            Includesubfolders = objYVNCC.IncludeSubFolders
-                            Subfolderlevel = objYVNCC.SubFolderLevel
+                            objShareOptions = New SharedFolderOptions
+                            objShareOptions.SharedFolderName = neededNode.Text
+                            Includesubfolders = objShareOptions.IncludeSubFolders
+                            Subfolderlevel = objShareOptions.SubFolderLevel
                             If (_addedShares.Contains(LCase(neededNode.Text)) = False) Then
-                                _addedShares.Add(objYVNCC, LCase(neededNode.Text))
+                                _addedShares.Add(objShareOptions, LCase(neededNode.Text))
                             End If
-                            objYVNCC = Nothing
+                            objShareOptions = Nothing
                         End If
 
                         imageValue = String.Empty
@@ -344,7 +344,7 @@ Partial Friend Class PowerExportForm
     ''' </summary>
     Public Sub CollectSelectedShares(ByRef trvShareFolder As TreeView, ByVal blnIsCanelled As Boolean, ByVal blnCollect As Boolean)
 
-        Dim objYVNCC As SharedFolderOptions = Nothing
+        Dim objShareOptions As SharedFolderOptions = Nothing
         Dim mainnode As TreeNode
         Dim tagValue As String = String.Empty
         Dim ImageValue As String = String.Empty
@@ -361,14 +361,14 @@ Partial Friend Class PowerExportForm
                     ' Root-level shares are registered only for the exact tag "#SHARE#". Deeper
                     ' nodes use the "*$^&@" prefix instead, and only prefixed nodes are listed.
                     If blnCollect AndAlso Not String.IsNullOrEmpty(tagValue) AndAlso tagValue = "#SHARE#" Then
-                        objYVNCC = New SharedFolderOptions
-                        objYVNCC.SharedFolderName = mainnode.Text
-                        Includesubfolders = objYVNCC.IncludeSubFolders
-                        Subfolderlevel = objYVNCC.SubFolderLevel
+                        objShareOptions = New SharedFolderOptions
+                        objShareOptions.SharedFolderName = mainnode.Text
+                        Includesubfolders = objShareOptions.IncludeSubFolders
+                        Subfolderlevel = objShareOptions.SubFolderLevel
                         If (_addedShares.Contains(LCase(mainnode.Text)) = False) Then
-                            _addedShares.Add(objYVNCC, LCase(mainnode.Text))
+                            _addedShares.Add(objShareOptions, LCase(mainnode.Text))
                         End If
-                        objYVNCC = Nothing
+                        objShareOptions = Nothing
                     End If
                 End If
 
@@ -401,7 +401,7 @@ Partial Friend Class PowerExportForm
         Dim neededNode As TreeNode
         Dim tagValue As String = String.Empty
         Dim imageValue As String = String.Empty
-        Dim objYVNCC As SharedFolderOptions = Nothing
+        Dim objShareOptions As SharedFolderOptions = Nothing
 
         Dim Includesubfolders As Boolean = False
         Dim Subfolderlevel As Integer = 0
@@ -413,14 +413,14 @@ Partial Friend Class PowerExportForm
             If Not PresentNode Is Nothing And PresentNode.ImageKey = "checked1" And Not (PresentNode.Tag = "server" Or PresentNode.Tag = "scanserver") Then
                 tagValue = PresentNode.Tag
                 If blnCollect AndAlso Not String.IsNullOrEmpty(tagValue) AndAlso tagValue.StartsWith("*$^&@") Then
-                    objYVNCC = New SharedFolderOptions
-                    objYVNCC.SharedFolderName = PresentNode.Text
-                    Includesubfolders = objYVNCC.IncludeSubFolders
-                    Subfolderlevel = objYVNCC.SubFolderLevel
+                    objShareOptions = New SharedFolderOptions
+                    objShareOptions.SharedFolderName = PresentNode.Text
+                    Includesubfolders = objShareOptions.IncludeSubFolders
+                    Subfolderlevel = objShareOptions.SubFolderLevel
                     If (_addedShares.Contains(LCase(PresentNode.Text)) = False) Then
-                        _addedShares.Add(objYVNCC, LCase(PresentNode.Text))
+                        _addedShares.Add(objShareOptions, LCase(PresentNode.Text))
                     End If
-                    objYVNCC = Nothing
+                    objShareOptions = Nothing
                 End If
             End If
 
@@ -445,16 +445,16 @@ Partial Friend Class PowerExportForm
                     If Not neededNode Is Nothing Then
                         tagValue = String.Empty : tagValue = neededNode.Tag
                         If blnCollect AndAlso neededNode.ImageKey = "checked1" AndAlso Not String.IsNullOrEmpty(tagValue) AndAlso tagValue.StartsWith("*$^&@") Then
-                            objYVNCC = New SharedFolderOptions
-                            objYVNCC.SharedFolderName = neededNode.Text
-                            Includesubfolders = objYVNCC.IncludeSubFolders
-                            Subfolderlevel = objYVNCC.SubFolderLevel
+                            objShareOptions = New SharedFolderOptions
+                            objShareOptions.SharedFolderName = neededNode.Text
+                            Includesubfolders = objShareOptions.IncludeSubFolders
+                            Subfolderlevel = objShareOptions.SubFolderLevel
                             ' Keys are lower-cased, so "\\SRV\Data" and "\\srv\data" are stored
                             ' once; Collection.Add throws on a repeated key.
                             If (_addedShares.Contains(LCase(neededNode.Text)) = False) Then
-                                _addedShares.Add(objYVNCC, LCase(neededNode.Text))
+                                _addedShares.Add(objShareOptions, LCase(neededNode.Text))
                             End If
-                            objYVNCC = Nothing
+                            objShareOptions = Nothing
                         End If
 
                         imageValue = String.Empty

@@ -46,18 +46,18 @@ Partial Friend Class PowerExportForm
     End Sub
 
     Private Sub OnReportCategoryChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cboReportCategory.SelectedIndexChanged
-        Dim strCategory As Short
+        Dim shtCategory As Short
         lblAction.Text = ""
         lblDescription.Text = ""
         lblInfo.Text = ""
         ' The category comes from the item's data value, not its position in the list. Value 1 and
         ' value 2 load the tree differently.
-        strCategory = VB6.GetItemData(cboReportCategory, cboReportCategory.SelectedIndex)
-        If CShort(strCategory) = 1 Then
+        shtCategory = VB6.GetItemData(cboReportCategory, cboReportCategory.SelectedIndex)
+        If CShort(shtCategory) = 1 Then
             lblInfo.Text = "Step " & CStr(_currentStep) & " of " & CStr(_highestStep)
             UpdateActionLabel2()
             UpdateDescriptionLabel()
-            Call LoadReportTree(strCategory, True, "unchecked")
+            Call LoadReportTree(shtCategory, True, "unchecked")
             ' SelectedBuiltinReportName must equal the Name key of a node in the tree just loaded.
             ' Find returns an empty array otherwise, and indexing element 0 then throws.
             If Not ISEmpty(SelectedBuiltinReportName) Then
@@ -65,11 +65,11 @@ Partial Friend Class PowerExportForm
                 tvwReports.SelectedNode = mtvwNode
             End If
             tvwReports.HideSelection = True
-        ElseIf CShort(strCategory) = 2 Then
+        ElseIf CShort(shtCategory) = 2 Then
             lblInfo.Text = "Step " & CStr(_currentStep) & " of " & CStr(_highestStep)
             UpdateActionLabel()
             UpdateDescriptionLabel2()
-            Call LoadReportTree(strCategory, False, "Report")
+            Call LoadReportTree(shtCategory, False, "Report")
             tvwReports.HideSelection = False
         Else
             lblAction.Text = Nothing

@@ -15,18 +15,19 @@ Partial Class PowerExportForm
         End If
         LoadReportCriteriaDescription(Nde.Name, _pendingFolders)
     End Sub
-    Private Sub LoadReportCriteriaDescription(ByRef RPN As String, ByRef CC As Collection)
+    Private Sub LoadReportCriteriaDescription(ByRef ReportName As String, ByRef CriteriaCollection As Collection)
         On Error Resume Next
-        Dim CRI As String
+        Dim CriteriaDescription As String
         txtCriteriaDesc.Text = "Not Applicable"
         _currentNode.Initialize()
-        _currentNode.ReportName = RPN
-        ' A report missing from the collection raises an error that is skipped, so CRI stays
-        ' empty. That case, and a blank description, both leave "Not Applicable" shown.
-        CRI = CC.Item(RPN).CriteriaDesc
-        If (Len(Trim(CRI)) > 0) Then
-            txtCriteriaDesc.Text = CRI
-            _currentNode.CriteriaDesc = CRI
+        _currentNode.ReportName = ReportName
+        ' A report missing from the collection raises an error that is skipped, so
+        ' CriteriaDescription stays empty. That case, and a blank description, both leave "Not
+        ' Applicable" shown.
+        CriteriaDescription = CriteriaCollection.Item(ReportName).CriteriaDesc
+        If (Len(Trim(CriteriaDescription)) > 0) Then
+            txtCriteriaDesc.Text = CriteriaDescription
+            _currentNode.CriteriaDesc = CriteriaDescription
         End If
 
     End Sub
@@ -175,20 +176,20 @@ Partial Class PowerExportForm
                 End If
         End Select
     End Sub
-    Private Sub SaveReportCriteria(ByRef WS As Object)
+    Private Sub SaveReportCriteria(ByRef ReportTree As Object)
 
         Dim CriteriaAvailable1 As Boolean
-        Dim RSTC1, RSTC2 As Object
-        Dim IDC1 As Boolean
+        Dim Criteria1, Criteria2 As Object
+        Dim HasSavedCriteria As Boolean
         Dim DBConn As Object = Nothing
         Dim CriteriaRetOK As Boolean
-        Dim Echelon, ReportNo As Short
-        Dim RID, TRN As String
-        Dim TStr As String
+        Dim NodeIndex, ReportNo As Short
+        Dim RID, CriteriaDescription As String
+        Dim CriteriaDbName As String
         Dim CRCreated As Boolean
-        Dim QryC1 As String
-        Dim WType As Boolean
-        Dim IsDomainReport As Boolean
+        Dim Criteria1Query As String
+        Dim IsPermissionsReport As Boolean
+        Dim IsCriteria2Required As Boolean
         Dim ReportObj As Object
         Dim TabPrefix As String = String.Empty
 
@@ -211,72 +212,72 @@ Partial Class PowerExportForm
             ReportObj.GObj_DataHandler = GObj_DataHandler
 
 
-            For Echelon = 0 To WS.Nodes.Count - 1
-                RID = WS.Nodes(Echelon).Name
+            For NodeIndex = 0 To ReportTree.Nodes.Count - 1
+                RID = ReportTree.Nodes(NodeIndex).Name
                 ' The report number is the ID with "Report" removed, e.g. "Report150" gives 150.
                 ' An ID that does not reduce to a number raises an error here, and this method has
                 ' no error handler.
                 ReportNo = CShort(Replace(RID, "Report", ""))
-                WType = False
+                IsPermissionsReport = False
                 ' Reports numbered 101 to 299 get ".." in front of the first default criteria2
                 ' entry. Reports numbered 300 or more are skipped entirely and save nothing.
-                If ReportNo > 100 And ReportNo < 300 Then WType = True
+                If ReportNo > 100 And ReportNo < 300 Then IsPermissionsReport = True
                 If (ReportNo < 300) Then
                     GObj_DataHandler.GStr_Tab = "Reports-" & RID
-                    QryC1 = "Select * from [" & TabPrefix & "tblCriteria1] where [ReportID] = " & Quotes(RID)
-                    TStr = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
-                    IDC1 = HasData(QryC1, TStr)
+                    Criteria1Query = "Select * from [" & TabPrefix & "tblCriteria1] where [ReportID] = " & Quotes(RID)
+                    CriteriaDbName = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+                    HasSavedCriteria = HasData(Criteria1Query, CriteriaDbName)
 
 
                     ' The flag is True when the temporary database has no criteria rows for this
                     ' report, so the defaults from the Reports object are used. It is False when
                     ' stored rows are reloaded instead.
-                    CriteriaAvailable1 = Not (IDC1)
-                    If Not (IDC1) Then
+                    CriteriaAvailable1 = Not (HasSavedCriteria)
+                    If Not (HasSavedCriteria) Then
                         ' CopyArray gives a separate array, so prefixing element 0 below leaves
                         ' the array held by the Reports object unchanged.
-                        RSTC1 = VB6.CopyArray(ReportObj.GetCriteria1())
+                        Criteria1 = VB6.CopyArray(ReportObj.GetCriteria1())
                     Else
-                        GetCriteriaSettings(RID, RSTC1, Nothing, "2")
+                        GetCriteriaSettings(RID, Criteria1, Nothing, "2")
                     End If
 
-                    IsDomainReport = False
+                    IsCriteria2Required = False
                     If (ReportObj.IsCriteria2Required(RID)) Then
-                        IsDomainReport = True
-                        If Not IDC1 Then
-                            RSTC2 = VB6.CopyArray(ReportObj.GetCriteria2())
-                            If WType Then
-                                RSTC2(0) = ".." & RSTC2(0)
+                        IsCriteria2Required = True
+                        If Not HasSavedCriteria Then
+                            Criteria2 = VB6.CopyArray(ReportObj.GetCriteria2())
+                            If IsPermissionsReport Then
+                                Criteria2(0) = ".." & Criteria2(0)
                             End If
                         Else
-                            GetCriteriaSettings(RID, Nothing, RSTC2, "1")
+                            GetCriteriaSettings(RID, Nothing, Criteria2, "1")
                         End If
                     End If
 
-                    If Not IsDomainReport Then
-                        TRN = ReportObj.GetCriteriaDescription(RID, RSTC1, RSTC2, CriteriaAvailable1)
-                        Call WriteCriteriaRecords(DBConn, RID, RSTC1, CriteriaAvailable1, TRN, TabPrefix)
+                    If Not IsCriteria2Required Then
+                        CriteriaDescription = ReportObj.GetCriteriaDescription(RID, Criteria1, Criteria2, CriteriaAvailable1)
+                        Call WriteCriteriaRecords(DBConn, RID, Criteria1, CriteriaAvailable1, CriteriaDescription, TabPrefix)
                     Else
-                        TRN = ReportObj.GetCriteriaDescription(RID, RSTC1, RSTC2, CriteriaAvailable1)
-                        Call WriteCriteriaRecords(DBConn, RID, RSTC1, CriteriaAvailable1, TRN, TabPrefix, RSTC2)
+                        CriteriaDescription = ReportObj.GetCriteriaDescription(RID, Criteria1, Criteria2, CriteriaAvailable1)
+                        Call WriteCriteriaRecords(DBConn, RID, Criteria1, CriteriaAvailable1, CriteriaDescription, TabPrefix, Criteria2)
                     End If
 
                 End If
-            Next Echelon
+            Next NodeIndex
             If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 CloseConnection(DBConn)
             Else
                 CloseDBConnectionEx(DBConn)
             End If
 
-            ReportObj = Nothing : RSTC1 = Nothing : RSTC2 = Nothing
+            ReportObj = Nothing : Criteria1 = Nothing : Criteria2 = Nothing
 
         End If
     End Sub
-    Private Sub WriteCriteriaRecords(ByRef DBConn As Object, ByRef RID As String, ByRef RST As Object, ByRef CriteriaAvailable1 As Boolean, ByRef TECC As String, ByVal TabPrefix As String, Optional ByRef RSTMultiDomName As Object = Nothing, Optional ByRef RSTMultiDomServ As Object = Nothing)
+    Private Sub WriteCriteriaRecords(ByRef DBConn As Object, ByRef RID As String, ByRef Criteria1 As Object, ByRef CriteriaAvailable1 As Boolean, ByRef CriteriaDescription As String, ByVal TabPrefix As String, Optional ByRef Criteria2 As Object = Nothing, Optional ByRef CustomListEntries As Object = Nothing)
         On Error Resume Next
-        Dim WCount1, WCount2, WCnt1, WCnt2 As Short
-        Dim WCritObj As New ExportSettings2
+        Dim Criteria1UpperBound, Criteria2UpperBound, Criteria1Index, EntryIndex As Short
+        Dim CriteriaEntry As New ExportSettings2
 
         ' A closed connection returns before any write, and _pendingFolders is not updated either.
         If (DBConn.state = 0) Then Exit Sub
@@ -284,61 +285,61 @@ Partial Class PowerExportForm
         ' written. Otherwise every element is written, and the old rows are deleted first so that
         ' the HasData checks below find nothing and the inserts run.
         If (CriteriaAvailable1) Then
-            WCount1 = 0 : WCount2 = 0
+            Criteria1UpperBound = 0 : Criteria2UpperBound = 0
         Else
-            WCount1 = UBound(RST)
+            Criteria1UpperBound = UBound(Criteria1)
 
-            If Not IsNothing(RSTMultiDomName) Then WCount2 = UBound(RSTMultiDomName)
+            If Not IsNothing(Criteria2) Then Criteria2UpperBound = UBound(Criteria2)
             DBConn.Execute("Delete from [" & TabPrefix & "tblCriteria1] where [ReportID] = " & Quotes(RID))
             DBConn.Execute("Delete from [" & TabPrefix & "tblCriteria2] where [ReportID] = " & Quotes(RID))
         End If
 
-        Dim QriC1 As String = "Select [Criteria1] from [" & TabPrefix & "tblCriteria1] where ReportID = " & Quotes(RID)
-        Dim WRT As String = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
-        Dim WC As Boolean = HasData(QriC1, WRT)
-        If Not WC Then
-            For WCnt1 = 0 To WCount1
-                DBConn.Execute("Insert into [" & TabPrefix & "tblCriteria1] ([ReportID], [Criteria1]) values(" & Quotes(RID) & "," & Quotes(RST(WCnt1)) & ")")
-            Next WCnt1
+        Dim CriteriaQuery As String = "Select [Criteria1] from [" & TabPrefix & "tblCriteria1] where ReportID = " & Quotes(RID)
+        Dim CriteriaDbName As String = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+        Dim HasCriteriaRows As Boolean = HasData(CriteriaQuery, CriteriaDbName)
+        If Not HasCriteriaRows Then
+            For Criteria1Index = 0 To Criteria1UpperBound
+                DBConn.Execute("Insert into [" & TabPrefix & "tblCriteria1] ([ReportID], [Criteria1]) values(" & Quotes(RID) & "," & Quotes(Criteria1(Criteria1Index)) & ")")
+            Next Criteria1Index
         End If
 
 
-        If Not IsNothing(RSTMultiDomName) Then
+        If Not IsNothing(Criteria2) Then
             ' An empty first entry means no domain is enabled, so no criteria2 rows are written.
-            If (RSTMultiDomName(0) <> "") Then '' Check for first enabled domain
-                QriC1 = "Select [Criteria2] from [" & TabPrefix & "tblCriteria2] where ReportID = " & Quotes(RID)
-                WRT = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
-                WC = HasData(QriC1, WRT)
-                If Not WC Then
-                    For WCnt2 = 0 To WCount2
-                        DBConn.Execute("Insert into [" & TabPrefix & "tblCriteria2] ([ReportID],[Criteria2]) values(" & Quotes(RID) & "," & Quotes(RSTMultiDomName(WCnt2)) & ")")
-                    Next WCnt2
+            If (Criteria2(0) <> "") Then '' Check for first enabled domain
+                CriteriaQuery = "Select [Criteria2] from [" & TabPrefix & "tblCriteria2] where ReportID = " & Quotes(RID)
+                CriteriaDbName = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
+                HasCriteriaRows = HasData(CriteriaQuery, CriteriaDbName)
+                If Not HasCriteriaRows Then
+                    For EntryIndex = 0 To Criteria2UpperBound
+                        DBConn.Execute("Insert into [" & TabPrefix & "tblCriteria2] ([ReportID],[Criteria2]) values(" & Quotes(RID) & "," & Quotes(Criteria2(EntryIndex)) & ")")
+                    Next EntryIndex
                 End If
             End If
         End If
 
-        If Not IsNothing(RSTMultiDomServ) Then
-            If (RSTMultiDomServ(0) <> "") Then '' to check enabled server
+        If Not IsNothing(CustomListEntries) Then
+            If (CustomListEntries(0) <> "") Then '' to check enabled server
                 ' Custom list rows for the report are always replaced, not merged. Each entry must
                 ' hold a "|": the text before it becomes NodeText and the rest becomes NodeTag,
                 ' e.g. "D|S" gives "D" and "S".
                 DBConn.Execute("Delete from [" & TabPrefix & "tbltCustomList] where ReportID = " & Quotes(RID))
-                For WCnt2 = 0 To UBound(RSTMultiDomServ)
-                    Dim WIndx As Short = InStr(RSTMultiDomServ(WCnt2), "|")
-                    Dim ST As String = Mid(RSTMultiDomServ(WCnt2), 1, WIndx - 1) '' Domain Name
-                    Dim WVal As String = Mid(RSTMultiDomServ(WCnt2), WIndx + 1) '' Domain Servers
-                    DBConn.Execute("Insert into [" & TabPrefix & "tbltCustomList] ([ReportID],[NodeText],[NodeTag]) values(" & Quotes(RID) & "," & Quotes(ST) & "," & Quotes(WVal) & " )")
-                Next WCnt2
+                For EntryIndex = 0 To UBound(CustomListEntries)
+                    Dim SeparatorPos As Short = InStr(CustomListEntries(EntryIndex), "|")
+                    Dim NodeText As String = Mid(CustomListEntries(EntryIndex), 1, SeparatorPos - 1) '' Domain Name
+                    Dim NodeTag As String = Mid(CustomListEntries(EntryIndex), SeparatorPos + 1) '' Domain Servers
+                    DBConn.Execute("Insert into [" & TabPrefix & "tbltCustomList] ([ReportID],[NodeText],[NodeTag]) values(" & Quotes(RID) & "," & Quotes(NodeText) & "," & Quotes(NodeTag) & " )")
+                Next EntryIndex
             End If
         End If
-        WCritObj.ReportName = RID
-        WCritObj.CriteriaDesc = TECC
+        CriteriaEntry.ReportName = RID
+        CriteriaEntry.CriteriaDesc = CriteriaDescription
         ' With On Error Resume Next, Remove fails quietly when RID is not yet in the collection.
         ' Clearing Err around it lets Add always store this description, so _pendingFolders holds
         ' one ReportSettings per report ID.
         Err.Clear() : _pendingFolders.Remove(RID)
-        Err.Clear() : _pendingFolders.Add(WCritObj, RID)
-        WCritObj = Nothing
+        Err.Clear() : _pendingFolders.Add(CriteriaEntry, RID)
+        CriteriaEntry = Nothing
     End Sub
 
 End Class

@@ -149,7 +149,7 @@ Partial Friend Class PowerExportForm
         Dim cnScannedItems As Object = Nothing
         Dim tScannedItems As Object = Nothing
         Dim Ret As Boolean = False
-        Dim myAconnection As Boolean = False
+        Dim blnRecordsetOpened As Boolean = False
         Dim strHostName As String, strComputerName As String
         Dim strTableResName As String = String.Empty
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
@@ -171,14 +171,14 @@ Partial Friend Class PowerExportForm
                 tScannedItems = CreateObject("ADODB.Recordset")
                 ' "where 1=2" returns no rows; the empty recordset is only used to add new rows
                 ' with the table's columns.
-                myAconnection = mGlob.OpenRecordSet(tScannedItems, "Select * from tblHostsListForObjectEnum where 1=2", cnScannedItems, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
+                blnRecordsetOpened = mGlob.OpenRecordSet(tScannedItems, "Select * from tblHostsListForObjectEnum where 1=2", cnScannedItems, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                myAconnection = mGlob.OpenRecordsetEx(cnScannedItems, tScannedItems, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2")
+                blnRecordsetOpened = mGlob.OpenRecordsetEx(cnScannedItems, tScannedItems, "Select * from [" & strTableResName & "tblHostsListForObjectEnum] where 1=2")
 
             End If
 
-            If myAconnection = True Then
+            If blnRecordsetOpened = True Then
                 For Each tview As String In lstHosts
                     Dim strServerName As String = Nothing
                     strComputerName = tview

@@ -18,12 +18,12 @@ Partial Friend Class PowerExportForm
 	''' </summary>
 	Private Sub HandleReportSelection(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdDomainList3.Click, cmdDomainList0.Click, cmdDomainList1.Click
         Dim iIndex As Short = eventSender.TabIndex
-        Dim popH As NTFSMANAGER.SearchInfo
+        Dim objSearchInfo As NTFSMANAGER.SearchInfo
 		Dim selReports As Object
         Dim strSelReportName As String = ""
         Dim strSelReportID As String = ""
 
-        popH = New NTFSMANAGER.SearchInfo
+        objSearchInfo = New NTFSMANAGER.SearchInfo
         _isDomainReport = (iIndex = 7) 'True if Domain based reports
 
         Dim mbServerReports As Boolean = (iIndex = 53)
@@ -48,52 +48,52 @@ Partial Friend Class PowerExportForm
 
 		'This form works in different ways based
 		'on the selection of reports
-		popH.IsStandardReport = _isStandardReport
+		objSearchInfo.IsStandardReport = _isStandardReport
 
 		'If domain based report is selected then disable
 		'redundant options.
 		If _isDomainReport Then
-			popH.ReportsTreeview = tvwDomainReports
-			popH.IsDomainReport = _isDomainReport
-			popH.ReportName = strSelReportName
-			popH.ReportID = strSelReportID
+			objSearchInfo.ReportsTreeview = tvwDomainReports
+			objSearchInfo.IsDomainReport = _isDomainReport
+			objSearchInfo.ReportName = strSelReportName
+			objSearchInfo.ReportID = strSelReportID
 			' When the report is neither standard nor on step 2 with mbPowerArchiveFiles set,
 			' LoadOnlyDomain is not assigned and keeps whatever the new SearchInfo starts with.
 			If _isStandardReport Then
-				popH.LoadOnlyDomain = False
+				objSearchInfo.LoadOnlyDomain = False
 			ElseIf _currentStep = 2 And mbPowerArchiveFiles Then
-				popH.LoadOnlyDomain = True
+				objSearchInfo.LoadOnlyDomain = True
 			End If
 		Else
-			popH.IsDomainReport = _isDomainReport
-			popH.ReportName = strSelReportName
-			popH.ReportID = strSelReportID
-			popH.LoadOnlyDomain = False
+			objSearchInfo.IsDomainReport = _isDomainReport
+			objSearchInfo.ReportName = strSelReportName
+			objSearchInfo.ReportID = strSelReportID
+			objSearchInfo.LoadOnlyDomain = False
 			If mbServerReports Then
-				popH.AllowDomainSelection = False
-				popH.MaximumServerSelection = 1
-				popH.EnableApplyToOption = False
-				popH.EnumObjectType = "Reports-Enumeration-UserGroups"
-				popH.IsPermissionsReport = True
-				popH.Currentstep = _currentStep
-				popH.HostSelectionDescriptionType = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExportActionUserAndGroupSelection
-				popH.ReportsTreeview = selReports
+				objSearchInfo.AllowDomainSelection = False
+				objSearchInfo.MaximumServerSelection = 1
+				objSearchInfo.EnableApplyToOption = False
+				objSearchInfo.EnumObjectType = "Reports-Enumeration-UserGroups"
+				objSearchInfo.IsPermissionsReport = True
+				objSearchInfo.Currentstep = _currentStep
+				objSearchInfo.HostSelectionDescriptionType = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExportActionUserAndGroupSelection
+				objSearchInfo.ReportsTreeview = selReports
 			ElseIf mbBuiltinReports Then
-				popH.EnumObjectType = "Reports-Enumeration-Shares"
-				popH.EnableApplyToOption = False
-				popH.IsPermissionsReport = True
-				popH.HostSelectionDescriptionType = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
-				popH.ReportsTreeview = selReports
+				objSearchInfo.EnumObjectType = "Reports-Enumeration-Shares"
+				objSearchInfo.EnableApplyToOption = False
+				objSearchInfo.IsPermissionsReport = True
+				objSearchInfo.HostSelectionDescriptionType = NTFSMANAGER.SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
+				objSearchInfo.ReportsTreeview = selReports
 			Else
-				popH.ReportsTreeview = tvwServerReports
-				popH.AllowDomainSelection = True
-				popH.MaximumServerSelection = -1
+				objSearchInfo.ReportsTreeview = tvwServerReports
+				objSearchInfo.AllowDomainSelection = True
+				objSearchInfo.MaximumServerSelection = -1
 			End If
 		End If
         ' Built-in permission reports use the shares dialog. Shares are read from its tree only
         ' when it returns OK, and only before the form reference is cleared below.
         If gTaskSettings.TaskType = DomainTreeHelpers.TaskType2.TaskTypeBuiltin And gTaskSettings.ScheduledReportCategory = ReportCategory.BuiltinReportCategory_PERMISSIONS_REPORTS Then
-            My.Forms.ShareSelectionForm.gobjReportInfo = popH
+            My.Forms.ShareSelectionForm.gobjReportInfo = objSearchInfo
             Dim drs As System.Windows.Forms.DialogResult = Nothing
             drs = My.Forms.ShareSelectionForm.ShowDialog
             If drs = Windows.Forms.DialogResult.OK Then
@@ -101,12 +101,12 @@ Partial Friend Class PowerExportForm
             End If
             My.Forms.ShareSelectionForm = Nothing
         Else
-            My.Forms.EnterpriseForm.gobjReportInfo = popH
+            My.Forms.EnterpriseForm.gobjReportInfo = objSearchInfo
             My.Forms.EnterpriseForm.ShowDialog()
             My.Forms.EnterpriseForm = Nothing
         End If
 
-        popH = Nothing
+        objSearchInfo = Nothing
 
 		' The node click handler is replayed with synthetic mouse arguments, so the grid reflects
 		' what was chosen in the dialog.

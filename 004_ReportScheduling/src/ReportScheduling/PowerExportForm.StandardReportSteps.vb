@@ -296,18 +296,18 @@ Partial Friend Class PowerExportForm
 	Private Sub SaveTaskToDatabase(ByRef sTaskName As String, ByRef blnProgType As Boolean)
 
 		On Error GoTo Herr
-		Dim gdb As Object = Nothing
+		Dim cnSchedule As Object = Nothing
 		Dim sSQL As String
 		Dim bflg As Boolean = False
-		Dim sThab As String = String.Empty
+		Dim sTablePrefix As String = String.Empty
 
 		If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-			gdb = CreateObject("ADODB.Connection")
-			bflg = OpenConnection(gdb, GObj_DataHandler.DbName("Schedule"))
+			cnSchedule = CreateObject("ADODB.Connection")
+			bflg = OpenConnection(cnSchedule, GObj_DataHandler.DbName("Schedule"))
 		ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-			bflg = OpenDBConnectionEx(gdb, GObj_DataHandler.SingleSQLDbName("Schedule"))
-			' Only SQL Server uses a table-name prefix; for MDB sThab stays empty.
-			sThab = GObj_DataHandler.GetTableResName("Schedule")
+			bflg = OpenDBConnectionEx(cnSchedule, GObj_DataHandler.SingleSQLDbName("Schedule"))
+			' Only SQL Server uses a table-name prefix; for MDB sTablePrefix stays empty.
+			sTablePrefix = GObj_DataHandler.GetTableResName("Schedule")
 		End If
 
 		Dim strTaskType As String
@@ -315,9 +315,9 @@ Partial Friend Class PowerExportForm
 		strTaskType = IIf(blnProgType, "Standard", "Built-in")
 
 		If bflg Then
-			sSQL = "Insert Into [" & sThab & "tblScheduleMain] Values (?, ?)"
+			sSQL = "Insert Into [" & sTablePrefix & "tblScheduleMain] Values (?, ?)"
 			Dim cmd As Object = CreateObject("ADODB.Command")
-			cmd.ActiveConnection = gdb
+			cmd.ActiveConnection = cnSchedule
 			cmd.CommandText = sSQL
 			cmd.CommandType = 1
 			' Type 202 is a wide-character string and 1 an input parameter; the size is kept at
@@ -328,9 +328,9 @@ Partial Friend Class PowerExportForm
 			Call cmd.Execute(, , CShort(128))
 
 			If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-				CloseConnection(gdb)
+				CloseConnection(cnSchedule)
 			Else
-				CloseDBConnectionEx(gdb)
+				CloseDBConnectionEx(cnSchedule)
 			End If
 		Else
 			gTaskSettings.TaskError = True
@@ -339,9 +339,9 @@ Partial Friend Class PowerExportForm
 ' cases.
 Hex:
 		If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-			CloseConnection(gdb)
+			CloseConnection(cnSchedule)
 		Else
-			CloseDBConnectionEx(gdb)
+			CloseDBConnectionEx(cnSchedule)
 		End If
 
 
