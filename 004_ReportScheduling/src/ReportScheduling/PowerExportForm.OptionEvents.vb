@@ -53,7 +53,7 @@ Partial Friend Class PowerExportForm
         ' The category comes from the item's data value, not its position in the list. Value 1 and
         ' value 2 load the tree differently.
         shtCategory = VB6.GetItemData(cboReportCategory, cboReportCategory.SelectedIndex)
-        If CShort(shtCategory) = 1 Then
+        If shtCategory = 1 Then
             lblInfo.Text = "Step " & CStr(_currentStep) & " of " & CStr(_highestStep)
             UpdateActionLabel2()
             UpdateDescriptionLabel()
@@ -65,7 +65,7 @@ Partial Friend Class PowerExportForm
                 tvwReports.SelectedNode = mtvwNode
             End If
             tvwReports.HideSelection = True
-        ElseIf CShort(shtCategory) = 2 Then
+        ElseIf shtCategory = 2 Then
             lblInfo.Text = "Step " & CStr(_currentStep) & " of " & CStr(_highestStep)
             UpdateActionLabel()
             UpdateDescriptionLabel2()
