@@ -91,20 +91,20 @@ Partial Class ArchiveExportForm
     End Sub
 
     Private Sub OnReportCategoryChanged(sender As Object, e As System.EventArgs) Handles cboReportCategory.SelectedIndexChanged
-        Dim sSql As Short
+        Dim shtCategory As Short
         Dim hWnd As IntPtr
         lblAction.Text = ""
         lblDescription.Text = ""
         lblInfo.Text = ""
         ' The item data of the chosen category selects the mode: 1 and 2 load the report tree
         ' differently, and any other value resets the wizard to its no-category state.
-        sSql = CShort(Microsoft.VisualBasic.Compatibility.VB6.Support.GetItemData(cboReportCategory, cboReportCategory.SelectedIndex))
-        If sSql = 1 Then
+        shtCategory = CShort(Microsoft.VisualBasic.Compatibility.VB6.Support.GetItemData(cboReportCategory, cboReportCategory.SelectedIndex))
+        If shtCategory = 1 Then
             lblInfo.Text = "Step " + CStr(_currentStep) + " of " + CStr(_selectedReportIndex)
 
             UpdateActionLabel()
             UpdateDescriptionLabel()
-            LoadReportTree(sSql, True, "unchecked")
+            LoadReportTree(shtCategory, True, "unchecked")
             If Not mGlob.ISEmpty(SelectedBuiltinReportName) Then
                 ' Searches every tree level for a node whose key equals the stored report name.
                 Dim nodes = tvwReports.Nodes.Find(SelectedBuiltinReportName, True)
@@ -113,13 +113,13 @@ Partial Class ArchiveExportForm
             ' Category 1 hides the selection when the tree loses focus; category 2 keeps it
             ' visible.
             tvwReports.HideSelection = True
-        ElseIf sSql = 2 Then
+        ElseIf shtCategory = 2 Then
             lblInfo.Text = "Step " + CStr(_currentStep) + " of " + CStr(_selectedReportIndex)
 
             UpdateActionLabel2()
 
             UpdateDescriptionLabel2()
-            LoadReportTree(sSql, False, "Report")
+            LoadReportTree(shtCategory, False, "Report")
             tvwReports.HideSelection = False
         Else
             lblAction.Text = Nothing

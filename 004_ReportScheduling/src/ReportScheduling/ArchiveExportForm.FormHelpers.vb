@@ -291,7 +291,7 @@ Partial Friend Class ArchiveExportForm
     Private Sub OnSelectReportClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdDomainList0.Click, cmdDomainList1.Click, cmdDomainList3.Click, _cmdSelectAll.Click
         Dim isshare As Boolean
         Dim isPermissionSummary As Boolean
-        Dim tvwAccounts As Object
+        Dim tvwReportTree As Object
         Dim idx As Short
 
         Dim ReportFriendlyName As String
@@ -307,18 +307,18 @@ Partial Friend Class ArchiveExportForm
         isshare = (idx = 53)
         isPermissionSummary = (idx = 65)
         If _isDomainReport Then
-            tvwAccounts = tvwDomainReports
+            tvwReportTree = tvwDomainReports
         ElseIf isshare Then
-            tvwAccounts = tvwReports
+            tvwReportTree = tvwReports
         ElseIf isPermissionSummary Then
-            tvwAccounts = tvwReports
+            tvwReportTree = tvwReports
         Else
-            tvwAccounts = tvwServerReports
+            tvwReportTree = tvwServerReports
         End If
-        If (tvwAccounts.SelectedNode IsNot Nothing) Then
+        If (tvwReportTree.SelectedNode IsNot Nothing) Then
             ' The report is passed as "Text|Name" of the selected node.
-            ReportName = tvwAccounts.SelectedNode.Text & "|" & tvwAccounts.SelectedNode.Name
-            ReportFriendlyName = tvwAccounts.SelectedNode.Name
+            ReportName = tvwReportTree.SelectedNode.Text & "|" & tvwReportTree.SelectedNode.Name
+            ReportFriendlyName = tvwReportTree.SelectedNode.Name
         End If
         objSearchInfo.IsStandardReport = _isStandardReport
 
@@ -353,7 +353,7 @@ Partial Friend Class ArchiveExportForm
                 objSearchInfo.IsPermissionsReport = True
                 objSearchInfo.Currentstep = _currentStep
                 objSearchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExportActionUserAndGroupSelection
-                objSearchInfo.ReportsTreeview = tvwAccounts
+                objSearchInfo.ReportsTreeview = tvwReportTree
 
             ElseIf isPermissionSummary Then
 
@@ -361,7 +361,7 @@ Partial Friend Class ArchiveExportForm
                 objSearchInfo.EnableApplyToOption = False
                 objSearchInfo.IsPermissionsReport = True
                 objSearchInfo.HostSelectionDescriptionType = SearchInfo.PowerExportActionEnum.PowerExoprtActionSharedFolderSelection
-                objSearchInfo.ReportsTreeview = tvwAccounts
+                objSearchInfo.ReportsTreeview = tvwReportTree
             Else
                 objSearchInfo.ReportsTreeview = tvwServerReports
 
@@ -382,7 +382,7 @@ Partial Friend Class ArchiveExportForm
         ElseIf isshare Then
             ' This branch and the permission summary branch dereference SelectedNode, so a report
             ' node must be selected when they run.
-            LoadHostsIntoList(_txtAccountFilter, tvwAccounts.SelectedNode.Name, "Reports-Enumeration-UserGroups")
+            LoadHostsIntoList(_txtAccountFilter, tvwReportTree.SelectedNode.Name, "Reports-Enumeration-UserGroups")
         ElseIf isPermissionSummary Then
             Me.Refresh()
             Cursor.Current = System.Windows.Forms.Cursors.WaitCursor

@@ -260,14 +260,14 @@ EventErrHandler:
     ''' </summary>
     Private Function DetermineReportCategory() As String
         On Error Resume Next
-        Dim objdataset
+        Dim objConnection
         DetermineReportCategory = ""
-        objdataset = Nothing
-        objdataset = CreateObject("ADODB.Connection")
-        If OpenConnection(objdataset, GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
+        objConnection = Nothing
+        objConnection = CreateObject("ADODB.Connection")
+        If OpenConnection(objConnection, GObj_DataHandler.DbName("TempScheduleInfo")) = True Then
             Dim objRecordset = Nothing
             objRecordset = CreateObject("ADODB.Recordset")
-            If OpenRecordSet(objRecordset, "Select * from tblScheduledReports", objdataset, CursorType.adOpenForwardOnly, LockType.adLockReadOnly) = True Then
+            If OpenRecordSet(objRecordset, "Select * from tblScheduledReports", objConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly) = True Then
                 Do Until objRecordset.EOF
                     Select Case objRecordset("Report Name").Value
                         Case "Report222", "Report211", "Report223", "Report212", "Report213", "Report214", "Report215", "Report224", "Report225"
@@ -285,7 +285,7 @@ EventErrHandler:
                 Loop
                 CloseRecordset(objRecordset, True)
             End If
-            CloseConnection(objdataset)
+            CloseConnection(objConnection)
         End If
     End Function
 
