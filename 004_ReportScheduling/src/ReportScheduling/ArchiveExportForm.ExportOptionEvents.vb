@@ -99,7 +99,7 @@ Partial Class ArchiveExportForm
         ' The item data of the chosen category selects the mode: 1 and 2 load the report tree
         ' differently, and any other value resets the wizard to its no-category state.
         shtCategory = CShort(Microsoft.VisualBasic.Compatibility.VB6.Support.GetItemData(cboReportCategory, cboReportCategory.SelectedIndex))
-        If shtCategory = 1 Then
+        If shtCategory = ReportCategory.BuiltinReportCategory_DOMAIN_USER_RESOURCE_REPORTS Then
             lblInfo.Text = "Step " + CStr(_currentStep) + " of " + CStr(_selectedReportIndex)
 
             UpdateActionLabel()
@@ -113,7 +113,7 @@ Partial Class ArchiveExportForm
             ' Category 1 hides the selection when the tree loses focus; category 2 keeps it
             ' visible.
             tvwReports.HideSelection = True
-        ElseIf shtCategory = 2 Then
+        ElseIf shtCategory = ReportCategory.BuiltinReportCategory_PERMISSIONS_REPORTS Then
             lblInfo.Text = "Step " + CStr(_currentStep) + " of " + CStr(_selectedReportIndex)
 
             UpdateActionLabel2()

@@ -38,7 +38,7 @@ Partial Friend Class ArchiveExportForm
 	End Sub
 
 	Private Sub ShowCurrentStep()
-		If cboReportCategory.SelectedIndex >= 0 AndAlso VB6.Support.GetItemData(cboReportCategory, cboReportCategory.SelectedIndex) = 2 Then
+		If cboReportCategory.SelectedIndex >= 0 AndAlso VB6.Support.GetItemData(cboReportCategory, cboReportCategory.SelectedIndex) = ReportCategory.BuiltinReportCategory_PERMISSIONS_REPORTS Then
 			GoToNextStep2()
 		Else
 			GoToNextStep()
