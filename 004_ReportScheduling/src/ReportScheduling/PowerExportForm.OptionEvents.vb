@@ -53,7 +53,7 @@ Partial Friend Class PowerExportForm
         ' The category comes from the item's data value, not its position in the list. Value 1 and
         ' value 2 load the tree differently.
         shtCategory = VB6.GetItemData(cboReportCategory, cboReportCategory.SelectedIndex)
-        If shtCategory = 1 Then
+        If shtCategory = ReportCategory.BuiltinReportCategory_DOMAIN_USER_RESOURCE_REPORTS Then
             lblInfo.Text = "Step " & CStr(_currentStep) & " of " & CStr(_highestStep)
             UpdateActionLabel2()
             UpdateDescriptionLabel()
@@ -65,7 +65,7 @@ Partial Friend Class PowerExportForm
                 tvwReports.SelectedNode = mtvwNode
             End If
             tvwReports.HideSelection = True
-        ElseIf shtCategory = 2 Then
+        ElseIf shtCategory = ReportCategory.BuiltinReportCategory_PERMISSIONS_REPORTS Then
             lblInfo.Text = "Step " & CStr(_currentStep) & " of " & CStr(_highestStep)
             UpdateActionLabel()
             UpdateDescriptionLabel2()
