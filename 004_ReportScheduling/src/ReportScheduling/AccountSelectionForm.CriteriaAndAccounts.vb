@@ -185,13 +185,13 @@ Partial Friend Class AccountSelectionForm
     Private Sub LoadAccounts()
 
         Dim shtCnt As Short
-        Dim LVar_String As Object
+        Dim lObj_Connection As Object
         Dim lObj_Reports As Object
         Dim lObj_Recordset As Object
         Dim lstrArray() As String
         Dim trvNode As TreeNode
 
-        LVar_String = Nothing : lObj_Recordset = Nothing
+        lObj_Connection = Nothing : lObj_Recordset = Nothing
         tvwAccounts.Nodes.Clear()
         lObj_Reports = New NTFSManagerAnalyser.Reports
         lObj_Reports.GObj_DataHandler = StartupHelpers.GObj_DataHandler
@@ -206,17 +206,17 @@ Partial Friend Class AccountSelectionForm
         Next shtCnt
         lstrArray = Nothing
 
-        LVar_String = CreateObject("ADODB.Connection")
+        lObj_Connection = CreateObject("ADODB.Connection")
 
         lObj_Recordset = CreateObject("ADODB.Recordset")
 
         'Opens the Database
-        mGlob.OpenConnection(LVar_String, StartupHelpers.GObj_DataHandler.DbName("Schedule"))
+        mGlob.OpenConnection(lObj_Connection, StartupHelpers.GObj_DataHandler.DbName("Schedule"))
 
         lObj_Recordset.CursorLocation = 3 'adUseClient
 
         ' Loads only rows for this report that are not tied to a task.
-        mGlob.OpenRecordSet(lObj_Recordset, "Select * from tbltCustomList where [ReportID] = " & mGlob.Quotes(tvwInput.SelectedNode.Name) & " and  [TaskName] is null", LVar_String, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
+        mGlob.OpenRecordSet(lObj_Recordset, "Select * from tbltCustomList where [ReportID] = " & mGlob.Quotes(tvwInput.SelectedNode.Name) & " and  [TaskName] is null", lObj_Connection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
 
         'Loads all the Accounts
         While Not lObj_Recordset.EOF
@@ -226,7 +226,7 @@ Partial Friend Class AccountSelectionForm
         End While
 
         mGlob.CloseRecordset(lObj_Recordset, True)
-        mGlob.CloseConnection(LVar_String)
+        mGlob.CloseConnection(lObj_Connection)
 
         ' Throws if neither source produced a node.
         tvwAccounts.Nodes(0).Checked = True
