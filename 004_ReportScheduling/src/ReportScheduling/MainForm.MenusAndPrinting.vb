@@ -73,10 +73,10 @@ Partial Class MainForm
         mGlob.LockWindowUpdate(0)
     End Sub
     Public Sub MnuToolFilter_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuToolFilter.Click
-        Dim CN As New FilterForm
-        CN.ShowDialog(Me)
-        CN.Dispose()
-        CN = Nothing
+        Dim objFilterForm As New FilterForm
+        objFilterForm.ShowDialog(Me)
+        objFilterForm.Dispose()
+        objFilterForm = Nothing
     End Sub
 
     Public Sub MnuToolScanProfiles_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuToolScanProfiles.Click
