@@ -1,6 +1,6 @@
 ' Written for the build: MainForm members its callers use and no piece declares (SetFiltered beside
 ' SetCustomized, the printer flag StartupHelpers sets, the active-child activation, and the three
-' components MainForm.3.Designer creates).
+' components MainForm.InitializeComponent.Designer creates).
 Namespace ReportScheduling
 Partial Friend Class MainForm
 

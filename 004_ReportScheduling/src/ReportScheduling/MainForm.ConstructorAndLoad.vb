@@ -1,5 +1,5 @@
 ' Written for the start path: MainForm's constructor, which builds the designer's form
-' (MainForm.3.Designer's InitializeComponent), and its Load, which the first commit lacks: the report
+' (MainForm.InitializeComponent.Designer's InitializeComponent), and its Load: the report
 ' tree gets the built-in reports (PopulateReportTree) and the action pane opens as the saved
 ' settings (ShowActionPane / AutoHideMode, read by DomainTreeHelpers.GetActionPaneSetting) say, and
 ' with no child window open the report items are disabled (SetDataAvailable); then the configuration
