@@ -375,8 +375,7 @@ Partial Friend Class MainForm
 			StartupHelpers.GObj_DataHandler.GStr_Tab = "Reports-" + strReportCategories(intReportCategoriesCount)
 			strReportTitles = objReports.GetReportTitles
 			
-			Dim lngLoopCount As Integer = 0
-			For intReportCount = lngLoopCount To UBound(strReportTitles)
+			For intReportCount = 0 To UBound(strReportTitles)
 				' Each title must be "Name;Key", e.g. "Folder Access;fa" gives name "Folder
 				' Access" and key "fa". Without a ';', InStr returns 0 and Mid gets a length of
 				' -1.
