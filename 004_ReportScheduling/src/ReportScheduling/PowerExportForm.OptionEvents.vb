@@ -61,8 +61,7 @@ Partial Friend Class PowerExportForm
             ' SelectedBuiltinReportName must equal the Name key of a node in the tree just loaded.
             ' Find returns an empty array otherwise, and indexing element 0 then throws.
             If Not ISEmpty(SelectedBuiltinReportName) Then
-                Dim mtvwNode As TreeNode = tvwReports.Nodes.Find(SelectedBuiltinReportName, True)(0)
-                tvwReports.SelectedNode = mtvwNode
+                tvwReports.SelectedNode = tvwReports.Nodes.Find(SelectedBuiltinReportName, True)(0)
             End If
             tvwReports.HideSelection = True
         ElseIf shtCategory = ReportCategory.BuiltinReportCategory_PERMISSIONS_REPORTS Then
