@@ -195,8 +195,7 @@ err_Renamed:
             ' A checked top-level node is added here and again inside SearchSubNodes. The
             ' ContainsKey test in AddSelecetedPermisisonstoDictionary keeps a single entry.
             For Each chrnode As System.Windows.Forms.TreeNode In tvwItems.Nodes
-                Dim blnChecked As Boolean = chrnode.Checked
-                If blnChecked Then
+                If chrnode.Checked Then
                     AddSelecetedPermisisonstoDictionary(chrnode, SelectedComputers)
                 End If
                 SearchSubNodes(chrnode, SelectedComputers)
