@@ -165,32 +165,32 @@ Partial Friend Class PowerExportForm
     End Sub
 
     ''' <summary>
-    ''' Adds one row per folder to e, keyed by the lower-cased name m. A name already present in any
-    ''' casing is left untouched, so repeated calls are harmless. The server name o becomes both the
-    ''' image key and the Tag.
+    ''' Adds one row per folder to lvwList, keyed by the lower-cased name strFolderName. A name
+    ''' already present in any casing is left untouched, so repeated calls are harmless. The server
+    ''' name strServerName becomes both the image key and the Tag.
     ''' </summary>
-    Private Sub AddCollectedFolderItem(ByRef e As System.Windows.Forms.ListView, ByRef m As String, ByVal o As String)
+    Private Sub AddCollectedFolderItem(ByRef lvwList As System.Windows.Forms.ListView, ByRef strFolderName As String, ByVal strServerName As String)
         Dim blnIncludeSubs As Boolean
-        Dim resultrecord As Short
+        Dim shtSubFolderLevel As Short
         Dim objShareItm As ListViewItem
         Dim ShareClsRef As SharedFolderOptions
         Try
             Dim path As String = String.Empty
-            If Not e Is Nothing Then
+            If Not lvwList Is Nothing Then
                 Err.Clear()
                 ' The string indexer returns Nothing when no item has that key, which is the
                 ' signal to add.
-                objShareItm = e.Items(LCase(m))
+                objShareItm = lvwList.Items(LCase(strFolderName))
                 If (objShareItm Is Nothing) Then
-                    objShareItm = e.Items.Add(LCase(m), m, o)
-                    objShareItm.Tag = o
+                    objShareItm = lvwList.Items.Add(LCase(strFolderName), strFolderName, strServerName)
+                    objShareItm.Tag = strServerName
                     Err.Clear()
 
 
                     ShareClsRef = New SharedFolderOptions
-                    ShareClsRef.SharedFolderName = m
+                    ShareClsRef.SharedFolderName = strFolderName
                     blnIncludeSubs = ShareClsRef.IncludeSubFolders
-                    resultrecord = ShareClsRef.SubFolderLevel
+                    shtSubFolderLevel = ShareClsRef.SubFolderLevel
                     ShareClsRef = Nothing
 
                     ' A freshly added item holds only its text sub-item, so the Insert branches
@@ -202,7 +202,7 @@ Partial Friend Class PowerExportForm
                         objShareItm.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, blnIncludeSubs))
                     End If
                     ' A level of 0 is shown as "All". For example, 0 gives "All" and 3 gives "3".
-                    If resultrecord = 0 Then
+                    If shtSubFolderLevel = 0 Then
                         If objShareItm.SubItems.Count > 2 Then
                             objShareItm.SubItems(1).Text = "All"
                         Else
@@ -210,9 +210,9 @@ Partial Friend Class PowerExportForm
                         End If
                     Else
                         If objShareItm.SubItems.Count > 2 Then
-                            objShareItm.SubItems(1).Text = resultrecord
+                            objShareItm.SubItems(1).Text = shtSubFolderLevel
                         Else
-                            objShareItm.SubItems.Insert(2, New ListViewItem.ListViewSubItem(Nothing, resultrecord))
+                            objShareItm.SubItems.Insert(2, New ListViewItem.ListViewSubItem(Nothing, shtSubFolderLevel))
                         End If
                     End If
                     objShareItm.Checked = True
@@ -316,25 +316,25 @@ Partial Friend Class PowerExportForm
     ''' Same as AddCollectedFolderItem except that the item Tag is left unset, so the server name is
     ''' only available as the image key.
     ''' </summary>
-    Private Sub AddFolderItemWithoutTag(ByRef e As System.Windows.Forms.ListView, ByRef m As String, ByVal o As String)
+    Private Sub AddFolderItemWithoutTag(ByRef lvwList As System.Windows.Forms.ListView, ByRef strFolderName As String, ByVal strServerName As String)
         Dim blnIncludeSubs As Boolean
-        Dim resultrecord As Short
+        Dim shtSubFolderLevel As Short
         Dim objShareItm As ListViewItem
         Dim ShareClsRef As SharedFolderOptions
         Try
-            If Not e Is Nothing Then
+            If Not lvwList Is Nothing Then
                 Err.Clear()
-                objShareItm = e.Items(LCase(m))
+                objShareItm = lvwList.Items(LCase(strFolderName))
 
                 If (objShareItm Is Nothing) Then
-                    objShareItm = e.Items.Add(LCase(m), m, o)
+                    objShareItm = lvwList.Items.Add(LCase(strFolderName), strFolderName, strServerName)
                     Err.Clear()
 
 
                     ShareClsRef = New SharedFolderOptions
-                    ShareClsRef.SharedFolderName = m
+                    ShareClsRef.SharedFolderName = strFolderName
                     blnIncludeSubs = ShareClsRef.IncludeSubFolders
-                    resultrecord = ShareClsRef.SubFolderLevel
+                    shtSubFolderLevel = ShareClsRef.SubFolderLevel
                     ShareClsRef = Nothing
 
                     If objShareItm.SubItems.Count > 1 Then
@@ -342,7 +342,7 @@ Partial Friend Class PowerExportForm
                     Else
                         objShareItm.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, blnIncludeSubs))
                     End If
-                    If resultrecord = 0 Then
+                    If shtSubFolderLevel = 0 Then
                         If objShareItm.SubItems.Count > 2 Then
                             objShareItm.SubItems(1).Text = "All"
                         Else
@@ -350,9 +350,9 @@ Partial Friend Class PowerExportForm
                         End If
                     Else
                         If objShareItm.SubItems.Count > 2 Then
-                            objShareItm.SubItems(1).Text = resultrecord
+                            objShareItm.SubItems(1).Text = shtSubFolderLevel
                         Else
-                            objShareItm.SubItems.Insert(2, New ListViewItem.ListViewSubItem(Nothing, resultrecord))
+                            objShareItm.SubItems.Insert(2, New ListViewItem.ListViewSubItem(Nothing, shtSubFolderLevel))
                         End If
                     End If
                     objShareItm.Checked = True
@@ -365,15 +365,15 @@ Partial Friend Class PowerExportForm
         End Try
     End Sub
     ''' <summary>
-    ''' Only m and lvwSelectedAccounts are used, with m passed as both text arguments. An account
-    ''' already listed is skipped and the selection is not moved.
+    ''' Only strAccountName and lvwSelectedAccounts are used, with strAccountName passed as both
+    ''' text arguments. An account already listed is skipped and the selection is not moved.
     ''' </summary>
-    Private Sub AddSelectedAccountItem(ByRef e As System.Windows.Forms.ListView, ByRef m As String, ByVal o As String)
+    Private Sub AddSelectedAccountItem(ByRef lvwList As System.Windows.Forms.ListView, ByRef strAccountName As String, ByVal strServerName As String)
 
         Try
 
-            If Not DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, m) Then
-                AddAccountItem(lvwSelectedAccounts, m, m, "")
+            If Not DomainTreeHelpers.ListItemPresent(lvwSelectedAccounts, strAccountName) Then
+                AddAccountItem(lvwSelectedAccounts, strAccountName, strAccountName, "")
                 ' Selects the last row of the list after the add.
                 lvwSelectedAccounts.Items(lvwSelectedAccounts.Items.Count - 1).Selected = True
             End If
