@@ -419,29 +419,29 @@ Partial Class EnterpriseForm
 
     ''' <summary>
     ''' Returns False when the list holds a "Domains-Trust" node while some host is selected but no
-    ''' domain node is, which stops the caller from saving. When m is False it exits before
-    ''' assigning a result, so it returns False. e is late-bound and must expose Nodes with Text;
-    ''' the Short counter limits it to 32767 nodes.
+    ''' domain node is, which stops the caller from saving. When isDomainReport is False it exits
+    ''' before assigning a result, so it returns False. targetTree is late-bound and must expose
+    ''' Nodes with Text; the Short counter limits it to 32767 nodes.
     ''' </summary>
-    Private Function CheckDomainTrustNodes(ByRef e As Object, ByRef m As Boolean) As Boolean
+    Private Function CheckDomainTrustNodes(ByRef targetTree As Object, ByRef isDomainReport As Boolean) As Boolean
 
 
         Dim intLoop As Short
-        Dim bytTempRetVal As Boolean
+        Dim lblnValidInput As Boolean
 
-        bytTempRetVal = True
-        If m Then
+        lblnValidInput = True
+        If isDomainReport Then
 
-            For intLoop = 0 To e.Nodes.Count - 1
+            For intLoop = 0 To targetTree.Nodes.Count - 1
 
-                If e.Nodes(intLoop).Text = "Domains-Trust" Then
+                If targetTree.Nodes(intLoop).Text = "Domains-Trust" Then
                     If _anySelected And _domainNodeSelected = False Then
 
 
                         ' Shown once for each matching node, so several "Domains-Trust" entries
                         ' give several messages.
                         MsgBox("Selected server(s) may not be applicable for all the reports", MsgBoxStyle.Information, "NTFS Security Manager")
-                        bytTempRetVal = False
+                        lblnValidInput = False
                     End If
                 End If
             Next
@@ -449,7 +449,7 @@ Partial Class EnterpriseForm
             Exit Function
         End If
 
-        CheckDomainTrustNodes = bytTempRetVal
+        CheckDomainTrustNodes = lblnValidInput
 
     End Function
 
