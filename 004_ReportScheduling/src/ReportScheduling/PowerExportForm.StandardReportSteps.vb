@@ -400,7 +400,7 @@ Herr:
 	End Sub
 
 
-	Private Sub AddCheckedReportNodes(ByRef e As Object, ByRef nSelectedNode As System.Windows.Forms.TreeNode, ByRef blnIsCustom As Boolean)
+	Private Sub AddCheckedReportNodes(ByRef objTargetTree As Object, ByRef nSelectedNode As System.Windows.Forms.TreeNode, ByRef blnIsCustom As Boolean)
 		Dim strDispExpName As String
 		Dim strNeutralExpName As String
 		Dim SubNode As TreeNode
@@ -419,7 +419,7 @@ Herr:
 			If nSelectedNode.Checked = True Then
 				SubNode = Nothing
 				strDispExpName = GetDisplayTabNameFromInternalTabName(strDispExpName)
-				SubNode = e.Nodes.add(strNeutralExpName, strDispExpName, "report", "report")
+				SubNode = objTargetTree.Nodes.add(strNeutralExpName, strDispExpName, "report", "report")
 			End If
 			nSelectedNode = nSelectedNode.NextNode
 		End While
@@ -497,7 +497,7 @@ Herr:
 
 	End Sub
 
-	Private Sub AddServerReportNodes(ByRef e As Object, ByRef nSelectedNode As System.Windows.Forms.TreeNode, ByRef blnIsCustom As Boolean)
+	Private Sub AddServerReportNodes(ByRef objTargetTree As Object, ByRef nSelectedNode As System.Windows.Forms.TreeNode, ByRef blnIsCustom As Boolean)
 		Dim strDispExpName As String
 		Dim strNeutralExpName As String
 		Dim SubNode As TreeNode
@@ -513,17 +513,17 @@ Herr:
 
 			If nSelectedNode.Checked = True Then
 				strDispExpName = GetDisplayTabNameFromInternalTabName(strDispExpName)
-				SubNode = e.Nodes.Add(strNeutralExpName, strDispExpName, "report", "report")
+				SubNode = objTargetTree.Nodes.Add(strNeutralExpName, strDispExpName, "report", "report")
 				' Tells step 3 that a default server grid may need loading.
 				_isExporting = True
 			End If
 			nSelectedNode = nSelectedNode.NextNode
 		End While
 
-		EnableTreeviewTooltips(e)
+		EnableTreeviewTooltips(objTargetTree)
 
-		If e.Nodes.Count > 0 Then
-			e.SelectedNode = e.Nodes(0)
+		If objTargetTree.Nodes.Count > 0 Then
+			objTargetTree.SelectedNode = objTargetTree.Nodes(0)
 			' Fires the click handler directly so the grid fills for the first report.
 			Call ServerGridNodeClick(tvwServerReports, New System.Windows.Forms.TreeNodeMouseClickEventArgs(tvwServerReports.SelectedNode, System.Windows.Forms.MouseButtons.None, 0, 0, 0))
 		End If
