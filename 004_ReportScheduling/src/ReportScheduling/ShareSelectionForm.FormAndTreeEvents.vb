@@ -56,28 +56,28 @@ Partial Friend Class ShareSelectionForm
     End Sub
 
     Private Sub OnScanOptionChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optScanOption1.CheckedChanged, optScanOption0.CheckedChanged
-        Dim iTemp1 As Short
+        Dim Index As Short
         If eventSender.Checked Then
             ' The radio button's TabIndex selects the mode: 0 means the tree and 2 means a scan
             ' profile. Changing those tab indexes changes the behaviour.
-            iTemp1 = eventSender.TabIndex
-            tvwEnterprise.Enabled = (iTemp1 = 0)
+            Index = eventSender.TabIndex
+            tvwEnterprise.Enabled = (Index = 0)
             tvwEnterprise.Enabled = True
-            cboScanProfiles.Enabled = (iTemp1 = 2)
-            cmdNewProfile.Enabled = (iTemp1 = 2)
-            cmdEditProfile.Enabled = (iTemp1 = 2)
-            If iTemp1 = 2 Then
+            cboScanProfiles.Enabled = (Index = 2)
+            cmdNewProfile.Enabled = (Index = 2)
+            cmdEditProfile.Enabled = (Index = 2)
+            If Index = 2 Then
                 _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile
             Else
                 ' Any other TabIndex is cast directly to HostInputOption2.
-                _hostInputOption = CType(iTemp1, NTFSManagerCommon.ReportHostInputOptionEnum)
+                _hostInputOption = CType(Index, NTFSManagerCommon.ReportHostInputOptionEnum)
             End If
             ' Focus only moves after loading, so setting the default option while the form opens
             ' does not steal focus.
             If _isLoaded Then
-                If iTemp1 = 0 Then
+                If Index = 0 Then
                     If tvwEnterprise.Enabled Then tvwEnterprise.Focus()
-                ElseIf iTemp1 = 2 Then
+                ElseIf Index = 2 Then
                     If cboScanProfiles.Enabled Then cboScanProfiles.Focus()
                 End If
             End If
