@@ -1,6 +1,0 @@
-Namespace ReportScheduling
-Partial Class MainForm
-    Inherits System.Windows.Forms.Form
-
-End Class
-End Namespace
