@@ -38,8 +38,8 @@ Partial Module DomainTreeHelpers
             For Each item As String In selectedoptions
                 ' The last character is read to decide on a trailing period. An empty option makes
                 ' Substring throw, which jumps to the Catch and writes no row.
-                Dim teLength As Char = item.Substring(item.Length - 1, 1)
-                If teLength <> "." Then
+                Dim lastChar As Char = item.Substring(item.Length - 1, 1)
+                If lastChar <> "." Then
                     item += "."
                 End If
                 If optionstring <> "" Then
@@ -179,8 +179,8 @@ Partial Module DomainTreeHelpers
             End If
             'Here creating the option string seperated by comma.
             For Each item As String In selectedoptions
-                Dim teLength As Char = item.Substring(item.Length - 1, 1)
-                If teLength <> "." Then
+                Dim lastChar As Char = item.Substring(item.Length - 1, 1)
+                If lastChar <> "." Then
                     item += "."
                 End If
                 If optionstring <> "" Then
@@ -291,8 +291,8 @@ Partial Module DomainTreeHelpers
             'Here creating the option string seperated by comma.
             For Each item As String In selectedoptions
                 ' An empty option makes Substring throw, so no row is written.
-                Dim teLength As Char = item.Substring(item.Length - 1, 1)
-                If teLength <> "." Then
+                Dim lastChar As Char = item.Substring(item.Length - 1, 1)
+                If lastChar <> "." Then
                     item += "."
                 End If
                 If optionstring <> "" Then

@@ -9,9 +9,9 @@ Partial Module DomainTreeHelpers
     ''' root node is added, expanded and selected.
     ''' </summary>
     Public Sub FillTreeWithScanProfileComputers(ByRef ATTreeView As TreeView, ByRef ABOnlyDomains As Boolean, Optional ByRef ABWithRoot As Boolean = True, Optional ByRef AStr_SelPict As String = "computers", Optional ByRef AB_Forced As Boolean = False)
-        Dim ___soli As Short
-        Dim ___nodeRoot As New TreeNode
-        Dim ___n As TreeNode = New TreeNode
+        Dim i As Short
+        Dim nodRoot As New TreeNode
+        Dim nodProfile As TreeNode = New TreeNode
         Cursor.Current = Cursors.WaitCursor
         ATTreeView.Refresh()
         ' Painting of the whole form stays off until LockWindowUpdate(0) in the Finally block at the
@@ -26,24 +26,24 @@ Partial Module DomainTreeHelpers
             ' duplicates.
             If AB_Forced = True Then ATTreeView.Nodes.Clear()
             If ABWithRoot = True Then
-                If AddRootTreeNode(ATTreeView, GObj_DataHandler.GStr_Resource, ___nodeRoot, "net") = True Then
+                If AddRootTreeNode(ATTreeView, GObj_DataHandler.GStr_Resource, nodRoot, "net") = True Then
                     If ATTreeView.FindForm.Name = "frmChooseComputers" Then
-                        ___nodeRoot.Text = "Enterprise"
+                        nodRoot.Text = "Enterprise"
                     End If
-                    ___nodeRoot.ForeColor = SystemColors.Highlight
-                    ___nodeRoot.NodeFont = New Font(Control.DefaultFont, FontStyle.Bold)
-                    ___nodeRoot.Text += String.Empty
+                    nodRoot.ForeColor = SystemColors.Highlight
+                    nodRoot.NodeFont = New Font(Control.DefaultFont, FontStyle.Bold)
+                    nodRoot.Text += String.Empty
                 End If
             End If
             DomainProfileName = String.Empty
             If GetSavedProfiles(Objtemp) = True Then
-                For ___soli = 0 To UBound(Objtemp) Step 1
+                For i = 0 To UBound(Objtemp) Step 1
                     Dim ObjList_1Dim As Object = Nothing
                     Dim ObjList_2Dim As Object = Nothing
                     Dim ary_domainNames As Object = Nothing
                     Dim ary_computerNames As Object = Nothing
                     Str_Dom = String.Empty
-                    Str_Dom = Objtemp(___soli)
+                    Str_Dom = Objtemp(i)
 
                     If GetDomainListForScanProfile(Str_Dom, ObjList_2Dim, ary_domainNames) = True Then
 
@@ -58,16 +58,16 @@ Partial Module DomainTreeHelpers
                                                 If ATTreeView.Nodes.ContainsKey(SCANPROFILE_ROOT) = False Then
                                                     ATTreeView.Nodes.Add(SCANPROFILE_ROOT, "Scan Profile (Computers)")
                                                 End If
-                                                If ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes.ContainsKey(Objtemp(___soli)) = False Then
-                                                    ___n = ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes.Add(Objtemp(___soli), Objtemp(___soli), AStr_SelPict, AStr_SelPict)
+                                                If ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes.ContainsKey(Objtemp(i)) = False Then
+                                                    nodProfile = ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes.Add(Objtemp(i), Objtemp(i), AStr_SelPict, AStr_SelPict)
                                                 End If
                                                 ' Computers are keyed under the profile, not the
                                                 ' domain, so a name listed in two domains of one
                                                 ' profile gets a single node.
-                                                If Not ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes(Objtemp(___soli)).Nodes.ContainsKey(ObjList_1Dim(B)) Then
-                                                    Dim ___nServer As New TreeNode
-                                                    ___nServer = ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes(Objtemp(___soli)).Nodes.Add(ObjList_1Dim(B), ObjList_1Dim(B))
-                                                    With ___nServer
+                                                If Not ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes(Objtemp(i)).Nodes.ContainsKey(ObjList_1Dim(B)) Then
+                                                    Dim nodServer As New TreeNode
+                                                    nodServer = ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes(Objtemp(i)).Nodes.Add(ObjList_1Dim(B), ObjList_1Dim(B))
+                                                    With nodServer
                                                         .Tag = "scanserver"
                                                         ' This placeholder child shows an expand sign before
                                                         ' the computer's shares are listed; it is keyed by
@@ -87,9 +87,9 @@ Partial Module DomainTreeHelpers
             End If
 
             If ABWithRoot = True Then
-                If Not ___nodeRoot Is Nothing Then
-                    ___nodeRoot.Expand()
-                    ATTreeView.SelectedNode = ___nodeRoot
+                If Not nodRoot Is Nothing Then
+                    nodRoot.Expand()
+                    ATTreeView.SelectedNode = nodRoot
 
                 End If
             End If

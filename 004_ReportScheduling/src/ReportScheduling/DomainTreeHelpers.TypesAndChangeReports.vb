@@ -134,7 +134,7 @@ Partial Friend Module DomainTreeHelpers
         Dim Result As Boolean
         Dim EvalMode As Boolean
         Dim IsResultExists As Boolean = False
-        Dim sssReportName As String = ""
+        Dim ReportHeaderName As String = ""
         ' -1 marks success and becomes True through CBool in the Finally block.
         Dim sngToDisplay As Short = 0
 
@@ -145,7 +145,7 @@ Partial Friend Module DomainTreeHelpers
             Else
                 EvalMode = False
             End If
-            sssReportName = ObjFrm.ReportHeaderName
+            ReportHeaderName = ObjFrm.ReportHeaderName
             Cursor.Current = Cursors.WaitCursor
             ' This stops redrawing of the form's window until the LockWindowUpdate(0) call below.
             ' Win32 allows only one window to be locked at a time.
@@ -163,10 +163,10 @@ Partial Friend Module DomainTreeHelpers
                 End If
 
                 ' For example, a report name of "Share: A/B" becomes "Share- A-B".
-                sssReportName = sssReportName.Replace(":", "-")
-                sssReportName = sssReportName.Replace("/", "-")
-                sssReportName = sssReportName.Replace("=", "-")
-                mReportViewer.AddReportHeader("Report Name", sssReportName)
+                ReportHeaderName = ReportHeaderName.Replace(":", "-")
+                ReportHeaderName = ReportHeaderName.Replace("/", "-")
+                ReportHeaderName = ReportHeaderName.Replace("=", "-")
+                mReportViewer.AddReportHeader("Report Name", ReportHeaderName)
                 If Not String.IsNullOrEmpty(ReportGeneratedDate) Then
                     mReportViewer.AddReportHeader("Generated on", ReportGeneratedDate)
                 End If
