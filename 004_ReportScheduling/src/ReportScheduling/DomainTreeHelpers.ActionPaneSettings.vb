@@ -221,7 +221,7 @@ Partial Module DomainTreeHelpers
                     ' Option 128 is ADO adExecuteNoRecords, as no rows come back. An UPDATE only
                     ' changes an existing row, so if the ActionPaneAlertMSG row is missing nothing
                     ' is stored and no error is raised. Values are stored as "Y" or "N".
-                    objConnectionEmployees.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnActionPaneAlertSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ActionPaneAlertMSG'", , CShort(128))
+                    objConnectionEmployees.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnActionPaneAlertSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ActionPaneAlertMSG'", , mGlob.adExecuteNoRecords)
 
                     CloseConnection(objConnectionEmployees)
 
@@ -231,7 +231,7 @@ Partial Module DomainTreeHelpers
 
                     ' In SQL Server the table name is GetTableResName("Filter") followed by
                     ' tblCustomPropertySettings.
-                    objConnectionEmployees.Execute("Update [" & StartupHelpers.GObj_DataHandler.GetTableResName("Filter") & "tblCustomPropertySettings] set [Property Value] = '" & IIf(blnActionPaneAlertSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ActionPaneAlertMSG'", , CShort(128))
+                    objConnectionEmployees.Execute("Update [" & StartupHelpers.GObj_DataHandler.GetTableResName("Filter") & "tblCustomPropertySettings] set [Property Value] = '" & IIf(blnActionPaneAlertSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ActionPaneAlertMSG'", , mGlob.adExecuteNoRecords)
 
                     CloseDBConnectionEx(objConnectionEmployees)
 
@@ -265,14 +265,14 @@ Partial Module DomainTreeHelpers
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConnectionEmployees = CreateObject("ADODB.Connection")
                 If OpenConnection(objConnectionEmployees, StartupHelpers.GObj_DataHandler.DbName("Filter")) Then
-                    objConnectionEmployees.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnShowActionPaneSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ShowActionPane'", , CShort(128))
+                    objConnectionEmployees.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnShowActionPaneSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ShowActionPane'", , mGlob.adExecuteNoRecords)
                     CloseConnection(objConnectionEmployees)
                 End If
             Else
                 If OpenDBConnectionEx(objConnectionEmployees, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Filter")) Then
                     ' The table name here is the fixed [InfotblCustomPropertySettings], the same
                     ' one GetActionPaneSetting reads.
-                    objConnectionEmployees.Execute("Update [InfotblCustomPropertySettings] set [Property Value] = '" & IIf(blnShowActionPaneSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ShowActionPane'", , CShort(128))
+                    objConnectionEmployees.Execute("Update [InfotblCustomPropertySettings] set [Property Value] = '" & IIf(blnShowActionPaneSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ShowActionPane'", , mGlob.adExecuteNoRecords)
                     CloseDBConnectionEx(objConnectionEmployees)
                 End If
             End If
@@ -303,13 +303,13 @@ Partial Module DomainTreeHelpers
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConnectionEmployees = CreateObject("ADODB.Connection")
                 If OpenConnection(objConnectionEmployees, StartupHelpers.GObj_DataHandler.DbName("Filter")) Then
-                    objConnectionEmployees.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnAutoHideModeSetting = True, "Y", "N") & "' WHERE [Property Name] = 'AutoHideMode'", , CShort(128))
+                    objConnectionEmployees.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnAutoHideModeSetting = True, "Y", "N") & "' WHERE [Property Name] = 'AutoHideMode'", , mGlob.adExecuteNoRecords)
                     CloseConnection(objConnectionEmployees)
                 End If
             Else
                 Dim strTableName As String = StartupHelpers.GObj_DataHandler.GetTableResName("Filter")
                 If OpenDBConnectionEx(objConnectionEmployees, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Filter")) Then
-                    objConnectionEmployees.Execute("Update [" & strTableName & "tblCustomPropertySettings] set [Property Value] = '" & IIf(blnAutoHideModeSetting = True, "Y", "N") & "' WHERE [Property Name] = 'AutoHideMode'", , CShort(128))
+                    objConnectionEmployees.Execute("Update [" & strTableName & "tblCustomPropertySettings] set [Property Value] = '" & IIf(blnAutoHideModeSetting = True, "Y", "N") & "' WHERE [Property Name] = 'AutoHideMode'", , mGlob.adExecuteNoRecords)
                     CloseDBConnectionEx(objConnectionEmployees)
                 End If
             End If

@@ -84,7 +84,7 @@ Partial Module DomainTreeHelpers
             ' The delete runs whenever the connection opened, even if the empty recordset did not;
             ' the insert below needs the recordset as well. 128 is the ADO option that runs a
             ' command without returning records.
-            ADOCN.Execute(sSQLStr, , 128S)
+            ADOCN.Execute(sSQLStr, , mGlob.adExecuteNoRecords)
             If blnADODBOpen Then
                 ADORS.AddNew()
                 ADORS("Domain Name") = strDomainName

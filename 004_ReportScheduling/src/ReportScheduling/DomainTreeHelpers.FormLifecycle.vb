@@ -236,14 +236,14 @@ Err_OpenDB:
 
                 If OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName("Filter")) Then
                     ' Has no WHERE clause, so every row in the table is set.
-                    objCon.Execute("Update [tblTipSetting] set ShowTips = '" & IIf(blnTipSetting = True, "Y", "N") & "'", , 128S)
+                    objCon.Execute("Update [tblTipSetting] set ShowTips = '" & IIf(blnTipSetting = True, "Y", "N") & "'", , mGlob.adExecuteNoRecords)
                     CloseConnection(objCon)
                 End If
 
             Else
 
                 If OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Filter")) = True Then
-                    objCon.Execute("Update [" & StartupHelpers.GObj_DataHandler.GetTableResName("Filter") & "tblTipSetting] set ShowTips = '" & IIf(blnTipSetting = True, "Y", "N") & "'", , 128S)
+                    objCon.Execute("Update [" & StartupHelpers.GObj_DataHandler.GetTableResName("Filter") & "tblTipSetting] set ShowTips = '" & IIf(blnTipSetting = True, "Y", "N") & "'", , mGlob.adExecuteNoRecords)
                     CloseDBConnectionEx(objCon)
                 End If
 

@@ -208,7 +208,7 @@ ErrHandler:
 
             ' The delete and the insert below keep at most one settings row per report name or
             ' task name. 128 is ADO's adExecuteNoRecords flag, so the delete returns no recordset.
-            cnnConnectionObject.Execute(strSQL, , 128S)
+            cnnConnectionObject.Execute(strSQL, , mGlob.adExecuteNoRecords)
 
             If ADConnectionManager.BackEndDatabase = 0 Then
                 rstTemp = CreateObject("ADODB.Recordset")

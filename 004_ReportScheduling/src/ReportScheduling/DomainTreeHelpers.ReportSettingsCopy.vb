@@ -55,19 +55,19 @@ Partial Module DomainTreeHelpers
 
                     ' 128 is the ADO adExecuteNoRecords option, so the delete returns no
                     ' recordset.
-                    cn1.Execute("Delete from " & strAccountsTable, , 128S)
-                    cn1.Execute("Delete from " & strFolderTable, , 128S)
-                    cn1.Execute("Delete from " & strscriptTableEnumObj, , 128S)
-                    cn1.Execute("DELETE FROM " & strConfConfTable, , 128S)
+                    cn1.Execute("Delete from " & strAccountsTable, , mGlob.adExecuteNoRecords)
+                    cn1.Execute("Delete from " & strFolderTable, , mGlob.adExecuteNoRecords)
+                    cn1.Execute("Delete from " & strscriptTableEnumObj, , mGlob.adExecuteNoRecords)
+                    cn1.Execute("DELETE FROM " & strConfConfTable, , mGlob.adExecuteNoRecords)
                 Else
                     strAccountsSelectQry = "Select * from " & strAccountsSrcTable
                     strFoldersSelqry = "Select * from " & strFolderSrcTable
                     strscriptSelqryTableEnumObj = "Select * from " & strEnumObjSrcTable
                     strConfsSelqry = "SELECT * FROM " & strConfSrcTable
-                    cn1.Execute("Delete from " & strAccountsTable & " Where [TaskName] =" & Quotes(strTaskName), , 128S)
-                    cn1.Execute("Delete from " & strFolderTable & " Where [TaskName] =" & Quotes(strTaskName), , 128S)
-                    cn1.Execute("Delete from " & strscriptTableEnumObj & " Where [TaskName] =" & Quotes(strTaskName), , 128S)
-                    cn1.Execute("DELETE FROM " & strConfConfTable & " WHERE [TaskName] = " & Quotes(strTaskName), , 128S)
+                    cn1.Execute("Delete from " & strAccountsTable & " Where [TaskName] =" & Quotes(strTaskName), , mGlob.adExecuteNoRecords)
+                    cn1.Execute("Delete from " & strFolderTable & " Where [TaskName] =" & Quotes(strTaskName), , mGlob.adExecuteNoRecords)
+                    cn1.Execute("Delete from " & strscriptTableEnumObj & " Where [TaskName] =" & Quotes(strTaskName), , mGlob.adExecuteNoRecords)
+                    cn1.Execute("DELETE FROM " & strConfConfTable & " WHERE [TaskName] = " & Quotes(strTaskName), , mGlob.adExecuteNoRecords)
                 End If
                 If OpenRecordSet(rs, strConfsSelqry, cn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly) = True Then
                     While Not rs.EOF

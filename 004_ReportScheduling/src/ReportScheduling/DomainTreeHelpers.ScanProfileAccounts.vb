@@ -347,14 +347,14 @@ ErrHandler:
                 If blnSuccess = True Then
                     ' 128 is the ADO adExecuteNoRecords option, so no recordset is returned for
                     ' the update. The setting is stored as 'Y' or 'N'.
-                    objADOConnection.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnActionPaneAlertSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ShowConfigPane'", , CShort(128))
+                    objADOConnection.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnActionPaneAlertSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ShowConfigPane'", , mGlob.adExecuteNoRecords)
                     CloseConnection(objADOConnection)
                 End If
             Else
                 blnSuccess = OpenDBConnectionEx(objADOConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Filter"))
                 If blnSuccess = True Then
                     ' On SQL Server the settings table name takes the "Filter" resource prefix.
-                    objADOConnection.Execute("Update [" & StartupHelpers.GObj_DataHandler.GetTableResName("Filter") & "tblCustomPropertySettings] set [Property Value] = '" & IIf(blnActionPaneAlertSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ShowConfigPane'", , CShort(128))
+                    objADOConnection.Execute("Update [" & StartupHelpers.GObj_DataHandler.GetTableResName("Filter") & "tblCustomPropertySettings] set [Property Value] = '" & IIf(blnActionPaneAlertSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ShowConfigPane'", , mGlob.adExecuteNoRecords)
                     CloseDBConnectionEx(objADOConnection)
                 End If
             End If

@@ -85,7 +85,7 @@ ByVal ProfileType As NTFSManagerCommon.ScanProfileTypeEnum _
                 ' report and task name keep a single settings row. When the task name is empty the
                 ' delete covers every row of the report from a schedule, and otherwise only rows
                 ' with a null TaskName.
-                objConn.Execute(strSQLStatement, , 128S)
+                objConn.Execute(strSQLStatement, , mGlob.adExecuteNoRecords)
 
                 If blnOpenRecordset Then
                     objRS.AddNew()

@@ -27,15 +27,15 @@ Partial Module DomainTreeHelpers
                     ' Target rows are deleted before any insert, so this step never removes the
                     ' rows copied below. 128 is ADO's adExecuteNoRecords, as a delete returns no
                     ' rows.
-                    Cn1.Execute("Delete from " & tableName1, , 128S)
-                    Cn1.Execute("Delete from " & tableName2, , 128S)
+                    Cn1.Execute("Delete from " & tableName1, , mGlob.adExecuteNoRecords)
+                    Cn1.Execute("Delete from " & tableName2, , mGlob.adExecuteNoRecords)
                 Else
                     tableName1 = "[InfotblCriteria1]"
                     tableName2 = "[InfotblCriteria2]"
                     QSQL1 = "Select * from " & tableName1
                     QSQL2 = "Select * from " & tableName2
-                    Cn1.Execute("Delete from " & tableName1 & " Where [TaskName] =" & Quotes(mTaskName), , 128S)
-                    Cn1.Execute("Delete from " & tableName2 & " Where [TaskName] =" & Quotes(mTaskName), , 128S)
+                    Cn1.Execute("Delete from " & tableName1 & " Where [TaskName] =" & Quotes(mTaskName), , mGlob.adExecuteNoRecords)
+                    Cn1.Execute("Delete from " & tableName2 & " Where [TaskName] =" & Quotes(mTaskName), , mGlob.adExecuteNoRecords)
                 End If
                 If OpenRecordsetEx(Cn, RsRept, QSQL1) = True Then
                     Do While Not RsRept.EOF '=False
@@ -93,11 +93,11 @@ err_Handler: 'THIS IS THE ERROR HANDLER
                 If mode = "Temp" Then
                     tableName = "[InfotbltCustomList]"
                     QSQL1 = "Select * from " & tableName & " Where [TaskName] = " & Quotes("Task")
-                    Cn1.Execute("Delete from " & tableName, , 128S)
+                    Cn1.Execute("Delete from " & tableName, , mGlob.adExecuteNoRecords)
                 Else
                     tableName = "[InfotbltCustomList]"
                     QSQL1 = "Select * from " & tableName
-                    Cn1.Execute("Delete from " & tableName & " Where [TaskName] =" & Quotes("Task"), , 128S)
+                    Cn1.Execute("Delete from " & tableName & " Where [TaskName] =" & Quotes("Task"), , mGlob.adExecuteNoRecords)
                 End If
                 If OpenRecordsetEx(Cn, RsDtls, QSQL1) = True Then
                     Do While Not RsDtls.EOF '=False

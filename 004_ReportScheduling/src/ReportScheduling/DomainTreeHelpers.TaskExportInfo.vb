@@ -57,7 +57,7 @@ Namespace ReportScheduling
                         ' Clearing runs before the source is read, whatever IsDeleteExisting is,
                         ' so the old rows are gone even when the recordset below fails to open.
                         ' 128 is adExecuteNoRecords, so no recordset is returned.
-                        cnnADOFrom.Execute("Delete from " & strDSTable, , 128S)
+                        cnnADOFrom.Execute("Delete from " & strDSTable, , mGlob.adExecuteNoRecords)
 
                     Else
 
@@ -66,7 +66,7 @@ Namespace ReportScheduling
                         strReportTypeSelectQuery = "Select * from " & strDestTblReportsInfo
                         ' Only the destination rows whose TaskName matches strTaskName are
                         ' removed. Rows of other tasks stay.
-                        cnnADOFrom.Execute("Delete from " & strDSTable & " Where [TaskName] =" & Quotes(strTaskName), , 128S)
+                        cnnADOFrom.Execute("Delete from " & strDSTable & " Where [TaskName] =" & Quotes(strTaskName), , mGlob.adExecuteNoRecords)
 
                     End If
 

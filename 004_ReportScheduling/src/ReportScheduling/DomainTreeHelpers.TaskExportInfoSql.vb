@@ -44,14 +44,14 @@ Partial Module DomainTreeHelpers
                     ' 128 is ADO's adExecuteNoRecords, so no recordset is built for the delete. In
                     ' "Temp" mode the whole target table is cleared, while only the source rows
                     ' for taskName are read.
-                    targetConnection.Execute("Delete from " + targetTable, , 128S)
+                    targetConnection.Execute("Delete from " + targetTable, , mGlob.adExecuteNoRecords)
                 Else
                     tableName = "[InfotblScheduledReports]"
                     targetTable = tableName
                     selectQuery = "Select * from " & tableName
                     ' Outside "Temp" mode the filtering is reversed: only the target rows for
                     ' taskName are deleted, and every source row is copied.
-                    targetConnection.Execute("Delete from " + targetTable + " Where [TaskName] =" & Quotes(taskName), , 128S)
+                    targetConnection.Execute("Delete from " + targetTable + " Where [TaskName] =" & Quotes(taskName), , mGlob.adExecuteNoRecords)
                 End If
 
                 isRecordsetOpen = OpenRecordsetEx(sourceConnection, sourceRecords, selectQuery)

@@ -62,10 +62,10 @@ Partial Module DomainTreeHelpers
                     tempRecordtemplates = tempRecordtemplates & " WHERE [TaskName] = " & Quotes(strTaskName)
 
                     ' 128 is the ADO option adExecuteNoRecords: the command returns no rowset.
-                    conOriginaDBName.Execute("Delete from " & strSaveTo_ExceptionPathsListObjectTable, , 128S)
-                    conOriginaDBName.Execute("Delete from " & strSaveTo_SharedFolderPathsListObjectTable, , 128S)
-                    conOriginaDBName.Execute("Delete from " & strSaveTo_HostListObjectTable, , 128S)
-                    conOriginaDBName.Execute("DELETE FROM " & strSaveTo_TemplatesOptionTable, , 128S)
+                    conOriginaDBName.Execute("Delete from " & strSaveTo_ExceptionPathsListObjectTable, , mGlob.adExecuteNoRecords)
+                    conOriginaDBName.Execute("Delete from " & strSaveTo_SharedFolderPathsListObjectTable, , mGlob.adExecuteNoRecords)
+                    conOriginaDBName.Execute("Delete from " & strSaveTo_HostListObjectTable, , mGlob.adExecuteNoRecords)
+                    conOriginaDBName.Execute("DELETE FROM " & strSaveTo_TemplatesOptionTable, , mGlob.adExecuteNoRecords)
                 Else
                     ' The queries stay unfiltered here, so the whole source tables are copied.
                     tmpstr = tmpstr
@@ -77,11 +77,11 @@ Partial Module DomainTreeHelpers
                     ' duplicating them. They run even when a flag below skips the copy: with
                     ' ExceptionPathfileinfo or SharedFolderInfoOflocalDrive False, that table's
                     ' target rows are cleared and not refilled.
-                    conOriginaDBName.Execute("Delete from " & strSaveTo_ExceptionPathsListObjectTable & " Where [TaskName] =" & Quotes(strTaskName), , 128S)
-                    conOriginaDBName.Execute("Delete from " & strSaveTo_SharedFolderPathsListObjectTable & " Where [TaskName] =" & Quotes(strTaskName), , 128S)
-                    conOriginaDBName.Execute("Delete from " & strSaveTo_HostListObjectTable & " Where [TaskName] =" & Quotes(strTaskName), , 128S)
+                    conOriginaDBName.Execute("Delete from " & strSaveTo_ExceptionPathsListObjectTable & " Where [TaskName] =" & Quotes(strTaskName), , mGlob.adExecuteNoRecords)
+                    conOriginaDBName.Execute("Delete from " & strSaveTo_SharedFolderPathsListObjectTable & " Where [TaskName] =" & Quotes(strTaskName), , mGlob.adExecuteNoRecords)
+                    conOriginaDBName.Execute("Delete from " & strSaveTo_HostListObjectTable & " Where [TaskName] =" & Quotes(strTaskName), , mGlob.adExecuteNoRecords)
 
-                    conOriginaDBName.Execute("DELETE FROM " & strSaveTo_TemplatesOptionTable & " WHERE [TaskName] = " & Quotes(strTaskName), , 128S)
+                    conOriginaDBName.Execute("DELETE FROM " & strSaveTo_TemplatesOptionTable & " WHERE [TaskName] = " & Quotes(strTaskName), , mGlob.adExecuteNoRecords)
                 End If
 
 

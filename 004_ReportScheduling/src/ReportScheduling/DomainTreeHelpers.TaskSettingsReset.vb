@@ -38,12 +38,12 @@ Partial Module DomainTreeHelpers
                     ' The delete has to come before the inserts so that running again replaces
                     ' rows instead of adding duplicates. 128 is adExecuteNoRecords, since these
                     ' statements return no rows.
-                    targetConnection.Execute("Delete from " & targetSchedulesTable, , 128S)
+                    targetConnection.Execute("Delete from " & targetSchedulesTable, , mGlob.adExecuteNoRecords)
                 Else
                     schedulesTable = "tblSchedules"
                     targetSchedulesTable = schedulesTable
                     selectQuery = "Select * from " & schedulesTable
-                    targetConnection.Execute("Delete from " & targetSchedulesTable & " Where [TaskName] =" & Quotes(taskName), , 128S)
+                    targetConnection.Execute("Delete from " & targetSchedulesTable & " Where [TaskName] =" & Quotes(taskName), , mGlob.adExecuteNoRecords)
                 End If
                 If OpenRecordSet(recordSet, selectQuery, sourceConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly) Then
                     Do While Not recordSet.EOF
@@ -82,8 +82,8 @@ Partial Module DomainTreeHelpers
                         targetHostsListTable = hostsListTable
                         selectQuery = "Select * from " & scanOptionTable & " Where [TaskName] = " & Quotes(taskName)
                         hostsListQuery = "Select * from " & hostsListTable & " Where [TaskName] = " & Quotes(taskName)
-                        targetConnection.Execute("Delete from " & targetScanOptionTable, , 128S)
-                        targetConnection.Execute("Delete from " & targetHostsListTable, , 128S)
+                        targetConnection.Execute("Delete from " & targetScanOptionTable, , mGlob.adExecuteNoRecords)
+                        targetConnection.Execute("Delete from " & targetHostsListTable, , mGlob.adExecuteNoRecords)
                     Else
                         scanOptionTable = "tblDomainScanOption"
                         targetScanOptionTable = scanOptionTable
@@ -91,8 +91,8 @@ Partial Module DomainTreeHelpers
                         targetHostsListTable = hostsListTable
                         selectQuery = "Select * from " & scanOptionTable
                         hostsListQuery = "Select * from " & hostsListTable
-                        targetConnection.Execute("Delete from " & targetScanOptionTable & " Where [TaskName] =" & Quotes(taskName), , 128S)
-                        targetConnection.Execute("Delete from " & targetHostsListTable & " Where [TaskName] =" & Quotes(taskName), , 128S)
+                        targetConnection.Execute("Delete from " & targetScanOptionTable & " Where [TaskName] =" & Quotes(taskName), , mGlob.adExecuteNoRecords)
+                        targetConnection.Execute("Delete from " & targetHostsListTable & " Where [TaskName] =" & Quotes(taskName), , mGlob.adExecuteNoRecords)
                     End If
                     If OpenRecordSet(recordSet, selectQuery, sourceConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly) Then
                         Do While Not recordSet.EOF
@@ -118,12 +118,12 @@ Partial Module DomainTreeHelpers
                         hostInputTable = "tblReportHostInputSettings"
                         targetHostInputTable = "tblReportHostInputSettings"
                         hostInputQuery = "SELECT * FROM " & hostInputTable & " WHERE [TaskName] = " & Quotes(taskName)
-                        targetConnection.Execute("DELETE FROM " & targetHostInputTable, , 128S)
+                        targetConnection.Execute("DELETE FROM " & targetHostInputTable, , mGlob.adExecuteNoRecords)
                     Else
                         hostInputTable = "tblReportHostInputSettings"
                         targetHostInputTable = "tblReportHostInputSettings"
                         hostInputQuery = "SELECT * FROM " & hostInputTable
-                        targetConnection.Execute("DELETE FROM " & targetHostInputTable & " WHERE [TaskName] =" & Quotes(taskName), , 128S)
+                        targetConnection.Execute("DELETE FROM " & targetHostInputTable & " WHERE [TaskName] =" & Quotes(taskName), , mGlob.adExecuteNoRecords)
                     End If
                     If OpenRecordSet(recordSet, hostInputQuery, sourceConnection, CursorType.adOpenForwardOnly, LockType.adLockReadOnly) Then
                         Do While Not recordSet.EOF

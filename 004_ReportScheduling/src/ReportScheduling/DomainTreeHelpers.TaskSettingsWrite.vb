@@ -28,12 +28,12 @@ Namespace ReportScheduling
                         sSQL = "Select * from " & sTable & " Where [TaskName] = " & Quotes(sTaskName)
                         ' 128 is ADO's adExecuteNoRecords, so no recordset is built for the
                         ' delete.
-                        oTargetConn.Execute("Delete from " & sTargetTable, , CShort(128))
+                        oTargetConn.Execute("Delete from " & sTargetTable, , mGlob.adExecuteNoRecords)
                     Else
                         sTable = "[InfotblSchedules]"
                         sTargetTable = sTable
                         sSQL = "Select * from " & sTable
-                        oTargetConn.Execute("Delete from " & sTargetTable & " Where [TaskName] =" & Quotes(sTaskName), , CShort(128))
+                        oTargetConn.Execute("Delete from " & sTargetTable & " Where [TaskName] =" & Quotes(sTaskName), , mGlob.adExecuteNoRecords)
                     End If
 
                     ' Schedule rows are copied for both values of bDomainScan. Only the later
@@ -97,8 +97,8 @@ Namespace ReportScheduling
                             ' every source row is copied and stamped with sTaskName.
                             sSQL = "Select * from " & sScanTable & " Where [TaskName] = " & Quotes(sTaskName)
                             sHostsSQL = "Select * from " & sHostsTable & " Where [TaskName] = " & Quotes(sTaskName)
-                            oTargetConn.Execute("Delete from " & sTargetScanTable, , CShort(128))
-                            oTargetConn.Execute("Delete from " & sTargetHostsTable, , CShort(128))
+                            oTargetConn.Execute("Delete from " & sTargetScanTable, , mGlob.adExecuteNoRecords)
+                            oTargetConn.Execute("Delete from " & sTargetHostsTable, , mGlob.adExecuteNoRecords)
                         Else
                             sScanTable = "[InfotblDomainScanOption]"
                             sTargetScanTable = sScanTable
@@ -106,8 +106,8 @@ Namespace ReportScheduling
                             sTargetHostsTable = sHostsTable
                             sSQL = "Select * from " & sScanTable
                             sHostsSQL = "Select * from " & sHostsTable
-                            oTargetConn.Execute("Delete from " & sTargetScanTable & " Where [TaskName] =" & Quotes(sTaskName), , CShort(128))
-                            oTargetConn.Execute("Delete from " & sTargetHostsTable & " Where [TaskName] =" & Quotes(sTaskName), , CShort(128))
+                            oTargetConn.Execute("Delete from " & sTargetScanTable & " Where [TaskName] =" & Quotes(sTaskName), , mGlob.adExecuteNoRecords)
+                            oTargetConn.Execute("Delete from " & sTargetHostsTable & " Where [TaskName] =" & Quotes(sTaskName), , mGlob.adExecuteNoRecords)
                         End If
 
                         If OpenRecordsetEx(oSourceConn, oRS, sSQL) Then
@@ -145,12 +145,12 @@ Namespace ReportScheduling
                             sHostInputTable = "[InfotblReportHostInputSettings]"
                             sTargetHostInputTable = "[InfotblReportHostInputSettings]"
                             sHostInputSQL = "SELECT * FROM " & sHostInputTable & " WHERE [TaskName] = " & Quotes(sTaskName)
-                            oTargetConn.Execute("DELETE FROM " & sTargetHostInputTable, , CShort(128))
+                            oTargetConn.Execute("DELETE FROM " & sTargetHostInputTable, , mGlob.adExecuteNoRecords)
                         Else
                             sHostInputTable = "[InfotblReportHostInputSettings]"
                             sTargetHostInputTable = "[InfotblReportHostInputSettings]"
                             sHostInputSQL = "SELECT * FROM " & sHostInputTable
-                            oTargetConn.Execute("DELETE FROM " & sTargetHostInputTable & " WHERE [TaskName] =" & Quotes(sTaskName), , CShort(128))
+                            oTargetConn.Execute("DELETE FROM " & sTargetHostInputTable & " WHERE [TaskName] =" & Quotes(sTaskName), , mGlob.adExecuteNoRecords)
                         End If
 
                         If OpenRecordsetEx(oSourceConn, oRS, sHostInputSQL) Then
