@@ -341,10 +341,10 @@ Partial Module DomainTreeHelpers
                 ' With neither backend the grid stays empty, although the query and database name
                 ' are still stored on the form.
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    Call FillDGrid(gHandler.GGrid, o.Query, CStr(gHandler.DbName(".")), "", False, True)
+                    Call FillDGrid(gHandler.GGrid, o.Query, gHandler.DbName("."), "", False, True)
                 Else
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                        Call FillDGridSQL(gHandler.GGrid, o.Query, CStr(gHandler.SingleSQLDbName(".")), "", False, True)
+                        Call FillDGridSQL(gHandler.GGrid, o.Query, gHandler.SingleSQLDbName("."), "", False, True)
                     End If
                 End If
 

@@ -53,15 +53,15 @@ Partial Module DomainTreeHelpers
                             ' With an empty taskName the TaskName column is left out of the insert
                             ' rather than filled with an empty value.
                             If Not ISEmpty(taskName) Then
-                                targetConnection.Execute("Insert into " & targetSchedulesTable & "([TaskName],[Src Name],[RLevel],[STab],[Host Input Option]) values(" & Quotes(taskName) & "," & Quotes(recordSet("Src Name").value) & "," & Quotes(recordSet("RLevel").value) & "," & Quotes(recordSet("STab").value) & "," & Nvl(recordSet("Host Input Option").value, CInt(0)) & ")")
+                                targetConnection.Execute("Insert into " & targetSchedulesTable & "([TaskName],[Src Name],[RLevel],[STab],[Host Input Option]) values(" & Quotes(taskName) & "," & Quotes(recordSet("Src Name").value) & "," & Quotes(recordSet("RLevel").value) & "," & Quotes(recordSet("STab").value) & "," & Nvl(recordSet("Host Input Option").value, 0) & ")")
                             Else
-                                targetConnection.Execute("Insert into " & targetSchedulesTable & "([Src Name],[RLevel],[STab],[Host Input Option]) values(" & Quotes(recordSet("Src Name").value) & "," & Quotes(recordSet("RLevel").value) & "," & Quotes(recordSet("STab").value) & "," & Nvl(recordSet("Host Input Option").value, CInt(0)) & ")")
+                                targetConnection.Execute("Insert into " & targetSchedulesTable & "([Src Name],[RLevel],[STab],[Host Input Option]) values(" & Quotes(recordSet("Src Name").value) & "," & Quotes(recordSet("RLevel").value) & "," & Quotes(recordSet("STab").value) & "," & Nvl(recordSet("Host Input Option").value, 0) & ")")
                             End If
                         Else
                             If Not ISEmpty(taskName) Then
-                                targetConnection.Execute("Insert into " & targetSchedulesTable & "([TaskName],[Src Name],[RLevel],[STab], [Host Input Option]) values(" & Quotes(taskName) & "," & Quotes(recordSet("Src Name").value) & "," & Quotes(recordSet("RLevel").value) & "," & Quotes(recordSet("STab").value) & "," & Nvl(recordSet("Host Input Option").value, CInt(0)) & ")")
+                                targetConnection.Execute("Insert into " & targetSchedulesTable & "([TaskName],[Src Name],[RLevel],[STab], [Host Input Option]) values(" & Quotes(taskName) & "," & Quotes(recordSet("Src Name").value) & "," & Quotes(recordSet("RLevel").value) & "," & Quotes(recordSet("STab").value) & "," & Nvl(recordSet("Host Input Option").value, 0) & ")")
                             Else
-                                targetConnection.Execute("Insert into " & targetSchedulesTable & "([Src Name],[RLevel],[STab], [Host Input Option]) values(" & Quotes(recordSet("Src Name").value) & "," & Quotes(recordSet("RLevel").value) & "," & Quotes(recordSet("STab").value) & "," & Nvl(recordSet("Host Input Option").value, CInt(0)) & ")")
+                                targetConnection.Execute("Insert into " & targetSchedulesTable & "([Src Name],[RLevel],[STab], [Host Input Option]) values(" & Quotes(recordSet("Src Name").value) & "," & Quotes(recordSet("RLevel").value) & "," & Quotes(recordSet("STab").value) & "," & Nvl(recordSet("Host Input Option").value, 0) & ")")
                             End If
                         End If
                         recordSet.MoveNext()
