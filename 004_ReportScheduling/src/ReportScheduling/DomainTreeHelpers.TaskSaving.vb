@@ -219,9 +219,7 @@ Partial Module DomainTreeHelpers
                 _str = Trim(_str.Replace(".job", ""))
                 _str = _str.ToLower
                 taskName = taskName.ToLower
-                Dim result As Integer = 0
-                result = String.Compare(taskName, _str, True)
-                If result = 0 Then
+                If String.Compare(taskName, _str, True) = 0 Then
                     CheckTaskName = False
                     Exit For
                 End If

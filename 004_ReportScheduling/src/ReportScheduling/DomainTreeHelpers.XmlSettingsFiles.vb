@@ -417,7 +417,6 @@ L1:
     'Builds the comma separated list of columns
     Function PrepareCommaSeparatedColumnsListFromGrid(ByRef GrdData As DataGridView, Optional ByVal blnIncludeSetBrace As Boolean = False) As String
         Dim iCounter As Short
-        Dim strColumnsList As String = Nothing
         Dim strselectedList As String = Nothing
 
         ' Example: headers Path and Owner give "[Path],[Owner]", or "Path,Owner" when
@@ -435,8 +434,7 @@ L1:
                 Next
             End If
         End If
-        strColumnsList = strselectedList
-        PrepareCommaSeparatedColumnsListFromGrid = strColumnsList
+        PrepareCommaSeparatedColumnsListFromGrid = strselectedList
     End Function
 
     Public Function LoadSavedSearchReports() As Dictionary(Of String, String)
