@@ -81,7 +81,7 @@ Partial Module DomainTreeHelpers
                 Next
             End If
             ' Open the database.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' The table is cleared before the connection is opened. If opening fails, the
                 ' table is left empty with no new row.
                 Zap("tblViewReport", StartupHelpers.GObj_DataHandler.DbName("ViewReport"), "[TaskName] = ViewReport")
@@ -92,7 +92,7 @@ Partial Module DomainTreeHelpers
                 blnsuccess = OpenDBConnectionEx(objconnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("ViewReport"))
             End If
             If blnsuccess = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objrecordset = CreateObject("ADODB.Recordset")
                     ' The condition 1=2 returns no rows. It opens an empty recordset on the
                     ' table's columns only so that AddNew can append one record.
@@ -117,7 +117,7 @@ Partial Module DomainTreeHelpers
                         objrecordset.Update()
                     End If
                     'Below close the database
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         ' The recordset is closed only if it was opened. The connection below is
                         ' closed whenever it opened.
                         CloseRecordset(objrecordset, True)
@@ -125,7 +125,7 @@ Partial Module DomainTreeHelpers
                         CloseRecordsetEx(objrecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objconnection)
                 Else
                     CloseDBConnectionEx(objconnection)
@@ -214,7 +214,7 @@ Partial Module DomainTreeHelpers
                 Next
             End If
             ' Open the database.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Zap("tblViewReport", StartupHelpers.GObj_DataHandler.DbName("ViewReport"), "[TaskName] = ViewReport")
                 objconnection = CreateObject("ADODB.Connection")
                 blnsuccess = OpenConnection(objconnection, StartupHelpers.GObj_DataHandler.DbName("ViewReport"))
@@ -223,7 +223,7 @@ Partial Module DomainTreeHelpers
                 blnsuccess = OpenDBConnectionEx(objconnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("ViewReport"))
             End If
             If blnsuccess = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objrecordset = CreateObject("ADODB.Recordset")
                     blnIsOpened = OpenRecordSet(objrecordset, "Select * from " & "[tblViewReport]" & " where 1=2", objconnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -246,13 +246,13 @@ Partial Module DomainTreeHelpers
                         objrecordset.Update()
                     End If
                     'Below close the database
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objrecordset, True)
                     Else
                         CloseRecordsetEx(objrecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objconnection)
                 Else
                     CloseDBConnectionEx(objconnection)
@@ -373,7 +373,7 @@ Partial Module DomainTreeHelpers
                 Next
             End If
             ' Open the database.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Zap("tblViewReport", StartupHelpers.GObj_DataHandler.DbName("ViewReport"), "[TaskName] = ViewReport")
                 objconnection = CreateObject("ADODB.Connection")
                 blnsuccess = OpenConnection(objconnection, StartupHelpers.GObj_DataHandler.DbName("ViewReport"))
@@ -384,7 +384,7 @@ Partial Module DomainTreeHelpers
                 blnsuccess = OpenDBConnectionEx(objconnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("ViewReport"))
             End If
             If blnsuccess = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objrecordset = CreateObject("ADODB.Recordset")
                     blnIsOpened = OpenRecordSet(objrecordset, "Select * from " & "[tblViewReport]" & " where 1=2", objconnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -409,13 +409,13 @@ Partial Module DomainTreeHelpers
                         objrecordset.Update()
                     End If
                     'Below close the database
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objrecordset, True)
                     Else
                         CloseRecordsetEx(objrecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objconnection)
                 Else
                     CloseDBConnectionEx(objconnection)

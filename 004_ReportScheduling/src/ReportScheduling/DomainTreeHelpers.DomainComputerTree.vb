@@ -134,25 +134,25 @@ Partial Module DomainTreeHelpers
         ' list is rebuilt. BackEndDatabase 0 uses the local list file and 1 uses the per-computer
         ' SQL database.
         If ABRefresh Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Zap("tblDomains", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
                 Zap("tblServers", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
                 strQuery = NTFS_MDB_DOMAIN_QUERY
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ZapSQLTable("[MainDBtblDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 ZapSQLTable("[MainDBtblServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 strQuery = "Select * from [MainDBtblDomains]"
             End If
         Else
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 strQuery = NTFS_MDB_DOMAIN_QUERY
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 strQuery = "Select * from [MainDBtblDomains]"
             End If
         End If
         ' For example, with the SQL back end on computer PC01 this gives
         ' "NTFSSecurityManager-PC01".
-        Dim strDbName As String = CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1, "NTFSSecurityManager-" & My.Computer.Name, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True)))
+        Dim strDbName As String = CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL, "NTFSSecurityManager-" & My.Computer.Name, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True)))
         If Not HasData(strQuery, strDbName) Then
             ' Only callers using the "greencomputer" picture record the refresh time.
             If AStr_SelPict = "greencomputer" Then
@@ -160,7 +160,7 @@ Partial Module DomainTreeHelpers
             End If
             objARKInfo = CreateObject("NTFSManagerSupport.ARKInfo")
             objARKInfo.ErrorLogFileName = NTFSManagerCommon.mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objARKInfo.IsMDB = True
             Else
                 objARKInfo.IsMDB = False
@@ -172,7 +172,7 @@ Partial Module DomainTreeHelpers
                 objARKInfo.rsSQLConnct = objSQLRs
             End If
             objARKInfo.GetDomainList(NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True))
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase <> 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase <> mGlob.DatabaseOption.MDB Then
                 CloseRecordsetEx(objSQLRs)
                 CloseDBConnectionEx(objSQLConn)
             End If
@@ -180,14 +180,14 @@ Partial Module DomainTreeHelpers
         End If
         objConn = CreateObject("ADODB.Connection")
         objRs = CreateObject("ADODB.Recordset")
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConn = CreateObject("ADODB.Connection")
             objRs = CreateObject("ADODB.Recordset")
             blnConnOpen = OpenConnection(objConn, StartupHelpers.GObj_DataHandler.DbName("DomainList"))
             If blnConnOpen Then
                 blnRsOpen = OpenRecordSet(objRs, NTFS_MDB_DOMAIN_QUERY, objConn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
             End If
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnConnOpen = OpenDBConnectionEx(objConn, StartupHelpers.GObj_DataHandler.SingleSQLDbName("DomainList"))
             If blnConnOpen Then
                 blnRsOpen = OpenRecordsetEx(objConn, objRs, "Select * from [MainDBtblDomains]")
@@ -231,7 +231,7 @@ CleanUp:
         CloseRecordsetEx(objSQLRs)
         CloseDBConnectionEx(objSQLConn)
         ' The close helpers must match the back end that opened the objects.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(objRs, True)
             CloseConnection(objConn)
         Else

@@ -79,9 +79,9 @@ Partial Module DomainTreeHelpers
 
         ' Back end 0 uses the Access table tblServers. Back end 1 uses the SQL Server table
         ' MainDBtblServers.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             sSql = NTFS_MDB_COMPUTER_QUERY
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             sSql = "Select * from [MainDBtblServers]"
         End If
 
@@ -93,7 +93,7 @@ Partial Module DomainTreeHelpers
         ' When the store holds no row for this domain, the computers are first collected from the
         ' domain into the store, so the reads below find them. The connection target is the Access
         ' file path for back end 0, otherwise a data source name built from this computer's name.
-        If HasData(sQUERY, IIf(ADConnectionManager.BackEndDatabase = 0, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
+        If HasData(sQUERY, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
             ARKObject = CreateObject("NTFSManagerSupport.ARKInfo")
             'mentioned in documentation that in case of ARKInfo object, user should set the logpath of ARKInfo object before using it
             ' v 2.1 - If this is not set there will be no loging at all and no messages too 
@@ -102,10 +102,10 @@ Partial Module DomainTreeHelpers
                 .ErrorLogFileName = NTFSManagerCommon.mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
             End With
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 ARKObject.IsMDB = True
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ARKObject.IsMDB = False
                 ' The where 1=2 clause returns no rows, only the table's columns, so the ARKInfo
                 ' object gets an empty recordset to add into. If it cannot be opened, the function
@@ -118,7 +118,7 @@ Partial Module DomainTreeHelpers
             End If
 
             ARKObject.GetComputersInDomain(domName, NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), 0)
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseRecordsetEx(objRecordSet)
 
                 CloseDBConnectionEx(objConnect)
@@ -129,7 +129,7 @@ Partial Module DomainTreeHelpers
         End If
 
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
             adoconnect = CreateObject("ADODB.Connection")
             adorecnodes = CreateObject("ADODB.Recordset")
@@ -139,7 +139,7 @@ Partial Module DomainTreeHelpers
 
             OpenRecordSet(adorecnodes, "Select * from tblServers where [Domain Name]='" & Replace(domName, "'", "''") & "'", adoconnect, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If OpenDBConnectionEx(adoconnect, "NTFSSecurityManager-" & My.Computer.Name) = True Then
                 OpenRecordsetEx(adoconnect, adorecnodes, "Select * from [MainDBtblServers] where [Domain Name]='" & Replace(domName, "'", "''") & "'")
             End If
@@ -280,7 +280,7 @@ Partial Module DomainTreeHelpers
 ' Both normal completion and the error handler reach this cleanup. The close calls must match the
 ' back end that opened the objects.
 Exit_Renamed:
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(adorecnodes, True)
 
             CloseConnection(adoconnect)

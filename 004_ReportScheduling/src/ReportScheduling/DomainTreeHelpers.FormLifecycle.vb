@@ -173,7 +173,7 @@ Err_Proc:
 
             ' BackEndDatabase 0 uses the ADO helpers; any other value uses the Ex helpers with a
             ' resource-prefixed table name.
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 objCon = CreateObject("ADODB.Connection")
                 objRs = CreateObject("ADODB.Recordset")
 
@@ -201,13 +201,13 @@ Err_Proc:
             End If
 ' Both the normal path and the error path run this cleanup.
 Err_Proc:
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 CloseRecordset(objRs, True)
             Else
                 CloseRecordsetEx(objRs)
             End If
 
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 CloseConnection(objCon)
             Else
                 CloseDBConnectionEx(objCon)
@@ -230,7 +230,7 @@ Err_OpenDB:
             objCon = Nothing
             objRs = Nothing
 
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 objCon = CreateObject("ADODB.Connection")
                 objRs = CreateObject("ADODB.Recordset")
 
@@ -251,13 +251,13 @@ Err_OpenDB:
 
 
 Err_Proc:
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 CloseRecordset(objRs, True)
             Else
                 CloseRecordsetEx(objRs)
             End If
 
-            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0) Then
+            If (NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 CloseConnection(objCon)
             Else
                 CloseDBConnectionEx(objCon)

@@ -68,7 +68,7 @@ ExitPoint:
         ProfileType = NTFSManagerCommon.ScanProfileTypeEnum.spTypeUnknown
 
         Dim strTableName As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
             If IsSearchReport = False Then
                 strDBFullName = GObj_DataHandler.DbName("Reports")
@@ -96,7 +96,7 @@ ExitPoint:
             strFilter = " WHERE [TaskName] = " & Quotes(strReportName)
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             cnnConnectionObject = CreateObject("ADODB.Connection")
             RetVal = OpenConnection(cnnConnectionObject, strDBFullName)
         Else
@@ -106,7 +106,7 @@ ExitPoint:
         HostInputOption = 0
 
         If RetVal Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rstTemp = CreateObject("ADODB.Recordset")
                 RetVal1 = OpenRecordSet(rstTemp, "SELECT [Host Input Option], [Profile Name], [Profile Type] FROM " & strTableFullName & strFilter, cnnConnectionObject, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
             Else
@@ -121,7 +121,7 @@ ExitPoint:
                     ProfileType = rstTemp("Profile Type").Value
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(rstTemp, True)
                 Else
                     CloseRecordsetEx(rstTemp)
@@ -129,7 +129,7 @@ ExitPoint:
 
 
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(cnnConnectionObject)
             Else
                 CloseDBConnectionEx(cnnConnectionObject)
@@ -140,13 +140,13 @@ ExitPoint:
 
         ' These close calls also run after the normal path has already closed both objects, so the
         ' close helpers must accept an object that is already closed or still Nothing.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(rstTemp, True)
         Else
             CloseRecordsetEx(rstTemp)
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseConnection(cnnConnectionObject)
         Else
             CloseDBConnectionEx(cnnConnectionObject)
@@ -172,7 +172,7 @@ ErrHandler:
         Dim RetVal1 As Boolean = False
         Dim strTableName As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If IsSearchReport = False Then
                 strDBFullName = GObj_DataHandler.DbName("Reports")
             Else
@@ -197,7 +197,7 @@ ErrHandler:
             strSQL = "Delete from " & strTableFullName & " WHERE [TaskName] = " & Quotes(strSearchReportName)
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             cnnConnectionObject = CreateObject("ADODB.Connection")
             RetVal = OpenConnection(cnnConnectionObject, strDBFullName)
         Else
@@ -210,7 +210,7 @@ ErrHandler:
             ' task name. 128 is ADO's adExecuteNoRecords flag, so the delete returns no recordset.
             cnnConnectionObject.Execute(strSQL, , mGlob.adExecuteNoRecords)
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rstTemp = CreateObject("ADODB.Recordset")
                 ' WHERE 1=2 matches no rows, so this opens an empty, writable recordset whose only
                 ' use is AddNew. The optimistic lock is what allows the insert.
@@ -235,14 +235,14 @@ ErrHandler:
                 rstTemp("Profile Name") = strProfileName
                 rstTemp("Profile Type") = ProfileType
                 rstTemp.Update()
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(rstTemp, True)
                 Else
                     CloseRecordsetEx(rstTemp)
                 End If
 
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(cnnConnectionObject)
             Else
                 CloseDBConnectionEx(cnnConnectionObject)
@@ -250,13 +250,13 @@ ErrHandler:
         End If
 ExitPoint:
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(rstTemp, True)
         Else
             CloseRecordsetEx(rstTemp)
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseConnection(cnnConnectionObject)
         Else
             CloseDBConnectionEx(cnnConnectionObject)
@@ -278,7 +278,7 @@ ErrHandler:
         Dim strTableFullName As String
         Dim strTableName As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If IsSearchReport = False Then
 
                 strDBFullName = GObj_DataHandler.DbName("Reports")
@@ -307,7 +307,7 @@ ErrHandler:
 
         strSQL = strSQL
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Zap(strTableFullName, strDBFullName, strSQL)
         Else
 
@@ -330,7 +330,7 @@ ErrHandler:
         Dim strSQL As String = String.Empty
         Dim strTableName As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' A report name equal to REPORT_ID selects the Power Search store. Any other name
                 ' selects Reports.
                 If strReportName = REPORT_ID Then
@@ -353,9 +353,9 @@ ErrHandler:
             ' This filter always uses Report Name, even when the Power Search database is chosen.
             strSQL = "[Report Name] = " & Quotes(strReportName)
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Zap(strTableFullName, strDBFullName, strSQL)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If strReportName = REPORT_ID Then
                     ZapSQLTable(strTableFullName, "NTFSSecurityManager-" & My.Computer.Name, strSQL)
                 Else
@@ -374,7 +374,7 @@ ErrHandler:
         Dim strSQL As String = String.Empty
         Dim strTableName As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 If strreportname = REPORT_ID Then
                     strDBFullName = GObj_DataHandler.DbName("Power Search")
                 Else
@@ -397,9 +397,9 @@ ErrHandler:
 
             ' Same database choice as ResetPermissionreportScanprofileSettings, but this clears
             ' the host list table instead of the host input settings.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Zap(strTableFullName, strDBFullName, strSQL)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If strreportname = REPORT_ID Then
                     ZapSQLTable(strTableFullName, "NTFSSecurityManager-" & My.Computer.Name, strSQL)
                 Else

@@ -25,7 +25,7 @@ Partial Module DomainTreeHelpers
         Try
             ' Zero selects the Access back end, which needs its own ADODB connection object. On
             ' the SQL path objCon is passed in as Nothing.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 '//Open Connection
                 objCon = CreateObject("ADODB.Connection")
                 isConOpen = OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName(PERMISSION_MANAGER))
@@ -34,7 +34,7 @@ Partial Module DomainTreeHelpers
                 isConOpen = OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If isConOpen Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     '//Open recordset 
                     rs = CreateObject("ADODB.Recordset")
                     ' A forward-only cursor is enough because the rows are read once, in order.
@@ -59,14 +59,14 @@ Partial Module DomainTreeHelpers
                     Loop
                     ' Each recordset must be closed with the helper that matches the back end that
                     ' opened it.
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(rs, True)
                     Else
                         CloseRecordsetEx(rs)
                     End If
                 End If
                 'Close connection
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objCon)
                 Else
                     CloseDBConnectionEx(objCon)
@@ -102,7 +102,7 @@ Partial Module DomainTreeHelpers
         isConOpen = False
         Flag = False
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 '//Open Connection
                 objCon = CreateObject("ADODB.Connection")
                 isConOpen = OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName(PERMISSION_MANAGER))
@@ -111,7 +111,7 @@ Partial Module DomainTreeHelpers
                 isConOpen = OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If isConOpen Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     '//Open recordset
                     rs = CreateObject("ADODB.Recordset")
                     Flag = OpenRecordSet(rs, "Select * from [tblRevokeSearchReports]", objCon, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
@@ -132,14 +132,14 @@ Partial Module DomainTreeHelpers
                         End If
                         rs.MoveNext
                     Loop
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(rs, True)
                     Else
                         CloseRecordsetEx(rs)
                     End If
                 End If
                 'Close connection
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objCon)
                 Else
                     CloseDBConnectionEx(objCon)
@@ -173,14 +173,14 @@ Partial Module DomainTreeHelpers
         Flag = False
         Try
             '//open connection 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objCon = CreateObject("ADODB.Connection")
                 isConOpen = OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
                 isConOpen = OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If isConOpen Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     '//open recordset [tblGrantSelectedApplyontoOption]
                     rs = CreateObject("ADODB.Recordset")
                     ' Only rows whose TaskName equals the given name are returned. The name is
@@ -204,14 +204,14 @@ Partial Module DomainTreeHelpers
                         Loop
                     End If
                     'Close recordset 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(rs, True)
                     Else
                         CloseRecordsetEx(rs)
                     End If
                 End If
                 'Close connection
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objCon)
                 Else
                     CloseDBConnectionEx(objCon)
@@ -239,7 +239,7 @@ Partial Module DomainTreeHelpers
         isConOpen = False
         Flag = False
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 '//open connection (access)
                 objCon = CreateObject("ADODB.Connection")
                 isConOpen = OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName(PERMISSION_MANAGER))
@@ -248,7 +248,7 @@ Partial Module DomainTreeHelpers
                 isConOpen = OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If isConOpen Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     '//open recordset [tblGrantSelectedApplyRules]
                     rs = CreateObject("ADODB.Recordset")
                     Flag = OpenRecordSet(rs, "Select * from [tblGrantSelectedApplyRules] where [TaskName]=" & Quotes(strTaskName), objCon, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
@@ -273,7 +273,7 @@ Partial Module DomainTreeHelpers
                             rs.Movenext
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(rs, True)
                     Else
                         'Close recordset 
@@ -281,7 +281,7 @@ Partial Module DomainTreeHelpers
                     End If
                 End If
                 'Close connection
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objCon)
                 Else
                     CloseDBConnectionEx(objCon)
@@ -309,7 +309,7 @@ Partial Module DomainTreeHelpers
         isConOpen = False
         Flag = False
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 '//open connection (access)
                 objCon = CreateObject("ADODB.Connection")
                 isConOpen = OpenConnection(objCon, StartupHelpers.GObj_DataHandler.DbName(PERMISSION_MANAGER))
@@ -318,7 +318,7 @@ Partial Module DomainTreeHelpers
                 isConOpen = OpenDBConnectionEx(objCon, StartupHelpers.GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If isConOpen Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     '//open recordset [tblRevokeCentralPolicyDetails]
                     rs = CreateObject("ADODB.Recordset")
                     Flag = OpenRecordSet(rs, "Select * from [tblRevokeCentralPolicyDetails] where [TaskName]=" & Quotes(strTaskName), objCon, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
@@ -339,13 +339,13 @@ Partial Module DomainTreeHelpers
                         Loop
                     End If
                     ' Closed with the helper for the active back end, as in the loaders above.
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(rs, True)
                     Else
                         CloseRecordsetEx(rs)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objCon)
                 Else
                     CloseDBConnectionEx(objCon)

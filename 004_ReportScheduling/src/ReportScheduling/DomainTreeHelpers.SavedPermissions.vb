@@ -22,14 +22,14 @@ Partial Friend Module DomainTreeHelpers
             ' BackEndDatabase 0 uses this module's own database through an ADODB connection
             ' created here. Any other value uses the shared SQL database, where table names carry
             ' the prefix from GetTableResName.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConnection = CreateObject("ADODB.Connection")
                 blnOpened = OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
                 blnOpened = OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnOpened = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objSavedObjects = CreateObject("ADODB.Recordset")
                     blnObjRecOpen = OpenRecordSet(objSavedObjects, "Select * from [tblSelectedCommonPermissions] where [TaskName]=" & Quotes(strTaskName), objConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -52,13 +52,13 @@ Partial Friend Module DomainTreeHelpers
                     Loop
                     ' The recordset is closed with the helper that matches the backend that opened
                     ' it, before its connection is closed.
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objSavedObjects)
                     Else
                         CloseRecordsetEx(objSavedObjects)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)
@@ -76,14 +76,14 @@ Partial Friend Module DomainTreeHelpers
     Public Sub GetSelectedBasicPermissions(ByVal strTaskName As String, ByRef lstSelectedAllowPerm As List(Of String))
         Dim objConnection = Nothing, objSavedObjects = Nothing, blnOpened As Boolean = False, blnObjRecOpen As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConnection = CreateObject("ADODB.Connection")
                 blnOpened = OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
                 blnOpened = OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnOpened = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objSavedObjects = CreateObject("ADODB.Recordset")
                     blnObjRecOpen = OpenRecordSet(objSavedObjects, "Select * from [tblSelectedBasicPermissions] where [TaskName]=" & Quotes(strTaskName), objConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -100,13 +100,13 @@ Partial Friend Module DomainTreeHelpers
                         End If
                         objSavedObjects.Movenext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objSavedObjects)
                     Else
                         CloseRecordsetEx(objSavedObjects)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)
@@ -126,14 +126,14 @@ Partial Friend Module DomainTreeHelpers
     Public Sub GetSelectedAdvancedPermissions(ByVal strTaskName As String, ByRef DctSelectedAllowPerm As List(Of String))
         Dim objConnection = Nothing, objSavedObjects = Nothing, blnOpened As Boolean = False, blnObjRecOpen As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConnection = CreateObject("ADODB.Connection")
                 blnOpened = OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
                 blnOpened = OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnOpened = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objSavedObjects = CreateObject("ADODB.Recordset")
                     blnObjRecOpen = OpenRecordSet(objSavedObjects, "Select * from [tblSelectedAdvancedPermissions] where [TaskName]=" & Quotes(strTaskName), objConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -150,13 +150,13 @@ Partial Friend Module DomainTreeHelpers
                         End If
                         objSavedObjects.Movenext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objSavedObjects)
                     Else
                         CloseRecordsetEx(objSavedObjects)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)
@@ -174,14 +174,14 @@ Partial Friend Module DomainTreeHelpers
     Public Sub GetReportDetails(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef iInheritanceMode As Integer, ByRef UserProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByVal LocalGroup As Boolean = True, Optional ByVal GlobalGroup As Boolean = True, Optional ByRef ReportType As String = DACL, Optional ByRef IsBasic As String = Nothing)
         Dim objConnection = Nothing, objReports = Nothing, blnOpened As Boolean = False, blnObjRecOpen As Boolean = False, strIsAllUsers As String = String.Empty, strUser As String = String.Empty, strLocalGroup As String = String.Empty, strGlobalGroup As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConnection = CreateObject("ADODB.Connection")
                 blnOpened = OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
                 blnOpened = OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnOpened = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objReports = CreateObject("ADODB.Recordset")
                     blnObjRecOpen = OpenRecordSet(objReports, "Select * from [tblSearchReports] where [TaskName]=" & Quotes(ReportName), objConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -209,13 +209,13 @@ Partial Friend Module DomainTreeHelpers
                         ' IsBasic is returned as the stored text, not converted to a Boolean.
                         IsBasic = objReports("IsBasic").value.ToString
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objReports)
                     Else
                         CloseRecordsetEx(objReports)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)
@@ -235,14 +235,14 @@ Partial Friend Module DomainTreeHelpers
     Public Sub GetSavedShareFolderList(ByVal strTaskName As String, ByRef lstItems() As Object)
         Dim objConnection = Nothing, objEffectivity = Nothing, blnOpened As Boolean = False, blnObjRecOpen As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConnection = CreateObject("ADODB.Connection")
                 blnOpened = OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("Power Search"))
             Else
                 blnOpened = OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If blnOpened = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objEffectivity = CreateObject("ADODB.Recordset")
                     blnObjRecOpen = OpenRecordSet(objEffectivity, "Select * from [tblSharedFoldersList] where [TaskName]=" & Quotes(strTaskName), objConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -263,13 +263,13 @@ Partial Friend Module DomainTreeHelpers
                             objEffectivity.Movenext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objEffectivity)
                     Else
                         CloseRecordsetEx(objEffectivity)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)

@@ -19,17 +19,17 @@ Partial Module DomainTreeHelpers
         Try
             ' BackEndDatabase 0 opens the store named by DbName through a new ADODB.Connection;
             ' every other value opens the SQL database named by SingleSQLDbName.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objDBConn = CreateObject("ADODB.Connection")
                 bIsOpened = OpenConnection(objDBConn, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
                 bIsOpened = OpenDBConnectionEx(objDBConn, GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If bIsOpened Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRst = CreateObject("ADODB.Recordset")
                     bIsRecsetOpened = OpenRecordSet(objRst, "Select * from [tblRevokeAccountsList] where [TaskName] = " & Quotes(strTaskName) & "and [ServerName] = " & Quotes(strsharename), objDBConn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ' On SQL the tables of several stores share one database, so each table name
                     ' carries the store prefix, e.g. "PermissionManager" +
                     ' "tblRevokeAccountsList".
@@ -40,7 +40,7 @@ Partial Module DomainTreeHelpers
                         lstItems.Add(objRst("Account Name").Value)
                         objRst.MoveNext()
                     Loop
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objRst, True)
                     Else
                         CloseRecordsetEx(objRst)
@@ -48,7 +48,7 @@ Partial Module DomainTreeHelpers
                 End If
                 ' The connection is closed whether or not the recordset opened; the recordset is
                 ' closed only when it opened.
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objDBConn)
                 Else
                     CloseDBConnectionEx(objDBConn)
@@ -71,14 +71,14 @@ Partial Module DomainTreeHelpers
         bIsOpened = False
         Dim bIsRecsetOpened As Boolean = False
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objDBConn = CreateObject("ADODB.Connection")
                 bIsOpened = OpenConnection(objDBConn, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
                 bIsOpened = OpenDBConnectionEx(objDBConn, GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If bIsOpened Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRst = CreateObject("ADODB.Recordset")
                     bIsRecsetOpened = OpenRecordSet(objRst, "Select * from [tblRevokeSharedFoldersList] where [TaskName]=" & Quotes(strTaskName), objDBConn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -98,13 +98,13 @@ Partial Module DomainTreeHelpers
                         Loop
                     End If
 
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objRst, True)
                     Else
                         CloseRecordsetEx(objRst)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objDBConn)
                 Else
                     CloseDBConnectionEx(objDBConn)
@@ -127,14 +127,14 @@ Partial Module DomainTreeHelpers
         bIsOpened = False
         Dim bIsRecsetOpened As Boolean = False
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objDBConn = CreateObject("ADODB.Connection")
                 bIsOpened = OpenConnection(objDBConn, GObj_DataHandler.DbName("Power Search"))
             Else
                 bIsOpened = OpenDBConnectionEx(objDBConn, GObj_DataHandler.SingleSQLDbName("Power Search"))
             End If
             If bIsOpened Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRst = CreateObject("ADODB.Recordset")
                     bIsRecsetOpened = OpenRecordSet(objRst, "Select * from [tblSharedFoldersList] where [TaskName]=" & Quotes(strTaskName), objDBConn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -151,13 +151,13 @@ Partial Module DomainTreeHelpers
                             objRst.Movenext()
                         Loop
                     End If
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objRst, True)
                     Else
                         CloseRecordsetEx(objRst)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objDBConn)
                 Else
                     CloseDBConnectionEx(objDBConn)
@@ -181,19 +181,19 @@ Partial Module DomainTreeHelpers
         Dim bIsRecsetOpened As Boolean = False
         lstItems = New List(Of String)
         Try
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objDBConn = CreateObject("ADODB.Connection")
                 bIsOpened = OpenConnection(objDBConn, NTFSManagerCommon.mGlob.CurrentPath(POWER_SEARCH_DB, True))
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' The SQL database name is built per machine: "NTFSSecurityManager-" followed by
                 ' this computer's name.
                 bIsOpened = OpenDBConnectionEx(objDBConn, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If bIsOpened Then
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRst = CreateObject("ADODB.Recordset")
                     bIsRecsetOpened = OpenRecordSet(objRst, "Select * from [tblAccountsList] where [TaskName] = " & Quotes(strReportName), objDBConn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     bIsRecsetOpened = OpenRecordsetEx(objDBConn, objRst, "Select * from [PowerSearchtblAccountsList] where [TaskName] = " & Quotes(strReportName))
                 End If
                 If bIsRecsetOpened Then
@@ -201,13 +201,13 @@ Partial Module DomainTreeHelpers
                         lstItems.Add(objRst("Account Name").Value)
                         objRst.MoveNext()
                     Loop
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objRst, True)
                     Else
                         CloseRecordsetEx(objRst)
                     End If
                 End If
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objDBConn)
                 Else
                     CloseDBConnectionEx(objDBConn)

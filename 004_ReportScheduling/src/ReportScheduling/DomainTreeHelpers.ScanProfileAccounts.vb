@@ -19,13 +19,13 @@ Partial Module DomainTreeHelpers
         ' Only 0 (Access through ADODB) and 1 (OpenDBConnectionEx) are handled. Any other value
         ' leaves blnIsOpen False, and the function returns 0. On the 1 path the connection
         ' variable is still Nothing when it is passed in.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objADOConnectionObject = CreateObject("ADODB.Connection")
 
             objADORecordsetObject = CreateObject("ADODB.RecordSet")
 
             blnIsOpen = OpenConnection(objADOConnectionObject, strDatabase)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnIsOpen = OpenDBConnectionEx(objADOConnectionObject, strDatabase)
         End If
 
@@ -44,7 +44,7 @@ Partial Module DomainTreeHelpers
                     If Not objADORecordsetObject.EOF Then
                         intGetRecordCount = objADORecordsetObject("Field1").Value
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objADORecordsetObject, True)
                     Else
                         CloseRecordsetEx(objADORecordsetObject)
@@ -52,7 +52,7 @@ Partial Module DomainTreeHelpers
 
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objADOConnectionObject)
             Else
                 CloseDBConnectionEx(objADOConnectionObject)
@@ -61,14 +61,14 @@ Partial Module DomainTreeHelpers
 ExitGetRecordCount:
         GetRecordCount = intGetRecordCount
         If Not objADOConnectionObject Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objADOConnectionObject)
             Else
                 CloseDBConnectionEx(objADOConnectionObject)
             End If
         End If
         If Not objADORecordsetObject Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseRecordset(objADORecordsetObject, True)
             Else
                 CloseRecordsetEx(objADORecordsetObject)
@@ -159,7 +159,7 @@ ErrHandler:
         Dim objADORecordSet As Object = Nothing
         Dim blnIsOpen As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Zap("tblAccountsList", strDBName, "[ReportID] = " & Quotes(strReportID))
                 objADOConnection = CreateObject("ADODB.Connection")
 
@@ -173,7 +173,7 @@ ErrHandler:
             End If
 
             If blnIsOpen = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objADORecordSet = CreateObject("ADODB.Recordset")
                     blnSuccess = OpenRecordSet(objADORecordSet, "Select * from [tblAccountsList] where 1=2", objADOConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
@@ -340,7 +340,7 @@ ErrHandler:
         Dim blnSuccess As Boolean
 
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objADOConnection = CreateObject("ADODB.Connection")
                 objADORecordset = CreateObject("ADODB.Recordset")
                 blnSuccess = OpenConnection(objADOConnection, StartupHelpers.GObj_DataHandler.DbName("Filter"))
@@ -373,7 +373,7 @@ ErrHandler:
                 ' This writes DatabaseDetails.xml in the Settings folder. The type is "MDB" when
                 ' BackEndDatabase is 0 and "SQL" otherwise, and the integrated-authentication flag
                 ' is True only when CurrentAuthMode is 0.
-                CheckandCreateDatabaseSettings(Path.Combine(CurrentPath("Settings", True), SQL_SERVER_SETTINGS), IIf(ADConnectionManager.BackEndDatabase = 0, MDB_DATABASE, SQL_DATABASE), _
+                CheckandCreateDatabaseSettings(Path.Combine(CurrentPath("Settings", True), SQL_SERVER_SETTINGS), IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, MDB_DATABASE, SQL_DATABASE), _
                                  IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), _
                                   ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, _
                                   ADConnectionManager.EnumerationMode, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate)
@@ -381,12 +381,12 @@ ErrHandler:
                 WriteToLog(Err.Number, Err.Description, "mGlob", "SetEnumerationSetting")
             End Try
         Finally
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseRecordset(objADORecordset, True)
             Else
                 CloseRecordsetEx(objADORecordset)
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objADOConnection)
             Else
                 CloseDBConnectionEx(objADOConnection)

@@ -319,7 +319,7 @@ Err_Renamed:
 
             ' Backend 0 opens a separate database per table name. Any other backend uses one SQL
             ' database and prefixes the table name with the resource name from GetTableResName.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 If blnFromSchedule Then
                     ScheduleTable = StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")
                 Else
@@ -345,7 +345,7 @@ Err_Renamed:
                 strWhereClause += " And [TaskName] = " + Quotes(strTaskName)
             End If
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Connection = CreateObject("ADODB.Connection")
                 ConnectionOpened = OpenConnection(Connection, ScheduleTable)
 
@@ -370,14 +370,14 @@ Err_Renamed:
                         ProfileType = Recordset("Profile Type").Value
                     End If
 
-                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(Recordset, True)
                     Else
                         CloseRecordsetEx(Recordset)
                     End If
                 End If
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(Connection)
                 Else
                     CloseDBConnectionEx(Connection)
@@ -388,13 +388,13 @@ Err_Renamed:
 ' Nothing objects.
 Exit_Renamed:
             GetReportHostInputOption = ReturnValue
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseRecordset(Recordset, True)
             Else
                 CloseRecordsetEx(Recordset)
             End If
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(Connection)
             Else
                 CloseDBConnectionEx(Connection)

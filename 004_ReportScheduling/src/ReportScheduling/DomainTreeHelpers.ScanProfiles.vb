@@ -36,7 +36,7 @@ ByVal ProfileType As NTFSManagerCommon.ScanProfileTypeEnum _
             ' Zero selects the file database by name; any other value selects the SQL back end,
             ' where table names carry a resource prefix. strResName stays empty on the file path,
             ' giving plain [tblReportHostInputSettings].
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 If blnFromSchedule Then
                     strDBName = StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")
                 Else
@@ -63,7 +63,7 @@ ByVal ProfileType As NTFSManagerCommon.ScanProfileTypeEnum _
                 strSQLStatement = strSQLStatement & " AND [TaskName] IS NULL"
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objConn = CreateObject("ADODB.Connection")
                 blnOpenConnection = OpenConnection(objConn, strDBName)
 
@@ -101,14 +101,14 @@ ByVal ProfileType As NTFSManagerCommon.ScanProfileTypeEnum _
 
                     objRS.Update()
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         CloseRecordset(objRS, True)
                     Else
                         CloseRecordsetEx(objRS)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseConnection(objConn)
                 Else
                     CloseDBConnectionEx(objConn)
@@ -118,12 +118,12 @@ ByVal ProfileType As NTFSManagerCommon.ScanProfileTypeEnum _
 ' The normal path falls through here after closing, so both close helpers run twice on success.
 ' They also run with Nothing when the connection never opened.
 ErrorHandler:
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseRecordset(objRS, True)
             Else
                 CloseRecordsetEx(objRS)
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objConn)
             Else
                 CloseDBConnectionEx(objConn)
@@ -439,7 +439,7 @@ ReportError:
             Dim strReportHostInputSettingsTableName As String
             Dim strResName As String = String.Empty
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 If blnFromSchedule Then
                     strDBName = StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")
                 Else
@@ -470,7 +470,7 @@ ReportError:
             End If
 
             ' Zap serves the file database, ZapSQLTable the SQL back end.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 Zap(strReportHostInputSettingsTableName, strDBName, strSQLCriteria)
             Else
                 ZapSQLTable(strReportHostInputSettingsTableName, strDBName, strSQLCriteria)

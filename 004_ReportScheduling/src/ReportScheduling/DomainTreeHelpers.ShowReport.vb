@@ -50,12 +50,12 @@ Partial Module DomainTreeHelpers
                     ' ShowDialog becomes True when no status row exists for this host and report,
                     ' which sends the flow to the scan-options dialog below. IIf evaluates both
                     ' DbName and SingleSQLDbName before choosing one.
-                    ShowDialog = Not HasData(sql, IIf(ADConnectionManager.BackEndDatabase = 0, gHandler.DbName("Resources"), gHandler.SingleSQLDbName("Resources")))
+                    ShowDialog = Not HasData(sql, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, gHandler.DbName("Resources"), gHandler.SingleSQLDbName("Resources")))
                     If ShowDialog = False Then
                         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                            GetReportStatusWithTableName(sqlD, IIf(ADConnectionManager.BackEndDatabase = 0, gHandler.DbName("Resources"), gHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
+                            GetReportStatusWithTableName(sqlD, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, gHandler.DbName("Resources"), gHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
                         Else
-                            GetReportStatusWithTableName(sqlD, IIf(ADConnectionManager.BackEndDatabase = 0, gHandler.DbName("Resources"), gHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
+                            GetReportStatusWithTableName(sqlD, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, gHandler.DbName("Resources"), gHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
                         End If
                         MakeForcedRefresh(ReportGenerated, ShowDialog, ABForced)
                     End If
@@ -75,13 +75,13 @@ Partial Module DomainTreeHelpers
                         sqlD = "Select ReportStatus,ReportDate from [ResourcetblStatus] Where Src=" + Quotes("\\" + gHandler.GStr_Host) + " And ReportName = " + Quotes("Files")
                     End If
 
-                    ShowDialog = Not HasData(sql, IIf(ADConnectionManager.BackEndDatabase = 0, gHandler.DbName("Resources"), gHandler.SingleSQLDbName("Resources")))
+                    ShowDialog = Not HasData(sql, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, gHandler.DbName("Resources"), gHandler.SingleSQLDbName("Resources")))
                     If ShowDialog = False Then
 
                         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                            GetReportStatusWithTableName(sqlD, IIf(ADConnectionManager.BackEndDatabase = 0, gHandler.DbName("Resources"), gHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
+                            GetReportStatusWithTableName(sqlD, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, gHandler.DbName("Resources"), gHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
                         Else
-                            GetReportStatusWithTableName(sqlD, IIf(ADConnectionManager.BackEndDatabase = 0, gHandler.DbName("Resources"), gHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
+                            GetReportStatusWithTableName(sqlD, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, gHandler.DbName("Resources"), gHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
                         End If
                         MakeForcedRefresh(ReportGenerated, ShowDialog, ABForced)
                     End If
@@ -105,13 +105,13 @@ Partial Module DomainTreeHelpers
                             sqlD = "Select ReportStatus,ReportDate from [DomtblStatus] Where Src=" + Quotes(gHandler.GStr_Domain) + " And ReportName = " + Quotes(cFunction)
                         End If
                     End If
-                    ShowDialog = Not HasData(sql, IIf(ADConnectionManager.BackEndDatabase = 0, gHandler.DbName("Domains"), gHandler.SingleSQLDbName("Domains")))
+                    ShowDialog = Not HasData(sql, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, gHandler.DbName("Domains"), gHandler.SingleSQLDbName("Domains")))
                     If ShowDialog = False Then
 
                         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                            GetReportStatusWithTableName(sqlD, IIf(ADConnectionManager.BackEndDatabase = 0, gHandler.DbName("Domains"), gHandler.SingleSQLDbName("Domains")), ReportGenerated, ReportStatus)
+                            GetReportStatusWithTableName(sqlD, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, gHandler.DbName("Domains"), gHandler.SingleSQLDbName("Domains")), ReportGenerated, ReportStatus)
                         Else
-                            GetReportStatusWithTableName(sqlD, IIf(ADConnectionManager.BackEndDatabase = 0, gHandler.DbName("Domains"), gHandler.SingleSQLDbName("Domains")), ReportGenerated, ReportStatus)
+                            GetReportStatusWithTableName(sqlD, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, gHandler.DbName("Domains"), gHandler.SingleSQLDbName("Domains")), ReportGenerated, ReportStatus)
                         End If
                         MakeForcedRefresh(ReportGenerated, ShowDialog, ABForced)
                     End If
@@ -288,7 +288,7 @@ Partial Module DomainTreeHelpers
                         ' Single quotes in the domain name are doubled for the SQL literal, so a'b
                         ' becomes a''b.
                         Dim strServers As String = "Select * from [" & cDBPREFIX & "tblADServers] where [Domain Name]='" & Replace(cDomain, "'", "''") & "'"
-                        If HasData(strServers, IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" + My.Computer.Name)) = False Then
+                        If HasData(strServers, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" + My.Computer.Name)) = False Then
                             If (gHandler.GStr_Tab <> "Domains-Trust") Then
                                 For i = 0 To UBound(GetTables(gHandler.GStr_Tab))
                                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then

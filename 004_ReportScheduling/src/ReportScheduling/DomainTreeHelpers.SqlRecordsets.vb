@@ -62,7 +62,7 @@ ErrCode:
         OpenRecordsetEx_WithLocation = False
 
         Try
-            If BackEndDatabase = 1 Then
+            If BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 If objRsSrc Is Nothing Then
                     ' CursorLocation is set only on a newly created recordset. A recordset passed

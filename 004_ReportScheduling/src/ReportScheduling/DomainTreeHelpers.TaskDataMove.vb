@@ -23,7 +23,7 @@ Partial Friend Module DomainTreeHelpers
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         ' BackEndDatabase 0 uses the file-based DbName names; any other value uses the SQL Server
         ' names and resource names.
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
             If strMoveDataTo = "Temp" Then
                 strScheduleTable = StartupHelpers.GObj_DataHandler.DbName("Schedule")
                 strBackendTable = StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo")
@@ -69,13 +69,13 @@ Partial Friend Module DomainTreeHelpers
             blnLimitToSource = True
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             MoveExportInfoOfReportsForTask(strMoveDataTo, strScheduleTable, strBackendTable, blnMainPopulateLimitToSource, strScheduleTaskName)
         Else
             MoveExportInfoOfReportsForTaskSQL(strMoveDataTo, strScheduleTable, strBackendTable, blnMainPopulateLimitToSource, strDatabaseRes, databasename, strScheduleTaskName)
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ResetTaskSettings(strMoveDataTo, strScheduleTable, strBackendTable, blnMainPopulateLimitToSource, strScheduleTaskName, blnPermissionsOrSharesTask, blnLimitToSource)
         Else
             WriteTaskSettings(strMoveDataTo, strScheduleTable, strBackendTable, blnMainPopulateLimitToSource, strDatabaseRes, databasename, strScheduleTaskName, blnPermissionsOrSharesTask, blnLimitToSource)
@@ -84,7 +84,7 @@ Partial Friend Module DomainTreeHelpers
         ' permissions-report settings are never copied for a standard task.
         If blnMainPopulateLimitToSource = False Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 MoveCriteriaForTask(strMoveDataTo, strScheduleTable, strBackendTable, strScheduleTaskName)
             Else
                 MoveCriteriaInfoOfReportsForTaskSQL(strMoveDataTo, strScheduleTable, strBackendTable, strScheduleTaskName)
@@ -92,14 +92,14 @@ Partial Friend Module DomainTreeHelpers
 
             ' Custom data is copied only when the task reports having it.
             If blnHasCustomData = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     MoveCustomDataForTask(strMoveDataTo, strScheduleTable, strBackendTable)
                 Else
                     MoveCustomDataForTaskSQL(strMoveDataTo, strScheduleTable, strBackendTable)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CopyPermissionsReportSettings(strMoveDataTo, strScheduleTable, strBackendTable, strScheduleTaskName, ScheduledTaskInfo.HasReportRequiringUsersListSelection, ScheduledTaskInfo.HasReportRequiringSharesListSelection)
             Else
                 MoveSettingsInfoOfPermissionsReportForTaskSQL(strMoveDataTo, strScheduleTable, strBackendTable, strScheduleTaskName, ScheduledTaskInfo.HasReportRequiringUsersListSelection, ScheduledTaskInfo.HasReportRequiringSharesListSelection)
