@@ -146,7 +146,7 @@ Namespace ReportScheduling
             Dim lngReturn As Long
             ' cbSize must be set before the call.
             abd.cbSize = Len(abd)
-            lngReturn = SHAppBarMessage(5, abd)
+            lngReturn = SHAppBarMessage(mGlob.ABM_GETTASKBARPOS, abd)
             ' TaskBarHeight is written only on success; on failure or error it keeps the caller's
             ' value. Example: Top 1040 and Bottom 1080 give 40.
             If lngReturn = 1 Then

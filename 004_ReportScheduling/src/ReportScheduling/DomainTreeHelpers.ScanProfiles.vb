@@ -614,7 +614,7 @@ ReportError:
                 ' Client-side cursor (3 is adUseClient), so RecordCount gives the real row count.
                 ' A server-side forward-only cursor can report -1, which would break the ReDim
                 ' below.
-                objRS.CursorLocation = 3
+                objRS.CursorLocation = CursorLocation.adUseClient
                 If OpenRecordSet(objRS, "SELECT [Host Name] from [tblFavorites]", objConn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly) Then
                     If Not objRS.EOF Then
                         ' Zero-based array sized to the row count. For example, 5 favourites give
