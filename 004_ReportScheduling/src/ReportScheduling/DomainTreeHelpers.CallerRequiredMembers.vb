@@ -1,7 +1,7 @@
 ' Written for the build: DomainTreeHelpers members that their callers use and no piece declares,
 ' each written from its callers and the pieces beside it (the report windows' NodeClicked/SetWidth,
-' the domain profile the tree fill reads, the Access forms of the task copies in DomainTreeHelpers.38,
-' the criteria read-back the export wizards call, the loading twin of
+' the domain profile the tree fill reads, the Access forms of the task copies in
+' DomainTreeHelpers.TaskCriteriaSql, the criteria read-back the export wizards call, the loading twin of
 ' SaveAccountsListForScanProfilePowerExport, and a saved power search's level options).
 
 Namespace ReportScheduling
