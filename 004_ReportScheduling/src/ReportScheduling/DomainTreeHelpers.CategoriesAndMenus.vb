@@ -179,27 +179,27 @@ ErrHand:
         End Sub
         Public Sub SetMenuFor(ByVal AStr_Type As String, Optional ByVal x As Single = 0, Optional ByVal Y As Single = 0)
             On Error Resume Next
-            Dim lBln_NRO As Boolean
-            Dim lBln_NCO As Boolean
+            Dim lBln_HasRows As Boolean
+            Dim lBln_HasColumns As Boolean
             Dim lfrm_Parent As MainForm
             lfrm_Parent = MainForm
             If lfrm_Parent.ActiveMdiChild Is Nothing Then
-                lBln_NRO = False
-                lBln_NCO = False
+                lBln_HasRows = False
+                lBln_HasColumns = False
             ElseIf lfrm_Parent.ActiveMdiChild.Name = "frmPermissionsChangeHistory" Or lfrm_Parent.ActiveMdiChild.Name = "frmCAPHistory" Then
-                lBln_NRO = CObj(lfrm_Parent.ActiveMdiChild).dgvReportViewer.RowCount >= 1
-                lBln_NCO = CObj(lfrm_Parent.ActiveMdiChild).dgvReportViewer.ColumnCount > 0
+                lBln_HasRows = CObj(lfrm_Parent.ActiveMdiChild).dgvReportViewer.RowCount >= 1
+                lBln_HasColumns = CObj(lfrm_Parent.ActiveMdiChild).dgvReportViewer.ColumnCount > 0
             Else
-                lBln_NRO = CObj(lfrm_Parent.ActiveMdiChild).Grd1.RowCount >= 1
-                lBln_NCO = CObj(lfrm_Parent.ActiveMdiChild).Grd1.ColumnCount > 0
+                lBln_HasRows = CObj(lfrm_Parent.ActiveMdiChild).Grd1.RowCount >= 1
+                lBln_HasColumns = CObj(lfrm_Parent.ActiveMdiChild).Grd1.ColumnCount > 0
             End If
             lfrm_Parent.MnuPopupRefresh.Visible = AStr_Type <> "Main"
             ' Refresh is hidden for "Main", always enabled for "Tv", and for other types enabled
             ' only when the grid has columns.
-            lfrm_Parent.MnuPopupRefresh.Enabled = IIf(AStr_Type = "Tv", True, lBln_NCO)
+            lfrm_Parent.MnuPopupRefresh.Enabled = IIf(AStr_Type = "Tv", True, lBln_HasColumns)
             lfrm_Parent.MnuPopupSep1.Visible = AStr_Type <> "Main"
             lfrm_Parent.MnuPopupPreview.Visible = AStr_Type = "Grid"
-            lfrm_Parent.MnuPopupPreview.Enabled = lBln_NRO
+            lfrm_Parent.MnuPopupPreview.Enabled = lBln_HasRows
             lfrm_Parent.MnuPopupSep2.Visible = AStr_Type = "Grid"
             ' These report forms never offer Customize, Filter, Power Export or Refresh, but do
             ' show the forest toolbar buttons.
@@ -219,9 +219,9 @@ ErrHand:
                 lfrm_Parent.MnuPopupFilter.Enabled = False
                 lfrm_Parent.MnuPopupSep3.Visible = False
                 lfrm_Parent.MnuPopupPreview.Visible = AStr_Type = "Grid"
-                lfrm_Parent.MnuPopupPreview.Enabled = lBln_NRO
+                lfrm_Parent.MnuPopupPreview.Enabled = lBln_HasRows
                 lfrm_Parent.MnuPopupExport.Visible = AStr_Type = "Grid"
-                lfrm_Parent.MnuPopupExport.Enabled = lBln_NRO
+                lfrm_Parent.MnuPopupExport.Enabled = lBln_HasRows
                 lfrm_Parent.MnuPopupPowerExport.Visible = False
                 lfrm_Parent.MnuPopupPowerExport.Enabled = False
                 lfrm_Parent.MnuPopupRefresh.Visible = False
@@ -239,9 +239,9 @@ ErrHand:
                     lfrm_Parent.MnuPopupFilter.Enabled = False
                     lfrm_Parent.MnuPopupSep3.Visible = False
                     lfrm_Parent.MnuPopupPreview.Visible = AStr_Type = "Grid"
-                    lfrm_Parent.MnuPopupPreview.Enabled = lBln_NRO
+                    lfrm_Parent.MnuPopupPreview.Enabled = lBln_HasRows
                     lfrm_Parent.MnuPopupExport.Visible = AStr_Type = "Grid"
-                    lfrm_Parent.MnuPopupExport.Enabled = lBln_NRO
+                    lfrm_Parent.MnuPopupExport.Enabled = lBln_HasRows
                     lfrm_Parent.MnuPopupPowerExport.Visible = False
                     lfrm_Parent.MnuPopupPowerExport.Enabled = False
                     lfrm_Parent.MnuPopupRefresh.Visible = False
@@ -249,21 +249,21 @@ ErrHand:
                 End If
             Else
                 lfrm_Parent.MnuPopupCustomize.Visible = AStr_Type = "Grid"
-                lfrm_Parent.MnuPopupCustomize.Enabled = lBln_NCO
+                lfrm_Parent.MnuPopupCustomize.Enabled = lBln_HasColumns
                 ' The registry report never offers Filter.
                 If lfrm_Parent.ActiveMdiChild.Name = "frmRegistry" Then
                     lfrm_Parent.MnuPopupFilter.Visible = False
                     lfrm_Parent.MnuPopupFilter.Enabled = False
                 Else
                     lfrm_Parent.MnuPopupFilter.Visible = AStr_Type = "Grid"
-                    lfrm_Parent.MnuPopupFilter.Enabled = lBln_NCO
+                    lfrm_Parent.MnuPopupFilter.Enabled = lBln_HasColumns
                 End If
                 lfrm_Parent.MnuPopupSep3.Visible = AStr_Type = "Grid"
 
             End If
             ' Applies to every form type, giving the same Export settings as the branches above.
             lfrm_Parent.MnuPopupExport.Visible = AStr_Type = "Grid"
-            lfrm_Parent.MnuPopupExport.Enabled = lBln_NRO
+            lfrm_Parent.MnuPopupExport.Enabled = lBln_HasRows
             lfrm_Parent.MnuPopupSep4.Visible = AStr_Type = "Grid"
             lfrm_Parent = Nothing
         End Sub

@@ -18,8 +18,8 @@ Partial Module DomainTreeHelpers
 
     Public Function GetComputersInDomain(ByRef ATree As TreeView, ByRef ANodeDomain As TreeNode, ByRef ABWithSelectedPicture As Boolean, ByRef AStr_SelPict As String, Optional ByRef AStr_DomainName As String = "", Optional ByRef ABWithRoot As Boolean = True) As Boolean
         On Error GoTo L1
-        Dim Conn_Oracle, Conn As Object
-        Dim Rs_Oracle, Rs As Object
+        Dim Conn_SQL, Conn As Object
+        Dim Rs_SQL, Rs As Object
         Dim Obj_ARKInfo As Object
         Dim Str_Qry As String
         Dim Str_Domain As String
@@ -29,8 +29,8 @@ Partial Module DomainTreeHelpers
         Dim Traverse_DomainNode As TreeNode
         Dim I As Short
 
-        Conn_Oracle = Nothing
-        Rs_Oracle = Nothing
+        Conn_SQL = Nothing
+        Rs_SQL = Nothing
         Bo_ProgressDone = False
 
         ' When a root node is given, its text names the domain and AStr_DomainName is ignored.
@@ -75,10 +75,10 @@ Partial Module DomainTreeHelpers
 
                     ' The condition 1=2 returns no rows. It opens only the table's columns, and
                     ' the scan object writes into that recordset.
-                    If GetSQLRecordSet(Conn_Oracle, Rs_Oracle, "NTFSSecurityManager" & "-" & My.Computer.Name, "Select * from [" & "MainDBtblServers" & "] where 1=2") = False Then
+                    If GetSQLRecordSet(Conn_SQL, Rs_SQL, "NTFSSecurityManager" & "-" & My.Computer.Name, "Select * from [" & "MainDBtblServers" & "] where 1=2") = False Then
                         Exit Function
                     End If
-                    .rsSQLConnct = Rs_Oracle
+                    .rsSQLConnct = Rs_SQL
                 End If
 
                 ' This must finish before the cache is re-read, or an empty domain would show no
@@ -89,8 +89,8 @@ Partial Module DomainTreeHelpers
             ' The Access path opened no connection for the scan, so only the SQL Server objects
             ' need closing.
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                CloseRecordsetEx(Rs_Oracle)
-                CloseDBConnectionEx(Conn_Oracle)
+                CloseRecordsetEx(Rs_SQL)
+                CloseDBConnectionEx(Conn_SQL)
             End If
 
             Obj_ARKInfo = Nothing
@@ -234,8 +234,8 @@ Partial Module DomainTreeHelpers
 ' are always closed.
 L0:
         ' The scan objects are still open here only when the scan did not reach its own cleanup.
-        CloseRecordsetEx(Rs_Oracle)
-        CloseDBConnectionEx(Conn_Oracle)
+        CloseRecordsetEx(Rs_SQL)
+        CloseDBConnectionEx(Conn_SQL)
         ' The close helpers are chosen by backend to match the helpers that opened Rs and Conn.
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(Rs, True)

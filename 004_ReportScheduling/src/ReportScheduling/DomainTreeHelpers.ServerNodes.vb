@@ -23,17 +23,17 @@ Partial Module DomainTreeHelpers
     ''' only if an error is raised before that point.
     ''' </summary>
     Private Function LoadServerNodes(ByRef trvObj As TreeView, ByRef trvNode As TreeNode, ByRef blnSetImg As Boolean, ByRef pcStatus As String, Optional ByRef strDomainName As String = "", Optional ByRef blnLoadSubNodes As Boolean = True) As Boolean
-        Dim SF As Object = Nothing
+        Dim objARKInfo As Object = Nothing
         Dim mdbConct As Object = Nothing
         Dim mdbRst As Object = Nothing
         Dim var As String
-        Dim clcn As Object = Nothing
+        Dim sqlConct As Object = Nothing
         Dim rst As Object = Nothing
         Dim retStatus As Boolean
         Dim domain As String
         On Error GoTo Err_Handler
         Dim sSql As String = String.Empty
-        clcn = Nothing
+        sqlConct = Nothing
         rst = Nothing
         retStatus = False
         Dim booAddDc As Boolean = False
@@ -56,24 +56,24 @@ Partial Module DomainTreeHelpers
         ' Doubling single quotes keeps the domain inside the SQL literal, so ab'c becomes ab''c.
         ' The Access file path or the per-machine SQL connection name picks the store to check.
         If HasData(sSql & " where [Domain Name]='" & Replace(domain, "'", "''") & "'", IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, mGlob.CurrentPath("NTFSManagerMain.lst", True), "NTFSSecurityManager-" & My.Computer.Name)) = False Then
-            SF = CreateObject("NTFSManagerSupport.ARKInfo")
-            SF.ErrorLogFileName = mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
+            objARKInfo = CreateObject("NTFSManagerSupport.ARKInfo")
+            objARKInfo.ErrorLogFileName = mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                SF.IsMDB = True
+                objARKInfo.IsMDB = True
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                SF.IsMDB = False
+                objARKInfo.IsMDB = False
                 ' The 1=2 filter returns no rows but opens a recordset with the table's columns
                 ' for the collector to write into. It must stay open until GetComputersInDomain
                 ' finishes.
-                If GetSQLRecordSet(clcn, rst, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [MainDBtblServers] where 1=2") = False Then Return retStatus
-                SF.rsSQLConnct = rst
+                If GetSQLRecordSet(sqlConct, rst, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [MainDBtblServers] where 1=2") = False Then Return retStatus
+                objARKInfo.rsSQLConnct = rst
             End If
-            SF.GetComputersInDomain(domain, mGlob.CurrentPath("NTFSManagerMain.lst", True), 0)
+            objARKInfo.GetComputersInDomain(domain, mGlob.CurrentPath("NTFSManagerMain.lst", True), 0)
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseRecordsetEx(rst)
-                CloseDBConnectionEx(clcn)
+                CloseDBConnectionEx(sqlConct)
             End If
-            SF = Nothing
+            objARKInfo = Nothing
         End If
         ' The hosts are queried only after any collection above, so freshly collected rows are
         ' read in the same call.
@@ -207,7 +207,7 @@ CloseAllObjects:
             CloseRecordsetEx(mdbRst)
             CloseDBConnectionEx(mdbConct)
             CloseRecordsetEx(rst)
-            CloseDBConnectionEx(clcn)
+            CloseDBConnectionEx(sqlConct)
         End If
         Return retStatus
     End Function

@@ -205,11 +205,11 @@ lb_Err:
                 GetComputersInDomain_OnlyWORKSTATIONS(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
             ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
 
-                Dim lstr_On As String = String.Empty
+                Dim lstr_DomainName As String = String.Empty
                 If ABWithRoot And (Not ANodeDomain Is Nothing) Then
-                    lstr_On = ANodeDomain.Text
+                    lstr_DomainName = ANodeDomain.Text
                 Else
-                    lstr_On = AStr_DomainName
+                    lstr_DomainName = AStr_DomainName
                 End If
                 Dim lstr_DBPath As Object = String.Empty
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
@@ -218,7 +218,7 @@ lb_Err:
                 Dim lbln_LocalBinding As Boolean = False
                 ' When GetBindingOptions returns False, no credentials are asked for, and the stored
                 ' tblADServers rows for this domain are deleted before listing.
-                Dim lbln_Result As Boolean = (ADConnectionManager.GetBindingOptions(lstr_On, lbln_LocalBinding, Nothing))
+                Dim lbln_Result As Boolean = (ADConnectionManager.GetBindingOptions(lstr_DomainName, lbln_LocalBinding, Nothing))
 
                 If lbln_Result Then
                     ' Both values are cleared first so credentials from an earlier domain are not
@@ -227,7 +227,7 @@ lb_Err:
                     ADConnectionManager.ServerEnumPassword = String.Empty
 
                     Dim lbln_Cancelled As Boolean = False
-                    ADConnectionManager.GetBindingCredentials(lstr_On, ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, lbln_Cancelled)
+                    ADConnectionManager.GetBindingCredentials(lstr_DomainName, ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, lbln_Cancelled)
                     ' A cancelled credential prompt is treated as local binding.
                     ADConnectionManager.IsLocalBinding = lbln_Cancelled
 
@@ -240,9 +240,9 @@ lb_Err:
                 Else
 
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(lstr_On))
+                        Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(lstr_DomainName))
                     Else
-                        ZapSQLTable("[" & lstr_DBPath & "tblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "[Domain Name]=" & Quotes(lstr_On))
+                        ZapSQLTable("[" & lstr_DBPath & "tblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "[Domain Name]=" & Quotes(lstr_DomainName))
                     End If
                     AddNodes_OnlyWORKSTATIONS(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
                     ' ANodeDomain is read here only when a root domain node is given. The relabelling
@@ -287,15 +287,15 @@ lb_Err:
         Dim lobj_TreeNewChildNode As System.Windows.Forms.TreeNode
         Dim lobj_MainRecordSet As Object = Nothing
         Dim lint_Action As Short
-        Dim lbl_Lvl1Found As Boolean = False
+        Dim lbln_ConnOpen As Boolean = False
         Dim lbln_RecExists As Boolean = False
-        Dim lstr_ServerType As String = String.Empty
+        Dim lstr_DomainName As String = String.Empty
 
         Try
             If ABWithRoot And (Not ANodeDomain Is Nothing) Then
-                lstr_ServerType = ANodeDomain.Text
+                lstr_DomainName = ANodeDomain.Text
             Else
-                lstr_ServerType = AStr_DomainName
+                lstr_DomainName = AStr_DomainName
             End If
 
             'Open Database
@@ -303,22 +303,22 @@ lb_Err:
             If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 lobj_MainConn = CreateObject("ADODB.Connection")
                 lobj_MainRecordSet = CreateObject("ADODB.Recordset")
-                lbl_Lvl1Found = OpenConnection(lobj_MainConn, mGlob.CurrentPath("NTFSManagerMain.lst", True))
+                lbln_ConnOpen = OpenConnection(lobj_MainConn, mGlob.CurrentPath("NTFSManagerMain.lst", True))
             Else
-                lbl_Lvl1Found = OpenDBConnectionEx(lobj_MainConn, "NTFSSecurityManager-" & My.Computer.Name)
+                lbln_ConnOpen = OpenDBConnectionEx(lobj_MainConn, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             ' If the connection fails, the jump skips the recordset close and only the connection
             ' is closed.
-            If lbl_Lvl1Found = False Then
+            If lbln_ConnOpen = False Then
                 GoTo lbl_Function_Exit
             End If
 
             If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
-                lbln_RecExists = OpenRecordSet(lobj_MainRecordSet, "Select * from tblADServers where [Domain Name]='" & Replace(lstr_ServerType, "'", "''") & "' and [Server Type]='Member'", lobj_MainConn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
+                lbln_RecExists = OpenRecordSet(lobj_MainRecordSet, "Select * from tblADServers where [Domain Name]='" & Replace(lstr_DomainName, "'", "''") & "' and [Server Type]='Member'", lobj_MainConn, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
             Else
                 ' This query compares against lowercase 'member', so whether it matches 'Member'
                 ' depends on the database collation.
-                lbln_RecExists = OpenRecordsetEx(lobj_MainConn, lobj_MainRecordSet, "Select * from [" & MAIN_DB & "tblADServers] where [Domain Name]='" & Replace(lstr_ServerType, "'", "''") & "' and [Server Type]='member'")
+                lbln_RecExists = OpenRecordsetEx(lobj_MainConn, lobj_MainRecordSet, "Select * from [" & MAIN_DB & "tblADServers] where [Domain Name]='" & Replace(lstr_DomainName, "'", "''") & "' and [Server Type]='member'")
             End If
 
             ' When the recordset cannot be opened, the tree is left unchanged.
@@ -355,7 +355,7 @@ lb_Err:
 
                         While lobj_MainRecordSet.EOF = False
 
-                            lobj_TreeNewChildNode = ATree.Nodes.Add((("D" & lstr_ServerType & "\") & lobj_MainRecordSet("Host Name").Value), lobj_MainRecordSet("Host Name").Value, AStr_SelPict, AStr_SelPict)
+                            lobj_TreeNewChildNode = ATree.Nodes.Add((("D" & lstr_DomainName & "\") & lobj_MainRecordSet("Host Name").Value), lobj_MainRecordSet("Host Name").Value, AStr_SelPict, AStr_SelPict)
                             If ABWithSelectedPicture = True Then
                                 lobj_TreeNewChildNode.SelectedImageKey = "greencomputersel"
                             End If

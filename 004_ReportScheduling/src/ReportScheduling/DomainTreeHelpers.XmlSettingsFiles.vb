@@ -324,7 +324,7 @@ L1:
     Function ShowReportViewerForPermissionReports(ByVal ObjFrm As Object, ByVal ResultTable As DataTable, ByVal iReportViewerShowType As NTFSManagerCommon.ReportViewerShowTypeEnum,
                                                      Optional ByVal FieldDisplayName As String = "",
                                                      Optional ByVal strDomainName As String = "Nothing", Optional ByVal strHostName As String = "Nothing", Optional ByVal ReportGeneratedDate As String = Nothing) As Boolean
-        Dim blnerror As Boolean
+        Dim blnReportCreated As Boolean
         Dim blnIsTrialVersion As Boolean
         Dim ReportInPreviewMode As Boolean
         Dim intResult As Short
@@ -382,8 +382,8 @@ L1:
                         ReportviewerControl.AddReportHeader("Server ", strHostName)
                     End If
                 End If
-                blnerror = ReportviewerControl.CreateReportUsingDataTable(ResultTable)
-                If blnerror Then
+                blnReportCreated = ReportviewerControl.CreateReportUsingDataTable(ResultTable)
+                If blnReportCreated Then
                     If iReportViewerShowType = NTFSManagerCommon.ReportViewerShowTypeEnum.ShowReportViewWindow Then
                         If (ReportviewerControl.LoadReportViewer()) Then
                             ' intResult is a Short, so True is stored as -1. Any nonzero value
