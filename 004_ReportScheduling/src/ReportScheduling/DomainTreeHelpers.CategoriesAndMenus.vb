@@ -272,7 +272,7 @@ ErrHand:
             Dim lStr_Report As String = ""
             Dim ReportDate As String = String.Empty
             ' Requires an active MDI child; this method has no error handler.
-            If KeyCode = 116 Then 'F5
+            If KeyCode = Keys.F5 Then
                 If Not MainForm.ActiveMdiChild.ActiveControl Is Nothing Then
                     lStr_Report = MainForm.ActiveMdiChild.ActiveControl.Name
                 End If

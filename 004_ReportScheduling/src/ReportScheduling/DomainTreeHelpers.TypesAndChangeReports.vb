@@ -329,7 +329,7 @@ Partial Friend Module DomainTreeHelpers
             intMailStatus = objMailer.ShowEmailDialog(DtResultTable)
             ' Only status 2 or 0 stores the SMTP server and sender, and only when a sender address
             ' was entered.
-            If intMailStatus = 2 Or intMailStatus = 0 Then
+            If intMailStatus = Pelvera.DirectoryServices.EMailStaus.OK Or intMailStatus = Pelvera.DirectoryServices.EMailStaus.Success Then
                 If Not String.IsNullOrEmpty(objMailer.FromAddress) Then
                     Call StoreConfigSettings(objMailer.SMTPServerName, objMailer.FromAddress)
                 End If
