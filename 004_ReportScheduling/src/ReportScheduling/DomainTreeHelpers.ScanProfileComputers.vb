@@ -19,8 +19,8 @@ Partial Module DomainTreeHelpers
         LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
         Try
 
-            Dim Objtemp As Object = Nothing
-            Dim Str_Dom As String
+            Dim varProfiles As Object = Nothing
+            Dim strProfileName As String
             Processing = True
             ' Without AB_Forced, existing nodes stay; the key checks below keep a refill from adding
             ' duplicates.
@@ -36,37 +36,37 @@ Partial Module DomainTreeHelpers
                 End If
             End If
             DomainProfileName = String.Empty
-            If GetSavedProfiles(Objtemp) = True Then
-                For i = 0 To UBound(Objtemp) Step 1
-                    Dim ObjList_1Dim As Object = Nothing
-                    Dim ObjList_2Dim As Object = Nothing
+            If GetSavedProfiles(varProfiles) = True Then
+                For i = 0 To UBound(varProfiles) Step 1
+                    Dim varComputerList As Object = Nothing
+                    Dim varDomainList As Object = Nothing
                     Dim ary_domainNames As Object = Nothing
                     Dim ary_computerNames As Object = Nothing
-                    Str_Dom = String.Empty
-                    Str_Dom = Objtemp(i)
+                    strProfileName = String.Empty
+                    strProfileName = varProfiles(i)
 
-                    If GetDomainListForScanProfile(Str_Dom, ObjList_2Dim, ary_domainNames) = True Then
+                    If GetDomainListForScanProfile(strProfileName, varDomainList, ary_domainNames) = True Then
 
-                        If Not IsNothing(ObjList_2Dim) = True Then
-                            For A As Integer = 0 To UBound(ObjList_2Dim) Step 1
-                                If GetComputerListForScanProfile(Str_Dom, ObjList_2Dim(A), ObjList_1Dim, ary_computerNames) = True Then
-                                    If Not IsNothing(ObjList_1Dim) Then
-                                        For B = 0 To UBound(ObjList_1Dim) Step 1
+                        If Not IsNothing(varDomainList) = True Then
+                            For A As Integer = 0 To UBound(varDomainList) Step 1
+                                If GetComputerListForScanProfile(strProfileName, varDomainList(A), varComputerList, ary_computerNames) = True Then
+                                    If Not IsNothing(varComputerList) Then
+                                        For B = 0 To UBound(varComputerList) Step 1
                                             ' With the root, these loops still run but add nothing to
                                             ' the tree.
                                             If ABWithRoot = False Then
                                                 If ATTreeView.Nodes.ContainsKey(SCANPROFILE_ROOT) = False Then
                                                     ATTreeView.Nodes.Add(SCANPROFILE_ROOT, "Scan Profile (Computers)")
                                                 End If
-                                                If ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes.ContainsKey(Objtemp(i)) = False Then
-                                                    nodProfile = ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes.Add(Objtemp(i), Objtemp(i), AStr_SelPict, AStr_SelPict)
+                                                If ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes.ContainsKey(varProfiles(i)) = False Then
+                                                    nodProfile = ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes.Add(varProfiles(i), varProfiles(i), AStr_SelPict, AStr_SelPict)
                                                 End If
                                                 ' Computers are keyed under the profile, not the
                                                 ' domain, so a name listed in two domains of one
                                                 ' profile gets a single node.
-                                                If Not ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes(Objtemp(i)).Nodes.ContainsKey(ObjList_1Dim(B)) Then
+                                                If Not ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes(varProfiles(i)).Nodes.ContainsKey(varComputerList(B)) Then
                                                     Dim nodServer As New TreeNode
-                                                    nodServer = ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes(Objtemp(i)).Nodes.Add(ObjList_1Dim(B), ObjList_1Dim(B))
+                                                    nodServer = ATTreeView.Nodes(SCANPROFILE_ROOT).Nodes(varProfiles(i)).Nodes.Add(varComputerList(B), varComputerList(B))
                                                     With nodServer
                                                         .Tag = "scanserver"
                                                         ' This placeholder child shows an expand sign before
