@@ -1,5 +1,0 @@
-Namespace ReportScheduling
-Partial Module DomainTreeHelpers
-
-End Module
-End Namespace
