@@ -261,7 +261,7 @@ Partial Public Class BuiltinReports
                 ' BackEndDatabase 0 writes to the local PowerSearch.dat file through a recordset.
                 ' Value 1 writes to the server database by a bulk query. Any other value writes
                 ' nothing.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     blnOpen = DataAccessHelpers.OpenConnection(adoCon, CurrentPath("PowerSearch.dat"))
                     Call GetSharePathForStoring(strFolderPath, SharePath)
                     If blnOpen Then
@@ -334,7 +334,7 @@ Partial Public Class BuiltinReports
                     DataAccessHelpers.CloseConnection(adoCon)
                     blnOpen = False
 
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     Dim QueryList As New List(Of String)
                     Dim strPermissions As String = String.Empty
                     Dim strExtraPermissions As String = String.Empty

@@ -657,7 +657,7 @@ Partial Public Class BuiltinReports
 
                     ' BackEndDatabase 0 writes each row at once. With 1, query text is collected
                     ' in bulkQueries and run once after the loop. Any other value writes nothing.
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         ' When IsEmptyList reports the split list as empty, one row with a blank
                         ' permission is written, so the selected group still appears for this
                         ' item.
@@ -676,7 +676,7 @@ Partial Public Class BuiltinReports
                                 End If
                             Next
                         End If
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         If IsEmptyList(permissionsArray) Then
                             CreateFileSecBulkInsertQuery(_secondTableName, AssignedServerName, strShareName, strShareFolderName, strFolderPath, strAccountName, "", "", "", "Explicitly assigned group", bulkQueries)
                         End If
@@ -697,7 +697,7 @@ Partial Public Class BuiltinReports
             ' Queries from every selected SID go out as one batch joined with ';'. An exception
             ' earlier in the loop jumps to the Catch and skips this step, so with backend 1
             ' nothing from the call is written. With backend 0, rows already stored stay.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 Dim strBulkQuery As String = String.Empty
                 If bulkQueries.Count > 0 Then
                     strBulkQuery = String.Join(";", bulkQueries.ToArray())

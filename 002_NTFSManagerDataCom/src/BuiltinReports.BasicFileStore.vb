@@ -328,7 +328,7 @@ Partial Public Class BuiltinReports
         Try
             ' 0 selects the database file opened by path. Any other value sends the row to SQL
             ' Server.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 GetSharePathForStoring(TmpFileName, FolderFilePath)
                 ' When the current file fails the size check, SwapDatabase chooses the file to
                 ' use. DatabaseName is shared, so later rows go to that file as well.
@@ -435,7 +435,7 @@ Partial Public Class BuiltinReports
         Dim FolderFilePath As String = String.Empty
         Try
             ''Get  the database connection
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 GetSharePathForStoring(FileName, FolderFilePath)
                 If DataAccessHelpers.OpenConnection(objConnection, CurrentPath(DatabaseName)) Then
                     strSQL = "SELECT * FROM " & StrMainTable & " Where 1=2"

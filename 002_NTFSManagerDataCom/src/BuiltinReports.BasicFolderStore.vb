@@ -229,7 +229,7 @@ Partial Public Class BuiltinReports
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 'read the security nad write here
                 Call GetSharePathForStoring(strFolderPath, strFolderPathOne)
@@ -396,7 +396,7 @@ Partial Public Class BuiltinReports
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 ' The path is converted by GetSharePathForStoring before it is stored, the
                 ' same way as for the folder properties rows.

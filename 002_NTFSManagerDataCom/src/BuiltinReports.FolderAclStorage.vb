@@ -306,7 +306,7 @@ Partial Public Class BuiltinReports
         Try
             ' A BackEndDatabase value of 0 selects the local database file. Any other value
             ' sends the record to the SQL Server path with all parameters.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 GetSharePathForStoring(strFolderPath, strFolderNamePath)
                 If DataAccessHelpers.OpenConnection(ConnectionObj, CurrentPath(DatabaseName)) Then
                     ' "Where 1=2" returns no rows. It opens an empty recordset that carries
@@ -364,7 +364,7 @@ Partial Public Class BuiltinReports
         Dim strSql As String = String.Empty
         Dim strFolderNamePath As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 GetSharePathForStoring(strFolderPath, strFolderNamePath)
                 ' If the current database file fails the size check, DatabaseName is switched
                 ' before connecting. The change persists, so later calls write to the new file

@@ -47,7 +47,7 @@ Partial Public Class BuiltinReports
             ' selects the named connection "NTFSSecurityManager-" plus this machine's name.
             ' The same flag picks the matching recordset and connection close calls further
             ' down, so all three choices must stay in step.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 bOpen = AppConstants.DataAccessHelpers.OpenConnection(SQLCmdDB, CurrentPath("PowerSearch.dat"))
             Else
                 bOpen = AppConstants.DataAccessHelpers.OpenDBConnectionEx(SQLCmdDB, "NTFSSecurityManager-" + My.Computer.Name)
@@ -63,7 +63,7 @@ Partial Public Class BuiltinReports
                 SQLServer = SQLServer.Replace("[", "").Trim
                 SQLServer = SQLServer.Replace("]", "").Trim
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ' The condition 1=2 is never true, so the recordset opens with the table's
                     ' columns and no rows. That is all AddNew needs, and no existing report
                     ' data is read.
@@ -121,7 +121,7 @@ Partial Public Class BuiltinReports
             ' Runs on both paths, after the Catch has logged. The recordset (still Nothing when
             ' the connection did not open) is closed before the connection, whether or not the
             ' open succeeded, with the same BackEndDatabase choice as the open.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 AppConstants.DataAccessHelpers.CloseRecordset(SQLRsDB, True)
                 AppConstants.DataAccessHelpers.CloseConnection(SQLCmdDB)
             Else
