@@ -549,14 +549,14 @@ Partial Public Class PermissionManager
             datacheck = False
             ' BackEndDatabase 0 selects the local PermissionManager.dat file. Any other value
             ' opens the server connection named after this machine.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 blnConnected = AppConstants.DataAccessHelpers.OpenConnection(cnADO, NTFSManagerCommon.mGlob.CurrentPath("PermissionManager.dat", True))
             Else
                 blnConnected = AppConstants.DataAccessHelpers.OpenDBConnectionEx(cnADO, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If blnConnected = True Then
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ' "Where 1=2" matches no rows. It opens an empty recordset that carries the
                     ' table's columns, so AddNew can append without reading existing data.
                     strSQL = "SELECT * FROM [tblManagerCAPReports] Where 1=2"
@@ -618,14 +618,14 @@ Partial Public Class PermissionManager
             'Set the default state to not connected
             blnConnected = False
             checkdata = False
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 blnConnected = AppConstants.DataAccessHelpers.OpenConnection(cnADO, NTFSManagerCommon.mGlob.CurrentPath("PermissionManager.dat", True))
             Else
                 blnConnected = AppConstants.DataAccessHelpers.OpenDBConnectionEx(cnADO, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If blnConnected = True Then
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ' The empty-result query gives a recordset shaped like tblManagerReports that
                     ' is used only for appending.
                     strSQL = "SELECT * FROM [tblManagerReports] Where 1=2"

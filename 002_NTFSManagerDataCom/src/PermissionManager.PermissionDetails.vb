@@ -630,7 +630,7 @@ Partial Public Class PermissionManager
         Dim sCAPTableName As String
         Try
             sSqlCommand = "Delete from [tblManagerCAPReports]"
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 sCAPTableName = "PermissionManager.dat"
                 bEnable = DataAccessHelpers.OpenConnection(oConnection, CurrentPath(sCAPTableName, True))
                 ' oConnection is declared As Object, so Execute is bound at run time. A wrong
