@@ -320,7 +320,7 @@ EH:
         ' BackEndDatabase 0 selects the local Enumeration.ark file. Any other value selects
         ' the database named "NTFSSecurityManager-" followed by this computer's name, the same
         ' choice EnumerateObjects makes.
-        SetReportStatusForEnumeration("\\" & mstrServer, "", REPORT_NAME, IIf(ADConnectionManager.BackEndDatabase = 0, CurrentPath("Enumeration.ark", True), ("NTFSSecurityManager-" & My.Computer.Name)), strRet)
+        SetReportStatusForEnumeration("\\" & mstrServer, "", REPORT_NAME, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, CurrentPath("Enumeration.ark", True), ("NTFSSecurityManager-" & My.Computer.Name)), strRet)
 
 ExitHere:
         Cursor.Current = Cursors.WaitCursor
@@ -407,10 +407,10 @@ EH:
             ' Groups are collected before users, into the same table. A cancel during the
             ' group pass leaves mblnCanceled set, so the user pass stops at its first result.
             EnumerateGroups(strServerName, _
-                            IIf(ADConnectionManager.BackEndDatabase = 0, CurrentPath("Enumeration.ark", True), ("NTFSSecurityManager-" & My.Computer.Name)), strDomainName)
+                            IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, CurrentPath("Enumeration.ark", True), ("NTFSSecurityManager-" & My.Computer.Name)), strDomainName)
             'Enumerate Users
             EnumerateUsers(strServerName, _
-                           IIf(ADConnectionManager.BackEndDatabase = 0, CurrentPath("Enumeration.ark", True), ("NTFSSecurityManager-" & My.Computer.Name)), strDomainName)
+                           IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, CurrentPath("Enumeration.ark", True), ("NTFSSecurityManager-" & My.Computer.Name)), strDomainName)
 
         Catch ex As Exception
 
@@ -480,13 +480,13 @@ EH:
 
             ' Each search result opens its own connection and recordset, and both are closed
             ' before the next result.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mblnIsOpen = DataAccessHelpers.OpenConnection(cmd, strDataBaseName)
             Else
                 mblnIsOpen = DataAccessHelpers.OpenDBConnectionEx(cmd, strDataBaseName)
             End If
             If mblnIsOpen Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ' WHERE 1=2 matches no rows. The recordset is opened empty only so that
                     ' AddNew has the table's columns to append to.
                     typeSID = "SELECT * FROM [tblDCAllAccounts] " & _
@@ -605,13 +605,13 @@ EH:
         For Each sr In src.FindAll()
             If mblnCanceled Then Exit For
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mblnIsOpen = DataAccessHelpers.OpenConnection(cmd, strDataBaseName)
             Else
                 mblnIsOpen = DataAccessHelpers.OpenDBConnectionEx(cmd, strDataBaseName)
             End If
             If mblnIsOpen Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     typeSID = "SELECT * FROM [tblDCAllAccounts] " & _
                        "WHERE 1=2"
                     mblnRecSetOpen = DataAccessHelpers.OpenRecordSet(ADOrs, typeSID, cmd, AppDefinitions.CursorType.adOpenForwardOnly, AppDefinitions.RecordLockType.adLockOptimistic, AppDefinitions.CursorLocation.adUseServer)
