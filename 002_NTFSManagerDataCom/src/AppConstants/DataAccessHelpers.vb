@@ -455,7 +455,7 @@ ErrHandle:
         objConnection = Nothing
         ' A BackEndDatabase of 0 uses the Access file through Jet. Any other value goes through
         ' OpenDBConnectionEx, which only connects for SQL Server.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
             If OpenConnection(objConnection, strReportDBName) Then
                 objConnection.Execute("Insert into tblStatus ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , 128S)
@@ -473,7 +473,7 @@ CleanUp:
         If objConnection IsNot Nothing Then
             ' Cleanup picks the closer by the same setting, using CloseDBConnectionEx only for the
             ' value 1.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseDBConnectionEx(objConnection)
             Else
                 CloseConnection(objConnection)
@@ -496,7 +496,7 @@ ErrHandle:
         On Error GoTo ErrHandle
         Dim objConnection As Object
         objConnection = Nothing
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
             If OpenConnection(objConnection, strReportDBName) Then
                 objConnection.Execute("Insert into tblStatus ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , 128S)
@@ -512,7 +512,7 @@ ErrHandle:
 CleanUp:
 
         If objConnection IsNot Nothing Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseDBConnectionEx(objConnection)
             Else
                 CloseConnection(objConnection)
