@@ -200,8 +200,7 @@ ErrorHandler:
                 ' Default options (Option Number 0) are always copied with Report Name
                 ' "Domains-Summary" and no TaskName.
                 VStrCmd = VSrtSQL & ") Values(" & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & VlngOptionNumber & ", " & DatabaseModule.Quotes("Domains-Summary") & ")"
-                ' 128 is adExecuteNoRecords, since the insert returns no rows.
-                VObjConn.execute(VStrCmd, , CShort(128))
+                VObjConn.execute(VStrCmd, , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                 VrdoRecordSet_.MoveNext()
             End While
             VrdoRecordSet_.Close()
@@ -224,7 +223,7 @@ ErrorHandler:
                 Else
                     VStrCmd = VSrtSQL & ") Values(" & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & VlngOptionNumber & ", " & DatabaseModule.Quotes("Domains-Summary") & ")"
                 End If
-                If Len(VStrCmd) > 0 Then VObjConn.execute(VStrCmd, , CShort(128))
+                If Len(VStrCmd) > 0 Then VObjConn.execute(VStrCmd, , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                 VrdoRecordSet_.MoveNext()
             End While
             VrdoRecordSet_.Close()
@@ -238,7 +237,7 @@ ErrorHandler:
                 VBlnHasData = DatabaseModule.HasData("Select [TaskName] from tblScheduleMain where [TaskName] = " & DatabaseModule.Quotes(VrdoRecordSet_("TaskName").Value), GStrDataPath)
                 If VBlnHasData Then
                     VStrCmd = VSrtSQL & ", [TaskName]) Values(" & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Option Number").Value) & ", " & DatabaseModule.Quotes("Domains-Summary") & ", " & DatabaseModule.Quotes(VrdoRecordSet_("TaskName").Value) & ")"
-                    VObjConn.execute(VStrCmd, , CShort(128))
+                    VObjConn.execute(VStrCmd, , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                 End If
                 VrdoRecordSet_.MoveNext()
             End While
@@ -278,7 +277,7 @@ ErrorHandler:
                 While Not VrdoRecordSet_.EOF
 
                     VStrCmd = VSrtSQL & ") Values(" & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Host Name").Value) & ", " & DatabaseModule.Quotes("Domains-Summary") & ")"
-                    VObjConn.execute(VStrCmd, , CShort(128))
+                    VObjConn.execute(VStrCmd, , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                     VrdoRecordSet_.MoveNext()
                 End While
                 VrdoRecordSet_.Close()
@@ -297,7 +296,7 @@ ErrorHandler:
                     VBlnHasData = DatabaseModule.HasData("Select [TaskName] from tblScheduleMain where [TaskName] = " & DatabaseModule.Quotes(VrdoRecordSet_("TaskName").Value), GStrDataPath)
                     If VBlnHasData Then
                         VStrCmd = VSrtSQL & ") Values(" & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Host Name").Value) & ", " & DatabaseModule.Quotes("Domains-Summary") & ", " & DatabaseModule.Quotes(VrdoRecordSet_("TaskName").Value) & ")"
-                        VObjConn.execute(VStrCmd, , CShort(128))
+                        VObjConn.execute(VStrCmd, , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                     End If
                     VrdoRecordSet_.MoveNext()
 
