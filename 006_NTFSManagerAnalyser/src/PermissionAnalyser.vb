@@ -9,14 +9,15 @@ Imports System.Security.AccessControl
 Imports System.Windows.Forms
 
 ''' <summary>
-''' Runs one permission job per call on a single PermissionManager, takes its inputs from bx and
-''' writes the outcome to bx.IsErrorFreeStatus and bx.ErrorDescription. This object's own
-''' IsErrorFreeStatus is only ever set to True at the start of a job and never gets the result, so
-''' callers read bx, not this object.
+''' Runs one permission job per call on a single PermissionManager, takes its inputs from
+''' objSelectionInfo and writes the outcome to objSelectionInfo.IsErrorFreeStatus and
+''' objSelectionInfo.ErrorDescription. This object's own IsErrorFreeStatus is only ever set to True
+''' at the start of a job and never gets the result, so callers read objSelectionInfo, not this
+''' object.
 ''' </summary>
 Public Class PermissionAnalyser
 
-    Dim bx As New NTFSManagerCommon.PermissionManagerinfo
+    Dim objSelectionInfo As New NTFSManagerCommon.PermissionManagerinfo
     Dim minmPermissionRpt As New NTFSManagerDataCom.PermissionManager
     Private WithEvents objStatusUpdater As New ProcessStatusUpdater(False)
     Private WithEvents objProcessingDlg As New NTFSManagerDataCom.StatusDialogManager
@@ -61,11 +62,12 @@ Public Class PermissionAnalyser
 
     ''' <summary>
     ''' This replaces the PermissionManagerinfo created with the field. Set it before starting a
-    ''' job, because every job reads its inputs from bx and writes its result back there.
+    ''' job, because every job reads its inputs from objSelectionInfo and writes its result back
+    ''' there.
     ''' </summary>
     Public WriteOnly Property BRSelectionInfoObject As PermissionManagerinfo
         Set(ByVal value As PermissionManagerinfo)
-            Me.bx = value
+            Me.objSelectionInfo = value
         End Set
     End Property
 
@@ -199,14 +201,14 @@ Public Class PermissionAnalyser
             Me.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl
             Me.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
             Me.PermissionReportCurrentProcessingTaskTexbox = objProcessingDlg.GetReportTasknameTextControl
-            Me.ResetAllPermissions = bx.ResetAllPermissions
-            Me.AddwithExistAccPermissions = bx.AddwithExistAccPermissions
-            Me.ResetExistAccPermissions = bx.ResetExistAccPermissions
-            Me.RemoveChildExplicity = bx.RemoveChildExplicity
-            Me.IncludeDescendants = bx.IncludeDescendants
-            Me.AllowInheritance = bx.AllowInheritance
-            Me.CopyInheritance = bx.CopyInheritance
-            Me.RemoveInheritance = bx.RemoveInheritance
+            Me.ResetAllPermissions = objSelectionInfo.ResetAllPermissions
+            Me.AddwithExistAccPermissions = objSelectionInfo.AddwithExistAccPermissions
+            Me.ResetExistAccPermissions = objSelectionInfo.ResetExistAccPermissions
+            Me.RemoveChildExplicity = objSelectionInfo.RemoveChildExplicity
+            Me.IncludeDescendants = objSelectionInfo.IncludeDescendants
+            Me.AllowInheritance = objSelectionInfo.AllowInheritance
+            Me.CopyInheritance = objSelectionInfo.CopyInheritance
+            Me.RemoveInheritance = objSelectionInfo.RemoveInheritance
 
             ' The dialog's text controls and the window handle are handed to PermissionManager
             ' before any permission work starts.
@@ -250,14 +252,14 @@ Public Class PermissionAnalyser
             ElseIf RemoveInheritance Then
                 minmPermissionRpt.RemoveInheritance()
             End If
-            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             ' Err holds the caught exception here. A failure anywhere above skips the normal
-            ' copy-back to bx, so the status in bx is marked failed here and the dialog is closed.
+            ' copy-back to objSelectionInfo, so the status in objSelectionInfo is marked failed here and the dialog is closed.
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "GrantRules")
-            bx.IsErrorFreeStatus = False
+            objSelectionInfo.IsErrorFreeStatus = False
             If objProcessingDlg IsNot Nothing Then objProcessingDlg.CloseDialog()
         End Try
     End Sub
@@ -278,15 +280,15 @@ Public Class PermissionAnalyser
             minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
             minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
 
-            Me.ExactMatchPermissions = bx.ExactMatch
-            Me.RemoveSelectedAccount = bx.RemoveSelectedAccount
-            Me.RemoveAllAccount = bx.RemoveAllAccount
-            Me.RemoveallPermissionsEntry = bx.RemoveallPermissionsEntry
-            Me.RemoveselectedPermissionsEntry = bx.RemoveselectedPermissionsEntry
-            Me.RemoveoptionAllAccount = bx.RemoveoptionAllAccount
-            Me.RemoveoptionselectedAccount = bx.RemoveoptionselectedAccount
-            Me.ApplySubDirs = bx.ApplySubDirs
-            Me.ApplySubFiles = bx.ApplySubFiles
+            Me.ExactMatchPermissions = objSelectionInfo.ExactMatch
+            Me.RemoveSelectedAccount = objSelectionInfo.RemoveSelectedAccount
+            Me.RemoveAllAccount = objSelectionInfo.RemoveAllAccount
+            Me.RemoveallPermissionsEntry = objSelectionInfo.RemoveallPermissionsEntry
+            Me.RemoveselectedPermissionsEntry = objSelectionInfo.RemoveselectedPermissionsEntry
+            Me.RemoveoptionAllAccount = objSelectionInfo.RemoveoptionAllAccount
+            Me.RemoveoptionselectedAccount = objSelectionInfo.RemoveoptionselectedAccount
+            Me.ApplySubDirs = objSelectionInfo.ApplySubDirs
+            Me.ApplySubFiles = objSelectionInfo.ApplySubFiles
             GetpermissionRevokeDetailfor_searchselectedpath()
             'First method is Removing all accounts without permission selection
             If Me.RemoveAllAccount Then
@@ -316,12 +318,12 @@ Public Class PermissionAnalyser
                     minmPermissionRpt.RemoveAllAccountwithExactPermission(Me.ApplySubDirs, Me.ApplySubFiles)
                 End If
             End If
-            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "RevokeRules")
-            bx.IsErrorFreeStatus = False
+            objSelectionInfo.IsErrorFreeStatus = False
             If objProcessingDlg IsNot Nothing Then objProcessingDlg.CloseDialog()
         End Try
     End Sub
@@ -331,15 +333,15 @@ Public Class PermissionAnalyser
     ''' below sets the opposite pair.
     ''' </summary>
     Private Sub GetPermissionGrantDetailfor_searchselectedpath()
-        minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
-        minmPermissionRpt.SharedFolderCounter = bx.SharedFolderCounter
+        minmPermissionRpt.SelectedAccounts = objSelectionInfo.SelectedAccounts
+        minmPermissionRpt.SharedFolderCounter = objSelectionInfo.SharedFolderCounter
 
-        minmPermissionRpt.SharedFolderList = bx.SharedFolderList
-        minmPermissionRpt.SelectedAceTypes = bx.SelectedAceTypes
-        minmPermissionRpt.SelectedApplyonto = bx.SelectedApplyonto
-        minmPermissionRpt.SearchReportName = bx.SearchReportName
-        minmPermissionRpt.ApplyImmediate = bx.ApplyImmediate
-        minmPermissionRpt.ApplyPermissions = bx.ApplyPermissions
+        minmPermissionRpt.SharedFolderList = objSelectionInfo.SharedFolderList
+        minmPermissionRpt.SelectedAceTypes = objSelectionInfo.SelectedAceTypes
+        minmPermissionRpt.SelectedApplyonto = objSelectionInfo.SelectedApplyonto
+        minmPermissionRpt.SearchReportName = objSelectionInfo.SearchReportName
+        minmPermissionRpt.ApplyImmediate = objSelectionInfo.ApplyImmediate
+        minmPermissionRpt.ApplyPermissions = objSelectionInfo.ApplyPermissions
         minmPermissionRpt.IsGrantActive = True
         minmPermissionRpt.IsCopyActive = False
         minmPermissionRpt.ErrorDescription = Me.ErrorDescription
@@ -353,12 +355,12 @@ Public Class PermissionAnalyser
     Private Sub GetpermissionRevokeDetailfor_searchselectedpath()
         'getting required object from PermissionManagerinfo class.
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
-        minmPermissionRpt.SharedFolderCounter = bx.SharedFolderCounter
-        minmPermissionRpt.SharedFolderList = bx.SharedFolderList
-        minmPermissionRpt.SelectedAceTypelist = bx.SelectedAceTypeList
-        minmPermissionRpt.SearchReportName = bx.SearchReportName
-        minmPermissionRpt.ApplyPermissions = bx.ApplyPermissions
+        minmPermissionRpt.SelectedAccounts = objSelectionInfo.SelectedAccounts
+        minmPermissionRpt.SharedFolderCounter = objSelectionInfo.SharedFolderCounter
+        minmPermissionRpt.SharedFolderList = objSelectionInfo.SharedFolderList
+        minmPermissionRpt.SelectedAceTypelist = objSelectionInfo.SelectedAceTypeList
+        minmPermissionRpt.SearchReportName = objSelectionInfo.SearchReportName
+        minmPermissionRpt.ApplyPermissions = objSelectionInfo.ApplyPermissions
         minmPermissionRpt.ErrorDescription = Me.ErrorDescription
         minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
     End Sub
@@ -411,7 +413,7 @@ Public Class PermissionAnalyser
         End Select
     End Sub
     ''' <summary>
-    ''' The error state is not reset before this report, but it is copied back to bx afterwards.
+    ''' The error state is not reset before this report, but it is copied back to objSelectionInfo afterwards.
     ''' </summary>
     Public Sub GrantReport()
         Try
@@ -429,18 +431,18 @@ Public Class PermissionAnalyser
             minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
             minmPermissionRpt.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
             minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
-            minmPermissionRpt.SharedFolderList = bx.SharedFolderList
-            Me.IncludeDescendants = bx.IncludeDescendants
+            minmPermissionRpt.SharedFolderList = objSelectionInfo.SharedFolderList
+            Me.IncludeDescendants = objSelectionInfo.IncludeDescendants
             minmPermissionRpt.SearchShareSubnodeExplicitpermissions(Me.IncludeDescendants)
-            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "GrantReport")
         End Try
     End Sub
     ''' <summary>
-    ''' No error state is copied back to bx here, so bx keeps the status from whatever ran before.
+    ''' No error state is copied back to objSelectionInfo here, so objSelectionInfo keeps the status from whatever ran before.
     ''' </summary>
     Public Sub CAPReport()
         Try
@@ -458,12 +460,12 @@ Public Class PermissionAnalyser
             minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
             minmPermissionRpt.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
             minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
-            minmPermissionRpt.PolicyName = bx.PolicyName
-            Me.RevokeCAP = bx.RevokeCAP
-            Me.RevokeSpecifiedCAP = bx.RevokeSpecifiedCAP
-            Me.ApplySubDirs = bx.ApplySubDirs
-            Me.ApplySubFiles = bx.ApplySubFiles
-            minmPermissionRpt.SharedFolderList = bx.SharedFolderList
+            minmPermissionRpt.PolicyName = objSelectionInfo.PolicyName
+            Me.RevokeCAP = objSelectionInfo.RevokeCAP
+            Me.RevokeSpecifiedCAP = objSelectionInfo.RevokeSpecifiedCAP
+            Me.ApplySubDirs = objSelectionInfo.ApplySubDirs
+            Me.ApplySubFiles = objSelectionInfo.ApplySubFiles
+            minmPermissionRpt.SharedFolderList = objSelectionInfo.SharedFolderList
 
             minmPermissionRpt.SearchselectedpathCAP(Me.ApplySubDirs, Me.ApplySubFiles, Me.RevokeSpecifiedCAP)
             objProcessingDlg.CloseDialog()
@@ -491,22 +493,22 @@ Public Class PermissionAnalyser
             minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
             minmPermissionRpt.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
             minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
-            Me.RemoveSelectedAccount = bx.RemoveSelectedAccount
-            Me.RemoveAllAccount = bx.RemoveAllAccount
-            ' The two *option properties are filled from the same bx values that RevokeRules loads
+            Me.RemoveSelectedAccount = objSelectionInfo.RemoveSelectedAccount
+            Me.RemoveAllAccount = objSelectionInfo.RemoveAllAccount
+            ' The two *option properties are filled from the same objSelectionInfo values that RevokeRules loads
             ' into the Removeoption* pair.
-            Me.RemoveSelectedAccountoption = bx.RemoveoptionselectedAccount
-            Me.RemoveAllAccountoption = bx.RemoveoptionAllAccount
-            Me.ApplySubDirs = bx.ApplySubDirs
-            Me.ApplySubFiles = bx.ApplySubFiles
+            Me.RemoveSelectedAccountoption = objSelectionInfo.RemoveoptionselectedAccount
+            Me.RemoveAllAccountoption = objSelectionInfo.RemoveoptionAllAccount
+            Me.ApplySubDirs = objSelectionInfo.ApplySubDirs
+            Me.ApplySubFiles = objSelectionInfo.ApplySubFiles
             ' A search by account needs both RemoveSelectedAccount and the selected-account
             ' option. Any other combination searches the paths for all accounts.
             If Me.RemoveSelectedAccount And Me.RemoveSelectedAccountoption Then
-                minmPermissionRpt.SharedFolderList = bx.SharedFolderList
-                minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
+                minmPermissionRpt.SharedFolderList = objSelectionInfo.SharedFolderList
+                minmPermissionRpt.SelectedAccounts = objSelectionInfo.SelectedAccounts
                 minmPermissionRpt.SearchselectedAccountpathPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
             Else
-                minmPermissionRpt.SharedFolderList = bx.SharedFolderList
+                minmPermissionRpt.SharedFolderList = objSelectionInfo.SharedFolderList
                 minmPermissionRpt.SearchselectedpathPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
             End If
             objProcessingDlg.CloseDialog()
@@ -600,8 +602,8 @@ Public Class PermissionAnalyser
                     End If
                 End If
             End If
-            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
             objProcessingDlg.CloseDialog()
             minmPermissionRpt = New NTFSManagerDataCom.PermissionManager
         Catch ex As Exception
@@ -625,8 +627,8 @@ Public Class PermissionAnalyser
 
             GetaccountRemovePermissionDetails()
             minmPermissionRpt.RemoveSelectedModifierAccountstoRemove()
-            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "RemoveAccountforModifier")
@@ -649,15 +651,15 @@ Public Class PermissionAnalyser
 
             GetaccountAddPermissionDetails()
             minmPermissionRpt.AddSelectedModifierAccounts()
-            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "AddAccountintoSharespermissionlist")
         End Try
     End Sub
     ''' <summary>
-    ''' This method has no Try block. An exception leaves the method before the copy-back to bx and
+    ''' This method has no Try block. An exception leaves the method before the copy-back to objSelectionInfo and
     ''' before CloseDialog.
     ''' </summary>
     Public Sub ReplaceAccountinSharesPermissionlist()
@@ -675,14 +677,14 @@ Public Class PermissionAnalyser
         minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
         'Get the permission for replacing account in all shares
         GetreplaceAccountinSharesPermissionlist_Detail()
-        Me.ApplySubDirs = bx.ApplySubDirs
-        Me.ApplySubFiles = bx.ApplySubFiles
-        Me.ApplyLeafNodes = bx.ApplyLeafNodes
+        Me.ApplySubDirs = objSelectionInfo.ApplySubDirs
+        Me.ApplySubFiles = objSelectionInfo.ApplySubFiles
+        Me.ApplyLeafNodes = objSelectionInfo.ApplyLeafNodes
         ' The account SID is passed as an argument here, not set as a property during the setup
         ' call above.
-        minmPermissionRpt.ReplaceSelectedModifierAccounts(bx.SelectedAccountsid, Me.ApplySubDirs, Me.ApplySubFiles, Me.ApplyLeafNodes)
-        bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-        bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+        minmPermissionRpt.ReplaceSelectedModifierAccounts(objSelectionInfo.SelectedAccountsid, Me.ApplySubDirs, Me.ApplySubFiles, Me.ApplyLeafNodes)
+        objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+        objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
         'Close the Status display window
         objProcessingDlg.CloseDialog()
     End Sub
@@ -704,9 +706,9 @@ Public Class PermissionAnalyser
             minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
 
             GetuserInheritanceoptions()
-            inheritanceoption = bx.inheritanceoptions
+            inheritanceoption = objSelectionInfo.inheritanceoptions
             ' Only 0, 1 and 3 trigger an action. Any other value, 2 included, makes no change, but
-            ' the status is still copied back to bx.
+            ' the status is still copied back to objSelectionInfo.
             If inheritanceoption = 0 Then
                 minmPermissionRpt.CopyinheritanceforModifier()
                 'Copy parent inheritance settings to sub nodes
@@ -717,8 +719,8 @@ Public Class PermissionAnalyser
                 minmPermissionRpt.AllowinheritanceforModifier()
                 'Enable Inheritance
             End If
-            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "ApplyselectedInheritanceoptions")
@@ -726,13 +728,13 @@ Public Class PermissionAnalyser
     End Sub
     Private Sub GetuserInheritanceoptions()
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        ' The error state here comes from bx, not from this object, and the method above does not
-        ' reset it first. Whatever bx held after the previous job is what PermissionManager starts
+        ' The error state here comes from objSelectionInfo, not from this object, and the method above does not
+        ' reset it first. Whatever objSelectionInfo held after the previous job is what PermissionManager starts
         ' with.
-        minmPermissionRpt.IsErrorFreeStatus = bx.IsErrorFreeStatus
-        minmPermissionRpt.ErrorDescription = bx.ErrorDescription
-        minmPermissionRpt.SharedFolder = bx.SharedFolder
-        minmPermissionRpt.selectedinheritanceoption = bx.inheritanceoptions
+        minmPermissionRpt.IsErrorFreeStatus = objSelectionInfo.IsErrorFreeStatus
+        minmPermissionRpt.ErrorDescription = objSelectionInfo.ErrorDescription
+        minmPermissionRpt.SharedFolder = objSelectionInfo.SharedFolder
+        minmPermissionRpt.selectedinheritanceoption = objSelectionInfo.inheritanceoptions
     End Sub
     ''' <summary>
     ''' Accounts are picked by lstSelectedIndex and SelectedAccountIndex. SelectedAccounts is not
@@ -740,19 +742,19 @@ Public Class PermissionAnalyser
     ''' </summary>
     Private Sub GetaccountRemovePermissionDetails()
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        minmPermissionRpt.SharedFolder = bx.SharedFolder
-        minmPermissionRpt.lstSelectedIndex = bx.lstSelectedIndex
-        minmPermissionRpt.SelectedAccountIndex = bx.SelectedAccountIndex
-        minmPermissionRpt.IslocalDrive = bx.IslocalDrive
+        minmPermissionRpt.SharedFolder = objSelectionInfo.SharedFolder
+        minmPermissionRpt.lstSelectedIndex = objSelectionInfo.lstSelectedIndex
+        minmPermissionRpt.SelectedAccountIndex = objSelectionInfo.SelectedAccountIndex
+        minmPermissionRpt.IslocalDrive = objSelectionInfo.IslocalDrive
         'Error Handling component
         minmPermissionRpt.ErrorDescription = Me.ErrorDescription
         minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
     End Sub
     Private Sub GetaccountAddPermissionDetails()
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        minmPermissionRpt.SharedFolder = bx.SharedFolder
-        minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
-        minmPermissionRpt.IslocalDrive = bx.IslocalDrive
+        minmPermissionRpt.SharedFolder = objSelectionInfo.SharedFolder
+        minmPermissionRpt.SelectedAccounts = objSelectionInfo.SelectedAccounts
+        minmPermissionRpt.IslocalDrive = objSelectionInfo.IslocalDrive
         'Error Handling component 
         minmPermissionRpt.ErrorDescription = Me.ErrorDescription
         minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
@@ -764,19 +766,19 @@ Public Class PermissionAnalyser
     Private Sub GetreplaceAccountinSharesPermissionlist_Detail()
         'getting required object from PermissionManagerinfo class.
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        minmPermissionRpt.lstSelectedIndex = bx.lstSelectedIndex
-        minmPermissionRpt.SelectedAccountIndex = bx.SelectedAccountIndex
-        minmPermissionRpt.SharedFolder = bx.SharedFolder
-        minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
+        minmPermissionRpt.lstSelectedIndex = objSelectionInfo.lstSelectedIndex
+        minmPermissionRpt.SelectedAccountIndex = objSelectionInfo.SelectedAccountIndex
+        minmPermissionRpt.SharedFolder = objSelectionInfo.SharedFolder
+        minmPermissionRpt.SelectedAccounts = objSelectionInfo.SelectedAccounts
 
-        minmPermissionRpt.IslocalDrive = bx.IslocalDrive
-        minmPermissionRpt.SearchStartString = bx.SearchStartString
-        minmPermissionRpt.SearchEndString = bx.SearchEndString
-        minmPermissionRpt.Subfolderlevel = bx.Subfolderlevel
-        minmPermissionRpt.IncludeLevels = bx.IncludeLevels
-        minmPermissionRpt.ApplyonNlevel = bx.ApplyonNlevel
-        minmPermissionRpt.ApplyUptoNlevel = bx.ApplyUptoNlevel
-        minmPermissionRpt.ApplyafterNlevel = bx.ApplyafterNlevel
+        minmPermissionRpt.IslocalDrive = objSelectionInfo.IslocalDrive
+        minmPermissionRpt.SearchStartString = objSelectionInfo.SearchStartString
+        minmPermissionRpt.SearchEndString = objSelectionInfo.SearchEndString
+        minmPermissionRpt.Subfolderlevel = objSelectionInfo.Subfolderlevel
+        minmPermissionRpt.IncludeLevels = objSelectionInfo.IncludeLevels
+        minmPermissionRpt.ApplyonNlevel = objSelectionInfo.ApplyonNlevel
+        minmPermissionRpt.ApplyUptoNlevel = objSelectionInfo.ApplyUptoNlevel
+        minmPermissionRpt.ApplyafterNlevel = objSelectionInfo.ApplyafterNlevel
         'Error Handling component 
         minmPermissionRpt.ErrorDescription = Me.ErrorDescription
         minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
@@ -784,24 +786,24 @@ Public Class PermissionAnalyser
     Private Sub Getpermissiongrantdetailsforupdation()
         'getting required object from PermissionManagerinfo class.
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        Me.Allowpermissions = bx.Allowpermissions
-        Me.Denypermissions = bx.Denypermissions
-        Me.Basicpermission = bx.Basicpermission
-        ' The bx names SpecialAllowper and SpecialDenyper map onto SpecialBasicAllowper and
+        Me.Allowpermissions = objSelectionInfo.Allowpermissions
+        Me.Denypermissions = objSelectionInfo.Denypermissions
+        Me.Basicpermission = objSelectionInfo.Basicpermission
+        ' The objSelectionInfo names SpecialAllowper and SpecialDenyper map onto SpecialBasicAllowper and
         ' SpecialBasicDenyper here.
-        Me.SpecialBasicAllowper = bx.SpecialAllowper
-        Me.SpecialBasicDenyper = bx.SpecialDenyper
-        minmPermissionRpt.Allowpermissions = bx.Allowpermissions
-        minmPermissionRpt.Denypermissions = bx.Denypermissions
-        minmPermissionRpt.Inheritenceflag = bx.Inheritenceflag
-        minmPermissionRpt.Propagationflag = bx.Propagationflag
-        minmPermissionRpt.SelectedAccountname = bx.SelectedAccountname
-        minmPermissionRpt.SelectedAccountSid = bx.SelectedAccountsid
-        minmPermissionRpt.SharedFolder = bx.SharedFolder
-        minmPermissionRpt.ApplyImmediate = bx.ApplyImmediate
-        minmPermissionRpt.lstSelectedIndex = bx.lstSelectedIndex
-        minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
-        minmPermissionRpt.IslocalDrive = bx.IslocalDrive
+        Me.SpecialBasicAllowper = objSelectionInfo.SpecialAllowper
+        Me.SpecialBasicDenyper = objSelectionInfo.SpecialDenyper
+        minmPermissionRpt.Allowpermissions = objSelectionInfo.Allowpermissions
+        minmPermissionRpt.Denypermissions = objSelectionInfo.Denypermissions
+        minmPermissionRpt.Inheritenceflag = objSelectionInfo.Inheritenceflag
+        minmPermissionRpt.Propagationflag = objSelectionInfo.Propagationflag
+        minmPermissionRpt.SelectedAccountname = objSelectionInfo.SelectedAccountname
+        minmPermissionRpt.SelectedAccountSid = objSelectionInfo.SelectedAccountsid
+        minmPermissionRpt.SharedFolder = objSelectionInfo.SharedFolder
+        minmPermissionRpt.ApplyImmediate = objSelectionInfo.ApplyImmediate
+        minmPermissionRpt.lstSelectedIndex = objSelectionInfo.lstSelectedIndex
+        minmPermissionRpt.SelectedAccounts = objSelectionInfo.SelectedAccounts
+        minmPermissionRpt.IslocalDrive = objSelectionInfo.IslocalDrive
         'Error Handling component
         minmPermissionRpt.ErrorDescription = Me.ErrorDescription
         minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
@@ -824,11 +826,11 @@ Public Class PermissionAnalyser
             minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
             ' The apply path passes both the policy name and PolicySid. The revoke path passes
             ' only the name.
-            minmPermissionRpt.PolicyName = bx.PolicyName
-            minmPermissionRpt.PolicySid = bx.PolicySid
-            minmPermissionRpt.SharedFolderList = bx.SharedFolderList
-            Me.ApplySubDirs = bx.ApplySubDirs
-            Me.ApplySubFiles = bx.ApplySubFiles
+            minmPermissionRpt.PolicyName = objSelectionInfo.PolicyName
+            minmPermissionRpt.PolicySid = objSelectionInfo.PolicySid
+            minmPermissionRpt.SharedFolderList = objSelectionInfo.SharedFolderList
+            Me.ApplySubDirs = objSelectionInfo.ApplySubDirs
+            Me.ApplySubFiles = objSelectionInfo.ApplySubFiles
             ' The share itself is always done first. Sub-folders and then files are done only when
             ' their flag is set, each independently.
             minmPermissionRpt.ApplyCAPtoshare()
@@ -838,8 +840,8 @@ Public Class PermissionAnalyser
             If Me.ApplySubFiles Then
                 minmPermissionRpt.ApplyingCAPtoSubFiles()
             End If
-            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "ApplyCAP")
@@ -847,7 +849,7 @@ Public Class PermissionAnalyser
     End Sub
     ''' <summary>
     ''' This method has no Try block, unlike most jobs. An exception leaves the method, CloseDialog
-    ''' is not reached, and bx is not updated.
+    ''' is not reached, and objSelectionInfo is not updated.
     ''' </summary>
     Public Sub RevokeCAPRules()
         Me.IsErrorFreeStatus = True
@@ -864,12 +866,12 @@ Public Class PermissionAnalyser
         minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
         minmPermissionRpt.ErrorDescription = Me.ErrorDescription
         minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
-        minmPermissionRpt.PolicyName = bx.PolicyName
-        minmPermissionRpt.SharedFolderList = bx.SharedFolderList
-        Me.ApplySubDirs = bx.ApplySubDirs
-        Me.ApplySubFiles = bx.ApplySubFiles
-        Me.RevokeCAP = bx.RevokeCAP
-        Me.RevokeSpecifiedCAP = bx.RevokeSpecifiedCAP
+        minmPermissionRpt.PolicyName = objSelectionInfo.PolicyName
+        minmPermissionRpt.SharedFolderList = objSelectionInfo.SharedFolderList
+        Me.ApplySubDirs = objSelectionInfo.ApplySubDirs
+        Me.ApplySubFiles = objSelectionInfo.ApplySubFiles
+        Me.RevokeCAP = objSelectionInfo.RevokeCAP
+        Me.RevokeSpecifiedCAP = objSelectionInfo.RevokeSpecifiedCAP
         ' At share level both flags can run, all policies first and then the named one. Below
         ' share level the named policy takes precedence, so only one revoke runs per level.
         If Me.RevokeCAP Then
@@ -877,7 +879,7 @@ Public Class PermissionAnalyser
         End If
         If Me.RevokeSpecifiedCAP Then
             ' The policy name is read back from minmPermissionRpt, where it was set from
-            ' bx.PolicyName a few lines up.
+            ' objSelectionInfo.PolicyName a few lines up.
             minmPermissionRpt.RevokeSpecifiedCAPfromshare(minmPermissionRpt.PolicyName)
         End If
         If Me.ApplySubDirs Then
@@ -894,8 +896,8 @@ Public Class PermissionAnalyser
                 minmPermissionRpt.RevokingCAPfromSubFiles()
             End If
         End If
-        bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-        bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+        objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+        objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
         objProcessingDlg.CloseDialog()
     End Sub
     Property IncludeDescendants As Boolean
@@ -916,16 +918,16 @@ Public Class PermissionAnalyser
             minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
             minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
 
-            Me.CheckeditemCount = bx.Count
-            Me.SourceFolderName = bx.SourceFolderName
-            Me.ResetAllPermissions = bx.ResetAllPermissions
-            Me.AddwithExistAccPermissions = bx.AddwithExistAccPermissions
-            Me.ResetExistAccPermissions = bx.ResetExistAccPermissions
-            Me.RemoveChildExplicity = bx.RemoveChildExplicity
-            Me.IncludeDescendants = bx.IncludeDescendants
-            Me.AllowInheritance = bx.AllowInheritance
-            Me.CopyInheritance = bx.CopyInheritance
-            Me.RemoveInheritance = bx.RemoveInheritance
+            Me.CheckeditemCount = objSelectionInfo.Count
+            Me.SourceFolderName = objSelectionInfo.SourceFolderName
+            Me.ResetAllPermissions = objSelectionInfo.ResetAllPermissions
+            Me.AddwithExistAccPermissions = objSelectionInfo.AddwithExistAccPermissions
+            Me.ResetExistAccPermissions = objSelectionInfo.ResetExistAccPermissions
+            Me.RemoveChildExplicity = objSelectionInfo.RemoveChildExplicity
+            Me.IncludeDescendants = objSelectionInfo.IncludeDescendants
+            Me.AllowInheritance = objSelectionInfo.AllowInheritance
+            Me.CopyInheritance = objSelectionInfo.CopyInheritance
+            Me.RemoveInheritance = objSelectionInfo.RemoveInheritance
             GetPermissionCopyDetailsfor_searchselectedpath()
 
             ' This follows the same order and precedence as GrantRules. The copy variants of the
@@ -954,8 +956,8 @@ Public Class PermissionAnalyser
             ElseIf RemoveInheritance Then
                 minmPermissionRpt.RemoveInheritance()
             End If
-            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "CopyRules")
@@ -969,18 +971,18 @@ Public Class PermissionAnalyser
     Private Sub GetPermissionCopyDetailsfor_searchselectedpath()
         'getting required object from PermissionManagerinfo class.
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        minmPermissionRpt.SourceFolder = bx.SourceFolderName
-        minmPermissionRpt.CheckedCount = bx.Count
-        minmPermissionRpt.CopyPermission = bx.CopyPermission
-        minmPermissionRpt.FlagsList = bx.Flaglist
-        minmPermissionRpt.SID = bx.SID
-        minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
-        minmPermissionRpt.SharedFolderCounter = bx.SharedFolderCounter
-        minmPermissionRpt.SharedFolderList = bx.SharedFolderList
-        minmPermissionRpt.SelectedACE = bx.SelectedACE
-        minmPermissionRpt.ApplyOnTo = bx.ApplyOnTo
-        minmPermissionRpt.SearchReportName = bx.SearchReportName
-        minmPermissionRpt.Rights = bx.Rights
+        minmPermissionRpt.SourceFolder = objSelectionInfo.SourceFolderName
+        minmPermissionRpt.CheckedCount = objSelectionInfo.Count
+        minmPermissionRpt.CopyPermission = objSelectionInfo.CopyPermission
+        minmPermissionRpt.FlagsList = objSelectionInfo.Flaglist
+        minmPermissionRpt.SID = objSelectionInfo.SID
+        minmPermissionRpt.SelectedAccounts = objSelectionInfo.SelectedAccounts
+        minmPermissionRpt.SharedFolderCounter = objSelectionInfo.SharedFolderCounter
+        minmPermissionRpt.SharedFolderList = objSelectionInfo.SharedFolderList
+        minmPermissionRpt.SelectedACE = objSelectionInfo.SelectedACE
+        minmPermissionRpt.ApplyOnTo = objSelectionInfo.ApplyOnTo
+        minmPermissionRpt.SearchReportName = objSelectionInfo.SearchReportName
+        minmPermissionRpt.Rights = objSelectionInfo.Rights
         minmPermissionRpt.IsGrantActive = False
         minmPermissionRpt.IsCopyActive = True
         minmPermissionRpt.ErrorDescription = Me.ErrorDescription
