@@ -18,7 +18,7 @@ Imports System.Windows.Forms
 Public Class PermissionAnalyser
 
     Dim objSelectionInfo As New NTFSManagerCommon.PermissionManagerinfo
-    Dim minmPermissionRpt As New NTFSManagerDataCom.PermissionManager
+    Dim objPermissionManager As New NTFSManagerDataCom.PermissionManager
     Private WithEvents objStatusUpdater As New ProcessStatusUpdater(False)
     Private WithEvents objProcessingDlg As New NTFSManagerDataCom.StatusDialogManager
 
@@ -212,10 +212,10 @@ Public Class PermissionAnalyser
 
             ' The dialog's text controls and the window handle are handed to PermissionManager
             ' before any permission work starts.
-            minmPermissionRpt.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
-            minmPermissionRpt.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
+            objPermissionManager.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
 
             ' This copies the error list and status from this object into PermissionManager. It
             ' must follow the reset at the top of this method, or the previous job's errors are
@@ -224,36 +224,36 @@ Public Class PermissionAnalyser
             'here we are doing eight process
             'First process is reset all permission and applying permission on selected folder path
             If ResetAllPermissions Then
-                minmPermissionRpt.RemoveAllExplicitPermission()
-                minmPermissionRpt.ApplyPermissiontoshare()
+                objPermissionManager.RemoveAllExplicitPermission()
+                objPermissionManager.ApplyPermissiontoshare()
                 'Second Process is apply permissions to selected folder path
             ElseIf AddwithExistAccPermissions Then
-                minmPermissionRpt.ApplyPermissiontoshare()
+                objPermissionManager.ApplyPermissiontoshare()
                 'Third Process is Reset existing permission and applying permission to all folder path
             ElseIf ResetExistAccPermissions Then
-                minmPermissionRpt.ResetExistpermission()
+                objPermissionManager.ResetExistpermission()
             End If
             'Fourth Process is Remove explicit permission from all sub node
             If RemoveChildExplicity Then
-                minmPermissionRpt.RemoveExplicitPermissionfromSubNode()
+                objPermissionManager.RemoveExplicitPermissionfromSubNode()
             End If
             'Fifth Process is apply permission all sub nodes explicity
             If IncludeDescendants Then
                 ' The descendants get the same three mode flags that chose the top-level step.
-                minmPermissionRpt.ApplyPermissionOnDescendants(AddwithExistAccPermissions, ResetExistAccPermissions, ResetAllPermissions)
+                objPermissionManager.ApplyPermissionOnDescendants(AddwithExistAccPermissions, ResetExistAccPermissions, ResetAllPermissions)
             End If
             'Sixth Process is enabling Inheritance on folder or sub nodes
             If AllowInheritance Then
-                minmPermissionRpt.AllowInheritance()
+                objPermissionManager.AllowInheritance()
                 'Seveth Process is Copy parent inheritance settings to sub nodes
             ElseIf CopyInheritance Then
-                minmPermissionRpt.CopyInheritance()
+                objPermissionManager.CopyInheritance()
                 'Eith Process is remove inheritance for all selected path
             ElseIf RemoveInheritance Then
-                minmPermissionRpt.RemoveInheritance()
+                objPermissionManager.RemoveInheritance()
             End If
-            objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             ' Err holds the caught exception here. A failure anywhere above skips the normal
@@ -275,10 +275,10 @@ Public Class PermissionAnalyser
             objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportTasknameTextControl.Refresh()
-            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
-            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            objPermissionManager.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
 
             Me.ExactMatchPermissions = objSelectionInfo.ExactMatch
             Me.RemoveSelectedAccount = objSelectionInfo.RemoveSelectedAccount
@@ -292,34 +292,34 @@ Public Class PermissionAnalyser
             GetpermissionRevokeDetailfor_searchselectedpath()
             'First method is Removing all accounts without permission selection
             If Me.RemoveAllAccount Then
-                minmPermissionRpt.RemoveallAccountswithoutPermissionSelection(Me.ApplySubDirs, Me.ApplySubFiles)
+                objPermissionManager.RemoveallAccountswithoutPermissionSelection(Me.ApplySubDirs, Me.ApplySubFiles)
             ElseIf Not Me.ExactMatchPermissions Then
                 If Me.RemoveoptionAllAccount And Me.RemoveallPermissionsEntry Then
                     'First method is Removing all accounts without permission selection
-                    minmPermissionRpt.RemoveallAccountswithoutPermissionSelection(Me.ApplySubDirs, Me.ApplySubFiles)
+                    objPermissionManager.RemoveallAccountswithoutPermissionSelection(Me.ApplySubDirs, Me.ApplySubFiles)
                 ElseIf Me.RemoveoptionAllAccount And Me.RemoveselectedPermissionsEntry Then
                     'second method is Remove all account with selected permissions
-                    minmPermissionRpt.RemoveAllaccountwithselectedPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
+                    objPermissionManager.RemoveAllaccountwithselectedPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
                 ElseIf Me.RemoveoptionselectedAccount And Me.RemoveallPermissionsEntry Then
                     'third method is Remove selected account without permission selection
-                    minmPermissionRpt.RemoveselectedAccountwithoutpermissionSelection(Me.ApplySubDirs, Me.ApplySubFiles)
+                    objPermissionManager.RemoveselectedAccountwithoutpermissionSelection(Me.ApplySubDirs, Me.ApplySubFiles)
                 ElseIf Me.RemoveSelectedAccount And Me.RemoveselectedPermissionsEntry Then
                     'fourth method is Remove selected account with option selected permissions
-                    minmPermissionRpt.RemoveSelectedAccountandPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
+                    objPermissionManager.RemoveSelectedAccountandPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
                 End If
             Else
                 ' With exact match, only RemoveoptionselectedAccount is tested. The
                 ' permission-entry options are not read on this path.
                 If Me.RemoveoptionselectedAccount Then
                     'fifth method is Remove selected account with option selected exact permission
-                    minmPermissionRpt.RemoveSelectedAccountwithExactPermission(Me.ApplySubDirs, Me.ApplySubFiles)
+                    objPermissionManager.RemoveSelectedAccountwithExactPermission(Me.ApplySubDirs, Me.ApplySubFiles)
                     'sixth method is Remove all account with option selected exact permission
                 Else
-                    minmPermissionRpt.RemoveAllAccountwithExactPermission(Me.ApplySubDirs, Me.ApplySubFiles)
+                    objPermissionManager.RemoveAllAccountwithExactPermission(Me.ApplySubDirs, Me.ApplySubFiles)
                 End If
             End If
-            objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "RevokeRules")
@@ -333,19 +333,19 @@ Public Class PermissionAnalyser
     ''' below sets the opposite pair.
     ''' </summary>
     Private Sub GetPermissionGrantDetailfor_searchselectedpath()
-        minmPermissionRpt.SelectedAccounts = objSelectionInfo.SelectedAccounts
-        minmPermissionRpt.SharedFolderCounter = objSelectionInfo.SharedFolderCounter
+        objPermissionManager.SelectedAccounts = objSelectionInfo.SelectedAccounts
+        objPermissionManager.SharedFolderCounter = objSelectionInfo.SharedFolderCounter
 
-        minmPermissionRpt.SharedFolderList = objSelectionInfo.SharedFolderList
-        minmPermissionRpt.SelectedAceTypes = objSelectionInfo.SelectedAceTypes
-        minmPermissionRpt.SelectedApplyonto = objSelectionInfo.SelectedApplyonto
-        minmPermissionRpt.SearchReportName = objSelectionInfo.SearchReportName
-        minmPermissionRpt.ApplyImmediate = objSelectionInfo.ApplyImmediate
-        minmPermissionRpt.ApplyPermissions = objSelectionInfo.ApplyPermissions
-        minmPermissionRpt.IsGrantActive = True
-        minmPermissionRpt.IsCopyActive = False
-        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
-        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+        objPermissionManager.SharedFolderList = objSelectionInfo.SharedFolderList
+        objPermissionManager.SelectedAceTypes = objSelectionInfo.SelectedAceTypes
+        objPermissionManager.SelectedApplyonto = objSelectionInfo.SelectedApplyonto
+        objPermissionManager.SearchReportName = objSelectionInfo.SearchReportName
+        objPermissionManager.ApplyImmediate = objSelectionInfo.ApplyImmediate
+        objPermissionManager.ApplyPermissions = objSelectionInfo.ApplyPermissions
+        objPermissionManager.IsGrantActive = True
+        objPermissionManager.IsCopyActive = False
+        objPermissionManager.ErrorDescription = Me.ErrorDescription
+        objPermissionManager.IsErrorFreeStatus = Me.IsErrorFreeStatus
     End Sub
 
     ''' <summary>
@@ -355,14 +355,14 @@ Public Class PermissionAnalyser
     Private Sub GetpermissionRevokeDetailfor_searchselectedpath()
         'getting required object from PermissionManagerinfo class.
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        minmPermissionRpt.SelectedAccounts = objSelectionInfo.SelectedAccounts
-        minmPermissionRpt.SharedFolderCounter = objSelectionInfo.SharedFolderCounter
-        minmPermissionRpt.SharedFolderList = objSelectionInfo.SharedFolderList
-        minmPermissionRpt.SelectedAceTypelist = objSelectionInfo.SelectedAceTypeList
-        minmPermissionRpt.SearchReportName = objSelectionInfo.SearchReportName
-        minmPermissionRpt.ApplyPermissions = objSelectionInfo.ApplyPermissions
-        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
-        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+        objPermissionManager.SelectedAccounts = objSelectionInfo.SelectedAccounts
+        objPermissionManager.SharedFolderCounter = objSelectionInfo.SharedFolderCounter
+        objPermissionManager.SharedFolderList = objSelectionInfo.SharedFolderList
+        objPermissionManager.SelectedAceTypelist = objSelectionInfo.SelectedAceTypeList
+        objPermissionManager.SearchReportName = objSelectionInfo.SearchReportName
+        objPermissionManager.ApplyPermissions = objSelectionInfo.ApplyPermissions
+        objPermissionManager.ErrorDescription = Me.ErrorDescription
+        objPermissionManager.IsErrorFreeStatus = Me.IsErrorFreeStatus
     End Sub
 
     ''' <summary>
@@ -427,15 +427,15 @@ Public Class PermissionAnalyser
             Me.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
             Me.PermissionReportCurrentProcessingTaskTexbox = objProcessingDlg.GetReportTasknameTextControl
 
-            minmPermissionRpt.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
-            minmPermissionRpt.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
-            minmPermissionRpt.SharedFolderList = objSelectionInfo.SharedFolderList
+            objPermissionManager.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
+            objPermissionManager.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.SharedFolderList = objSelectionInfo.SharedFolderList
             Me.IncludeDescendants = objSelectionInfo.IncludeDescendants
-            minmPermissionRpt.SearchShareSubnodeExplicitpermissions(Me.IncludeDescendants)
-            objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objPermissionManager.SearchShareSubnodeExplicitpermissions(Me.IncludeDescendants)
+            objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "GrantReport")
@@ -456,18 +456,18 @@ Public Class PermissionAnalyser
             Me.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
             Me.PermissionReportCurrentProcessingTaskTexbox = objProcessingDlg.GetReportTasknameTextControl
 
-            minmPermissionRpt.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
-            minmPermissionRpt.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
-            minmPermissionRpt.PolicyName = objSelectionInfo.PolicyName
+            objPermissionManager.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
+            objPermissionManager.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.PolicyName = objSelectionInfo.PolicyName
             Me.RevokeCAP = objSelectionInfo.RevokeCAP
             Me.RevokeSpecifiedCAP = objSelectionInfo.RevokeSpecifiedCAP
             Me.ApplySubDirs = objSelectionInfo.ApplySubDirs
             Me.ApplySubFiles = objSelectionInfo.ApplySubFiles
-            minmPermissionRpt.SharedFolderList = objSelectionInfo.SharedFolderList
+            objPermissionManager.SharedFolderList = objSelectionInfo.SharedFolderList
 
-            minmPermissionRpt.SearchselectedpathCAP(Me.ApplySubDirs, Me.ApplySubFiles, Me.RevokeSpecifiedCAP)
+            objPermissionManager.SearchselectedpathCAP(Me.ApplySubDirs, Me.ApplySubFiles, Me.RevokeSpecifiedCAP)
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "RevokeCAPReport")
@@ -489,10 +489,10 @@ Public Class PermissionAnalyser
             Me.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
             Me.PermissionReportCurrentProcessingTaskTexbox = objProcessingDlg.GetReportTasknameTextControl
 
-            minmPermissionRpt.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
-            minmPermissionRpt.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
+            objPermissionManager.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
             Me.RemoveSelectedAccount = objSelectionInfo.RemoveSelectedAccount
             Me.RemoveAllAccount = objSelectionInfo.RemoveAllAccount
             ' The two *option properties are filled from the same objSelectionInfo values that RevokeRules loads
@@ -504,12 +504,12 @@ Public Class PermissionAnalyser
             ' A search by account needs both RemoveSelectedAccount and the selected-account
             ' option. Any other combination searches the paths for all accounts.
             If Me.RemoveSelectedAccount And Me.RemoveSelectedAccountoption Then
-                minmPermissionRpt.SharedFolderList = objSelectionInfo.SharedFolderList
-                minmPermissionRpt.SelectedAccounts = objSelectionInfo.SelectedAccounts
-                minmPermissionRpt.SearchselectedAccountpathPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
+                objPermissionManager.SharedFolderList = objSelectionInfo.SharedFolderList
+                objPermissionManager.SelectedAccounts = objSelectionInfo.SelectedAccounts
+                objPermissionManager.SearchselectedAccountpathPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
             Else
-                minmPermissionRpt.SharedFolderList = objSelectionInfo.SharedFolderList
-                minmPermissionRpt.SearchselectedpathPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
+                objPermissionManager.SharedFolderList = objSelectionInfo.SharedFolderList
+                objPermissionManager.SearchselectedpathPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
             End If
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
@@ -526,10 +526,10 @@ Public Class PermissionAnalyser
             objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportTasknameTextControl.Refresh()
-            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
-            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            objPermissionManager.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
 
             ' This fills Allowpermissions, Denypermissions, Basicpermission and the special flags
             ' on this object. The tests below read them, so this call must come first.
@@ -542,18 +542,18 @@ Public Class PermissionAnalyser
                     Denypermissions = 0 Then
                     ' Both masks are 0, so the account's advanced entry is removed. When this
                     ' branch is not taken, the ElseIf below is always true.
-                    minmPermissionRpt.RemoveAdvancedEmptyRightsAccount()
+                    objPermissionManager.RemoveAdvancedEmptyRightsAccount()
                 ElseIf Allowpermissions <> 0 Or _
                     Denypermissions <> 0 Then
                     ' Allow and deny are handled separately. A change with both masks non-zero
                     ' runs both updates, allow first.
                     If Allowpermissions <> 0 Then
                         'GrantRules advanced allow permissions to existing account
-                        minmPermissionRpt.UpdateAdvancedAllowpermissiononAccount()
+                        objPermissionManager.UpdateAdvancedAllowpermissiononAccount()
                     End If
                     If Denypermissions <> 0 Then
                         'GrantRules advanced deny permissions to existing account
-                        minmPermissionRpt.UpdateAdvancedDenypermissiononAccount()
+                        objPermissionManager.UpdateAdvancedDenypermissiononAccount()
                     End If
                 End If
             Else
@@ -565,8 +565,8 @@ Public Class PermissionAnalyser
                     ' This runs only when both masks are 0 and both special flags are False. Under
                     ' Option Strict Off, False compares equal to 0. For example, Allow 0, Deny 0
                     ' and both flags False removes both the allow entry and the deny entry.
-                    minmPermissionRpt.RemoveBasicEmptyAllowRightsAccount()
-                    minmPermissionRpt.RemoveBasicEmptyDenyRightsAccount()
+                    objPermissionManager.RemoveBasicEmptyAllowRightsAccount()
+                    objPermissionManager.RemoveBasicEmptyDenyRightsAccount()
                 Else
                     ' With Allowpermissions 0, the allow entry is removed even when
                     ' SpecialBasicAllowper is True.
@@ -575,37 +575,37 @@ Public Class PermissionAnalyser
                         ' special rights afterwards.
                         If SpecialBasicAllowper = True Then
                             'GrantRules special basic allow permission 
-                            minmPermissionRpt.UpdateBasicAllowpermissiononAccount()
-                            minmPermissionRpt.PersistSpecialAllowpermissions()
+                            objPermissionManager.UpdateBasicAllowpermissiononAccount()
+                            objPermissionManager.PersistSpecialAllowpermissions()
                         Else
                             'GrantRules basic allow permission 
-                            minmPermissionRpt.UpdateBasicAllowpermissiononAccount()
+                            objPermissionManager.UpdateBasicAllowpermissiononAccount()
                         End If
                     Else
                         'Remove empty permissio from container
-                        minmPermissionRpt.RemoveBasicEmptyAllowRightsAccount()
+                        objPermissionManager.RemoveBasicEmptyAllowRightsAccount()
                     End If
                     ' The deny side differs from the allow side. With Denypermissions 0 and
                     ' SpecialBasicDenyper True, nothing is updated or removed for deny.
                     If Denypermissions <> 0 Then
                         If SpecialBasicDenyper = True Then
                             'GrantRules special basic deny permission 
-                            minmPermissionRpt.UpdateBasicDenypermissiononAccount()
-                            minmPermissionRpt.PersistSpecialDenypermissions()
+                            objPermissionManager.UpdateBasicDenypermissiononAccount()
+                            objPermissionManager.PersistSpecialDenypermissions()
                         Else
                             'GrantRules basic deny permission 
-                            minmPermissionRpt.UpdateBasicDenypermissiononAccount()
+                            objPermissionManager.UpdateBasicDenypermissiononAccount()
                         End If
                     ElseIf SpecialBasicDenyper = False Then
                         'Remove empty permissio from container
-                        minmPermissionRpt.RemoveBasicEmptyDenyRightsAccount()
+                        objPermissionManager.RemoveBasicEmptyDenyRightsAccount()
                     End If
                 End If
             End If
-            objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
-            minmPermissionRpt = New NTFSManagerDataCom.PermissionManager
+            objPermissionManager = New NTFSManagerDataCom.PermissionManager
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "Updatepermissions")
         End Try
@@ -620,15 +620,15 @@ Public Class PermissionAnalyser
             objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportTasknameTextControl.Refresh()
-            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
-            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            objPermissionManager.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
 
             GetaccountRemovePermissionDetails()
-            minmPermissionRpt.RemoveSelectedModifierAccountstoRemove()
-            objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objPermissionManager.RemoveSelectedModifierAccountstoRemove()
+            objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "RemoveAccountforModifier")
@@ -644,15 +644,15 @@ Public Class PermissionAnalyser
             objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportTasknameTextControl.Refresh()
-            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
-            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            objPermissionManager.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
 
             GetaccountAddPermissionDetails()
-            minmPermissionRpt.AddSelectedModifierAccounts()
-            objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objPermissionManager.AddSelectedModifierAccounts()
+            objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "AddAccountintoSharespermissionlist")
@@ -671,10 +671,10 @@ Public Class PermissionAnalyser
         objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
         objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
         objProcessingDlg.GetReportTasknameTextControl.Refresh()
-        minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
-        minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
-        minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
-        minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+        objPermissionManager.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+        objPermissionManager.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+        objPermissionManager.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+        objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
         'Get the permission for replacing account in all shares
         GetreplaceAccountinSharesPermissionlist_Detail()
         Me.ApplySubDirs = objSelectionInfo.ApplySubDirs
@@ -682,9 +682,9 @@ Public Class PermissionAnalyser
         Me.ApplyLeafNodes = objSelectionInfo.ApplyLeafNodes
         ' The account SID is passed as an argument here, not set as a property during the setup
         ' call above.
-        minmPermissionRpt.ReplaceSelectedModifierAccounts(objSelectionInfo.SelectedAccountsid, Me.ApplySubDirs, Me.ApplySubFiles, Me.ApplyLeafNodes)
-        objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-        objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
+        objPermissionManager.ReplaceSelectedModifierAccounts(objSelectionInfo.SelectedAccountsid, Me.ApplySubDirs, Me.ApplySubFiles, Me.ApplyLeafNodes)
+        objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+        objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
         'Close the Status display window
         objProcessingDlg.CloseDialog()
     End Sub
@@ -700,27 +700,27 @@ Public Class PermissionAnalyser
             objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportTasknameTextControl.Refresh()
-            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
-            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            objPermissionManager.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
 
             GetuserInheritanceoptions()
             inheritanceoption = objSelectionInfo.inheritanceoptions
             ' Only 0, 1 and 3 trigger an action. Any other value, 2 included, makes no change, but
             ' the status is still copied back to objSelectionInfo.
             If inheritanceoption = 0 Then
-                minmPermissionRpt.CopyinheritanceforModifier()
+                objPermissionManager.CopyinheritanceforModifier()
                 'Copy parent inheritance settings to sub nodes
             ElseIf inheritanceoption = 1 Then
-                minmPermissionRpt.RemoveinheritanceforModifier()
+                objPermissionManager.RemoveinheritanceforModifier()
                 'Remove inheritance
             ElseIf inheritanceoption = 3 Then
-                minmPermissionRpt.AllowinheritanceforModifier()
+                objPermissionManager.AllowinheritanceforModifier()
                 'Enable Inheritance
             End If
-            objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "ApplyselectedInheritanceoptions")
@@ -731,10 +731,10 @@ Public Class PermissionAnalyser
         ' The error state here comes from objSelectionInfo, not from this object, and the method above does not
         ' reset it first. Whatever objSelectionInfo held after the previous job is what PermissionManager starts
         ' with.
-        minmPermissionRpt.IsErrorFreeStatus = objSelectionInfo.IsErrorFreeStatus
-        minmPermissionRpt.ErrorDescription = objSelectionInfo.ErrorDescription
-        minmPermissionRpt.SharedFolder = objSelectionInfo.SharedFolder
-        minmPermissionRpt.selectedinheritanceoption = objSelectionInfo.inheritanceoptions
+        objPermissionManager.IsErrorFreeStatus = objSelectionInfo.IsErrorFreeStatus
+        objPermissionManager.ErrorDescription = objSelectionInfo.ErrorDescription
+        objPermissionManager.SharedFolder = objSelectionInfo.SharedFolder
+        objPermissionManager.selectedinheritanceoption = objSelectionInfo.inheritanceoptions
     End Sub
     ''' <summary>
     ''' Accounts are picked by lstSelectedIndex and SelectedAccountIndex. SelectedAccounts is not
@@ -742,22 +742,22 @@ Public Class PermissionAnalyser
     ''' </summary>
     Private Sub GetaccountRemovePermissionDetails()
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        minmPermissionRpt.SharedFolder = objSelectionInfo.SharedFolder
-        minmPermissionRpt.lstSelectedIndex = objSelectionInfo.lstSelectedIndex
-        minmPermissionRpt.SelectedAccountIndex = objSelectionInfo.SelectedAccountIndex
-        minmPermissionRpt.IslocalDrive = objSelectionInfo.IslocalDrive
+        objPermissionManager.SharedFolder = objSelectionInfo.SharedFolder
+        objPermissionManager.lstSelectedIndex = objSelectionInfo.lstSelectedIndex
+        objPermissionManager.SelectedAccountIndex = objSelectionInfo.SelectedAccountIndex
+        objPermissionManager.IslocalDrive = objSelectionInfo.IslocalDrive
         'Error Handling component
-        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
-        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+        objPermissionManager.ErrorDescription = Me.ErrorDescription
+        objPermissionManager.IsErrorFreeStatus = Me.IsErrorFreeStatus
     End Sub
     Private Sub GetaccountAddPermissionDetails()
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        minmPermissionRpt.SharedFolder = objSelectionInfo.SharedFolder
-        minmPermissionRpt.SelectedAccounts = objSelectionInfo.SelectedAccounts
-        minmPermissionRpt.IslocalDrive = objSelectionInfo.IslocalDrive
+        objPermissionManager.SharedFolder = objSelectionInfo.SharedFolder
+        objPermissionManager.SelectedAccounts = objSelectionInfo.SelectedAccounts
+        objPermissionManager.IslocalDrive = objSelectionInfo.IslocalDrive
         'Error Handling component 
-        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
-        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+        objPermissionManager.ErrorDescription = Me.ErrorDescription
+        objPermissionManager.IsErrorFreeStatus = Me.IsErrorFreeStatus
     End Sub
     ''' <summary>
     ''' Besides the account and folder, this passes the search strings and the sub-folder level
@@ -766,22 +766,22 @@ Public Class PermissionAnalyser
     Private Sub GetreplaceAccountinSharesPermissionlist_Detail()
         'getting required object from PermissionManagerinfo class.
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        minmPermissionRpt.lstSelectedIndex = objSelectionInfo.lstSelectedIndex
-        minmPermissionRpt.SelectedAccountIndex = objSelectionInfo.SelectedAccountIndex
-        minmPermissionRpt.SharedFolder = objSelectionInfo.SharedFolder
-        minmPermissionRpt.SelectedAccounts = objSelectionInfo.SelectedAccounts
+        objPermissionManager.lstSelectedIndex = objSelectionInfo.lstSelectedIndex
+        objPermissionManager.SelectedAccountIndex = objSelectionInfo.SelectedAccountIndex
+        objPermissionManager.SharedFolder = objSelectionInfo.SharedFolder
+        objPermissionManager.SelectedAccounts = objSelectionInfo.SelectedAccounts
 
-        minmPermissionRpt.IslocalDrive = objSelectionInfo.IslocalDrive
-        minmPermissionRpt.SearchStartString = objSelectionInfo.SearchStartString
-        minmPermissionRpt.SearchEndString = objSelectionInfo.SearchEndString
-        minmPermissionRpt.Subfolderlevel = objSelectionInfo.Subfolderlevel
-        minmPermissionRpt.IncludeLevels = objSelectionInfo.IncludeLevels
-        minmPermissionRpt.ApplyonNlevel = objSelectionInfo.ApplyonNlevel
-        minmPermissionRpt.ApplyUptoNlevel = objSelectionInfo.ApplyUptoNlevel
-        minmPermissionRpt.ApplyafterNlevel = objSelectionInfo.ApplyafterNlevel
+        objPermissionManager.IslocalDrive = objSelectionInfo.IslocalDrive
+        objPermissionManager.SearchStartString = objSelectionInfo.SearchStartString
+        objPermissionManager.SearchEndString = objSelectionInfo.SearchEndString
+        objPermissionManager.Subfolderlevel = objSelectionInfo.Subfolderlevel
+        objPermissionManager.IncludeLevels = objSelectionInfo.IncludeLevels
+        objPermissionManager.ApplyonNlevel = objSelectionInfo.ApplyonNlevel
+        objPermissionManager.ApplyUptoNlevel = objSelectionInfo.ApplyUptoNlevel
+        objPermissionManager.ApplyafterNlevel = objSelectionInfo.ApplyafterNlevel
         'Error Handling component 
-        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
-        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+        objPermissionManager.ErrorDescription = Me.ErrorDescription
+        objPermissionManager.IsErrorFreeStatus = Me.IsErrorFreeStatus
     End Sub
     Private Sub Getpermissiongrantdetailsforupdation()
         'getting required object from PermissionManagerinfo class.
@@ -793,20 +793,20 @@ Public Class PermissionAnalyser
         ' SpecialBasicDenyper here.
         Me.SpecialBasicAllowper = objSelectionInfo.SpecialAllowper
         Me.SpecialBasicDenyper = objSelectionInfo.SpecialDenyper
-        minmPermissionRpt.Allowpermissions = objSelectionInfo.Allowpermissions
-        minmPermissionRpt.Denypermissions = objSelectionInfo.Denypermissions
-        minmPermissionRpt.Inheritenceflag = objSelectionInfo.Inheritenceflag
-        minmPermissionRpt.Propagationflag = objSelectionInfo.Propagationflag
-        minmPermissionRpt.SelectedAccountname = objSelectionInfo.SelectedAccountname
-        minmPermissionRpt.SelectedAccountSid = objSelectionInfo.SelectedAccountsid
-        minmPermissionRpt.SharedFolder = objSelectionInfo.SharedFolder
-        minmPermissionRpt.ApplyImmediate = objSelectionInfo.ApplyImmediate
-        minmPermissionRpt.lstSelectedIndex = objSelectionInfo.lstSelectedIndex
-        minmPermissionRpt.SelectedAccounts = objSelectionInfo.SelectedAccounts
-        minmPermissionRpt.IslocalDrive = objSelectionInfo.IslocalDrive
+        objPermissionManager.Allowpermissions = objSelectionInfo.Allowpermissions
+        objPermissionManager.Denypermissions = objSelectionInfo.Denypermissions
+        objPermissionManager.Inheritenceflag = objSelectionInfo.Inheritenceflag
+        objPermissionManager.Propagationflag = objSelectionInfo.Propagationflag
+        objPermissionManager.SelectedAccountname = objSelectionInfo.SelectedAccountname
+        objPermissionManager.SelectedAccountSid = objSelectionInfo.SelectedAccountsid
+        objPermissionManager.SharedFolder = objSelectionInfo.SharedFolder
+        objPermissionManager.ApplyImmediate = objSelectionInfo.ApplyImmediate
+        objPermissionManager.lstSelectedIndex = objSelectionInfo.lstSelectedIndex
+        objPermissionManager.SelectedAccounts = objSelectionInfo.SelectedAccounts
+        objPermissionManager.IslocalDrive = objSelectionInfo.IslocalDrive
         'Error Handling component
-        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
-        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+        objPermissionManager.ErrorDescription = Me.ErrorDescription
+        objPermissionManager.IsErrorFreeStatus = Me.IsErrorFreeStatus
     End Sub
     Public Sub ApplyCAP()
         Try
@@ -818,30 +818,30 @@ Public Class PermissionAnalyser
             objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportTasknameTextControl.Refresh()
-            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
-            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
-            minmPermissionRpt.ErrorDescription = Me.ErrorDescription
-            minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+            objPermissionManager.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            objPermissionManager.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.ErrorDescription = Me.ErrorDescription
+            objPermissionManager.IsErrorFreeStatus = Me.IsErrorFreeStatus
             ' The apply path passes both the policy name and PolicySid. The revoke path passes
             ' only the name.
-            minmPermissionRpt.PolicyName = objSelectionInfo.PolicyName
-            minmPermissionRpt.PolicySid = objSelectionInfo.PolicySid
-            minmPermissionRpt.SharedFolderList = objSelectionInfo.SharedFolderList
+            objPermissionManager.PolicyName = objSelectionInfo.PolicyName
+            objPermissionManager.PolicySid = objSelectionInfo.PolicySid
+            objPermissionManager.SharedFolderList = objSelectionInfo.SharedFolderList
             Me.ApplySubDirs = objSelectionInfo.ApplySubDirs
             Me.ApplySubFiles = objSelectionInfo.ApplySubFiles
             ' The share itself is always done first. Sub-folders and then files are done only when
             ' their flag is set, each independently.
-            minmPermissionRpt.ApplyCAPtoshare()
+            objPermissionManager.ApplyCAPtoshare()
             If Me.ApplySubDirs Then
-                minmPermissionRpt.ApplyingCAPtoSubNode()
+                objPermissionManager.ApplyingCAPtoSubNode()
             End If
             If Me.ApplySubFiles Then
-                minmPermissionRpt.ApplyingCAPtoSubFiles()
+                objPermissionManager.ApplyingCAPtoSubFiles()
             End If
-            objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "ApplyCAP")
@@ -860,14 +860,14 @@ Public Class PermissionAnalyser
         objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
         objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
         objProcessingDlg.GetReportTasknameTextControl.Refresh()
-        minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
-        minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
-        minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
-        minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
-        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
-        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
-        minmPermissionRpt.PolicyName = objSelectionInfo.PolicyName
-        minmPermissionRpt.SharedFolderList = objSelectionInfo.SharedFolderList
+        objPermissionManager.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+        objPermissionManager.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+        objPermissionManager.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+        objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+        objPermissionManager.ErrorDescription = Me.ErrorDescription
+        objPermissionManager.IsErrorFreeStatus = Me.IsErrorFreeStatus
+        objPermissionManager.PolicyName = objSelectionInfo.PolicyName
+        objPermissionManager.SharedFolderList = objSelectionInfo.SharedFolderList
         Me.ApplySubDirs = objSelectionInfo.ApplySubDirs
         Me.ApplySubFiles = objSelectionInfo.ApplySubFiles
         Me.RevokeCAP = objSelectionInfo.RevokeCAP
@@ -875,29 +875,29 @@ Public Class PermissionAnalyser
         ' At share level both flags can run, all policies first and then the named one. Below
         ' share level the named policy takes precedence, so only one revoke runs per level.
         If Me.RevokeCAP Then
-            minmPermissionRpt.RevokeCAPfromshare()
+            objPermissionManager.RevokeCAPfromshare()
         End If
         If Me.RevokeSpecifiedCAP Then
-            ' The policy name is read back from minmPermissionRpt, where it was set from
+            ' The policy name is read back from objPermissionManager, where it was set from
             ' objSelectionInfo.PolicyName a few lines up.
-            minmPermissionRpt.RevokeSpecifiedCAPfromshare(minmPermissionRpt.PolicyName)
+            objPermissionManager.RevokeSpecifiedCAPfromshare(objPermissionManager.PolicyName)
         End If
         If Me.ApplySubDirs Then
             If Me.RevokeSpecifiedCAP Then
-                minmPermissionRpt.RevokingSpecifiedCAPfromSubNode(minmPermissionRpt.PolicyName)
+                objPermissionManager.RevokingSpecifiedCAPfromSubNode(objPermissionManager.PolicyName)
             ElseIf Me.RevokeCAP Then
-                minmPermissionRpt.RevokingCAPfromSubNode()
+                objPermissionManager.RevokingCAPfromSubNode()
             End If
         End If
         If Me.ApplySubFiles Then
             If Me.RevokeSpecifiedCAP Then
-                minmPermissionRpt.RevokingSpecifiedCAPfromSubFiles(minmPermissionRpt.PolicyName)
+                objPermissionManager.RevokingSpecifiedCAPfromSubFiles(objPermissionManager.PolicyName)
             ElseIf Me.RevokeCAP Then
-                minmPermissionRpt.RevokingCAPfromSubFiles()
+                objPermissionManager.RevokingCAPfromSubFiles()
             End If
         End If
-        objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-        objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
+        objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+        objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
         objProcessingDlg.CloseDialog()
     End Sub
     Property IncludeDescendants As Boolean
@@ -913,10 +913,10 @@ Public Class PermissionAnalyser
             objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportTasknameTextControl.Refresh()
 
-            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
-            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            objPermissionManager.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
 
             Me.CheckeditemCount = objSelectionInfo.Count
             Me.SourceFolderName = objSelectionInfo.SourceFolderName
@@ -933,31 +933,31 @@ Public Class PermissionAnalyser
             ' This follows the same order and precedence as GrantRules. The copy variants of the
             ' top-level calls are used.
             If ResetAllPermissions Then
-                minmPermissionRpt.RemoveAllExplicitPermission()
-                minmPermissionRpt.AddPermissiontoshare()
+                objPermissionManager.RemoveAllExplicitPermission()
+                objPermissionManager.AddPermissiontoshare()
             ElseIf AddwithExistAccPermissions Then
-                minmPermissionRpt.AddPermissiontoshare()
+                objPermissionManager.AddPermissiontoshare()
             ElseIf ResetExistAccPermissions Then
-                minmPermissionRpt.ResetExistpermissionforCopy()
+                objPermissionManager.ResetExistpermissionforCopy()
             End If
 
             If RemoveChildExplicity Then
-                minmPermissionRpt.RemoveExplicitPermissionfromSubNode()
+                objPermissionManager.RemoveExplicitPermissionfromSubNode()
             End If
 
             If IncludeDescendants Then
-                minmPermissionRpt.ApplyPermissionOnDescendants(AddwithExistAccPermissions, ResetExistAccPermissions, ResetAllPermissions)
+                objPermissionManager.ApplyPermissionOnDescendants(AddwithExistAccPermissions, ResetExistAccPermissions, ResetAllPermissions)
             End If
 
             If AllowInheritance Then
-                minmPermissionRpt.AllowInheritance()
+                objPermissionManager.AllowInheritance()
             ElseIf CopyInheritance Then
-                minmPermissionRpt.CopyInheritance()
+                objPermissionManager.CopyInheritance()
             ElseIf RemoveInheritance Then
-                minmPermissionRpt.RemoveInheritance()
+                objPermissionManager.RemoveInheritance()
             End If
-            objSelectionInfo.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            objSelectionInfo.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "CopyRules")
@@ -971,22 +971,22 @@ Public Class PermissionAnalyser
     Private Sub GetPermissionCopyDetailsfor_searchselectedpath()
         'getting required object from PermissionManagerinfo class.
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        minmPermissionRpt.SourceFolder = objSelectionInfo.SourceFolderName
-        minmPermissionRpt.CheckedCount = objSelectionInfo.Count
-        minmPermissionRpt.CopyPermission = objSelectionInfo.CopyPermission
-        minmPermissionRpt.FlagsList = objSelectionInfo.Flaglist
-        minmPermissionRpt.SID = objSelectionInfo.SID
-        minmPermissionRpt.SelectedAccounts = objSelectionInfo.SelectedAccounts
-        minmPermissionRpt.SharedFolderCounter = objSelectionInfo.SharedFolderCounter
-        minmPermissionRpt.SharedFolderList = objSelectionInfo.SharedFolderList
-        minmPermissionRpt.SelectedACE = objSelectionInfo.SelectedACE
-        minmPermissionRpt.ApplyOnTo = objSelectionInfo.ApplyOnTo
-        minmPermissionRpt.SearchReportName = objSelectionInfo.SearchReportName
-        minmPermissionRpt.Rights = objSelectionInfo.Rights
-        minmPermissionRpt.IsGrantActive = False
-        minmPermissionRpt.IsCopyActive = True
-        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
-        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+        objPermissionManager.SourceFolder = objSelectionInfo.SourceFolderName
+        objPermissionManager.CheckedCount = objSelectionInfo.Count
+        objPermissionManager.CopyPermission = objSelectionInfo.CopyPermission
+        objPermissionManager.FlagsList = objSelectionInfo.Flaglist
+        objPermissionManager.SID = objSelectionInfo.SID
+        objPermissionManager.SelectedAccounts = objSelectionInfo.SelectedAccounts
+        objPermissionManager.SharedFolderCounter = objSelectionInfo.SharedFolderCounter
+        objPermissionManager.SharedFolderList = objSelectionInfo.SharedFolderList
+        objPermissionManager.SelectedACE = objSelectionInfo.SelectedACE
+        objPermissionManager.ApplyOnTo = objSelectionInfo.ApplyOnTo
+        objPermissionManager.SearchReportName = objSelectionInfo.SearchReportName
+        objPermissionManager.Rights = objSelectionInfo.Rights
+        objPermissionManager.IsGrantActive = False
+        objPermissionManager.IsCopyActive = True
+        objPermissionManager.ErrorDescription = Me.ErrorDescription
+        objPermissionManager.IsErrorFreeStatus = Me.IsErrorFreeStatus
     End Sub
     ''' <summary>
     ''' Runs a job under a modal status dialog. The new StatusDialogManager gets this object and the
