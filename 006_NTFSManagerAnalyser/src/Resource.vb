@@ -121,12 +121,9 @@ Public Class Resource
     ''' </summary>
     Private ReadOnly Property ALStr_Order() As String
         Get
-            Dim ALStr_Replcae As String
             'used when forming the Query
             With mObj_DataHandler
-                ALStr_Replcae = Replace(.GStr_Tab, "Resources-", "")
-
-                Select Case ALStr_Replcae
+                Select Case Replace(.GStr_Tab, "Resources-", "")
                     Case "Folders"
                         ' Grouping on every selected column folds identical permission rows into
                         ' one. If Fields changes for this tab, this list must change with it or
@@ -148,13 +145,9 @@ Public Class Resource
 
     Private ReadOnly Property ALStr_OrderBy() As String
         Get
-            Dim ALStr_Replcae As String
-
             'used when forming the Query
             With mObj_DataHandler
-                ALStr_Replcae = Replace(.GStr_Tab, "Resources-", "")
-
-                Select Case ALStr_Replcae
+                Select Case Replace(.GStr_Tab, "Resources-", "")
                     Case "Files"
                         ALStr_OrderBy = " ORDER BY [SNo], [Folder/File Type] DESC"
                 End Select
@@ -168,11 +161,9 @@ Public Class Resource
     ''' </summary>
     Private ReadOnly Property ALStr_From() As String
         Get
-            Dim ALStr_Replcae As String
             'used when forming the Query
             With mObj_DataHandler
-                ALStr_Replcae = Replace(.GStr_Tab, "Resources-", "")
-                Select Case ALStr_Replcae
+                Select Case Replace(.GStr_Tab, "Resources-", "")
                     Case "Shares"
                         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             ' The Access join links disk rows to their security rows through the
@@ -258,11 +249,8 @@ Public Class Resource
     Public ReadOnly Property Tables() As String()
         Get
             Dim ASts_Table() As String = Nothing
-            Dim ALStr_Replcae As String
             With mObj_DataHandler
-                ALStr_Replcae = Replace(.GStr_Tab, "Resources-", "")
-
-                Select Case ALStr_Replcae
+                Select Case Replace(.GStr_Tab, "Resources-", "")
                     ' Shares, Disks and Others share these three tables. Clearing any one of these
                     ' categories therefore clears the data of the other two for the same host.
                     Case "Shares", "Disks", "Others"
@@ -320,10 +308,8 @@ Public Class Resource
 
     Public ReadOnly Property Fields() As String
         Get
-            Dim ALStr_Replcae As String
             With mObj_DataHandler
-                ALStr_Replcae = Replace(.GStr_Tab, "Resources-", "")
-                Select Case ALStr_Replcae
+                Select Case Replace(.GStr_Tab, "Resources-", "")
                     Case "Shares"
                         Fields = "[Share Name], [Path], [User Name], [Security], [Maximum Uses], [Comment]"
 
