@@ -306,25 +306,25 @@ Imports Data
     ''' <remarks></remarks>
     Public ReadOnly Property Query() As String
         Get
-            Dim StrC As String
-            Dim StrW As String
+            Dim StrFieldList As String
+            Dim StrFilter As String
 
-            StrC = StrCustom
+            StrFieldList = StrCustom
             ' With no custom column list, the tab's default columns are used.
-            If Len(StrC) = 0 Then StrC = Fields
+            If Len(StrFieldList) = 0 Then StrFieldList = Fields
 
-            StrW = StrWHERE
+            StrFilter = StrWHERE
             ' A filter is appended with " And " because StrFROM has already opened the Where
             ' clause.
-            If Len(StrW) Then
-                StrW = " And " & StrW
+            If Len(StrFilter) Then
+                StrFilter = " And " & StrFilter
             End If
 
             ' Trust and unknown tabs give Nothing here, which concatenates as an empty string, so
             ' no ORDER BY is added.
             Dim STR_ORDERBY As String = OrderBy()
 
-            Query = "Select  " & StrC & StrFROM & StrW & STR_ORDERBY
+            Query = "Select  " & StrFieldList & StrFROM & StrFilter & STR_ORDERBY
 
         End Get
     End Property
