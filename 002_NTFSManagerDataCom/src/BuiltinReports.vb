@@ -923,9 +923,7 @@ PrepareReportError:
                                     End If
                                     If Not String.IsNullOrEmpty(SubFileName) Then
                                         If _cancelRequested = False Then
-                                            Dim FNFolderFile As String = System.IO.Path.GetFileName(SubFileName)
-
-                                            SetStausText(_statusText, FNFolderFile, "")
+                                            SetStausText(_statusText, System.IO.Path.GetFileName(SubFileName), "")
                                             If Not IsSearchReport Then
                                                 GetFileObjectEffectivePermission(StrServerName, SubFileName, lbhidesamperm)
                                             Else
@@ -1014,9 +1012,7 @@ PrepareReportError:
                                     End If
                                     If Not String.IsNullOrEmpty(SubFileName) Then
                                         If _cancelRequested = False Then
-                                            Dim FNFolderFile As String = System.IO.Path.GetFileName(SubFileName)
-
-                                            SetStausText(_statusText, FNFolderFile, "")
+                                            SetStausText(_statusText, System.IO.Path.GetFileName(SubFileName), "")
 
                                             ReadFileAuditPermissions(StrServerName, SubFileName, lbhidesamperm)
                                         End If
