@@ -24,9 +24,8 @@ Friend Class ProgressForm
             Me.Refresh()
             Me.Cursor = System.Windows.Forms.Cursors.Default
             System.Windows.Forms.Application.DoEvents()
-            Dim CallBackProcedure As String = gProcessingInfo.CallBackProcedureName
             ' The routine name is resolved at run time, so a wrong name fails only here.
-            CallByName(gProcessingInfo.DataCollectorObject, CallBackProcedure, CallType.Method)
+            CallByName(gProcessingInfo.DataCollectorObject, gProcessingInfo.CallBackProcedureName, CallType.Method)
         End If
     End Sub
 
