@@ -431,7 +431,7 @@ ErrHandle:
 
         If OpenConnection(objConnection, strReportDBName) Then
 
-            objConnection.Execute("Insert into tblStatus ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strDomainName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , 128S)
+            objConnection.Execute("Insert into tblStatus ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strDomainName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , mGlob.adExecuteNoRecords)
             CloseConnection(objConnection)
         End If
 
@@ -458,12 +458,12 @@ ErrHandle:
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
             If OpenConnection(objConnection, strReportDBName) Then
-                objConnection.Execute("Insert into tblStatus ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , 128S)
+                objConnection.Execute("Insert into tblStatus ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , mGlob.adExecuteNoRecords)
                 CloseConnection(objConnection)
             End If
         Else
             If OpenDBConnectionEx(objConnection, strReportDBName) Then
-                objConnection.Execute("Insert into [tblStatus] ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , 128S)
+                objConnection.Execute("Insert into [tblStatus] ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , mGlob.adExecuteNoRecords)
                 CloseDBConnectionEx(objConnection)
             End If
         End If
@@ -499,12 +499,12 @@ ErrHandle:
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
             If OpenConnection(objConnection, strReportDBName) Then
-                objConnection.Execute("Insert into tblStatus ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , 128S)
+                objConnection.Execute("Insert into tblStatus ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , mGlob.adExecuteNoRecords)
                 CloseConnection(objConnection)
             End If
         Else
             If OpenDBConnectionEx(objConnection, strReportDBName) Then
-                objConnection.Execute("Insert into [EnumerationtblStatus] ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , 128S)
+                objConnection.Execute("Insert into [EnumerationtblStatus] ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , mGlob.adExecuteNoRecords)
                 CloseDBConnectionEx(objConnection)
             End If
         End If
@@ -650,7 +650,7 @@ ErrHandle:
         objConnection = Nothing
 
         If OpenConnection(objConnection, strDBName) = True Then
-            objConnection.Execute("Delete from " & strTableName & IIf(Len(strCondition) > 0, " Where " & strCondition, ""), , 128S)
+            objConnection.Execute("Delete from " & strTableName & IIf(Len(strCondition) > 0, " Where " & strCondition, ""), , mGlob.adExecuteNoRecords)
             CloseConnection(objConnection)
 
             Return True
@@ -1473,7 +1473,7 @@ ErrHandle:
 
             If OpenDBConnectionEx(objConnection, Astr_DbName) = True Then
 
-                objConnection.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , 128S)
+                objConnection.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , mGlob.adExecuteNoRecords)
                 CloseDBConnectionEx(objConnection)
 
                 bolRes = True
