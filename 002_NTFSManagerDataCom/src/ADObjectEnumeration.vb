@@ -512,11 +512,11 @@ EH:
                             SID = objSecId.ToString
 
 
-                            Dim utrl As New Utilities
+                            Dim TempUtility As New Utilities
                             Dim pstrHost As String = String.Empty
                             Dim pstrDomain As String = String.Empty
                             Dim DomListUsedForAuth As String = String.Empty
-                            utrl.GetNetBiosName(mstrHostName, mstrUserName, mstrPassword, pstrHost, DomListUsedForAuth, pstrDomain)
+                            TempUtility.GetNetBiosName(mstrHostName, mstrUserName, mstrPassword, pstrHost, DomListUsedForAuth, pstrDomain)
 
                             TranslateAccountSidWithoutType(SID, mstrHostName, groupName)
                         End If
@@ -633,11 +633,11 @@ EH:
                             SID = objSecId.ToString
 
 
-                            Dim utrl As New Utilities
+                            Dim TempUtility As New Utilities
                             Dim pstrHost As String = String.Empty
                             Dim pstrDomain As String = String.Empty
                             Dim DomListUsedForAuth As String = String.Empty
-                            utrl.GetNetBiosName(mstrHostName, mstrUserName, mstrPassword, pstrHost, DomListUsedForAuth, pstrDomain)
+                            TempUtility.GetNetBiosName(mstrHostName, mstrUserName, mstrPassword, pstrHost, DomListUsedForAuth, pstrDomain)
 
                             TranslateAccountSidWithoutType(SID, mstrHostName, groupName)
                         End If
