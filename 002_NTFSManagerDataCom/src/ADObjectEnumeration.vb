@@ -442,7 +442,7 @@ EH:
         Dim Servername As String = String.Empty
         Dim groupName As String
         Dim SID As String
-        Dim mypath As String = String.Empty
+        Dim propertyName As String = String.Empty
         Dim sr As SearchResult
 
         mypropertyobject = Nothing
@@ -498,8 +498,8 @@ EH:
                     mblnRecSetOpen = DataAccessHelpers.OpenRecordsetEx(cmd, ADOrs, typeSID)
                 End If
                 If mblnRecSetOpen Then
-                    For Each mypath In sr.Properties.PropertyNames
-                        If String.Equals(mypath, "ObjectSID", StringComparison.InvariantCultureIgnoreCase) Then
+                    For Each propertyName In sr.Properties.PropertyNames
+                        If String.Equals(propertyName, "ObjectSID", StringComparison.InvariantCultureIgnoreCase) Then
 
                             Dim tempcopy As Object = sr.Properties("ObjectSID").Item(0)
                             Dim objsid(100) As Byte
@@ -550,7 +550,7 @@ EH:
         src = Nothing
         typeSID = Nothing
         Servername = Nothing
-        mypath = Nothing
+        propertyName = Nothing
         mypropertyobject = Nothing
         groupName = Nothing
         SID = Nothing
@@ -575,7 +575,7 @@ EH:
         Dim Servername As String = String.Empty
         Dim groupName As String
         Dim SID As String
-        Dim mypath As String = String.Empty
+        Dim propertyName As String = String.Empty
         Dim sr As SearchResult
 
         mypropertyobject = Nothing
@@ -621,8 +621,8 @@ EH:
                     mblnRecSetOpen = DataAccessHelpers.OpenRecordsetEx(cmd, ADOrs, typeSID)
                 End If
                 If mblnRecSetOpen Then
-                    For Each mypath In sr.Properties.PropertyNames
-                        If String.Equals(mypath, "ObjectSID", StringComparison.InvariantCultureIgnoreCase) Then
+                    For Each propertyName In sr.Properties.PropertyNames
+                        If String.Equals(propertyName, "ObjectSID", StringComparison.InvariantCultureIgnoreCase) Then
 
                             Dim tempcopy As Object = sr.Properties("ObjectSID").Item(0)
                             Dim objsid(100) As Byte
@@ -669,7 +669,7 @@ EH:
         src = Nothing
         typeSID = Nothing
         Servername = Nothing
-        mypath = Nothing
+        propertyName = Nothing
         mypropertyobject = Nothing
         groupName = Nothing
         SID = Nothing
