@@ -22,7 +22,7 @@ Public Class CredUI
 
 #Region "win32API Calls"
     <DllImport("credui", EntryPoint:="CredUIPromptForCredentialsW", CharSet:=CharSet.Unicode, SetLastError:=True, ExactSpelling:=True, CallingConvention:=CallingConvention.StdCall)> _
-    Private Shared Function CredUIPromptForCredentials(ByRef creditUR As CREDUI_INFO, _
+    Private Shared Function CredUIPromptForCredentials(ByRef credInfo As CREDUI_INFO, _
     ByVal targetName As String, _
     ByVal reserved1 As IntPtr, _
     ByVal iError As Integer, _
@@ -72,15 +72,15 @@ Public Class CredUI
         ' The native call reads cbSize to learn the structure's length, so it must be set before
         ' every call.
         creditUI.cbSize = Marshal.SizeOf(creditUI)
-        Dim returValue As CredUIReturnCodes
+        Dim returnValue As CredUIReturnCodes
         ' The buffer lengths are counts of characters, not bytes, and must match the StringBuilder
         ' capacities above.
-        returValue = CredUIPromptForCredentials(creditUI, targetName, IntPtr.Zero, netError, usernameBuf, CREDUI_MAX_USERNAME_LENGTH, passwordBuf, CREDUI_MAX_PASSWORD_LENGTH, iSave, flags)
+        returnValue = CredUIPromptForCredentials(creditUI, targetName, IntPtr.Zero, netError, usernameBuf, CREDUI_MAX_USERNAME_LENGTH, passwordBuf, CREDUI_MAX_PASSWORD_LENGTH, iSave, flags)
         save = Convert.ToBoolean(iSave)
         userName = usernameBuf.ToString()
         password = passwordBuf.ToString()
 
-        Return returValue
+        Return returnValue
 
     End Function
     ''' <summary>
