@@ -172,14 +172,14 @@ Public Class CredUI
     Public Function IsRegistryAccessAllowed(ByVal strHostName As String, ByVal Registrypath As String) As Boolean
         Dim regOpen As RegistryKey
         Dim resvalue As Boolean = False
-        Dim resValue1 As Boolean
+        Dim isAllowed As Boolean
         Try
             Using baseKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, strHostName)
                 regOpen = baseKey.OpenSubKey(Registrypath, False)
                 If regOpen IsNot Nothing Then regOpen.Close()
             End Using
             resvalue = True
-            resValue1 = resvalue
+            isAllowed = resvalue
         Catch ex As Exception
             Dim intErr As Long = Err.Number
             Dim strErr As String = Err.Description
@@ -190,8 +190,8 @@ Public Class CredUI
             End If
             resvalue = False
         End Try
-        ' resValue1 keeps its default of False when the Try block fails.
-        Return resValue1
+        ' isAllowed keeps its default of False when the Try block fails.
+        Return isAllowed
 
     End Function
 
