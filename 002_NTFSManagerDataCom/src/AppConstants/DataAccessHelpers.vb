@@ -1305,7 +1305,7 @@ ErrHandle:
     End Sub
 
     Public Function Checkconnectionstatus(ByVal servername As String, ByVal ispowerexport As Boolean) As Boolean
-        Dim checkbol As Boolean = False
+        Dim isConnected As Boolean = False
         Try
 
             ' Here False for ispowerexport allows the connection prompt and True checks the
@@ -1314,31 +1314,31 @@ ErrHandle:
             If Not ispowerexport Then
 
                 If IsRegistryAccessAllowed(servername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") Then
-                    checkbol = True
+                    isConnected = True
                 Else
 
                     If ShowWindowsConnectionDialog(0, servername) Then
-                        checkbol = True
+                        isConnected = True
                     Else
-                        checkbol = False
+                        isConnected = False
                     End If
 
                 End If
 
             Else
                 If IsRegistryAccessAllowed(servername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") Then
-                    checkbol = True
+                    isConnected = True
                 End If
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, msZModuleName, "Checkconnectionstatus")
         End Try
-        Return (checkbol)
+        Return (isConnected)
     End Function
 
     Public Function CheckSessionStatus(ByVal servername As String, ByVal ispowerexport As String) As Boolean
 
-        Dim checkbol As Boolean = False
+        Dim isConnected As Boolean = False
         Try
 
             ' Only the exact string "Y" allows the prompt; any other value checks the registry
@@ -1346,54 +1346,54 @@ ErrHandle:
             If ispowerexport = "Y" Then
 
                 If IsRegistryAccessAllowed(servername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") Then
-                    checkbol = True
+                    isConnected = True
                 Else
 
                     If ShowWindowsConnectionDialog(0, servername) Then
-                        checkbol = True
+                        isConnected = True
                     Else
-                        checkbol = False
+                        isConnected = False
                     End If
 
                 End If
             Else
                 If IsRegistryAccessAllowed(servername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") Then
-                    checkbol = True
+                    isConnected = True
                 End If
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, msZModuleName, "CheckSessionStatus")
         End Try
-        Return (checkbol)
+        Return (isConnected)
     End Function
 
     Public Function CheckSessionStatusWithHandle(ByVal handle As Integer, ByVal servername As String, ByVal ispowerexport As String) As Boolean
 
-        Dim checkbol As Boolean = False
+        Dim isConnected As Boolean = False
         Try
 
             If ispowerexport = "Y" Then
 
                 If IsRegistryAccessAllowed(servername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") Then
-                    checkbol = True
+                    isConnected = True
                 Else
 
                     If ShowWindowsConnectionDialog(handle, servername) Then
-                        checkbol = True
+                        isConnected = True
                     Else
-                        checkbol = False
+                        isConnected = False
                     End If
 
                 End If
             Else
                 If IsRegistryAccessAllowed(servername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") Then
-                    checkbol = True
+                    isConnected = True
                 End If
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, msZModuleName, "CheckSessionStatusWithHandle")
         End Try
-        Return (checkbol)
+        Return (isConnected)
     End Function
 
     ''' <summary>
