@@ -67,15 +67,15 @@ Partial Public Class DataHandler
     Public ReadOnly Property CompCategories() As String()
         Get
             ' Dim (4) declares indexes 0 to 4, giving five categories.
-            Dim CompCategories_Renamed(4) As String
-            CompCategories_Renamed(0) = "Users"
-            CompCategories_Renamed(1) = "Policies"
-            CompCategories_Renamed(2) = "Services"
-            CompCategories_Renamed(3) = "SystemInfos"
-            CompCategories_Renamed(4) = "Resources"
+            Dim categoryNames(4) As String
+            categoryNames(0) = "Users"
+            categoryNames(1) = "Policies"
+            categoryNames(2) = "Services"
+            categoryNames(3) = "SystemInfos"
+            categoryNames(4) = "Resources"
             ' A new array is built on every call, so a caller can change the result without
             ' affecting later calls.
-            CompCategories = CompCategories_Renamed
+            CompCategories = categoryNames
         End Get
     End Property
 
@@ -85,12 +85,12 @@ Partial Public Class DataHandler
     Public ReadOnly Property RegRootKeys() As String()
         Get
             ' Dim (3) declares four root keys, at indexes 0 to 3.
-            Dim RegRootKeys_Renamed(3) As String
-            RegRootKeys_Renamed(0) = "HKEY_LOCAL_MACHINE"
-            RegRootKeys_Renamed(1) = "HKEY_USERS"
-            RegRootKeys_Renamed(2) = "HKEY_CLASSES_ROOT"
-            RegRootKeys_Renamed(3) = "HKEY_CURRENT_USER"
-            RegRootKeys = RegRootKeys_Renamed
+            Dim rootKeyNames(3) As String
+            rootKeyNames(0) = "HKEY_LOCAL_MACHINE"
+            rootKeyNames(1) = "HKEY_USERS"
+            rootKeyNames(2) = "HKEY_CLASSES_ROOT"
+            rootKeyNames(3) = "HKEY_CURRENT_USER"
+            RegRootKeys = rootKeyNames
         End Get
     End Property
 
