@@ -647,7 +647,6 @@ eeProc:
         Dim Str_Query As String
 
         Dim STRTablesList As New List(Of String)   'tables name to be checked
-        Dim SquerySTR As String = String.Empty
 
         conn = CreateObject("ADODB.Connection")
         bln_isOpen = conn.open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Astr_path)
@@ -658,8 +657,7 @@ eeProc:
 
         If bln_isOpen Then
             rds = CreateObject("ADODB.Recordset")
-            SquerySTR = "Select * from [tblViewReport]"
-            Bln_hasdata = OpenRecordSet(rds, SquerySTR, conn, CursorKind.adOpenForwardOnly, LockKind.adLockReadOnly, CursorLocationKind.adUseServer)
+            Bln_hasdata = OpenRecordSet(rds, "Select * from [tblViewReport]", conn, CursorKind.adOpenForwardOnly, LockKind.adLockReadOnly, CursorLocationKind.adUseServer)
         End If
 
 EH:
