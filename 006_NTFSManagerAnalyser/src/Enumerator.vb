@@ -85,7 +85,7 @@ Imports Data
         ' server copies the arrays again.
         Dim iCount As Short
         Dim sCount As Short
-        Dim varDBLocation As Object
+        Dim objARKInfo As Object
         Dim Impl_DBConnection As Object
         Dim Impl_RecordsetEnumeration As Object
         Dim Impl_StatusRecordsetEnumeration As Object
@@ -158,8 +158,8 @@ Imports Data
             End If
 
             ' variables for DB & FS enumeration
-            varDBLocation = CreateObject("NTFSManagerSupport.ARKInfo")
-            With varDBLocation
+            objARKInfo = CreateObject("NTFSManagerSupport.ARKInfo")
+            With objARKInfo
                 .bstrInteractive = N_Data_Handler.GStr_Interactive
                 .ErrorLogFileName = N_Data_Handler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
@@ -190,14 +190,14 @@ Imports Data
             End With
             For iCount = 0 To UBound(StrServers)
                 'call to enumerate the objects present on the machine
-                With varDBLocation
+                With objARKInfo
                     ' Me_Name selects which database DbName returns for this component.
                     .EnumerateObjectsEx(StrServers(iCount), N_Data_Handler.CollectionKey, N_Data_Handler.DbName(Me_Name), Arr_ServerUserAccounts(iCount), Arr_ServerPasswords(iCount))
                 End With
             Next
 
             'clears all the objects created for DB & FS enumeration
-            varDBLocation = Nothing
+            objARKInfo = Nothing
 
             ' These recordsets and the connection are opened only in SQL Server mode, so they are
             ' closed only in that mode.
@@ -227,7 +227,7 @@ Imports Data
     Public Function CollectFolderWithDictionary(ByRef varServers As List(Of DomainUserNameandPasswordInfo), ByVal ABForced As Boolean) As Boolean
 
         Dim sCount As Short
-        Dim varDBLocation As Object
+        Dim objARKInfo As Object
         Dim Impl_DBConnection As Object
         Dim Impl_RecordsetPermissions As Object
         Dim Impl_StatusRecordsetPermissions As Object
@@ -299,8 +299,8 @@ Imports Data
                 End If
 
                 ' variables for DB & FS enumeration
-                varDBLocation = CreateObject("NTFSManagerSupport.ARKInfo")
-                With varDBLocation
+                objARKInfo = CreateObject("NTFSManagerSupport.ARKInfo")
+                With objARKInfo
                     .bstrInteractive = N_Data_Handler.GStr_Interactive
                     .ErrorLogFileName = N_Data_Handler.GStr_Path & "NTFSSecurityManagerErrorLog.Log"
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
@@ -328,7 +328,7 @@ Imports Data
 
                     ServerName = varServer.ServerName
                     'call to enumerate the objects present on the machine
-                    With varDBLocation
+                    With objARKInfo
                         .EnumerateObjectsEx(ServerName, N_Data_Handler.CollectionKey, N_Data_Handler.DbName(Me_Name), varServer.UserName, varServer.Password)
                     End With
                     ' This runs after EnumerateObjectsEx so the share rows for this server already
@@ -339,7 +339,7 @@ Imports Data
                 Next
 
                 'clears all the objects created for DB & FS enumeration
-                varDBLocation = Nothing
+                objARKInfo = Nothing
 
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     CloseRecordsetEx(Impl_RecordsetPermissions)
