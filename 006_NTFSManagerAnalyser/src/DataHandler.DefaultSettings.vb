@@ -24,7 +24,7 @@ Partial Public Class DataHandler
         ' Both EOF and BOF true means the query returned no rows.
         If rs.EOF And rs.bof Then
             ' 128 is adExecuteNoRecords, so no recordset is built for the insert.
-            Call oADOConnection.execute("insert into [tblTipSetting] values ('Y')", , CShort(128))
+            Call oADOConnection.execute("insert into [tblTipSetting] values ('Y')", , mGlob.adExecuteNoRecords)
         End If
 
         ' The same recordset object is reopened below, and ADO cannot open a recordset that is
@@ -40,23 +40,23 @@ Partial Public Class DataHandler
         ' All five checks read the recordset opened before any insert, so either all five rows are
         ' added or none.
         If rs.EOF And rs.bof Then
-            Call oADOConnection.execute("insert into tblCustomPropertySettings values ('ShowActionPane','Y')", , CShort(128))
+            Call oADOConnection.execute("insert into tblCustomPropertySettings values ('ShowActionPane','Y')", , mGlob.adExecuteNoRecords)
         End If
 
         If rs.EOF And rs.bof Then
-            Call oADOConnection.execute("insert into tblCustomPropertySettings values ('AutoHideMode','Y')", , CShort(128))
+            Call oADOConnection.execute("insert into tblCustomPropertySettings values ('AutoHideMode','Y')", , mGlob.adExecuteNoRecords)
         End If
 
         If rs.EOF And rs.bof Then
-            Call oADOConnection.execute("insert into tblCustomPropertySettings values ('ActionPaneAlertMSG','Y')", , CShort(128))
+            Call oADOConnection.execute("insert into tblCustomPropertySettings values ('ActionPaneAlertMSG','Y')", , mGlob.adExecuteNoRecords)
         End If
 
         If rs.EOF And rs.bof Then
-            Call oADOConnection.execute("insert into tblCustomPropertySettings values ('ShowConfigPane','Y')", , CShort(128))
+            Call oADOConnection.execute("insert into tblCustomPropertySettings values ('ShowConfigPane','Y')", , mGlob.adExecuteNoRecords)
         End If
 
         If rs.EOF And rs.bof Then
-            Call oADOConnection.execute("insert into tblCustomPropertySettings values ('Startup','Y')", , CShort(128))
+            Call oADOConnection.execute("insert into tblCustomPropertySettings values ('Startup','Y')", , mGlob.adExecuteNoRecords)
         End If
 
         rs.Close()

@@ -47,7 +47,7 @@ Partial Public Class DataHandler
             While rs.EOF = False
                 sSQL = sInsert & ") Values(" & DatabaseModule.Quotes(rs("Domain Name").Value) & ", " & iTopCounter & ", " & DatabaseModule.Quotes("Domains-Summary") & ")"
                 ' 128 is the ADO no-records option, so the insert returns no recordset.
-                rsTemp.execute(sSQL, , 128S)
+                rsTemp.execute(sSQL, , mGlob.adExecuteNoRecords)
                 rs.MoveNext()
             End While
 
@@ -75,7 +75,7 @@ Partial Public Class DataHandler
                     ' Domains with no summary hosts listed are still copied, but with no TaskName.
                     sSQL = sInsert & ") Values(" & DatabaseModule.Quotes(rs("Domain Name").Value) & ", " & iTopCounter & ", " & DatabaseModule.Quotes("Domains-Summary") & ")"
                 End If
-                If Len(sSQL) > 0 Then rsTemp.execute(sSQL, , 128S)
+                If Len(sSQL) > 0 Then rsTemp.execute(sSQL, , mGlob.adExecuteNoRecords)
                 rs.MoveNext()
             End While
 
@@ -89,7 +89,7 @@ Partial Public Class DataHandler
                 ' rest are dropped.
                 If DatabaseModule.HasData("Select [TaskName] from [" & DBName & "tblScheduleMain] where [TaskName] = " & DatabaseModule.Quotes(rs("TaskName").Value), sDBPath) = True Then
                     sSQL = sInsert & ", [TaskName]) Values(" & DatabaseModule.Quotes(rs("Domain Name").Value) & ", " & DatabaseModule.Quotes(rs("Option Number").Value) & ", " & DatabaseModule.Quotes("Domains-Summary") & ", " & DatabaseModule.Quotes(rs("TaskName").Value) & ")"
-                    rsTemp.execute(sSQL, , 128S)
+                    rsTemp.execute(sSQL, , mGlob.adExecuteNoRecords)
                 End If
                 rs.MoveNext()
             End While
@@ -130,7 +130,7 @@ ErrRoutine:
 
                     While rs.EOF = False
                         sSQL = sInsert & ") Values(" & DatabaseModule.Quotes(rs("Domain Name").Value) & ", " & DatabaseModule.Quotes(rs("Host Name").Value) & ", " & DatabaseModule.Quotes("Domains-Summary") & ")"
-                        rsTemp.execute(sSQL, , 128S)
+                        rsTemp.execute(sSQL, , mGlob.adExecuteNoRecords)
                         rs.MoveNext()
                     End While
 
@@ -147,7 +147,7 @@ ErrRoutine:
                     While rs.EOF = False
                         If DatabaseModule.HasData("Select [TaskName] from [" & DBName & "tblScheduleMain] where [TaskName] = " & DatabaseModule.Quotes(rs("TaskName").Value), sDBPath) = True Then
                             sSQL = sInsert & ") Values(" & DatabaseModule.Quotes(rs("Domain Name").Value) & ", " & DatabaseModule.Quotes(rs("Host Name").Value) & ", " & DatabaseModule.Quotes("Domains-Summary") & ", " & DatabaseModule.Quotes(rs("TaskName").Value) & ")"
-                            rsTemp.execute(sSQL, , 128S)
+                            rsTemp.execute(sSQL, , mGlob.adExecuteNoRecords)
                         End If
                         rs.MoveNext()
                     End While

@@ -148,7 +148,7 @@ ErrHand:
             lobjConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & lstrFileName)
             If lobjConn.State Then
                 ' 128 is adExecuteNoRecords, since CREATE TABLE returns no rows.
-                Call lobjConn.execute(lstrSQL, , 128S)
+                Call lobjConn.execute(lstrSQL, , NTFSManagerCommon.mGlob.adExecuteNoRecords)
             End If
         End If
 CloseConn:

@@ -96,7 +96,7 @@ Partial Public Class DataHandler
                         ' swapped.
                         Call Dbconnect.execute("Update tblSchedules Set [Src Name] = " & DatabaseModule.Quotes(STab) & _
                         ", [STab] = " & DatabaseModule.Quotes(SrcName) & " Where [TaskName] = " & DatabaseModule.Quotes(TaskName) & " And [Src Name] = " & DatabaseModule.Quotes(SrcName) & _
-                        "And [STab] = " & DatabaseModule.Quotes(STab), , 128S)
+                        "And [STab] = " & DatabaseModule.Quotes(STab), , mGlob.adExecuteNoRecords)
                     Else
                         Dim IsOnlyDomainReportFlag As Boolean = False
                         Dim ReportsDomainFrm As New Reports
@@ -106,7 +106,7 @@ Partial Public Class DataHandler
                             ' name and the report name moves to STab.
                             Call Dbconnect.execute("Update tblSchedules Set [Src Name] = " & DatabaseModule.Quotes(SrcPath) & _
                         ", [STab] = " & DatabaseModule.Quotes(SrcName) & " Where [TaskName] = " & DatabaseModule.Quotes(TaskName) & " And [Src Name] = " & DatabaseModule.Quotes(SrcName) & _
-                        " And [RLevel] = " & DatabaseModule.Quotes(SrcPath), , 128S)
+                        " And [RLevel] = " & DatabaseModule.Quotes(SrcPath), , mGlob.adExecuteNoRecords)
 
                         Else
                             If Not DatabaseModule.HasData("Select * from tblServers where [Domain name]" & "=" & DatabaseModule.Quotes(SrcPath), DbName("ServerList")) Then
@@ -141,9 +141,9 @@ Partial Public Class DataHandler
             End If
             ' Every row with an Option is normalised to "Selected" at the "Reports" level. Rows
             ' without one get a "D" prefix unless their level is 'Domains'.
-            Call Dbconnect.execute("Update tblSchedules set [Option] = " & DatabaseModule.Quotes("Selected") & " where [Option] is not null", , 128S)
-            Call Dbconnect.execute("Update tblSchedules Set [Rlevel] = " & DatabaseModule.Quotes("Reports") & " Where [Option] is not null", , 128S)
-            Call Dbconnect.execute("Update tblSchedules Set [Src Name] = 'D' & [Src Name] Where [Option] is null and [RLevel] <> 'Domains'", , 128S)
+            Call Dbconnect.execute("Update tblSchedules set [Option] = " & DatabaseModule.Quotes("Selected") & " where [Option] is not null", , mGlob.adExecuteNoRecords)
+            Call Dbconnect.execute("Update tblSchedules Set [Rlevel] = " & DatabaseModule.Quotes("Reports") & " Where [Option] is not null", , mGlob.adExecuteNoRecords)
+            Call Dbconnect.execute("Update tblSchedules Set [Src Name] = 'D' & [Src Name] Where [Option] is null and [RLevel] <> 'Domains'", , mGlob.adExecuteNoRecords)
             Call Dbconnect.Close()
         End If
 ExitHandler:

@@ -96,29 +96,29 @@ SkipToSaveResult:
                             ' these checks. Option 128 is the ADO adExecuteNoRecords flag, so
                             ' Execute builds no recordset for the DDL.
                             If SqlObjectExists(rst, strTimeStampedName & "tblDomainSummary") = False Then _
-                            rst.Execute("Create Table   [" & strTimeStampedName & "tblDomainSummary] ([Domain Name] nvarchar(255), [Host Name] nvarchar(255), [Attribute] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table   [" & strTimeStampedName & "tblDomainSummary] ([Domain Name] nvarchar(255), [Host Name] nvarchar(255), [Attribute] nvarchar(255))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblDomainSummaryHostsList") = False Then _
-                            rst.Execute("Create Table   [" & strTimeStampedName & "tblDomainSummaryHostsList] ([Domain Name] nvarchar(255), [Host Name] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table   [" & strTimeStampedName & "tblDomainSummaryHostsList] ([Domain Name] nvarchar(255), [Host Name] nvarchar(255))", , mGlob.adExecuteNoRecords)
 
                             ' This tblServers uses narrow widths: Domain Name 25, Host Name 65 and
                             ' Server Type 15 characters. SQL Server rejects an insert of a longer
                             ' value with a truncation error rather than storing it.
                             If SqlObjectExists(rst, strTimeStampedName & "tblServers") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblServers]([Domain Name] nvarchar(25), [Host Name] nvarchar(65), [Server Type] nvarchar(15))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblServers]([Domain Name] nvarchar(25), [Host Name] nvarchar(65), [Server Type] nvarchar(15))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblDisk") = False Then _
-                            rst.Execute("Create Table   [" & strTimeStampedName & "tblDisk]([Domain Name] nvarchar(255),[Host Name] nvarchar(255), [Share Name] nvarchar(255), [Share Type] nvarchar(30), Comment nvarchar(max), Provider nvarchar(255), Path nvarchar(max), [Current Uses] nvarchar(15), [Maximum Uses] nvarchar(15))", , 128S)
+                            rst.Execute("Create Table   [" & strTimeStampedName & "tblDisk]([Domain Name] nvarchar(255),[Host Name] nvarchar(255), [Share Name] nvarchar(255), [Share Type] nvarchar(30), Comment nvarchar(max), Provider nvarchar(255), Path nvarchar(max), [Current Uses] nvarchar(15), [Maximum Uses] nvarchar(15))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblDiskSecurity") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblDiskSecurity]([Domain Name] nvarchar(255),[Server Name] nvarchar(255), [SecShareName] nvarchar(255), [User Name] nvarchar(255), [Security] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblDiskSecurity]([Domain Name] nvarchar(255),[Server Name] nvarchar(255), [SecShareName] nvarchar(255), [User Name] nvarchar(255), [Security] nvarchar(255))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblOther") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblOther]([Domain Name] nvarchar(255),[Host Name] nvarchar(255), [Resource Name] nvarchar(255), [Source Type] nvarchar(100), [Maximum Uses] nvarchar(100), Path nvarchar(max))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblOther]([Domain Name] nvarchar(255),[Host Name] nvarchar(255), [Resource Name] nvarchar(255), [Source Type] nvarchar(100), [Maximum Uses] nvarchar(100), Path nvarchar(max))", , mGlob.adExecuteNoRecords)
 
                             ''Start - Profile related table alteration schedule 
                             If SqlObjectExists(rst, strTimeStampedName & "tblProfileComputerList") = False Then _
-                            rst.Execute("Create Table   [" & strTimeStampedName & "tblProfileComputerList] ([Profile Name] nvarchar(150), [Profile Type] Integer, [Domain Name] nvarchar(255), [Host Name] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table   [" & strTimeStampedName & "tblProfileComputerList] ([Profile Name] nvarchar(150), [Profile Type] Integer, [Domain Name] nvarchar(255), [Host Name] nvarchar(255))", , mGlob.adExecuteNoRecords)
                             ''Profile related work sched End
                         Case "Resources", "Shares and Resources"
 
@@ -129,31 +129,31 @@ SkipToSaveResult:
                             ' whichever case runs first for a given prefix fixes the columns that
                             ' the later readers and writers get.
                             If SqlObjectExists(rst, strTimeStampedName & "tblDisk") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblDisk]     ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Share Type] nvarchar(30), Comment nvarchar(max), Provider nvarchar(255), Path nvarchar(max), [Current Uses] nvarchar(15), [Maximum Uses] nvarchar(15))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblDisk]     ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Share Type] nvarchar(30), Comment nvarchar(max), Provider nvarchar(255), Path nvarchar(max), [Current Uses] nvarchar(15), [Maximum Uses] nvarchar(15))", , mGlob.adExecuteNoRecords)
                             If SqlObjectExists(rst, strTimeStampedName & "tblDiskSecurity") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblDiskSecurity]       ([Host Name] nvarchar(255), [SecShareName] nvarchar(255), [User Name] nvarchar(255), [Security] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblDiskSecurity]       ([Host Name] nvarchar(255), [SecShareName] nvarchar(255), [User Name] nvarchar(255), [Security] nvarchar(255))", , mGlob.adExecuteNoRecords)
                             If SqlObjectExists(rst, strTimeStampedName & "tblOther") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblOther]              ([Host Name] nvarchar(255), [Resource Name] nvarchar(255), [Source Type] nvarchar(100), [Maximum Uses] nvarchar(100), Path nvarchar(max))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblOther]              ([Host Name] nvarchar(255), [Resource Name] nvarchar(255), [Source Type] nvarchar(100), [Maximum Uses] nvarchar(100), Path nvarchar(max))", , mGlob.adExecuteNoRecords)
                             If SqlObjectExists(rst, strTimeStampedName & "tblPrinter") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblPrinter]            ([Host Name] nvarchar(255), [Printer Name] nvarchar(255), [Port Name] nvarchar(255), [Driver Name] nvarchar(255), Comment nvarchar(255), [Share Name] nvarchar(255), Location nvarchar(max))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblPrinter]            ([Host Name] nvarchar(255), [Printer Name] nvarchar(255), [Port Name] nvarchar(255), [Driver Name] nvarchar(255), Comment nvarchar(255), [Share Name] nvarchar(255), Location nvarchar(max))", , mGlob.adExecuteNoRecords)
                             If SqlObjectExists(rst, strTimeStampedName & "tblCurrent") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblCurrent]            ([Host Name] nvarchar(255), [Client] nvarchar(25), [User] nvarchar(255), [Opens] bigint, [Time] bigint, [Idle Time] bigint)", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblCurrent]            ([Host Name] nvarchar(255), [Client] nvarchar(25), [User] nvarchar(255), [Opens] bigint, [Time] bigint, [Idle Time] bigint)", , mGlob.adExecuteNoRecords)
                             If SqlObjectExists(rst, strTimeStampedName & "tblOpenFiles") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblOpenFiles]          ([Host Name] nvarchar(255), [Open File] nvarchar(255), [Accessed By] nvarchar(255), [Locks] bigint, [Read] nvarchar(3), [Write] nvarchar(3), [Create] nvarchar(3))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblOpenFiles]          ([Host Name] nvarchar(255), [Open File] nvarchar(255), [Accessed By] nvarchar(255), [Locks] bigint, [Read] nvarchar(3), [Write] nvarchar(3), [Create] nvarchar(3))", , mGlob.adExecuteNoRecords)
                             If SqlObjectExists(rst, strTimeStampedName & "tblShares") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblShares]             ([Host Name] nvarchar(255), [Shares Name] nvarchar(255), [Shares Path] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblShares]             ([Host Name] nvarchar(255), [Shares Name] nvarchar(255), [Shares Path] nvarchar(255))", , mGlob.adExecuteNoRecords)
                             If SqlObjectExists(rst, strTimeStampedName & "tblFolders") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolders]            ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Sub-Folders] nvarchar(255), [Folder Path] nvarchar(255), [Owner] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolders]            ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Sub-Folders] nvarchar(255), [Folder Path] nvarchar(255), [Owner] nvarchar(255))", , mGlob.adExecuteNoRecords)
                             If SqlObjectExists(rst, strTimeStampedName & "tblFolderSecurity") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolderSecurity]     ([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolderName] nvarchar(255), [SecFolderPath] nvarchar(255),[User Name] nvarchar(255), [Security] nvarchar(255), [Inherited] nvarchar(6), [Apply To] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolderSecurity]     ([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolderName] nvarchar(255), [SecFolderPath] nvarchar(255),[User Name] nvarchar(255), [Security] nvarchar(255), [Inherited] nvarchar(6), [Apply To] nvarchar(255))", , mGlob.adExecuteNoRecords)
                             If SqlObjectExists(rst, strTimeStampedName & "tblFiles") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFiles]        ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Folder/File Name] nvarchar(255), [Folder/File Type] nvarchar(35), [Folder/File Path] nvarchar(255), [Owner] nvarchar(255), [SNo] nvarchar(10) )", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFiles]        ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Folder/File Name] nvarchar(255), [Folder/File Type] nvarchar(35), [Folder/File Path] nvarchar(255), [Owner] nvarchar(255), [SNo] nvarchar(10) )", , mGlob.adExecuteNoRecords)
                             If SqlObjectExists(rst, strTimeStampedName & "tblFileSecurity") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFileSecurity] ([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolder/FileName] nvarchar(255), [SecFolder/FilePath] nvarchar(255), [User Name] nvarchar(255), [Security] nvarchar(255), [Inherited] nvarchar(6), [Apply To] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFileSecurity] ([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolder/FileName] nvarchar(255), [SecFolder/FilePath] nvarchar(255), [User Name] nvarchar(255), [Security] nvarchar(255), [Inherited] nvarchar(6), [Apply To] nvarchar(255))", , mGlob.adExecuteNoRecords)
 
                             ''Start - Profile related table alteration schedule 
                             If SqlObjectExists(rst, strTimeStampedName & "tblProfileComputerList") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblProfileComputerList] ([Profile Name] nvarchar(150), [Profile Type] Integer, [Domain Name] nvarchar(255), [Host Name] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblProfileComputerList] ([Profile Name] nvarchar(150), [Profile Type] Integer, [Domain Name] nvarchar(255), [Host Name] nvarchar(255))", , mGlob.adExecuteNoRecords)
                             ''Profile related work sched End
                             ''End - Power Search
                         Case "EvalSettings"
@@ -162,122 +162,122 @@ SkipToSaveResult:
                         ' Resources, including the report config, status and host-input tables.
                         Case "Reports"
                             If SqlObjectExists(rst, strTimeStampedName & "tblDomainMaster") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblDomainMaster] (DomainName nvarchar(255),ServerName   nvarchar(255),ServerType nvarchar(255),OSType nvarchar(255), [ErrorNumber] bigint)", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblDomainMaster] (DomainName nvarchar(255),ServerName   nvarchar(255),ServerType nvarchar(255),OSType nvarchar(255), [ErrorNumber] bigint)", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblOSDetails") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblOSDetails] ( DomainName nvarchar(255),ServerName nvarchar(255), SPack nvarchar(255),BNumber nvarchar(255) )", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblOSDetails] ( DomainName nvarchar(255),ServerName nvarchar(255), SPack nvarchar(255),BNumber nvarchar(255) )", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblReportConfig") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblReportConfig] (TaskName nvarchar(255), ReportID nvarchar(50), Name nvarchar(255), Detail nvarchar(255), Detail1 nvarchar(255), [AccountName] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblReportConfig] (TaskName nvarchar(255), ReportID nvarchar(50), Name nvarchar(255), Detail nvarchar(255), Detail1 nvarchar(255), [AccountName] nvarchar(255))", , mGlob.adExecuteNoRecords)
 
                             ' ReportStatus holds at most two characters, and ReportDate is stored
                             ' as text, not as a date type.
                             If SqlObjectExists(rst, strTimeStampedName & "tblStatus") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblStatus] (Src nvarchar(255), ReportName nvarchar(255), ReportStatus nvarchar(2), [Folder Path] nvarchar(max),[CurrentWindowHandle] nvarchar(255),[ReportDate] nvarchar(100))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblStatus] (Src nvarchar(255), ReportName nvarchar(255), ReportStatus nvarchar(2), [Folder Path] nvarchar(max),[CurrentWindowHandle] nvarchar(255),[ReportDate] nvarchar(100))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblDomains") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblDomains]       ([Domain Name] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblDomains]       ([Domain Name] nvarchar(255))", , mGlob.adExecuteNoRecords)
 
                             ' Here tblServers has only two 255-wide columns. This differs from the
                             ' three-column form in the Domains case under the same name and
                             ' prefix.
                             If SqlObjectExists(rst, strTimeStampedName & "tblServers") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblServers]       ([Domain Name] nvarchar(255), [Host Name] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblServers]       ([Domain Name] nvarchar(255), [Host Name] nvarchar(255))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblShare") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblShare]([DomainName] nvarchar(255),[ServerName] nvarchar(255), [ShareName] nvarchar(255), [ShareType] nvarchar(30), Comment nvarchar(max), Path nvarchar(max), [MaximumUses] nvarchar(15))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblShare]([DomainName] nvarchar(255),[ServerName] nvarchar(255), [ShareName] nvarchar(255), [ShareType] nvarchar(30), Comment nvarchar(max), Path nvarchar(max), [MaximumUses] nvarchar(15))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblShareSecurity") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblShareSecurity]       (DomainName nvarchar(255),ServerName nvarchar(255), [SecShareName] nvarchar(255), [UserName] nvarchar(255), [Security] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblShareSecurity]       (DomainName nvarchar(255),ServerName nvarchar(255), [SecShareName] nvarchar(255), [UserName] nvarchar(255), [Security] nvarchar(255))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblPrinter") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblPrinter]          (DomainName nvarchar(255),  ServerName nvarchar(255),  PrinterName nvarchar(255), ShareName nvarchar(255), PortName nvarchar(255),  DriverName nvarchar(255), Comment nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblPrinter]          (DomainName nvarchar(255),  ServerName nvarchar(255),  PrinterName nvarchar(255), ShareName nvarchar(255), PortName nvarchar(255),  DriverName nvarchar(255), Comment nvarchar(255))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblUserGroups-Folders") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblUserGroups-Folders]            ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Sub-Folders] nvarchar(255), [Folder Path] nvarchar(255), [Owner] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblUserGroups-Folders]            ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Sub-Folders] nvarchar(255), [Folder Path] nvarchar(255), [Owner] nvarchar(255))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblUserGroups-FolderSecurity") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblUserGroups-FolderSecurity]     ([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolderName] nvarchar(255), [SecFolderPath] nvarchar(255),[User Name] nvarchar(255), [Security] nvarchar(255), [Inherited] nvarchar(6), [Apply To] nvarchar(255),[Access Type] nvarchar(255),[SID] nvarchar(255),[Account Type] nvarchar(255),[Member of] nvarchar(max))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblUserGroups-FolderSecurity]     ([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolderName] nvarchar(255), [SecFolderPath] nvarchar(255),[User Name] nvarchar(255), [Security] nvarchar(255), [Inherited] nvarchar(6), [Apply To] nvarchar(255),[Access Type] nvarchar(255),[SID] nvarchar(255),[Account Type] nvarchar(255),[Member of] nvarchar(max))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblFolders-UserGroups") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolders-UserGroups]([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Sub-Folders] nvarchar(255), [Folder Path] nvarchar(255), [Owner] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolders-UserGroups]([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Sub-Folders] nvarchar(255), [Folder Path] nvarchar(255), [Owner] nvarchar(255))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblFolders-UserGroups-FolderSecurity") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolders-UserGroups-FolderSecurity]([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolderName] nvarchar(255), [SecFolderPath] nvarchar(255),[User Name] nvarchar(255), [Security] nvarchar(255), [Inherited] nvarchar(6), [Apply To] nvarchar(255),[Access Type] nvarchar(255),[SID] nvarchar(255),[Account Type] nvarchar(255),[Member of] nvarchar(max))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolders-UserGroups-FolderSecurity]([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolderName] nvarchar(255), [SecFolderPath] nvarchar(255),[User Name] nvarchar(255), [Security] nvarchar(255), [Inherited] nvarchar(6), [Apply To] nvarchar(255),[Access Type] nvarchar(255),[SID] nvarchar(255),[Account Type] nvarchar(255),[Member of] nvarchar(max))", , mGlob.adExecuteNoRecords)
 
                             ' [Include subFolders] is a bit column, so it holds 0 or 1, and
                             ' [Folder Level] is an int.
                             If SqlObjectExists(rst, strTimeStampedName & "tblSharedFoldersList") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblSharedFoldersList] ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] int, [Include subFolders] bit, ReportID nvarchar(50),[DomainName] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblSharedFoldersList] ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] int, [Include subFolders] bit, ReportID nvarchar(50),[DomainName] nvarchar(255))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblAccountsList") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblAccountsList]        ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Account Name] nvarchar(255), ReportID nvarchar(50))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblAccountsList]        ([TaskName] nvarchar(255), ServerName nvarchar(255),  [Account Name] nvarchar(255), ReportID nvarchar(50))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblFolders-Users-FolderPermissions") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolders-Users-FolderPermissions] ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Sub-Folders] nvarchar(255), [Folder Path] nvarchar(255), [Owner] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolders-Users-FolderPermissions] ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Sub-Folders] nvarchar(255), [Folder Path] nvarchar(255), [Owner] nvarchar(255))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblFolders-User-FolderPermissionsSecurity") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolders-User-FolderPermissionsSecurity]([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolderName] nvarchar(255), [SecFolderPath] nvarchar(255),[User Name] nvarchar(255), [Security] nvarchar(255), [Inherited] nvarchar(6), [Apply To] nvarchar(255),[Type(Inherited & Explicit)] nvarchar(max))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolders-User-FolderPermissionsSecurity]([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolderName] nvarchar(255), [SecFolderPath] nvarchar(255),[User Name] nvarchar(255), [Security] nvarchar(255), [Inherited] nvarchar(6), [Apply To] nvarchar(255),[Type(Inherited & Explicit)] nvarchar(max))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblFolders-Specific-EffectivePermissions") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolders-Specific-EffectivePermissions] ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Sub-Folders] nvarchar(255), [Folder Path] nvarchar(255), [Owner] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolders-Specific-EffectivePermissions] ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Sub-Folders] nvarchar(255), [Folder Path] nvarchar(255), [Owner] nvarchar(255))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblFolders-Specific-EffectivePermissionsSecurity") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolders-Specific-EffectivePermissionsSecurity]([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolderName] nvarchar(255), [SecFolderPath] nvarchar(255),[User/Group Name] nvarchar(255), [Effective Permissions] nvarchar(max), [Inherited] nvarchar(6), [Apply To] nvarchar(255),[Type (Inherited & Explicit)] nvarchar(max))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolders-Specific-EffectivePermissionsSecurity]([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolderName] nvarchar(255), [SecFolderPath] nvarchar(255),[User/Group Name] nvarchar(255), [Effective Permissions] nvarchar(max), [Inherited] nvarchar(6), [Apply To] nvarchar(255),[Type (Inherited & Explicit)] nvarchar(max))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblFiles-Specific-EffectivePermissions") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFiles-Specific-EffectivePermissions] ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Folder/File Name] nvarchar(255),[Folder/File Type] nvarchar(35), [Folder/File Path] nvarchar(255), [Owner] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFiles-Specific-EffectivePermissions] ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Folder/File Name] nvarchar(255),[Folder/File Type] nvarchar(35), [Folder/File Path] nvarchar(255), [Owner] nvarchar(255))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblFiles-Specific-EffectivePermissionsSecurity") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFiles-Specific-EffectivePermissionsSecurity]([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolder/FileName] nvarchar(255), [SecFolder/FilePath] nvarchar(255),[User/Group Name] nvarchar(255), [Effective Permissions] nvarchar(max),[Inherited] nvarchar(6), [Apply To] nvarchar(255),[Type (Inherited & Explicit)] nvarchar(max))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFiles-Specific-EffectivePermissionsSecurity]([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolder/FileName] nvarchar(255), [SecFolder/FilePath] nvarchar(255),[User/Group Name] nvarchar(255), [Effective Permissions] nvarchar(max),[Inherited] nvarchar(6), [Apply To] nvarchar(255),[Type (Inherited & Explicit)] nvarchar(max))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblFolders-Users-EffectivePermissions") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolders-Users-EffectivePermissions] ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Sub-Folders] nvarchar(255), [Folder Path] nvarchar(255), [Owner] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolders-Users-EffectivePermissions] ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Sub-Folders] nvarchar(255), [Folder Path] nvarchar(255), [Owner] nvarchar(255))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblFolders-User-EffectivePermissionsSecurity") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolders-User-EffectivePermissionsSecurity]([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolderName] nvarchar(255), [SecFolderPath] nvarchar(255),[User/Group Name] nvarchar(255), [Effective Permissions] nvarchar(max), [Inherited] nvarchar(6), [Apply To] nvarchar(255),[Type (Inherited & Explicit)] nvarchar(max))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolders-User-EffectivePermissionsSecurity]([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolderName] nvarchar(255), [SecFolderPath] nvarchar(255),[User/Group Name] nvarchar(255), [Effective Permissions] nvarchar(max), [Inherited] nvarchar(6), [Apply To] nvarchar(255),[Type (Inherited & Explicit)] nvarchar(max))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblFiles-Users-EffectivePermissions") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFiles-Users-EffectivePermissions] ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Folder/File Name] nvarchar(255),[Folder/File Type] nvarchar(35), [Folder/File Path] nvarchar(255), [Owner] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFiles-Users-EffectivePermissions] ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Folder/File Name] nvarchar(255),[Folder/File Type] nvarchar(35), [Folder/File Path] nvarchar(255), [Owner] nvarchar(255))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblFiles-User-EffectivePermissionsSecurity") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFiles-User-EffectivePermissionsSecurity]([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolder/FileName] nvarchar(255), [SecFolder/FilePath] nvarchar(255),[User/Group Name] nvarchar(255), [Effective Permissions] nvarchar(max),[Inherited] nvarchar(6), [Apply To] nvarchar(255),[Type (Inherited & Explicit)] nvarchar(max))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFiles-User-EffectivePermissionsSecurity]([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolder/FileName] nvarchar(255), [SecFolder/FilePath] nvarchar(255),[User/Group Name] nvarchar(255), [Effective Permissions] nvarchar(max),[Inherited] nvarchar(6), [Apply To] nvarchar(255),[Type (Inherited & Explicit)] nvarchar(max))", , mGlob.adExecuteNoRecords)
 
                             ' tblServers1 and tblDomains1 keep the narrow 25/65/15 widths of the
                             ' Domains tblServers, not the 255 widths used elsewhere in Reports.
                             If SqlObjectExists(rst, strTimeStampedName & "tblServers1") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblServers1]       ([Domain Name] nvarchar(25), [Host Name] nvarchar(65), [Server Type] nvarchar(15))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblServers1]       ([Domain Name] nvarchar(25), [Host Name] nvarchar(65), [Server Type] nvarchar(15))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblFolderPermReportLevelOptions") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolderPermReportLevelOptions] ([TaskName] nvarchar(255), ReportID nvarchar(50), [Hide Identical Permissions] nvarchar(3),[Include Membership] nvarchar(3),[Include SID] nvarchar(3))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFolderPermReportLevelOptions] ([TaskName] nvarchar(255), ReportID nvarchar(50), [Hide Identical Permissions] nvarchar(3),[Include Membership] nvarchar(3),[Include SID] nvarchar(3))", , mGlob.adExecuteNoRecords)
 
                             ' SNo is Int in the UserGroups and Files-UserGroups tables but
                             ' nvarchar(10) in the Resources tblFiles. Code that reads both must
                             ' not assume one type.
                             If SqlObjectExists(rst, strTimeStampedName & "tblUserGroups-Files") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblUserGroups-Files]        ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Folder/File Name] nvarchar(255), [Folder/File Type] nvarchar(35), [Folder/File Path] nvarchar(255), [Owner] nvarchar(255), [SNo] Int)", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblUserGroups-Files]        ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Folder/File Name] nvarchar(255), [Folder/File Type] nvarchar(35), [Folder/File Path] nvarchar(255), [Owner] nvarchar(255), [SNo] Int)", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblUserGroups-FileSecurity") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblUserGroups-FileSecurity] ([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolder/FileName] nvarchar(255), [SecFolder/FilePath] nvarchar(255), [User Name] nvarchar(255), [Security] nvarchar(255), [Inherited] nvarchar(6), [Apply To] nvarchar(255),[Access Type] nvarchar(255),[SID] nvarchar(255),[Account Type] nvarchar(255),[Member of] nvarchar(max))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblUserGroups-FileSecurity] ([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolder/FileName] nvarchar(255), [SecFolder/FilePath] nvarchar(255), [User Name] nvarchar(255), [Security] nvarchar(255), [Inherited] nvarchar(6), [Apply To] nvarchar(255),[Access Type] nvarchar(255),[SID] nvarchar(255),[Account Type] nvarchar(255),[Member of] nvarchar(max))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblFiles-UserGroups") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFiles-UserGroups]        ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Folder/File Name] nvarchar(255), [Folder/File Type] nvarchar(35), [Folder/File Path] nvarchar(255), [Owner] nvarchar(255), [SNo] Int)", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFiles-UserGroups]        ([Host Name] nvarchar(255), [Share Name] nvarchar(255), [Folder/File Name] nvarchar(255), [Folder/File Type] nvarchar(35), [Folder/File Path] nvarchar(255), [Owner] nvarchar(255), [SNo] Int)", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblFiles-UserGroups-FileSecurity") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFiles-UserGroups-FileSecurity] ([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolder/FileName] nvarchar(255), [SecFolder/FilePath] nvarchar(255), [User Name] nvarchar(255), [Security] nvarchar(255), [Inherited] nvarchar(6), [Apply To] nvarchar(255),[Access Type] nvarchar(255),[SID] nvarchar(255),[Account Type] nvarchar(255),[Member of] nvarchar(max))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblFiles-UserGroups-FileSecurity] ([Host Name] nvarchar(255), [SecShareName] nvarchar(255),[SecFolder/FileName] nvarchar(255), [SecFolder/FilePath] nvarchar(255), [User Name] nvarchar(255), [Security] nvarchar(255), [Inherited] nvarchar(6), [Apply To] nvarchar(255),[Access Type] nvarchar(255),[SID] nvarchar(255),[Account Type] nvarchar(255),[Member of] nvarchar(max))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblDomains1") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblDomains1]       ([Domain Name] nvarchar(25))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblDomains1]       ([Domain Name] nvarchar(25))", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblReportHostInputSettings") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblReportHostInputSettings] ([Domain Name] nvarchar(255), [Report Name] nvarchar(55), [Host Input Option] int, [Profile Name] nvarchar(150), [Profile Type] Int)", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblReportHostInputSettings] ([Domain Name] nvarchar(255), [Report Name] nvarchar(55), [Host Input Option] int, [Profile Name] nvarchar(150), [Profile Type] Int)", , mGlob.adExecuteNoRecords)
 
                             If SqlObjectExists(rst, strTimeStampedName & "tblHostsListForObjectEnum") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblHostsListForObjectEnum]     ([TaskName] nvarchar(255), [Host Name] nvarchar(255), [Report Name] nvarchar(50), [Enum Object Type] nvarchar(40),[HostOption] Int,[ProfileName] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblHostsListForObjectEnum]     ([TaskName] nvarchar(255), [Host Name] nvarchar(255), [Report Name] nvarchar(50), [Enum Object Type] nvarchar(40),[HostOption] Int,[ProfileName] nvarchar(255))", , mGlob.adExecuteNoRecords)
 
                             'Moved to below cos this tbl is no more in Domain radio button
                             If SqlObjectExists(rst, strTimeStampedName & "tblProfileComputerList") = False Then _
-                            rst.Execute("Create Table  [" & strTimeStampedName & "tblProfileComputerList] ([Profile Name] nvarchar(150), [Profile Type] Int, [Domain Name] nvarchar(255), [Host Name] nvarchar(255))", , 128S)
+                            rst.Execute("Create Table  [" & strTimeStampedName & "tblProfileComputerList] ([Profile Name] nvarchar(150), [Profile Type] Int, [Domain Name] nvarchar(255), [Host Name] nvarchar(255))", , mGlob.adExecuteNoRecords)
 
 
                         ' Power Search and EvalSettings create no tables. They only open and close

@@ -86,7 +86,7 @@ ErrHandler:
             If TableExists(DBPath, "tblServers") Then
                 If Not ColumnExists(DBPath, "tblServers", "[Server Type]") Then
                     ' 128 is the ADO option for statements that return no records.
-                    command.Execute("alter table tblServers Add [Server Type] Text(15)", , 128S)
+                    command.Execute("alter table tblServers Add [Server Type] Text(15)", , mGlob.adExecuteNoRecords)
                 End If
             End If
 
@@ -109,38 +109,38 @@ ErrHandler:
 
             NowADate = TableExists(DBPath, "tbltCustomList")
             If (Not NowADate) Then
-                command.Execute("Create table tbltCustomList (TaskName Text(255), ReportID Text(50), [NodeText] Text (255), [NodeTag] Text(50))", , 128S)
+                command.Execute("Create table tbltCustomList (TaskName Text(255), ReportID Text(50), [NodeText] Text (255), [NodeTag] Text(50))", , mGlob.adExecuteNoRecords)
             End If
 
             NowADate = TableExists(DBPath, "tblHostsListForObjectEnum")
             If (Not NowADate) Then
-                command.Execute("Create Table [tblHostsListForObjectEnum]     ([TaskName] Text(255), [Host Name] Text(255), [Report Name] Text(50), [Enum Object Type] Text(40),[HostOption] Number,[ProfileName] text(255))", , 128S)
+                command.Execute("Create Table [tblHostsListForObjectEnum]     ([TaskName] Text(255), [Host Name] Text(255), [Report Name] Text(50), [Enum Object Type] Text(40),[HostOption] Number,[ProfileName] text(255))", , mGlob.adExecuteNoRecords)
             End If
 
             NowADate = TableExists(DBPath, "tblSharedFoldersList")
             If (Not NowADate) Then
-                command.Execute("Create Table [tblSharedFoldersList] ([TaskName] Text(255), ReportID Text(50), ServerName TEXT(255),  [Folder Path] TEXT(255), [Folder Level] Integer, [Include subFolders] YesNo,[DomainName] text(255))", , 128S)
+                command.Execute("Create Table [tblSharedFoldersList] ([TaskName] Text(255), ReportID Text(50), ServerName TEXT(255),  [Folder Path] TEXT(255), [Folder Level] Integer, [Include subFolders] YesNo,[DomainName] text(255))", , mGlob.adExecuteNoRecords)
             End If
 
             NowADate = TableExists(DBPath, "tblAccountsList")
             If (Not NowADate) Then
-                command.Execute("Create Table [tblAccountsList]        ([TaskName] Text(255), ReportID Text(50), ServerName TEXT(255),  [Account Name] TEXT(255))", , 128S)
+                command.Execute("Create Table [tblAccountsList]        ([TaskName] Text(255), ReportID Text(50), ServerName TEXT(255),  [Account Name] TEXT(255))", , mGlob.adExecuteNoRecords)
             End If
 
             NowADate = TableExists(DBPath, "tblFolderPermReportLevelOptions")
             If (Not NowADate) Then
-                command.Execute("Create Table [tblFolderPermReportLevelOptions] ([TaskName] Text(255), ReportID Text(50), [Hide Identical Permissions] Text(3),[Include Membership] Text(3),[Include SID] Text(3))", , 128S)
+                command.Execute("Create Table [tblFolderPermReportLevelOptions] ([TaskName] Text(255), ReportID Text(50), [Hide Identical Permissions] Text(3),[Include Membership] Text(3),[Include SID] Text(3))", , mGlob.adExecuteNoRecords)
             End If
 
             If TableExists(DBPath, "tblScheduleMain") Then
                 If Not ColumnExists(DBPath, "tblScheduleMain", "[TaskType]") Then
-                    command.Execute("alter table tblScheduleMain Add [TaskType] Text(50)", , 128S)
+                    command.Execute("alter table tblScheduleMain Add [TaskType] Text(50)", , mGlob.adExecuteNoRecords)
                 End If
             End If
 
             If TableExists(DBPath, "tblSchedules") Then
                 If Not ColumnExists(DBPath, "tblSchedules", "[Option]") Then
-                    command.Execute("alter table tblSchedules Add [Option] Text(50)", , 128S)
+                    command.Execute("alter table tblSchedules Add [Option] Text(50)", , mGlob.adExecuteNoRecords)
                 End If
             End If
 
@@ -157,7 +157,7 @@ ErrHandler:
                 ' The flag is set only when one of these tables is created here. On later runs all
                 ' of them exist, so the migration below runs just once.
                 AddNewTable = True
-                command.Execute("Create table tblDomainSummaryHostsList ([TaskName] Text(255), [Report Name] Text(80), [Domain Name] Text(255), [Host Name] Text(255))", , 128S)
+                command.Execute("Create table tblDomainSummaryHostsList ([TaskName] Text(255), [Report Name] Text(80), [Domain Name] Text(255), [Host Name] Text(255))", , mGlob.adExecuteNoRecords)
 
             End If
 
@@ -166,7 +166,7 @@ ErrHandler:
             If (Not NowADate) Then
                 AddNewTable = True
 
-                command.Execute("Create table tblDomainScanOption ([TaskName] Text(255), [Report Name] Text(80), [Domain Name] Text(255), [Scan Option] Integer)", , 128S)
+                command.Execute("Create table tblDomainScanOption ([TaskName] Text(255), [Report Name] Text(80), [Domain Name] Text(255), [Scan Option] Integer)", , mGlob.adExecuteNoRecords)
 
             End If
 
@@ -177,7 +177,7 @@ ErrHandler:
             If (Not NowADate) Then
                 AddNewTable = True
 
-                command.Execute("Create Table [tblScheduledReports] " & " ([TaskName] Text(255), [Report Name] Text(55), [Export] Text(1), [Export Path] Text(255), [Export Format] Text(25), [Print] Text(1), [Printer] Text(255), [File Name] Text(255), [Report Title] Text(255),[Email] text(6),[Email Format] text(6),[To Address] memo,[From Address] memo,[Mail Subject] Text(255),[Mail Body] memo,[SMTP Server] text(50),[Is Zip] text(6),[Display Name] memo)", , 128S)
+                command.Execute("Create Table [tblScheduledReports] " & " ([TaskName] Text(255), [Report Name] Text(55), [Export] Text(1), [Export Path] Text(255), [Export Format] Text(25), [Print] Text(1), [Printer] Text(255), [File Name] Text(255), [Report Title] Text(255),[Email] text(6),[Email Format] text(6),[To Address] memo,[From Address] memo,[Mail Subject] Text(255),[Mail Body] memo,[SMTP Server] text(50),[Is Zip] text(6),[Display Name] memo)", , mGlob.adExecuteNoRecords)
 
             End If
             '----------------------------------------------------------------------------
@@ -194,11 +194,11 @@ ErrHandler:
                 ' only. Rows already reworded are left as they are.
                 If TableExists(DBPath, "tblCriteria1") Then
                 command.Execute("Update tblcriteria1 set criteria1 = " & _
-                DatabaseModule.Quotes("OS type (e.g. Windows 2000 Server)") & " where criteria1 = " & DatabaseModule.Quotes("OS type (ex: Windows 2000 Server)"), , 128S)
+                DatabaseModule.Quotes("OS type (e.g. Windows 2000 Server)") & " where criteria1 = " & DatabaseModule.Quotes("OS type (ex: Windows 2000 Server)"), , mGlob.adExecuteNoRecords)
 
                 command.Execute("update tblcriteria1 set criteria1 = " & _
                  DatabaseModule.Quotes("Server type (e.g. Domain Controller, Member Server)") & " where criteria1 = " & _
-                  DatabaseModule.Quotes("Server type (ex: Domain Controller, Member Server)"), , 128S)
+                  DatabaseModule.Quotes("Server type (ex: Domain Controller, Member Server)"), , mGlob.adExecuteNoRecords)
                 End If
             Else
                 'Upgrade from 2.0 to 2.1
@@ -221,47 +221,47 @@ ErrHandler:
             'Register hive key history
             NowADate = TableExists(DBPath, "tblRegKeyHistory")
             If (Not NowADate) Then
-                command.Execute("Create Table [tblRegKeyHistory] ([SNo] Number, [Key Root] Number, [Key Name] Memo)", , 128S)
+                command.Execute("Create Table [tblRegKeyHistory] ([SNo] Number, [Key Root] Number, [Key Name] Memo)", , mGlob.adExecuteNoRecords)
             End If
 
             'Tips Setting
             NowADate = TableExists(DBPath, "tblTipSetting")
             If (Not NowADate) Then
-                command.Execute("Create Table [tblTipSetting]       ([ShowTips] Text(1))", , 128S)
+                command.Execute("Create Table [tblTipSetting]       ([ShowTips] Text(1))", , mGlob.adExecuteNoRecords)
             End If
 
             NowADate = TableExists(DBPath, "tblCustomPropertySettings")
             If (Not NowADate) Then
-                command.Execute("Create Table [tblCustomPropertySettings] ([Property Name] Text(50), [Property Value] Text(50))", , 128S)
+                command.Execute("Create Table [tblCustomPropertySettings] ([Property Name] Text(50), [Property Value] Text(50))", , mGlob.adExecuteNoRecords)
             End If
 
             'The Most Required Keys
             NowADate = TableExists(DBPath, "tblUsefulKeys")
             If (Not NowADate) Then
-                command.Execute("create table [tblUsefulKeys] ([Key Name] Text(255))", , 128S)
+                command.Execute("create table [tblUsefulKeys] ([Key Name] Text(255))", , mGlob.adExecuteNoRecords)
             End If
 
             NowADate = TableExists(DBPath, "tblCriteria1")
             If (Not NowADate) Then
-                command.Execute("Create table tblCriteria1 (TaskName Text(255), ReportID Text(50), [Criteria1] Text (255))", , 128S)
+                command.Execute("Create table tblCriteria1 (TaskName Text(255), ReportID Text(50), [Criteria1] Text (255))", , mGlob.adExecuteNoRecords)
             End If
 
             NowADate = TableExists(DBPath, "tblCriteria2")
             If (Not NowADate) Then
-                command.Execute("Create table tblCriteria2 (TaskName Text(255), ReportID Text(50), [Criteria2] Text (255))", , 128S)
+                command.Execute("Create table tblCriteria2 (TaskName Text(255), ReportID Text(50), [Criteria2] Text (255))", , mGlob.adExecuteNoRecords)
             End If
 
             'Relates the host input source with the report name
             NowADate = TableExists(DBPath, "tblReportHostInputSettings")
             If (Not NowADate) Then
-                command.Execute("Create table [tblReportHostInputSettings] ([Domain Name] Text(255), [TaskName] Text(255), [Report Name] Text(55), [Host Input Option] Number, [Profile Name] Text(150), [Profile Type] Number)", , 128S)
+                command.Execute("Create table [tblReportHostInputSettings] ([Domain Name] Text(255), [TaskName] Text(255), [Report Name] Text(55), [Host Input Option] Number, [Profile Name] Text(150), [Profile Type] Number)", , mGlob.adExecuteNoRecords)
             End If
 
             ' tblSchedules is not checked for existence here. If it is missing, ColumnExists
             ' reports True unless the failure carries its checked error number, so normally no
             ' ALTER is attempted.
             If Not ColumnExists(DBPath, "tblSchedules", "[Host Input Option]") Then
-                command.Execute("ALTER TABLE tblSchedules ADD [Host Input Option] Number", , 128S)
+                command.Execute("ALTER TABLE tblSchedules ADD [Host Input Option] Number", , mGlob.adExecuteNoRecords)
             End If
 
             If TableExists(DBPath, "tblFilter") Then

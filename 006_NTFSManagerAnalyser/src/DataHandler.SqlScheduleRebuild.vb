@@ -120,7 +120,7 @@ Partial Public Class DataHandler
                         'If the schema tab is given, swap the source name and the tab
                         If DatabaseModule.ISEmpty(strTab) = False Then
                             'Update the table with the old View Name and the Tab Name
-                            objConnection.Execute("Update [" & DomainName & "tblSchedules] Set [Src Name] = " & DatabaseModule.Quotes(strTab) & ", [STab] = " & DatabaseModule.Quotes(strViewName) & " Where [TaskName] = " & DatabaseModule.Quotes(strViewDisplayName) & " And [Src Name] = " & DatabaseModule.Quotes(strViewName) & "And [STab] = " & DatabaseModule.Quotes(strTab), , 128S)
+                            objConnection.Execute("Update [" & DomainName & "tblSchedules] Set [Src Name] = " & DatabaseModule.Quotes(strTab) & ", [STab] = " & DatabaseModule.Quotes(strViewName) & " Where [TaskName] = " & DatabaseModule.Quotes(strViewDisplayName) & " And [Src Name] = " & DatabaseModule.Quotes(strViewName) & "And [STab] = " & DatabaseModule.Quotes(strTab), , mGlob.adExecuteNoRecords)
                         Else
                             'Check if the report given is only for the domain, then don't prefix the domain name of the host
                             bln = False
@@ -130,7 +130,7 @@ Partial Public Class DataHandler
                             If bln Then
                                 ' A domain-only report keeps a single row. The domain name becomes
                                 ' the source and the report name moves into STab.
-                                objConnection.Execute("Update [" & DomainName & "tblSchedules] Set [Src Name] = " & DatabaseModule.Quotes(strName) & ", [STab] = " & DatabaseModule.Quotes(strViewName) & " Where [TaskName] = " & DatabaseModule.Quotes(strViewDisplayName) & " And [Src Name] = " & DatabaseModule.Quotes(strViewName) & " And [RLevel] = " & DatabaseModule.Quotes(strName), , 128S)
+                                objConnection.Execute("Update [" & DomainName & "tblSchedules] Set [Src Name] = " & DatabaseModule.Quotes(strName) & ", [STab] = " & DatabaseModule.Quotes(strViewName) & " Where [TaskName] = " & DatabaseModule.Quotes(strViewDisplayName) & " And [Src Name] = " & DatabaseModule.Quotes(strViewName) & " And [RLevel] = " & DatabaseModule.Quotes(strName), , mGlob.adExecuteNoRecords)
                             Else
                                 'If there is no schema tab given then get the servers of the domain
                                 'Check if the domain name exists in the database or not
@@ -186,13 +186,13 @@ Partial Public Class DataHandler
                 End If
 
                 'Update all the schedule records to Selected
-                objConnection.Execute("Update [" & DomainName & "tblSchedules] set [Option] = " & DatabaseModule.Quotes("Selected") & " where [Option] is not null", , 128S)
+                objConnection.Execute("Update [" & DomainName & "tblSchedules] set [Option] = " & DatabaseModule.Quotes("Selected") & " where [Option] is not null", , mGlob.adExecuteNoRecords)
 
                 'Update all the schedule records to Reports
-                objConnection.Execute("Update [" & DomainName & "tblSchedules] Set [Rlevel] = " & DatabaseModule.Quotes("Reports") & " Where [Option] is not null", , 128S)
+                objConnection.Execute("Update [" & DomainName & "tblSchedules] Set [Rlevel] = " & DatabaseModule.Quotes("Reports") & " Where [Option] is not null", , mGlob.adExecuteNoRecords)
 
                 'Prefix the source name of the remaining records with D
-                objConnection.Execute("Update [" & DomainName & "tblSchedules] Set [Src Name] = 'D' & [Src Name] Where [Option] is null and [RLevel] <> 'Domains'", , 128S)
+                objConnection.Execute("Update [" & DomainName & "tblSchedules] Set [Src Name] = 'D' & [Src Name] Where [Option] is null and [RLevel] <> 'Domains'", , mGlob.adExecuteNoRecords)
                 objConnection.Close()
 
             End If

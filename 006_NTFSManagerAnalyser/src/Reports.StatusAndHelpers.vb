@@ -41,7 +41,7 @@ Partial Public Class Reports
                 ' Single quotes are doubled to keep values inside the SQL literals. Appending ""
                 ' turns a Nothing source into an empty string. ReportStatus is always written as
                 ' "D", and 128 is adExecuteNoRecords, so no recordset is built.
-                objConn.Execute("insert into tblstatus ([Src], [ReportName], [ReportStatus],[ReportDate]) values('" & Replace(varSource & "", "'", "''") & "','" & Replace(strName, "'", "''") & "','" & "D" & "','" & Replace(strReportDate, "'", "''") & "')", , 128S)
+                objConn.Execute("insert into tblstatus ([Src], [ReportName], [ReportStatus],[ReportDate]) values('" & Replace(varSource & "", "'", "''") & "','" & Replace(strName, "'", "''") & "','" & "D" & "','" & Replace(strReportDate, "'", "''") & "')", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                 objConn.Close()
                 objConn = Nothing
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
@@ -51,7 +51,7 @@ Partial Public Class Reports
                     strName = strReportName
                     ' On SQL the status table name takes the Gstr_TableTimeStamp prefix inside
                     ' brackets.
-                    objConn.Execute("insert into " & "[" & _dataHandler.Gstr_TableTimeStamp & "tblstatus] ([Src], [ReportName], [ReportStatus],[ReportDate]) values('" & Replace(varSource & "", "'", "''") & "','" & Replace(strName, "'", "''") & "','" & "D" & "','" & Replace(strReportDate, "'", "''") & "')", , 128S)
+                    objConn.Execute("insert into " & "[" & _dataHandler.Gstr_TableTimeStamp & "tblstatus] ([Src], [ReportName], [ReportStatus],[ReportDate]) values('" & Replace(varSource & "", "'", "''") & "','" & Replace(strName, "'", "''") & "','" & "D" & "','" & Replace(strReportDate, "'", "''") & "')", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                     NTFSManagerCommon.mGlob.CloseDBConnectionEx(objConn)
                 End If
 

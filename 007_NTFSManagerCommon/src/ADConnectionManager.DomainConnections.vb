@@ -125,7 +125,7 @@ Partial Public Class ADConnectionManager
                             ' Option 128 is ADO's adExecuteNoRecords, so the INSERT returns no
                             ' recordset.
                             Info_ADOServerEnum.Execute("Insert into [" & DBName & "tblDomainSummaryHostsList] ([Domain Name],[Host Name]) " _
-                                                                & "values " & "(" & mGlob.Quotes(strDomainName) & "," & mGlob.Quotes(StrHostName) & ")", , 128S)
+                                                                & "values " & "(" & mGlob.Quotes(strDomainName) & "," & mGlob.Quotes(StrHostName) & ")", , mGlob.adExecuteNoRecords)
                         End If
                     Next
                     If BackEndDatabase = DatabaseOption.MDB Then

@@ -185,7 +185,7 @@ Partial Public Module mGlob
         Dim i_Nstring As String = String.Empty
         Try
             If OpenDBConnectionEx(Conn, Astr_DbName) Then
-                Conn.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , CShort(128))
+                Conn.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , mGlob.adExecuteNoRecords)
                 ZapSQLTable = True
             End If
             CloseDBConnectionEx(Conn)

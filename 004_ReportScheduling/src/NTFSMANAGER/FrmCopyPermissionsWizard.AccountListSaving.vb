@@ -61,7 +61,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     objDBConnection1.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " _
                                              & Quotes(strTaskName) _
                                              & " and [Enum Object Type] = " _
-                                             & Quotes(strDBName), , 128S)
+                                             & Quotes(strDBName), , mGlob.adExecuteNoRecords)
 
                     objDBRecordSet1 = CreateObject("ADODB.Recordset")
 
@@ -75,7 +75,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     objDBConnection1.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " _
                                              & Quotes(strTaskName) _
                                              & " and [Enum Object Type] = " _
-                                             & Quotes(strDBName), , 128S)
+                                             & Quotes(strDBName), , mGlob.adExecuteNoRecords)
 
                     blnRecordset = OpenRecordsetEx(objDBConnection1, objDBRecordSet1, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
 
@@ -324,7 +324,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     objDBConnection1.Execute("Delete from [tblCopyHostsListForObjectEnum] where [TaskName] = " _
                                              & Quotes(strDBName) _
                                              & " and [Enum Object Type] = " _
-                                             & Quotes(strEnumObjectType), , 128S)
+                                             & Quotes(strEnumObjectType), , mGlob.adExecuteNoRecords)
 
                     objDBRecordSet1 = CreateObject("ADODB.Recordset")
 
@@ -336,7 +336,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     objDBConnection1.Execute("Delete from [PermissionManagertblCopyHostsListForObjectEnum] where [TaskName] = " _
                                              & Quotes(strDBName) _
                                              & " and [Enum Object Type] = " _
-                                             & Quotes(strEnumObjectType), , 128S)
+                                             & Quotes(strEnumObjectType), , mGlob.adExecuteNoRecords)
 
                     blnRecordset = OpenRecordsetEx(objDBConnection1, objDBRecordSet1, "Select * from [PermissionManagertblCopyHostsListForObjectEnum] where 1=2")
 

@@ -246,11 +246,11 @@ Partial Public Class FrmCopyPermissionsWizard
                 strAnalyserName = pstrTaskName
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ' Option 128 is ADO's adExecuteNoRecords, since the delete returns no rows.
-                    objCon.Execute("Delete from [tblCopyHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(pstrTaskName) & " and [Enum Object Type] = " & mGlob.Quotes(pEnumObjType), , 128S)
+                    objCon.Execute("Delete from [tblCopyHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(pstrTaskName) & " and [Enum Object Type] = " & mGlob.Quotes(pEnumObjType), , mGlob.adExecuteNoRecords)
                     objRs = CreateObject("ADODB.Recordset")
                     blnGetDbRs = mGlob.OpenRecordSet(objRs, "Select * from tblCopyHostsListForObjectEnum where 1=2", objCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                    objCon.Execute("Delete from [PermissionManagertblCopyHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(pstrTaskName) & " and [Enum Object Type] = " & mGlob.Quotes(pEnumObjType), , 128S)
+                    objCon.Execute("Delete from [PermissionManagertblCopyHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(pstrTaskName) & " and [Enum Object Type] = " & mGlob.Quotes(pEnumObjType), , mGlob.adExecuteNoRecords)
                     blnGetDbRs = mGlob.OpenRecordsetEx(objCon, objRs, "Select * from [PermissionManagertblCopyHostsListForObjectEnum] where 1=2")
                 End If
                 If blnGetDbRs Then

@@ -52,7 +52,7 @@ Partial Public Class FrmCopyPermissionsWizard
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 'Delete the existing list of hosts for this particular Task
-                oConn.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strActual) & " and [Enum Object Type] = " & mGlob.Quotes(ObjectEnumtype), , CShort(128))
+                oConn.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strActual) & " and [Enum Object Type] = " & mGlob.Quotes(ObjectEnumtype), , mGlob.adExecuteNoRecords)
 
                 oRs = CreateObject("ADODB.Recordset")
 
@@ -63,7 +63,7 @@ Partial Public Class FrmCopyPermissionsWizard
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 'Delete the existing list of hosts for this particular Task
-                oConn.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strActual) & " and [Enum Object Type] = " & mGlob.Quotes(ObjectEnumtype), , CShort(128))
+                oConn.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strActual) & " and [Enum Object Type] = " & mGlob.Quotes(ObjectEnumtype), , mGlob.adExecuteNoRecords)
 
                 ' The single SQL database backend uses the same layout under a table name prefixed
                 ' with PermissionManager, and it is opened through the Ex helpers.

@@ -33,13 +33,13 @@ Partial Public Class frmGrantPermissionWizard
                     ' The 128 option is ADO's adExecuteNoRecords, so the delete builds no
                     ' recordset. Clearing rows for this task and object type first means a rerun
                     ' replaces the host list instead of adding to it.
-                    objHostConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strReportID) & " and [Enum Object Type] = " & Quotes(pHostType), , 128S)
+                    objHostConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strReportID) & " and [Enum Object Type] = " & Quotes(pHostType), , mGlob.adExecuteNoRecords)
                     HostRS = CreateObject("ADODB.Recordset")
                     ' The "where 1=2" filter opens an empty recordset that still has the table's
                     ' columns, so AddNew can append rows without loading the existing ones.
                     blnisRSOpenFine = OpenRecordSet(HostRS, "Select * from tblGrantHostsListForObjectEnum where 1=2", objHostConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                    objHostConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strReportID) & " and [Enum Object Type] = " & Quotes(pHostType), , 128S)
+                    objHostConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strReportID) & " and [Enum Object Type] = " & Quotes(pHostType), , mGlob.adExecuteNoRecords)
                     blnisRSOpenFine = OpenRecordsetEx(objHostConnection, HostRS, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
                 End If
                 ''Read Computer Names from Selected Objects list add to DB with ReportID
@@ -110,11 +110,11 @@ Partial Public Class frmGrantPermissionWizard
             If blnRetVal = True Then
                 strTaskName$ = strReportID
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    objHostConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName$) & " and [Enum Object Type] = " & Quotes(HostType), , 128S)
+                    objHostConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName$) & " and [Enum Object Type] = " & Quotes(HostType), , mGlob.adExecuteNoRecords)
                     HostRS = CreateObject("ADODB.Recordset")
                     blnisRSOpenFine = OpenRecordSet(HostRS, "Select * from tblGrantHostsListForObjectEnum where 1=2", objHostConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 Else
-                    objHostConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName$) & " and [Enum Object Type] = " & Quotes(HostType), , 128S)
+                    objHostConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName$) & " and [Enum Object Type] = " & Quotes(HostType), , mGlob.adExecuteNoRecords)
                     blnisRSOpenFine = OpenRecordsetEx(objHostConnection, HostRS, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
                 End If
                 ''Read Computer Names from Selected Objects list add to DB with ReportID
@@ -175,11 +175,11 @@ Partial Public Class frmGrantPermissionWizard
                 strReportName$ = strReportID
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
-                    objHostConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strReportID) & " and [Enum Object Type] = " & Quotes(pHostType), , 128S)
+                    objHostConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strReportID) & " and [Enum Object Type] = " & Quotes(pHostType), , mGlob.adExecuteNoRecords)
                     HostRS = CreateObject("ADODB.Recordset")
                     blnisRSOpenFine = OpenRecordSet(HostRS, "Select * from tblGrantHostsListForObjectEnum where 1=2", objHostConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                    objHostConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strReportID) & " and [Enum Object Type] = " & Quotes(pHostType), , 128S)
+                    objHostConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strReportID) & " and [Enum Object Type] = " & Quotes(pHostType), , mGlob.adExecuteNoRecords)
                     blnisRSOpenFine = OpenRecordsetEx(objHostConnection, HostRS, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
                 End If
                 ''Read Computer Names from Selected Objects list no need to add to DB with ReportID
@@ -355,11 +355,11 @@ Partial Public Class frmGrantPermissionWizard
                 strTaskName = strEnumerationType
 
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    objHostConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(HostType), , 128S)
+                    objHostConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(HostType), , mGlob.adExecuteNoRecords)
                     HostRS = CreateObject("ADODB.Recordset")
                     blnisRSOpenFine = OpenRecordSet(HostRS, "Select * from tblGrantHostsListForObjectEnum where 1=2", objHostConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                    objHostConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(HostType), , 128S)
+                    objHostConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(HostType), , mGlob.adExecuteNoRecords)
                     blnisRSOpenFine = OpenRecordsetEx(objHostConnection, HostRS, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
                 End If
                 ''Read Computer Names from Selected Objects list add to DB with ReportID

@@ -94,7 +94,7 @@ ErrHandler:
 
             'Delete all previous entries with the same TASK and HostType 
             lConn.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTask) &
-                          " and [Enum Object Type] = " & mGlob.Quotes(objType), , CShort(128))
+                          " and [Enum Object Type] = " & mGlob.Quotes(objType), , mGlob.adExecuteNoRecords)
             lrsel = CreateObject("ADODB.Recordset")
             bOpen = mGlob.OpenRecordSet(lrsel, "Select * from tblHostsListForObjectEnum where 1=2",
                                 lConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
@@ -102,7 +102,7 @@ ErrHandler:
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             'Delete all previous entries with the same TASK and HostType 
             lConn.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTask) &
-                          " and [Enum Object Type] = " & mGlob.Quotes(objType), , CShort(128))
+                          " and [Enum Object Type] = " & mGlob.Quotes(objType), , mGlob.adExecuteNoRecords)
             bOpen = mGlob.OpenRecordsetEx(lConn, lrsel, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
         End If
 

@@ -193,14 +193,14 @@ ErrHandler:
                     ' types for the same task remain. Option 128 is adExecuteNoRecords, which
                     ' means no result set is built.
                     objADOCmd.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName) & _
-                                           " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , 128S)
+                                           " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , mGlob.adExecuteNoRecords)
                     objADORs = CreateObject("ADODB.Recordset")
                     blnOpenRs = mGlob.OpenRecordSet(objADORs, "Select * from tblHostsListForObjectEnum where 1=2", objADOCmd, _
                     DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
 
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     objADOCmd.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName) & _
-                                      " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , 128S)
+                                      " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , mGlob.adExecuteNoRecords)
                     blnOpenRs = mGlob.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
                 End If
 
@@ -287,13 +287,13 @@ ErrHandler:
                 ' path, whereas the other methods require exactly 1.
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objADOCmd.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName) & _
-                                           " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , 128S)
+                                           " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , mGlob.adExecuteNoRecords)
                     objADORs = CreateObject("ADODB.Recordset")
                     blnOpenRs = mGlob.OpenRecordSet(objADORs, "Select * from tblHostsListForObjectEnum where 1=2", objADOCmd, _
                     DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
                     objADOCmd.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strTaskName) & _
-                                   " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , 128S)
+                                   " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , mGlob.adExecuteNoRecords)
                     blnOpenRs = mGlob.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
                 End If
 
@@ -373,7 +373,7 @@ ErrHandler:
 
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objADOCmd.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strReportName) & _
-                                            " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , 128S)
+                                            " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , mGlob.adExecuteNoRecords)
 
                     objADORs = CreateObject("ADODB.Recordset")
                     blnOpenRs = mGlob.OpenRecordSet(objADORs, "Select * from tblHostsListForObjectEnum where 1=2", objADOCmd, _
@@ -382,7 +382,7 @@ ErrHandler:
                 ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                     objADOCmd.Execute("Delete from [PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(strReportName) & _
-                                            " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , 128S)
+                                            " and [Enum Object Type] = " & mGlob.Quotes(strObjectType), , mGlob.adExecuteNoRecords)
 
                     blnOpenRs = mGlob.OpenRecordsetEx(objADOCmd, objADORs, "Select * from [PowerSearchtblHostsListForObjectEnum] where 1=2")
 

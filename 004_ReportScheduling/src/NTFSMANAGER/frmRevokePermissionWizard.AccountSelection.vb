@@ -38,7 +38,7 @@ Partial Public Class frmRevokePermissionWizard
                 ' 128 is the ADODB adExecuteNoRecords option, so no recordset is built for the
                 ' delete.
                 Cn.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & _
-                                                    Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strObjectType), , CShort(128))
+                                                    Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strObjectType), , mGlob.adExecuteNoRecords)
 
                 Rs = CreateObject("ADODB.Recordset")
                 ' The always-false filter opens the table with no rows loaded, only to get its
@@ -47,7 +47,7 @@ Partial Public Class frmRevokePermissionWizard
                 '--For SQL Data Base
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 Cn.Execute("Delete from [PermissionManagertblRevokeHostsListForObjectEnum]" & _
-                                                                      " where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strObjectType), , CShort(128))
+                                                                      " where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strObjectType), , mGlob.adExecuteNoRecords)
                 RSOpened = OpenRecordsetEx(Cn, Rs, "Select * from [PermissionManagertblRevokeHostsListForObjectEnum] where 1=2")
 
             End If

@@ -107,7 +107,7 @@ Partial Public Class frmRevokePermissionWizard
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     'Access DB
                     'Remove all entries in the DB for the given task profile except for the server group option
-                    objConn.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , 128S)
+                    objConn.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , mGlob.adExecuteNoRecords)
 
                     'Add all the current server list entries into the DB for the given task profile
                     'Try opening the report view table
@@ -121,7 +121,7 @@ Partial Public Class frmRevokePermissionWizard
                     'Sql server DB
 
                     'Remove all entries in the DB for the given task profile except for the server group option
-                    objConn.Execute("Delete from [PermissionManagertblRevokeHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , 128S)
+                    objConn.Execute("Delete from [PermissionManagertblRevokeHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , mGlob.adExecuteNoRecords)
 
                     'Add all the current server list entries into the DB for the given task profile
                     'Try opening the report view table
@@ -223,7 +223,7 @@ Partial Public Class frmRevokePermissionWizard
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     'Access DB
                     'Remove all entries in the DB for the given task profile except for the server group option
-                    objConn.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName1) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , 128S)
+                    objConn.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName1) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , mGlob.adExecuteNoRecords)
                     'Add all the current server list entries into the DB for the given task profile
                     'Try opening the report view table
                     objRs = CreateObject("ADODB.Recordset")
@@ -232,7 +232,7 @@ Partial Public Class frmRevokePermissionWizard
                     'SQL server DB
 
                     'Remove all entries in the DB for the given task profile except for the server group option
-                    objConn.Execute("Delete from [PermissionManagertblRevokeHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName1) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , 128S)
+                    objConn.Execute("Delete from [PermissionManagertblRevokeHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName1) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , mGlob.adExecuteNoRecords)
                     'Add all the current server list entries into the DB for the given task profile
                     'Try opening the report view table
                     blnOK = OpenRecordsetEx(objConn, objRs, "Select * from [PermissionManagertblRevokeHostsListForObjectEnum] where 1=2")
@@ -317,7 +317,7 @@ Partial Public Class frmRevokePermissionWizard
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     'Access DB
                     'Remove all entries in the DB for the given task profile except for the server group option
-                    objConn.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , 128S)
+                    objConn.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , mGlob.adExecuteNoRecords)
 
                     'Add all the current server list entries into the DB for the given task profile
                     'Try opening the report view table
@@ -328,7 +328,7 @@ Partial Public Class frmRevokePermissionWizard
                     'SQL server DB
 
                     'Remove all entries in the DB for the given task profile except for the server group option
-                    objConn.Execute("Delete from [PermissionManagertblRevokeHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , 128S)
+                    objConn.Execute("Delete from [PermissionManagertblRevokeHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , mGlob.adExecuteNoRecords)
 
                     'Add all the current server list entries into the DB for the given task profile
                     'Try opening the report view table

@@ -132,7 +132,7 @@ Partial Class AccountSelectionForm
             ' what RemoveCustomAccount's delete condition relies on.
             If OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("Schedule")) Then
                 ' 128 is adExecuteNoRecords in ADO, so no recordset is returned.
-                objConnection.Execute("insert into tbltCustomList (ReportID,NodeText,NodeTag) values (" & Quotes(tvwInput.SelectedNode.Name) & "," & Quotes(strAccountName) & "," & Quotes(strAccountTag) & ")", , 128S)
+                objConnection.Execute("insert into tbltCustomList (ReportID,NodeText,NodeTag) values (" & Quotes(tvwInput.SelectedNode.Name) & "," & Quotes(strAccountName) & "," & Quotes(strAccountTag) & ")", , mGlob.adExecuteNoRecords)
                 CloseConnection(objConnection)
             End If
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default

@@ -384,7 +384,7 @@ Partial Friend Class ArchiveExportForm
             ' Rows for this report and object type are deleted first, so repeated calls replace
             ' the host list instead of adding to it. The ADO option 128 (adExecuteNoRecords) means
             ' no recordset is built for the delete.
-            conTempScheduleInfo.Execute("Delete from tblHostsListForObjectEnum where [Report Name] = " & mGlob.Quotes(ReportName) & " and [Enum Object Type] = " & mGlob.Quotes(RepObjtype), , CShort(128))
+            conTempScheduleInfo.Execute("Delete from tblHostsListForObjectEnum where [Report Name] = " & mGlob.Quotes(ReportName) & " and [Enum Object Type] = " & mGlob.Quotes(RepObjtype), , mGlob.adExecuteNoRecords)
             rsTemp = CreateObject("ADODB.Recordset")
             ' The "1=2" condition opens an empty recordset only for its columns, so AddNew can
             ' append rows without loading the existing ones.

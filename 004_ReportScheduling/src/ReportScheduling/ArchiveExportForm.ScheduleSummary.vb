@@ -292,32 +292,32 @@ Partial Friend Class ArchiveExportForm
             If Not mGlob.ISEmpty(strTN) Then
                 ' 128 is the ADO adExecuteNoRecords option, so no recordset is returned for these
                 ' deletes.
-                arrRec.Execute("Delete from tblScheduledReports where [TaskName] = " & mGlob.Quotes(strTN) & " and  [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
+                arrRec.Execute("Delete from tblScheduledReports where [TaskName] = " & mGlob.Quotes(strTN) & " and  [Report Name] not in (" & strCSVreportid & ")", , mGlob.adExecuteNoRecords)
                 ' The same quoted list is matched against [Report Name], [STab] and [ReportID], so
                 ' all three columns must hold the same identifiers as the items.
-                arrRec.Execute("Delete from tblSchedules where [TaskName] = " & mGlob.Quotes(strTN) & " and [STab] not in (" & strCSVreportid & ")", , CShort(128))
+                arrRec.Execute("Delete from tblSchedules where [TaskName] = " & mGlob.Quotes(strTN) & " and [STab] not in (" & strCSVreportid & ")", , mGlob.adExecuteNoRecords)
             Else
-                arrRec.Execute("Delete from tblScheduledReports where [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
-                arrRec.Execute("Delete from tblSchedules where [STab] not in (" & strCSVreportid & ")", , CShort(128))
+                arrRec.Execute("Delete from tblScheduledReports where [Report Name] not in (" & strCSVreportid & ")", , mGlob.adExecuteNoRecords)
+                arrRec.Execute("Delete from tblSchedules where [STab] not in (" & strCSVreportid & ")", , mGlob.adExecuteNoRecords)
             End If
 
             ' p_bSI chooses which pair of tables is pruned: the domain scan tables or the two
             ' criteria tables.
             If p_bSI Then
                 If Not mGlob.ISEmpty(strTN) Then
-                    arrRec.Execute("Delete from tblDomainScanOption where [TaskName] = " & mGlob.Quotes(strTN) & " and [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
-                    arrRec.Execute("Delete from tblDomainSummaryHostsList where [TaskName] = " & mGlob.Quotes(strTN) & " and [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
+                    arrRec.Execute("Delete from tblDomainScanOption where [TaskName] = " & mGlob.Quotes(strTN) & " and [Report Name] not in (" & strCSVreportid & ")", , mGlob.adExecuteNoRecords)
+                    arrRec.Execute("Delete from tblDomainSummaryHostsList where [TaskName] = " & mGlob.Quotes(strTN) & " and [Report Name] not in (" & strCSVreportid & ")", , mGlob.adExecuteNoRecords)
                 Else
-                    arrRec.Execute("Delete from tblDomainScanOption where [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
-                    arrRec.Execute("Delete from tblDomainSummaryHostsList where [Report Name] not in (" & strCSVreportid & ")", , CShort(128))
+                    arrRec.Execute("Delete from tblDomainScanOption where [Report Name] not in (" & strCSVreportid & ")", , mGlob.adExecuteNoRecords)
+                    arrRec.Execute("Delete from tblDomainSummaryHostsList where [Report Name] not in (" & strCSVreportid & ")", , mGlob.adExecuteNoRecords)
                 End If
             Else
                 If Not mGlob.ISEmpty(strTN) Then
-                    arrRec.Execute("Delete from tblCriteria1 where [TaskName] = " & mGlob.Quotes(strTN) & " and [ReportID] not in (" & strCSVreportid & ")", , CShort(128))
-                    arrRec.Execute("Delete from tblCriteria2 where [TaskName] = " & mGlob.Quotes(strTN) & " and [ReportID] not in (" & strCSVreportid & ")", , CShort(128))
+                    arrRec.Execute("Delete from tblCriteria1 where [TaskName] = " & mGlob.Quotes(strTN) & " and [ReportID] not in (" & strCSVreportid & ")", , mGlob.adExecuteNoRecords)
+                    arrRec.Execute("Delete from tblCriteria2 where [TaskName] = " & mGlob.Quotes(strTN) & " and [ReportID] not in (" & strCSVreportid & ")", , mGlob.adExecuteNoRecords)
                 Else
-                    arrRec.Execute("Delete from tblCriteria1 where [ReportID] not in (" & strCSVreportid & ")", , CShort(128))
-                    arrRec.Execute("Delete from tblCriteria2 where [ReportID] not in (" & strCSVreportid & ")", , CShort(128))
+                    arrRec.Execute("Delete from tblCriteria1 where [ReportID] not in (" & strCSVreportid & ")", , mGlob.adExecuteNoRecords)
+                    arrRec.Execute("Delete from tblCriteria2 where [ReportID] not in (" & strCSVreportid & ")", , mGlob.adExecuteNoRecords)
                 End If
             End If
             mGlob.CloseConnection(arrRec)

@@ -325,7 +325,7 @@ Partial Friend Class EnterpriseForm
             ' Each report's old rows are deleted before the new row is added, so a report keeps a
             ' single schedule row. Option 128 is ADO's adExecuteNoRecords, so the delete returns
             ' no recordset.
-            iDbConHandle.Execute("Delete from tblSchedules where [STab] = " & Quotes(sStab), , CShort(128))
+            iDbConHandle.Execute("Delete from tblSchedules where [STab] = " & Quotes(sStab), , mGlob.adExecuteNoRecords)
             SetReportHostInputOption(sStab, Nothing, True, g_CheckHostInputOption, g_sServerName, g_CheckHostInputAssociatedOption)
 
             ' The "WHERE 1=2" filter returns an empty recordset that is only used for its columns,

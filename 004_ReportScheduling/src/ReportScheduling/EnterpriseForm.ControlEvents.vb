@@ -272,7 +272,7 @@ Partial Friend Class EnterpriseForm
             ' instead of adding to it. 128 is ADO's adExecuteNoRecords, so no recordset is built
             ' for the delete. The delete runs even when the insert recordset failed to open, which
             ' leaves the domain with no rows.
-            objJetConDBase.Execute("Delete from [" & strDatabaseObject & "tblDomainSummaryHostsList] where [Domain Name] = " & mGlob.Quotes(byval_strDomainName), , 128S)
+            objJetConDBase.Execute("Delete from [" & strDatabaseObject & "tblDomainSummaryHostsList] where [Domain Name] = " & mGlob.Quotes(byval_strDomainName), , mGlob.adExecuteNoRecords)
 
             If blnIsTablePopulated Then
                 ' This drains the caller's collection: each host is removed after its row is
@@ -326,7 +326,7 @@ Partial Friend Class EnterpriseForm
             End If
         End If
         If blnIsDBConnectOpen Then
-            objJetConDBase.Execute("Delete from [" & strDatabaseObject & "tblDomainSummaryHostsList] where [Domain Name] = " & mGlob.Quotes(byval_strDomainName), , 128S)
+            objJetConDBase.Execute("Delete from [" & strDatabaseObject & "tblDomainSummaryHostsList] where [Domain Name] = " & mGlob.Quotes(byval_strDomainName), , mGlob.adExecuteNoRecords)
 
             If blnIsTablePopulated Then
                 ' One row with an empty Host Name is written per list item, and the list is

@@ -58,11 +58,11 @@ Partial Friend Class EnterpriseForm
                 ' so saving again replaces rows instead of adding duplicates. An empty node list
                 ' therefore leaves no saved hosts. The option 128 is ADO's adExecuteNoRecords, so
                 ' the delete returns no recordset.
-                adoCon.Execute("Delete from [" & strTempTblPrefix & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strBackEndDbName) & " and [Enum Object Type] = " & Quotes(nType), , CShort(128))
+                adoCon.Execute("Delete from [" & strTempTblPrefix & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strBackEndDbName) & " and [Enum Object Type] = " & Quotes(nType), , mGlob.adExecuteNoRecords)
             Else
                 ' Search reports are keyed by TaskName, not Report Name, so the delete and the
                 ' inserts below must use the same TaskName.
-                adoCon.Execute("Delete from [" & strTempTblPrefix & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & Quotes(nType), , CShort(128))
+                adoCon.Execute("Delete from [" & strTempTblPrefix & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & Quotes(nType), , mGlob.adExecuteNoRecords)
             End If
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 adoRs = CreateObject("ADODB.Recordset")
@@ -149,9 +149,9 @@ Partial Friend Class EnterpriseForm
             strBackEndDbName = strRepFilter
             If gobjReportInfo.IsSearchReport = False Then
                 ' Deletes by Report Name or TaskName first so the new list replaces the old one.
-                adoCon.Execute("Delete from [" & strTempTblPrefix & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strBackEndDbName) & " and [Enum Object Type] = " & Quotes(rType), , CShort(128))
+                adoCon.Execute("Delete from [" & strTempTblPrefix & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strBackEndDbName) & " and [Enum Object Type] = " & Quotes(rType), , mGlob.adExecuteNoRecords)
             Else
-                adoCon.Execute("Delete from [" & strTempTblPrefix & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & Quotes(rType), , CShort(128))
+                adoCon.Execute("Delete from [" & strTempTblPrefix & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & Quotes(rType), , mGlob.adExecuteNoRecords)
             End If
 
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
@@ -216,7 +216,7 @@ Partial Friend Class EnterpriseForm
                 strKey = nItem.Name
 
                 ' Deleting first keeps at most one schedule row per report key.
-                adoCon.Execute("Delete from [" & strTempTblPrefix & "tblSchedules] where [STab] = " & Quotes(strKey), , CShort(128))
+                adoCon.Execute("Delete from [" & strTempTblPrefix & "tblSchedules] where [STab] = " & Quotes(strKey), , mGlob.adExecuteNoRecords)
                 SetReportHostInputOption(strKey, Nothing, True, nHostOption, strHosts, nHostsListOption)
 
                 If OpenRecordsetEx(adoCon, adoRs, "SELECT * FROM [" & strTempTblPrefix & "tblSchedules] WHERE 1=2") Then

@@ -65,7 +65,7 @@ Partial Friend Class EnterpriseForm
 
                     ' This delete runs before the recordset below is opened. If that open fails,
                     ' the tab is left with no rows.
-                    objConn.Execute("Delete from [" & strTablePrefix & "tblSchedules] where [STab] = " & mGlob.Quotes(strDestNodeName), , 128S)
+                    objConn.Execute("Delete from [" & strTablePrefix & "tblSchedules] where [STab] = " & mGlob.Quotes(strDestNodeName), , mGlob.adExecuteNoRecords)
 
                 End If
                 strReportName = vbNullString
@@ -175,7 +175,7 @@ Partial Friend Class EnterpriseForm
 
                 strSelectedItem = pobjSourceTreeView.Nodes(lngSourNodes).Name
 
-                objConn.Execute("Delete from [" & strTablePrefix & "tblSchedules] where [STab] = " & mGlob.Quotes(strSelectedItem), , 128S)
+                objConn.Execute("Delete from [" & strTablePrefix & "tblSchedules] where [STab] = " & mGlob.Quotes(strSelectedItem), , mGlob.adExecuteNoRecords)
 
                 strReportName = Nothing
                 bolIsNeedToDeleteDomainEntry = True

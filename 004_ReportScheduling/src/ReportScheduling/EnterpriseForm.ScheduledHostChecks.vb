@@ -135,7 +135,7 @@ Partial Friend Class EnterpriseForm
 
                 ' 128 is adExecuteNoRecords. The old rows are removed before the recordset below
                 ' is opened, and this is not undone if that open fails.
-                oConn.Execute("Delete from [" & strTempResQueryItem & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strNode) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , 128S)
+                oConn.Execute("Delete from [" & strTempResQueryItem & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strNode) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , mGlob.adExecuteNoRecords)
 
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     oRs = CreateObject("ADODB.Recordset")
@@ -217,7 +217,7 @@ Partial Friend Class EnterpriseForm
             For iCount = 0 To vRootElement.Nodes.Count - 1 Step 1
                 strNode = vRootElement.Nodes(iCount).name
 
-                oConn.Execute("Delete from [" & strTempResQueryItem & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strNode) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , 128S)
+                oConn.Execute("Delete from [" & strTempResQueryItem & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strNode) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , mGlob.adExecuteNoRecords)
 
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     oRs = CreateObject("ADODB.Recordset")

@@ -186,7 +186,7 @@ Partial Friend Class PowerExportForm
                 ' The delete runs before the insert, so each report name and source type keeps at
                 ' most one profile row. Option 128 is ADO's adExecuteNoRecords: the delete returns
                 ' no recordset.
-                objConn.Execute("Delete from [" & strTableName & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strReportName) & " and [Enum Object Type] = " & Quotes(SourceType), , CShort(128))
+                objConn.Execute("Delete from [" & strTableName & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strReportName) & " and [Enum Object Type] = " & Quotes(SourceType), , mGlob.adExecuteNoRecords)
 
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     objRecSet = CreateObject("ADODB.Recordset")

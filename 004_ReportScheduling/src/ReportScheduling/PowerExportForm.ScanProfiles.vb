@@ -165,7 +165,7 @@ Partial Friend Class PowerExportForm
             strHostName = RepName
             ' The old rows are deleted first so that saving the same report again does not
             ' duplicate hosts. 128 is adExecuteNoRecords, so no recordset is built for the delete.
-            cnScannedItems.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(strHostName) & " and [Enum Object Type] = " & mGlob.Quotes(strTabName), , 128S)
+            cnScannedItems.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(strHostName) & " and [Enum Object Type] = " & mGlob.Quotes(strTabName), , mGlob.adExecuteNoRecords)
 
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 tScannedItems = CreateObject("ADODB.Recordset")

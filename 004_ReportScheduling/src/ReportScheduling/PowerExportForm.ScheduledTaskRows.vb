@@ -39,12 +39,12 @@ Private Sub DeleteStaleScheduleRows(ByRef txtCtrl As Object, ByRef SaveSearch As
         If mGlob.ISEmpty(TaskName) = False Then
             ' 128 is ADO's adExecuteNoRecords, so no recordset is built for these deletes.
             cn.Execute("Delete from [" & strlSQL & "tblScheduledReports] where [TaskName] = " _
-                  & mGlob.Quotes(TaskName) & " and  [Report Name] not in (" & strReportList & ")", , 128S)
+                  & mGlob.Quotes(TaskName) & " and  [Report Name] not in (" & strReportList & ")", , mGlob.adExecuteNoRecords)
             cn.Execute("Delete from [" & strlSQL & "tblSchedules] where [TaskName] = " _
-                           & mGlob.Quotes(TaskName) & " and [STab] not in (" & strReportList & ")", , 128S)
+                           & mGlob.Quotes(TaskName) & " and [STab] not in (" & strReportList & ")", , mGlob.adExecuteNoRecords)
         Else
-            cn.Execute("Delete from [" & strlSQL & "tblScheduledReports] where [Report Name] not in (" & strReportList & ")", , 128S)
-            cn.Execute("Delete from [" & strlSQL & "tblSchedules] where [STab] not in (" & strReportList & ")", , 128S)
+            cn.Execute("Delete from [" & strlSQL & "tblScheduledReports] where [Report Name] not in (" & strReportList & ")", , mGlob.adExecuteNoRecords)
+            cn.Execute("Delete from [" & strlSQL & "tblSchedules] where [STab] not in (" & strReportList & ")", , mGlob.adExecuteNoRecords)
         End If
         ' SaveSearch chooses the scan-option and host-list tables. Otherwise the criteria tables
         ' are cleared, and they match on ReportID rather than Report Name.
@@ -52,26 +52,26 @@ Private Sub DeleteStaleScheduleRows(ByRef txtCtrl As Object, ByRef SaveSearch As
             If mGlob.ISEmpty(TaskName) = False Then
 
                 cn.Execute("Delete from [" & strlSQL & "tblDomainScanOption] where [TaskName] = " _
-                  & mGlob.Quotes(TaskName) & " and [Report Name] not in (" & strReportList & ")", , 128S)
+                  & mGlob.Quotes(TaskName) & " and [Report Name] not in (" & strReportList & ")", , mGlob.adExecuteNoRecords)
 
                 cn.Execute("Delete from [" & strlSQL & "tblDomainSummaryHostsList] where [TaskName] = " _
-                  & mGlob.Quotes(TaskName) & " and [Report Name] not in (" & strReportList & ")", , 128S)
+                  & mGlob.Quotes(TaskName) & " and [Report Name] not in (" & strReportList & ")", , mGlob.adExecuteNoRecords)
             Else
 
-                cn.Execute("Delete from [" & strlSQL & "tblDomainScanOption] where [Report Name] not in (" & strReportList & ")", , 128S)
+                cn.Execute("Delete from [" & strlSQL & "tblDomainScanOption] where [Report Name] not in (" & strReportList & ")", , mGlob.adExecuteNoRecords)
 
-                cn.Execute("Delete from [" & strlSQL & "tblDomainSummaryHostsList] where [Report Name] not in (" & strReportList & ")", , 128S)
+                cn.Execute("Delete from [" & strlSQL & "tblDomainSummaryHostsList] where [Report Name] not in (" & strReportList & ")", , mGlob.adExecuteNoRecords)
 
             End If
         Else
             If mGlob.ISEmpty(TaskName) = False Then
                 cn.Execute("Delete from [" & strlSQL & "tblCriteria1] where [TaskName] = " _
-                         & mGlob.Quotes(TaskName) & " and [ReportID] not in (" & strReportList & ")", , 128S)
+                         & mGlob.Quotes(TaskName) & " and [ReportID] not in (" & strReportList & ")", , mGlob.adExecuteNoRecords)
                 cn.Execute("Delete from [" & strlSQL & "tblCriteria2] where [TaskName] = " _
-                         & mGlob.Quotes(TaskName) & " and [ReportID] not in (" & strReportList & ")", , 128S)
+                         & mGlob.Quotes(TaskName) & " and [ReportID] not in (" & strReportList & ")", , mGlob.adExecuteNoRecords)
             Else
-                cn.Execute("Delete from [" & strlSQL & "tblCriteria1] where [ReportID] not in (" & strReportList & ")", , 128S)
-                cn.Execute("Delete from [" & strlSQL & "tblCriteria2] where [ReportID] not in (" & strReportList & ")", , 128S)
+                cn.Execute("Delete from [" & strlSQL & "tblCriteria1] where [ReportID] not in (" & strReportList & ")", , mGlob.adExecuteNoRecords)
+                cn.Execute("Delete from [" & strlSQL & "tblCriteria2] where [ReportID] not in (" & strReportList & ")", , mGlob.adExecuteNoRecords)
             End If
         End If
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then

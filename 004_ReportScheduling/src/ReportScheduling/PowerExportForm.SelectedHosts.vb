@@ -237,7 +237,7 @@ Partial Friend Class PowerExportForm
             ' The inserts below always write "Reports-Enumeration-UserGroups", so this delete
             ' clears those rows only when strType holds that value. 128 is the ADO
             ' adExecuteNoRecords option.
-            objROMDB.Execute("Delete from [" & strRes & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & mGlob.Quotes(strType), , 128S)
+            objROMDB.Execute("Delete from [" & strRes & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & mGlob.Quotes(strType), , mGlob.adExecuteNoRecords)
             For Each StrSN As String In Me.SelectedDC.Keys
 
                 strAllHosts = strReportName

@@ -325,7 +325,7 @@ Partial Friend Class PowerExportForm
 			cmd.Parameters.Append(cmd.CreateParameter("TaskName", 202, 1, Math.Max(Len(sTaskName), 1), sTaskName))
 			cmd.Parameters.Append(cmd.CreateParameter("TaskType", 202, 1, Math.Max(Len(strTaskType), 1), strTaskType))
 			' Option 128 runs the insert without building a recordset.
-			Call cmd.Execute(, , CShort(128))
+			Call cmd.Execute(, , mGlob.adExecuteNoRecords)
 
 			If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 				CloseConnection(cnSchedule)

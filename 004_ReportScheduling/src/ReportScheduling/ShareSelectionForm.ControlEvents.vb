@@ -205,7 +205,7 @@ Partial Friend Class ShareSelectionForm
             lobjCommand.Parameters.Append(lobjCommand.CreateParameter("DomainName", 202, 1, Math.Max(1, Len(lstrDomainValue)), lstrDomainValue))
             ' Option 128 is adExecuteNoRecords: the delete returns no rows, so no recordset is
             ' built.
-            lobjCommand.Execute(, , CShort(128))
+            lobjCommand.Execute(, , mGlob.adExecuteNoRecords)
             If lblnRecordsetOpened Then
                 ' Collection indexes start at 1, so index 1 is always the next host left. The
                 ' caller's collection is empty when this ends.

@@ -39,7 +39,7 @@ Partial Friend Class ShareSelectionForm
                 strNodeName = pobjnode.Nodes(iNodeCount).name
 
                 'Remove the Report List
-                rsReport.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(strNodeName) & " and [Enum Object Type] = " & mGlob.Quotes(pstrReportListName), , CShort(128))
+                rsReport.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(strNodeName) & " and [Enum Object Type] = " & mGlob.Quotes(pstrReportListName), , mGlob.adExecuteNoRecords)
                 If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                     adRecordSet = CreateObject("ADODB.Recordset")
                     ' The "where 1=2" clause matches no rows. It opens an empty recordset that
@@ -170,12 +170,12 @@ ErrHandler:
             strReportName = strNewReportName
             If gobjReportInfo.IsSearchReport = False Then
                 'Remove the Report List
-                rsReport.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & mGlob.Quotes(pstrReportListName), , CShort(128))
+                rsReport.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & mGlob.Quotes(pstrReportListName), , mGlob.adExecuteNoRecords)
             Else
                 ' Option 128 is ADO's adExecuteNoRecords, so the delete builds no recordset.
                 ' Search-report rows are keyed by TaskName rather than Report Name, so the
                 ' TaskName written below is what lets the next save delete them.
-                rsReport.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & mGlob.Quotes(pstrReportListName), , CShort(128))
+                rsReport.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & mGlob.Quotes(pstrReportListName), , mGlob.adExecuteNoRecords)
             End If
             If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 adRecordSet = CreateObject("ADODB.Recordset")
@@ -255,9 +255,9 @@ ErrHandler:
             strReportName = strNewReportName
             If gobjReportInfo.IsSearchReport = False Then
                 'Remove the Report List
-                rsReport.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & mGlob.Quotes(pstrReportListName), , CShort(128))
+                rsReport.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & mGlob.Quotes(pstrReportListName), , mGlob.adExecuteNoRecords)
             Else
-                rsReport.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & mGlob.Quotes(pstrReportListName), , CShort(128))
+                rsReport.Execute("Delete from [" & strTableResName & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & mGlob.Quotes(pstrReportListName), , mGlob.adExecuteNoRecords)
             End If
             If (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB) Then
                 adRecordSet = CreateObject("ADODB.Recordset")
@@ -319,7 +319,7 @@ ErrHandler:
                 ' Deleting by STab before inserting keeps one schedule row per tab.
                 strTabName = pobjnode.Nodes(iNodeCount).Name
                 'Remove the existing schedule of the tab
-                rsReport.Execute("Delete from [" & strTableResName & "tblSchedules] where [STab] = " & mGlob.Quotes(strTabName), , CShort(128))
+                rsReport.Execute("Delete from [" & strTableResName & "tblSchedules] where [STab] = " & mGlob.Quotes(strTabName), , mGlob.adExecuteNoRecords)
                 ' This is set for each tab before the row is inserted, and it still applies if the
                 ' recordset then fails to open.
                 DomainTreeHelpers.SetReportHostInputOption(strTabName, Nothing, True, penmHostInputOption, pstrSrcName, penmComputerListType)

@@ -231,7 +231,7 @@ Partial Class ShareSelectionForm
                 ' Deletes this report's rows for this object type before inserting, so saving
                 ' again replaces the host list instead of adding duplicates. 128 is ADO's
                 ' adExecuteNoRecords, because the delete returns no rows.
-                connection.Execute("Delete from [" & tablePrefix & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportName) & " and [Enum Object Type] = " & mGlob.Quotes(enumObjectType), , 128S)
+                connection.Execute("Delete from [" & tablePrefix & "tblHostsListForObjectEnum] where [Report Name] = " & mGlob.Quotes(reportName) & " and [Enum Object Type] = " & mGlob.Quotes(enumObjectType), , mGlob.adExecuteNoRecords)
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     hosts = CreateObject("ADODB.Recordset")
                     ' The 1=2 filter returns no rows. The recordset is opened only to give AddNew

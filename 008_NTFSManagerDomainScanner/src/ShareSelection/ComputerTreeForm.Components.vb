@@ -355,7 +355,7 @@ Partial Friend Class ComputerTreeForm
                 sTable = tvw.Nodes(x).Name
                 ' Removing the report's old row first leaves one schedule row per report after the
                 ' insert below.
-                cnn.Execute("Delete from tblSchedules where [STab] = " & NTFSManagerCommon.mGlob.Quotes(sTable), , 128S)
+                cnn.Execute("Delete from tblSchedules where [STab] = " & NTFSManagerCommon.mGlob.Quotes(sTable), , mGlob.adExecuteNoRecords)
                 SetReportHostInputOption(sTable, Nothing, True, ReportHostInputOption, ScanProfileName, ScanProfileType)
                 ' 1=2 matches no rows, so this opens an empty recordset just to append a new row.
                 If OpenRecordSet(RS, "SELECT * FROM tblSchedules WHERE 1=2", cnn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic) Then

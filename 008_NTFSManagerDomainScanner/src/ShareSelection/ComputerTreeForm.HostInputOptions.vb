@@ -73,7 +73,7 @@ Partial Friend Class ComputerTreeForm
             ' the new one is added. This keeps one row per key, which GetReportHostInputOption
             ' relies on because it reads only the first match. With no task name, rows for every
             ' task of the report are removed.
-            objConnection.Execute(strSQL, , CShort(128))
+            objConnection.Execute(strSQL, , mGlob.adExecuteNoRecords)
             If blnIsRecordSetOpen Then
                 RecordSetObject.AddNew()
                 RecordSetObject("Report Name") = strReportName
@@ -203,7 +203,7 @@ GTRERR:
 
         If blnIsConnectionOpen Then
             ' Deletes by report name only, so at most one row per report remains after the insert.
-            objConnection.Execute(strSQL, , CShort(128))
+            objConnection.Execute(strSQL, , mGlob.adExecuteNoRecords)
 
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 RecordSetObject = CreateObject("ADODB.Recordset")

@@ -219,7 +219,7 @@ Partial Friend Class ComputerTreeForm
                 ' Old rows for this report and object type are removed before the new list is
                 ' written, so saving twice does not duplicate hosts. Option 128 is
                 ' adExecuteNoRecords.
-                connection.Execute("Delete from [" & tablePrefix & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(reportName) & " and [Enum Object Type] = " & Quotes(enumObjectType), , CShort(128))
+                connection.Execute("Delete from [" & tablePrefix & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(reportName) & " and [Enum Object Type] = " & Quotes(enumObjectType), , mGlob.adExecuteNoRecords)
                 If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     hostsRs = CreateObject("ADODB.Recordset")
                     ' The condition "where 1=2" returns no rows. This gives an empty recordset

@@ -111,7 +111,7 @@ ErrorHandler:
 				
 				' Rows for this STab are deleted before being re-added, so a rebuild replaces the
 				' earlier picks instead of duplicating them; 128 is adExecuteNoRecords.
-				If bAllowedByUser Then objConn.Execute("Delete from [" & strTempDatabaseName & "tblSchedules] where [STab] = " & Quotes(strSelServer), , 128S)
+				If bAllowedByUser Then objConn.Execute("Delete from [" & strTempDatabaseName & "tblSchedules] where [STab] = " & Quotes(strSelServer), , mGlob.adExecuteNoRecords)
 				
 				' This runs for every node, whether or not its rows were deleted or are written
 				' below.
@@ -205,7 +205,7 @@ ErrorHandler:
 			'Open selected Server childs table for reAnalysis
 			For lpCnt = 0 To tvwReports.Nodes.Count - 1
 				strSelServer = tvwReports.Nodes.Item(lpCnt).Name
-				objConn.Execute("Delete from [" & strTempDatabaseName & "tblSchedules] where [STab] = " & Quotes(strSelServer), , 128S)
+				objConn.Execute("Delete from [" & strTempDatabaseName & "tblSchedules] where [STab] = " & Quotes(strSelServer), , mGlob.adExecuteNoRecords)
 				
 				SaveReportHostInputOption(strSelServer, Nothing, True, HostInputOption, m_ReportName, m_ScanProfileType)
 				

@@ -278,7 +278,7 @@ Partial Friend Class ComputerTreeForm
             ' even when the domain name is empty.
             deleteCommand.Parameters.Append(deleteCommand.CreateParameter("DomainName", 202, 1, Math.Max(Len(domainName), 1), domainName))
             ' 128 is adExecuteNoRecords, so the delete returns no rowset.
-            deleteCommand.Execute(, , CShort(128))
+            deleteCommand.Execute(, , mGlob.adExecuteNoRecords)
 
             If isRecordsetOpen = True Then
                 ' This empties the caller's collection: rows are written from item 1, the first in

@@ -285,7 +285,7 @@ Partial Friend Class ComputerTreeForm
             End If
         End If
         If blnRet = True Then
-            objConnection.Execute(strScanProfile, , CShort(128))
+            objConnection.Execute(strScanProfile, , mGlob.adExecuteNoRecords)
             If blnRstCreated = True Then
                 objRecordSet.AddNew()
                 objRecordSet("Domain Name") = strDomainName
