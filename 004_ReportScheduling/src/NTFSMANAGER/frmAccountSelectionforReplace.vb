@@ -404,9 +404,9 @@ Public Class frmAccountSelectionforReplace
         Try
             ' Only the values 0 and 1 trigger a table check for "Enumerator". Any other value
             ' skips the check, and loading continues.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 StartupHelpers.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             LoadListViewUserDetails()
