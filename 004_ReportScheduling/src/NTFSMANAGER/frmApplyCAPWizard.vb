@@ -678,7 +678,7 @@ ErrHandler:
         Try
 
             ' A back-end value other than 0 or 1 skips the table checks.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 ' Checking the Enumerator DB for appropriate tables, Its denoting which tables we want
 
@@ -686,7 +686,7 @@ ErrHandler:
 
                 StartupHelpers.GObj_DataHandler.CheckDb("ViewReport")
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Enumerator")
 
@@ -697,13 +697,13 @@ ErrHandler:
             ' Setting the report key id
             _permissionInfo.ReportKey = mGlob.REPORT_ID
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 ' Checking the Permission Manager DB for appropriate tables, Its denoting which tables we want
 
                 StartupHelpers.GObj_DataHandler.CheckDb("Permission Manager")
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 StartupHelpers.GObj_DataHandler.CheckSQLDBTables("Permission Manager")
 
@@ -829,7 +829,7 @@ ErrHandler:
             strReportName = "Reports-Enumeration-Shares"
             ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called whatever
             ' the back end.
-            strDbName = IIf(ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))
+            strDbName = IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))
 
 
             ' Hosts are processed only when at least one of them lacks the enumeration report.
