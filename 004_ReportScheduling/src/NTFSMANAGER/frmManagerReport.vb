@@ -377,13 +377,13 @@ Public Class frmManagerReport
             Dim sFullOptionList As String = String.Empty
             ' IIf evaluates both arms before choosing, so DbName and SingleSQLDbName are both
             ' called whatever the back end is. The same holds for the next two calls.
-            Call GetFolderPermReportLevelOptions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), mobjSelectionInfo.ReportKey, blnExactPermissions, StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"))
-            Call GetFolderOptionsForSharedFolder(mobjSelectionInfo.SharedFolderList(0), IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), mobjSelectionInfo.ReportKey, blnInheritanceMode, intSubFolderOptions, StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"))
+            Call GetFolderPermReportLevelOptions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), mobjSelectionInfo.ReportKey, blnExactPermissions, StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"))
+            Call GetFolderOptionsForSharedFolder(mobjSelectionInfo.SharedFolderList(0), IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), mobjSelectionInfo.ReportKey, blnInheritanceMode, intSubFolderOptions, StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"))
             ' Pipe-joined option string. Booleans concatenate as "True"/"False", so \\srv\share
             ' with inheritance on, sub-folder option 1 and no exact match gives
             ' "\\srv\share|True|1|False".
             sFullOptionList = mobjSelectionInfo.SharedFolderList(0) & "|" & blnInheritanceMode & "|" & intSubFolderOptions & "|" & blnExactPermissions
-            Call GetBuiltinReportStatus(sFullOptionList, mobjSelectionInfo.SearchReportName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), modStatus, StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"), ReportDate)
+            Call GetBuiltinReportStatus(sFullOptionList, mobjSelectionInfo.SearchReportName, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Power Search"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), modStatus, StartupHelpers.GObj_DataHandler.GetTableResName("Power Search"), ReportDate)
         End If
         ' Only "C" counts as cancelled. Any other value reports Success, including the empty
         ' string left when the status lookup above was skipped.
