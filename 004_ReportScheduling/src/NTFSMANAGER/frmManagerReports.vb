@@ -322,7 +322,7 @@ Public Class frmManagerReports
         Dim lCount As Integer
         ' With back end 1 the timestamp table is "PermissionManager", while CollectReport uses
         ' "PowerSearch".
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             GObj_DataHandler.Gstr_TableTimeStamp = "PermissionManager"
         End If
         objPA.SelectedShare = objSelectioninfo.SharedFolderList
@@ -332,9 +332,9 @@ Public Class frmManagerReports
         Call mGlob.LockWindowUpdate(Me.Handle.ToInt32)
         ' Back end 0 reads PowerSearch.dat in the program path and back end 1 reads a database
         ' named after this computer. Any other value leaves strQueryPath empty.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             strQueryPath = mGlob.CurrentPath("PowerSearch.dat", True)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             strQueryPath = "NTFSSecurityManager-" & My.Computer.Name
         End If
         ' UBound of an empty array is -1, so an empty list runs no iterations; a list that is
@@ -344,9 +344,9 @@ Public Class frmManagerReports
             ' is blank no fill call receives True.
             blnIsFirstReport = (lCount = 0)
             If Not ISEmpty(Trim(objSelectioninfo.SharedFolderList(lCount))) Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     FillDGrid(Grd1, strQuery, strQueryPath, "ChildnodReport", False, blnIsFirstReport)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     FillDGridSQL(Grd1, strQuery, strQueryPath, "ChildNodeReport", False, blnIsFirstReport)
                 End If
                 ReportViewerSQLQuery = strQuery
@@ -411,7 +411,7 @@ Public Class frmManagerReports
         Dim blnIsFirstReport As Boolean
         Dim lCount As Integer
         Dim strReportGen As String
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             GObj_DataHandler.Gstr_TableTimeStamp = "PowerSearch"
         End If
         objR.GObj_DataHandler = GObj_DataHandler
@@ -497,9 +497,9 @@ Public Class frmManagerReports
             ' must stay after every fill.
             Call mGlob.LockWindowUpdate(Me.Handle.ToInt32)
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 strQueryPath = mGlob.CurrentPath("PowerSearch.dat", True)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 strQueryPath = "NTFSSecurityManager-" & My.Computer.Name
             End If
             For lCount = 0 To UBound(objSelectioninfo.SharedFolderList)
@@ -510,9 +510,9 @@ Public Class frmManagerReports
                     ' The query is read only after this share's path is set, once for each share.
                     objR.PutUNCFolderPathName(objSelectioninfo.SharedFolderList(lCount))
                     strQuery = objR.Query
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         FillDGrid(Grd1, strQuery, strQueryPath, objR.GetGridHeader, False, blnIsFirstReport)
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         FillDGridSQL(Grd1, strQuery, strQueryPath, objR.GetGridHeader, False, blnIsFirstReport)
                     End If
                     ' Only the last share's query and database are kept, and export, preview and
@@ -553,16 +553,16 @@ Public Class frmManagerReports
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' This path makes a single fill, so both back ends pass True as the first-report
                 ' flag. The second-column sort follows gblnSortColumn2, the same flag
                 ' Grd1_CellPainting reads to merge column 1.
                 FillDGrid(Grd1, objR.Query, GObj_DataHandler.DbName("Reports"), objR.GetGridHeader, gblnSortColumn2, True)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 FillDGridSQL(Grd1, objR.Query, GObj_DataHandler.SingleSQLDbName("Reports"), objR.GetGridHeader, gblnSortColumn2, True)
             End If
             ReportViewerSQLQuery = objR.Query
-            ReportDBName = IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Reports"), GObj_DataHandler.SingleSQLDbName("Reports"))
+            ReportDBName = IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Reports"), GObj_DataHandler.SingleSQLDbName("Reports"))
             ReportHeaderName = objSelectioninfo.ReportName
             FieldDisplayName = objR.GetGridHeader
         End If
@@ -594,14 +594,14 @@ Public Class frmManagerReports
             Dim bln_GroupsRequired As Boolean = False
             Dim strReportInfo As String = ""
             Dim strReportDate As String = ""
-            Call GetFolderPermReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), objSelectioninfo.ReportKey, bln_GroupsRequired, GObj_DataHandler.GetTableResName("Power Search"))
-            Call GetFolderOptionsForSharedFolder(objSelectioninfo.SharedFolderList(0), IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), objSelectioninfo.ReportKey, bln_IncludeOnlyUsersWithExplicitPermissions, int_InheritanceMode, GObj_DataHandler.GetTableResName("Power Search"))
+            Call GetFolderPermReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), objSelectioninfo.ReportKey, bln_GroupsRequired, GObj_DataHandler.GetTableResName("Power Search"))
+            Call GetFolderOptionsForSharedFolder(objSelectioninfo.SharedFolderList(0), IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), objSelectioninfo.ReportKey, bln_IncludeOnlyUsersWithExplicitPermissions, int_InheritanceMode, GObj_DataHandler.GetTableResName("Power Search"))
             ' The key is share|explicit-only|inheritance mode|groups required, with the Booleans
             ' written as text, e.g. "\\server\share|False|0|True".
             strReportInfo = objSelectioninfo.SharedFolderList(0) & "|" & bln_IncludeOnlyUsersWithExplicitPermissions & "|" & int_InheritanceMode & "|" & bln_GroupsRequired
             ' ReportDate is passed as the last argument here. It is then shown in GeneratedLabel
             ' and handed to the viewer and e-mail calls.
-            Call GetBuiltinReportStatus(strReportInfo, objSelectioninfo.SearchReportName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), strReportStatus, GObj_DataHandler.GetTableResName("Power Search"), ReportDate)
+            Call GetBuiltinReportStatus(strReportInfo, objSelectioninfo.SearchReportName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), strReportStatus, GObj_DataHandler.GetTableResName("Power Search"), ReportDate)
         End If
 
         ' "C" marks a cancelled run; any other value, including an empty one, is reported as
@@ -1060,7 +1060,7 @@ err_Handler:
 
 
         On Error GoTo err_Handler
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             strStatus = ""
             strStatusQuery = "Select [ReportStatus] from tblStatus where [CurrentWindowHandle]=" & Quotes(windowhandle)
             objConnection = CreateObject("ADODB.Connection")
@@ -1074,7 +1074,7 @@ err_Handler:
                 Call CloseRecordset(objRecordset, True)
             End If
             Call CloseConnection(objConnection)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If (OpenDBConnectionEx(objConnection, "NTFSSecurityManager-" & My.Computer.Name)) Then
                 ' On back end 1 strStatus is cleared only after the connection opens.
                 strStatus = String.Empty
@@ -1090,14 +1090,14 @@ err_Handler:
         End If
 
 CleanUp:
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If objConnection IsNot Nothing Then
                 Call CloseConnection(objConnection)
             End If
             If objRecordset IsNot Nothing Then
                 Call CloseRecordset(objRecordset, True)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             Call CloseRecordsetEx(objRecordset)
             CloseDBConnectionEx(objConnection)
         End If
