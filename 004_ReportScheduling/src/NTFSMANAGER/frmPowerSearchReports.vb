@@ -238,7 +238,7 @@ Public Class frmPowerSearchReports
         Try
             ' Backend 1 is the per-computer SQL database and backend 0 is PowerSearch.dat. Any
             ' other value leaves the database name empty and fills no grid.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 GObj_DataHandler.Gstr_TableTimeStamp = "PowerSearch"
             End If
             objShareFolderpermReports.GObj_DataHandler = GObj_DataHandler
@@ -356,9 +356,9 @@ Public Class frmPowerSearchReports
                 ' window stays unpainted.
                 LockWindowUpdate(Me.Handle.ToInt32)
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     strdatabasename = CurrentPath("PowerSearch.dat", True)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     strdatabasename = "NTFSSecurityManager-" & My.Computer.Name
                 End If
 
@@ -372,9 +372,9 @@ Public Class frmPowerSearchReports
                             objShareFolderpermReports.PutUNCFolderPathName(Me.objSearchMenuSelection.SharedFolderList(i))
                             strReportQuery = objShareFolderpermReports.Query
 
-                            If ADConnectionManager.BackEndDatabase = 0 Then
+                            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                 FillDGrid(Grd1, strReportQuery, strdatabasename, objShareFolderpermReports.GetGridHeader, False, blnHeader)
-                            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                                 FillDGridSQL(Grd1, strReportQuery, strdatabasename, objShareFolderpermReports.GetGridHeader, False, blnHeader)
                             End If
 
@@ -404,9 +404,9 @@ Public Class frmPowerSearchReports
                             objShareFolderpermReports.PutUNCFolderPathName(objshwrapper.ShareName)
                             strReportQuery = objShareFolderpermReports.Query
 
-                            If ADConnectionManager.BackEndDatabase = 0 Then
+                            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                                 FillDGrid(Grd1, strReportQuery, strdatabasename, objShareFolderpermReports.GetGridHeader, False, blnHeader)
-                            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                                 FillDGridSQL(Grd1, strReportQuery, strdatabasename, objShareFolderpermReports.GetGridHeader, False, blnHeader)
                             End If
 
@@ -451,13 +451,13 @@ Public Class frmPowerSearchReports
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     FillDGrid(Grd1, objShareFolderpermReports.Query, GObj_DataHandler.DbName("Reports"), objShareFolderpermReports.GetGridHeader, gblnSortColumn2, True)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     FillDGridSQL(Grd1, objShareFolderpermReports.Query, GObj_DataHandler.SingleSQLDbName("Reports"), objShareFolderpermReports.GetGridHeader, gblnSortColumn2, True)
                 End If
                 ReportViewerSQLQuery = objShareFolderpermReports.Query 'assign sql statement to report viewer module level variable
-                ReportDBName = IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Reports"), GObj_DataHandler.SingleSQLDbName("Reports"))
+                ReportDBName = IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Reports"), GObj_DataHandler.SingleSQLDbName("Reports"))
                 ReportHeaderName = objSearchMenuSelection.ReportName
                 FieldDisplayName = objShareFolderpermReports.GetGridHeader
 
@@ -492,16 +492,16 @@ Public Class frmPowerSearchReports
                     Dim bExactPermission As Boolean = False
                     strReportType = ""
                     Dim sInclude As String = String.Empty
-                    Call GetFolderPermReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), objSearchMenuSelection.ReportKey, bExactPermission, GObj_DataHandler.GetTableResName("Power Search"))
+                    Call GetFolderPermReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), objSearchMenuSelection.ReportKey, bExactPermission, GObj_DataHandler.GetTableResName("Power Search"))
 
-                    Call GetFolderOptionsForSharedFolder(Me.objSearchMenuSelection.SharedFolderList(0), IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), objSearchMenuSelection.ReportKey, bInheritSubfolders, iInheritanceMode, GObj_DataHandler.GetTableResName("Power Search"))
+                    Call GetFolderOptionsForSharedFolder(Me.objSearchMenuSelection.SharedFolderList(0), IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), objSearchMenuSelection.ReportKey, bInheritSubfolders, iInheritanceMode, GObj_DataHandler.GetTableResName("Power Search"))
 
                     ' Builds the key as folder|inherit|mode|exact. For example, \\server\share
                     ' with inherit True, mode 1 and exact False gives
                     ' "\\server\share|True|1|False". Booleans concatenate as "True" or "False".
                     sInclude = Me.objSearchMenuSelection.SharedFolderList(0) & "|" & bInheritSubfolders & "|" & iInheritanceMode & "|" & bExactPermission
 
-                    Call GetBuiltinReportStatus(sInclude, objSearchMenuSelection.SearchReportName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), strReportType, GObj_DataHandler.GetTableResName("Power Search"), ReportDate)
+                    Call GetBuiltinReportStatus(sInclude, objSearchMenuSelection.SearchReportName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), strReportType, GObj_DataHandler.GetTableResName("Power Search"), ReportDate)
                 End If
             ElseIf BRSelectionInfoObject.IsSearchReport = True AndAlso BRSelectionInfoObject.IsAuditReport = True Then 'For permission report generated from find tab of audit
                 If ASACLInfo.ShareWrapper.Count > 0 AndAlso Not ISEmpty(Trim$(ASACLInfo.ShareWrapper.Item(0).ShareName)) Then
@@ -510,10 +510,10 @@ Public Class frmPowerSearchReports
                     Dim bExactPermission As Boolean = False
                     strReportType = ""
                     Dim sInclude As String = String.Empty
-                    Call GetFolderPermReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), objSearchMenuSelection.ReportKey, bExactPermission, GObj_DataHandler.GetTableResName("Power Search"))
+                    Call GetFolderPermReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), objSearchMenuSelection.ReportKey, bExactPermission, GObj_DataHandler.GetTableResName("Power Search"))
 
                     Call GetFolderOptionsForSharedFolder(ASACLInfo.ShareWrapper.Item(0).ShareName, _
-                                                         IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), _
+                                                         IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), _
                                                          objSearchMenuSelection.ReportKey, _
                                                          bInheritSubfolders, _
                                                          iInheritanceMode, _
@@ -521,7 +521,7 @@ Public Class frmPowerSearchReports
 
                     sInclude = ASACLInfo.ShareWrapper.Item(0).ShareName & "|" & bInheritSubfolders & "|" & iInheritanceMode & "|" & bExactPermission
 
-                    Call GetBuiltinReportStatus(sInclude, objSearchMenuSelection.SearchReportName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), strReportType, GObj_DataHandler.GetTableResName("Power Search"), ReportDate)
+                    Call GetBuiltinReportStatus(sInclude, objSearchMenuSelection.SearchReportName, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), strReportType, GObj_DataHandler.GetTableResName("Power Search"), ReportDate)
 
                 End If
             End If
@@ -945,7 +945,7 @@ ErrorHandler:
         Dim adoBuiltinDBReportstatus As Object = Nothing
         Dim rs As Object = Nothing
         Dim strSql As String
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
             strStatus = "" 'reset status to blank
 
@@ -964,7 +964,7 @@ ErrorHandler:
                 CloseRecordset(rs, True) 'close recordset
             End If
             CloseConnection(adoBuiltinDBReportstatus)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If OpenDBConnectionEx(adoBuiltinDBReportstatus, "NTFSSecurityManager-" & My.Computer.Name) Then
                 strStatus = String.Empty
                 strSql = "Select [ReportStatus] from [PowerSearchtblStatus] where [CurrentWindowHandle]=" & Quotes(windowhandle)
@@ -978,7 +978,7 @@ ErrorHandler:
             CloseDBConnectionEx(adoBuiltinDBReportstatus)
         End If
 CleanUp:
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             If Not adoBuiltinDBReportstatus Is Nothing Then
                 CloseConnection(adoBuiltinDBReportstatus)
             End If
