@@ -198,7 +198,7 @@ Partial Public Class frmSearchMain
 
         ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called whatever the
         ' back end; only the result for the active back end is passed on.
-        GetSearchPermReportLevelOptions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, _
+        GetSearchPermReportLevelOptions(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, _
                                             StartupHelpers.GObj_DataHandler.DbName("Power Search"), _
                                             StartupHelpers.GObj_DataHandler.SingleSQLDbName("Power Search")), _
                                             strReportname, blnHideIdenticalPermissions, blnIncludeFiles, blnExactpermissions)
@@ -309,7 +309,7 @@ ERROR_HANDLER:
         ' values when no row matches or the back end is neither 0 nor 1.
         blnHideIdenticalPermissions = False
 
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             'Access   ****************************************
             CnLocal = CreateObject("ADODB.Connection")
             objRstAdvOptions = CreateObject("ADODB.Recordset")
@@ -331,7 +331,7 @@ ERROR_HANDLER:
                 mGlob.CloseConnection(CnLocal)
             End If
 
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             'SQL   ****************************************
             'Use strDBFullPath to connect with Single Database
             If mGlob.OpenDBConnectionEx(CnLocal, strDBFullPath) Then
@@ -410,7 +410,7 @@ ExitHandler:
                 Dim TableName As String = String.Empty
                 TableName = "[PowerSearch" & objDataEnumerate & "]"
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Dim strTableName As String = objDataEnumerate
                     mGlob.Zap(strTableName, _
                     NTFSManagerCommon.mGlob.CurrentPath("PowerSearch.dat", True), _
