@@ -322,7 +322,7 @@ Public Class frmShareFolderSelection
                     If colSharedFoldersInfo Is Nothing Then
                         colSharedFoldersInfo = New Collection
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         PowerSearchRecordset = CreateObject("ADODB.Connection")
                         If OpenConnection(PowerSearchRecordset, strReportName) Then
                             rsSharedFoldersList = CreateObject("ADODB.Recordset")
@@ -338,7 +338,7 @@ Public Class frmShareFolderSelection
 
                             CloseConnection(PowerSearchRecordset)
                         End If
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                         If OpenDBConnectionEx(PowerSearchRecordset, strReportName) Then
 
                             If OpenRecordsetEx(PowerSearchRecordset, rsSharedFoldersList, "Select * from [" & strTableRes & "tblShares] where [ServerName] in (" & strRequiredHostsForSharesScan & ")") Then
@@ -384,20 +384,20 @@ Public Class frmShareFolderSelection
         Dim strEnumObjType As String = Mid(strReportName, InStr(strReportName, "-") + 1)
         Dim strQuery As String
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objPowerSearchRecordset = CreateObject("ADODB.Connection")
             blnHasData = OpenConnection(objPowerSearchRecordset, GObj_DataHandler.DbName("Power Search"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnHasData = OpenDBConnectionEx(objPowerSearchRecordset, GObj_DataHandler.SingleSQLDbName("Power Search"))
             strResName = GObj_DataHandler.GetTableResName("Power Search")
         End If
 
         If blnHasData Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rsPowerSearchRecordset = CreateObject("ADODB.Recordset")
                 blnHostHasData = OpenRecordSet(rsPowerSearchRecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " And [Enum Object Type] = " & Quotes(strReportName), objPowerSearchRecordset, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 blnHostHasData = OpenRecordsetEx(objPowerSearchRecordset, rsPowerSearchRecordset, "Select * from [" & strResName & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " And [Enum Object Type] = " & Quotes(strReportName))
             End If
 
@@ -418,7 +418,7 @@ Public Class frmShareFolderSelection
                     rsPowerSearchRecordset.MoveNext()
                 End While
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(rsPowerSearchRecordset, True)
                 Else
                     CloseRecordsetEx(rsPowerSearchRecordset)
@@ -426,7 +426,7 @@ Public Class frmShareFolderSelection
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(objPowerSearchRecordset)
             Else
                 CloseDBConnectionEx(objPowerSearchRecordset)
@@ -453,7 +453,7 @@ Public Class frmShareFolderSelection
         Try
             m_blnIsNotAvailable = False
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 strTableRes = String.Empty
 
             End If
@@ -505,14 +505,14 @@ Public Class frmShareFolderSelection
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
             If Not blnIsRefresh Then
-                If CheckForReportsData(colRequiredReports, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
+                If CheckForReportsData(colRequiredReports, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
                     CollectSharedFolders(colRequiredReports)
                 End If
             Else
                 CollectSharedFolders(colRequiredReports, True)
             End If
 
-            LoadDataIntoTRVWReportsRef(colRequiredReports, ShareTreeView, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator"), True)
+            LoadDataIntoTRVWReportsRef(colRequiredReports, ShareTreeView, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator"), True)
 
             OkButton.Enabled = DomainTreeHelpers.IsAnySharedFolderSelectedInTreeview(ShareTreeView)
             System.Windows.Forms.Cursor.Current = Cursors.Default
@@ -551,7 +551,7 @@ Public Class frmShareFolderSelection
 
             If Not blnIsRefresh Then
 
-                If CheckForReportsData(colRequiredReports, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
+                If CheckForReportsData(colRequiredReports, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
                     CollectSharedFolders(colRequiredReports)
                 End If
             Else
@@ -562,7 +562,7 @@ Public Class frmShareFolderSelection
                 Me.ShareTreeView.Nodes.Clear()
             End If
 
-            LoadDataIntoTRVWReportsRef(colRequiredReports, ShareTreeView, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator"), True)
+            LoadDataIntoTRVWReportsRef(colRequiredReports, ShareTreeView, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator"), True)
 
             OkButton.Enabled = DomainTreeHelpers.IsAnySharedFolderSelectedInTreeview(ShareTreeView)
             System.Windows.Forms.Cursor.Current = Cursors.Default
@@ -589,20 +589,20 @@ Public Class frmShareFolderSelection
         Dim strResName As String = String.Empty
         Dim strHostName As String
         Dim bln As Boolean
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             PowerSearchRecorset = CreateObject("ADODB.Connection")
             blnHasData = OpenConnection(PowerSearchRecorset, GObj_DataHandler.DbName("Power Search"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnHasData = OpenDBConnectionEx(PowerSearchRecorset, GObj_DataHandler.SingleSQLDbName("Power Search"))
             strResName = GObj_DataHandler.GetTableResName("Power Search")
         End If
         If blnHasData Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rsPowerSearchRecordset = CreateObject("ADODB.Recordset")
                 blnHostHasData = OpenRecordSet(rsPowerSearchRecordset, "Select * from tblHostsListForObjectEnum where [TaskName] = " & Quotes(strReportName), PowerSearchRecorset, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
 
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 blnHostHasData = OpenRecordsetEx(PowerSearchRecorset, rsPowerSearchRecordset, "Select * from [" & strResName & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strReportName))
 
@@ -620,7 +620,7 @@ Public Class frmShareFolderSelection
                     rsPowerSearchRecordset.MoveNext()
                 End While
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     bln = True
                     CloseRecordset(rsPowerSearchRecordset, bln)
 
@@ -629,7 +629,7 @@ Public Class frmShareFolderSelection
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(PowerSearchRecorset)
 
             Else
@@ -651,7 +651,7 @@ Public Class frmShareFolderSelection
         blnRetValue = False
         Dim strEnumObjType As String = Mid(strReportName, InStr(strReportName, "-") + 1)
         If colReference.Count > 0 Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 strTableRes = String.Empty
             End If
             For Each strTempHost As String In colReference
@@ -712,9 +712,9 @@ Public Class frmShareFolderSelection
                 objDomainInfo = GetComputerDomainNameUserNamePasswordList(strComputerName, Me.Handle.ToInt32(), strDomainName)
                 colDomainInfo.Add(objDomainInfo)
             Next
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             objEnumerator.CollectFolderWithDictionary(colDomainInfo, blnUpdaterequired)
@@ -809,13 +809,13 @@ Public Class frmShareFolderSelection
         Dim strResName As String = String.Empty
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             PowerSearchRecordset = CreateObject("ADODB.Connection")
 
 
             blnHasData = OpenConnection(PowerSearchRecordset, GObj_DataHandler.DbName("Power Search"))
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             blnHasData = OpenDBConnectionEx(PowerSearchRecordset, GObj_DataHandler.SingleSQLDbName("Power Search"))
             strResName = GObj_DataHandler.GetTableResName("Power Search")
 
@@ -826,12 +826,12 @@ Public Class frmShareFolderSelection
 
 
         If blnHasData Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
                 rsPowerSearchRecordset = CreateObject("ADODB.Recordset")
                 blnHasDataTemp = OpenRecordSet(rsPowerSearchRecordset, strQuery, PowerSearchRecordset, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 blnHasDataTemp = OpenRecordsetEx(PowerSearchRecordset, rsPowerSearchRecordset, strQuery)
             End If
@@ -845,7 +845,7 @@ Public Class frmShareFolderSelection
 
                     rsPowerSearchRecordset.MoveNext()
                 End While
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     Dim bln As Boolean = True
                     CloseRecordset(rsPowerSearchRecordset, bln)
 
@@ -856,7 +856,7 @@ Public Class frmShareFolderSelection
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(PowerSearchRecordset)
             Else
                 CloseDBConnectionEx(PowerSearchRecordset)
@@ -991,14 +991,14 @@ Public Class frmShareFolderSelection
             If Not blnIsRefresh Then
 
 
-                If CheckForReportsData(colRequiredReports, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
+                If CheckForReportsData(colRequiredReports, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator")) Then
                     CollectSharedFolders(colRequiredReports)
                 End If
             Else
                 CollectSharedFolders(colRequiredReports, True)
             End If
 
-            LoadDataIntoTRVWReportsRef(colRequiredReports, ShareTreeView, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator"), True)
+            LoadDataIntoTRVWReportsRef(colRequiredReports, ShareTreeView, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), GObj_DataHandler.GetTableResName("Enumerator"), True)
 
             OkButton.Enabled = DomainTreeHelpers.IsAnySharedFolderSelectedInTreeview(ShareTreeView)
             System.Windows.Forms.Cursor.Current = Cursors.Default
