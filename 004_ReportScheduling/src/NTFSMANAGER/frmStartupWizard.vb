@@ -272,10 +272,10 @@ Partial Public Class frmStartupWizard
             ' BackEndDatabase uses 0 for Access and 1 for SQL Server. The same values are read in
             ' InitializeSQLDB and CheckSQLSettings.
             If AccessDatabaseRadio.Checked Then
-                ADConnectionManager.BackEndDatabase = 0
+                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
             ElseIf SqlDatabaseRadio.Checked Then
-                ADConnectionManager.BackEndDatabase = 1
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ' A nonzero CurrentAuthMode selects SQL login and restores the saved user
                     ' name.
                     If ADConnectionManager.CurrentAuthMode <> 0 Then
@@ -436,7 +436,7 @@ Partial Public Class frmStartupWizard
 
             ' The database choice starts as saved, so Next keeps it. A wizard opened at a settings
             ' node (ShowDatabaseSettings: SQL_NODE) starts on that node's page.
-            If ADConnectionManager.BackEndDatabase = 1 Then SqlDatabaseRadio.Checked = True Else AccessDatabaseRadio.Checked = True
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then SqlDatabaseRadio.Checked = True Else AccessDatabaseRadio.Checked = True
             If Not String.IsNullOrEmpty(ToSelectNodeTag) Then trvSettings_AfterSelect(Me, New TreeViewEventArgs(New TreeNode() With {.Tag = ToSelectNodeTag}))
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "frmConfigurationSettings_Load")
@@ -523,7 +523,7 @@ Partial Public Class frmStartupWizard
                 HeaderLabel.Text = "Database Settings"
                 HeaderDescriptionLabel.Text = _
                     "Select an option for storing the application data either in MS Access or SQL server. If you choose SQL server, enter a SQL server running SQL Server 2005 / 2008 (Enterprise / Standard / Express) edition and the user credential having sufficient privileges to connect, create and delete database in the specified SQL server."
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     SqlDatabaseRadio.Checked = True
                     If ADConnectionManager.CurrentAuthMode = DomainTreeHelpers.AuthenticationMode.WindowsAuthentication Then
                         WindowsAuthRadio.Checked = True
@@ -622,13 +622,13 @@ Partial Public Class frmStartupWizard
         statusupdater.OnProcessStatusUpdate("Creating databases.....")
 
         Dim oDBHandler As New NTFSManagerAnalyser.DataHandler
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             oDBHandler.CheckSQLDBTables("DomainList")
             oDBHandler.CheckSQLDBTables("DomainList")
             oDBHandler.CheckSQLDBTables("Filter")
             oDBHandler.CheckSQLDBTables("TempScheduleInfo")
             statusupdater.OnProcessStatusUpdate("Finishing database creation.....")
-        ElseIf ADConnectionManager.BackEndDatabase = 0 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ' The Access path is set on the handler before any CheckDb call.
             oDBHandler.GStr_Path = mGlob.CurrentPath("")
             oDBHandler.CheckDb("DomainList")
@@ -1056,7 +1056,7 @@ Partial Public Class frmStartupWizard
                                         ADConnectionManager.SQLServerUserName = strUSerName
                                         ADConnectionManager.SQLServerUserPassword = ProfileManagment.GetPasswordForProfile(strUSerName)
                                         ADConnectionManager.CurrentAuthMode = DomainTreeHelpers.AuthenticationMode.SQLAuthentication
-                                        ADConnectionManager.BackEndDatabase = 1
+                                        ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL
                                         blnIsSQLCreate = True
                                     End If
                                 Else
@@ -1073,7 +1073,7 @@ Partial Public Class frmStartupWizard
                             If mGlob.CheckSQLExistence(strSQLServerName, "NTFSSecurityManager-" & My.Computer.Name, 0, strUSerName, strPassword) Then
                                 DomainTreeHelpers.CheckandCreateDatabaseSettings(strFilePath, "SQL", IsWindowsAuthentication, strSQLServerName, strUSerName, ADConnectionManager.EnumerationMode, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate)
                                 ADConnectionManager.CurrentAuthMode = DomainTreeHelpers.AuthenticationMode.WindowsAuthentication
-                                ADConnectionManager.BackEndDatabase = 1
+                                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL
                                 blnIsSQLCreate = True
 
                             End If
@@ -1095,7 +1095,7 @@ Partial Public Class frmStartupWizard
                     ' The Access branch always succeeds and still records whatever is in the SQL
                     ' text fields.
                     DomainTreeHelpers.CheckandCreateDatabaseSettings(strFilePath, "MDB", IsWindowsAuthentication, strSQLServerName, strUSerName, ADConnectionManager.EnumerationMode, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate)
-                    ADConnectionManager.BackEndDatabase = 0
+                    ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
                     blnIsSQLCreate = True
                 End If
 
@@ -1190,7 +1190,7 @@ Partial Public Class frmStartupWizard
 
                 ' The saved auth mode is restored only when the stored backend is already SQL. A
                 ' first switch from Access leaves the radios as they were.
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     If ADConnectionManager.CurrentAuthMode <> DomainTreeHelpers.AuthenticationMode.WindowsAuthentication Then
                         SqlAuthRadio.Checked = True
                         SqlUserNameComboBox.Text = ADConnectionManager.SQLServerUserName
@@ -1422,7 +1422,7 @@ Partial Public Class frmStartupWizard
                         ' This is 1 only for a SQL backend whose databases have not been created
                         ' yet by this form. CreatePreliminarySQLDatabases sets m_IsSQLCreated, so
                         ' going Back and then Next again does not repeat the creation.
-                        Dim iResult As Integer = If(ADConnectionManager.BackEndDatabase = 1 AndAlso m_IsSQLCreated = False, 1, 0)
+                        Dim iResult As Integer = If(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL AndAlso m_IsSQLCreated = False, 1, 0)
                         If iResult = 1 Then
                             CreatePreliminarySQLDatabases()
 
@@ -1604,7 +1604,7 @@ Partial Public Class frmStartupWizard
         Dim strFilePath As String = String.Empty
 
         Try
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 'SQL
                 strSQLServerName = SqlServerNameTextBox.Text.Trim
                 strUSerName = SqlUserNameComboBox.Text.Trim
@@ -1624,7 +1624,7 @@ Partial Public Class frmStartupWizard
                 ADConnectionManager.SQLServerName = strSQLServerName
                 ADConnectionManager.SQLServerUserName = strUSerName
                 ADConnectionManager.SQLServerUserPassword = ProfileManagment.GetPasswordForProfile(strUSerName)
-                ADConnectionManager.BackEndDatabase = 1
+                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL
 
                 statusupdater.StartProcess(Me, "SQLDB")
                 ' Marks the databases as created for this form, which stops ToggleFrames from
