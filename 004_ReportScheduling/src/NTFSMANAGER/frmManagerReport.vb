@@ -606,7 +606,7 @@ ErrHandler:
                 If blnReturn = True Then
                     ' 128 is adExecuteNoRecords: the CREATE TABLE returns no rows, so ADO builds
                     ' no recordset for it.
-                    objConnection.execute(strSQL, , 128S)
+                    objConnection.execute(strSQL, , mGlob.adExecuteNoRecords)
                     ' WHERE 1=2 returns no rows but carries the table's schema. That is all AddNew
                     ' needs.
                     blnReturn = OpenRecordSet(objRecordSet, "SELECT * FROM [tblPermissions] WHERE 1=2", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
