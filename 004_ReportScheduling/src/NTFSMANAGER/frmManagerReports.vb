@@ -901,7 +901,7 @@ MYERR:
                 objRecordset = CreateObject("ADODB.RecordSet")
                 If (OpenConnection(objConnection, strQueryPath)) Then
                     ' 128 is adExecuteNoRecords, since the CREATE TABLE returns no rows.
-                    objConnection.execute(strQuery, , CShort(128))
+                    objConnection.execute(strQuery, , mGlob.adExecuteNoRecords)
                     ' WHERE 1=2 matches no rows; the recordset is opened only so new records can
                     ' be added to the table.
                     If (OpenRecordSet(objRecordset, "SELECT * FROM [tblPermissions] WHERE 1=2", objConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)) Then
