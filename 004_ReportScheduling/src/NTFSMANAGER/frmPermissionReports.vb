@@ -639,7 +639,7 @@ Public Class frmPermissionReports
 
                 If OpenConnection(objCn, strPreviewtemppath) = True Then
                     ' 128 is the ADO adExecuteNoRecords option; the DDL statement returns no rows.
-                    objCn.execute(Sqlstr, , CShort(128))
+                    objCn.execute(Sqlstr, , mGlob.adExecuteNoRecords)
 
 
                     ' The condition 1=2 opens an empty recordset that carries the table's schema,
