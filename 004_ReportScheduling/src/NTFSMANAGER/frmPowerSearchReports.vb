@@ -795,7 +795,7 @@ MyErrorHandler:
                 objAdoRs = CreateObject("ADODB.RecordSet")
                 If OpenConnection(objAdoConnection, strFileName) Then
                     ' 128 is adExecuteNoRecords, which tells ADO the statement returns no rows.
-                    objAdoConnection.execute(strSqlExec, , 128S)
+                    objAdoConnection.execute(strSqlExec, , mGlob.adExecuteNoRecords)
                     ' WHERE 1=2 opens an empty recordset that carries the table's columns, ready
                     ' for AddNew.
                     If OpenRecordSet(objAdoRs, "SELECT * FROM [tblPermissions] WHERE 1=2", objAdoConnection, CursorType.adOpenForwardOnly, LockType.adLockOptimistic) Then
