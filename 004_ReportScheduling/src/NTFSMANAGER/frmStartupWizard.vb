@@ -578,7 +578,7 @@ Partial Public Class frmStartupWizard
     ''' </summary>
     ''' <param name="EmailAddress">The e mail address.</param>
     ''' <returns></returns>
-    ''' <remarks>See: bug #4614 for more info on this method</remarks>
+    ''' <remarks></remarks>
     Public Function IsValidMailAddress(ByVal EmailAddress As String) As Boolean
         Dim blnresult As Boolean = False
         Dim temp(-1) As String
