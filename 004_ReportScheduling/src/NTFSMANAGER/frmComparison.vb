@@ -739,10 +739,10 @@ Public Class frmComparison
 
         Dim builder As StringBuilder = New StringBuilder()
         Try
-            builder.Append("<HTML>").Append("<HEAD><TITLE>" & CStr("Testreport") & "</TITLE></HEAD>").Append("<BODY>").Append("<TABLE width=100%>")
-            builder.Append("<tr>").Append("<td align=left><B>" & CStr("NTFS Security Manager" & Space(1) & "v7.4") & "</B></td>").Append("<td align=right>" & DateTime.Now & "</td><br>").Append("</tr>")
+            builder.Append("<HTML>").Append("<HEAD><TITLE>" & "Testreport" & "</TITLE></HEAD>").Append("<BODY>").Append("<TABLE width=100%>")
+            builder.Append("<tr>").Append("<td align=left><B>" & "NTFS Security Manager" & Space(1) & "v7.4" & "</B></td>").Append("<td align=right>" & DateTime.Now & "</td><br>").Append("</tr>")
             builder.Append("<Tr ><Td Colspan='3'><Hr/></Td></Tr>")
-            builder.Append("<tr ><td  VAlign='Top'><b>" & CStr("Report Name:") & "&nbsp</b>" & CStr("Testreport") & "</td></tr>")
+            builder.Append("<tr ><td  VAlign='Top'><b>" & "Report Name:" & "&nbsp</b>" & "Testreport" & "</td></tr>")
             Dim Referencearchive As String = Path.GetFileName(ReferenceArchiveTextBox.Tag)
             ' The archive is shown as the folder name followed by its parent in brackets.
             ' D:\Arch\A1 gives "A1(D:\Arch)".
@@ -770,8 +770,8 @@ Public Class frmComparison
                 Comparedarchive = itemstr
             End If
 
-            builder.Append("<tr ><td  VAlign='Top'><b>" & CStr("Reference archive") & "&nbsp</b>" & CStr(Referencearchive) & "</td></tr>")
-            builder.Append("<tr><td  VAlign='Top'><b>" & CStr("Compared archive(s)") & "&nbsp</b>" & CStr(Comparedarchive) & "</td></tr>")
+            builder.Append("<tr ><td  VAlign='Top'><b>" & "Reference archive" & "&nbsp</b>" & Referencearchive & "</td></tr>")
+            builder.Append("<tr><td  VAlign='Top'><b>" & "Compared archive(s)" & "&nbsp</b>" & Comparedarchive & "</td></tr>")
             builder.Append("<Tr ><Td Colspan='3'><Hr/></Td></Tr>")
             builder.Append("<TABLE border=1 width=100%>")
             builder.Append("<tr>")
@@ -894,11 +894,11 @@ Public Class frmComparison
             PrintLine(i, "<BODY>")
             PrintLine(i, "<TABLE width=100%>")
             PrintLine(i, "<tr>")
-            PrintLine(i, "<td align=left><B>" & CStr("NTFS Security Manager" & Space(1) & "v1.0") & "</B></td>")
+            PrintLine(i, "<td align=left><B>" & "NTFS Security Manager" & Space(1) & "v1.0" & "</B></td>")
             PrintLine(i, "<td align=right>" & CStr(DateTime.Now) & "</td><br>")
             PrintLine(i, "</tr>")
             PrintLine(i, "<Tr ><Td Colspan='3'><Hr/></Td></Tr>")
-            PrintLine(i, "<tr ><td  VAlign='Top'><b>" & CStr("Report Name:") & "&nbsp</b>" & CStr(ReportsTree.SelectedNode.Text) & "</td></tr>")
+            PrintLine(i, "<tr ><td  VAlign='Top'><b>" & "Report Name:" & "&nbsp</b>" & ReportsTree.SelectedNode.Text & "</td></tr>")
             Dim Referencearchive As String = Path.GetFileName(ReferenceArchiveTextBox.Tag)
             Referencearchive = Referencearchive & "(" & Path.GetDirectoryName(ReferenceArchiveTextBox.Tag) & ")"
             Dim Comparedarchive As String = String.Empty
@@ -973,8 +973,8 @@ Public Class frmComparison
         Try
             ' Parts are not zero-padded and the time has one-second resolution. Hour 9, minute 5,
             ' second 7 give "9.5.7".
-            Timestamped = CStr(dtNow.Year) & CStr("-") & CStr(dtNow.Month) & CStr("-") & CStr(dtNow.Day) & Space(1) & CStr(dtNow.Hour) & CStr(".") _
-            & CStr(dtNow.Minute) & CStr(".") & CStr(dtNow.Second)
+            Timestamped = CStr(dtNow.Year) & "-" & CStr(dtNow.Month) & "-" & CStr(dtNow.Day) & Space(1) & CStr(dtNow.Hour) & "." _
+            & CStr(dtNow.Minute) & "." & CStr(dtNow.Second)
             outpath = inputpath & "\" & Timestamped
             ' CreateDirectory does nothing if the folder already exists, so calls within the same
             ' second share one folder. If creation fails, the path is still returned.
@@ -1291,11 +1291,11 @@ Public Class frmComparison
             PrintLine(i, "<BODY>")
             PrintLine(i, "<TABLE width=100%>")
             PrintLine(i, "<tr>")
-            PrintLine(i, "<td align=left><B>" & CStr(" Admin Report Kit for Windows Enterprise v7.3") & "</B></td>")
+            PrintLine(i, "<td align=left><B>" & " Admin Report Kit for Windows Enterprise v7.3" & "</B></td>")
             PrintLine(i, "<td align=right>" & CStr(DateTime.Now) & "</td><br>")
             PrintLine(i, "</tr>")
             PrintLine(i, "<Tr ><Td Colspan='3'><Hr/></Td></Tr>")
-            PrintLine(i, "<tr ><td  VAlign='Top'><b>" & CStr("Report Name:") & "&nbsp</b>" & CStr(SelectedReport) & "</td></tr>")
+            PrintLine(i, "<tr ><td  VAlign='Top'><b>" & "Report Name:" & "&nbsp</b>" & SelectedReport & "</td></tr>")
             Dim Referencearchive As String = DomainTreeHelpers.GetArchiveFormatDetails(RefArchive)
             Dim Comparedarchive As String = DomainTreeHelpers.GetArchiveFormatDetails(CompArchive)
             PrintLine(i, "<tr ><td  VAlign='Top'><b>Reference archive&nbsp</b>" & Referencearchive & "</td></tr>")
