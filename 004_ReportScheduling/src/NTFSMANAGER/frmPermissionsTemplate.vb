@@ -136,7 +136,7 @@ Public Class frmPermissionsTemplate
             ' The first real template is selected so Open, View Details and Delete have a target;
             ' the placeholder row is never selected.
             If Not String.Equals(lstSavedReports.Items(0).Text, NO_REPORT, StringComparison.InvariantCultureIgnoreCase) Then
-                lstSavedReports.Items(0).Selected = CBool(True)
+                lstSavedReports.Items(0).Selected = True
             End If
         End If
     End Sub
@@ -195,7 +195,7 @@ Public Class frmPermissionsTemplate
         ' Stores the index of the last folder, not the count: 3 folders give "2", and none gives
         ' "-1".
         objsavedinformation.SharedFolderCounter = CStr(lstCheckedSharedFolderList.Count - 1)
-        objsavedinformation.GroupsRequired = CBool(False)
+        objsavedinformation.GroupsRequired = False
         objsavedinformation.SharedFolderList = lstCheckedSharedFolderList
         objsavedinformation.IsDialogCancelled = False
         objsavedinformation.SelectedAceTypes = strSelectedAceTypes
