@@ -210,26 +210,26 @@ Public Class frmManagerReport
     Public Sub CollectReport(Optional ByVal blnRefresh As Boolean = False)
         Dim blnCancelled As Boolean
         Dim intCount As Integer
-        Dim r As NTFSManagerAnalyser.Reports
+        Dim objReports As NTFSManagerAnalyser.Reports
         Dim strDBPath As String = String.Empty
         Dim strQuery As String
         Dim strSharedFolderList As String = String.Empty
         Dim modStatus As String = String.Empty
-        r = New NTFSManagerAnalyser.Reports
-        ' Set before the handler is handed to r on the next line, and only for the SQL back end.
+        objReports = New NTFSManagerAnalyser.Reports
+        ' Set before the handler is handed to objReports on the next line, and only for the SQL back end.
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             StartupHelpers.GObj_DataHandler.Gstr_TableTimeStamp = "PowerSearch"
         End If
-        r.GObj_DataHandler = StartupHelpers.GObj_DataHandler
+        objReports.GObj_DataHandler = StartupHelpers.GObj_DataHandler
 
         ' Tab key is the report key with a prefix, e.g. "Reports-Report255".
         StartupHelpers.GObj_DataHandler.GStr_Tab = "Reports-" & mobjSelectionInfo.ReportKey
         Call ShowStatus(True)
         If mobjSelectionInfo.IspermissionReport = True And mobjSelectionInfo.IsSearchReport = True Then 'To handle permission reports (In power search)
-            r.PermissionsReportStatusWindowHandle = objProcessingDlg.GetReportNameIndicatorHWND
-            r.PermissionsReportFolderNameWindowHandle = objProcessingDlg.GetReportItemIndicatorHWND
-            r.PermissionsReportCancelWindowHandle = objProcessingDlg.GetHiddenTextBoxHWND
-            r.CurrentWindowHandle = Me.Handle.ToString()
+            objReports.PermissionsReportStatusWindowHandle = objProcessingDlg.GetReportNameIndicatorHWND
+            objReports.PermissionsReportFolderNameWindowHandle = objProcessingDlg.GetReportItemIndicatorHWND
+            objReports.PermissionsReportCancelWindowHandle = objProcessingDlg.GetHiddenTextBoxHWND
+            objReports.CurrentWindowHandle = Me.Handle.ToString()
             txtStatus.Visible = True
             txtStatus.Refresh()
             txtCurrentlyProcessedFolderName.Visible = True
@@ -237,49 +237,49 @@ Public Class frmManagerReport
             objProcessingDlg.GetReportNameIndicatorTextControl().Refresh()
             objProcessingDlg.GetReportItemIndicatorTextControl().Refresh()
             If txtStatus.Visible = True Then
-                r.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl
+                objReports.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl
             End If
             Dim strReportKey As String = String.Empty
             strReportKey = mobjSelectionInfo.ReportKey
             If mobjSelectionInfo.IsSearchReport = False And (String.Equals(strReportKey, "Report214")) Then
-                r.ConnectionMGRObject = gobjConnectionMGR
+                objReports.ConnectionMGRObject = gobjConnectionMGR
                 If txtStatus.Visible = True Then
-                    r.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl
-                    r.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl
+                    objReports.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl
+                    objReports.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl
                 End If
                 If txtCurrentlyProcessedFolderName.Visible = True Then
-                    r.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
+                    objReports.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
                 End If
             ElseIf mobjSelectionInfo.IsSearchReport = False And String.Equals(strReportKey, "Report215") Or String.Equals(strReportKey, "Report225") Then
-                r.ConnectionMGRObject = gobjConnectionMGR
+                objReports.ConnectionMGRObject = gobjConnectionMGR
                 If txtStatus.Visible = True Then
-                    r.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl
-                    r.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl
+                    objReports.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl
+                    objReports.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl
                 End If
                 If txtCurrentlyProcessedFolderName.Visible = True Then
-                    r.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
+                    objReports.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
                 End If
             ElseIf mobjSelectionInfo.IsSearchReport = True And (String.Equals(strReportKey, "Report255")) Then
-                r.ConnectionMGRObject = gobjConnectionMGR
-                r.SelectedAceTypes = mobjSelectionInfo.SelectedAceTypes
-                r.BasicPermissions = mobjSelectionInfo.BasicPermissions
-                r.AdvancedPermissions = mobjSelectionInfo.AdvancedPermissions
-                r.CommonPermissions = mobjSelectionInfo.CommonPermissions
-                r.ReportName = mobjSelectionInfo.SearchReportName
-                r.IncludeFiles = mobjSelectionInfo.IncludeFiles
-                r.ExactPermissions = mobjSelectionInfo.ExactPermissions
-                r.InheritanceMode = mobjSelectionInfo.InheritanceMode
+                objReports.ConnectionMGRObject = gobjConnectionMGR
+                objReports.SelectedAceTypes = mobjSelectionInfo.SelectedAceTypes
+                objReports.BasicPermissions = mobjSelectionInfo.BasicPermissions
+                objReports.AdvancedPermissions = mobjSelectionInfo.AdvancedPermissions
+                objReports.CommonPermissions = mobjSelectionInfo.CommonPermissions
+                objReports.ReportName = mobjSelectionInfo.SearchReportName
+                objReports.IncludeFiles = mobjSelectionInfo.IncludeFiles
+                objReports.ExactPermissions = mobjSelectionInfo.ExactPermissions
+                objReports.InheritanceMode = mobjSelectionInfo.InheritanceMode
                 If txtStatus.Visible = True Then
-                    r.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl
-                    r.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl
+                    objReports.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl
+                    objReports.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl
                 End If
                 If txtCurrentlyProcessedFolderName.Visible = True Then
-                    r.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
+                    objReports.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
                 End If
             End If
             ' Blocks until collection ends. Only after it returns are the results read back into
             ' the grid per shared folder.
-            r.Collect(mobjSelectionInfo.ReportKey, objProcessingDlg.GetCancelDialogHWND(), blnRefresh, , , , mobjSelectionInfo.SharedFolderList, strSharedFolderList, , mobjSelectionInfo.IsSearchReport)
+            objReports.Collect(mobjSelectionInfo.ReportKey, objProcessingDlg.GetCancelDialogHWND(), blnRefresh, , , , mobjSelectionInfo.SharedFolderList, strSharedFolderList, , mobjSelectionInfo.IsSearchReport)
             txtCurrentlyProcessedFolderName.Visible = False
             txtStatus.Text = "Loading data..."
             ' Freezes repainting of this window while the grid fills. LockWindowUpdate(0) near the
@@ -299,12 +299,12 @@ Public Class frmManagerReport
                 ' Blank entries are skipped. The viewer query, DB name and header keep the values
                 ' of the last non-blank folder processed.
                 If Not ISEmpty(Trim(mobjSelectionInfo.SharedFolderList(intCount))) Then
-                    r.PutUNCFolderPathName(mobjSelectionInfo.SharedFolderList(intCount))
-                    strQuery = r.Query
+                    objReports.PutUNCFolderPathName(mobjSelectionInfo.SharedFolderList(intCount))
+                    strQuery = objReports.Query
                     If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        Call FillDGrid(Grd1, strQuery, strDBPath, r.GetGridHeader, False, blnCancelled)
+                        Call FillDGrid(Grd1, strQuery, strDBPath, objReports.GetGridHeader, False, blnCancelled)
                     ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                        Call FillDGridSQL(Grd1, strQuery, strDBPath, r.GetGridHeader, False, blnCancelled)
+                        Call FillDGridSQL(Grd1, strQuery, strDBPath, objReports.GetGridHeader, False, blnCancelled)
                     End If
                     ReportViewerSQLQuery = strQuery
                     ReportDBName = strDBPath
@@ -317,37 +317,37 @@ Public Class frmManagerReport
             ' Same freeze as the permission path. It is released by the same LockWindowUpdate(0)
             ' below.
             LockWindowUpdate(Me.Handle.ToInt32)
-            r.EnumMode = NTFSManagerCommon.ADConnectionManager.EnumerationMode
+            objReports.EnumMode = NTFSManagerCommon.ADConnectionManager.EnumerationMode
             'this section is for new AD search 
             If mobjSelectionInfo.ServerCounter > 0 And mobjSelectionInfo.DomainCounter > 0 Then 'To handle Power search based on both domain and servers
                 If mobjSelectionInfo.GroupsRequired = False Then
-                    r.Collect(mobjSelectionInfo.ReportKey, Me.Handle.ToInt32(), blnRefresh, mobjSelectionInfo.DomainList, mobjSelectionInfo.ServerList, , , , , False)
+                    objReports.Collect(mobjSelectionInfo.ReportKey, Me.Handle.ToInt32(), blnRefresh, mobjSelectionInfo.DomainList, mobjSelectionInfo.ServerList, , , , , False)
                 Else
-                    r.Collect(mobjSelectionInfo.ReportKey, Me.Handle.ToInt32(), blnRefresh, mobjSelectionInfo.DomainList, mobjSelectionInfo.ServerList, mobjSelectionInfo.GroupsList, , , , False)
+                    objReports.Collect(mobjSelectionInfo.ReportKey, Me.Handle.ToInt32(), blnRefresh, mobjSelectionInfo.DomainList, mobjSelectionInfo.ServerList, mobjSelectionInfo.GroupsList, , , , False)
                 End If
             ElseIf mobjSelectionInfo.DomainCounter > 0 Then 'To handle only domain based search
                 If mobjSelectionInfo.GroupsRequired = False Then
-                    r.Collect(mobjSelectionInfo.ReportKey, Me.Handle.ToInt32(), blnRefresh, mobjSelectionInfo.DomainList, , , , , , False)
+                    objReports.Collect(mobjSelectionInfo.ReportKey, Me.Handle.ToInt32(), blnRefresh, mobjSelectionInfo.DomainList, , , , , , False)
                 Else
-                    r.Collect(mobjSelectionInfo.ReportKey, Me.Handle.ToInt32(), blnRefresh, mobjSelectionInfo.DomainList, , mobjSelectionInfo.GroupsList, , , , False)
+                    objReports.Collect(mobjSelectionInfo.ReportKey, Me.Handle.ToInt32(), blnRefresh, mobjSelectionInfo.DomainList, , mobjSelectionInfo.GroupsList, , , , False)
                 End If
             ElseIf mobjSelectionInfo.ServerCounter > 0 Then 'To handle Server based search
                 If mobjSelectionInfo.GroupsRequired = False Then
-                    r.Collect(mobjSelectionInfo.ReportKey, Me.Handle.ToInt32(), blnRefresh, , mobjSelectionInfo.ServerList, , , , , False)
+                    objReports.Collect(mobjSelectionInfo.ReportKey, Me.Handle.ToInt32(), blnRefresh, , mobjSelectionInfo.ServerList, , , , , False)
                 Else
-                    r.Collect(mobjSelectionInfo.ReportKey, Me.Handle.ToInt32(), blnRefresh, , mobjSelectionInfo.ServerList, mobjSelectionInfo.GroupsList, , , , False)
+                    objReports.Collect(mobjSelectionInfo.ReportKey, Me.Handle.ToInt32(), blnRefresh, , mobjSelectionInfo.ServerList, mobjSelectionInfo.GroupsList, , , , False)
                 End If
             End If
 
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                Call FillDGrid(Grd1, r.Query, StartupHelpers.GObj_DataHandler.DbName("Reports"), r.GetGridHeader, StartupHelpers.gblnSortColumn2, True)
+                Call FillDGrid(Grd1, objReports.Query, StartupHelpers.GObj_DataHandler.DbName("Reports"), objReports.GetGridHeader, StartupHelpers.gblnSortColumn2, True)
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                Call FillDGridSQL(Grd1, r.Query, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Reports"), r.GetGridHeader, StartupHelpers.gblnSortColumn2, True)
+                Call FillDGridSQL(Grd1, objReports.Query, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Reports"), objReports.GetGridHeader, StartupHelpers.gblnSortColumn2, True)
             End If
-            ReportViewerSQLQuery = r.Query
+            ReportViewerSQLQuery = objReports.Query
             ReportDBName = IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Reports"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Reports"))
             ReportHeaderName = mobjSelectionInfo.ReportName
-            FieldDisplayName = r.GetGridHeader
+            FieldDisplayName = objReports.GetGridHeader
         End If
         If Grd1.RowCount >= 1 Then
             My.Forms.MainForm.SetDataAvailable(False)
@@ -398,7 +398,7 @@ Public Class frmManagerReport
         ' the prefix.
         GeneratedLabel.Text = "Generated on: " & ReportDate
         LockWindowUpdate(0)
-        r = Nothing
+        objReports = Nothing
         ' Resets run only for dependent permission reports, that is IsSearchReport False, and only
         ' after the grid and status are final.
         If mobjSelectionInfo.IspermissionReport = True And mobjSelectionInfo.IsSearchReport = False Then 'to handle permission reports (dependent)
@@ -753,7 +753,7 @@ ErrHandler:
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             strStatus = ""
             ' Status rows are keyed by window handle text. CollectReport stores
-            ' Me.Handle.ToString() as r.CurrentWindowHandle, so callers must pass the same form of
+            ' Me.Handle.ToString() as objReports.CurrentWindowHandle, so callers must pass the same form of
             ' the handle.
             strSQL = "Select [ReportStatus] from tblStatus where [CurrentWindowHandle]=" & Quotes(windowhandle)
             objConnection = CreateObject("ADODB.Connection")
