@@ -315,7 +315,7 @@ Public Class frmManagerReports
         Dim strQuery As String
 
         Dim strReportStatus As String = String.Empty
-        Dim objPA As New NTFSManagerAnalyser.PermissionAnalyser
+        Dim objAnalyser As New NTFSManagerAnalyser.PermissionAnalyser
         Dim strQueryPath As String = String.Empty
         Dim strDBName As String = String.Empty
         Dim blnIsFirstReport As Boolean
@@ -325,8 +325,8 @@ Public Class frmManagerReports
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             GObj_DataHandler.Gstr_TableTimeStamp = "PermissionManager"
         End If
-        objPA.SelectedShare = objSelectioninfo.SharedFolderList
-        objPA.GrantReport()
+        objAnalyser.SelectedShare = objSelectioninfo.SharedFolderList
+        objAnalyser.GrantReport()
         txtCurrentlyProcessedFolderName.Visible = False
         txtStatus.Text = "Loading data..."
         Call mGlob.LockWindowUpdate(Me.Handle.ToInt32)
@@ -386,10 +386,10 @@ Public Class frmManagerReports
     Public Sub Collect(Optional ByVal blnRefresh As Boolean = False)
         isReferesh = blnRefresh
 
-        Dim objPD As Object = New ProgressDialogForm
+        Dim objProgressDialog As Object = New ProgressDialogForm
         objProcessingDlg = New ReportScheduling.ProgressDialogController
         ' create progress dialog info
-        objProcessingDlg.ProgressDialog = objPD
+        objProcessingDlg.ProgressDialog = objProgressDialog
         objProcessingDlg.DataCollectorObject = Me
 
         ' Show progress dialog
@@ -405,7 +405,7 @@ Public Class frmManagerReports
         Dim strQuery As String
 
         Dim strReportStatus As String = String.Empty
-        Dim objR As New NTFSManagerAnalyser.Reports
+        Dim objReports As New NTFSManagerAnalyser.Reports
         Dim strQueryPath As String = String.Empty
         Dim strDBName As String = String.Empty
         Dim blnIsFirstReport As Boolean
@@ -414,7 +414,7 @@ Public Class frmManagerReports
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             GObj_DataHandler.Gstr_TableTimeStamp = "PowerSearch"
         End If
-        objR.GObj_DataHandler = GObj_DataHandler
+        objReports.GObj_DataHandler = GObj_DataHandler
         ' The tab key is "Reports-" plus the report key, e.g. "Reports-Report255".
         GObj_DataHandler.GStr_Tab = "Reports" & "-" & objSelectioninfo.ReportKey
 
@@ -424,13 +424,13 @@ Public Class frmManagerReports
         If objSelectioninfo.IspermissionReport And objSelectioninfo.IsSearchReport Then
             ' The progress dialog's name, item and hidden cancel text boxes are passed to the
             ' collector by window handle.
-            objR.PermissionsReportStatusWindowHandle = objProcessingDlg.GetReportNameIndicatorHWND()
-            objR.PermissionsReportFolderNameWindowHandle = objProcessingDlg.GetReportItemIndicatorHWND()
-            objR.PermissionsReportCancelWindowHandle = objProcessingDlg.GetHiddenTextBoxHWND()
+            objReports.PermissionsReportStatusWindowHandle = objProcessingDlg.GetReportNameIndicatorHWND()
+            objReports.PermissionsReportFolderNameWindowHandle = objProcessingDlg.GetReportItemIndicatorHWND()
+            objReports.PermissionsReportCancelWindowHandle = objProcessingDlg.GetHiddenTextBoxHWND()
             ' The handle is stored in the same string form that form_Resize passes to
             ' GetPowerSearchDataCollectionStatus, so this window can find its run's status row
             ' again.
-            objR.CurrentWindowHandle = Me.Handle.ToString
+            objReports.CurrentWindowHandle = Me.Handle.ToString
             txtStatus.Visible = True
             txtStatus.Refresh()
             txtCurrentlyProcessedFolderName.Visible = True
@@ -441,55 +441,55 @@ Public Class frmManagerReports
 
             ' Control.Visible reads False while the form or StatusPanel is hidden, so the dialog
             ' text boxes are handed to the collector only when this window is on screen.
-            If txtStatus.Visible = True Then objR.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl()
+            If txtStatus.Visible = True Then objReports.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl()
 
             strReportGen = String.Empty
             strReportGen = objSelectioninfo.ReportKey
 
             If Not objSelectioninfo.IsSearchReport And String.Equals(strReportGen, "Report214") Then
-                objR.ConnectionMGRObject = NTFSManagerCommon.gobjConnectionMGR
+                objReports.ConnectionMGRObject = NTFSManagerCommon.gobjConnectionMGR
                 If txtStatus.Visible = True Then
-                    objR.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl()
-                    objR.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl()
+                    objReports.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl()
+                    objReports.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl()
                 End If
                 If txtCurrentlyProcessedFolderName.Visible = True Then
-                    objR.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl()
+                    objReports.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl()
                 End If
 
             ElseIf Not objSelectioninfo.IsSearchReport And String.Equals(strReportGen, "Report215") Or String.Equals(strReportGen, "Report225") Then
-                objR.ConnectionMGRObject = NTFSManagerCommon.gobjConnectionMGR
+                objReports.ConnectionMGRObject = NTFSManagerCommon.gobjConnectionMGR
                 If txtStatus.Visible = True Then
-                    objR.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl()
-                    objR.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl()
+                    objReports.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl()
+                    objReports.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl()
                 End If
                 If txtCurrentlyProcessedFolderName.Visible = True Then
-                    objR.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl()
+                    objReports.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl()
                 End If
 
 
             ElseIf objSelectioninfo.IsSearchReport And String.Equals(strReportGen, "Report255") Then
-                objR.ConnectionMGRObject = NTFSManagerCommon.gobjConnectionMGR
+                objReports.ConnectionMGRObject = NTFSManagerCommon.gobjConnectionMGR
                 ' Report255 copies the saved search criteria onto the collector before it runs.
-                objR.SelectedAceTypes = objSelectioninfo.SelectedAceTypes
-                objR.BasicPermissions = objSelectioninfo.BasicPermissions
-                objR.AdvancedPermissions = objSelectioninfo.AdvancedPermissions
-                objR.CommonPermissions = objSelectioninfo.CommonPermissions
-                objR.ReportName = objSelectioninfo.SearchReportName
-                objR.IncludeFiles = objSelectioninfo.IncludeFiles
-                objR.ExactPermissions = objSelectioninfo.ExactPermissions
-                objR.InheritanceMode = objSelectioninfo.InheritanceMode
+                objReports.SelectedAceTypes = objSelectioninfo.SelectedAceTypes
+                objReports.BasicPermissions = objSelectioninfo.BasicPermissions
+                objReports.AdvancedPermissions = objSelectioninfo.AdvancedPermissions
+                objReports.CommonPermissions = objSelectioninfo.CommonPermissions
+                objReports.ReportName = objSelectioninfo.SearchReportName
+                objReports.IncludeFiles = objSelectioninfo.IncludeFiles
+                objReports.ExactPermissions = objSelectioninfo.ExactPermissions
+                objReports.InheritanceMode = objSelectioninfo.InheritanceMode
 
                 If txtStatus.Visible = True Then
-                    objR.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl()
-                    objR.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl()
+                    objReports.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl()
+                    objReports.PermissionReportCancel = objProcessingDlg.GetHiddenItemrTextControl()
                 End If
                 If txtCurrentlyProcessedFolderName.Visible = True Then
-                    objR.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl()
+                    objReports.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl()
                 End If
             End If
 
 
-            objR.Collect(objSelectioninfo.ReportKey, objProcessingDlg.GetCancelDialogHWND, blnRefresh, Nothing, Nothing, Nothing, objSelectioninfo.SharedFolderList, strDBName, Nothing, objSelectioninfo.IsSearchReport)
+            objReports.Collect(objSelectioninfo.ReportKey, objProcessingDlg.GetCancelDialogHWND, blnRefresh, Nothing, Nothing, Nothing, objSelectioninfo.SharedFolderList, strDBName, Nothing, objSelectioninfo.IsSearchReport)
             txtCurrentlyProcessedFolderName.Visible = False
             txtStatus.Text = "Loading data..."
             ' Painting of the form stays locked while the grid fills. The one release is
@@ -508,12 +508,12 @@ Public Class frmManagerReports
                 blnIsFirstReport = (lCount = 0)
                 If Not ISEmpty(Trim(objSelectioninfo.SharedFolderList(lCount))) Then
                     ' The query is read only after this share's path is set, once for each share.
-                    objR.PutUNCFolderPathName(objSelectioninfo.SharedFolderList(lCount))
-                    strQuery = objR.Query
+                    objReports.PutUNCFolderPathName(objSelectioninfo.SharedFolderList(lCount))
+                    strQuery = objReports.Query
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                        FillDGrid(Grd1, strQuery, strQueryPath, objR.GetGridHeader, False, blnIsFirstReport)
+                        FillDGrid(Grd1, strQuery, strQueryPath, objReports.GetGridHeader, False, blnIsFirstReport)
                     ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                        FillDGridSQL(Grd1, strQuery, strQueryPath, objR.GetGridHeader, False, blnIsFirstReport)
+                        FillDGridSQL(Grd1, strQuery, strQueryPath, objReports.GetGridHeader, False, blnIsFirstReport)
                     End If
                     ' Only the last share's query and database are kept, and export, preview and
                     ' e-mail use those.
@@ -526,7 +526,7 @@ Public Class frmManagerReports
             txtCurrentlyProcessedFolderName.Visible = False
         Else
             Call mGlob.LockWindowUpdate(Me.Handle.ToInt32)
-            objR.EnumMode = ADConnectionManager.EnumerationMode
+            objReports.EnumMode = ADConnectionManager.EnumerationMode
 
             ' Domains and servers together come first, then domains alone, then servers alone.
             ' With both counters at zero Collect is not called, but the fill below still runs.
@@ -534,22 +534,22 @@ Public Class frmManagerReports
                 If Not objSelectioninfo.GroupsRequired Then
                     ' GroupsList is passed only when GroupsRequired is True; otherwise that
                     ' argument is Nothing.
-                    Call objR.Collect(objSelectioninfo.ReportKey, Me.Handle.ToInt32, blnRefresh, objSelectioninfo.DomainList, objSelectioninfo.ServerList, Nothing, Nothing, Nothing, Nothing, False)
+                    Call objReports.Collect(objSelectioninfo.ReportKey, Me.Handle.ToInt32, blnRefresh, objSelectioninfo.DomainList, objSelectioninfo.ServerList, Nothing, Nothing, Nothing, Nothing, False)
                 Else
-                    Call objR.Collect(objSelectioninfo.ReportKey, Me.Handle.ToInt32, blnRefresh, objSelectioninfo.DomainList, objSelectioninfo.ServerList, objSelectioninfo.GroupsList, Nothing, Nothing, Nothing, False)
+                    Call objReports.Collect(objSelectioninfo.ReportKey, Me.Handle.ToInt32, blnRefresh, objSelectioninfo.DomainList, objSelectioninfo.ServerList, objSelectioninfo.GroupsList, Nothing, Nothing, Nothing, False)
                 End If
             ElseIf objSelectioninfo.DomainCounter > 0 Then
                 If Not objSelectioninfo.GroupsRequired Then
-                    Call objR.Collect(objSelectioninfo.ReportKey, Me.Handle.ToInt32, blnRefresh, objSelectioninfo.DomainList, Nothing, Nothing, Nothing, Nothing, Nothing, False)
+                    Call objReports.Collect(objSelectioninfo.ReportKey, Me.Handle.ToInt32, blnRefresh, objSelectioninfo.DomainList, Nothing, Nothing, Nothing, Nothing, Nothing, False)
                 Else
-                    Call objR.Collect(objSelectioninfo.ReportKey, Me.Handle.ToInt32, blnRefresh, objSelectioninfo.DomainList, Nothing, objSelectioninfo.GroupsList, Nothing, Nothing, Nothing, False)
+                    Call objReports.Collect(objSelectioninfo.ReportKey, Me.Handle.ToInt32, blnRefresh, objSelectioninfo.DomainList, Nothing, objSelectioninfo.GroupsList, Nothing, Nothing, Nothing, False)
                 End If
 
             ElseIf objSelectioninfo.ServerCounter > 0 Then
                 If Not objSelectioninfo.GroupsRequired Then
-                    Call objR.Collect(objSelectioninfo.ReportKey, Me.Handle.ToInt32, blnRefresh, Nothing, objSelectioninfo.ServerList, Nothing, Nothing, Nothing, Nothing, False)
+                    Call objReports.Collect(objSelectioninfo.ReportKey, Me.Handle.ToInt32, blnRefresh, Nothing, objSelectioninfo.ServerList, Nothing, Nothing, Nothing, Nothing, False)
                 Else
-                    Call objR.Collect(objSelectioninfo.ReportKey, Me.Handle.ToInt32, blnRefresh, Nothing, objSelectioninfo.ServerList, objSelectioninfo.GroupsList, Nothing, Nothing, Nothing, False)
+                    Call objReports.Collect(objSelectioninfo.ReportKey, Me.Handle.ToInt32, blnRefresh, Nothing, objSelectioninfo.ServerList, objSelectioninfo.GroupsList, Nothing, Nothing, Nothing, False)
                 End If
             End If
 
@@ -557,14 +557,14 @@ Public Class frmManagerReports
                 ' This path makes a single fill, so both back ends pass True as the first-report
                 ' flag. The second-column sort follows gblnSortColumn2, the same flag
                 ' Grd1_CellPainting reads to merge column 1.
-                FillDGrid(Grd1, objR.Query, GObj_DataHandler.DbName("Reports"), objR.GetGridHeader, gblnSortColumn2, True)
+                FillDGrid(Grd1, objReports.Query, GObj_DataHandler.DbName("Reports"), objReports.GetGridHeader, gblnSortColumn2, True)
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                FillDGridSQL(Grd1, objR.Query, GObj_DataHandler.SingleSQLDbName("Reports"), objR.GetGridHeader, gblnSortColumn2, True)
+                FillDGridSQL(Grd1, objReports.Query, GObj_DataHandler.SingleSQLDbName("Reports"), objReports.GetGridHeader, gblnSortColumn2, True)
             End If
-            ReportViewerSQLQuery = objR.Query
+            ReportViewerSQLQuery = objReports.Query
             ReportDBName = IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, GObj_DataHandler.DbName("Reports"), GObj_DataHandler.SingleSQLDbName("Reports"))
             ReportHeaderName = objSelectioninfo.ReportName
-            FieldDisplayName = objR.GetGridHeader
+            FieldDisplayName = objReports.GetGridHeader
         End If
         If Grd1.RowCount >= 1 Then
             My.Forms.MainForm.SetDataAvailable(False)
@@ -616,7 +616,7 @@ Public Class frmManagerReports
 
         GeneratedLabel.Text = "Generated on: " & ReportDate
         Call mGlob.LockWindowUpdate(0)
-        objR = Nothing
+        objReports = Nothing
         ' Only non-search permission reports, which take the domain and server path above, reset
         ' their stored scan profile and server settings after the run.
         If objSelectioninfo.IspermissionReport And Not objSelectioninfo.IsSearchReport Then
