@@ -191,10 +191,10 @@ Public Class frmPermissionReports
     Public Sub Collect(Optional ByVal blnRefresh As Boolean = False)
         isReferesh = blnRefresh
 
-        Dim aProgDlg2 As Object = New ProgressDialogForm
+        Dim objProgressDialog As Object = New ProgressDialogForm
         objProcessingDlg = New ReportScheduling.ProgressDialogController
 
-        objProcessingDlg.ProgressDialog = aProgDlg2
+        objProcessingDlg.ProgressDialog = objProgressDialog
         objProcessingDlg.DataCollectorObject = Me
         objProcessingDlg.ShowDialog()
     End Sub
