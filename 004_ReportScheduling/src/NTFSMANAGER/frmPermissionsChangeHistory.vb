@@ -313,7 +313,7 @@ ErrHandler:
         ShowProcessDialog(True)
         Dim column As DataColumn
         Dim objAccessConnection, objRsAccess As System.Object
-        Dim blnConnected, el As Boolean
+        Dim blnConnected, blnSuccess As Boolean
         Dim mFromDate, mTomorrowDate As String
 
         mFromDate = FromDatePicker.Value.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture)
@@ -328,11 +328,11 @@ ErrHandler:
         Todate = ToDatePicker.Value.ToString("MM/dd/yyyy")
         Viewmode = ReportSelector.Text
         On Error Resume Next
-        Dim mstrTmp As String = String.Empty
+        Dim strUIText As String = String.Empty
         objAccessConnection = Nothing
         objRsAccess = Nothing
         blnConnected = False
-        el = False
+        blnSuccess = False
         Dim tablename As String = String.Empty
         Dim strSql As String
 
@@ -342,9 +342,9 @@ ErrHandler:
 
         'Check for the process is cancelled
 
-        mstrTmp = objProcessingDlg.GetHiddenTextBoxText()
+        strUIText = objProcessingDlg.GetHiddenTextBoxText()
 
-        If mstrTmp = "C" Then
+        If strUIText = "C" Then
             StatusLabel.Text = "Status: Canceled"
             txtStatus.Text = "Canceling..."
             CollectAccess()
@@ -409,10 +409,10 @@ ErrHandler:
 
         End If
         'Check for the process is cancelled
-        mstrTmp = objProcessingDlg.GetHiddenTextBoxText()
+        strUIText = objProcessingDlg.GetHiddenTextBoxText()
 
 
-        If mstrTmp = "C" Then
+        If strUIText = "C" Then
             StatusLabel.Text = "Status: Canceled"
             txtStatus.Text = "Canceling..."
             If blnConnected Then
@@ -437,38 +437,38 @@ ErrHandler:
                     ' must keep the MM/dd/yyyy order. Task names are matched by a leading "<Type>"
                     ' prefix in the branches below.
                     strSql = "Select * from [tblViewReport] Where Date >=#" & mFromDate & "# And Date <=#" & mTomorrowDate & "# ORDER BY Date DESC"
-                    el = OpenRecordSet(objRsAccess, strSql, objAccessConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                    blnSuccess = OpenRecordSet(objRsAccess, strSql, objAccessConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
                 ElseIf ReportSelector.Text = "Grant Permissions" Then
                     strSql = "Select * from [tblViewReport] Where Date >=#" & mFromDate & "# And Date <=#" & mTomorrowDate & "# And TaskName like '<Grant Permissions>%' ORDER BY Date DESC"
-                    el = OpenRecordSet(objRsAccess, strSql, objAccessConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                    blnSuccess = OpenRecordSet(objRsAccess, strSql, objAccessConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
                 ElseIf ReportSelector.Text = "Revoke Permissions" Then
                     strSql = "Select * from [tblViewReport] Where Date >=#" & mFromDate & "# And Date <=#" & mTomorrowDate & "# And TaskName like '<Revoke Permissions>%' ORDER BY Date DESC"
-                    el = OpenRecordSet(objRsAccess, strSql, objAccessConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                    blnSuccess = OpenRecordSet(objRsAccess, strSql, objAccessConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
 
                 ElseIf ReportSelector.Text = "Copy Permissions " Then
                     ' The comparison text ends in a space because the designer item "Copy
                     ' Permissions " does. Both must change together, or this branch and its
                     ' RowFilter twin stop matching.
                     strSql = "Select * from [tblViewReport] Where Date >=#" & mFromDate & "# And Date <=#" & mTomorrowDate & "# And TaskName like '<Copy Permissions>%' ORDER BY Date DESC"
-                    el = OpenRecordSet(objRsAccess, strSql, objAccessConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                    blnSuccess = OpenRecordSet(objRsAccess, strSql, objAccessConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
 
 
                 ElseIf ReportSelector.Text = "Modify Permissions" Then
                     strSql = "Select * from [tblViewReport] Where Date >=#" & mFromDate & "# And Date <=#" & mTomorrowDate & "# And TaskName like '<Modify Permissions>%' ORDER BY Date DESC"
-                    el = OpenRecordSet(objRsAccess, strSql, objAccessConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                    blnSuccess = OpenRecordSet(objRsAccess, strSql, objAccessConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
 
 
                 Else
                     strSql = "Select * from [tblViewReport] Where Date >=#" & mFromDate & "# And Date <=#" & mTomorrowDate & "# ORDER BY Date DESC"
-                    el = OpenRecordSet(objRsAccess, strSql, objAccessConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                    blnSuccess = OpenRecordSet(objRsAccess, strSql, objAccessConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
                 End If
 
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 strSql = "Select * from [" & tablename & "tblViewReport] ORDER BY Date DESC"
-                el = OpenRecordsetEx(objAccessConnection, objRsAccess, strSql)
+                blnSuccess = OpenRecordsetEx(objAccessConnection, objRsAccess, strSql)
             End If
 
-            If el Then
+            If blnSuccess Then
 
 
                 Dim dr As DataRow
@@ -476,9 +476,9 @@ ErrHandler:
                 While Not objRsAccess.EOF
 
                     'Check for the process is cancelled
-                    mstrTmp = objProcessingDlg.GetHiddenTextBoxText()
+                    strUIText = objProcessingDlg.GetHiddenTextBoxText()
 
-                    If mstrTmp = "C" Then
+                    If strUIText = "C" Then
                         StatusLabel.Text = "Status: Canceled"
                         txtStatus.Text = "Canceling..."
                         ' Leaving the loop keeps the rows already read. They are still added to
@@ -543,8 +543,8 @@ ErrHandler:
                 ReportDate = System.DateTime.Now
 
                 'Check for the process is cancelled
-                mstrTmp = objProcessingDlg.GetHiddenTextBoxText()
-                If mstrTmp = "C" Then
+                strUIText = objProcessingDlg.GetHiddenTextBoxText()
+                If strUIText = "C" Then
 
                     StatusLabel.Text = "Status: Canceled"
                 Else
@@ -710,16 +710,16 @@ ErrHandler:
         On Error Resume Next
         Dim column As DataColumn
         Dim objAccessConnection, objRsAccess As System.Object
-        Dim el As Boolean
+        Dim blnSuccess As Boolean
         Dim blnConnected As Boolean
-        Dim mstrTmp As String = String.Empty
+        Dim strUIText As String = String.Empty
         Dim strSql As String
 
         objAccessConnection = Nothing
         objRsAccess = Nothing
 
         blnConnected = False
-        el = False
+        blnSuccess = False
         Dim objRowTmp As DataRow
         Dim tablename As String = String.Empty
 
@@ -749,14 +749,14 @@ ErrHandler:
                 ' The ascending ORDER BY is what makes the first row the earliest entry and the
                 ' last row the latest one, as the code below expects.
                 strSql = "Select Date from [tblViewReport] ORDER BY Date"
-                el = OpenRecordSet(objRsAccess, strSql, objAccessConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                blnSuccess = OpenRecordSet(objRsAccess, strSql, objAccessConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 strSql = "Select Date from [" & tablename & "tblViewReport] ORDER BY Date"
-                el = OpenRecordsetEx(objAccessConnection, objRsAccess, strSql)
+                blnSuccess = OpenRecordsetEx(objAccessConnection, objRsAccess, strSql)
             End If
 
 
-            If el Then
+            If blnSuccess Then
                 While Not objRsAccess.EOF
                     objRowTmp = objDatatable.NewRow()
                     objRowTmp("Date and Time") = objRsAccess("Date").Value
@@ -767,30 +767,30 @@ ErrHandler:
                 objData.Tables(0).DefaultView.RowFilter = "ORDER BY Date and Time"
 
                 Dim iTotal As Int32 = objData.Tables(0).Rows.Count
-                Dim Val_ As Date = objData.Tables(0).Rows(iTotal - 1)(0).ToString
-                Dim Val2_ As Date = objData.Tables(0).Rows(0)(0).ToString
+                Dim dtMax As Date = objData.Tables(0).Rows(iTotal - 1)(0).ToString
+                Dim dtMin As Date = objData.Tables(0).Rows(0)(0).ToString
 
                 ' From is set to the later of (latest entry minus 30 days) and the earliest entry.
                 ' For example, entries spanning 10 days give From = the earliest entry. Entries
                 ' spanning 90 days give From = latest minus 30 days.
-                If ISEmpty(Val2_) = False Then
-                    Dim val As Date = Val_.AddDays(-30)
-                    If val > Val2_ Then
-                        val = Val_.AddDays(-30)
-                    ElseIf val = Val2_ Then
-                        val = objData.Tables(0).Rows(0)(0).ToString
-                    ElseIf val < Val2_ Then
-                        val = objData.Tables(0).Rows(0)(0).ToString
+                If ISEmpty(dtMin) = False Then
+                    Dim dtTmp As Date = dtMax.AddDays(-30)
+                    If dtTmp > dtMin Then
+                        dtTmp = dtMax.AddDays(-30)
+                    ElseIf dtTmp = dtMin Then
+                        dtTmp = objData.Tables(0).Rows(0)(0).ToString
+                    ElseIf dtTmp < dtMin Then
+                        dtTmp = objData.Tables(0).Rows(0)(0).ToString
                     End If
-                    FromDatePicker.Value = val.ToShortDateString
+                    FromDatePicker.Value = dtTmp.ToShortDateString
                 Else
                     FromDatePicker.Value = Date.Now.ToShortDateString
 
                 End If
-                If ISEmpty(Val_) = False Then
+                If ISEmpty(dtMax) = False Then
                     ' To is the date of the latest logged change, so the default range ends at the
                     ' newest entry rather than at today.
-                    ToDatePicker.Value = Val_.ToShortDateString
+                    ToDatePicker.Value = dtMax.ToShortDateString
                 Else
                     ToDatePicker.Value = Date.Now.ToShortDateString
 
