@@ -185,7 +185,7 @@ Partial Public Class frmSearchMain
         Dim blnExactpermissions As Boolean
         Dim intInheritanceMode As Integer = 0
         Dim StrRegardingPermission As String = String.Empty
-        Dim strInheritanceMode21 As String = String.Empty
+        Dim strDescription As String = String.Empty
         Dim strLoadOptions As String = String.Empty
         Dim strHostname As String = String.Empty
         Dim strHostdomain As String = String.Empty
@@ -216,7 +216,7 @@ Partial Public Class frmSearchMain
         ' writes the values returned by GetReportDetails back through their setters.
         DomainTreeHelpers.GetReportDetails(strReportname, _
                                                            blnIncludePropagated, intInheritanceMode, StrRegardingPermission, _
-                                                           strInheritanceMode21, IsUser, IsLocalGroup, IsGlobalGroup, strHostname, strHostdomain)
+                                                           strDescription, IsUser, IsLocalGroup, IsGlobalGroup, strHostname, strHostdomain)
         DomainTreeHelpers.GetReportLevelOptions(strReportname, strLoadOptions, strLocalAdmin, strMachinename, isbasic)
         '==========================
         If isbasic = "Y" Then
