@@ -673,7 +673,7 @@ Partial Public Class frmStartupWizard
         Dim dsExportSettings As New DataSet("NTFSAUDITORPROFILE")
         Dim dtProfileDetails As DataTable
         Dim oDRProfile As DataRow
-        Dim oRedr As DataRow
+        Dim oDRNewProfile As DataRow
         Try
 
             dsExportSettings.ReadXml(strFilePath)
@@ -700,11 +700,11 @@ Partial Public Class frmStartupWizard
                 ' An existing file is appended to by position. The first table's column 0 takes
                 ' the name and column 1 takes the description. Adding a name that already exists
                 ' stores a second row.
-                oRedr = dsExportSettings.Tables().Item(0).NewRow()
-                oRedr.Item(0) = strProfileName
-                oRedr.Item(1) = ProfileDescription
-                dsExportSettings.Tables().Item(0).Rows.Add(oRedr)
-                oRedr = Nothing
+                oDRNewProfile = dsExportSettings.Tables().Item(0).NewRow()
+                oDRNewProfile.Item(0) = strProfileName
+                oDRNewProfile.Item(1) = ProfileDescription
+                dsExportSettings.Tables().Item(0).Rows.Add(oDRNewProfile)
+                oDRNewProfile = Nothing
             End If
             dsExportSettings.AcceptChanges()
             ' The whole DataSet is rewritten to the same path, replacing the previous file.
