@@ -439,22 +439,22 @@ Public Class frmUserListServerSelection
         Dim proceed As Boolean = True
         ' Only top-level nodes are scanned, starting from the first root. The first match ends the
         ' loop.
-        Dim nodeToSearchu As System.Windows.Forms.TreeNode = Me.tvwUserListServers.Nodes(0)
-        While proceed And nodeToSearchu IsNot Nothing
-            If nodeToSearchu.Text = nodeToSearch Then
+        Dim currentNode As System.Windows.Forms.TreeNode = Me.tvwUserListServers.Nodes(0)
+        While proceed And currentNode IsNot Nothing
+            If currentNode.Text = nodeToSearch Then
                 'item found
                 If Not up_only Then
-                    nodeToSearchu.Expand()
+                    currentNode.Expand()
                 Else
                     ' Setting False before True forces a check-state change even if the node was
                     ' already checked.
-                    nodeToSearchu.Checked = False
-                    nodeToSearchu.Checked = True
-                    tvwUserListServers_NodeMouseClick(tvwUserListServers, New System.Windows.Forms.TreeNodeMouseClickEventArgs(nodeToSearchu, System.Windows.Forms.MouseButtons.None, 0, 0, 0))
+                    currentNode.Checked = False
+                    currentNode.Checked = True
+                    tvwUserListServers_NodeMouseClick(tvwUserListServers, New System.Windows.Forms.TreeNodeMouseClickEventArgs(currentNode, System.Windows.Forms.MouseButtons.None, 0, 0, 0))
                 End If
                 proceed = False
             End If
-            nodeToSearchu = nodeToSearchu.NextNode
+            currentNode = currentNode.NextNode
         End While
 
     End Sub
