@@ -701,8 +701,7 @@ Public Class frmAccountSelectionforReplace
     ''' left untouched.
     ''' </summary>
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReplaceButton.Click
-        Dim blnValidate As Boolean = GetSelectedDomains()
-        If blnValidate Then
+        If GetSelectedDomains() Then
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
         Else
