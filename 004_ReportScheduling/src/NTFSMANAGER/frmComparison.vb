@@ -240,8 +240,7 @@ Public Class frmComparison
                 GetPrimayKeyList(strRoot, lstPrimaryKeys)
                 Dim Resultdataset As New DataSet
                 Resultdataset.Clear()
-                Dim strpath As String = value & "\" & SelectedReport & ".csv"
-                ArchiveComparer.CompareGivenInputs(SelectedReport, Referencearchivepath, strpath, lstPrimaryKeys, NTFSManagerCommon.mGlob.CurrentPath("", False), Resultdataset, "Shares")
+                ArchiveComparer.CompareGivenInputs(SelectedReport, Referencearchivepath, value & "\" & SelectedReport & ".csv", lstPrimaryKeys, NTFSManagerCommon.mGlob.CurrentPath("", False), Resultdataset, "Shares")
                 ' The comparison result is read back from ArchiveComparer.ComparedDataset, not
                 ' from the DataSet passed into CompareGivenInputs.
                 Resultdataset = ArchiveComparer.ComparedDataset
