@@ -551,8 +551,7 @@ ErrHandler:
         Dim intRpt As Integer
         Dim intCount As Integer
 
-        Dim modStr As String = "TempPermissionForPrint.ark"
-        strMDBPath = NTFSManagerCommon.mGlob.CurrentPath(modStr)
+        strMDBPath = NTFSManagerCommon.mGlob.CurrentPath("TempPermissionForPrint.ark")
         blnSuccess = False
         Try
             'Check for already existed one if so delete
