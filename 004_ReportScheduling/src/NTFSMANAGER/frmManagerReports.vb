@@ -849,8 +849,7 @@ MYERR:
         Dim ColCnt As Integer
         Dim ReportId As Integer
         Dim blnSaved As Boolean
-        Dim strPermissionPath As String = "TempPermissionForPrint.ark"
-        Dim strQueryPath As String = mGlob.CurrentPath(strPermissionPath, True)
+        Dim strQueryPath As String = mGlob.CurrentPath("TempPermissionForPrint.ark", True)
 
         blnSaved = False
         Try
