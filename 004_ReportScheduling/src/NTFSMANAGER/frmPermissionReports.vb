@@ -582,8 +582,7 @@ Public Class frmPermissionReports
         Dim objRs As Object = Nothing
         Dim StrColumnHeaderName As String
         Dim Sqlstr As String
-        Dim strUserPermissionDataFile As String = "TempPermissionForPrint.ark"
-        Dim strPreviewtemppath As String = CurrentPath(strUserPermissionDataFile, True)
+        Dim strPreviewtemppath As String = CurrentPath("TempPermissionForPrint.ark", True)
         Dim reportTypeKey As Integer
 
         Dim blnReturn As Boolean = False
