@@ -1417,8 +1417,7 @@ Partial Public Class frmStartupWizard
                     ' Reaching page 2 is where the database settings are checked and saved. Code
                     ' that wants to leave page 1 therefore depends on ValidateSQLSettings
                     ' returning True.
-                    Dim status As Boolean = ValidateSQLSettings()
-                    If status = True Then
+                    If ValidateSQLSettings() = True Then
                         ' This is 1 only for a SQL backend whose databases have not been created
                         ' yet by this form. CreatePreliminarySQLDatabases sets m_IsSQLCreated, so
                         ' going Back and then Next again does not repeat the creation.
