@@ -386,7 +386,7 @@ Partial Public Class frmStartupWizard
 
             ' For the enumeration mode that AdRadio represents, binding status is shown before the
             ' grid is filled.
-            If ADConnectionManager.EnumerationMode = 1 Then
+            If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
                 ADConnectionManager.ShowStatusForExistingBindings()
             End If
 
@@ -426,7 +426,7 @@ Partial Public Class frmStartupWizard
 
             CancelButton.Enabled = True
 
-            If ADConnectionManager.EnumerationMode = 1 Then
+            If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
                 MaxPages = 3
             Else
                 MaxPages = 3
@@ -498,15 +498,15 @@ Partial Public Class frmStartupWizard
                 EnumerationPanel.BringToFront()
                 HeaderLabel.Text = "Computer Enumeration"
                 HeaderDescriptionLabel.Text = "Select an option for enumerating computers in your domain. In order to automatically enumerate computers in your network, the application may be configured to use either the Computer Browser Service (uses Windows Network APIs) or your Active Directory (queries your AD for Computer Accounts)."
-                If ADConnectionManager.EnumerationMode = 0 Then
+                If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
                     NetBrowserRadio.Checked = True
-                ElseIf ADConnectionManager.EnumerationMode = 1 Then
+                ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
                     AdRadio.Checked = True
                 End If
                 DomainTreeHelpers.InitializeEnumSettings()
 
             ElseIf e.Node.Tag = CONNECTION_NODE Then
-                If ADConnectionManager.EnumerationMode = 1 Then
+                If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
                     ConnectionsPanel.BringToFront()
                 Else
                     EmptyPanel.BringToFront()
@@ -535,7 +535,7 @@ Partial Public Class frmStartupWizard
                     AccessDatabaseRadio.Checked = True
                 End If
             ElseIf e.Node.Tag = FOREST_NODE Then
-                If ADConnectionManager.EnumerationMode = 1 Then
+                If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
 
                 Else
                     EmptyPanel.BringToFront()
