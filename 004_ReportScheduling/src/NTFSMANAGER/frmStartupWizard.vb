@@ -278,7 +278,7 @@ Partial Public Class frmStartupWizard
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     ' A nonzero CurrentAuthMode selects SQL login and restores the saved user
                     ' name.
-                    If ADConnectionManager.CurrentAuthMode <> 0 Then
+                    If ADConnectionManager.CurrentAuthMode <> DomainTreeHelpers.AuthenticationMode.WindowsAuthentication Then
                         SqlAuthRadio.Checked = True
                         SqlUserNameComboBox.Text = ADConnectionManager.SQLServerUserName
                     Else
