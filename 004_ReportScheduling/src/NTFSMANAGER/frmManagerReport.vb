@@ -83,7 +83,7 @@ Public Class frmManagerReport
         Shift = CShort(e.KeyData \ &H10000)
         ' 13 is the Enter key code. KeyPreview on the form lets this fire while the toolbar text
         ' box has focus.
-        If keycode = 13 And txtFind.Focused Then
+        If keycode = System.Windows.Forms.Keys.Enter And txtFind.Focused Then
             SearchData(txtFind.Text.Trim, Grd1)
         End If
     End Sub
