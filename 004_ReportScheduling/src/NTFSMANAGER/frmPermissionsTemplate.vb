@@ -506,7 +506,7 @@ Err_Handler:
     Private Sub EditRevokeReport()
         Dim SearchName As String = String.Empty
         Dim objselcinfo As New PermissionManagerinfo
-        Dim ep As New DialogResult
+        Dim objDlgresult As New DialogResult
         Dim objAnalyser As PermissionAnalyser = Nothing
         Try
             SearchName = lstSavedReports.SelectedItems(0).Text
@@ -519,12 +519,12 @@ Err_Handler:
             frmrev.IsSearchLoaded = True
             frmrev.SearchReportName = SearchName
 
-            ep = frmrev.ShowDialog()
+            objDlgresult = frmrev.ShowDialog()
 
             ' Continues only if the wizard returned something other than Cancel and did not set
             ' IsDialogCancelled on objselcinfo. objselcinfo is the object the wizard filled, and
             ' the run below reads its settings from it.
-            If Not (ep = DialogResult.Cancel OrElse objselcinfo.IsDialogCancelled) Then
+            If Not (objDlgresult = DialogResult.Cancel OrElse objselcinfo.IsDialogCancelled) Then
                 Dim Actionresult As DialogResult = (MessageBox.Show("Search '" & SearchName & "' updated successfully. Do you want to run this Changes now?", "NTFS Security Manager", MessageBoxButtons.YesNo, MessageBoxIcon.Question))
                 If (Actionresult = DialogResult.Yes) Then
 
@@ -578,7 +578,7 @@ Err_Handler:
     Private Sub EditGrantReport()
         Dim SearchName As String = String.Empty
         Dim objselcinfo As New PermissionManagerinfo
-        Dim ep As New DialogResult
+        Dim objDlgresult As New DialogResult
         Dim objAnalyser As PermissionAnalyser = Nothing
         Try
             SearchName = lstSavedReports.SelectedItems(0).Text
@@ -588,8 +588,8 @@ Err_Handler:
             frmgrant.ManagerSelectionInfoObject = objselcinfo
             frmgrant.IsSearchLoaded = True
             frmgrant.SearchReportName = SearchName
-            ep = frmgrant.ShowDialog()
-            If Not (ep = DialogResult.Cancel OrElse objselcinfo.IsDialogCancelled) Then
+            objDlgresult = frmgrant.ShowDialog()
+            If Not (objDlgresult = DialogResult.Cancel OrElse objselcinfo.IsDialogCancelled) Then
                 Dim Actionresult As DialogResult = (MessageBox.Show("Search '" & SearchName & "' updated successfully. Do you want to run this Changes now?", "NTFS Security Manager", MessageBoxButtons.YesNo, MessageBoxIcon.Question))
                 If (Actionresult = DialogResult.Yes) Then
                     objAnalyser = New PermissionAnalyser
@@ -748,7 +748,7 @@ Err_Handler:
     Private Sub RevokeCAP()
         Dim SearchName As String = String.Empty
         Dim objselcinfocap As New PermissionManagerinfo
-        Dim ep As New DialogResult
+        Dim objDlgresult As New DialogResult
         Dim objAnalyser As PermissionAnalyser = Nothing
         Try
             SearchName = lstSavedReports.SelectedItems(0).Text
@@ -761,9 +761,9 @@ Err_Handler:
             frmcap.IsSearchLoaded = True
             frmcap.SearchReportName = SearchName
 
-            ep = frmcap.ShowDialog()
+            objDlgresult = frmcap.ShowDialog()
 
-            If Not (ep = DialogResult.Cancel OrElse objselcinfocap.IsDialogCancelled) Then
+            If Not (objDlgresult = DialogResult.Cancel OrElse objselcinfocap.IsDialogCancelled) Then
                 Dim Actionresult As DialogResult = (MessageBox.Show("Search '" & SearchName & "' updated successfully. Do you want to run this Changes now?", "NTFS Security Manager", MessageBoxButtons.YesNo, MessageBoxIcon.Question))
                 If (Actionresult = DialogResult.Yes) Then
                     objAnalyser = New PermissionAnalyser
@@ -813,7 +813,7 @@ Err_Handler:
     Private Sub EditApplyCAP()
         Dim SearchName As String = String.Empty
         Dim objselcinfo As New PermissionManagerinfo
-        Dim ep As New DialogResult
+        Dim objDlgresult As New DialogResult
         Dim objAnalyser As PermissionAnalyser = Nothing
         Try
             SearchName = lstSavedReports.SelectedItems(0).Text
@@ -823,9 +823,9 @@ Err_Handler:
             frmgrantcap.ManagerSelectionInfoObject = objselcinfo
             frmgrantcap.IsSearchLoaded = True
             frmgrantcap.SearchReportName = SearchName
-            ep = frmgrantcap.ShowDialog()
+            objDlgresult = frmgrantcap.ShowDialog()
 
-            If Not (ep = DialogResult.Cancel OrElse objselcinfo.IsDialogCancelled) Then
+            If Not (objDlgresult = DialogResult.Cancel OrElse objselcinfo.IsDialogCancelled) Then
                 Dim Actionresult As DialogResult = (MessageBox.Show("Search '" & SearchName & "' updated successfully. Do you want to run this Changes now?", "NTFS Security Manager", MessageBoxButtons.YesNo, MessageBoxIcon.Question))
                 If (Actionresult = DialogResult.Yes) Then
 
@@ -874,7 +874,7 @@ Err_Handler:
     Private Sub EditCopyReport()
         Dim SearchName As String = String.Empty
         Dim objselcinfo As New PermissionManagerinfo
-        Dim ep As New DialogResult
+        Dim objDlgresult As New DialogResult
         Dim objAnalyser As PermissionAnalyser = Nothing
         Try
             SearchName = lstSavedReports.SelectedItems(0).Text
@@ -886,8 +886,8 @@ Err_Handler:
             frmcopy.IsSearchLoaded = True
             frmcopy.SearchReportName = SearchName
 
-            ep = frmcopy.ShowDialog()
-            If Not (ep = DialogResult.Cancel OrElse objselcinfo.IsDialogCancelled) Then
+            objDlgresult = frmcopy.ShowDialog()
+            If Not (objDlgresult = DialogResult.Cancel OrElse objselcinfo.IsDialogCancelled) Then
                 Dim Actionresult As DialogResult = (MessageBox.Show("Search '" & SearchName & "' updated successfully. Do you want to run this Changes now?", "NTFS Security Manager", MessageBoxButtons.YesNo, MessageBoxIcon.Question))
 
                 If (Actionresult = DialogResult.Yes) Then
