@@ -586,7 +586,7 @@ Public Class frmPermissionReports
         Dim reportTypeKey As Integer
 
         Dim blnReturn As Boolean = False
-        Dim b As Object
+        Dim ColHeaders As Object
         Try
 
             ' Removing the .ark file already exists in the temp folder
@@ -597,7 +597,7 @@ Public Class frmPermissionReports
             StrColumnHeaderName = slpitColumnHeader(objGrid, True)
             ' Headers are split on commas, so a header text that contains a comma shifts every
             ' later field name.
-            b = StrColumnHeaderName.Split(",")
+            ColHeaders = StrColumnHeaderName.Split(",")
 
             If Not mBuiltinReportSelectionInfo.ReportKey = "" Then
                 ' Example: "Report222" becomes 222. A non-numeric remainder throws, which is
@@ -652,7 +652,7 @@ Public Class frmPermissionReports
                                 ' match a column name in the CREATE TABLE above, in any order.
                                 ' Values longer than the declared Text size (6 for Inherited) fail
                                 ' on Update.
-                                objRs(Trim(b(Col))) = objGrid.Rows(Row).Cells(Col).Value
+                                objRs(Trim(ColHeaders(Col))) = objGrid.Rows(Row).Cells(Col).Value
                             Next
                             objRs.Update()
                             If Err.Number <> 0 Then
@@ -717,11 +717,11 @@ Public Class frmPermissionReports
         SavePermissionDataInTableForReportViwer = False
         Dim StrColumnHeaderName As String
         Dim blnReturn As Boolean = False
-        Dim c As Object
+        Dim ColHeaders As Object
         Try
             StrColumnHeaderName = slpitColumnHeader(objGrid, True)
-            c = StrColumnHeaderName.Split(",")
-            For Each colname As String In c
+            ColHeaders = StrColumnHeaderName.Split(",")
+            For Each colname As String In ColHeaders
                 ResultTable.Columns.Add(colname)
             Next
             For row = 0 To objGrid.RowCount - 1
