@@ -1166,11 +1166,7 @@ Public Class frmComparison
 
             DomainTreeHelpers.GetRootCategoryForStandardReports(SelectedReport, strRoot)
             GetPrimayKeyList(strRoot, lstPrimaryKeys)
-            Dim strpath As String
-            Dim ComparedArchiveStr As String
-            strpath = RefArchive & "\" & SelectedReport & ".csv"
-            ComparedArchiveStr = CompArchive & "\" & SelectedReport & ".csv"
-            ArchiveComparer.CompareGivenInputs(SelectedReport, strpath, ComparedArchiveStr, lstPrimaryKeys, NTFSManagerCommon.mGlob.CurrentPath("", False), Resultdataset, "Shares")
+            ArchiveComparer.CompareGivenInputs(SelectedReport, RefArchive & "\" & SelectedReport & ".csv", CompArchive & "\" & SelectedReport & ".csv", lstPrimaryKeys, NTFSManagerCommon.mGlob.CurrentPath("", False), Resultdataset, "Shares")
 
             ' CombineThreeDatas also writes the HTML file for this report.
             CombineThreeDatas(SelectedReport, RefArchive, CompArchive, Resultdataset, combinedresultable)
