@@ -421,7 +421,6 @@ Public Class frmAccountSelection
     Private Sub cmdAdUserAccounts_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles AddUserAccountsButton.Click
         Dim blnvalidName As Boolean
         Dim strUserName As String = String.Empty
-        Dim blnNameExists As Boolean
         strUserName = Trim(AccountNameTextBox.Text)
 
         ' Empty or blank input leaves blnvalidName False and ends in the invalid-name warning
@@ -437,8 +436,7 @@ Public Class frmAccountSelection
         End If
 
         If blnvalidName = True Then
-            blnNameExists = ListItemPresent(lvwSelectedAccounts, strUserName)
-            If blnNameExists = False Then
+            If ListItemPresent(lvwSelectedAccounts, strUserName) = False Then
                 ' The item key is the lowercased name, while the shown text keeps the case as
                 ' typed.
                 lvwSelectedAccounts.Items.Add(LCase(strUserName), strUserName, "")
