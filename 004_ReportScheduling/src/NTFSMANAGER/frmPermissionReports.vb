@@ -850,12 +850,10 @@ Bye1:
 
     Public Sub FillDataReportonGrid()
         Dim DatabaseName As String = String.Empty
-        Dim strFileName As String
         Dim strSQLCommand As String = String.Empty
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
-            strFileName = "PermissionManager.dat"
-            DatabaseName = CurrentPath(strFileName, True)
+            DatabaseName = CurrentPath("PermissionManager.dat", True)
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             DatabaseName = "NTFSSecurityManager-" & My.Computer.Name
         End If
