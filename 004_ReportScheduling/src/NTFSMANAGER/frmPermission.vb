@@ -39,8 +39,7 @@ Public Class frmPermission
     End Sub
 
     Private Sub grd1_CellPainting(ByVal sender As Object, ByVal e As DataGridViewCellPaintingEventArgs)
-        Dim dg As DataGridView = CType(sender, DataGridView)
-        DomainTreeHelpers.MergeSelectedRow_orginal(dg, 0, e, False)
+        DomainTreeHelpers.MergeSelectedRow_orginal(CType(sender, DataGridView), 0, e, False)
     End Sub
 
 End Class
