@@ -195,8 +195,7 @@ Public Class frmHistoryWindow
                     path = HistoryGrid.Rows(HistoryGrid.SelectedRows(0).Index).Cells("ExportPath").Value
                     CType(HistoryGrid.SelectedRows(0).DataBoundItem, DataRowView).Delete()
                     If Directory.Exists(path) Then
-                        Dim mfiles As String() = Directory.GetFiles(path, "*")
-                        For Each files In mfiles
+                        For Each files In Directory.GetFiles(path, "*")
                             File.Delete(files)
                         Next
                         Directory.Delete(path)
