@@ -182,7 +182,7 @@ Public Class frmHistoryWindow
         End Try
     End Sub
     Public Sub DoCleanUp()
-        Dim files As String
+        Dim filePath As String
         Dim path = String.Empty
         Try
 
@@ -195,8 +195,8 @@ Public Class frmHistoryWindow
                     path = HistoryGrid.Rows(HistoryGrid.SelectedRows(0).Index).Cells("ExportPath").Value
                     CType(HistoryGrid.SelectedRows(0).DataBoundItem, DataRowView).Delete()
                     If Directory.Exists(path) Then
-                        For Each files In Directory.GetFiles(path, "*")
-                            File.Delete(files)
+                        For Each filePath In Directory.GetFiles(path, "*")
+                            File.Delete(filePath)
                         Next
                         Directory.Delete(path)
                     End If
