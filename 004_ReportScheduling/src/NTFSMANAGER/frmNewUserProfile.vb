@@ -20,14 +20,14 @@ Public Class frmNewUserProfile
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
         Try
             If ValidateInput() Then
-                If DomainTreeHelpers.IsValidProfileName(txtUserName.Text.Trim.ToString, "\") Then
-                    If Not ProfileManagment.IsProfileExists(txtUserName.Text.Trim.ToString) Then
+                If DomainTreeHelpers.IsValidProfileName(txtUserName.Text.Trim, "\") Then
+                    If Not ProfileManagment.IsProfileExists(txtUserName.Text.Trim) Then
                         ' OK is set only after every check passes. On any failure the dialog stays
                         ' open for correction.
                         DialogResult = System.Windows.Forms.DialogResult.OK
                         Me.Close()
                     Else
-                        MessageBox.Show("'" + txtUserName.Text.Trim.ToString + "'" + Space(1) + "already exists.", "New Profile", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        MessageBox.Show("'" + txtUserName.Text.Trim + "'" + Space(1) + "already exists.", "New Profile", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
                     End If
                 Else
@@ -69,9 +69,9 @@ Public Class frmNewUserProfile
             ' Whitespace-only input counts as empty because of the Trim. Fields are checked in
             ' screen order and only the first one that fails gets a tip. The description is
             ' optional.
-            If Not String.IsNullOrEmpty(txtUserName.Text.Trim.ToString) Then
-                If Not String.IsNullOrEmpty(txtPassword.Text.Trim.ToString) Then
-                    If Not String.IsNullOrEmpty(txtxConfirmPassword.Text.Trim.ToString) Then
+            If Not String.IsNullOrEmpty(txtUserName.Text.Trim) Then
+                If Not String.IsNullOrEmpty(txtPassword.Text.Trim) Then
+                    If Not String.IsNullOrEmpty(txtxConfirmPassword.Text.Trim) Then
                         ' Compares the untrimmed text with an ordinal, case-sensitive match, while
                         ' the emptiness checks above trim. So "abc " and "abc" are rejected as
                         ' different, but "  " never reaches here.
