@@ -510,10 +510,10 @@ Partial Public Class ADConnectionManager
         ' the rows read below are only those written after this point. A backend value other than
         ' 0 or 1 wipes nothing, opens no connection and adds no nodes.
         If ABForced Then
-            If BackEndDatabase = 0 Then     'then 0 == MDB
+            If BackEndDatabase = DatabaseOption.MDB Then
                 mGlob.Zap("tblADDomains", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
                 mGlob.Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
-            ElseIf BackEndDatabase = 1 Then     'then 1 == SQL Server database
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 ' The database name is built from the machine name; for example, a computer named
                 ' WS01 gives NTFSSecurityManager-WS01. The connections below use the same name.
                 mGlob.ZapSQLTable("[MainDBtblADDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
@@ -522,7 +522,7 @@ Partial Public Class ADConnectionManager
 
         End If
 
-        If BackEndDatabase = 1 Then
+        If BackEndDatabase = DatabaseOption.SQL Then
             ' SQL Server table names carry this prefix, so the query below reads
             ' [MainDBtblADDomains], the same table wiped above.
             strSQL = "MainDB"
@@ -538,19 +538,19 @@ Partial Public Class ADConnectionManager
         ' line leaves it False.
         GetDomainsAD = True
         LoadADDomainList()
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = DatabaseOption.MDB Then
             adoConn = CreateObject("ADODB.Connection")
             adoRS = CreateObject("ADODB.Recordset")
             recOpen = mGlob.OpenConnection(adoConn, mGlob.CurrentPath("NTFSManagerMain.lst", True))
-        ElseIf BackEndDatabase = 1 Then
+        ElseIf BackEndDatabase = DatabaseOption.SQL Then
             recOpen = mGlob.OpenDBConnectionEx(adoConn, "NTFSSecurityManager-" & My.Computer.Name)
         End If
 
         If recOpen = True Then
             Dim recFound = False
-            If BackEndDatabase = 0 Then     'then 0 == MDB
+            If BackEndDatabase = DatabaseOption.MDB Then
                 recFound = mGlob.OpenRecordSet(adoRS, "Select distinct * from tblADDomains", adoConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
-            ElseIf BackEndDatabase = 1 Then     'then 1 == SQL Server database
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 recFound = mGlob.OpenRecordsetEx(adoConn, adoRS, "Select distinct * from [" & strSQL & "tblADDomains]")
             End If
 
@@ -597,12 +597,12 @@ Partial Public Class ADConnectionManager
 
 L0:
         ' Any backend value other than 0 is closed with the SQL Server helpers.
-        If BackEndDatabase = 0 Then     'then 0 == MDB
+        If BackEndDatabase = DatabaseOption.MDB Then
             mGlob.CloseRecordset(adoRS, True)
         Else
             mGlob.CloseRecordsetEx(adoRS)
         End If
-        If BackEndDatabase = 0 Then     'then 0 == MDB
+        If BackEndDatabase = DatabaseOption.MDB Then
             mGlob.CloseConnection(adoConn)
         Else
             mGlob.CloseDBConnectionEx(adoConn)
@@ -623,20 +623,20 @@ L1:
         Dim adoConn As Object = Nothing, adoRS As Object = Nothing
         Dim recOpen As Boolean = False, dcopy As Boolean = False
         Try
-            If BackEndDatabase = 0 Then     'then 0 == MDB
+            If BackEndDatabase = DatabaseOption.MDB Then
 
                 adoConn = CreateObject("ADODB.Connection")
                 adoRS = CreateObject("ADODB.Recordset")
                 recOpen = mGlob.OpenConnection(adoConn, mGlob.CurrentPath("NTFSManagerMain.lst", True))
-            ElseIf BackEndDatabase = 1 Then     'then 1 == SQL Server database
+            ElseIf BackEndDatabase = DatabaseOption.SQL Then
                 recOpen = mGlob.OpenDBConnectionEx(adoConn, "NTFSSecurityManager-" & My.Computer.Name)
             End If
             If recOpen = True Then
-                If BackEndDatabase = 0 Then     'then 0 == MDB
+                If BackEndDatabase = DatabaseOption.MDB Then
                     ' The 1=2 filter opens the table with no rows. This gives a writable recordset
                     ' with the table's columns, used only to append new domain rows.
                     dcopy = mGlob.OpenRecordSet(adoRS, "select * from [tblADDomains] where 1=2", adoConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic)
-                ElseIf BackEndDatabase = 1 Then     'then 1 == SQL Server database
+                ElseIf BackEndDatabase = DatabaseOption.SQL Then
                     dcopy = mGlob.OpenRecordsetEx(adoConn, adoRS, "select * from [MainDBtblADDomains] where 1=2")
                 End If
 
@@ -660,7 +660,7 @@ L1:
                 End If
 
 
-                If BackEndDatabase = 0 Then     'then 0 == MDB
+                If BackEndDatabase = DatabaseOption.MDB Then
                     mGlob.CloseRecordset(adoRS, True)
                 Else
                     mGlob.CloseRecordsetEx(adoRS)
@@ -668,7 +668,7 @@ L1:
 
             End If
             ' The connection close runs even when opening the connection failed.
-            If BackEndDatabase = 0 Then     'then 0 == MDB
+            If BackEndDatabase = DatabaseOption.MDB Then
                 mGlob.CloseConnection(adoConn)
             Else
                 mGlob.CloseDBConnectionEx(adoConn)
