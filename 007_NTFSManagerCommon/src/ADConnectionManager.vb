@@ -505,7 +505,7 @@ Partial Public Class ADConnectionManager
         Dim adoRS As Object = Nothing
         GetDomainsAD = False
         Dim recOpen As Boolean = False
-        Dim strSQL As Object = String.Empty
+        Dim strDatabase As Object = String.Empty
         ' A forced refresh empties both the domain and server tables before anything is read, so
         ' the rows read below are only those written after this point. A backend value other than
         ' 0 or 1 wipes nothing, opens no connection and adds no nodes.
@@ -525,7 +525,7 @@ Partial Public Class ADConnectionManager
         If BackEndDatabase = DatabaseOption.SQL Then
             ' SQL Server table names carry this prefix, so the query below reads
             ' [MainDBtblADDomains], the same table wiped above.
-            strSQL = "MainDB"
+            strDatabase = "MainDB"
         End If
 
         If AStr_SelPict = "greencomputer" Then
@@ -551,7 +551,7 @@ Partial Public Class ADConnectionManager
             If BackEndDatabase = DatabaseOption.MDB Then
                 recFound = mGlob.OpenRecordSet(adoRS, "Select distinct * from tblADDomains", adoConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
             ElseIf BackEndDatabase = DatabaseOption.SQL Then
-                recFound = mGlob.OpenRecordsetEx(adoConn, adoRS, "Select distinct * from [" & strSQL & "tblADDomains]")
+                recFound = mGlob.OpenRecordsetEx(adoConn, adoRS, "Select distinct * from [" & strDatabase & "tblADDomains]")
             End If
 
             If recFound Then
@@ -621,7 +621,7 @@ L1:
     Public Shared Sub LoadADDomainList_temp()
         Dim de As New DirectoryEntry
         Dim adoConn As Object = Nothing, adoRS As Object = Nothing
-        Dim recOpen As Boolean = False, dcopy As Boolean = False
+        Dim recOpen As Boolean = False, blnOpenRecords As Boolean = False
         Try
             If BackEndDatabase = DatabaseOption.MDB Then
 
@@ -635,27 +635,27 @@ L1:
                 If BackEndDatabase = DatabaseOption.MDB Then
                     ' The 1=2 filter opens the table with no rows. This gives a writable recordset
                     ' with the table's columns, used only to append new domain rows.
-                    dcopy = mGlob.OpenRecordSet(adoRS, "select * from [tblADDomains] where 1=2", adoConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic)
+                    blnOpenRecords = mGlob.OpenRecordSet(adoRS, "select * from [tblADDomains] where 1=2", adoConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic)
                 ElseIf BackEndDatabase = DatabaseOption.SQL Then
-                    dcopy = mGlob.OpenRecordsetEx(adoConn, adoRS, "select * from [MainDBtblADDomains] where 1=2")
+                    blnOpenRecords = mGlob.OpenRecordsetEx(adoConn, adoRS, "select * from [MainDBtblADDomains] where 1=2")
                 End If
 
                 ' Domains are appended without clearing the table or checking for names already
                 ' stored, so repeated runs can store the same name twice. The reader in
                 ' GetDomainsAD uses select distinct and skips node keys already in the tree.
-                If dcopy = True Then
+                If blnOpenRecords = True Then
                     de.Path = "WinNT:"
-                    For Each dchilda As DirectoryEntry In de.Children
+                    For Each deChild As DirectoryEntry In de.Children
                         ' Only children whose schema class is Domain and that have a non-empty
                         ' name are stored.
-                        If dchilda.SchemaClassName = "Domain" Then
-                            If Not String.IsNullOrEmpty(dchilda.Name) Then
+                        If deChild.SchemaClassName = "Domain" Then
+                            If Not String.IsNullOrEmpty(deChild.Name) Then
                                 adoRS.Addnew()
-                                adoRS("Domain Name") = dchilda.Name
+                                adoRS("Domain Name") = deChild.Name
                                 adoRS.Update()
                             End If
                         End If
-                        dchilda.Dispose()
+                        deChild.Dispose()
                     Next
                 End If
 
