@@ -386,7 +386,6 @@ Public Class ConnectionManager
     ''' </summary>
     Public Function GetInfo(ByRef PropertyName As ConMGRPropertyEnum, ByRef strConnectionID As String) As Object
         Dim retval As Object
-        Dim retRetval As Object
         retval = Nothing
         '-----------------------------------------------------------
         If Len(Trim(strConnectionID)) = 0 Then GoTo Get_Out
@@ -395,39 +394,25 @@ Public Class ConnectionManager
         '-----------------------------------------------------------
         Select Case PropertyName
             Case ConMGRPropertyEnum.ConMgrPropertyHostName
-                retRetval = GetConnectionHostName(strConnectionID)
-
-                retval = retRetval
+                retval = GetConnectionHostName(strConnectionID)
 
             Case ConMGRPropertyEnum.ConMgrPropertyUserName
-                retRetval = GetConnectionUserName(strConnectionID)
-
-                retval = retRetval
+                retval = GetConnectionUserName(strConnectionID)
 
             Case ConMGRPropertyEnum.ConMgrPropertyPassword
-                retRetval = GetConnectionPassword(strConnectionID)
-
-                retval = retRetval
+                retval = GetConnectionPassword(strConnectionID)
 
             Case ConMGRPropertyEnum.ConMgrPropertyConnectionStatus
-                retRetval = GetConnectionStatus(strConnectionID)
-
-                retval = retRetval
+                retval = GetConnectionStatus(strConnectionID)
 
             Case ConMGRPropertyEnum.ConMgrPropertyLoginCanceled
-                retRetval = GetConnectionLoginCanceled(strConnectionID)
-
-                retval = retRetval
+                retval = GetConnectionLoginCanceled(strConnectionID)
 
             Case ConMGRPropertyEnum.ConMgrPropertyLastConnectionError
-                retRetval = GetConnectionError(strConnectionID)
-
-                retval = retRetval
+                retval = GetConnectionError(strConnectionID)
 
             Case ConMGRPropertyEnum.ConMgrPropertyLastConnectionErrorDesc
-                retRetval = GetConnectionErrorDescription(strConnectionID)
-
-                retval = retRetval
+                retval = GetConnectionErrorDescription(strConnectionID)
 
             Case Else
                 retval = Nothing
