@@ -221,8 +221,7 @@ Public Class Utilities
                 bl = False
             Else
                 If retVal = 0 Then
-                    Dim o As Object = Marshal.PtrToStructure(p, GetType(wkstaInfo))
-                    tWkstaInfo100 = CType(o, wkstaInfo)
+                    tWkstaInfo100 = CType(Marshal.PtrToStructure(p, GetType(wkstaInfo)), wkstaInfo)
                     ' DomainName receives the remote LAN group, a domain or workgroup name, and
                     ' DCName receives the remote computer name. UserName and Password are never
                     ' changed.
