@@ -265,14 +265,14 @@ Public Class Utilities
             'initialise a NETRESOURCE structure.
             nr = New NETRESOURCE
 
-            Dim serverName As String = ""
+            Dim ipcPath As String = ""
 
             'assuming that the name of the server has already been dermined, open a connection to the IPC$ tree of the remote server   
-            serverName = "\\" & sServerName & "\IPC$"
+            ipcPath = "\\" & sServerName & "\IPC$"
             ' Any existing connection to the same IPC$ name is dropped first. Because fForce is
             ' False, it is not dropped while files are open on it. This result is overwritten by
             ' the add call below.
-            returnValue = WNetCancelConnection2(serverName, 0, False)
+            returnValue = WNetCancelConnection2(ipcPath, 0, False)
 
             'initialise the NETRESOURCE structure   
             nr.dwScope = ResourceScope.RESOURCE_GLOBALNET
@@ -280,7 +280,7 @@ Public Class Utilities
             nr.dwDisplayType = ResourceDisplayType.RESOURCEDISPLAYTYPE_SERVER
             nr.dwUsage = ResourceUsage.RESOURCEUSAGE_CONNECTABLE
             nr.lpLocalName = Nothing
-            nr.lpRemoteName = serverName
+            nr.lpRemoteName = ipcPath
             nr.pProvider = Nothing
 
             'can now invoke WnetAddConnection3
@@ -300,12 +300,12 @@ Public Class Utilities
     ''' <remarks></remarks>
     Private Sub CancelNetConnection(ByVal serverName As String, ByRef returnValue As Integer)
         Try
-            Dim scratch As String = ""
+            Dim ipcPath As String = ""
             'assuming that the name of the server has already been dermined, cancel the connection to the IPC$ tree of the remote server
-            scratch = "\\" & serverName & "\IPC$"
+            ipcPath = "\\" & serverName & "\IPC$"
             ' A zero return means the connection was removed. Any other value is a Win32 error
             ' code.
-            returnValue = WNetCancelConnection2(scratch, 0, False)
+            returnValue = WNetCancelConnection2(ipcPath, 0, False)
         Catch ex As Exception
             returnValue = -1
         End Try
