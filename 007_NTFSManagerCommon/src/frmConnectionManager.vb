@@ -92,7 +92,7 @@ Public Class frmConnectionManager
     Public Sub ConnectWithStatusUpdater(ByVal parent As IWin32Window)
 
         Dim IsProfileAdmin As Boolean = False
-        Dim strAdminID As String = String.Empty
+        Dim strForestName As String = String.Empty
 
         Try
             ' Cleared first so credentials from an earlier attempt or another domain never reach
@@ -107,7 +107,7 @@ Public Class frmConnectionManager
                 ' The profile is looked up by the UserName cell, not by the domain.
                 If ProfileManagment.IsProfileExists(strLogonID) Then
                     strPassword = ProfileManagment.GetPasswordForProfile(strLogonID)
-                    If ADConnectionManager.MakeBinding(strDomainName, strLogonID, strPassword, False, statusupdater.UpdaterUI, strAdminID) Then
+                    If ADConnectionManager.MakeBinding(strDomainName, strLogonID, strPassword, False, statusupdater.UpdaterUI, strForestName) Then
                         dgConnectEntries.SelectedRows(0).Cells("ConnectionStatus").Value = "Connected"
                         dgConnectEntries.SelectedRows(0).Cells("ConnectionStatus").Style.BackColor = System.Drawing.Color.Green
                         ADConnectionManager.ServerEnumUserName = strLogonID
@@ -437,8 +437,8 @@ Public Class frmConnectionManager
                 Dim strPassword As String = String.Empty
                 If ProfileManagment.IsProfileExists(strLogonID) Then
                     strPassword = ProfileManagment.GetPasswordForProfile(strLogonID)
-                    Dim ss As String = Nothing
-                    If ADConnectionManager.MakeBinding(strDomainName, strLogonID, strPassword, False, statusupdater.UpdaterUI, ss) Then
+                    Dim strForestName As String = Nothing
+                    If ADConnectionManager.MakeBinding(strDomainName, strLogonID, strPassword, False, statusupdater.UpdaterUI, strForestName) Then
                         dgConnectEntries.SelectedRows(0).Cells("ConnectionStatus").Value = "Connected"
                         dgConnectEntries.SelectedRows(0).Cells("ConnectionStatus").Style.BackColor = System.Drawing.Color.Green
                         ADConnectionManager.ServerEnumUserName = strLogonID
@@ -493,17 +493,17 @@ Public Class frmConnectionManager
     ''' DialogResult is left as it is.
     ''' </summary>
     Public Sub IsProcessedConnection()
-        Dim strDomain As String
-        Dim pass As String = String.Empty
-        strDomain = String.Empty
+        Dim strUserName As String
+        Dim strPassword As String = String.Empty
+        strUserName = String.Empty
         Try
-            If (Not String.IsNullOrEmpty(mstrDomainToProcess)) AndAlso (ADConnectionManager.IsDomainConnected(mstrDomainToProcess, strDomain)) Then
+            If (Not String.IsNullOrEmpty(mstrDomainToProcess)) AndAlso (ADConnectionManager.IsDomainConnected(mstrDomainToProcess, strUserName)) Then
                 ADConnectionManager.ServerEnumUserName = String.Empty
                 ADConnectionManager.ServerEnumPassword = String.Empty
-                ADConnectionManager.FindCredentailsOfConnectionManager(mstrDomainToProcess, strDomain, pass)
-                ' Whatever strDomain holds after the two calls becomes the user name.
-                ADConnectionManager.ServerEnumUserName = strDomain
-                ADConnectionManager.ServerEnumPassword = pass
+                ADConnectionManager.FindCredentailsOfConnectionManager(mstrDomainToProcess, strUserName, strPassword)
+                ' Whatever strUserName holds after the two calls becomes the user name.
+                ADConnectionManager.ServerEnumUserName = strUserName
+                ADConnectionManager.ServerEnumPassword = strPassword
                 Me.DialogResult = Windows.Forms.DialogResult.Retry
             End If
 
