@@ -521,12 +521,10 @@ Public Class frmConnectionManager
     End Sub
 
     Private Sub tsbConnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbConnect.Click
-        Dim objCommandname As String
         Dim objDatagrid As DataGridView
-        objCommandname = "LDAPCONNECTION"
         objDatagrid = dgConnectEntries
         ' The grid is reloaded afterwards so statuses written during the connection run appear.
-        Call ADConnectionManager.ShowProcessStatus(objCommandname, objDatagrid)
+        Call ADConnectionManager.ShowProcessStatus("LDAPCONNECTION", objDatagrid)
         dgConnectEntries = objDatagrid
         objDatagrid = dgConnectEntries
         ADConnectionManager.LoadExistingConnection(objDatagrid)
