@@ -627,22 +627,22 @@ Public Class frmForestManager
     ''' </summary>
     Public Sub IsProcessedConnection()
 
-        Dim strDomainName As String = String.Empty
+        Dim strUserName As String = String.Empty
         Dim strPassword As String = String.Empty
 
         Try
 
             If Not (String.IsNullOrEmpty(_DomainToProcess)) Then
 
-                If (ADConnectionManager.IsDomainControlerConnected(_DomainToProcess, strDomainName)) Then
+                If (ADConnectionManager.IsDomainControlerConnected(_DomainToProcess, strUserName)) Then
 
                     ADConnectionManager.ForestEnumUserName = String.Empty
                     ADConnectionManager.ForestEnumPassword = String.Empty
 
-                    ADConnectionManager.FindCredentialsofForestConnectionManager(_DomainToProcess, strDomainName, strPassword)
+                    ADConnectionManager.FindCredentialsofForestConnectionManager(_DomainToProcess, strUserName, strPassword)
 
-                    ' The value returned in strDomainName is handed back as the user name.
-                    ADConnectionManager.ForestEnumUserName = strDomainName
+                    ' The user name IsDomainControlerConnected returned in strUserName is handed back.
+                    ADConnectionManager.ForestEnumUserName = strUserName
                     ADConnectionManager.ForestEnumPassword = strPassword
 
                     Me.DialogResult = DialogResult.Retry
