@@ -287,10 +287,8 @@ Public Class frmForestManager
         statusupdater.MarqueeStyle = True
         statusupdater.OnProcessStatusUpdate("Connecting.....")
 
-        Dim StartProcessName As String = e.ProcessName
-
         ' Only the "Connect" process name is handled; any other name is ignored.
-        Select Case StartProcessName
+        Select Case e.ProcessName
             Case ("Connect")
                 Me.ConnectWithStatusUpdater(statusupdater.UpdaterUI)
         End Select
