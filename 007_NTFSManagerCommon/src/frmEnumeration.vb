@@ -270,7 +270,7 @@ Public Class frmEnumeration
     ''' An existing file is left untouched. A missing one is created from an empty CONNECTIONPROFILE
     ''' dataset. The result is False only if that write throws.
     ''' </summary>
-    Private Function CheckandCreateConnectionSettings(ByVal strFileName As String, ByVal strDomain As String, ByVal intOty As Integer, ByVal blnConnectCevrilir As Boolean, ByVal strDomain_User As String, ByVal blnStorePassword As Boolean, ByVal strStatus As String) As Boolean
+    Private Function CheckandCreateConnectionSettings(ByVal strFileName As String, ByVal strDomain As String, ByVal intOty As Integer, ByVal blnUseCurrentUser As Boolean, ByVal strDomain_User As String, ByVal blnStorePassword As Boolean, ByVal strStatus As String) As Boolean
         Dim ds As DataSet = New DataSet("CONNECTIONPROFILE")
         CheckandCreateConnectionSettings = False
         Try
@@ -356,19 +356,19 @@ Public Class frmEnumeration
         End Try
     End Sub
     Public Sub ConnectToServerWithUpdater()
-        'blnConnectCevrilir :          true if connecting with the current user, false if alternate user
+        'blnUseCurrentUser :           true if connecting with the current user, false if alternate user
         'strDomain_User :              connection user name
         'blnSwitchContextDomain :      if used switch context
         Dim strDomain As String = String.Empty
         Dim intNumberofTries As Integer = 0
-        Dim blnConnectCevrilir As Boolean = False
+        Dim blnUseCurrentUser As Boolean = False
         Dim strDomain_User As String = String.Empty
         Dim blnSwitchContextDomain As Boolean = False
         Dim StrStatus As String = String.Empty
         Dim blnstoreApplet As Boolean = False
         Dim _domainPassword As String = String.Empty
         Dim _DCname As String = String.Empty
-        Dim sidName As String = String.Empty
+        Dim strForestName As String = String.Empty
         Dim isEditMode As Boolean
         Try
             'Validation begin
@@ -377,12 +377,12 @@ Public Class frmEnumeration
             strDomain = txtDomainName.Text.Trim
             'check connecting user switch context
             If chkConnectas.Checked Then
-                blnConnectCevrilir = True
+                blnUseCurrentUser = True
                 ' My.User.Name gives the current Windows account of the running process.
                 strDomain_User = My.User.Name
 
             Else
-                blnConnectCevrilir = False
+                blnUseCurrentUser = False
                 strDomain_User = cboUserName.Text.Trim.ToString
             End If
             If chkStoreApplet.Checked Then
@@ -392,7 +392,7 @@ Public Class frmEnumeration
             End If
 
             StrStatus = "Not Connected"
-            If blnConnectCevrilir Then
+            If blnUseCurrentUser Then
                 ' DefaultNetworkCredentials exposes an empty password for the current logon, so in
                 ' current-user mode the password is empty and nothing is written to the credential
                 ' store below.
@@ -401,7 +401,7 @@ Public Class frmEnumeration
                 _domainPassword = Me.txtPassword.Text
             End If
             Updater.OnProcessStatusUpdate("Contacting domain:" & Space(1) & strDomain)
-            If ADConnectionManager.MakeBinding(strDomain, strDomain_User, _domainPassword, blnConnectCevrilir, Updater.UpdaterUI, sidName) Then
+            If ADConnectionManager.MakeBinding(strDomain, strDomain_User, _domainPassword, blnUseCurrentUser, Updater.UpdaterUI, strForestName) Then
                 StrStatus = "Connected"
                 ' A password is stored only when the box is ticked and one was typed. The temp
                 ' entry for the domain is removed so the password is not kept in two places.
@@ -419,14 +419,14 @@ Public Class frmEnumeration
                 Updater.OnProcessStatusUpdate("Saving connection details....")
                 ' Settings are saved only after a successful binding. If the bind fails, the
                 ' dialog stays open and the status stays "Not Connected".
-                If CheckandCreateConnectionSettings(Path.Combine(mGlob.CurrentPath("Settings", True), "ConnectionDetails.xml"), strDomain, intNumberofTries, blnConnectCevrilir, strDomain_User, blnstoreApplet, StrStatus) Then
+                If CheckandCreateConnectionSettings(Path.Combine(mGlob.CurrentPath("Settings", True), "ConnectionDetails.xml"), strDomain, intNumberofTries, blnUseCurrentUser, strDomain_User, blnstoreApplet, StrStatus) Then
                     isEditMode = False
                     ' Edit mode is reported only when a ConnectInfo was supplied and its mode is
                     ' Edit.
                     If ConnectInfo IsNot Nothing AndAlso ConnectInfo.OperationMode = Mode.Edit Then
                         isEditMode = True
                     End If
-                    Dim connSavedinTable As Boolean = ADConnectionManager.SaveInConnectionTable(Updater.UpdaterUI, strDomain, sidName, intNumberofTries, blnConnectCevrilir, strDomain_User, blnstoreApplet, StrStatus, _domainPassword, isEditMode)
+                    Dim connSavedinTable As Boolean = ADConnectionManager.SaveInConnectionTable(Updater.UpdaterUI, strDomain, strForestName, intNumberofTries, blnUseCurrentUser, strDomain_User, blnstoreApplet, StrStatus, _domainPassword, isEditMode)
                     ' If the table save fails, the dialog stays open. DialogResult is set before
                     ' Close so the caller sees OK.
                     If connSavedinTable Then
