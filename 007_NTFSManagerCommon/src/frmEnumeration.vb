@@ -510,8 +510,7 @@ Public Class frmEnumeration
     Private Sub PictureBox2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox2.Click
         ' The "file.chm::/topic.htm" form makes hh.exe open that topic inside the compiled help
         ' file.
-        Dim FilePath As String = System.Windows.Forms.Application.StartupPath + "\" + "NTFS Security Manager.chm" + "::/how-do-i-use-ntfs-security-auditor/profile-manager/profile-manager-settings.htm"
-        Process.Start("hh.exe", FilePath)
+        Process.Start("hh.exe", System.Windows.Forms.Application.StartupPath + "\" + "NTFS Security Manager.chm" + "::/how-do-i-use-ntfs-security-auditor/profile-manager/profile-manager-settings.htm")
     End Sub
 
     Private Sub chkStoreApplet_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkStoreApplet.CheckedChanged
