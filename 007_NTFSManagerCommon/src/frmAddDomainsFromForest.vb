@@ -631,7 +631,7 @@ Public Class frmAddDomainsFromForest
         Dim Password As String = String.Empty
         Dim Applet As Boolean = False
         Dim DomainName As String = String.Empty
-        Dim Connted As String = String.Empty
+        Dim strConnectionStatus As String = String.Empty
 
         Try
             Updater.OnProcessStatusUpdate("Initializing connection...")
@@ -655,7 +655,7 @@ Public Class frmAddDomainsFromForest
                 Applet = False
             End If
 
-            Connted = "Not Connected"
+            strConnectionStatus = "Not Connected"
 
             If CheckUsingAdmin Then
                 Password = System.Net.CredentialCache.DefaultNetworkCredentials.Password
@@ -669,7 +669,7 @@ Public Class frmAddDomainsFromForest
 
             If ADConnectionManager.MakeForestBinding(DomainName, UserName, Password, CheckUsingAdmin, Updater.UpdaterUI) Then
 
-                Connted = "Connected"
+                strConnectionStatus = "Connected"
 
 
                 If Applet Then
@@ -693,7 +693,7 @@ Public Class frmAddDomainsFromForest
                 Updater.OnProcessStatusUpdate("Saving connection details....")
 
 
-                If CheckandCreateForestConnectionSettings(Path.Combine(CurrentPath("Settings", True), "ForestConnectionDetails.xml"), DomainName, DefaultPort, CheckUsingAdmin, UserName, Applet, Connted) Then
+                If CheckandCreateForestConnectionSettings(Path.Combine(CurrentPath("Settings", True), "ForestConnectionDetails.xml"), DomainName, DefaultPort, CheckUsingAdmin, UserName, Applet, strConnectionStatus) Then
                     Dim blnEditMode As Boolean = False
 
                     If (Not ConnectInfo Is Nothing) Then
@@ -702,7 +702,7 @@ Public Class frmAddDomainsFromForest
                         End If
                     End If
 
-                    If ADConnectionManager.SaveInForestConnectionTable(Updater.UpdaterUI, DomainName, DefaultPort, CheckUsingAdmin, UserName, Applet, Connted, Password, blnEditMode) Then
+                    If ADConnectionManager.SaveInForestConnectionTable(Updater.UpdaterUI, DomainName, DefaultPort, CheckUsingAdmin, UserName, Applet, strConnectionStatus, Password, blnEditMode) Then
 
                         Me.DialogResult = DialogResult.OK
                         Me.Close()
