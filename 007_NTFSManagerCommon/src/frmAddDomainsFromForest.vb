@@ -152,11 +152,9 @@ Public Class frmAddDomainsFromForest
             End If
 
             If cboUserName.Items.Count > 0 Then
-                Dim index As Integer = 0
-                index = cboUserName.FindStringExact(My.User.Name)
                 ' Setting SelectedIndex raises SelectedIndexChanged, which fills the password from
                 ' a stored profile if one exists.
-                cboUserName.SelectedIndex = index
+                cboUserName.SelectedIndex = cboUserName.FindStringExact(My.User.Name)
             End If
 
 
