@@ -123,11 +123,9 @@ Public Class frmForestEnumeration
                 cboUserName.Items.Add(My.User.Name)
             End If
             If cboUserName.Items.Count > 0 Then
-                Dim iIndex As Integer = 0
-                iIndex = cboUserName.FindStringExact(My.User.Name)
                 ' Setting SelectedIndex raises cboUserName_SelectedIndexChanged, which loads the
                 ' stored password for that entry into txtPassword.
-                cboUserName.SelectedIndex = iIndex
+                cboUserName.SelectedIndex = cboUserName.FindStringExact(My.User.Name)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadExistingProfiles")
