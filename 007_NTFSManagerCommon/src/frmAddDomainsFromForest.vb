@@ -621,7 +621,7 @@ Public Class frmAddDomainsFromForest
         End Try
     End Sub
 
-    Public Sub ConnectToDCWithUpdateruuuu()
+    Public Sub SaveForestConnectionWithUpdater()
 
         Dim DefaultPort As Integer = 0
         Dim CheckUsingAdmin As Boolean = False
