@@ -284,7 +284,7 @@ ErrMsg:
 
                 ' Back end 0 goes through mobjUtil and reads tblServers. Any other value uses the
                 ' module's Ex helpers with strResourceName prefixed to the table name.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                     varOpenConnectionSuccess = mobjUtil.OpenConnection(mconDB, strDatabaseName)
 
@@ -298,7 +298,7 @@ ErrMsg:
 
             If varOpenConnectionSuccess Then
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                     varOpenRecordsetSuccess = mobjUtil.OpenRecordSet(objComputerSet, "SELECT * FROM [tblServers] WHERE [Domain Name]=" & Quotes(strDomainName), mconDB, ScanProfileConstants.CursorType.adOpenForwardOnly, ScanProfileConstants.LockType.adLockReadOnly, ScanProfileConstants.CursorLocation.adUseServer)
 
@@ -354,7 +354,7 @@ ErrMsg:
 
         ' Each object is closed with the helper that matches the back end that opened it.
         If Not (objComputerSet Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                 mobjUtil.CloseRecordset(objComputerSet, True)
 
@@ -365,7 +365,7 @@ ErrMsg:
 
         'Second Stage Close of the Connection
         If Not (mconDB Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mobjUtil.CloseConnection(mconDB)
             Else
                 CloseDBConnectionEx(mconDB)
@@ -694,14 +694,14 @@ End_IsItemPresentInList:
             ' The caller's list is cleared even when the database cannot be opened.
             varListOfProfiles.Clear()
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bIsDBOpenSuccess = OpenConnection(mconDB, strDatabaseName)
             Else
                 bIsDBOpenSuccess = OpenDBConnectionEx(mconDB, strDatabaseName)
             End If
             If bIsDBOpenSuccess Then
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bIsOpenRecordsetSuccess = OpenRecordSet(mrdsDB, "SELECT distinct [Profile Name] FROM [tblUserSavedProfiles] ORDER BY [Profile Name]", mconDB, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
                 Else
                     bIsOpenRecordsetSuccess = OpenRecordsetExWithLocation(mconDB, mrdsDB, "SELECT distinct [Profile Name] FROM [SCPRUSERtblUserSavedProfiles] ORDER BY [Profile Name]", mGlob.CursorLocationEnum.adUseClient)
@@ -727,14 +727,14 @@ End_IsItemPresentInList:
                     varReturnValue = True
 
                     'Frees the memory used by the Db recordset object
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         CloseRecordset(mrdsDB, True)
                     Else
                         CloseRecordsetEx(mrdsDB)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
@@ -751,14 +751,14 @@ End_IsItemPresentInList:
             ' This runs after the explicit closes above as well, so on the success path the close
             ' helpers are called a second time.
             If Not mrdsDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseRecordset(mrdsDB, True)
                 Else
                     CloseRecordsetEx(mrdsDB)
                 End If
             End If
             If Not mconDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
@@ -790,13 +790,13 @@ End_IsItemPresentInList:
         Dim listOfAccountNames As List(Of String)
 
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bIsDBOpenSuccess = OpenConnection(mconDB, strDatabaseName)
             Else
                 bIsDBOpenSuccess = OpenDBConnectionEx(mconDB, strDatabaseName)
             End If
             If bIsDBOpenSuccess Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bIsOpenRecordsetSuccess = OpenRecordSet(mrdsDB, "SELECT distinct [Account Name],[Account Type],[Host Name] FROM [tblUserSavedProfileDetails] where [Profile Name]=" & Quotes(strprofilename), mconDB, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
                 Else
                     bIsOpenRecordsetSuccess = OpenRecordsetExWithLocation(mconDB, mrdsDB, "SELECT distinct [Account Name],[Account Type],[Host Name] FROM [SCPRUSERtblUserSavedProfileDetails] where [Profile Name]=" & Quotes(strprofilename), mGlob.CursorLocationEnum.adUseClient)
@@ -812,13 +812,13 @@ End_IsItemPresentInList:
                         End If
                         mrdsDB.MoveNext()
                     End While
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         CloseRecordset(mrdsDB, True)
                     Else
                         CloseRecordsetEx(mrdsDB)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
@@ -835,14 +835,14 @@ End_IsItemPresentInList:
             End If
         Finally
             If Not mrdsDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseRecordset(mrdsDB, True)
                 Else
                     CloseRecordsetEx(mrdsDB)
                 End If
             End If
             If Not mconDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
@@ -985,14 +985,14 @@ ErrorHandler:
 
         varTotalRecords = 0
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             bIsDBOpenSuccess = OpenConnection(mconDB, strDatabaseName)
         Else
             bIsDBOpenSuccess = OpenDBConnectionEx(mconDB, strDatabaseName)
         End If
         If bIsDBOpenSuccess Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bIsOpenRecordsetSuccess = OpenRecordSet(mrdsDB, "SELECT * FROM [tblUserSavedProfiles] where [Profile Name]=" & Quotes(strProfileName), mconDB, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
             Else
                 bIsOpenRecordsetSuccess = OpenRecordsetExWithLocation(mconDB, mrdsDB, "SELECT * FROM [SCPRUSERtblUserSavedProfiles] where [Profile Name]=" & Quotes(strProfileName), mGlob.CursorLocationEnum.adUseClient)
@@ -1017,14 +1017,14 @@ ErrorHandler:
                 varReturnValue_1 = True
 
                 'Frees the memory used by the Db recordset object
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseRecordset(mrdsDB, True)
                 Else
                     CloseRecordsetEx(mrdsDB)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(mconDB)
             Else
                 CloseDBConnectionEx(mconDB)
@@ -1039,14 +1039,14 @@ GetSavedProfilesListFromDB_Exit:
         'Retrieve the return value
         GetSavedUserProfilesDetails = varReturnValue_1
         If Not mrdsDB Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseRecordset(mrdsDB, True)
             Else
                 CloseRecordsetEx(mrdsDB)
             End If
         End If
         If Not mconDB Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(mconDB)
             Else
                 CloseDBConnectionEx(mconDB)
@@ -1086,14 +1086,14 @@ ErrorHandler:
 
         varTotalRecords = 0
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             bIsDBOpenSuccess = OpenConnection(mconDB, strDatabaseName)
         Else
             bIsDBOpenSuccess = OpenDBConnectionEx(mconDB, strDatabaseName)
         End If
         If bIsDBOpenSuccess Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bIsOpenRecordsetSuccess = OpenRecordSet(mrdsDB, "SELECT * FROM [tblShareSavedProfileDetails] where [Profile Name]=" & Quotes(strProfileName), mconDB, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
             Else
                 bIsOpenRecordsetSuccess = OpenRecordsetExWithLocation(mconDB, mrdsDB, "SELECT * FROM [SCPRUSERtblShareSavedProfileDetails] where [Profile Name]=" & Quotes(strProfileName), mGlob.CursorLocationEnum.adUseClient)
@@ -1108,14 +1108,14 @@ ErrorHandler:
                 End While
 
                 'Frees the memory used by the Db recordset object
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseRecordset(mrdsDB, True)
                 Else
                     CloseRecordsetEx(mrdsDB)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(mconDB)
             Else
                 CloseDBConnectionEx(mconDB)
@@ -1128,14 +1128,14 @@ GetSavedProfilesListFromDB_Exit:
         'Retrieve the return value
         GetSavedShareProfilesDetails = varReturnValue_1
         If Not mrdsDB Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseRecordset(mrdsDB, True)
             Else
                 CloseRecordsetEx(mrdsDB)
             End If
         End If
         If Not mconDB Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(mconDB)
             Else
                 CloseDBConnectionEx(mconDB)
@@ -1178,14 +1178,14 @@ ErrorHandler:
 
             varListOfProfiles.Clear()
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bIsDBOpenSuccess = OpenConnection(mconDB, strDatabaseName)
             Else
                 bIsDBOpenSuccess = OpenDBConnectionEx(mconDB, strDatabaseName)
             End If
 
             If bIsDBOpenSuccess Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bIsOpenRecordsetSuccess = OpenRecordSet(mrdsDB, "SELECT distinct [Profile Name] FROM [tblShareSavedProfileDetails] ORDER BY [Profile Name]", mconDB, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
                 Else
                     bIsOpenRecordsetSuccess = OpenRecordsetExWithLocation(mconDB, mrdsDB, "SELECT distinct [Profile Name] FROM [SCPRSHAREtblShareSavedProfileDetails] ORDER BY [Profile Name]", mGlob.CursorLocationEnum.adUseClient)
@@ -1205,13 +1205,13 @@ ErrorHandler:
                         mrdsDB.MoveNext()
                     End While
                     'Frees the memory used by the Db recordset object
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         CloseRecordset(mrdsDB, True)
                     Else
                         CloseRecordsetEx(mrdsDB)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
@@ -1228,14 +1228,14 @@ ErrorHandler:
         Finally
             GetShareSavedProfileListFromDB = varReturnValue
             If Not mrdsDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseRecordset(mrdsDB, True)
                 Else
                     CloseRecordsetEx(mrdsDB)
                 End If
             End If
             If Not mconDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
@@ -1426,7 +1426,7 @@ ErrorHandler:
         sqlCounter = 0
         varReturnValue = False
         Try
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 strQueryText = "Select count(*) from sys.databases where name= @DatabaseName"
                 If OpenSQLConnection(slqConn, "Master", ErrorLogFileName) Then
                     sqlCmd = New SqlCommand(strQueryText, slqConn)
@@ -1459,7 +1459,7 @@ CheckSQLExistence_Exit:
         Dim objSQLConnection As Object = Nothing
         Dim slqConn As New SqlConnection
         Try
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 'Create the SQL database
                 If OpenSQLConnection(slqConn, String.Empty, ErrorLogFileName) Then
                     Dim strCreateQuery As String
@@ -1487,7 +1487,7 @@ CheckSQLExistence_Exit:
         Try
             ' Does nothing unless the back end is 1 and the connection is open. True means a Close
             ' actually happened.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 If Not objConnectionObject Is Nothing AndAlso objConnectionObject.State = ConnectionState.Open Then
                     objConnectionObject.Close()
                     varReturnValue = True
@@ -1592,7 +1592,7 @@ Exit_OpenSQLConnection:
         varReturnValue = False
         varObject = Nothing
         Try
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 strQueryText = "Select count(*) from sys.databases where name= @DatabaseName"
                 If OpenSQLConnection(slqConn, "Master", ErrorLogFileName) Then
                     sqlCmd = New SqlCommand(strQueryText, slqConn)
@@ -1700,13 +1700,13 @@ ErrorHandler:
         Dim bIsOpenRecordsetSuccess As Boolean = False
         Dim list As New List(Of String)
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bIsDBOpenSuccess = OpenConnection(mconDB, strDatabaseName)
             Else
                 bIsDBOpenSuccess = OpenDBConnectionEx(mconDB, strDatabaseName)
             End If
             If bIsDBOpenSuccess Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bIsOpenRecordsetSuccess = OpenRecordSet(mrdsDB, "SELECT distinct [Profile Name],[Share Path],[Domain Name] FROM [tblShareSavedProfileDetails] where [Profile Name]=" & Quotes(strprofilename), mconDB, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
                 Else
                     bIsOpenRecordsetSuccess = OpenRecordsetExWithLocation(mconDB, mrdsDB, "SELECT distinct [Profile Name],[Share Path],[Domain Name] FROM [SCPRSHAREtblShareSavedProfileDetails] where [Profile Name]=" & Quotes(strprofilename), mGlob.CursorLocationEnum.adUseClient)
@@ -1718,13 +1718,13 @@ ErrorHandler:
                         End If
                         mrdsDB.MoveNext()
                     End While
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         CloseRecordset(mrdsDB, True)
                     Else
                         CloseRecordsetEx(mrdsDB)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
@@ -1735,14 +1735,14 @@ ErrorHandler:
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetProfileSavedShares")
         Finally
             If Not mrdsDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseRecordset(mrdsDB, True)
                 Else
                     CloseRecordsetEx(mrdsDB)
                 End If
             End If
             If Not mconDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
@@ -1769,13 +1769,13 @@ ErrorHandler:
         Dim bIsOpenRecordsetSuccess As Boolean = False
         Dim list As New List(Of ShareDomainWrapper)
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bIsDBOpenSuccess = OpenConnection(mconDB, strDatabaseName)
             Else
                 bIsDBOpenSuccess = OpenDBConnectionEx(mconDB, strDatabaseName)
             End If
             If bIsDBOpenSuccess Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bIsOpenRecordsetSuccess = OpenRecordSet(mrdsDB, "SELECT distinct [Profile Name],[Share Path],[Domain Name] FROM [tblShareSavedProfileDetails] where [Profile Name]=" & Quotes(strprofilename), mconDB, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
                 Else
                     bIsOpenRecordsetSuccess = OpenRecordsetExWithLocation(mconDB, mrdsDB, "SELECT distinct [Profile Name],[Share Path],[Domain Name] FROM [SCPRSHAREtblShareSavedProfileDetails] where [Profile Name]=" & Quotes(strprofilename), mGlob.CursorLocationEnum.adUseClient)
@@ -1788,13 +1788,13 @@ ErrorHandler:
                         mrdsDB.MoveNext()
                         list.Add(obj)
                     End While
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         CloseRecordset(mrdsDB, True)
                     Else
                         CloseRecordsetEx(mrdsDB)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
@@ -1804,14 +1804,14 @@ ErrorHandler:
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetShareProfileSavedShares")
         Finally
             If Not mrdsDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseRecordset(mrdsDB, True)
                 Else
                     CloseRecordsetEx(mrdsDB)
                 End If
             End If
             If Not mconDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
