@@ -359,7 +359,7 @@ ErrorHandler:
             ErrorLogFileName = strLogFilePathName
             ProductVersionNumber = strProductVersionNumber
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                 If Len(Dir(mGlob.CurrentPath(dBProfilesFileName, True), FileAttribute.ReadOnly Or FileAttribute.Hidden Or FileAttribute.System)) = 0 Then
                     bDBExists = False
@@ -371,7 +371,7 @@ ErrorHandler:
             End If
 
             If Not bDBExists Then
-                bInitialized = CreateSavedProfilesDatabase(CStr(IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath(dBProfilesFileName, True), "NTFSSecurityManager-" & My.Computer.Name)))
+                bInitialized = CreateSavedProfilesDatabase(CStr(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath(dBProfilesFileName, True), "NTFSSecurityManager-" & My.Computer.Name)))
                 If Not bInitialized Then
                     strErrDescription = ERR_MSG_CREATEDBFAILED
                     Err.Raise(ScanProfileErrorConstants.spErrorDatabaseCreationFailed, CLASS_NAME, ERR_MSG_CREATEDBFAILED)
@@ -380,7 +380,7 @@ ErrorHandler:
                 bInitialized = True
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 If Len(Dir(mGlob.CurrentPath("Hosts.lst", True), FileAttribute.ReadOnly Or FileAttribute.Hidden Or FileAttribute.System)) = 0 Then
 
                     bHostDBExists = False
@@ -393,7 +393,7 @@ ErrorHandler:
 
 
             If Not bHostDBExists Then
-                bInitialized = CreateHostListDatabase(CStr(IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" & My.Computer.Name)))
+                bInitialized = CreateHostListDatabase(CStr(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" & My.Computer.Name)))
 
                 If Not bInitialized Then
                     strErrDescription = ERR_MSG_CREATEDBFAILED
@@ -436,7 +436,7 @@ ErrorHandler:
 
             bSaveResult = ValidateProfileAdditionalInfo(profileType, varComputerList)
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                 strDestinationDB = mGlob.CurrentPath(dBProfilesFileName, True)
             Else
@@ -492,7 +492,7 @@ ErrorHandler:
 
             bSaveResult = ValidateProfileAdditionalInfo(profileType, OSVersion, varDomainList)
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                 strDestinationDB = mGlob.CurrentPath(dBProfilesFileName, True)
             Else
@@ -735,7 +735,7 @@ ErrorHandler:
                 Table = "Settings"
                 ConnectionFile = IO.Path.Combine(mGlob.CurrentPath(Table, True), "ConnectionDetails.xml")
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     gCon = CreateObject("ADODB.Connection")
                     gRec = CreateObject("ADODB.Recordset")
                     Table = "Hosts.lst"
@@ -743,7 +743,7 @@ ErrorHandler:
                 End If
                 If (bConnected) Then
                     'Get records from host database
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         bNextOperationNeeds = mGlob.OpenRecordSet(gRec, "select * from [tblDomains] where 1=2", gCon, 0, 3)
                     End If
                     If bNextOperationNeeds Then
@@ -753,7 +753,7 @@ ErrorHandler:
                         For Each subDomain As System.DirectoryServices.ActiveDirectory.Domain In Domains
                             Dim domainname As String = String.Empty
                             domainname = ADConnectionManager.GetNetBiosDomainName(subDomain.Name.ToString, String.Empty, String.Empty, String.Empty, Nothing)
-                            If ADConnectionManager.BackEndDatabase = 0 Then
+                            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                                 hostsDatabaseName = "Select * from [tblDomains] where [Domain Name]=" & NTFSManagerCommon.mGlob.Quotes(domainname.ToUpper)
                             End If
                             If Not mGlob.HasData(hostsDatabaseName, mGlob.CurrentPath("Hosts.lst", True)) Then
@@ -774,7 +774,7 @@ ErrorHandler:
                             Dim strDomainName As String = String.Empty
                             For Each objDr In drCon
                                 strDomainName = CStr(objDr.Item("Domain Name"))
-                                If ADConnectionManager.BackEndDatabase = 0 Then
+                                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                                     hostsDatabaseName = "Select * from [tblDomains] where [Domain Name]=" & NTFSManagerCommon.mGlob.Quotes(strDomainName.ToUpper)
                                 End If
                                 If Not mGlob.HasData(hostsDatabaseName, mGlob.CurrentPath("Hosts.lst", True)) Then
@@ -787,7 +787,7 @@ ErrorHandler:
                             Next
                         End If
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(gRec, True)
 
                     Else
@@ -795,7 +795,7 @@ ErrorHandler:
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(gCon)
 
                 Else
@@ -871,7 +871,7 @@ ErrorHandler:
             ProfileOSVersion = 0
 
             Dim strDatabaseName As String
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                 strDatabaseName = mGlob.CurrentPath(dBProfilesFileName, True)
                 bDBConnectionOpened = mGlob.OpenConnection(objDBConnection, strDatabaseName)
@@ -881,7 +881,7 @@ ErrorHandler:
             End If
 
             If bDBConnectionOpened Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT DISTINCT([OS Type Mask]) FROM [tblSavedProfileDetails] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), objDBConnection, 0, 1)
                 Else
                     bRecordsetOpened = mGlob.OpenRecordsetEx(objDBConnection, objRecordset, "SELECT DISTINCT([OS Type Mask]) FROM [SCPRCOMPtblSavedProfileDetails] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName))
@@ -893,7 +893,7 @@ ErrorHandler:
                             bGetOSVersion = True
                         End If
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(objRecordset, True)
 
                     Else
@@ -901,7 +901,7 @@ ErrorHandler:
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
 
                 Else
@@ -912,7 +912,7 @@ ErrorHandler:
 ReturnBack:
             GetOSVersionMaskFromProfile = bGetOSVersion
             If Not objRecordset Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(objRecordset, True)
 
                 Else
@@ -920,7 +920,7 @@ ReturnBack:
                 End If
             End If
             If Not objDBConnection Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
 
                 Else
@@ -949,7 +949,7 @@ ErrorHandler:
             bRecordsetOpened = False
             bGetDataSource = False
             profileinfo = Nothing
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                 strDatabaseName = mGlob.CurrentPath(dBProfilesFileName, True)
                 bDBConnectionOpened = mGlob.OpenConnection(objDBConnection, strDatabaseName)
@@ -959,7 +959,7 @@ ErrorHandler:
             End If
 
             If bDBConnectionOpened Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT [Data Source] FROM [tblSavedProfileDetails] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), objDBConnection, 0, 1)
                 Else
                     bRecordsetOpened = mGlob.OpenRecordsetEx(objDBConnection, objRecordset, "SELECT [Data Source] FROM [SCPRCOMPtblSavedProfileDetails] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName))
@@ -969,7 +969,7 @@ ErrorHandler:
                         profileinfo = objRecordset("Data Source").Value
                         bGetDataSource = True
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(objRecordset, True)
 
                     Else
@@ -977,7 +977,7 @@ ErrorHandler:
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
 
                 Else
@@ -988,7 +988,7 @@ ErrorHandler:
 ReturnBack:
             GetProfileDataSourceName = bGetDataSource
             If Not objRecordset Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(objRecordset, True)
 
                 Else
@@ -997,7 +997,7 @@ ReturnBack:
             End If
 
             If Not objDBConnection Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
 
                 Else
@@ -1040,7 +1040,7 @@ ErrorHandler:
                 compList = Nothing
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                 strDatabaseName = mGlob.CurrentPath(dBProfilesFileName, True)
                 strHostTable = "[tblSavedProfileDetails]"
@@ -1063,7 +1063,7 @@ ErrorHandler:
                     bIncludeIPAddress = False
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bDBConnectionOpened = mGlob.OpenConnection(objDBConnection, strDatabaseName)
             Else
                 bDBConnectionOpened = mGlob.OpenDBConnectionEx(objDBConnection, strDatabaseName)
@@ -1071,7 +1071,7 @@ ErrorHandler:
 
 
             If bDBConnectionOpened Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, strCriteria, objDBConnection, 0, 1)
                 Else
                     bRecordsetOpened = mGlob.OpenRecordsetExWithLocation(objDBConnection, objRecordset, strCriteria, mGlob.CursorLocationEnum.adUseClient)
@@ -1098,7 +1098,7 @@ ErrorHandler:
                     End If
 
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(objRecordset, True)
 
                     Else
@@ -1106,7 +1106,7 @@ ErrorHandler:
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
                 Else
                     mGlob.CloseDBConnectionEx(objDBConnection)
@@ -1117,7 +1117,7 @@ ReturnBack:
             GetProfileSelectedComputerList = bGetCompList
             If Not objRecordset Is Nothing Then
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(objRecordset, True)
 
                 Else
@@ -1127,7 +1127,7 @@ ReturnBack:
 
             If Not objDBConnection Is Nothing Then
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
 
                 Else
@@ -1275,7 +1275,7 @@ ErrorHandler:
                 Err.Raise(ScanProfileErrorConstants.spErrorInvalidArgument, CLASS_NAME, strErrDescription)
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                 strDestinationDB = mGlob.CurrentPath(dBProfilesFileName, True)
             Else
@@ -1381,7 +1381,7 @@ ErrorHandler:
                 End If
             End If
 
-            bGetProfileType = GetProfileTypeFromDB(CStr(IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath(dBProfilesFileName, True), "NTFSSecurityManager-" & My.Computer.Name)), strProfileName, profileType)
+            bGetProfileType = GetProfileTypeFromDB(CStr(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath(dBProfilesFileName, True), "NTFSSecurityManager-" & My.Computer.Name)), strProfileName, profileType)
             GetProfileType = bGetProfileType
         End Function
         Private Function GetProfileTypeFromDB(ByVal strDatabaseName As String, ByVal strProfileName As String, ByRef profileType As ScanProfileTypeEnum) As Boolean
@@ -1398,13 +1398,13 @@ ErrorHandler:
             bGetProfileType = False
             profileType = ScanProfileTypeEnum.spTypeUnknown
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bDBConnectionOpened = mGlob.OpenConnection(objDBConnection, strDatabaseName)
             Else
                 bDBConnectionOpened = mGlob.OpenDBConnectionEx(objDBConnection, strDatabaseName)
             End If
             If bDBConnectionOpened Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT [Profile Type] FROM [tblSavedProfiles] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), objDBConnection, 0, 1)
                 Else
                     bRecordsetOpened = mGlob.OpenRecordsetEx(objDBConnection, objRecordset, "SELECT [Profile Type] FROM [SCPRCOMPtblSavedProfiles] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName))
@@ -1415,14 +1415,14 @@ ErrorHandler:
                         bGetProfileType = True
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(objRecordset, True)
 
                     Else
                         mGlob.CloseRecordsetEx(objRecordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
 
                 Else
@@ -1433,7 +1433,7 @@ ErrorHandler:
 ReturnBack:
             GetProfileTypeFromDB = bGetProfileType
             If Not objRecordset Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(objRecordset, True)
 
                 Else
@@ -1441,7 +1441,7 @@ ReturnBack:
                 End If
             End If
             If Not objDBConnection Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
 
                 Else
@@ -1467,7 +1467,7 @@ ErrorHandler:
             If IsInitialized() Then
                 If Not IsNothing(strProfileName) Then
                     If ScanProfileExists(strProfileName) Then
-                        DeleteProfile = DeleteProfileFromDB(CStr(IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath(dBProfilesFileName, True), "NTFSSecurityManager-" & My.Computer.Name)), strProfileName)
+                        DeleteProfile = DeleteProfileFromDB(CStr(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath(dBProfilesFileName, True), "NTFSSecurityManager-" & My.Computer.Name)), strProfileName)
                     Else
                         strErrDescription = "The profile " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " was not found."
                         Err.Raise(ScanProfileErrorConstants.spErrorProfileNotFound, CLASS_NAME, strErrDescription)
@@ -1493,7 +1493,7 @@ ErrorHandler:
             Dim strDBProfileTable As String = String.Empty
             Dim strDBSelProfileDetailTable As String = String.Empty
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bDBConnectionOpened = mGlob.OpenConnection(objDBConnection, strDatabaseName)
                 strDBProfileTable = "[tblSavedProfiles]"
                 strDBSelProfileDetailTable = "[tblSavedProfileDetails]"
@@ -1509,7 +1509,7 @@ ErrorHandler:
                 objDBConnection.Execute("DELETE FROM " & strDBSelProfileDetailTable & " WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), , 128)
                 bProfileDeleted = True
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
 
                 Else
@@ -1520,7 +1520,7 @@ ErrorHandler:
 ReturnBack:
             DeleteProfileFromDB = bProfileDeleted
             If Not objDBConnection Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
 
                 Else
@@ -1550,7 +1550,7 @@ ErrorHandler:
             bRecordsetOpened = False
             bSaveProfile = False
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bDBConnectionOpened = mGlob.OpenConnection(objDBConnection, strDatabaseName)
                 If bDBConnectionOpened Then
                     bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT * FROM [tblSavedProfiles] WHERE 1=2", objDBConnection, 0, 3)
@@ -1574,7 +1574,7 @@ ErrorHandler:
 
                     bSaveProfile = True
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(objRecordset, True)
 
                     Else
@@ -1584,7 +1584,7 @@ ErrorHandler:
                 End If
 
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
 
                 Else
@@ -1596,7 +1596,7 @@ ReturnBack:
             SaveProfileInDB = bSaveProfile
 
             If Not objRecordset Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(objRecordset, True)
 
                 Else
@@ -1604,7 +1604,7 @@ ReturnBack:
                 End If
             End If
             If Not objDBConnection Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
 
                 Else
@@ -1630,7 +1630,7 @@ ErrorHandler:
             bSaveProfileDetails = False
 
             If Not profileType = ScanProfileTypeEnum.spTypeImportedComputerList And Not profileType = ScanProfileTypeEnum.spTypeImportedIPAddressList Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     If mGlob.OpenConnection(objDBConnection, strDBPathName) Then
                         objDBConnection.Execute("DELETE * FROM [tblSavedProfileDetails] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName))
                         mGlob.CloseConnection(objDBConnection)
@@ -1659,7 +1659,7 @@ ReturnBack:
             SaveProfileDetailsInDB = bSaveProfileDetails
 
             If Not objDBConnection Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
 
                 Else
@@ -1691,7 +1691,7 @@ ErrorHandler:
             bRecordsetOpened = False
             bSaveProfile = False
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bDBConnectionOpened = mGlob.OpenConnection(objDBConnection, strDBPathName)
                 If bDBConnectionOpened Then
                     bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT * FROM [tblSavedProfileDetails]", objDBConnection, 0, 3)
@@ -1722,14 +1722,14 @@ ErrorHandler:
                     Next
                     bSaveProfile = True
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(objRecordset, True)
                     Else
                         mGlob.CloseRecordsetEx(objRecordset)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
                 Else
                     mGlob.CloseDBConnectionEx(objDBConnection)
@@ -1739,14 +1739,14 @@ ErrorHandler:
 ReturnBack:
             SaveOSTypeProfile = bSaveProfile
             If Not objRecordset Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(objRecordset, True)
                 Else
                     mGlob.CloseRecordsetEx(objRecordset)
                 End If
             End If
             If Not objDBConnection Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
                 Else
                     mGlob.CloseDBConnectionEx(objDBConnection)
@@ -1780,7 +1780,7 @@ ErrorHandler:
 
             If Not IsNothing(varCompList) Then
                 intUpperBound = UBound(varCompList)
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bDBConnectionOpened = mGlob.OpenConnection(objDBConnection, strDBPathName)
                     If bDBConnectionOpened Then
                         bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT * FROM [tblSavedProfileDetails] WHERE 1=2", objDBConnection, 0, 3)
@@ -1811,14 +1811,14 @@ ErrorHandler:
                             End If
                         Next
 
-                        If ADConnectionManager.BackEndDatabase = 0 Then
+                        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                             mGlob.CloseRecordset(objRecordset, True)
                         Else
                             mGlob.CloseRecordsetEx(objRecordset)
                         End If
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         mGlob.CloseConnection(objDBConnection)
                     Else
                         mGlob.CloseDBConnectionEx(objDBConnection)
@@ -1829,14 +1829,14 @@ ErrorHandler:
 ReturnBack:
             SaveSelectedComputerList = bSaveProfile
             If Not objRecordset Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(objRecordset, True)
                 Else
                     mGlob.CloseRecordsetEx(objRecordset)
                 End If
             End If
             If Not objDBConnection Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
                 Else
                     mGlob.CloseDBConnectionEx(objDBConnection)
@@ -1860,7 +1860,7 @@ ErrorHandler:
             objKnownDomainInfo.ProfileObject = Me
 
             strSelectCriteria = "[Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(DomainName)
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 strDBKnownDomainTable = "[tblSavedProfiles]"
             Else
                 strDBKnownDomainTable = "[SCPRCOMPtblSavedProfiles]"
@@ -1877,7 +1877,7 @@ ErrorHandler:
             ScanProfileExists = False
             If IsInitialized() Then
                 If Not IsNothing(Trim(strProfileName)) Then
-                    ScanProfileExists = DomainExistsInDB(CStr(IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath(dBProfilesFileName, True), "NTFSSecurityManager-" & My.Computer.Name)), strProfileName)
+                    ScanProfileExists = DomainExistsInDB(CStr(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath(dBProfilesFileName, True), "NTFSSecurityManager-" & My.Computer.Name)), strProfileName)
                 Else
                     strErrDescription = ERR_MSG_INVALIDPROFILENAME
                     Err.Raise(ScanProfileErrorConstants.spErrorInvalidArgument, CLASS_NAME, strErrDescription)
@@ -1900,12 +1900,12 @@ ErrorHandler:
             objCriteriaInfo.ProfileObject = Me
 
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 strDBProfileTable = "[tblSavedProfileDetails]"
             Else
                 strDBProfileTable = "[SCPRCOMPtblSavedProfileDetails]"
             End If
-            RecordCount = objCriteriaInfo.GetRecordCount(strDBProfileTable, CStr(IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath(dBProfilesFileName, True), "NTFSSecurityManager-" & My.Computer.Name)), "[Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " AND [Profile Type] = " & profileType & " AND [Domain Name] = " & NTFSManagerCommon.mGlob.Quotes(strDomainName))
+            RecordCount = objCriteriaInfo.GetRecordCount(strDBProfileTable, CStr(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath(dBProfilesFileName, True), "NTFSSecurityManager-" & My.Computer.Name)), "[Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName) & " AND [Profile Type] = " & profileType & " AND [Domain Name] = " & NTFSManagerCommon.mGlob.Quotes(strDomainName))
             If (RecordCount > 0) Then
                 bDomainExists = True
             Else
@@ -1927,8 +1927,8 @@ ErrorHandler:
         'This function will verify whether profile database tables exists are not
         Private Function ProfileTablesExists() As Boolean
             Dim strdbpath As String
-            strdbpath = CStr(IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath(dBProfilesFileName, True), "NTFSSecurityManager-" & My.Computer.Name))
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            strdbpath = CStr(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath(dBProfilesFileName, True), "NTFSSecurityManager-" & My.Computer.Name))
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                 If Len(Dir(strdbpath, FileAttribute.ReadOnly Or FileAttribute.Hidden Or FileAttribute.System)) = 0 Then
                     ProfileTablesExists = False
@@ -1962,7 +1962,7 @@ ErrorHandler:
             Dim strErrDescription As String
             GetSavedProfiles = False
             If IsInitialized() Then
-                GetSavedProfiles = GetSavedProfileListFromDB(CStr(IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath(dBProfilesFileName, True), "NTFSSecurityManager-" & My.Computer.Name)), varListOfProfiles)
+                GetSavedProfiles = GetSavedProfileListFromDB(CStr(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath(dBProfilesFileName, True), "NTFSSecurityManager-" & My.Computer.Name)), varListOfProfiles)
             Else
                 strErrDescription = ERR_MSG_NOINIT
                 Err.Raise(ScanProfileErrorConstants.spErrorObjectNotInitialized, CLASS_NAME, ERR_MSG_NOINIT)
@@ -1986,14 +1986,14 @@ ErrorHandler:
             End If
             bGetProfiles = False
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bDBConnectionOpened = mGlob.OpenConnection(objDBConnection, strDatabaseName)
             Else
                 bDBConnectionOpened = mGlob.OpenDBConnectionEx(objDBConnection, strDatabaseName)
             End If
 
             If bDBConnectionOpened Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT [Profile Name] FROM [tblSavedProfiles] WHERE [Obsolete]=false ORDER BY [Profile Name]", objDBConnection, 0, 1)
                 Else
                     bRecordsetOpened = mGlob.OpenRecordsetExWithLocation(objDBConnection, objRecordset, "SELECT [Profile Name] FROM [SCPRCOMPtblSavedProfiles] WHERE [Obsolete]=0 ORDER BY [Profile Name]", mGlob.CursorLocationEnum.adUseClient)
@@ -2009,14 +2009,14 @@ ErrorHandler:
                         objRecordset.MoveNext()
                     End While
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(objRecordset, True)
                     Else
                         mGlob.CloseRecordsetEx(objRecordset)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
                 Else
                     mGlob.CloseDBConnectionEx(objDBConnection)
@@ -2026,14 +2026,14 @@ ErrorHandler:
 ReturnBack:
             GetSavedProfileListFromDB = bGetProfiles
             If Not objRecordset Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(objRecordset, True)
                 Else
                     mGlob.CloseRecordsetEx(objRecordset)
                 End If
             End If
             If Not objDBConnection Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
                 Else
                     mGlob.CloseDBConnectionEx(objDBConnection)
@@ -2068,13 +2068,13 @@ ErrorHandler:
                 varDomainList = Nothing
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 strCriteria = "SELECT DISTINCT([Domain Name]) FROM [tblSavedProfileDetails] WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName)
             Else
                 strCriteria = "SELECT DISTINCT([Domain Name]) FROM [SCPRCOMPtblSavedProfileDetails] WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName)
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 strDatabaseName = mGlob.CurrentPath(dBProfilesFileName, True)
                 bDBConnectionOpened = mGlob.OpenConnection(objDBConnection, strDatabaseName)
                 If bDBConnectionOpened Then
@@ -2101,14 +2101,14 @@ ErrorHandler:
                         bGetDomainList = True
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(objRecordset, True)
                     Else
                         mGlob.CloseRecordsetEx(objRecordset)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
                 Else
                     mGlob.CloseDBConnectionEx(objDBConnection)
@@ -2118,14 +2118,14 @@ ErrorHandler:
 ReturnBack:
             GetProfileSelectedDomainList = bGetDomainList
             If Not objRecordset Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(objRecordset, True)
                 Else
                     mGlob.CloseRecordsetEx(objRecordset)
                 End If
             End If
             If Not objDBConnection Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
                 Else
                     mGlob.CloseDBConnectionEx(objDBConnection)
@@ -2224,7 +2224,7 @@ ErrorHandler:
 
             bDBConnectionOpened = False
             bRecordsetOpened = False
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bDBConnectionOpened = mGlob.OpenConnection(objDBConnection, strDatabaseName)
             Else
                 bDBConnectionOpened = mGlob.OpenDBConnectionEx(objDBConnection, strDatabaseName)
@@ -2236,7 +2236,7 @@ ErrorHandler:
                 Dim strIPAddress As String
                 Dim strCriteria As String = "SELECT * FROM " & strTableName & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName)
                 objHostInfo.RemoveAll()
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, strCriteria, objDBConnection, 0, 1)
                 Else
                     bRecordsetOpened = mGlob.OpenRecordsetEx(objDBConnection, objRecordset, strCriteria)
@@ -2258,12 +2258,12 @@ ErrorHandler:
             End If
 
 ReturnBack:
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseRecordset(objRecordset, True)
             Else
                 mGlob.CloseRecordsetEx(objRecordset)
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(objDBConnection)
             Else
                 mGlob.CloseDBConnectionEx(objDBConnection)
@@ -2288,7 +2288,7 @@ ErrorHandler:
 
             bDBConnectionOpened = False
             bRecordsetOpened = False
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bDBConnectionOpened = mGlob.OpenConnection(objDBConnection, strDatabaseName)
             Else
                 bDBConnectionOpened = mGlob.OpenDBConnectionEx(objDBConnection, strDatabaseName)
@@ -2299,7 +2299,7 @@ ErrorHandler:
                 Dim strHostName As String
                 Dim strCriteria As String = "SELECT * FROM " & strTableName & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName)
                 objHostInfo.RemoveAll()
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, strCriteria, objDBConnection, 0, 1)
                 Else
                     bRecordsetOpened = mGlob.OpenRecordsetEx(objDBConnection, objRecordset, strCriteria)
@@ -2316,12 +2316,12 @@ ErrorHandler:
             End If
 
 ReturnBack:
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseRecordset(objRecordset, True)
             Else
                 mGlob.CloseRecordsetEx(objRecordset)
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(objDBConnection)
             Else
                 mGlob.CloseDBConnectionEx(objDBConnection)
@@ -2405,7 +2405,7 @@ ErrorHandler:
                     If importSource = ScanProfileConstants.ImportDataSource.ImportDataFromTextFile Then
                         bImportSuccess = ImportComputerListFromFile(varSource, varDestination)
                     ElseIf importSource = ScanProfileConstants.ImportDataSource.ImportDataFromDatabase Then
-                        If ADConnectionManager.BackEndDatabase = 0 Then
+                        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                             strTableName = "[tblSavedProfileDetails]"
                         Else
                             strTableName = "[SCPRCOMPtblSavedProfileDetails]"
@@ -2416,7 +2416,7 @@ ErrorHandler:
                     If importSource = ScanProfileConstants.ImportDataSource.ImportDataFromTextFile Then
                         bImportSuccess = ImportIPAddressListFromFile(varSource, varDestination)
                     ElseIf importSource = ScanProfileConstants.ImportDataSource.ImportDataFromDatabase Then
-                        If ADConnectionManager.BackEndDatabase = 0 Then
+                        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                             strTableName = "[tblSavedProfileDetails]"
                         Else
                             strTableName = "[SCPRCOMPtblSavedProfileDetails]"
@@ -2588,7 +2588,7 @@ ErrorHandler:
             bRecordsetOpened = False
 
             If Not varHostConnEnum Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bDBConnectionOpened = mGlob.OpenConnection(objDBConnection, strDBPathName)
                     strTableName = "[tblSavedProfileDetails]"
                 Else
@@ -2598,7 +2598,7 @@ ErrorHandler:
 
                 If bDBConnectionOpened Then
                     objDBConnection.Execute("DELETE FROM " & strTableName & "  WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , 128S)
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT * FROM " & strTableName & " WHERE 1=2", objDBConnection, 0, 3)
                     Else
                         bRecordsetOpened = mGlob.OpenRecordsetEx(objDBConnection, objRecordset, "SELECT * FROM " & strTableName & " WHERE 1=2")
@@ -2630,12 +2630,12 @@ ErrorHandler:
             End If
 
 ReturnBack:
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseRecordset(objRecordset, True)
             Else
                 mGlob.CloseRecordsetEx(objRecordset)
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(objDBConnection)
             Else
                 mGlob.CloseDBConnectionEx(objDBConnection)
@@ -2658,7 +2658,7 @@ ErrorHandler:
             Dim strErrDescription As String
 
             bDatabaseCreated = False
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 If Len(Dir(strDatabaseName, FileAttribute.ReadOnly Or FileAttribute.Hidden)) = 0 Then
                     If ScanUtilities.CreateMDB(strDatabaseName, pErrorLogFileName) Then
                         If mGlob.OpenConnection(objDBConnection, strDatabaseName) Then
@@ -2693,7 +2693,7 @@ ErrorHandler:
 ReturnBack:
             CreateSavedProfilesDatabase = bDatabaseCreated
             If Not objDBConnection Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
 
                 Else
@@ -2720,7 +2720,7 @@ ErrorHandler:
             Dim strErrDescription As String
 
             bDatabaseCreated = False
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 If Len(Dir(strDatabaseName, FileAttribute.ReadOnly Or FileAttribute.Hidden)) = 0 Then
                     If ScanUtilities.CreateMDB(strDatabaseName, pErrorLogFileName) Then
                         If mGlob.OpenConnection(objDBConnection, strDatabaseName) Then
@@ -2754,7 +2754,7 @@ ErrorHandler:
 ReturnBack:
             CreateHostListDatabase = bDatabaseCreated
             If Not objDBConnection Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseConnection(objDBConnection)
 
                 Else
