@@ -507,7 +507,7 @@ Public Class DomainProfile
         On Error GoTo ErrTrap
 
         blnResult = False
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             ' Dir$ returns an empty string when nothing matches. Adding ReadOnly and Hidden makes
             ' files with those attributes count as found, so an existing file of that kind is not
             ' overwritten.
@@ -565,7 +565,7 @@ ExitProc:
         ' routine that matches the back end that opened it.
         blnResult = blnSuccess
         If (Not objConnection Is Nothing) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)
@@ -616,14 +616,14 @@ ErrTrap:
         blnConnection = False
         blnRecordset = False
         blnResult = False
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             blnConnection = mGlob.OpenConnection(db, strDatabaseName)
         Else
             blnConnection = mGlob.OpenDBConnectionEx(db, strDatabaseName)
         End If
 
         If (blnConnection) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 ' WHERE 1=2 matches no rows. The recordset carries only the table's columns, so
                 ' AddNew appends a row without reading the existing profiles.
                 blnRecordset = mGlob.OpenRecordSet(rsProfileDetails, _
@@ -655,7 +655,7 @@ ErrTrap:
                 rsProfileDetails.Update
                 blnResult = True
 
-                If (ADConnectionManager.BackEndDatabase = 0) Then
+                If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                     mGlob.CloseRecordset(rsProfileDetails, True)
                 Else
                     mGlob.CloseRecordsetEx(rsProfileDetails)
@@ -664,7 +664,7 @@ ErrTrap:
 
             End If
 
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(db)
             Else
                 mGlob.CloseDBConnectionEx(db)
@@ -676,7 +676,7 @@ ErrTrap:
 ' closed with the routines that match the back end.
 ExitProc:
         If (Not (rsProfileDetails Is Nothing)) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseRecordset(rsProfileDetails, True)
             Else
                 mGlob.CloseRecordsetEx(rsProfileDetails)
@@ -684,7 +684,7 @@ ExitProc:
         End If
 
         If (Not (db Is Nothing)) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(db)
             Else
                 mGlob.CloseDBConnectionEx(db)
@@ -727,7 +727,7 @@ ErrTrap:
         blnResult = False
         ' Existing detail rows are deleted first, so an edit replaces the domain list instead of
         ' adding to it.
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             If (mGlob.OpenConnection(db, strDatabaseName)) Then
 
                 ' Access SQL accepts DELETE * FROM. The SQL Server branch below uses plain DELETE
@@ -786,7 +786,7 @@ ErrTrap:
         Dim strCriteria As String
         Dim strTableName As String = String.Empty
 
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             strCriteria = "[Profile Name]=" & Quotes(strProfileName)
             strTableName = "[tblDomainProfiles]"
         Else
@@ -818,8 +818,8 @@ ErrTrap:
         ' IIf evaluates both arguments, so CurrentPath runs even when SQL Server is the back end.
         ' With SQL Server the name is the per-computer database, e.g. NTFSSecurityManager-WS01 on
         ' a computer named WS01.
-        strDatabasePath = IIf(ADConnectionManager.BackEndDatabase = 0, CurrentPath(strCaptionText, True), "NTFSSecurityManager-" & My.Computer.Name)
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        strDatabasePath = IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, CurrentPath(strCaptionText, True), "NTFSSecurityManager-" & My.Computer.Name)
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             ' System is included as well, so a file marked as a system file also counts as
             ' present.
             If (Len(Dir$(strDatabasePath, FileAttribute.ReadOnly Or FileAttribute.Hidden Or FileAttribute.System)) = 0) Then
@@ -883,7 +883,7 @@ ExitProc:
         ' absent store from an absent profile.
         If (CheckForDomainProfileDB()) Then
             If Not (Microsoft.VisualBasic.IsNothing(Trim(strProfileName))) Then
-                blnResult = DomainProfileExistsInDB(IIf(ADConnectionManager.BackEndDatabase = 0, CurrentPath("DomainProfiles.dat", True), _
+                blnResult = DomainProfileExistsInDB(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, CurrentPath("DomainProfiles.dat", True), _
                     "NTFSSecurityManager-" & My.Computer.Name), strProfileName)
 
             Else
@@ -927,7 +927,7 @@ ExitProc:
 
         blnResult = False
         blnRecordset = False
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             blnResult = mGlob.OpenConnection(db, strDatabaseName)
             strTableName = "[tblDomainProfileDetails]"
         Else
@@ -936,7 +936,7 @@ ExitProc:
         End If
 
         If (blnResult) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 ' Empty recordset opened only to append through AddNew, as in
                 ' SaveDomainProfileInDB.
                 blnRecordset = mGlob.OpenRecordSet(rsProfileDetails, _
@@ -973,7 +973,7 @@ ExitProc:
 
 
 ExitProc:
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             mGlob.CloseRecordset(rsProfileDetails, True)
             mGlob.CloseConnection(db)
         Else
@@ -1028,7 +1028,7 @@ ErrTrap:
             strMessage = INVALID_PROFILE_TYPE_ERROR_DESC
             MessageBox.Show(strMessage, "Domain Profile", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Else
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 strProfilePath = CurrentPath("DomainProfiles.dat", True)
             Else
                 strProfilePath = "NTFSSecurityManager-" & My.Computer.Name
@@ -1109,7 +1109,7 @@ ErrTrap:
         End If
 
 
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             strProfilePath = CurrentPath("DomainProfiles.dat", True)
         Else
             strProfilePath = "NTFSSecurityManager-" & My.Computer.Name
@@ -1167,7 +1167,7 @@ ErrTrap:
         AppPath = strAppPath
         ErrorLogFileName = strLogFilePathName
 
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             If (Len(Dir$(CurrentPath("DomainProfiles.dat", True), FileAttribute.ReadOnly Or FileAttribute.Hidden Or FileAttribute.System)) = 0) Then
                 blnExists = False
             Else
@@ -1180,7 +1180,7 @@ ErrTrap:
         End If
 
         If (Not blnExists) Then
-            blnSuccess = CreateDomainProfilesDatabase(IIf(ADConnectionManager.BackEndDatabase = 0, CurrentPath("DomainProfiles.dat", True), _
+            blnSuccess = CreateDomainProfilesDatabase(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, CurrentPath("DomainProfiles.dat", True), _
                     "NTFSSecurityManager-" & My.Computer.Name))
             If (Not blnSuccess) Then
                 strMessage = PROFILE_LIST_DB_CREATION_FAILED_ERROR_DESC
@@ -1223,7 +1223,7 @@ ErrTrap:
         ' Old rows are deleted for every type except imported. New rows are written below only for
         ' selected lists.
         If Not (profileType = DomainProfileTypeEnum.spTypeImportedComputerList) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 If (mGlob.OpenConnection(db, strDatabaseName)) Then
                     db.Execute("DELETE * FROM [tblDomainProfileDetails] WHERE [Profile Name]=" & Quotes(strProfileName))
                     CloseConnection(db)
@@ -1253,7 +1253,7 @@ ErrTrap:
 
 ExitProc:
         If (Not (db Is Nothing)) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(db)
             Else
                 mGlob.CloseDBConnectionEx(db)
@@ -1379,7 +1379,7 @@ ExitProc:
             MessageBox.Show(strMessage, "Domain Profile", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
 
-        blnSuccess = GetProfileTypeFromDB(IIf(ADConnectionManager.BackEndDatabase = 0, CurrentPath("DomainProfiles.dat", True), "NTFSSecurityManager-" & My.Computer.Name) _
+        blnSuccess = GetProfileTypeFromDB(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, CurrentPath("DomainProfiles.dat", True), "NTFSSecurityManager-" & My.Computer.Name) _
             , strProfileName, profileType)
 
         blnResult = blnSuccess
@@ -1412,7 +1412,7 @@ ExitProc:
         blnRecordset = False
         blnTypeRetrieved = False
 
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             blnResult = mGlob.OpenConnection(db, strDatabaseName)
         Else
             blnResult = mGlob.OpenDBConnectionEx(db, strDatabaseName)
@@ -1420,7 +1420,7 @@ ExitProc:
 
         If (blnResult) Then
 
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 blnRecordset = mGlob.OpenRecordSet(rsProfileDetails, _
                 "SELECT [Profile Type] FROM [tblDomainProfiles] WHERE [Profile Name]=" & _
                                                     Quotes(strProfileName), db, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
@@ -1437,7 +1437,7 @@ ExitProc:
                     profileType = rsProfileDetails("Profile Type").Value
                     blnTypeRetrieved = True
                 End If
-                If (ADConnectionManager.BackEndDatabase = 0) Then
+                If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                     mGlob.CloseRecordset(rsProfileDetails, True)
                 Else
                     mGlob.CloseRecordsetEx(rsProfileDetails)
@@ -1445,7 +1445,7 @@ ExitProc:
 
             End If
 
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(db)
             Else
                 mGlob.CloseDBConnectionEx(db)
@@ -1455,7 +1455,7 @@ ExitProc:
 ExitProc:
         blnResult = blnTypeRetrieved
         If (Not (rsProfileDetails Is Nothing)) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseRecordset(rsProfileDetails, True)
             Else
                 mGlob.CloseRecordsetEx(rsProfileDetails)
@@ -1463,7 +1463,7 @@ ExitProc:
         End If
 
         If (Not (db Is Nothing)) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(db)
             Else
                 mGlob.CloseDBConnectionEx(db)
@@ -1508,14 +1508,14 @@ ErrTrap:
         ' Default when the profile has no detail rows or the read fails. Callers can tell it apart
         ' from the two real scan types.
         ScanType = DomainProfileScanTypeEnum.spTypeUnknown
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             blnResult = mGlob.OpenConnection(db, strDatabaseName)
         Else
             blnResult = mGlob.OpenDBConnectionEx(db, strDatabaseName)
         End If
 
         If (blnResult) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 blnRecordset = mGlob.OpenRecordSet(rsProfileDetails, _
                 "SELECT [Scan Type] FROM [tblDomainProfileDetails] WHERE [Profile Name]=" & _
                     Quotes(strProfileName), db, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
@@ -1532,7 +1532,7 @@ ErrTrap:
                     ScanType = rsProfileDetails("Scan Type").Value
                     blnScanTypeRetrieved = True
                 End If
-                If (ADConnectionManager.BackEndDatabase = 0) Then
+                If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                     mGlob.CloseRecordset(rsProfileDetails, True)
                 Else
                     mGlob.CloseRecordsetEx(rsProfileDetails)
@@ -1540,7 +1540,7 @@ ErrTrap:
 
 
             End If
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(db)
             Else
                 mGlob.CloseDBConnectionEx(db)
@@ -1550,7 +1550,7 @@ ErrTrap:
 ExitProc:
         blnResult = blnScanTypeRetrieved
         If (Not (rsProfileDetails Is Nothing)) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseRecordset(rsProfileDetails, True)
             Else
                 mGlob.CloseRecordsetEx(rsProfileDetails)
@@ -1558,7 +1558,7 @@ ExitProc:
         End If
 
         If (Not (db Is Nothing)) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(db)
             Else
                 mGlob.CloseDBConnectionEx(db)
@@ -1601,7 +1601,7 @@ ErrTrap:
         blnDomainsRetrieved = False
         iIndex = 0
 
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             ' DISTINCT drops names stored more than once for the profile, e.g. when a saved list
             ' held the same domain twice.
             strQuery = "SELECT DISTINCT([Domain Name]) FROM [tblDomainProfileDetails] WHERE [Profile Name] = " _
@@ -1610,7 +1610,7 @@ ErrTrap:
             strQuery = "SELECT DISTINCT([Domain Name]) FROM [SCPRDOMAINtblDomainProfileDetails] WHERE [Profile Name] = " _
                 & Quotes(strProfileName)
         End If
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             Dim strPath As String = "DomainProfiles.dat"
             strProfilePath = CurrentPath(strPath, True)
             blnResult = mGlob.OpenConnection(db, strProfilePath)
@@ -1645,7 +1645,7 @@ ErrTrap:
                 End If
 
 
-                If (ADConnectionManager.BackEndDatabase = 0) Then
+                If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                     mGlob.CloseRecordset(rsProfileDetails, True)
                 Else
                     mGlob.CloseRecordsetEx(rsProfileDetails)
@@ -1653,7 +1653,7 @@ ErrTrap:
 
             End If
 
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(db)
             Else
                 mGlob.CloseDBConnectionEx(db)
@@ -1664,7 +1664,7 @@ ErrTrap:
 
 ExitProc:
         If (Not (rsProfileDetails Is Nothing)) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseRecordset(rsProfileDetails, True)
             Else
                 mGlob.CloseRecordsetEx(rsProfileDetails)
@@ -1700,7 +1700,7 @@ ErrTrap:
 
         blnSuccess = False
         If (CheckForDomainProfileDB()) Then
-            blnSuccess = GetSavedProfileListFromDB(IIf(ADConnectionManager.BackEndDatabase = 0, CurrentPath("DomainProfiles.dat", True), _
+            blnSuccess = GetSavedProfileListFromDB(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, CurrentPath("DomainProfiles.dat", True), _
                 "NTFSSecurityManager-" & My.Computer.Name), ProfileList)
 
         Else
@@ -1746,7 +1746,7 @@ ErrTrap:
         ' it.
         GetSavedProfileListFromDB = False
 
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             blnResult = mGlob.OpenConnection(db, strDatabaseName)
         Else
             blnResult = mGlob.OpenDBConnectionEx(db, strDatabaseName)
@@ -1754,7 +1754,7 @@ ErrTrap:
 
         If (blnResult) Then
 
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 ' Sorted by name so the list comes back in alphabetical order. The Contains test
                 ' below drops repeated names and compares them case-sensitively.
                 blnRecordset = mGlob.OpenRecordSet(rsProfiles, "SELECT [Profile Name] FROM [tblDomainProfiles] ORDER BY [Profile Name]", _
@@ -1777,7 +1777,7 @@ ErrTrap:
 
                 Loop
 
-                If (ADConnectionManager.BackEndDatabase = 0) Then
+                If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                     mGlob.CloseRecordset(rsProfiles, True)
                 Else
                     mGlob.CloseRecordsetEx(rsProfiles)
@@ -1785,7 +1785,7 @@ ErrTrap:
 
             End If
 
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(db)
             Else
                 mGlob.CloseDBConnectionEx(db)
@@ -1795,14 +1795,14 @@ ErrTrap:
 
 ExitProc:
         If (Not (rsProfiles Is Nothing)) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseRecordset(rsProfiles, True)
             Else
                 mGlob.CloseRecordsetEx(rsProfiles)
             End If
         End If
         If (Not (db Is Nothing)) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(db)
             Else
                 mGlob.CloseDBConnectionEx(db)
@@ -1856,14 +1856,14 @@ ErrTrap:
             SelectedDomainList = Nothing
         End If
 
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             strQuery = "SELECT DISTINCT([Domain Name]) FROM [tblDomainProfileDetails] WHERE [Profile Name] = " _
                 & Quotes(strProfileName)
         Else
             strQuery = "SELECT DISTINCT([Domain Name]) FROM [SCPRDOMAINtblDomainProfileDetails] WHERE [Profile Name] = " _
                 & Quotes(strProfileName)
         End If
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
 
             Dim strPath As String = "DomainProfiles.dat"
             strProfilePath = CurrentPath(strPath, True)
@@ -1901,7 +1901,7 @@ ErrTrap:
 
                 End If
 
-                If (ADConnectionManager.BackEndDatabase = 0) Then
+                If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                     mGlob.CloseRecordset(rsProfileDetails, True)
                 Else
                     mGlob.CloseRecordsetEx(rsProfileDetails)
@@ -1909,7 +1909,7 @@ ErrTrap:
 
             End If
 
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(db)
             Else
                 mGlob.CloseDBConnectionEx(db)
@@ -1918,14 +1918,14 @@ ErrTrap:
         End If
 ExitProc:
         If (Not (rsProfileDetails Is Nothing)) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseRecordset(rsProfileDetails, True)
             Else
                 mGlob.CloseRecordsetEx(rsProfileDetails)
             End If
         End If
         If (Not (db Is Nothing)) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(db)
             Else
                 mGlob.CloseDBConnectionEx(db)
@@ -1960,7 +1960,7 @@ ErrTrap:
                 If (DomainProfileExists(strProfileName)) Then
 
 
-                    blnSuccess = DeleteProfileFromDB(IIf(ADConnectionManager.BackEndDatabase = 0, CurrentPath("DomainProfiles.dat", True), _
+                    blnSuccess = DeleteProfileFromDB(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, CurrentPath("DomainProfiles.dat", True), _
                             "NTFSSecurityManager-" & My.Computer.Name), strProfileName)
 
                 Else
@@ -2003,7 +2003,7 @@ ErrTrap:
 
         blnResult = False
         blnSuccess = False
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             blnResult = mGlob.OpenConnection(db, strDatabaseName)
             strDomainProfileTable = "[tblDomainProfiles]"
             strProfileDetailsTable = "[tblDomainProfileDetails]"
@@ -2022,7 +2022,7 @@ ErrTrap:
 
             blnSuccess = True
 
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(db)
             Else
                 mGlob.CloseDBConnectionEx(db)
@@ -2032,7 +2032,7 @@ ErrTrap:
 
 ExitProc:
         If (Not (db Is Nothing)) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(db)
             Else
                 mGlob.CloseDBConnectionEx(db)
@@ -2076,7 +2076,7 @@ ErrTrap:
         Dim strFileName As String
 
 
-        If (ADConnectionManager.BackEndDatabase = 0) Then
+        If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
             Dim strPath As String = "DomainProfiles.dat"
             strFileName = CurrentPath(strPath, True)
             blnResult = mGlob.OpenConnection(db, strFileName)
@@ -2086,7 +2086,7 @@ ErrTrap:
         End If
 
         If (blnResult) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 blnRecordset = mGlob.OpenRecordSet(rsProfileDetails, _
                     "SELECT [Data Source] FROM [tblDomainProfileDetails] WHERE [Profile Name]=" & _
                         Quotes(strProfileName), db, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
@@ -2103,7 +2103,7 @@ ErrTrap:
                     strExternalDataSourceName = rsProfileDetails("Data Source").Value
                     blnDataSrcDetails = True
                 End If
-                If (ADConnectionManager.BackEndDatabase = 0) Then
+                If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                     mGlob.CloseRecordset(rsProfileDetails, True)
                 Else
                     mGlob.CloseRecordsetEx(rsProfileDetails)
@@ -2111,7 +2111,7 @@ ErrTrap:
 
             End If
 
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(db)
             Else
                 mGlob.CloseDBConnectionEx(db)
@@ -2122,7 +2122,7 @@ ErrTrap:
 ExitProc:
         blnResult = blnDataSrcDetails
         If (Not (rsProfileDetails Is Nothing)) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseRecordset(rsProfileDetails, True)
             Else
                 mGlob.CloseRecordsetEx(rsProfileDetails)
@@ -2130,7 +2130,7 @@ ExitProc:
         End If
 
         If (Not (db Is Nothing)) Then
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 mGlob.CloseConnection(db)
             Else
                 mGlob.CloseDBConnectionEx(db)
