@@ -187,7 +187,7 @@ ErrorHandler:
                     If ADConnectionManager.EnumerationMode = 0 Then
                         ' Store selector used throughout: the Hosts.lst path when BackEndDatabase
                         ' is 0, otherwise a name built from this computer's name.
-                        LoadComputersToTree(IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" + My.Computer.Name), nodDomain, mComputerView, EnterpriseTree, UserProfInfoObject.ErrorLogFileName, "SCPRUSER")
+                        LoadComputersToTree(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" + My.Computer.Name), nodDomain, mComputerView, EnterpriseTree, UserProfInfoObject.ErrorLogFileName, "SCPRUSER")
                     Else
                         LoadComputersToTreeForAD(nodDomain, EnterpriseTree, UserProfInfoObject.ErrorLogFileName, "SCPRUSER")
                     End If
@@ -613,7 +613,7 @@ ErrorHandler:
         mComputerView.ErrorLogFileName = UserProfInfoObject.ErrorLogFileName
         mComputerView.UserProfileObject = UserProfInfoObject.mobjUserProfile
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             ' Dir returns an empty string when Hosts.lst is absent, and the attribute mask also
             ' matches read-only, hidden and system files. So Loaddefaultrecords is True only when
             ' the file is missing.
@@ -631,7 +631,7 @@ ErrorHandler:
         ' DeleteRecords is called on the computer table whenever Loaddefaultrecords is False: for
         ' the file store, whenever Hosts.lst exists.
         If Loaddefaultrecords = False Then
-            mComputerView.DeleteRecords(strComputerListTableName, IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" + My.Computer.Name), "")
+            mComputerView.DeleteRecords(strComputerListTableName, IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" + My.Computer.Name), "")
         End If
 
 
@@ -1356,7 +1356,7 @@ ErrorHandler:
                 DomainName = AStr_DomainName
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                 ADOCon = CreateObject("ADODB.Connection")
                 rs_Computers = CreateObject("ADODB.Recordset")
@@ -1370,7 +1370,7 @@ ErrorHandler:
 
             If Domain_Handle = True Then
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     var_dbhandle = mGlob.OpenRecordSet(rs_Computers, "Select * from tblADServers where [Domain Name]='" & Replace(DomainName, "'", "''") & "'", ADOCon, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
 
                 Else
@@ -1421,7 +1421,7 @@ ErrorHandler:
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
 
                     mGlob.CloseRecordset(rs_Computers)
@@ -1432,7 +1432,7 @@ ErrorHandler:
 
 
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
 
                 mGlob.CloseConnection(ADOCon)
@@ -1483,7 +1483,7 @@ ErrorHandler:
                 DomainName = AStr_DomainName
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                 ADOCon = CreateObject("ADODB.Connection")
                 rs_Computers = CreateObject("ADODB.Recordset")
@@ -1496,7 +1496,7 @@ ErrorHandler:
 
 
             If Domain_Handle = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     ' Single quotes in the domain name are doubled so the SQL string literal stays
                     ' intact.
                     var_dbhandle = mGlob.OpenRecordSet(rs_Computers, "Select * from tblADServers where [Domain Name]='" & Replace(DomainName, "'", "''") & "'", ADOCon, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
@@ -1594,7 +1594,7 @@ ErrorHandler:
                         End If
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                     mGlob.CloseRecordset(rs_Computers)
                 Else
@@ -1603,7 +1603,7 @@ ErrorHandler:
                 End If
 
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(ADOCon)
             Else
                 mGlob.CloseDBConnectionEx(ADOCon)
@@ -1658,9 +1658,9 @@ ErrorHandler:
         ADOCon1 = CreateObject("ADODB.Recordset")
         blnIsComputerhandle = False
 
-        If mComputerView.GetComputerListForUserProfile(IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" + My.Computer.Name), DomainName) = True Then
+        If mComputerView.GetComputerListForUserProfile(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" + My.Computer.Name), DomainName) = True Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                 Domain_Handle = mComputerView.OpenConnection(ADOCon, mGlob.CurrentPath("Hosts.lst", True))
             Else
@@ -1668,7 +1668,7 @@ ErrorHandler:
                 Domain_Handle = mGlob.OpenDBConnectionEx(ADOCon, "NTFSSecurityManager-" + My.Computer.Name)
             End If
             If Domain_Handle = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     blnIsComputerhandle = mComputerView.OpenRecordSet(rs_Computers, "SELECT [Host Name] FROM [tblServers] WHERE [Domain Name]=" & Quotes(DomainName), ADOCon, ScanProfileConstants.CursorType.adOpenForwardOnly, ScanProfileConstants.LockType.adLockReadOnly, ScanProfileConstants.CursorLocation.adUseServer)
                 Else
                     blnIsComputerhandle = mGlob.OpenRecordsetEx(ADOCon, rs_Computers, "SELECT [Host Name] FROM [SCPRCOMPtblServers] WHERE [Domain Name]=" & Quotes(DomainName))
@@ -1729,7 +1729,7 @@ ErrorHandler:
                     GetComputersInDomainEx = False
 
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(rs_Computers)
                 Else
                     mGlob.CloseRecordsetEx(rs_Computers)
@@ -1742,7 +1742,7 @@ ErrorHandler:
             End If
 
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             mGlob.CloseConnection(ADOCon)
         Else
             mGlob.CloseDBConnectionEx(ADOCon)
