@@ -311,7 +311,7 @@ Public Class frmUserProfiles
         ' A BackEndDatabase of 0 selects the mGlob connection helpers and the unprefixed table
         ' names; any other value selects the Ex helpers and the SCPRUSER-prefixed tables. Closing
         ' below must use the same test, or the connection goes to the wrong helper.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             bConnected = mGlob.OpenConnection(objConnection, strDatabasePath)
             strDetailsTable = "[tblUserSavedProfileDetails]"
             strProfilesTable = "[tblUserSavedProfiles]"
@@ -326,7 +326,7 @@ Public Class frmUserProfiles
             ' profile row is left without details, never details without their profile row.
             objConnection.Execute("DELETE FROM " & strDetailsTable & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , 128S)
             objConnection.Execute("DELETE FROM " & strProfilesTable & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , 128S)
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(objConnection)
             Else
                 mGlob.CloseDBConnectionEx(objConnection)
@@ -338,14 +338,14 @@ Public Class frmUserProfiles
 CleanUp:
         DeleteProfileFromDB = bResult
         If objRecordset IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseRecordset(objRecordset, True)
             Else
                 mGlob.CloseRecordsetEx(objRecordset)
             End If
         End If
         If objConnection IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(objConnection)
             Else
                 mGlob.CloseDBConnectionEx(objConnection)
