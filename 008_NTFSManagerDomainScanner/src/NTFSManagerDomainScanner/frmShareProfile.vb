@@ -957,7 +957,7 @@ ErrHandler:
         Dim blnIsDBOpened As Boolean = False
         Dim blnIsRsOpened As Boolean = False
 
-        If ADConnectionManager.BackEndDatabase() = 0 Then
+        If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             blnIsDBOpened = mGlob.OpenConnection(objConn, objShareProfile.DatabasePath)
         Else
             blnIsDBOpened = mGlob.OpenDBConnectionEx(objConn, objShareProfile.DatabasePath)
@@ -965,7 +965,7 @@ ErrHandler:
 
         If blnIsDBOpened Then
 
-            If ADConnectionManager.BackEndDatabase() = 0 Then
+            If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 ' The WHERE 1=2 query returns no rows, only the table's columns for AddNew;
                 ' existing rows are not read.
                 blnIsRsOpened = mGlob.OpenRecordSet(objRs, "SELECT * FROM [tblShareSavedProfileDetails] WHERE 1=2", objConn, 0, 3)
@@ -988,7 +988,7 @@ ErrHandler:
         End If
 
         'Now Unload the connection object.
-        If ADConnectionManager.BackEndDatabase() = 0 Then
+        If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             mGlob.CloseConnection(objConn)
         Else
             mGlob.CloseDBConnectionEx(objConn)
@@ -996,7 +996,7 @@ ErrHandler:
 ExitHere:
         SaveShareProfileInDB = blnRetVal
         If objRs IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase() = 0 Then
+            If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseRecordset(objRs, True)
             Else
                 mGlob.CloseRecordsetEx(objRs)
@@ -1004,7 +1004,7 @@ ExitHere:
         End If
 
         If objConn IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase() = 0 Then
+            If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(objConn)
             Else
                 mGlob.CloseDBConnectionEx(objConn)
@@ -1057,7 +1057,7 @@ ErrHandler:
         Dim blnRetVal As Boolean = False
 
         Dim blnIsDBOpen As Boolean = False
-        If ADConnectionManager.BackEndDatabase() = 0 Then
+        If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             blnIsDBOpen = mGlob.OpenConnection(objConn, strDatabase)
         Else
             blnIsDBOpen = mGlob.OpenDBConnectionEx(objConn, strDatabase)
@@ -1065,7 +1065,7 @@ ErrHandler:
 
         If blnIsDBOpen Then
 
-            If ADConnectionManager.BackEndDatabase() = 0 Then
+            If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 objConn.Execute("DELETE FROM [tblShareSavedProfileDetails] WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , CShort(128))
             Else
                 objConn.Execute("DELETE FROM [SCPRSHAREtblShareSavedProfileDetails] WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , CShort(128))
@@ -1073,7 +1073,7 @@ ErrHandler:
         End If
 
         'release the connection object.
-        If ADConnectionManager.BackEndDatabase() = 0 Then
+        If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             mGlob.CloseConnection(objConn)
         Else
             mGlob.CloseDBConnectionEx(objConn)
@@ -1095,7 +1095,7 @@ ErrHandler:
         Try
             strCriteria = "[Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName)
 
-            If ADConnectionManager.BackEndDatabase() = 0 Then
+            If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 strTableWithPath = "[tblShareSavedProfileDetails]"
             Else
                 strTableWithPath = "[SCPRSHAREtblShareSavedProfileDetails]"
