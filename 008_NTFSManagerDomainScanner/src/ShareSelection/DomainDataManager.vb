@@ -264,12 +264,12 @@ ErrOut:
             If OpenConnection(objConnection, strDatabaseName) Then
                 ' An empty strCondition deletes every row of the table. 128 is ADO's
                 ' adExecuteNoRecords, so Execute returns no recordset.
-                objConnection.Execute("Delete from " & strTableName & IIf(Len(strCondition) > 0, " WHERE " & strCondition, ""), , 128S)
+                objConnection.Execute("Delete from " & strTableName & IIf(Len(strCondition) > 0, " WHERE " & strCondition, ""), , mGlob.adExecuteNoRecords)
                 blnResult = True
             End If
         Else
             If OpenDBConnectionEx(objConnection, strDatabaseName) Then
-                objConnection.Execute("Delete from " & strTableName & IIf(Len(strCondition) > 0, " WHERE " & strCondition, ""), , 128S)
+                objConnection.Execute("Delete from " & strTableName & IIf(Len(strCondition) > 0, " WHERE " & strCondition, ""), , mGlob.adExecuteNoRecords)
                 blnResult = True
             End If
         End If
