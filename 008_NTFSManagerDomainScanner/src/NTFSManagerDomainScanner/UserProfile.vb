@@ -421,18 +421,18 @@ Public Class UserProfile
                             ' no rows, so no recordset is built.
                             objConnection.execute("Create Table [tblAllAccounts] " & _
                                     "([DomainName] Text(255),[ServerName] Text(255), [Account Name] Text(255), " & _
-                                    "[Account Type] Text(25),[Account SID] Text(255))", , &H80S)
+                                    "[Account Type] Text(25),[Account SID] Text(255))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
 
                             objConnection.execute("Create Table [tblShares] " & _
-                             "     ([DomainName] Text(255), [ServerName] Text(255), [Share Name] Text(255), [Share Path] Text(255))", , &H80S)
+                             "     ([DomainName] Text(255), [ServerName] Text(255), [Share Name] Text(255), [Share Path] Text(255))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                             objConnection.execute("Create Table [tblError] " & _
-                                " (Src Text(255), ReportName Text(255), ErrorNumber Long, ErrorItemName Text(255), ErrorMessage Memo)", , &H80S)
+                                " (Src Text(255), ReportName Text(255), ErrorNumber Long, ErrorItemName Text(255), ErrorMessage Memo)", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
 
                             objConnection.execute("Create Table [tblStatus] " & _
-                     "(Src Text(255), ReportName Text(255), ReportStatus Text(2))", , &H80S)
+                     "(Src Text(255), ReportName Text(255), ReportStatus Text(2))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
 
                             objConnection.execute("Create Table [tblComparison] " & _
-                    "(Category Text(255), Property Text(255), Value1 Memo, Value2 Memo, Value3 Memo, Value4 Memo, Value5 Memo, Value6 Memo, Sno Integer)", , &H80S)
+                    "(Category Text(255), Property Text(255), Value1 Memo, Value2 Memo, Value3 Memo, Value4 Memo, Value5 Memo, Value6 Memo, Sno Integer)", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                             blnFuncResult = True
 
                         End If
@@ -447,20 +447,20 @@ Public Class UserProfile
 
                             objConnection.execute("Create Table [EnumerationtblAllAccounts] " & _
                                     "([DomainName] nvarchar(255),[ServerName] nvarchar(255), [Account Name] nvarchar(255), " & _
-                                    "[Account Type] nvarchar(25),[Account SID] nvarchar(255))", , &H80S)
+                                    "[Account Type] nvarchar(25),[Account SID] nvarchar(255))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
 
                             ' No space is needed before the column list, because the closing
                             ' bracket ends the table name.
                             objConnection.execute("Create Table [EnumerationtblShares]" & _
-                             "([DomainName] nvarchar(255), [ServerName] nvarchar(255), [Share Name] nvarchar(255), [Share Path] nvarchar(255))", , &H80S)
+                             "([DomainName] nvarchar(255), [ServerName] nvarchar(255), [Share Name] nvarchar(255), [Share Path] nvarchar(255))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                             objConnection.execute("Create Table [EnumerationtblError] " & _
-                                " (Src nvarchar(255), ReportName nvarchar(255), ErrorNumber Integer, ErrorItemName nvarchar(255), ErrorMessage nvarchar(max))", , &H80S)
+                                " (Src nvarchar(255), ReportName nvarchar(255), ErrorNumber Integer, ErrorItemName nvarchar(255), ErrorMessage nvarchar(max))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
 
                             objConnection.execute("Create Table [EnumerationtblStatus] " & _
-                "(Src nvarchar(255), ReportName nvarchar(255), ReportStatus nvarchar(2))", , &H80S)
+                "(Src nvarchar(255), ReportName nvarchar(255), ReportStatus nvarchar(2))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
 
                             objConnection.execute("Create Table [EnumerationtblComparison] " & _
-                    "(Category nvarchar(255), Property nvarchar(255), Value1 nvarchar(max), Value2 nvarchar(max), Value3 nvarchar(max), Value4 nvarchar(max), Value5 nvarchar(max), Value6 nvarchar(max), Sno Integer)", , &H80S)
+                    "(Category nvarchar(255), Property nvarchar(255), Value1 nvarchar(max), Value2 nvarchar(max), Value3 nvarchar(max), Value4 nvarchar(max), Value5 nvarchar(max), Value6 nvarchar(max), Sno Integer)", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                             blnFuncResult = True
                             NTFSManagerCommon.mGlob.CloseDBConnectionEx(objConnection)
                         End If
@@ -473,18 +473,18 @@ Public Class UserProfile
                         If Not ScanUtilities.ResourceTableExistsSQL(objConnection, "EnumerationtblAllAccounts", mErrorLogFileName) Then
                             objConnection.execute("Create Table [EnumerationtblAllAccounts] " & _
                                     "([DomainName] nvarchar(255),[ServerName] nvarchar(255), [Account Name] nvarchar(255), " & _
-                                    "[Account Type] nvarchar(25),[Account SID] nvarchar(255))", , &H80S)
+                                    "[Account Type] nvarchar(25),[Account SID] nvarchar(255))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
 
                             objConnection.execute("Create Table [EnumerationtblShares]" & _
-                             "([DomainName] nvarchar(255), [ServerName] nvarchar(255), [Share Name] nvarchar(255), [Share Path] nvarchar(255))", , &H80S)
+                             "([DomainName] nvarchar(255), [ServerName] nvarchar(255), [Share Name] nvarchar(255), [Share Path] nvarchar(255))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                             objConnection.execute("Create Table [EnumerationtblError] " & _
-                                " (Src nvarchar(255), ReportName nvarchar(255), ErrorNumber Integer, ErrorItemName nvarchar(255), ErrorMessage nvarchar(max))", , &H80S)
+                                " (Src nvarchar(255), ReportName nvarchar(255), ErrorNumber Integer, ErrorItemName nvarchar(255), ErrorMessage nvarchar(max))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
 
                             objConnection.execute("Create Table [EnumerationtblStatus] " & _
-                "(Src nvarchar(255), ReportName nvarchar(255), ReportStatus nvarchar(2))", , &H80S)
+                "(Src nvarchar(255), ReportName nvarchar(255), ReportStatus nvarchar(2))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
 
                             objConnection.execute("Create Table [EnumerationtblComparison] " & _
-                    "(Category nvarchar(255), Property nvarchar(255), Value1 nvarchar(max), Value2 nvarchar(max), Value3 nvarchar(max), Value4 nvarchar(max), Value5 nvarchar(max), Value6 nvarchar(max), Sno Integer)", , &H80S)
+                    "(Category nvarchar(255), Property nvarchar(255), Value1 nvarchar(max), Value2 nvarchar(max), Value3 nvarchar(max), Value4 nvarchar(max), Value5 nvarchar(max), Value6 nvarchar(max), Sno Integer)", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                             NTFSManagerCommon.mGlob.CloseDBConnectionEx(objConnection)
                         End If
                         blnFuncResult = True
