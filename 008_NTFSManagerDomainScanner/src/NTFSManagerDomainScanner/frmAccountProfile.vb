@@ -211,11 +211,11 @@ Namespace NTFSManagerDomainScanner
                     ' name already in use replaces that profile instead of adding to it. Detail
                     ' rows go before profile rows, and this must run before any insert in
                     ' cmdFinish_Click or it would remove the rows just written.
-                    objConnection.Execute("DELETE FROM [tblUserSavedProfileDetails] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(strProfileName), , CShort(128))
-                    objConnection.execute("DELETE FROM [tblUserSavedProfiles] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(Me.UserProfInfoObject.ProfileName), , CShort(128))
+                    objConnection.Execute("DELETE FROM [tblUserSavedProfileDetails] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(strProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
+                    objConnection.execute("DELETE FROM [tblUserSavedProfiles] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(Me.UserProfInfoObject.ProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                 Else
-                    objConnection.Execute("DELETE FROM [SCPRUSERtblUserSavedProfileDetails] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(strProfileName), , CShort(128))
-                    objConnection.execute("DELETE FROM [SCPRUSERtblUserSavedProfiles] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(Me.UserProfInfoObject.ProfileName), , CShort(128))
+                    objConnection.Execute("DELETE FROM [SCPRUSERtblUserSavedProfileDetails] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(strProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
+                    objConnection.execute("DELETE FROM [SCPRUSERtblUserSavedProfiles] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(Me.UserProfInfoObject.ProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                 End If
 
             End If
@@ -238,7 +238,7 @@ Namespace NTFSManagerDomainScanner
                 blnOpenDB = NTFSManagerCommon.mGlob.OpenDBConnectionEx(objConnection, strDatabasePath)
             End If
             If blnOpenDB Then
-                objConnection.Execute(strQuery, , CShort(128))
+                objConnection.Execute(strQuery, , NTFSManagerCommon.mGlob.adExecuteNoRecords)
             End If
             If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 NTFSManagerCommon.mGlob.CloseConnection(objConnection)
