@@ -1505,8 +1505,8 @@ ErrorHandler:
             End If
 
             If bDBConnectionOpened Then
-                objDBConnection.Execute("DELETE FROM " & strDBProfileTable & " WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), , 128)
-                objDBConnection.Execute("DELETE FROM " & strDBSelProfileDetailTable & " WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), , 128)
+                objDBConnection.Execute("DELETE FROM " & strDBProfileTable & " WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
+                objDBConnection.Execute("DELETE FROM " & strDBSelProfileDetailTable & " WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                 bProfileDeleted = True
 
                 If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
@@ -2597,7 +2597,7 @@ ErrorHandler:
                 End If
 
                 If bDBConnectionOpened Then
-                    objDBConnection.Execute("DELETE FROM " & strTableName & "  WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , 128S)
+                    objDBConnection.Execute("DELETE FROM " & strTableName & "  WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                     If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT * FROM " & strTableName & " WHERE 1=2", objDBConnection, 0, 3)
                     Else
