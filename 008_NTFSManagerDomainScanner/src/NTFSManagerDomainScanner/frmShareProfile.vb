@@ -1066,9 +1066,9 @@ ErrHandler:
         If blnIsDBOpen Then
 
             If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                objConn.Execute("DELETE FROM [tblShareSavedProfileDetails] WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , CShort(128))
+                objConn.Execute("DELETE FROM [tblShareSavedProfileDetails] WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
             Else
-                objConn.Execute("DELETE FROM [SCPRSHAREtblShareSavedProfileDetails] WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , CShort(128))
+                objConn.Execute("DELETE FROM [SCPRSHAREtblShareSavedProfileDetails] WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
             End If
         End If
 
