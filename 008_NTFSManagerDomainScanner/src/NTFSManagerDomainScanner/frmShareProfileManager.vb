@@ -264,7 +264,7 @@ Public Class frmShareProfileManager
         End If
 
         If bOpen Then
-            cn.Execute("DELETE FROM " & QueryParam & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(ProfileName), , 128)
+            cn.Execute("DELETE FROM " & QueryParam & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(ProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
             If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(cn)
             Else
