@@ -324,8 +324,8 @@ Public Class frmUserProfiles
         If bConnected Then
             ' Detail rows are deleted before the profile row. If the second statement fails, a
             ' profile row is left without details, never details without their profile row.
-            objConnection.Execute("DELETE FROM " & strDetailsTable & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , 128S)
-            objConnection.Execute("DELETE FROM " & strProfilesTable & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , 128S)
+            objConnection.Execute("DELETE FROM " & strDetailsTable & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
+            objConnection.Execute("DELETE FROM " & strProfilesTable & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
             If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(objConnection)
             Else
