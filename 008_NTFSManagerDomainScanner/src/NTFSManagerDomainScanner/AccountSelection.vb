@@ -172,10 +172,10 @@ Public Class AccountSelection
         Dim arr_strPassWord() As String = Nothing
         Dim enumref As Object
         Dim cnConnection As Object = Nothing
-        Dim xRecordset As Object = Nothing
+        Dim rsSQLConnct As Object = Nothing
         Dim yRecordset As Object = Nothing
-        Dim zRecordset As Object = Nothing
-        Dim recRecordset As Object = Nothing
+        Dim rsStatus As Object = Nothing
+        Dim rsErrorInfo As Object = Nothing
         Dim lonCount As Short
         Dim key As String
         Dim value As String
@@ -191,7 +191,7 @@ Public Class AccountSelection
         Try
 
             Collect = True
-            Dim somekeys As Dictionary(Of String, String).KeyCollection
+            Dim serverKeys As Dictionary(Of String, String).KeyCollection
 
             ' -1 means no server has been queued yet. Each queued server adds one. For example,
             ' two unscanned servers leave lonCount = 1 and arrays with indexes 0 and 1.
@@ -207,8 +207,8 @@ Public Class AccountSelection
 
             Dim data As Boolean
 
-            somekeys = varServers.Keys
-            For Each key In somekeys
+            serverKeys = varServers.Keys
+            For Each key In serverKeys
                 value = String.Empty
                 ' The key may carry a "DOMAIN\" prefix, while value is the bare server name used
                 ' for the status lookup and the enumeration.
@@ -273,15 +273,15 @@ Public Class AccountSelection
                 ' The "where 1=2" filter returns no rows, only the table's column layout. The
                 ' resulting empty recordsets are handed to the enumerator as its targets for
                 ' accounts, status and errors.
-                If Not mGlob.GetSQLRecordSet(cnConnection, xRecordset, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [EnumerationtblAllAccounts] where 1=2") Then
+                If Not mGlob.GetSQLRecordSet(cnConnection, rsSQLConnct, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [EnumerationtblAllAccounts] where 1=2") Then
                     'Error message will be shown within GetSQLRecordSet function
                     Exit Try
                 End If
-                If Not mGlob.GetSQLRecordSet(cnConnection, zRecordset, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [EnumerationtblStatus] where 1=2") Then
+                If Not mGlob.GetSQLRecordSet(cnConnection, rsStatus, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [EnumerationtblStatus] where 1=2") Then
                     'Error message will be shown within GetSQLRecordSet function
                     Exit Try
                 End If
-                If Not mGlob.GetSQLRecordSet(cnConnection, recRecordset, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [EnumerationtblError] where 1=2") Then
+                If Not mGlob.GetSQLRecordSet(cnConnection, rsErrorInfo, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [EnumerationtblError] where 1=2") Then
                     'Error message will be shown within GetSQLRecordSet function
                     Exit Try
                 End If
@@ -289,9 +289,9 @@ Public Class AccountSelection
                 ' Only the SQL Server branch clears IsMDB. The Access branch keeps the True set
                 ' above.
                 enumref.IsMDB = False
-                enumref.rsSQLConnct = xRecordset
-                enumref.rsStatus = zRecordset
-                enumref.rsErrorInfo = recRecordset
+                enumref.rsSQLConnct = rsSQLConnct
+                enumref.rsStatus = rsStatus
+                enumref.rsErrorInfo = rsErrorInfo
             ElseIf (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 enumref.IsMDB = True
             End If
@@ -314,9 +314,9 @@ Public Class AccountSelection
             arr_strservername = Nothing
 
             'close recordsets and connection
-            If Not xRecordset Is Nothing Then mGlob.CloseRecordsetEx(xRecordset)
-            If Not zRecordset Is Nothing Then mGlob.CloseRecordsetEx(zRecordset)
-            If Not recRecordset Is Nothing Then mGlob.CloseRecordsetEx(recRecordset)
+            If Not rsSQLConnct Is Nothing Then mGlob.CloseRecordsetEx(rsSQLConnct)
+            If Not rsStatus Is Nothing Then mGlob.CloseRecordsetEx(rsStatus)
+            If Not rsErrorInfo Is Nothing Then mGlob.CloseRecordsetEx(rsErrorInfo)
             If Not cnConnection Is Nothing Then mGlob.CloseDBConnectionEx(cnConnection)
         End Try
     End Function
@@ -336,35 +336,35 @@ Public Class AccountSelection
         ' Always opens the database through the Jet 4.0 OLE DB provider, whatever BackEndDatabase
         ' says. It returns False unless the query yields at least one row. Any error is logged and
         ' also returns False.
-        Dim xRecordset As Object
-        Dim xConnection As Object
+        Dim objRecordset As Object
+        Dim objConnection As Object
         On Error GoTo Err1
-        xConnection = CreateObject("ADODB.Connection")
-        xRecordset = CreateObject("ADODB.Recordset")
+        objConnection = CreateObject("ADODB.Connection")
+        objRecordset = CreateObject("ADODB.Recordset")
 
-        xConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AStr_DbFullName)
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AStr_DbFullName)
 
         ' State is tested as a number, so any nonzero state counts as open.
-        If xConnection.State Then
-            xRecordset.Open(AStr_Query, xConnection, ShareSelection.ScanProfileConstants.CursorType.adOpenForwardOnly, ShareSelection.ScanProfileConstants.LockType.adLockReadOnly)
+        If objConnection.State Then
+            objRecordset.Open(AStr_Query, objConnection, ShareSelection.ScanProfileConstants.CursorType.adOpenForwardOnly, ShareSelection.ScanProfileConstants.LockType.adLockReadOnly)
 
-            If xRecordset.State Then
+            If objRecordset.State Then
                 ' A forward-only recordset that is at EOF right after opening has no rows.
-                HasData_ls = Not xRecordset.EOF
+                HasData_ls = Not objRecordset.EOF
 
-                xRecordset.Close()
+                objRecordset.Close()
             End If
 
-            xConnection.Close()
+            objConnection.Close()
         End If
 
-        xConnection = Nothing
-        xRecordset = Nothing
+        objConnection = Nothing
+        objRecordset = Nothing
 
 
 exit1:
-        mGlob.CloseRecordset(xRecordset)
-        mGlob.CloseConnection(xConnection)
+        mGlob.CloseRecordset(objRecordset)
+        mGlob.CloseConnection(objConnection)
         Exit Function
 
 Err1:
@@ -385,8 +385,8 @@ Err1:
     ''' <remarks>W.R.T NTFS Manager 2.2</remarks>
     Public Function HasData(ByRef AStr_Query As String, ByRef AStr_DbFullName As String) As Boolean
         'Declare variables
-        Dim xConnection As Object = Nothing
-        Dim xRecordset As Object = Nothing
+        Dim objConnection As Object = Nothing
+        Dim objRecordset As Object = Nothing
 
         ' Branches on BackEndDatabase. For Access, AStr_DbFullName is a file path. For SQL Server
         ' it is the database name given to OpenDBConnectionEx. Any other backend, or any
@@ -395,47 +395,47 @@ Err1:
 
             If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
 
-                xConnection = CreateObject("ADODB.Connection")
-                xRecordset = CreateObject("ADODB.Recordset")
+                objConnection = CreateObject("ADODB.Connection")
+                objRecordset = CreateObject("ADODB.Recordset")
 
-                xConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AStr_DbFullName)
+                objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AStr_DbFullName)
 
-                If xConnection.State Then
+                If objConnection.State Then
 
-                    xRecordset.Open(AStr_Query, xConnection, ShareSelection.ScanProfileConstants.CursorType.adOpenForwardOnly, ShareSelection.ScanProfileConstants.LockType.adLockReadOnly)
+                    objRecordset.Open(AStr_Query, objConnection, ShareSelection.ScanProfileConstants.CursorType.adOpenForwardOnly, ShareSelection.ScanProfileConstants.LockType.adLockReadOnly)
 
-                    If xRecordset.State Then
-                        HasData = Not xRecordset.EOF
+                    If objRecordset.State Then
+                        HasData = Not objRecordset.EOF
 
-                        xRecordset.Close()
+                        objRecordset.Close()
                     End If
 
-                    xConnection.Close()
+                    objConnection.Close()
 
                 End If
                 'close connection and recordset
-                mGlob.CloseRecordset(xRecordset, True)
-                mGlob.CloseConnection(xConnection)
+                mGlob.CloseRecordset(objRecordset, True)
+                mGlob.CloseConnection(objConnection)
 
             ElseIf (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL) Then
 
                 'Open a database connection
-                If mGlob.OpenDBConnectionEx(xConnection, AStr_DbFullName) Then
+                If mGlob.OpenDBConnectionEx(objConnection, AStr_DbFullName) Then
 
-                    If mGlob.OpenRecordsetEx(xConnection, xRecordset, AStr_Query) Then
+                    If mGlob.OpenRecordsetEx(objConnection, objRecordset, AStr_Query) Then
 
-                        If xRecordset.State Then
+                        If objRecordset.State Then
 
                             'Check for values in recordset
-                            HasData = Not xRecordset.EOF
+                            HasData = Not objRecordset.EOF
 
-                            mGlob.CloseRecordsetEx(xRecordset)
+                            mGlob.CloseRecordsetEx(objRecordset)
 
                         End If
 
                     End If
 
-                    mGlob.CloseDBConnectionEx(xConnection)
+                    mGlob.CloseDBConnectionEx(objConnection)
 
                 End If
             End If
@@ -448,7 +448,7 @@ Err1:
 
             ' The close helpers run here as well, so they fire even when an exception skipped the
             ' closes above. On a normal path they are therefore called a second time.
-            mGlob.CloseReportDbObjects(xConnection, xRecordset)
+            mGlob.CloseReportDbObjects(objConnection, objRecordset)
 
         End Try
 
@@ -628,7 +628,7 @@ Err1:
         ' item was removed, the new last item is selected instead. For example, removing index 4
         ' of 5 items selects index 3.
         Dim lngListviewSelectedIndex As Integer
-        Dim objit As ListViewItem
+        Dim objSelectedItem As ListViewItem
 
         lngListviewSelectedIndex = 0
 
@@ -638,10 +638,10 @@ Err1:
                 If lvwSelectedAccounts.SelectedItems.Count > 0 Then
 
                     'Enumerate the selected items and remove them from list view.
-                    For Each objit In lvwSelectedAccounts.SelectedItems
+                    For Each objSelectedItem In lvwSelectedAccounts.SelectedItems
 
-                        lngListviewSelectedIndex = objit.Index
-                        RemoveItemIndex(lvwSelectedAccounts, objit.Index)
+                        lngListviewSelectedIndex = objSelectedItem.Index
+                        RemoveItemIndex(lvwSelectedAccounts, objSelectedItem.Index)
                         If lvwSelectedAccounts.Items.Count > 0 Then
                             If lvwSelectedAccounts.Items.Count > lngListviewSelectedIndex Then
                                 lvwSelectedAccounts.Items(lngListviewSelectedIndex).Selected = True
@@ -931,7 +931,7 @@ Err1:
         'Variable decalaration
         Dim cnDB As Object = Nothing
         Dim rsCount As Object = Nothing
-        Dim blncn As Boolean = False
+        Dim blnIsConnectionOpen As Boolean = False
         Dim blnDontCloseRs As Boolean = False
         Dim intRecordCount As Integer
 
@@ -940,14 +940,14 @@ Err1:
 
         If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
-            blncn = NTFSManagerCommon.mGlob.OpenConnection(cnDB, strDatabase)
+            blnIsConnectionOpen = NTFSManagerCommon.mGlob.OpenConnection(cnDB, strDatabase)
         Else
 
-            blncn = NTFSManagerCommon.mGlob.OpenDBConnectionEx(cnDB, strDatabase)
+            blnIsConnectionOpen = NTFSManagerCommon.mGlob.OpenDBConnectionEx(cnDB, strDatabase)
 
         End If
 
-        If blncn Then
+        If blnIsConnectionOpen Then
             rsCount = cnDB.Execute("Select distinct count(*) as Field1 from " & strTableName & IIf(Len(strCondition) > 0, " Where " & strCondition, ""))
 
             If Not rsCount Is Nothing Then
@@ -1008,17 +1008,17 @@ Err1:
         Dim cnDB As Object = Nothing
         Dim cmdCount As Object = Nothing
         Dim rsCount As Object = Nothing
-        Dim blncn As Boolean = False
+        Dim blnIsConnectionOpen As Boolean = False
         Dim intRecordCount As Integer = 0
 
         Try
             If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                blncn = NTFSManagerCommon.mGlob.OpenConnection(cnDB, strDatabase)
+                blnIsConnectionOpen = NTFSManagerCommon.mGlob.OpenConnection(cnDB, strDatabase)
             Else
-                blncn = NTFSManagerCommon.mGlob.OpenDBConnectionEx(cnDB, strDatabase)
+                blnIsConnectionOpen = NTFSManagerCommon.mGlob.OpenDBConnectionEx(cnDB, strDatabase)
             End If
 
-            If blncn Then
+            If blnIsConnectionOpen Then
                 cmdCount = CreateObject("ADODB.Command")
                 cmdCount.ActiveConnection = cnDB
                 cmdCount.CommandText = "Select distinct count(*) as Field1 from " & strTableName & " Where [Profile Name] = ?"
