@@ -205,7 +205,7 @@ ErrorHandler:
     Private Sub AddSubDomainsToDomains(ByRef node As System.Windows.Forms.TreeNode)
         Dim tmpNode As System.Windows.Forms.TreeNode
         Dim tmpNode1 As System.Windows.Forms.TreeNode
-        Dim treeNod As System.Windows.Forms.TreeNode
+        Dim nodSourceChild As System.Windows.Forms.TreeNode
         Dim nodDomain As System.Windows.Forms.TreeNode
         Dim nodComputer As System.Windows.Forms.TreeNode
         tmpNode = Nothing
@@ -217,14 +217,14 @@ ErrorHandler:
         GetTreeNode(strNodeName, HiddenSourceTree, nodDomain)
         If Not nodDomain Is Nothing Then
             If nodDomain.GetNodeCount(False) > 0 Then
-                treeNod = nodDomain.FirstNode
-                Do Until treeNod Is Nothing
-                    strNodeName = treeNod.Name
+                nodSourceChild = nodDomain.FirstNode
+                Do Until nodSourceChild Is Nothing
+                    strNodeName = nodSourceChild.Name
                     GetTreeNode(strNodeName, EnterpriseTree, nodComputer)
                     If Not nodComputer Is Nothing Then
                         tvwEnterprise_NodeMouseClick(EnterpriseTree, New System.Windows.Forms.TreeNodeMouseClickEventArgs(nodComputer, System.Windows.Forms.MouseButtons.None, 0, 0, 0))
                     End If
-                    treeNod = treeNod.NextNode
+                    nodSourceChild = nodSourceChild.NextNode
                 Loop
 
             End If
@@ -1341,11 +1341,11 @@ ErrorHandler:
     Public Sub AddNodes_temp(ByRef ATree As System.Windows.Forms.TreeView, ByRef ANodeDomain As System.Windows.Forms.TreeNode, ByRef ABWithSelectedPicture As Boolean, ByRef AStr_SelPict As String, Optional ByRef AStr_DomainName As String = "", Optional ByRef ABWithRoot As Boolean = True)
 
         Dim Domain_Handle As Boolean = False
-        Dim var_dbhandle As Boolean = False
+        Dim blnIsRecordsetOpen As Boolean = False
         Dim i As Short
         Dim ADOCon As Object = Nothing
         Dim rs_Computers As Object = Nothing
-        Dim ADOCon1 As System.Windows.Forms.TreeNode
+        Dim nodComputer As System.Windows.Forms.TreeNode
         Dim rssql As Object = Nothing
         Dim blnIsConnectionOpen As Boolean = False
         Dim DomainName As String = String.Empty
@@ -1371,15 +1371,15 @@ ErrorHandler:
             If Domain_Handle = True Then
 
                 If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                    var_dbhandle = mGlob.OpenRecordSet(rs_Computers, "Select * from tblADServers where [Domain Name]='" & Replace(DomainName, "'", "''") & "'", ADOCon, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
+                    blnIsRecordsetOpen = mGlob.OpenRecordSet(rs_Computers, "Select * from tblADServers where [Domain Name]='" & Replace(DomainName, "'", "''") & "'", ADOCon, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
 
                 Else
 
-                    var_dbhandle = mGlob.OpenRecordsetEx(ADOCon, rs_Computers, "Select * from [MainDBtblADServers] where [Domain Name]='" & Replace(DomainName, "'", "''") & "'")
+                    blnIsRecordsetOpen = mGlob.OpenRecordsetEx(ADOCon, rs_Computers, "Select * from [MainDBtblADServers] where [Domain Name]='" & Replace(DomainName, "'", "''") & "'")
 
                 End If
 
-                If var_dbhandle = True Then
+                If blnIsRecordsetOpen = True Then
                     i = 0
                     If ABWithRoot = True And Not ANodeDomain Is Nothing Then
                         If rs_Computers.EOF Then
@@ -1391,11 +1391,11 @@ ErrorHandler:
                         Else
                             ANodeDomain.Nodes(0).Remove()
                             Do While Not rs_Computers.EOF
-                                ADOCon1 = ANodeDomain.Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").value, rs_Computers("Host Name").value, AStr_SelPict, AStr_SelPict)
+                                nodComputer = ANodeDomain.Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").value, rs_Computers("Host Name").value, AStr_SelPict, AStr_SelPict)
 
 
                                 If ABWithSelectedPicture = True Then
-                                    ADOCon1.SelectedImageKey = "greencomputersel"
+                                    nodComputer.SelectedImageKey = "greencomputersel"
                                 End If
                                 rs_Computers.MoveNext()
                             Loop
@@ -1409,9 +1409,9 @@ ErrorHandler:
                         Else
                             'Loop through for each Computer record in Recordset "rs_Computers"        
                             Do While Not rs_Computers.EOF
-                                ADOCon1 = ATree.Nodes.Add("D" & DomainName & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
+                                nodComputer = ATree.Nodes.Add("D" & DomainName & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
                                 If ABWithSelectedPicture = True Then
-                                    ADOCon1.SelectedImageKey = "greencomputersel"
+                                    nodComputer.SelectedImageKey = "greencomputersel"
                                 End If
 
                                 rs_Computers.MoveNext()
@@ -1465,12 +1465,12 @@ ErrorHandler:
         'Adds the servers of the domain grouped as domain controllers and workstations
 
         Dim Domain_Handle As Boolean = False
-        Dim var_dbhandle As Boolean = False
+        Dim blnIsRecordsetOpen As Boolean = False
         Dim i As Short
         Dim ADOCon As Object = Nothing
         Dim rs_Computers As Object = Nothing
-        Dim ADOCon1 As System.Windows.Forms.TreeNode = Nothing
-        Dim ADOCon2 As System.Windows.Forms.TreeNode
+        Dim nodComputer As System.Windows.Forms.TreeNode = Nothing
+        Dim nodGroup As System.Windows.Forms.TreeNode
         Dim rssql As Object = Nothing
         Dim blnIsConnectionOpen As Boolean = False
         Dim strServerType As String
@@ -1499,14 +1499,14 @@ ErrorHandler:
                 If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     ' Single quotes in the domain name are doubled so the SQL string literal stays
                     ' intact.
-                    var_dbhandle = mGlob.OpenRecordSet(rs_Computers, "Select * from tblADServers where [Domain Name]='" & Replace(DomainName, "'", "''") & "'", ADOCon, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
+                    blnIsRecordsetOpen = mGlob.OpenRecordSet(rs_Computers, "Select * from tblADServers where [Domain Name]='" & Replace(DomainName, "'", "''") & "'", ADOCon, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
 
                 Else
 
-                    var_dbhandle = mGlob.OpenRecordsetEx(ADOCon, rs_Computers, "Select * from [MainDBtblADServers] where [Domain Name]='" & Replace(DomainName, "'", "''") & "'")
+                    blnIsRecordsetOpen = mGlob.OpenRecordsetEx(ADOCon, rs_Computers, "Select * from [MainDBtblADServers] where [Domain Name]='" & Replace(DomainName, "'", "''") & "'")
 
                 End If
-                If var_dbhandle = True Then
+                If blnIsRecordsetOpen = True Then
                     i = 0
 
                     If ABWithRoot = True And Not ANodeDomain Is Nothing Then
@@ -1527,24 +1527,24 @@ ErrorHandler:
                                 ' group.
                                 If strServerType = "DC" Then
                                     If Not ANodeDomain.Nodes.ContainsKey("DC") Then
-                                        ADOCon2 = ANodeDomain.Nodes.Add("DC", "Domain Controller(s)")
+                                        nodGroup = ANodeDomain.Nodes.Add("DC", "Domain Controller(s)")
                                     End If
                                     If Not ANodeDomain.Nodes.Item(UCase("DC")).Nodes.ContainsKey("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value) = True Then
-                                        ADOCon1 = ANodeDomain.Nodes("DC").Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
-                                        ADOCon1.Tag = "server"
+                                        nodComputer = ANodeDomain.Nodes("DC").Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
+                                        nodComputer.Tag = "server"
                                         If ABWithSelectedPicture = True Then
-                                            ADOCon1.SelectedImageKey = "greencomputersel"
+                                            nodComputer.SelectedImageKey = "greencomputersel"
                                         End If
                                     End If
                                 Else
                                     If Not ANodeDomain.Nodes.ContainsKey("WKC") Then
-                                        ADOCon2 = ANodeDomain.Nodes.Add("WKC", "Workstation(s)")
+                                        nodGroup = ANodeDomain.Nodes.Add("WKC", "Workstation(s)")
                                     End If
                                     If Not ANodeDomain.Nodes.Item(UCase("WKC")).Nodes.ContainsKey("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value) = True Then
-                                        ADOCon1 = ANodeDomain.Nodes("WKC").Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
-                                        ADOCon1.Tag = "server"
+                                        nodComputer = ANodeDomain.Nodes("WKC").Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
+                                        nodComputer.Tag = "server"
                                         If ABWithSelectedPicture = True Then
-                                            ADOCon1.SelectedImageKey = "greencomputersel"
+                                            nodComputer.SelectedImageKey = "greencomputersel"
                                         End If
                                     End If
                                 End If
@@ -1565,25 +1565,25 @@ ErrorHandler:
 
                                 If strServerType = "DC" Then
                                     If Not ANodeDomain.Nodes.ContainsKey("DC") Then
-                                        ADOCon2 = ANodeDomain.Nodes.Add("DC", "Domain Controller(s)")
+                                        nodGroup = ANodeDomain.Nodes.Add("DC", "Domain Controller(s)")
                                     End If
                                     If Not ANodeDomain.Nodes.Item(UCase("DC")).Nodes.ContainsKey("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value) = True Then
-                                        ADOCon1 = ANodeDomain.Nodes("DC").Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
-                                        ADOCon1.Tag = "server"
+                                        nodComputer = ANodeDomain.Nodes("DC").Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
+                                        nodComputer.Tag = "server"
                                         If ABWithSelectedPicture = True Then
-                                            ADOCon1.SelectedImageKey = "greencomputersel"
+                                            nodComputer.SelectedImageKey = "greencomputersel"
                                         End If
                                     End If
                                 Else
                                     If Not ANodeDomain.Nodes.ContainsKey("WKC") Then
-                                        ADOCon2 = ANodeDomain.Nodes.Add("WKC", "Workstation(s)")
+                                        nodGroup = ANodeDomain.Nodes.Add("WKC", "Workstation(s)")
                                     End If
                                     If Not ANodeDomain.Nodes.Item(UCase("WKC")).Nodes.ContainsKey("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value) = True Then
-                                        ADOCon1 = ANodeDomain.Nodes("WKC").Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
-                                        ADOCon1.Tag = "server"
+                                        nodComputer = ANodeDomain.Nodes("WKC").Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
+                                        nodComputer.Tag = "server"
                                         If ABWithSelectedPicture = True Then
                                             'to identify the greencomputersel changes the image what ever it is 
-                                            ADOCon1.SelectedImageKey = "greencomputersel"
+                                            nodComputer.SelectedImageKey = "greencomputersel"
                                         End If
                                     End If
                                 End If
