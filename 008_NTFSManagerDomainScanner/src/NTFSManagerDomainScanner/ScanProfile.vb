@@ -723,8 +723,8 @@ ErrorHandler:
         Public Sub LoadADDomainListforScanProfile()
             'get domain & add it in hosts databse
             Dim de As New DirectoryEntry
-            Dim gCon As Object = Nothing
-            Dim gRec As Object = Nothing
+            Dim objConnection As Object = Nothing
+            Dim objRecordset As Object = Nothing
             Dim Table As String
             Dim bConnected As Boolean = False
             Dim bNextOperationNeeds As Boolean = False
@@ -736,15 +736,15 @@ ErrorHandler:
                 ConnectionFile = IO.Path.Combine(mGlob.CurrentPath(Table, True), "ConnectionDetails.xml")
 
                 If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                    gCon = CreateObject("ADODB.Connection")
-                    gRec = CreateObject("ADODB.Recordset")
+                    objConnection = CreateObject("ADODB.Connection")
+                    objRecordset = CreateObject("ADODB.Recordset")
                     Table = "Hosts.lst"
-                    bConnected = mGlob.OpenConnection(gCon, mGlob.CurrentPath(Table, True))
+                    bConnected = mGlob.OpenConnection(objConnection, mGlob.CurrentPath(Table, True))
                 End If
                 If (bConnected) Then
                     'Get records from host database
                     If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                        bNextOperationNeeds = mGlob.OpenRecordSet(gRec, "select * from [tblDomains] where 1=2", gCon, 0, 3)
+                        bNextOperationNeeds = mGlob.OpenRecordSet(objRecordset, "select * from [tblDomains] where 1=2", objConnection, 0, 3)
                     End If
                     If bNextOperationNeeds Then
                         'get domain list
@@ -758,9 +758,9 @@ ErrorHandler:
                             End If
                             If Not mGlob.HasData(hostsDatabaseName, mGlob.CurrentPath("Hosts.lst", True)) Then
                                 If Not String.IsNullOrEmpty(domainname) Then
-                                    gRec.Addnew()
-                                    gRec("Domain Name") = domainname
-                                    gRec.Update()
+                                    objRecordset.Addnew()
+                                    objRecordset("Domain Name") = domainname
+                                    objRecordset.Update()
                                 End If
                             End If
                             ADConnectionManager.SaveInConnectionTableForEnumDomains(domainname, subDomain.Name.ToString, 0, True, "", True, "Not Connected", "", False)
@@ -779,36 +779,36 @@ ErrorHandler:
                                 End If
                                 If Not mGlob.HasData(hostsDatabaseName, mGlob.CurrentPath("Hosts.lst", True)) Then
                                     If Not String.IsNullOrEmpty(strDomainName) Then
-                                        gRec.Addnew()
-                                        gRec("Domain Name") = strDomainName.ToUpper
-                                        gRec.Update()
+                                        objRecordset.Addnew()
+                                        objRecordset("Domain Name") = strDomainName.ToUpper
+                                        objRecordset.Update()
                                     End If
                                 End If
                             Next
                         End If
                     End If
                     If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                        mGlob.CloseRecordset(gRec, True)
+                        mGlob.CloseRecordset(objRecordset, True)
 
                     Else
-                        mGlob.CloseRecordsetEx(gRec)
+                        mGlob.CloseRecordsetEx(objRecordset)
                     End If
                 End If
 
                 If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                    mGlob.CloseConnection(gCon)
+                    mGlob.CloseConnection(objConnection)
 
                 Else
-                    mGlob.CloseDBConnectionEx(gCon)
+                    mGlob.CloseDBConnectionEx(objConnection)
                 End If
             Catch ex As Exception
                 mGlob.WriteToLog(Err.Number, Err.Description, CLASS_NAME, "LoadADDomainList")
             Finally
-                If Not (gCon Is Nothing) Then
-                    gCon = Nothing
+                If Not (objConnection Is Nothing) Then
+                    objConnection = Nothing
                 End If
-                If Not gRec Is Nothing Then
-                    gRec = Nothing
+                If Not objRecordset Is Nothing Then
+                    objRecordset = Nothing
                 End If
             End Try
         End Sub
@@ -1020,7 +1020,7 @@ ErrorHandler:
             Dim bIncludeIPAddress As Boolean
             On Error GoTo ErrorHandler
             Dim tmpCompName As String
-            Dim bts As Boolean
+            Dim bIncludeDomainName As Boolean
             Dim bGetCompList As Boolean
             Dim objDBConnection As Object = Nothing
             Dim objRecordset As Object = Nothing
@@ -1051,9 +1051,9 @@ ErrorHandler:
             strCriteria = "SELECT [Domain Name], [Host Name], [IP Address] FROM " & strHostTable & " WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName)
             If Not IsNothing(strDomainName) Then
                 strCriteria = strCriteria & " AND [Domain Name] = " & NTFSManagerCommon.mGlob.Quotes(strDomainName)
-                bts = False
+                bIncludeDomainName = False
             Else
-                bts = True
+                bIncludeDomainName = True
             End If
             If profileType = ScanProfileTypeEnum.spTypeImportedIPAddressList Then
 
@@ -1080,7 +1080,7 @@ ErrorHandler:
                     If Not objRecordset.EOF Then
                         ReDim compList(objRecordset.RecordCount - 1)
                         While Not objRecordset.EOF
-                            If bts Then
+                            If bIncludeDomainName Then
                                 tmpCompName = objRecordset("Domain Name").Value & "\" & objRecordset("Host Name").Value
                             Else
                                 tmpCompName = objRecordset("Host Name").Value
