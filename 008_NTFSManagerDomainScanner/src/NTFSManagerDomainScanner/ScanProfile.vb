@@ -744,7 +744,7 @@ ErrorHandler:
                 If (bConnected) Then
                     'Get records from host database
                     If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                        bNextOperationNeeds = mGlob.OpenRecordSet(objRecordset, "select * from [tblDomains] where 1=2", objConnection, 0, 3)
+                        bNextOperationNeeds = mGlob.OpenRecordSet(objRecordset, "select * from [tblDomains] where 1=2", objConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic)
                     End If
                     If bNextOperationNeeds Then
                         'get domain list
@@ -882,7 +882,7 @@ ErrorHandler:
 
             If bDBConnectionOpened Then
                 If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT DISTINCT([OS Type Mask]) FROM [tblSavedProfileDetails] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), objDBConnection, 0, 1)
+                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT DISTINCT([OS Type Mask]) FROM [tblSavedProfileDetails] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), objDBConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
                 Else
                     bRecordsetOpened = mGlob.OpenRecordsetEx(objDBConnection, objRecordset, "SELECT DISTINCT([OS Type Mask]) FROM [SCPRCOMPtblSavedProfileDetails] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName))
                 End If
@@ -960,7 +960,7 @@ ErrorHandler:
 
             If bDBConnectionOpened Then
                 If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT [Data Source] FROM [tblSavedProfileDetails] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), objDBConnection, 0, 1)
+                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT [Data Source] FROM [tblSavedProfileDetails] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), objDBConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
                 Else
                     bRecordsetOpened = mGlob.OpenRecordsetEx(objDBConnection, objRecordset, "SELECT [Data Source] FROM [SCPRCOMPtblSavedProfileDetails] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName))
                 End If
@@ -1072,7 +1072,7 @@ ErrorHandler:
 
             If bDBConnectionOpened Then
                 If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, strCriteria, objDBConnection, 0, 1)
+                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, strCriteria, objDBConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
                 Else
                     bRecordsetOpened = mGlob.OpenRecordsetExWithLocation(objDBConnection, objRecordset, strCriteria, mGlob.CursorLocationEnum.adUseClient)
                 End If
@@ -1405,7 +1405,7 @@ ErrorHandler:
             End If
             If bDBConnectionOpened Then
                 If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT [Profile Type] FROM [tblSavedProfiles] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), objDBConnection, 0, 1)
+                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT [Profile Type] FROM [tblSavedProfiles] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName), objDBConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
                 Else
                     bRecordsetOpened = mGlob.OpenRecordsetEx(objDBConnection, objRecordset, "SELECT [Profile Type] FROM [SCPRCOMPtblSavedProfiles] WHERE [Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName))
                 End If
@@ -1553,7 +1553,7 @@ ErrorHandler:
             If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bDBConnectionOpened = mGlob.OpenConnection(objDBConnection, strDatabaseName)
                 If bDBConnectionOpened Then
-                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT * FROM [tblSavedProfiles] WHERE 1=2", objDBConnection, 0, 3)
+                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT * FROM [tblSavedProfiles] WHERE 1=2", objDBConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic)
                 End If
             Else
                 bDBConnectionOpened = mGlob.OpenDBConnectionEx(objDBConnection, strDatabaseName)
@@ -1694,7 +1694,7 @@ ErrorHandler:
             If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bDBConnectionOpened = mGlob.OpenConnection(objDBConnection, strDBPathName)
                 If bDBConnectionOpened Then
-                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT * FROM [tblSavedProfileDetails]", objDBConnection, 0, 3)
+                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT * FROM [tblSavedProfileDetails]", objDBConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic)
                 End If
             Else
                 bDBConnectionOpened = mGlob.OpenDBConnectionEx(objDBConnection, strDBPathName)
@@ -1783,7 +1783,7 @@ ErrorHandler:
                 If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bDBConnectionOpened = mGlob.OpenConnection(objDBConnection, strDBPathName)
                     If bDBConnectionOpened Then
-                        bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT * FROM [tblSavedProfileDetails] WHERE 1=2", objDBConnection, 0, 3)
+                        bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT * FROM [tblSavedProfileDetails] WHERE 1=2", objDBConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic)
                     End If
                 Else
                     bDBConnectionOpened = mGlob.OpenDBConnectionEx(objDBConnection, strDBPathName)
@@ -1994,7 +1994,7 @@ ErrorHandler:
 
             If bDBConnectionOpened Then
                 If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT [Profile Name] FROM [tblSavedProfiles] WHERE [Obsolete]=false ORDER BY [Profile Name]", objDBConnection, 0, 1)
+                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT [Profile Name] FROM [tblSavedProfiles] WHERE [Obsolete]=false ORDER BY [Profile Name]", objDBConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
                 Else
                     bRecordsetOpened = mGlob.OpenRecordsetExWithLocation(objDBConnection, objRecordset, "SELECT [Profile Name] FROM [SCPRCOMPtblSavedProfiles] WHERE [Obsolete]=0 ORDER BY [Profile Name]", mGlob.CursorLocationEnum.adUseClient)
                 End If
@@ -2078,7 +2078,7 @@ ErrorHandler:
                 strDatabaseName = mGlob.CurrentPath(dBProfilesFileName, True)
                 bDBConnectionOpened = mGlob.OpenConnection(objDBConnection, strDatabaseName)
                 If bDBConnectionOpened Then
-                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, strCriteria, objDBConnection, 0, 1)
+                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, strCriteria, objDBConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
                 End If
             Else
                 strDatabaseName = "NTFSSecurityManager-" & My.Computer.Name
@@ -2237,7 +2237,7 @@ ErrorHandler:
                 Dim strCriteria As String = "SELECT * FROM " & strTableName & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName)
                 objHostInfo.RemoveAll()
                 If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, strCriteria, objDBConnection, 0, 1)
+                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, strCriteria, objDBConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
                 Else
                     bRecordsetOpened = mGlob.OpenRecordsetEx(objDBConnection, objRecordset, strCriteria)
                 End If
@@ -2300,7 +2300,7 @@ ErrorHandler:
                 Dim strCriteria As String = "SELECT * FROM " & strTableName & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName)
                 objHostInfo.RemoveAll()
                 If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, strCriteria, objDBConnection, 0, 1)
+                    bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, strCriteria, objDBConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
                 Else
                     bRecordsetOpened = mGlob.OpenRecordsetEx(objDBConnection, objRecordset, strCriteria)
                 End If
@@ -2599,7 +2599,7 @@ ErrorHandler:
                 If bDBConnectionOpened Then
                     objDBConnection.Execute("DELETE FROM " & strTableName & "  WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                     If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
-                        bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT * FROM " & strTableName & " WHERE 1=2", objDBConnection, 0, 3)
+                        bRecordsetOpened = mGlob.OpenRecordSet(objRecordset, "SELECT * FROM " & strTableName & " WHERE 1=2", objDBConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic)
                     Else
                         bRecordsetOpened = mGlob.OpenRecordsetEx(objDBConnection, objRecordset, "SELECT * FROM " & strTableName & " WHERE 1=2")
                     End If
