@@ -968,7 +968,7 @@ ErrHandler:
             If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 ' The WHERE 1=2 query returns no rows, only the table's columns for AddNew;
                 ' existing rows are not read.
-                blnIsRsOpened = mGlob.OpenRecordSet(objRs, "SELECT * FROM [tblShareSavedProfileDetails] WHERE 1=2", objConn, 0, 3)
+                blnIsRsOpened = mGlob.OpenRecordSet(objRs, "SELECT * FROM [tblShareSavedProfileDetails] WHERE 1=2", objConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic)
             Else
                 blnIsRsOpened = mGlob.OpenRecordsetEx(objConn, objRs, "SELECT * FROM [SCPRSHAREtblShareSavedProfileDetails] WHERE 1=2")
             End If
