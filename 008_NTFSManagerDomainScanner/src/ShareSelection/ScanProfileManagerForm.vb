@@ -248,9 +248,9 @@ ErrorHandler:
 
         ' Item data records whether the edit left the profile dirty. Apply reads this value.
         If oScanProfileObject.IsDirty = True Then
-            VB6.Support.SetItemData(lstProfiles, lstProfiles.SelectedIndex, 1)
+            VB6.Support.SetItemData(lstProfiles, lstProfiles.SelectedIndex, FLAG_PROFILE_CHANGED)
         Else
-            VB6.Support.SetItemData(lstProfiles, lstProfiles.SelectedIndex, 0)
+            VB6.Support.SetItemData(lstProfiles, lstProfiles.SelectedIndex, FLAG_PROFILE_UNCHANGED)
         End If
 CleanUp:
         Exit Sub
