@@ -237,14 +237,14 @@ ErrHandler:
     ''' yields False.
     ''' </summary>
     Public Function GetComputerNameFromUncPath(ByVal strUncpath As String, ByRef strComputerName As String) As Boolean
-        Dim int1 As Int16
+        Dim intSeparatorPos As Int16
 
         On Error GoTo ErrHandler
 
         Dim blnRetVal As Boolean = False
-        int1 = InStr(3, strUncpath, "\")
-        If int1 > 0 Then
-            strComputerName = Mid(strUncpath, 3, int1 - 3)
+        intSeparatorPos = InStr(3, strUncpath, "\")
+        If intSeparatorPos > 0 Then
+            strComputerName = Mid(strUncpath, 3, intSeparatorPos - 3)
             blnRetVal = True
         End If
 ExitHere:
@@ -743,18 +743,18 @@ ErrHandler:
     Public Function ImportUNCFolderPathListFromFile(ByVal strFilePathName As String) As Boolean
         'This procedure loads the selected folder UNC list from txt file.
         Dim blnRetVal As Boolean 'holds the return value.
-        Dim Int1 As Int16
+        Dim intFileNumber As Int16
         On Error GoTo ErrHandler
         Dim strTemp As String
         strTemp = ""
         If Not NTFSManagerCommon.mGlob.ISEmpty(strFilePathName) Then
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-            Int1 = CShort(FreeFile())
-            FileOpen(Int1, strFilePathName, OpenMode.Input)
+            intFileNumber = CShort(FreeFile())
+            FileOpen(intFileNumber, strFilePathName, OpenMode.Input)
 
-            Do While Not EOF(Int1)
-                Input(Int1, strTemp)
+            Do While Not EOF(intFileNumber)
+                Input(intFileNumber, strTemp)
                 strTemp = Trim(strTemp)
 
                 If Microsoft.VisualBasic.Right(strTemp, 1) = "\" Then
@@ -799,10 +799,10 @@ ErrHandler:
         End If
 ExitHere:
         'close the file.
-        If Int1 <> 0 Then
-            ' Int1 stays 0 when no file number was taken, as for an empty path, so only a taken
+        If intFileNumber <> 0 Then
+            ' intFileNumber stays 0 when no file number was taken, as for an empty path, so only a taken
             ' number is closed.
-            FileClose(Int1)
+            FileClose(intFileNumber)
         End If
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
