@@ -153,38 +153,38 @@ Public Class FindData
 
         Dim i As Int16
         Dim StringParts As Object
-        Dim cou As Object
+        Dim partPositions As Object
         Dim blnCheck As Boolean
         Dim lngStart As Integer = 1
 
 
         StringParts = Split(strPattern, "+", -1)
-        cou = New Object(UBound(StringParts)) {}
+        partPositions = New Object(UBound(StringParts)) {}
 
         ' Entries left as "*" are wildcards and every later check skips them. Each literal part
         ' gets its 1-based position in the text, or 0 when it is absent.
         For i = 0 To UBound(StringParts)
-            cou(i) = "*"
+            partPositions(i) = "*"
         Next
 
         For i = 0 To UBound(StringParts)
             If StringParts(i) <> "*" And Not IsNothing(StringParts(i)) Then
-                cou(i) = InStr(lngStart, strToCheck, CStr(StringParts(i)))
-                If CInt(cou(i)) > 0 Then lngStart = CInt(cou(i)) + Len(CStr(StringParts(i)))
+                partPositions(i) = InStr(lngStart, strToCheck, CStr(StringParts(i)))
+                If CInt(partPositions(i)) > 0 Then lngStart = CInt(partPositions(i)) + Len(CStr(StringParts(i)))
 
                 ' A literal first part must start the text and a literal last part must end it.
                 ' Failing either check stores -1.
                 If i = 0 Then
                     If Left(strToCheck, Len(StringParts(i))) <> StringParts(i) Then
-                        cou(i) = -1
+                        partPositions(i) = -1
                     End If
                 End If
 
-                If cou(i) <> 0 Then
+                If partPositions(i) <> 0 Then
                     If i = UBound(StringParts) Then
-                        If cou(UBound(cou)).ToString() <> "*" Then
+                        If partPositions(UBound(partPositions)).ToString() <> "*" Then
                             If Right(strToCheck, Len(StringParts(i))) <> StringParts(i) Then
-                                cou(i) = -1
+                                partPositions(i) = -1
                             End If
                         End If
                     End If
@@ -197,11 +197,11 @@ Public Class FindData
         ' Two literal parts at the same position fail the match. Each part is searched for after
         ' the one before, so "*ab*ab*" matches "xabyab" but not "xaby".
         Dim z As Int16
-        For i = 0 To UBound(cou)
-            For z = 0 To UBound(cou)
-                If CStr(cou(z)) <> "*" Then
+        For i = 0 To UBound(partPositions)
+            For z = 0 To UBound(partPositions)
+                If CStr(partPositions(z)) <> "*" Then
                     If z <> i Then
-                        If CStr(cou(i)) = CStr(cou(z)) Then
+                        If CStr(partPositions(i)) = CStr(partPositions(z)) Then
                             blnCheck = False
                             Exit For
                         End If
@@ -213,9 +213,9 @@ Public Class FindData
         '----------------------------------
         If blnCheck = True Then
             ' Any literal part that is absent or not anchored (0 or -1) fails the match.
-            For i = 0 To UBound(cou)
-                If CStr(cou(i)) <> "*" Then
-                    If cou(i) <= 0 Then
+            For i = 0 To UBound(partPositions)
+                If CStr(partPositions(i)) <> "*" Then
+                    If partPositions(i) <= 0 Then
                         blnCheck = False
                         Exit For
                     End If
