@@ -1339,10 +1339,10 @@ ErrorHandler:
         Dim varSearchStringList As Object = Split(strStringToFind, "+")
 
         'Size the index list to the number of search parts
-        Dim chrCharToFindIndex As Object = New Object(UBound(varSearchStringList)) {}
+        Dim partPositions As Object = New Object(UBound(varSearchStringList)) {}
 
         For nCount = 0 To UBound(varSearchStringList)
-            chrCharToFindIndex(nCount) = "*"
+            partPositions(nCount) = "*"
         Next
 
         ' An empty search string splits into one empty part. InStr returns 1 for it and the prefix
@@ -1352,26 +1352,26 @@ ErrorHandler:
             'Fill the CharToFindIndex
             If varSearchStringList(nCount) <> "*" And Not IsNothing(varSearchStringList(nCount)) Then
                 ' Each part is looked for after the end of the part found before it.
-                chrCharToFindIndex(nCount) = InStr(nStartAt, strParentString, varSearchStringList(nCount))
-                If chrCharToFindIndex(nCount) > 0 Then nStartAt = chrCharToFindIndex(nCount) + Len(varSearchStringList(nCount))
+                partPositions(nCount) = InStr(nStartAt, strParentString, varSearchStringList(nCount))
+                If partPositions(nCount) > 0 Then nStartAt = partPositions(nCount) + Len(varSearchStringList(nCount))
 
                 ' Without a leading wildcard the first part must be a prefix of the cell text. A
                 ' value of -1 records that failure, and the check further down rejects it.
                 If nCount = 0 Then
                     If Left(strParentString, Len(varSearchStringList(nCount))) <> varSearchStringList(nCount) Then
-                        chrCharToFindIndex(nCount) = -1
+                        partPositions(nCount) = -1
                     End If
                 End If
 
                 'See if we missed last character it is necessary
-                If chrCharToFindIndex(nCount) <> 0 Then
+                If partPositions(nCount) <> 0 Then
                     ' The last part must also be a suffix when no trailing wildcard follows. With
                     ' no wildcard at all, the single part is both first and last. So "abc" matches
                     ' "abc" but not "xabc" or "abcx".
                     If nCount = UBound(varSearchStringList) Then
-                        If chrCharToFindIndex(UBound(chrCharToFindIndex)).ToString <> "*" Then
+                        If partPositions(UBound(partPositions)).ToString <> "*" Then
                             If Right(strParentString, Len(varSearchStringList(nCount))) <> varSearchStringList(nCount) Then
-                                chrCharToFindIndex(nCount) = -1
+                                partPositions(nCount) = -1
                             End If
                         End If
                     End If
@@ -1384,10 +1384,10 @@ ErrorHandler:
 
         ' Each part is searched for after the end of the one before, so "*ab*ab*" matches "xabyab"
         ' but not "xaby". The match is rejected when two literal parts report the same position.
-        For nCount = 0 To UBound(chrCharToFindIndex, 1)
-            For nInnerCount = 0 To UBound(chrCharToFindIndex, 1)
-                If CStr(chrCharToFindIndex(nInnerCount)) <> "*" AndAlso nInnerCount <> nCount Then
-                    If CStr(chrCharToFindIndex(nCount)) = CStr(chrCharToFindIndex(nInnerCount)) Then
+        For nCount = 0 To UBound(partPositions, 1)
+            For nInnerCount = 0 To UBound(partPositions, 1)
+                If CStr(partPositions(nInnerCount)) <> "*" AndAlso nInnerCount <> nCount Then
+                    If CStr(partPositions(nCount)) = CStr(partPositions(nInnerCount)) Then
                         bIsMatched = False
                         Exit For
                     End If
@@ -1399,9 +1399,9 @@ ErrorHandler:
         If bIsMatched Then
             ' A part that was not found (0) or that failed the prefix or suffix rule (-1) rejects
             ' the whole pattern. Entries still holding "*" are skipped.
-            For nCount = 0 To UBound(chrCharToFindIndex, 1)
-                If CStr(chrCharToFindIndex(nCount)) <> "*" Then
-                    If chrCharToFindIndex(nCount) <= 0 Then
+            For nCount = 0 To UBound(partPositions, 1)
+                If CStr(partPositions(nCount)) <> "*" Then
+                    If partPositions(nCount) <= 0 Then
                         bIsMatched = False
                         Exit For
                     End If
