@@ -7,7 +7,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 Namespace ShareSelection
 Partial Friend Class BrowseComputersForm
 	Inherits System.Windows.Forms.Form
-	Dim vObj As NTFSManagerDomainScanner.ScanProfile
+	Dim mProfileObject As NTFSManagerDomainScanner.ScanProfile
 	Private mAppPath As String
 	Private mErrorLogFileName As String
 	Private mProfileName As String
@@ -23,7 +23,7 @@ Partial Friend Class BrowseComputersForm
 	''' </summary>
 	Public WriteOnly Property ProfileObject() As NTFSManagerDomainScanner.ScanProfile
 		Set(ByVal Value As NTFSManagerDomainScanner.ScanProfile)
-			vObj = Value
+			mProfileObject = Value
 		End Set
 	End Property
 	Public Property ProfileName() As String
@@ -220,7 +220,7 @@ Partial Friend Class BrowseComputersForm
 		UserFinderObject = New DomainDataManager
         UserFinderObject.AppPath = AppPath
         UserFinderObject.ErrorLogFileName = ErrorLogFileName
-        UserFinderObject.ProfileObject = vObj
+        UserFinderObject.ProfileObject = mProfileObject
 
         ' Adding domains is offered only when enumerating through ADS.
         If (NTFSManagerCommon.ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory) Then
@@ -393,14 +393,14 @@ ErrOut:
 
 		Dim pCounter As Integer
 		Dim pItemCount As Integer
-		Dim sVar As Object
-		Dim lVar As Object
+		Dim varDomainList As Object
+		Dim varDomainCount As Object
 		Dim DomainName As String
 		Dim DomainNode As TreeNode
 		Dim iterator As TreeNode
 
-		sVar = Nothing
-		lVar = Nothing
+		varDomainList = Nothing
+		varDomainCount = Nothing
 		DomainNode = Nothing
 		iterator = Nothing
 
@@ -410,14 +410,14 @@ ErrOut:
         ObjectTree.ImageList = Me.img16by16
         DomainNode = ObjectTree.Nodes.Add("", "Enterprise", "net", "net")
 
-		' GetDomains returns the names in sVar and their count in lVar; a count of 3 reads indices
-		' 0 to 2.
-		If vObj.GetDomains(sVar, lVar) Then
+		' GetDomains returns the names in varDomainList and their count in varDomainCount; a count
+		' of 3 reads indices 0 to 2.
+		If mProfileObject.GetDomains(varDomainList, varDomainCount) Then
 
-			If Not IsNothing(sVar) Then
-				pItemCount = lVar - 1
+			If Not IsNothing(varDomainList) Then
+				pItemCount = varDomainCount - 1
 				For pCounter = 0 To pItemCount
-					DomainName = sVar(pCounter)
+					DomainName = varDomainList(pCounter)
                     ' Name holds the lower-case key used by GetTreeNode; Text is shown in upper
                     ' case.
                     iterator = DomainNode.Nodes.Add(LCase(DomainName), UCase(DomainName), "aunchecked", "aunchecked")
@@ -435,8 +435,8 @@ Done:
         NTFSManagerCommon.mGlob.LockWindowUpdate(0)
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
-		If Not IsNothing(sVar) Then
-			sVar = Nothing
+		If Not IsNothing(varDomainList) Then
+			varDomainList = Nothing
 		End If
 
 		Exit Sub
