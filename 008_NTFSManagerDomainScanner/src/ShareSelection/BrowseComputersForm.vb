@@ -102,14 +102,12 @@ Partial Friend Class BrowseComputersForm
 		Close()
 	End Sub
 	Private Sub TransferCheckedComputersToScanSourceNamesListControl(ByRef pParentNode As TreeNode)
-		Dim pStr As String
 		Dim pIterator As TreeNode
 
 		pIterator = pParentNode.FirstNode
 		While pIterator IsNot Nothing
 			If pIterator.Checked Then
-				pStr = UCase(pParentNode.Text & "\" & pIterator.Text)
-                mSourceComputerListBox.Items.Add(pStr)
+                mSourceComputerListBox.Items.Add(UCase(pParentNode.Text & "\" & pIterator.Text))
 			End If
 			pIterator = pIterator.NextNode
 		End While
