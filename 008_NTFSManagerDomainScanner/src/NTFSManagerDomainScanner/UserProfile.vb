@@ -180,10 +180,10 @@ Public Class UserProfile
     ''' </summary>
     Public Function InitializeUserProfileDB() As Boolean
         'Creates an empty profile database at the application path
-        Dim bln As Boolean = False
+        Dim blnResult As Boolean = False
         Dim tempStr As String
         Dim blnFileExist As Boolean = False
-        Dim blnFileExist1 As Boolean = False
+        Dim blnEnumeratorFileExist As Boolean = False
 
         Try
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
@@ -204,45 +204,45 @@ Public Class UserProfile
             If Not blnFileExist Then
                 ' IIf evaluates both branches, so CurrentPath is called here even on the SQL
                 ' Server path.
-                bln = CreateSavedProfilesDatabase(
+                blnResult = CreateSavedProfilesDatabase(
                         IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB,
                         NTFSManagerCommon.mGlob.CurrentPath(ENTERPRISE_USER_PROFILE_DATABASE, True), "NTFSSecurityManager-" & My.Computer.Name))
-                If Not bln Then
+                If Not blnResult Then
                     ScanUtilities.WriteToLogFile(mErrorLogFileName, Err.Number, pUNABLE_TO_CREATE_PROFILE_DB, MODULE_NAME, "InitializeUserProfileDB", String.Empty)
                 End If
             Else
-                bln = True
+                blnResult = True
             End If
 
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 tempStr = ENTERPRISE_ENUMERATOR
                 If (Len(Dir(NTFSManagerCommon.mGlob.CurrentPath(tempStr, True), vbReadOnly Or vbHidden Or vbSystem)) = 0) Then
-                    blnFileExist1 = False
+                    blnEnumeratorFileExist = False
                 Else
-                    blnFileExist1 = True
+                    blnEnumeratorFileExist = True
                 End If
             Else
                 ' On SQL Server, the presence of EnumerationtblShares decides whether the
                 ' enumeration tables are created.
-                blnFileExist1 = ScanUtilities.CheckProfileTableExistence("NTFSSecurityManager-" & My.Computer.Name, ErrorLogFileName, "EnumerationtblShares")
+                blnEnumeratorFileExist = ScanUtilities.CheckProfileTableExistence("NTFSSecurityManager-" & My.Computer.Name, ErrorLogFileName, "EnumerationtblShares")
             End If
 
-            If Not blnFileExist1 Then
+            If Not blnEnumeratorFileExist Then
 
                 ' Builds the enumeration store with its five tables, not the two-table host list.
-                bln = CreateHostListDatabase_(
+                blnResult = CreateHostListDatabase_(
                             IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB,
                             NTFSManagerCommon.mGlob.CurrentPath(ENTERPRISE_ENUMERATOR, True), "NTFSSecurityManager-" & My.Computer.Name))
-                If Not bln Then
+                If Not blnResult Then
                     ScanUtilities.WriteToLogFile(mErrorLogFileName, Err.Number, pUNABLE_TO_CREATE_PROFILE_DB, MODULE_NAME, "InitializeUserProfileDB", String.Empty)
                 End If
             Else
-                bln = True
+                blnResult = True
             End If
         Catch e As Exception
             ScanUtilities.WriteToLogFile(mErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "InitializeUserProfileDB", String.Empty)
         End Try
-        InitializeUserProfileDB = bln
+        InitializeUserProfileDB = blnResult
     End Function
 
 #End Region
