@@ -317,7 +317,6 @@ Public Class ProcessingDialog
         ' so the "Finished x of y" text is not updated either.
         On Error GoTo LocalErrorHandler
         Dim percentageCompleted As Integer
-        Dim txt As String
         If lngCompleted >= 0 And lngTotal > 0 Then
             If Not objProgressDlg Is Nothing Then
                 If dialogShown Then
@@ -328,12 +327,9 @@ Public Class ProcessingDialog
                     ' lastPercentageDone starts at 0, so a 0% update never sets the title.
                     If lastPercentageDone <> percentageCompleted Then
                         lastPercentageDone = percentageCompleted
-                        Dim sPercentTitle As String
-                        sPercentTitle = Space(1) + CStr(percentageCompleted) + "% Completed"
-                        objProgressDlg.Text = sPercentTitle
+                        objProgressDlg.Text = Space(1) + CStr(percentageCompleted) + "% Completed"
                     End If
-                    txt = "Finished " & lngCompleted & " of " & lngTotal
-                    objProgressDlg.CurrentDescriptionLabel.Text = txt
+                    objProgressDlg.CurrentDescriptionLabel.Text = "Finished " & lngCompleted & " of " & lngTotal
                     objProgressDlg.CurrentDescriptionLabel.Refresh()
 
                 End If
