@@ -325,7 +325,6 @@ ErrOut:
 
     Public Sub EnumerateComputerListAD(ByVal UserName As String, ByVal Password As String, ByVal LocalBinding As Boolean, ByVal strDomainName As String)
         On Error GoTo Errout
-        Dim oitems As Dictionary(Of String, String)
         Dim strDefaultData As String = String.Empty
         Dim strQuery As String
         Dim objRecordSet As Object
@@ -340,8 +339,7 @@ ErrOut:
         ' The second argument is the Hosts.lst path for Access, and otherwise a name built from
         ' this computer's name.
         If Not mGlob.HasData(strQuery, IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath("Hosts.lst"), "NTFSSecurityManager-" & My.Computer.Name)) Then
-            oitems = ADConnectionManager.EnumerateComputersTreeNode(strDomainName, UserName, Password, LocalBinding)
-            ADConnectionManager.SaveADComputerListToDBforScanprofile(strDomainName, oitems)
+            ADConnectionManager.SaveADComputerListToDBforScanprofile(strDomainName, ADConnectionManager.EnumerateComputersTreeNode(strDomainName, UserName, Password, LocalBinding))
         End If
 Errout:
         mGlob.WriteToLog(Err.Number, Err.Description, LogFileSection, "EnumerateComputerListAD")
