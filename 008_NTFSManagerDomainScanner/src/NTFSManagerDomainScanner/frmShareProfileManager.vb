@@ -325,7 +325,7 @@ Err_:
     End Sub
 
     Private Sub cmdEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EditButton.Click
-        Dim sarray As List(Of ShareDomainWrapper) = New List(Of ShareDomainWrapper)
+        Dim savedShares As List(Of ShareDomainWrapper) = New List(Of ShareDomainWrapper)
         Try
             If lstProfiles.Items.Count > 0 Then
                 If Not lstProfiles.SelectedItem Is Nothing Then
@@ -337,8 +337,8 @@ Err_:
                         ' them. The saved shares and details are loaded into the same object the
                         ' dialog receives.
                         ResetPreviousItems(ShareProfObject)
-                        sarray = ScanUtilities.GetShareProfileSavedShares(lstProfiles.SelectedItem.ToString(), ShareProfObject.DatabasePath)
-                        ShareProfObject.ShareDomWrapper = sarray
+                        savedShares = ScanUtilities.GetShareProfileSavedShares(lstProfiles.SelectedItem.ToString(), ShareProfObject.DatabasePath)
+                        ShareProfObject.ShareDomWrapper = savedShares
                         ShareProfObject.OperationMode = 1
                         ShareProfObject.ProfileName = lstProfiles.SelectedItem.ToString()
 
