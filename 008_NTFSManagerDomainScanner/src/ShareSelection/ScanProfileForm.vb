@@ -510,9 +510,9 @@ ERROR_HANDLER:
 	Private Sub frmScanProfile_Activated(ByVal o As Object, ByVal e As EventArgs) Handles MyBase.Activated
 		Dim sProfileType As ScanProfile.ScanProfileTypeEnum
 
-		Dim vbArray As Object, vbArray1 As Object
-		vbArray = Nothing
-		vbArray1 = Nothing
+		Dim varAdditionalInfo As Object, varDomainList As Object
+		varAdditionalInfo = Nothing
+		varDomainList = Nothing
 
         ' Activated fires every time the form regains focus. The flag limits profile loading to
         ' the first activation, and Load resets it to False.
@@ -524,8 +524,8 @@ ERROR_HANDLER:
 
             Call NTFSManagerCommon.mGlob.LockWindowUpdate(Me.Handle.ToInt32())
             If m_CreationDisposition = ScanProfile.ScanProfileCreationDispositionEnum.spDispositionEditExisting Then
-                If m_ProfileObject.GetProfileSettings(m_sProfileName, sProfileType, vbArray, vbArray1) = True Then
-                    If LoadProfileDetails(m_sProfileName, sProfileType, vbArray, vbArray1) = True Then
+                If m_ProfileObject.GetProfileSettings(m_sProfileName, sProfileType, varAdditionalInfo, varDomainList) = True Then
+                    If LoadProfileDetails(m_sProfileName, sProfileType, varAdditionalInfo, varDomainList) = True Then
                         If sProfileType = ScanProfile.ScanProfileTypeEnum.spTypeImportedComputerList Or sProfileType = ScanProfile.ScanProfileTypeEnum.spTypeImportedIPAddressList Then
                             If LoadImportedList() = True Then
                                 Call cmdOKCheckStatus()
@@ -550,14 +550,14 @@ ERROR_HANDLER:
         End If
 
         If sProfileType = ScanProfile.ScanProfileTypeEnum.spTypeSelectedComputerList Then
-            If IsNothing(vbArray) = False Then
-                vbArray = Nothing
+            If IsNothing(varAdditionalInfo) = False Then
+                varAdditionalInfo = Nothing
             End If
         End If
 
         If sProfileType = ScanProfile.ScanProfileTypeEnum.spTypeGenericOSFilterWithDomains Then
-            If IsNothing(vbArray1) = False Then
-                vbArray1 = Nothing
+            If IsNothing(varDomainList) = False Then
+                varDomainList = Nothing
             End If
         End If
 
@@ -1342,7 +1342,7 @@ ERROR_HANDLER:
         Resume CLEAR_VARIABLES
     End Function
 
-	Private Function LoadProfileDetails(ByVal ProfileName As Object, ByVal ProfileType As ScanProfile.ScanProfileTypeEnum, ByRef vbArray As Object, ByRef vbArray1 As Object) As Boolean
+	Private Function LoadProfileDetails(ByVal ProfileName As Object, ByVal ProfileType As ScanProfile.ScanProfileTypeEnum, ByRef varAdditionalInfo As Object, ByRef varDomainList As Object) As Boolean
 		On Error GoTo ERROR_HANDLER
 
 		Dim bSuccess As Boolean
@@ -1353,14 +1353,14 @@ ERROR_HANDLER:
 		If ProfileType = ScanProfile.ScanProfileTypeEnum.spTypeImportedComputerList Then
 			optProfileType(PROFILE_CRITERIA_IMPORTED_COMPUTERS).Checked = True
 
-			Call SetFileName(vbArray, ProfileType)
+			Call SetFileName(varAdditionalInfo, ProfileType)
 			Call cmdOKCheckStatus()
 
 			bSuccess = True
 		ElseIf ProfileType = ScanProfile.ScanProfileTypeEnum.spTypeSelectedComputerList Then
 			optProfileType(PROFILE_CRITERIA_SELECTED_COMPUTERS).Checked = True
 
-            Call LoadComputerList(vbArray)
+            Call LoadComputerList(varAdditionalInfo)
 
             bSuccess = True
         ElseIf ProfileType = ScanProfile.ScanProfileTypeEnum.spTypeGenericOSFilterWithDomains Or ProfileType = ScanProfile.ScanProfileTypeEnum.spTypeGenericOSFilterWithoutDomains Then
@@ -1373,17 +1373,17 @@ ERROR_HANDLER:
             ' between the with-domains and without-domains types.
             chkSelectDomains.Enabled = False
 
-            Call LoadOSVersion(vbArray)
+            Call LoadOSVersion(varAdditionalInfo)
 
             If ProfileType = ScanProfile.ScanProfileTypeEnum.spTypeGenericOSFilterWithDomains Then
-                Call LoadDomainList(vbArray1)
+                Call LoadDomainList(varDomainList)
                 chkSelectDomains.CheckState = System.Windows.Forms.CheckState.Checked
             End If
             bSuccess = True
         ElseIf ProfileType = ScanProfile.ScanProfileTypeEnum.spTypeImportedIPAddressList Then
             optProfileType(PROFILE_CRITERIA_IMPORTED_IPADDRESSES).Checked = True
 
-            Call SetFileName(vbArray, ProfileType)
+            Call SetFileName(varAdditionalInfo, ProfileType)
             Call cmdOKCheckStatus()
 
             bSuccess = True
@@ -1418,18 +1418,18 @@ ERROR_HANDLER:
 		Resume CLEAR_VARIABLES
     End Function
 
-    Private Sub LoadDomainList(ByRef vbArray As Object)
-		Dim Index1 As Integer
+    Private Sub LoadDomainList(ByRef varDomainList As Object)
+		Dim itmIndex As Integer
 		On Error GoTo ERROR_HANDLER
 
 		Dim Index As Integer
 
-		If IsNothing(vbArray) = False Then
+		If IsNothing(varDomainList) = False Then
 
 			' Saved domains missing from the current domain list are skipped without a message.
-			For Index = 0 To UBound(vbArray)
-				If FindItem(lstDomainList, vbArray(Index), Index1) = True Then
-					Call lstDomainList.SetItemChecked(Index1, True)
+			For Index = 0 To UBound(varDomainList)
+				If FindItem(lstDomainList, varDomainList(Index), itmIndex) = True Then
+					Call lstDomainList.SetItemChecked(itmIndex, True)
 				End If
 			Next
 		End If
@@ -1444,22 +1444,22 @@ ERROR_HANDLER:
     ''' The box is cleared first, so a profile with no stored file name shows an empty box rather
     ''' than a leftover one.
     ''' </summary>
-    Private Sub SetFileName(ByVal vbArray As Object, ByVal ProfileType As ScanProfile.ScanProfileTypeEnum)
+    Private Sub SetFileName(ByVal varFileName As Object, ByVal ProfileType As ScanProfile.ScanProfileTypeEnum)
         If ProfileType = ScanProfile.ScanProfileTypeEnum.spTypeImportedComputerList Then
             txtComputerListFileName.Text = vbNullString
-            If IsNothing(vbArray) = False Then
-                txtComputerListFileName.Text = vbArray
+            If IsNothing(varFileName) = False Then
+                txtComputerListFileName.Text = varFileName
             End If
         ElseIf ProfileType = ScanProfile.ScanProfileTypeEnum.spTypeImportedIPAddressList Then
             txtIPAddressListFileName.Text = vbNullString
-            If IsNothing(vbArray) = False Then
-                txtIPAddressListFileName.Text = vbArray
+            If IsNothing(varFileName) = False Then
+                txtIPAddressListFileName.Text = varFileName
             End If
         End If
     End Sub
 
-    Private Sub LoadOSVersion(ByVal vbArray As Object)
-        If IsNothing(vbArray) = False Then
+    Private Sub LoadOSVersion(ByVal varOSVersionMask As Object)
+        If IsNothing(varOSVersionMask) = False Then
             Dim iIndex As Short
             Dim iLastIndex As Short = lstOSVersions.Items.Count - 1
 
@@ -1471,7 +1471,7 @@ ERROR_HANDLER:
             For iIndex = 0 To iLastIndex
                 ' Reverses PrepareProfileData. A row is ticked when its bit is set in the saved
                 ' mask. Example: a mask of 320 ticks Windows Vista and Windows 7 only.
-                If (vbArray And FilterOSVersion(iIndex)) = FilterOSVersion(iIndex) Then
+                If (varOSVersionMask And FilterOSVersion(iIndex)) = FilterOSVersion(iIndex) Then
                     lstOSVersions.SetItemChecked(iIndex, True)
                 End If
             Next
@@ -1482,13 +1482,13 @@ ERROR_HANDLER:
     ''' The list is cleared first, so loading again does not duplicate entries. lstComputers is
     ''' Sorted, so display order ends up alphabetical whatever the insert positions.
     ''' </summary>
-    Private Sub LoadComputerList(ByVal vbArray As Object)
-        If IsNothing(vbArray) = False Then
+    Private Sub LoadComputerList(ByVal varComputerList As Object)
+        If IsNothing(varComputerList) = False Then
             Call lstComputers.Items.Clear()
             Dim Index As Integer
-            Dim iLastIndex As Integer = UBound(vbArray)
+            Dim iLastIndex As Integer = UBound(varComputerList)
             For Index = 0 To iLastIndex
-                Call lstComputers.Items.Insert(Index, vbArray(Index))
+                Call lstComputers.Items.Insert(Index, varComputerList(Index))
             Next
         End If
     End Sub
