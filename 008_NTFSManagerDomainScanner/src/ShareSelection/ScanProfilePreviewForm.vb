@@ -156,18 +156,18 @@ Form_Error:
     End Sub
 
     Private Sub tvwEnterprise_AfterExpand(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.TreeViewEventArgs) Handles tvwEnterprise.AfterExpand
-        Dim X As System.Windows.Forms.TreeNode
+        Dim nodExpanded As System.Windows.Forms.TreeNode
 
-        X = eventArgs.Node
+        nodExpanded = eventArgs.Node
         ' Computers are fetched only while the first child is still the torch placeholder, which
         ' means once per domain.
-        If X.GetNodeCount(False) > 0 Then
-            If X.FirstNode.ImageKey = "torch" Then
+        If nodExpanded.GetNodeCount(False) > 0 Then
+            If nodExpanded.FirstNode.ImageKey = "torch" Then
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
                 ' This lets the expanded placeholder and the wait cursor paint before the query,
                 ' which may be slow.
                 Application.DoEvents()
-                PrepareComputerList(m_ProfileName, m_eScanMultiType, m_eProfileType, X)
+                PrepareComputerList(m_ProfileName, m_eScanMultiType, m_eProfileType, nodExpanded)
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             End If
         End If
