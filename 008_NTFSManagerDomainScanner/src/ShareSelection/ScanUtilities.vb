@@ -1420,7 +1420,7 @@ ErrorHandler:
         Dim varReturnValue As Boolean
         Dim sqlCmd As Object
         Dim sqlCounter As Integer
-        Dim slqConn As New SqlConnection
+        Dim sqlConn As New SqlConnection
         Dim strQueryText As String = String.Empty
         sqlCmd = Nothing
         sqlCounter = 0
@@ -1428,8 +1428,8 @@ ErrorHandler:
         Try
             If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 strQueryText = "Select count(*) from sys.databases where name= @DatabaseName"
-                If OpenSQLConnection(slqConn, "Master", ErrorLogFileName) Then
-                    sqlCmd = New SqlCommand(strQueryText, slqConn)
+                If OpenSQLConnection(sqlConn, "Master", ErrorLogFileName) Then
+                    sqlCmd = New SqlCommand(strQueryText, sqlConn)
                     ' The query is parameterized, and Nothing is sent as an empty string.
                     sqlCmd.Parameters.AddWithValue("@DatabaseName", If(SQLDBName, String.Empty))
                     sqlCounter = sqlCmd.ExecuteScalar
@@ -1444,7 +1444,7 @@ ErrorHandler:
             ' Errors are not logged here, and the result stays False.
         Finally
             ' The master connection is closed on every path.
-            CloseSQLConnection(slqConn)
+            CloseSQLConnection(sqlConn)
         End Try
         'Return the value
 CheckSQLExistence_Exit:
@@ -1457,16 +1457,16 @@ CheckSQLExistence_Exit:
         Dim objCreateQuery As SqlCommand
         Dim varReturnValue As Boolean
         Dim objSQLConnection As Object = Nothing
-        Dim slqConn As New SqlConnection
+        Dim sqlConn As New SqlConnection
         Try
             If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 'Create the SQL database
-                If OpenSQLConnection(slqConn, String.Empty, ErrorLogFileName) Then
+                If OpenSQLConnection(sqlConn, String.Empty, ErrorLogFileName) Then
                     Dim strCreateQuery As String
                     ' Closing brackets are doubled to keep the name inside the bracketed
                     ' identifier, so a]b becomes [a]]b].
                     strCreateQuery = "Create database [" & Replace(SQLDBName, "]", "]]") & "]"
-                    objCreateQuery = New SqlCommand(strCreateQuery, slqConn)
+                    objCreateQuery = New SqlCommand(strCreateQuery, sqlConn)
                     objCreateQuery.ExecuteNonQuery()
                     varReturnValue = True
                 End If
@@ -1477,7 +1477,7 @@ CheckSQLExistence_Exit:
             End If
         Finally
             ' The connection is closed also when the Create statement fails.
-            CloseSQLConnection(slqConn)
+            CloseSQLConnection(sqlConn)
         End Try
         Return varReturnValue
     End Function
@@ -1585,7 +1585,7 @@ Exit_OpenSQLConnection:
         Dim sqlCmd As Object
         Dim sqlCounter As Integer
         Dim varObject As Object
-        Dim slqConn As New SqlConnection
+        Dim sqlConn As New SqlConnection
         Dim strQueryText As String = String.Empty
         sqlCmd = Nothing
         sqlCounter = 0
@@ -1594,8 +1594,8 @@ Exit_OpenSQLConnection:
         Try
             If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 strQueryText = "Select count(*) from sys.databases where name= @DatabaseName"
-                If OpenSQLConnection(slqConn, "Master", ErrorLogFileName) Then
-                    sqlCmd = New SqlCommand(strQueryText, slqConn)
+                If OpenSQLConnection(sqlConn, "Master", ErrorLogFileName) Then
+                    sqlCmd = New SqlCommand(strQueryText, sqlConn)
                     sqlCmd.Parameters.AddWithValue("@DatabaseName", If(SQLDBName, String.Empty))
                     sqlCounter = sqlCmd.ExecuteScalar
                     If sqlCounter > 0 Then
@@ -1615,7 +1615,7 @@ Exit_OpenSQLConnection:
         Catch ex As Exception
         Finally
             ' The master connection is closed on every path.
-            CloseSQLConnection(slqConn)
+            CloseSQLConnection(sqlConn)
         End Try
         'Return the value
 CheckProfileTableExistence_Exit:
