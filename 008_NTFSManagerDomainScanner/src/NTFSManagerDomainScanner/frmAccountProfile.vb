@@ -380,7 +380,7 @@ ErrorHandler:
                 End If
                 If blnRecordset Then
 
-                    Dim strAccountntype As String = String.Empty
+                    Dim strAccountType As String = String.Empty
                     Dim strDomainName As String = String.Empty
                     Dim strHostName As String = String.Empty
                     objRecordset.AddNew()
@@ -397,7 +397,7 @@ ErrorHandler:
                     ' Item 0 of the list is the account type and item 1 the domain or host;
                     ' missing items leave those columns as empty strings.
                     If objvalue.Count > 0 Then
-                        strAccountntype = objvalue.Item(0).ToString()
+                        strAccountType = objvalue.Item(0).ToString()
 
                         If objvalue.Count >= 2 Then
                             strDomainName = objvalue.Item(1).ToString()
@@ -412,9 +412,9 @@ ErrorHandler:
                         End If
                     End If
 
-                    If Not String.IsNullOrEmpty(strAccountntype) Then
+                    If Not String.IsNullOrEmpty(strAccountType) Then
 
-                        objRecordset("Account Type") = strAccountntype
+                        objRecordset("Account Type") = strAccountType
                     Else
                         objRecordset("Account Type") = String.Empty
                     End If
