@@ -123,7 +123,7 @@ Public Class UserProfile
         Try
             InitializeUserProfileDB()
             mobjUserProfileInfo.AppPath = AppPath
-            mobjUserProfileInfo.ScanProfileMode = 0
+            mobjUserProfileInfo.ScanProfileMode = UserProfileInfo.ProfileType.Server
             mobjUserProfileInfo.ErrorLogFileName = ErrorLogFileName
             mobjUserProfileInfo.ProductVersion = "2.0"
             ' Gives the form a reference back to this object, so it can call members such as
@@ -613,7 +613,7 @@ ErrLabel:
         Try
             InitializeUserProfileDB()
             mobjUserProfileInfo.AppPath = AppPath
-            mobjUserProfileInfo.ScanProfileMode = 0
+            mobjUserProfileInfo.ScanProfileMode = UserProfileInfo.ProfileType.Server
             mobjUserProfileInfo.ErrorLogFileName = ErrorLogFileName
             mobjUserProfileInfo.ProductVersion = "2.0"
             mobjUserProfileInfo.ProfileObject = Me
@@ -645,7 +645,7 @@ ErrLabel:
         Try
             InitializeUserProfileDB()
             mobjUserProfileInfo.AppPath = AppPath
-            mobjUserProfileInfo.ScanProfileMode = 0
+            mobjUserProfileInfo.ScanProfileMode = UserProfileInfo.ProfileType.Server
             mobjUserProfileInfo.ErrorLogFileName = ErrorLogFileName
             mobjUserProfileInfo.ProductVersion = "2.0"
             mobjUserProfileInfo.ProfileObject = Me
@@ -679,7 +679,7 @@ ErrLabel:
         Try
             InitializeUserProfileDB()
             mobjUserProfileInfo.AppPath = AppPath
-            mobjUserProfileInfo.ScanProfileMode = 0
+            mobjUserProfileInfo.ScanProfileMode = UserProfileInfo.ProfileType.Server
             mobjUserProfileInfo.ErrorLogFileName = ErrorLogFileName
             mobjUserProfileInfo.ProductVersion = "2.0"
             mobjUserProfileInfo.ProfileObject = Me
@@ -717,7 +717,7 @@ ErrLabel:
         Try
             InitializeUserProfileDB()
             mobjUserProfileInfo.AppPath = AppPath
-            mobjUserProfileInfo.ScanProfileMode = 0
+            mobjUserProfileInfo.ScanProfileMode = UserProfileInfo.ProfileType.Server
             mobjUserProfileInfo.ErrorLogFileName = ErrorLogFileName
             mobjUserProfileInfo.ProductVersion = "2.0"
             mobjUserProfileInfo.ProfileObject = Me
