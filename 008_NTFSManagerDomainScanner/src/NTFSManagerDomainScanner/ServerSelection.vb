@@ -184,7 +184,7 @@ ErrorHandler:
 
                 If nodDomain IsNot Nothing Then
                     'Load the computer list according to the enumeration type.
-                    If ADConnectionManager.EnumerationMode = 0 Then
+                    If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService Then
                         ' Store selector used throughout: the Hosts.lst path when BackEndDatabase
                         ' is 0, otherwise a name built from this computer's name.
                         LoadComputersToTree(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" + My.Computer.Name), nodDomain, mComputerView, EnterpriseTree, UserProfInfoObject.ErrorLogFileName, "SCPRUSER")
@@ -661,7 +661,7 @@ ErrorHandler:
     End Sub
     Public Overrides Sub Load()
         ' Same visibility rule as in optClick; keep the two in step.
-        If (ADConnectionManager.EnumerationMode = 1 And ServersRadio.Checked = True) Then
+        If (ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory And ServersRadio.Checked = True) Then
             AddToolButton.Visible = True
         Else
             AddToolButton.Visible = False
@@ -835,7 +835,7 @@ ErrorHandler:
 
 
         'Handles the + sign for the Computers Tree 
-        If (ADConnectionManager.EnumerationMode = 1 And ServersRadio.Checked = True) Then
+        If (ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory And ServersRadio.Checked = True) Then
             AddToolButton.Visible = True
         Else
             AddToolButton.Visible = False
@@ -1122,9 +1122,9 @@ ErrorHandler:
 
             End If
         End If
-        If ADConnectionManager.EnumerationMode = 0 Then
+        If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService Then
             AddDomainsToTree(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
-        ElseIf ADConnectionManager.EnumerationMode = 1 Then
+        ElseIf ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
             ADConnectionManager.GetADDomainsEX(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
         End If
 
@@ -1275,9 +1275,9 @@ ErrorHandler:
         'this Function will add the selectd computer seperately
         'the same procedure can also be used for adding after the computers are unchecked
 
-        If ADConnectionManager.EnumerationMode = 0 Then
+        If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService Then
             GetComputersInDomainEx(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf ADConnectionManager.EnumerationMode = 1 Then
+        ElseIf ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
             Dim DomainName As String = String.Empty
             'Retrieve Credentials from CollectionLoginCredentials
             If ABWithRoot = True And Not ANodeDomain Is Nothing Then
@@ -1817,7 +1817,7 @@ HandleError:
 
         Try
             ' Domains are appended only when forest enumeration succeeds; existing nodes stay.
-            If ADConnectionManager.EnumerationMode = 1 AndAlso ADConnectionManager.EnumerateDomainsInForest() = True Then
+            If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory AndAlso ADConnectionManager.EnumerateDomainsInForest() = True Then
                 FillTreeWithDomainsEX(EnterpriseTree, False, False, "unchecked", False)
             End If
 
@@ -1832,7 +1832,7 @@ HandleError:
         Try
 
 
-            If ADConnectionManager.EnumerationMode = 1 Then
+            If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
                 Call ADConnectionManager.GetBindingOptions("", False)
                 FillTreeWithDomainsEX(EnterpriseTree, False, False, "unchecked", False)
 
@@ -1874,10 +1874,10 @@ HandleError:
                 nodRoot.Text &= String.Empty
             End If
         End If
-        If ADConnectionManager.EnumerationMode = 0 Then
+        If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService Then
 
             AddDomainsToTree(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
-        ElseIf ADConnectionManager.EnumerationMode = 1 Then
+        ElseIf ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
             ADConnectionManager.GetADDomainsEX(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
         End If
 
@@ -1899,7 +1899,7 @@ HandleError:
     ''' </summary>
     Private Sub AddToolButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles AddToolButton.Click
         Try
-            If ADConnectionManager.EnumerationMode = 1 Then
+            If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
                 Call ADConnectionManager.GetBindingOptions("", False)
                 FillTreeWithDomainsEX(EnterpriseTree, False, False, "unchecked", False)
             End If
