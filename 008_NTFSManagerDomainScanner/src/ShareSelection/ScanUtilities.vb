@@ -1516,9 +1516,9 @@ Exit_CloseSQLConnection:
             Try
                 ' Auth mode 1 uses the stored SQL login, and 0 uses Windows integrated security.
                 ' Any other value leaves the string empty, so Open fails and False is returned.
-                If ADConnectionManager.CurrentAuthMode = 1 Then
+                If ADConnectionManager.CurrentAuthMode = NTFSManagerCommon.mGlob.AuthenticationMode.SQLAuthentication Then
                     strConnectionString = "Data Source=" & ADConnectionManager.SQLServerName & ";" & "Initial Catalog=" & strDatabaseName & ";" & "User ID=" & ADConnectionManager.SQLServerUserName & ";" & "Password=" & ADConnectionManager.SQLServerUserPassword
-                ElseIf ADConnectionManager.CurrentAuthMode = 0 Then
+                ElseIf ADConnectionManager.CurrentAuthMode = NTFSManagerCommon.mGlob.AuthenticationMode.WindowsAuthentication Then
                     strConnectionString = "Data Source=" & ADConnectionManager.SQLServerName & ";" & "Initial Catalog=" & strDatabaseName & ";" & "Integrated Security=SSPI"
                 End If
                 ' The reference is replaced, so a connection passed in is neither reused nor
