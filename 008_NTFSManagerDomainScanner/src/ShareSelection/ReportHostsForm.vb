@@ -30,7 +30,7 @@ Friend Class ReportHostsForm
     Sub LoadSelectedShares(ByVal SelectedShareAccounts As List(Of String), ByVal strprofilename As String)
         Dim curRowCtr As Long
         Dim grpName As String
-        Call LoadFlexGridCaursor(True, "Share Name", 1)
+        Call LoadFlexGridHeaders(True, "Share Name", 1)
         ' One row is made per non-empty list entry; empty names are skipped without a row.
         flxHosts.RowCount = SelectedShareAccounts.Where(Function(s) Not String.IsNullOrEmpty(s)).Count()
         curRowCtr = 0
@@ -46,7 +46,7 @@ Friend Class ReportHostsForm
     Sub LoadSelectedUserAccounts(ByVal SelectedUserAccounts As Dictionary(Of String, List(Of String)), ByVal strprofilename As String)
         Dim curRowCtr As Long
         Dim UserAccName As String
-        Call LoadFlexGridCaursor(True, "Account Name" & vbTab & "Account Type", 2)
+        Call LoadFlexGridHeaders(True, "Account Name" & vbTab & "Account Type", 2)
         ' Same sizing as for shares, so empty keys get no row.
         flxHosts.RowCount = SelectedUserAccounts.Keys.Where(Function(s) Not String.IsNullOrEmpty(s)).Count()
         curRowCtr = 0
@@ -82,7 +82,7 @@ Friend Class ReportHostsForm
     ''' must hold no more headers than numCol, or Columns(k) fails. With isRefreshReq False the
     ''' headers keep their old text.
     ''' </summary>
-    Private Sub LoadFlexGridCaursor(ByRef isRefreshReq As Boolean, Optional ByRef strColhead As String = DEF_TITLE_LST, Optional ByRef numCol As Short = 2)
+    Private Sub LoadFlexGridHeaders(ByRef isRefreshReq As Boolean, Optional ByRef strColhead As String = DEF_TITLE_LST, Optional ByRef numCol As Short = 2)
         Dim k As Short
         Dim headers As String() = Nothing
         With flxHosts
