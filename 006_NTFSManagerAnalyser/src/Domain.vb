@@ -174,7 +174,7 @@ Imports Data
                     ' With Access, the two tables are joined on domain, host against server name,
                     ' and share against SecShareName. The unqualified column names must be
                     ' unambiguous between the two tables.
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         StrFROM = " From tblDisk," & _
                         " tblDiskSecurity Where" & _
                         " tblDisk.[Domain Name]=" & DatabaseModule.Quotes(GObj_Handler.GStr_Domain) & _
@@ -245,7 +245,7 @@ Imports Data
                        ' For SQL Server the prefix goes inside the brackets, for example prefix X_
                        ' gives [X_tblDisk]. Collect passes these bracketed names straight to
                        ' ZapSQLTable.
-                       If ADConnectionManager.BackEndDatabase = 1 Then
+                       If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                            StrTables(0) = "[" & GObj_Handler.Gstr_TableTimeStamp & "tblDisk" & "]"
                            StrTables(1) = "[" & GObj_Handler.Gstr_TableTimeStamp & "tblDiskSecurity" & "]"
                            StrTables(2) = "[" & GObj_Handler.Gstr_TableTimeStamp & "tblOther" & "]"
@@ -417,11 +417,11 @@ Imports Data
         ' interactive mode.
         If ABForced = False Then
             ' 0 if back end is Access and 1 if SQL Server
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' With SQL Server, the error and status tables are read under the table prefix.
                 ' With Access, they are read from the resource database.
                 AStr_Status = GetReportStatus(GObj_Handler.GStr_Domain, GObj_Handler.CollectionKey, GObj_Handler.DbName("."), GObj_Handler.GStr_Interactive = "Y", GObj_Handler.GetTableResName("."), GeneratedDate)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 AStr_Status = GetReportStatusWithTableName(GObj_Handler.GStr_Domain, GObj_Handler.CollectionKey, "NTFSSecurityManager-" & My.Computer.Name, GObj_Handler.GStr_Interactive = "Y", GObj_Handler.Gstr_TableTimeStamp & "tblError", GObj_Handler.Gstr_TableTimeStamp & "tblStatus", GeneratedDate)
             End If
             If AStr_Status = "Error" Then
@@ -449,17 +449,17 @@ Imports Data
         ' which is filled during collection but never read by the shares query.
         For iCtr = 0 To UBound(Tables)
             'Empty Tables
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 DeleteTableRows(Tables(iCtr), GObj_Handler.DbName("."), "[Domain Name]=" & DatabaseModule.Quotes(GObj_Handler.GStr_Domain))
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 DatabaseModule.ZapSQLTable(Tables(iCtr), "NTFSSecurityManager-" & My.Computer.Name, "[Domain Name]=" & DatabaseModule.Quotes(GObj_Handler.GStr_Domain))
             End If
         Next iCtr
         ' The status row is keyed by domain and collection key. Clearing it first means the status
         ' read after collection reflects only this run.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             DeleteTableRows("tblStatus", GObj_Handler.DbName("."), "Src=" & DatabaseModule.Quotes(GObj_Handler.GStr_Domain) & " And ReportName=" & DatabaseModule.Quotes(GObj_Handler.CollectionKey))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             DatabaseModule.ZapSQLTable("[" & GObj_Handler.Gstr_TableTimeStamp & "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "Src=" & DatabaseModule.Quotes(GObj_Handler.GStr_Domain) & " And ReportName=" & DatabaseModule.Quotes(GObj_Handler.CollectionKey))
         End If
 
@@ -473,7 +473,7 @@ Imports Data
         ' Each "where 1=2" query returns no rows. It opens an empty recordset that carries the
         ' table's columns, and the collection component adds rows to it. All five recordsets share
         ' Cnn_SQLCon.
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             'CHECKERROR
             If GetSQLRecordSet(Cnn_SQLCon, rsSQLConnct, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [" & GObj_Handler.Gstr_TableTimeStamp & "tblDisk] where 1=2") = False Then
                 GoTo CollectFailed
@@ -519,14 +519,14 @@ Imports Data
             Obj_ActiveXObject.rsStatus = rsStatus
             Obj_ActiveXObject.rsErrorInfo = rsErrorInfo
             Obj_ActiveXObject.rsEnumeration = rsEnumeration
-        ElseIf ADConnectionManager.BackEndDatabase = 0 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             Obj_ActiveXObject.IsMDB = True
         End If
 
         Call Obj_ActiveXObject.GetDomainDetails(GObj_Handler.GStr_Domain, strUserName, strPassword, GObj_Handler.CollectionKey, GObj_Handler.DbName("."), AScanOption, strScanProfileName)
         ' Recordsets and the connection are opened only for SQL Server, so they are only closed
         ' for it.
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             CloseRecordsetEx(rsSQLConnct)
             CloseRecordsetEx(rsSQLConSec)
             CloseRecordsetEx(rsShareOthers)
@@ -537,9 +537,9 @@ Imports Data
         End If
         ' The status is read again after collection so that the caller receives the final state
         ' through the ByRef AStr_Status.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             AStr_Status = GetReportStatus(GObj_Handler.GStr_Domain, GObj_Handler.CollectionKey, GObj_Handler.DbName("."), GObj_Handler.GStr_Interactive = "Y", GObj_Handler.GetTableResName("."), GeneratedDate)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             AStr_Status = GetReportStatusWithTableName(GObj_Handler.GStr_Domain, GObj_Handler.CollectionKey, "NTFSSecurityManager-" & My.Computer.Name, GObj_Handler.GStr_Interactive = "Y", GObj_Handler.Gstr_TableTimeStamp & "tblError", GObj_Handler.Gstr_TableTimeStamp & "tblStatus", GeneratedDate)
         End If
         Obj_ActiveXObject = Nothing
@@ -548,7 +548,7 @@ DomainDetailsError:
         MsgBox(Err.Description, MsgBoxStyle.OkOnly, "Domain - Collect")
 CollectFailed:
         Collect = False
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             CloseRecordsetEx(rsSQLConnct)
             CloseRecordsetEx(rsSQLConSec)
             CloseRecordsetEx(rsShareOthers)
