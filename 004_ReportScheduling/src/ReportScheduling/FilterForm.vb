@@ -66,7 +66,7 @@ Friend Class FilterForm
 
         ' Is Null and Is Not Null take no value, so nothing follows the operator.
         If InStr(cbOperator.Text, "Null") = 0 Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' ItemData holds the column type code stored by LoadFields. On backend 0, 202 is
                 ' quoted, 7 is wrapped in # and other types go in as typed.
                 Select Case VB6.GetItemData(cbField, cbField.SelectedIndex)
@@ -77,7 +77,7 @@ Friend Class FilterForm
                     Case Else
                         ExecString = ExecString & cbValues.Text
                 End Select
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' On backend 1 every type except 7 is quoted, so case 200 ends the same as Case
                 ' Else.
                 Select Case VB6.GetItemData(cbField, cbField.SelectedIndex)
@@ -148,7 +148,7 @@ Friend Class FilterForm
         LockWindowUpdate(Me.Handle.ToInt32)
         ' On backend 0 the shared connection and recordset must exist before SelectedIndex is set
         ' below, because that raises cbField_Click and in turn LoadVals.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ADOConObj = CreateObject("ADODB.Connection")
             ADORecordSetfld = CreateObject("ADODB.Recordset")
         End If
@@ -381,11 +381,11 @@ err_KeyPress:
         bConOpen = False : bRSetOpen = False
 
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ADOConObj = CreateObject("ADODB.Connection")
                 ADORecordSet = CreateObject("ADODB.RecordSet")
                 bConOpen = OpenConnection(ADOConObj, GObj_DataHandler.DbName("Filter"))
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 strResName = GObj_DataHandler.GetTableResName("Filter")
                 bConOpen = OpenDBConnectionEx(ADOConObj, GObj_DataHandler.SingleSQLDbName("Filter"))
             End If
@@ -402,9 +402,9 @@ err_KeyPress:
                 strMainSQL = strMainSQL & IIf(Len(strHost) = 0, "", " And [Host Name]=" & _
                 Quotes(strHost)) & " Order By Sno"
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     bRSetOpen = OpenRecordSet(ADORecordSet, strMainSQL, ADOConObj, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     bRSetOpen = OpenRecordsetEx(ADOConObj, ADORecordSet, strMainSQL)
                 End If
 
@@ -417,13 +417,13 @@ err_KeyPress:
                         ADORecordSet.MoveNext()
                     Loop
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(ADORecordSet, True)
                 Else
                     CloseRecordsetEx(ADORecordSet)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(ADOConObj)
             Else
                 CloseDBConnectionEx(ADOConObj)
@@ -453,32 +453,32 @@ err_KeyPress:
         adoRecordsetFlds = Nothing
         bConOpen = False : bRFlds = False
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 adoConObj = CreateObject("ADODB.Connection")
                 adoRecordsetFlds = CreateObject("ADODB.RecordSet")
                 bConOpen = OpenConnection(adoConObj, GObj_DataHandler.DbName("."))
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 bConOpen = OpenDBConnectionEx(adoConObj, GObj_DataHandler.SingleSQLDbName("."))
 
             End If
             If bConOpen Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     bRFlds = OpenRecordSet(adoRecordsetFlds, strTable, adoConObj, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     bRFlds = OpenRecordsetEx(adoConObj, adoRecordsetFlds, strTable)
 
                 End If
                 If bRFlds Then
                     cbField.Items.Clear()
                     For intIdxF = 0 To CShort(adoRecordsetFlds.Fields.Count - 1)
-                        If ADConnectionManager.BackEndDatabase = 0 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                             ' One type code per backend is left out of the field list. Each field
                             ' is bracketed, and its type is kept in ItemData for cbnAdd0_Click.
                             If adoRecordsetFlds.Fields(intIdxF).Type <> 203 Then
                                 cbField.Items.Add("[" & adoRecordsetFlds.Fields(intIdxF).Name & "]")
                                 VB6.SetItemData(cbField, cbField.Items.Count - 1, adoRecordsetFlds.Fields(intIdxF).Type)
                             End If
-                        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                             If adoRecordsetFlds.Fields(intIdxF).Type <> 201 Then
                                 cbField.Items.Add("[" & adoRecordsetFlds.Fields(intIdxF).Name & "]")
                                 VB6.SetItemData(cbField, cbField.Items.Count - 1, adoRecordsetFlds.Fields(intIdxF).Type)
@@ -486,13 +486,13 @@ err_KeyPress:
                         End If
                     Next intIdxF
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     CloseRecordset(adoRecordsetFlds, True)
                 Else
                     CloseRecordsetEx(adoRecordsetFlds)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseConnection(adoConObj)
             Else
                 CloseDBConnectionEx(adoConObj)
@@ -538,9 +538,9 @@ err_KeyPress:
         Dim strSelectSQL As String
 
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 OpenConnection(ADOConObj, GObj_DataHandler.DbName("."))
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 OpenDBConnectionEx(ADOConObj, GObj_DataHandler.SingleSQLDbName("."))
             End If
             ' Finds where the bare field name occurs in the default query and looks back for a "."
@@ -568,9 +568,9 @@ err_KeyPress:
             End If
 
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 OpenRecordSet(ADORecordSetfld, strSelectSQL, ADOConObj, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 OpenRecordsetEx(ADOConObj, ADORecordSetfld, strSelectSQL)
             End If
             cbValues.Items.Clear()
@@ -583,7 +583,7 @@ err_KeyPress:
                 End If
                 ADORecordSetfld.MoveNext()
             Loop
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 CloseRecordset(ADORecordSetfld, False)
             Else
                 CloseRecordsetEx(ADORecordSetfld)
@@ -637,14 +637,14 @@ err_KeyPress:
         Dim bConOpen As Boolean
 
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             OpenConnection(ADOConObj, GObj_DataHandler.DbName("Filter"))
             OpenRecordSet(ADORecordSetfld, "Select * from tblFilter Where RLevel=" & Quotes(strTabCap) & _
                     " And STab=" & Quotes(strTab) & _
                     IIf(Len(strDomain) = 0, "", " And [Domain Name]=" & Quotes(strDomain)) & _
                     IIf(Len(strHost) = 0, "", " And [Host Name]=" & _
                     Quotes(strHost)) & " Order By Sno", ADOConObj, CursorType.adOpenDynamic, LockType.adLockPessimistic)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             bConOpen = OpenDBConnectionEx(ADOConObj, GObj_DataHandler.SingleSQLDbName("Filter"))
             If bConOpen Then
                 strDBName = GObj_DataHandler.GetTableResName("Filter")
@@ -676,7 +676,7 @@ err_KeyPress:
             ADORecordSetfld("Conditions") = VB6.GetItemString(lbConditions, intIdx)
             ADORecordSetfld.Update()
         Next intIdx
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             CloseRecordset(ADORecordSetfld, False)
         Else
             CloseRecordsetEx(ADORecordSetfld)
