@@ -346,27 +346,27 @@ Friend Class FolderPermissionsDialog
             ' Takes the text after the first backslash, so "DOMAIN\SERVER" gives "SERVER"; text
             ' without a backslash is used whole.
             sHostName = IIf(InStr(rs.SelectedNode.Text, "\") = 0, rs.SelectedNode.Text, Mid(rs.SelectedNode.Text, InStr(rs.SelectedNode.Text, "\") + 1))
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' Host names are stored with a leading "\\" and compared upper-cased, so "server"
                 ' matches "\\SERVER". The MDB back end (0) uses UCase and the SQL back end (1)
                 ' uses UPPER.
                 strSQLcheckComp = "Select * from tblShares Where UCase([Host Name])=" & mGlob.Quotes("\\" & UCase(sHostName))
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 strSQLcheckComp = "Select * from [ResourcetblShares] Where UPPER([Host Name])=" & mGlob.Quotes("\\" & UCase(sHostName))
             End If
 
             ' The computer is queried for its shares only when the shares table has no rows for
             ' this host; otherwise the stored rows are listed as they are.
-            If Not mGlob.HasData(strSQLcheckComp, CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Resources"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")))) Then
+            If Not mGlob.HasData(strSQLcheckComp, CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Resources"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")))) Then
                 ctlTree.Nodes.Clear()
 
                 oComputer = CreateObject("NTFSManagerSupport.ARKInfo")
                 oComputer.bstrInteractive = StartupHelpers.GObj_DataHandler.GStr_Interactive
                 oComputer.WindowHWND = Me.Handle.ToInt32()
                 oComputer.ErrorLogFileName = NTFSManagerCommon.mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     oComputer.IsMDB = True
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     oComputer.IsMDB = False
                     ' The condition 1=2 matches no row, so these recordsets open empty and only
                     ' carry the table columns to the COM object.
@@ -394,7 +394,7 @@ Friend Class FolderPermissionsDialog
 
                 oComputer.GetSharesInComputer(sHostName, strUserName, strPassword, StartupHelpers.GObj_DataHandler.DbName("Resources"))
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     mGlob.CloseRecordsetEx(rsShares)
                     mGlob.CloseRecordsetEx(rsStatus)
                     mGlob.CloseRecordsetEx(rsErrorInfo)
@@ -408,13 +408,13 @@ Friend Class FolderPermissionsDialog
             rs = Nothing
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 cnt = CreateObject("ADODB.Connection")
                 cnt2 = CreateObject("ADODB.Recordset")
                 mGlob.OpenConnection(cnt, StartupHelpers.GObj_DataHandler.DbName("Resources"))
                 mGlob.OpenRecordSet(cnt2, "Select * from tblShares where [Host Name] = " & mGlob.Quotes("\\" & sHostName) & " order by [Shares Name]", cnt, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
 
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
                 If mGlob.OpenDBConnectionEx(cnt, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")) Then
                     mGlob.OpenRecordsetEx(cnt, cnt2, "Select * from [" & StartupHelpers.GObj_DataHandler.GetTableResName("Resources") & "tblShares] where [Host Name] = " & mGlob.Quotes("\\" & sHostName) & " order by [Shares Name]")
@@ -435,10 +435,10 @@ Friend Class FolderPermissionsDialog
 
             Me.Enabled = True
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseRecordset(cnt2, True)
                 mGlob.CloseConnection(cnt)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 mGlob.CloseRecordsetEx(cnt2)
                 mGlob.CloseDBConnectionEx(cnt)
             End If
