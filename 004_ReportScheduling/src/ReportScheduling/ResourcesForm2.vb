@@ -299,9 +299,9 @@ Friend Class ResourcesForm2
         SetDataHandler(Me, C_STR_RESOURCE_NAME)
 
         ' Any other BackEndDatabase value checks neither.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             GObj_DataHandler.CheckDb(".")
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             GObj_DataHandler.CheckSQLDBTables(".")
         End If
 
