@@ -30,10 +30,10 @@ Partial Friend Class ShareSelectionForm
         ' Backend 0 opens its own ADODB connection. Backend 1 uses the single SQL database, with
         ' SQLTBN prefixing table names. Any other value leaves LocalSaveOK False, and nothing is
         ' deleted or saved.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ADOConnLocal = CreateObject("ADODB.Connection")
             LocalSaveOK = mGlob.OpenConnection(ADOConnLocal, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             LocalSaveOK = mGlob.OpenDBConnectionEx(ADOConnLocal, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             SQLTBN = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -61,12 +61,12 @@ Partial Friend Class ShareSelectionForm
                 DomainTreeHelpers.SaveReportHostInputOption(ParentTab, Nothing, True, HostInputOption, ScanProfileName, ListType)
                 'otherwise it will get inserted in permanent table only
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ADORsForData = CreateObject("ADODB.Recordset")
                     ' The 1=2 filter opens an empty recordset that carries only the table layout
                     ' for AddNew, without reading any existing rows.
                     RecordsetOK = mGlob.OpenRecordSet(ADORsForData, "Select * from tblSchedules where 1=2", ADOConnLocal, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     RecordsetOK = mGlob.OpenRecordsetEx(ADOConnLocal, ADORsForData, "Select * from [" & SQLTBN & "tblSchedules] where 1=2")
                 End If
 
@@ -112,7 +112,7 @@ Partial Friend Class ShareSelectionForm
 
                     ' The recordset is closed once per tab, and the connection is closed only
                     ' after all tabs are done.
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(ADORsForData, True)
                     Else
                         mGlob.CloseRecordsetEx(ADORsForData)
@@ -121,7 +121,7 @@ Partial Friend Class ShareSelectionForm
 
             Next
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(ADOConnLocal)
             Else
                 mGlob.CloseDBConnectionEx(ADOConnLocal)
@@ -145,10 +145,10 @@ Partial Friend Class ShareSelectionForm
         Dim SrcName, ParentTab As String
         Dim SQLTBN As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             ADOConnLocal = CreateObject("ADODB.Connection")
             LocalSaveOK = mGlob.OpenConnection(ADOConnLocal, StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             LocalSaveOK = mGlob.OpenDBConnectionEx(ADOConnLocal, StartupHelpers.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             SQLTBN = StartupHelpers.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -161,10 +161,10 @@ Partial Friend Class ShareSelectionForm
 
                 DomainTreeHelpers.SaveReportHostInputOption(ParentTab, Nothing, True, HostInputOption, ScanProfileName, ListType)
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ADORsForData = CreateObject("ADODB.Recordset")
                     RecordsetOK = mGlob.OpenRecordSet(ADORsForData, "Select * from tblSchedules where 1=2", ADOConnLocal, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     RecordsetOK = mGlob.OpenRecordsetEx(ADOConnLocal, ADORsForData, "Select * from [" & SQLTBN & "tblSchedules] where 1=2")
                 End If
 
@@ -191,7 +191,7 @@ Partial Friend Class ShareSelectionForm
 
                     Next
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                         mGlob.CloseRecordset(ADORsForData, True)
                     Else
                         mGlob.CloseRecordsetEx(ADORsForData)
@@ -200,7 +200,7 @@ Partial Friend Class ShareSelectionForm
 
             Next
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(ADOConnLocal)
             Else
                 mGlob.CloseDBConnectionEx(ADOConnLocal)
