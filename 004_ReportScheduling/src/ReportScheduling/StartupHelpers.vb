@@ -413,7 +413,7 @@ Cleanup:
             .CheckDb("TempScheduleInfo")
             ' BackEndDatabase 1 is the SQL Server back end and 0 the local MDB, matching the
             ' mapping in InitializeForAppChanges.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' SQL tables are checked only when the stored server and credentials pass
                 ' validation. The second argument is True when CurrentAuthMode is 0.
                 If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
@@ -460,7 +460,7 @@ Cleanup:
         mGlob.Zap("tblADDomains", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
         mGlob.Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                 frmSplash.Lbldbcheck.Text = "Creating SQL databases..."
                 frmSplash.Refresh()
@@ -478,13 +478,13 @@ Cleanup:
         objArkInfo = CreateObject("NTFSManagerSupport.ARKInfo")
 
         objArkInfo.ErrorLogFileName = mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objArkInfo.IsMDB = True
 
             'Read Domains list from main database
             Call objArkInfo.GetDomainList(mGlob.CurrentPath("NTFSManagerMain.lst", True))
         Else
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                     objArkInfo.IsMDB = False
                     GObj_DataHandler.CheckSQLDBTables("DomainList")
@@ -500,7 +500,7 @@ Cleanup:
         End If
 
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             mGlob.CloseRecordsetEx(rs)
             mGlob.CloseDBConnectionEx(ConSQL)
         End If
@@ -529,7 +529,7 @@ Cleanup:
         GObj_DataHandler.CheckDb("Enumerator")
         GObj_DataHandler.CheckDb("Power Search")
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                 ' The SQL copies of the tree tables are emptied after the local databases have
                 ' been checked.
@@ -901,9 +901,9 @@ Cleanup:
         strdbType = FindDatabase(System.IO.Path.Combine(mGlob.CurrentPath("Settings", True), "DatabaseDetails.xml"), bIsMDB, ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName)
         Select Case strdbType
             Case "MDB"
-                ADConnectionManager.BackEndDatabase = 0
+                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
             Case Else
-                ADConnectionManager.BackEndDatabase = 1
+                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL
         End Select
 
         ' bIsMDB receives the Iswindows column from the settings file. When it is False, the
@@ -915,7 +915,7 @@ Cleanup:
             ADConnectionManager.CurrentAuthMode = 0
         End If
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If bIsMDB = False Then
                 ' A missing server name, user name or password forces the first-time load path,
                 ' even though a SQL back end is selected.
@@ -938,7 +938,7 @@ Cleanup:
         mGlob.Zap("tblADDomains", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
         mGlob.Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                 With GObj_DataHandler
                     .CheckSQLDBTables("DomainList")
@@ -957,13 +957,13 @@ Cleanup:
         objArkInfo = CreateObject("NTFSManagerSupport.ARKInfo")
 
         objArkInfo.ErrorLogFileName = mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objArkInfo.IsMDB = True
 
             'Read Domains list from main database
             Call objArkInfo.GetDomainList(mGlob.CurrentPath("NTFSManagerMain.lst", True))
         Else
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                     objArkInfo.IsMDB = False
                     GObj_DataHandler.CheckSQLDBTables("DomainList")
@@ -978,7 +978,7 @@ Cleanup:
             End If
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             mGlob.CloseRecordsetEx(rs)
             mGlob.CloseDBConnectionEx(ConSQL)
         End If
@@ -1007,7 +1007,7 @@ Cleanup:
         GObj_DataHandler.CheckDb("ViewReport")
 
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                 mGlob.ZapSQLTable("[MainDBtblDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 mGlob.ZapSQLTable("[MainDBtblServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
