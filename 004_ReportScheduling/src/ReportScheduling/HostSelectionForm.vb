@@ -141,7 +141,7 @@ Partial Friend Class HostSelectionForm
 
                         If Not GbFormLoading Then
                             If Cn.state Then
-                                Cn.Execute("Insert into tblDomainSummaryHostsList ([Domain Name],[Host Name]) values (" & Quotes(StrDomainName) & "," & Quotes(StrHostName) & ")", , CShort(128))
+                                Cn.Execute("Insert into tblDomainSummaryHostsList ([Domain Name],[Host Name]) values (" & Quotes(StrDomainName) & "," & Quotes(StrHostName) & ")", , mGlob.adExecuteNoRecords)
                             End If
                         End If
                     Next I_Idx
@@ -207,7 +207,7 @@ LOCAL_ERR:
 
                         If Not GbFormLoading Then
                             If Cn.state Then
-                                Cn.Execute("Insert into [" & StrResTblName & "tblDomainSummaryHostsList] ([Domain Name],[Host Name]) values (" & Quotes(StrDomainName) & "," & Quotes(StrHostName) & ")", , CShort(128))
+                                Cn.Execute("Insert into [" & StrResTblName & "tblDomainSummaryHostsList] ([Domain Name],[Host Name]) values (" & Quotes(StrDomainName) & "," & Quotes(StrHostName) & ")", , mGlob.adExecuteNoRecords)
                             End If
                         End If
                     Next I_Idx
