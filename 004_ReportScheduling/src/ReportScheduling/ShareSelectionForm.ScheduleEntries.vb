@@ -54,7 +54,7 @@ Partial Friend Class ShareSelectionForm
                 If TabSaveOK Then
                     ' 128 is the ADO adExecuteNoRecords option, so the delete returns no
                     ' recordset.
-                    ADOConnLocal.Execute("Delete from [" & SQLTBN & "tblSchedules] where [STab] = " & mGlob.Quotes(ParentTab), , 128S)
+                    ADOConnLocal.Execute("Delete from [" & SQLTBN & "tblSchedules] where [STab] = " & mGlob.Quotes(ParentTab), , mGlob.adExecuteNoRecords)
                 End If
 
                 'UseTempTables 
@@ -157,7 +157,7 @@ Partial Friend Class ShareSelectionForm
             For ParentCount = 0 To CType(ReportTree.Nodes.Count - 1, Int16)
                 ParentTab = ReportTree.Nodes(ParentCount).Name
 
-                ADOConnLocal.Execute("Delete from [" & SQLTBN & "tblSchedules] where [STab] = " & mGlob.Quotes(ParentTab), , 128S)
+                ADOConnLocal.Execute("Delete from [" & SQLTBN & "tblSchedules] where [STab] = " & mGlob.Quotes(ParentTab), , mGlob.adExecuteNoRecords)
 
                 DomainTreeHelpers.SaveReportHostInputOption(ParentTab, Nothing, True, HostInputOption, ScanProfileName, ListType)
 
