@@ -547,7 +547,6 @@ ErrHandler:
             '*** Mouse Position of Grid ***
             Grd1.ContextMenuStrip = MnuContextMenu
             Grd1.ContextMenuStrip.Show(Grd1, New Point(eventArgs.X, eventArgs.Y))
-            ''fix for B-1019
             Me.Grd1.ContextMenuStrip.Close()
         End If
     End Sub
