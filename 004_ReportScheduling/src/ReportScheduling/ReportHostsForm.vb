@@ -176,8 +176,8 @@ ErrHandler:
                         IsHostExists = True
                         ' ASSIGN DOMAIN AND HOST NAME TO FLEX GRID
                         flxHosts.RowCount = flxHosts.RowCount + 1
-                        flxHosts.Rows.Item(CInt(flxHosts.RowCount - 1)).Cells.Item(0).Value = sdomainName
-                        flxHosts.Rows.Item(CInt(flxHosts.RowCount - 1)).Cells.Item(1).Value = sHostName
+                        flxHosts.Rows.Item(flxHosts.RowCount - 1).Cells.Item(0).Value = sdomainName
+                        flxHosts.Rows.Item(flxHosts.RowCount - 1).Cells.Item(1).Value = sHostName
                     Else
                         sdomainName = rs("Src Name").value
                         ' For tasks that are not standard, a domain-only row always reads "All
@@ -203,8 +203,8 @@ ErrHandler:
                                 If iReturnValue = 0 Then
                                     'all hosts
                                     flxHosts.RowCount = flxHosts.RowCount + 1
-                                    flxHosts.Rows.Item(CInt(flxHosts.RowCount - 1)).Cells.Item(0).Value = sdomainName
-                                    flxHosts.Rows.Item(CInt(flxHosts.RowCount - 1)).Cells.Item(1).Value = "All Servers"
+                                    flxHosts.Rows.Item(flxHosts.RowCount - 1).Cells.Item(0).Value = sdomainName
+                                    flxHosts.Rows.Item(flxHosts.RowCount - 1).Cells.Item(1).Value = "All Servers"
                                 Else
                                     ' This is set before the host lookup, so the second column is
                                     ' kept even when the hosts table returns no rows for this
@@ -236,8 +236,8 @@ ErrHandler:
 
                                             ' ASSIGN DOMAIN AND HOST NAME TO FLEX GRID
                                             flxHosts.RowCount = flxHosts.RowCount + 1
-                                            flxHosts.Rows.Item(CInt(flxHosts.RowCount - 1)).Cells.Item(0).Value = sdomainName
-                                            flxHosts.Rows.Item(CInt(flxHosts.RowCount - 1)).Cells.Item(1).Value = sHostName
+                                            flxHosts.Rows.Item(flxHosts.RowCount - 1).Cells.Item(0).Value = sdomainName
+                                            flxHosts.Rows.Item(flxHosts.RowCount - 1).Cells.Item(1).Value = sHostName
 
                                             rsHosts.MoveNext()
                                         Loop
@@ -252,13 +252,13 @@ ErrHandler:
                             Else
                                 ' ASSIGN DOMAIN NAME TO FLEX GRID
                                 flxHosts.RowCount = flxHosts.RowCount + 1
-                                flxHosts.Rows.Item(CInt(flxHosts.RowCount - 1)).Cells.Item(0).Value = sdomainName
+                                flxHosts.Rows.Item(flxHosts.RowCount - 1).Cells.Item(0).Value = sdomainName
                             End If
                         Else
                             ' ASSIGN DOMAIN AND HOST NAME TO FLEX GRID
                             flxHosts.RowCount = flxHosts.RowCount + 1
-                            flxHosts.Rows.Item(CInt(flxHosts.RowCount - 1)).Cells.Item(0).Value = sdomainName
-                            flxHosts.Rows.Item(CInt(flxHosts.RowCount - 1)).Cells.Item(1).Value = "All Servers"
+                            flxHosts.Rows.Item(flxHosts.RowCount - 1).Cells.Item(0).Value = sdomainName
+                            flxHosts.Rows.Item(flxHosts.RowCount - 1).Cells.Item(1).Value = "All Servers"
                         End If
                     End If
                     rs.MoveNext()
