@@ -726,7 +726,7 @@ Err_activate:
         On Error GoTo ErrHandler
         ' Dir with the Directory and Hidden attributes returns the folder name when the folder
         ' exists, including hidden ones. An empty result means it was not found.
-        If Len(Dir(CStr(strDefaultFullHostName), FileAttribute.Directory Or FileAttribute.Hidden)) = 0 Then
+        If Len(Dir(strDefaultFullHostName, FileAttribute.Directory Or FileAttribute.Hidden)) = 0 Then
             Dim tmpErrorMessage As String
             tmpErrorMessage = "Unable to locate the export directory:" & vbNewLine & strDefaultFullHostName & vbNewLine & "The task may not have run yet."
             lblExportedFiles.Cursor = Cursors.Default
