@@ -114,7 +114,7 @@ ErrHandler:
     ''' status strip and 3 pixels above its top. For example, a status strip 800 wide gives Left =
     ''' 586.
     ''' </summary>
-    Private Sub PositionProgressBar(ByVal e As Object, ByVal m As EventArgs) Handles MyBase.Resize
+    Private Sub PositionProgressBar(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Resize
         If _isFiltered Then
             With vssProgBar
                 .Left = (SbrMain.Width - 214)
@@ -123,8 +123,8 @@ ErrHandler:
         End If
     End Sub
 
-    Private Sub CleanUpOnClose(ByVal e As Object, _
-                      ByVal m As FormClosedEventArgs) Handles MyBase.FormClosed
+    Private Sub CleanUpOnClose(ByVal sender As Object, _
+                      ByVal e As FormClosedEventArgs) Handles MyBase.FormClosed
         ' Resume Next lets every cleanup step run even if an earlier one fails. For example, Kill
         ' raises an error when no .ark file matches.
         On Error Resume Next
@@ -310,11 +310,11 @@ ErrHandler:
     ''' Toolbar items are routed by their Tag, not their name. An item whose Tag matches no case
     ''' does nothing.
     ''' </summary>
-    Private Sub OnToolItemClick(ByVal e As Object, ByVal m As EventArgs) Handles compare.Click, customreport.Click, favorites.Click, ArchiveSchedulesToolStripMenuItem.Click, _
+    Private Sub OnToolItemClick(ByVal sender As Object, ByVal e As EventArgs) Handles compare.Click, customreport.Click, favorites.Click, ArchiveSchedulesToolStripMenuItem.Click, _
                                                                         customize.Click, filter.Click, preview.Click, print.Click, export.Click, schedule.Click, exportplus.Click, printplus.Click
-        Dim fs As ToolStripItem = CType(e, ToolStripItem)
+        Dim objToolItem As ToolStripItem = CType(sender, ToolStripItem)
 
-        Select Case fs.Tag
+        Select Case objToolItem.Tag
             Case "customize"
                 MnuToolCustomize_Click(MnuToolCustomize, New System.EventArgs)
             Case "filter"
