@@ -52,7 +52,7 @@ Partial Friend Class EnterpriseForm
     Private Shared _trackedInstances As New List(Of WeakReference)
 
     <System.Diagnostics.DebuggerNonUserCode()> _
-    Private Shared Sub TrackInstance(ByVal e As Object)
+    Private Shared Sub TrackInstance(ByVal instance As Object)
         With _trackedInstances
             SyncLock _trackedInstances
                 ' Compaction runs only when the list is full, so dead entries are swept just
@@ -79,7 +79,7 @@ Partial Friend Class EnterpriseForm
                     ' and the next sweep waits until that larger buffer fills.
                     _trackedInstances.Capacity = _trackedInstances.Count
                 End If
-                .Add(New WeakReference(e))
+                .Add(New WeakReference(instance))
             End SyncLock
         End With
     End Sub
