@@ -463,20 +463,20 @@ Module ArchiveComparer
     ''' for example because the column is absent, is logged and left out.
     ''' </summary>
     Private Function GetPrimaryKeysForSubstitution(ByRef listPrimarykeys As List(Of String)) As Boolean
-        Dim nonexistingstuf As String = Nothing
+        Dim strPrimaryKey As String = Nothing
         Dim strFliterQuery As String
         Dim bResult As Boolean = False
         Try
             listPrimarykeys = New List(Of String)
             For itemcounter As Integer = 0 To m_PrimaryKeys.Count - 1
-                nonexistingstuf = m_PrimaryKeys.Item(itemcounter)
-                If Not nonexistingstuf Is Nothing Then
-                    strFliterQuery = BuildQueryForPrimaryKeySubstitution(nonexistingstuf)
+                strPrimaryKey = m_PrimaryKeys.Item(itemcounter)
+                If Not strPrimaryKey Is Nothing Then
+                    strFliterQuery = BuildQueryForPrimaryKeySubstitution(strPrimaryKey)
                     If strFliterQuery.Length > 0 Then
                         If ExecuteFilterQueryForSubstitution(strFliterQuery) Then
-                            listPrimarykeys.Add(nonexistingstuf)
+                            listPrimarykeys.Add(strPrimaryKey)
                         End If
-                        nonexistingstuf = ""
+                        strPrimaryKey = ""
                     End If
                 End If
             Next
@@ -892,30 +892,30 @@ Module ArchiveComparer
         Dim count, countmodified As Integer
         Dim stringvalue As String
         Dim bresult As Boolean = False
-        Dim cntbackgroup As Boolean
+        Dim blnPreviousRowGrey As Boolean
         Dim cntrowscount As Integer
-        Dim cnom As Integer
-        Dim cntcoloum As Long
-        Dim cnts As Long
+        Dim intColumn As Integer
+        Dim lngShadedRow As Long
+        Dim lngRow As Long
         Try
             If dgReportData.Rows.Count > 0 Then
-                For cnts = 0 To dgReportData.Rows.Count - 1
+                For lngRow = 0 To dgReportData.Rows.Count - 1
                     ' DBNull cells become empty strings first, so the <> below compares strings.
                     For count = 2 To dgReportData.ColumnCount - 1
-                        If IsDBNull(dgReportData.Rows(cnts).Cells(count).Value) Then
-                            dgReportData.Rows(cnts).Cells(count).Value = ""
+                        If IsDBNull(dgReportData.Rows(lngRow).Cells(count).Value) Then
+                            dgReportData.Rows(lngRow).Cells(count).Value = ""
                         End If
                     Next
                 Next
 
                 For cntrowscount = 0 To dgReportData.Rows.Count - 2
 
-                    For cnom = 2 To dgReportData.ColumnCount - 1
-                        If CType(dgReportData.Rows(cntrowscount).Cells(cnom).Value, Object) <> CType(dgReportData.Rows(cntrowscount + 1).Cells(cnom).Value, Object) Then
-                            dgReportData.Rows(cntrowscount).Cells(cnom).Style.ForeColor = Color.Red
-                            dgReportData.Rows(cntrowscount + 1).Cells(cnom).Style.ForeColor = Color.Red
-                            dgReportData.Rows(cntrowscount).Cells(cnom).Style.Font = New Font(dgReportData.DefaultCellStyle.Font, FontStyle.Bold Or FontStyle.Underline)
-                            dgReportData.Rows(cntrowscount + 1).Cells(cnom).Style.Font = New Font(dgReportData.DefaultCellStyle.Font, FontStyle.Bold Or FontStyle.Underline)
+                    For intColumn = 2 To dgReportData.ColumnCount - 1
+                        If CType(dgReportData.Rows(cntrowscount).Cells(intColumn).Value, Object) <> CType(dgReportData.Rows(cntrowscount + 1).Cells(intColumn).Value, Object) Then
+                            dgReportData.Rows(cntrowscount).Cells(intColumn).Style.ForeColor = Color.Red
+                            dgReportData.Rows(cntrowscount + 1).Cells(intColumn).Style.ForeColor = Color.Red
+                            dgReportData.Rows(cntrowscount).Cells(intColumn).Style.Font = New Font(dgReportData.DefaultCellStyle.Font, FontStyle.Bold Or FontStyle.Underline)
+                            dgReportData.Rows(cntrowscount + 1).Cells(intColumn).Style.Font = New Font(dgReportData.DefaultCellStyle.Font, FontStyle.Bold Or FontStyle.Underline)
                         End If
                     Next
                     ' Together with the loop's own step this advances by 2. With 5 rows the pairs
@@ -924,13 +924,13 @@ Module ArchiveComparer
                 Next
 
                 countmodified = 0
-                For cntcoloum = 0 To dgReportData.Rows.Count - 1
-                    If cntbackgroup Then
-                        dgReportData.Rows(cntcoloum).DefaultCellStyle.BackColor = Color.White
-                        cntbackgroup = 0
+                For lngShadedRow = 0 To dgReportData.Rows.Count - 1
+                    If blnPreviousRowGrey Then
+                        dgReportData.Rows(lngShadedRow).DefaultCellStyle.BackColor = Color.White
+                        blnPreviousRowGrey = 0
                     Else
-                        dgReportData.Rows(cntcoloum).DefaultCellStyle.BackColor = Color.LightGray
-                        cntbackgroup = 1
+                        dgReportData.Rows(lngShadedRow).DefaultCellStyle.BackColor = Color.LightGray
+                        blnPreviousRowGrey = 1
                     End If
                 Next
                 dgReportData.Refresh()
