@@ -927,10 +927,10 @@ Module ArchiveComparer
                 For lngShadedRow = 0 To dgReportData.Rows.Count - 1
                     If blnPreviousRowGrey Then
                         dgReportData.Rows(lngShadedRow).DefaultCellStyle.BackColor = Color.White
-                        blnPreviousRowGrey = 0
+                        blnPreviousRowGrey = False
                     Else
                         dgReportData.Rows(lngShadedRow).DefaultCellStyle.BackColor = Color.LightGray
-                        blnPreviousRowGrey = 1
+                        blnPreviousRowGrey = True
                     End If
                 Next
                 dgReportData.Refresh()
