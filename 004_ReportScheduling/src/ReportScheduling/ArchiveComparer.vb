@@ -911,7 +911,7 @@ Module ArchiveComparer
                 For cntrowscount = 0 To dgReportData.Rows.Count - 2
 
                     For intColumn = 2 To dgReportData.ColumnCount - 1
-                        If CType(dgReportData.Rows(cntrowscount).Cells(intColumn).Value, Object) <> CType(dgReportData.Rows(cntrowscount + 1).Cells(intColumn).Value, Object) Then
+                        If dgReportData.Rows(cntrowscount).Cells(intColumn).Value <> dgReportData.Rows(cntrowscount + 1).Cells(intColumn).Value Then
                             dgReportData.Rows(cntrowscount).Cells(intColumn).Style.ForeColor = Color.Red
                             dgReportData.Rows(cntrowscount + 1).Cells(intColumn).Style.ForeColor = Color.Red
                             dgReportData.Rows(cntrowscount).Cells(intColumn).Style.Font = New Font(dgReportData.DefaultCellStyle.Font, FontStyle.Bold Or FontStyle.Underline)
