@@ -51,15 +51,15 @@ Friend Class ChooseComputersForm
                 tvwEnterprise.ShowPlusMinus = True
                 DomainTreeHelpers.FillTreeWithComputersEX(tvwEnterprise, Nothing, False, "uncheckednew", GStrDomainName, False)
                 Me.Text = "Select Servers for " & mGlob.Quotes(GStrDomainName)
-                Dim snp As Object
+                Dim objFavouritesList As Object
                 If GStr_SrcFrmName = "frmSelectHosts" Then
-                    snp = My.Forms.HostSelectionForm.lstFavourites
+                    objFavouritesList = My.Forms.HostSelectionForm.lstFavourites
                 End If
                 Dim iLoop As Short
                 ' Each favourite becomes the key "D" & domain & "\" & item. For example, domain
                 ' "CORP" and item "SRV1" give "DCORP\SRV1".
-                For iLoop = 0 To snp.Items.Count - 1
-                    SelectedTree.Nodes.Add("D" & GStrDomainName & "\" & snp.Items(iLoop), "")
+                For iLoop = 0 To objFavouritesList.Items.Count - 1
+                    SelectedTree.Nodes.Add("D" & GStrDomainName & "\" & objFavouritesList.Items(iLoop), "")
                 Next iLoop
                 FillTreeWithComputersEX()
 
@@ -71,15 +71,15 @@ Friend Class ChooseComputersForm
     Private Sub OkButton_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles OkButton.Click
         On Error Resume Next
         Dim iLoop As Integer
-        Dim snp As Object
+        Dim objFavouritesList As Object
         Select Case GStr_SrcFrmName
             Case "frmSelectHosts"
                 If GStr_SrcFrmName = "frmSelectHosts" Then
-                    snp = My.Forms.HostSelectionForm.lstFavourites
+                    objFavouritesList = My.Forms.HostSelectionForm.lstFavourites
                 End If
                 ' The favourites list is cleared and rebuilt from SelectedTree, in SelectedTree's
                 ' order. In every other mode OK only closes the form.
-                With snp
+                With objFavouritesList
                     .Items.Clear()
                     For iLoop = 0 To SelectedTree.Nodes.Count - 1
                         ' Keeps the text after the first backslash, so "DCORP\SRV1" gives "SRV1".
