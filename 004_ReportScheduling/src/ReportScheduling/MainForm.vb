@@ -197,14 +197,14 @@ ErrHandler:
 #Region "Menu Options"
 
     Public Sub MnuNewDomains_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuNewDomains.Click
-        Dim ldmanscan As New DomainsForm2
+        Dim objDomainsForm As New DomainsForm2
         Refresh()
         ' _currentFilter is used once, as the tab to open on. It is then cleared so the next
         ' window opens on its default tab.
         If Not ISEmpty(_currentFilter) Then
-            ldmanscan.SelectedTabNameFromAP = _currentFilter
+            objDomainsForm.SelectedTabNameFromAP = _currentFilter
         End If
-        ldmanscan.Show()
+        objDomainsForm.Show()
         _currentFilter = String.Empty
     End Sub
     Public Sub MnuNewReports_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
@@ -216,13 +216,13 @@ ErrHandler:
     End Sub
 
     Public Sub MnuNewResources_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuNewResources.Click
-        Dim ldres As New ResourcesForm
+        Dim objResourcesForm As New ResourcesForm
 
         If (Not ISEmpty(_currentFilter)) Then
-            ldres.SelectedTabNameFromAP = _currentFilter
+            objResourcesForm.SelectedTabNameFromAP = _currentFilter
         End If
         Me.Refresh()
-        ldres.Show()
+        objResourcesForm.Show()
         _currentFilter = String.Empty
     End Sub
 
