@@ -825,25 +825,25 @@ ErrHandler:
     Private Function TaskContainsCustomData(ByRef strTaskName As String, ByRef strDbPathAndName As String, ByVal OptionTableName As String) As Boolean
         Dim blnRetVal As Boolean
         Dim blnConnected As Boolean
-        Dim PowerClus As Object = Nothing
+        Dim objConnection As Object = Nothing
         Dim RptObj As Object
         Dim rsPower As Object = Nothing
         blnConnected = False
         Dim blnOpened As Boolean = False
 
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-            PowerClus = CreateObject("ADODB.Connection")
-            blnConnected = OpenConnection(PowerClus, strDbPathAndName)
+            objConnection = CreateObject("ADODB.Connection")
+            blnConnected = OpenConnection(objConnection, strDbPathAndName)
         Else
-            blnConnected = OpenDBConnectionEx(PowerClus, strDbPathAndName)
+            blnConnected = OpenDBConnectionEx(objConnection, strDbPathAndName)
         End If
 
         If blnConnected Then
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rsPower = CreateObject("ADODB.Recordset")
-                blnOpened = OpenRecordSet(rsPower, "Select [TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer] from [tblScheduledReports] where taskname=" & Quotes(strTaskName) & " order by [Report Name]", PowerClus, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                blnOpened = OpenRecordSet(rsPower, "Select [TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer] from [tblScheduledReports] where taskname=" & Quotes(strTaskName) & " order by [Report Name]", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             Else
-                blnOpened = OpenRecordsetEx(PowerClus, rsPower, "Select [TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer] from [" & OptionTableName & "tblScheduledReports] where taskname=" & Quotes(strTaskName) & " order by [Report Name]")
+                blnOpened = OpenRecordsetEx(objConnection, rsPower, "Select [TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer] from [" & OptionTableName & "tblScheduledReports] where taskname=" & Quotes(strTaskName) & " order by [Report Name]")
             End If
             If blnOpened Then
                 RptObj = New NTFSManagerAnalyser.Reports
@@ -860,9 +860,9 @@ ErrHandler:
                 End If
             End If
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                CloseConnection(PowerClus)
+                CloseConnection(objConnection)
             Else
-                CloseDBConnectionEx(PowerClus)
+                CloseDBConnectionEx(objConnection)
             End If
         End If
         RptObj = Nothing
@@ -877,24 +877,24 @@ ErrHandler:
     Private Function GetExportFormatForTask(ByRef strReportname As String, ByRef strDbPathAndName As String, ByRef strExportFormat As String, ByVal OptionTableName As String) As Boolean
         Dim blnConnected As Boolean
         Dim blnRetVal As Boolean
-        Dim PowerClus As Object = Nothing
+        Dim objConnection As Object = Nothing
         Dim rst As Object = Nothing
         blnConnected = False
         Dim blnOpened As Boolean = False
 
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-            PowerClus = CreateObject("ADODB.Connection")
-            blnConnected = OpenConnection(PowerClus, strDbPathAndName)
+            objConnection = CreateObject("ADODB.Connection")
+            blnConnected = OpenConnection(objConnection, strDbPathAndName)
         Else
-            blnConnected = OpenDBConnectionEx(PowerClus, strDbPathAndName)
+            blnConnected = OpenDBConnectionEx(objConnection, strDbPathAndName)
         End If
 
         If blnConnected Then
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rst = CreateObject("ADODB.Recordset")
-                blnOpened = OpenRecordSet(rst, "Select [Export Format] from [tblScheduledReports] where taskname=" & Quotes(strReportname), PowerClus, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                blnOpened = OpenRecordSet(rst, "Select [Export Format] from [tblScheduledReports] where taskname=" & Quotes(strReportname), objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             Else
-                blnOpened = OpenRecordsetEx(PowerClus, rst, "Select [Export Format] from [" & OptionTableName & "tblScheduledReports] where taskname=" & Quotes(strReportname))
+                blnOpened = OpenRecordsetEx(objConnection, rst, "Select [Export Format] from [" & OptionTableName & "tblScheduledReports] where taskname=" & Quotes(strReportname))
             End If
 
             If blnOpened Then
@@ -906,9 +906,9 @@ ErrHandler:
                 End If
             End If
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                CloseConnection(PowerClus)
+                CloseConnection(objConnection)
             Else
-                CloseDBConnectionEx(PowerClus)
+                CloseDBConnectionEx(objConnection)
             End If
         End If
         Return blnRetVal
