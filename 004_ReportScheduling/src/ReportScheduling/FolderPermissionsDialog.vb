@@ -317,8 +317,8 @@ Friend Class FolderPermissionsDialog
 
     Private Sub FillTreeWithShares(ByRef ctlTree As System.Windows.Forms.TreeView)
 
-        Dim cnt As Object = Nothing
-        Dim cnt2 As Object = Nothing
+        Dim objConnection As Object = Nothing
+        Dim rsHostShares As Object = Nothing
         Dim oNode As System.Windows.Forms.TreeNode
         Dim sHostName As String
         Dim rs As Object
@@ -409,25 +409,25 @@ Friend Class FolderPermissionsDialog
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                cnt = CreateObject("ADODB.Connection")
-                cnt2 = CreateObject("ADODB.Recordset")
-                mGlob.OpenConnection(cnt, StartupHelpers.GObj_DataHandler.DbName("Resources"))
-                mGlob.OpenRecordSet(cnt2, "Select * from tblShares where [Host Name] = " & mGlob.Quotes("\\" & sHostName) & " order by [Shares Name]", cnt, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
+                objConnection = CreateObject("ADODB.Connection")
+                rsHostShares = CreateObject("ADODB.Recordset")
+                mGlob.OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("Resources"))
+                mGlob.OpenRecordSet(rsHostShares, "Select * from tblShares where [Host Name] = " & mGlob.Quotes("\\" & sHostName) & " order by [Shares Name]", objConnection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
 
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
-                If mGlob.OpenDBConnectionEx(cnt, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")) Then
-                    mGlob.OpenRecordsetEx(cnt, cnt2, "Select * from [" & StartupHelpers.GObj_DataHandler.GetTableResName("Resources") & "tblShares] where [Host Name] = " & mGlob.Quotes("\\" & sHostName) & " order by [Shares Name]")
+                If mGlob.OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")) Then
+                    mGlob.OpenRecordsetEx(objConnection, rsHostShares, "Select * from [" & StartupHelpers.GObj_DataHandler.GetTableResName("Resources") & "tblShares] where [Host Name] = " & mGlob.Quotes("\\" & sHostName) & " order by [Shares Name]")
                 End If
 
             End If
 
             tvwShares.Nodes.Clear()
-            Do While Not cnt2.EOF
+            Do While Not rsHostShares.EOF
                 ' The key (Name) is the trimmed share path and Text is the share name, which is
                 ' why OK writes Text then Name. Every node starts unchecked, in Shares Name order.
-                oNode = tvwShares.Nodes.Add(Trim(cnt2("Shares Path").Value), cnt2("Shares Name").Value, "uncheckednew", "uncheckednew")
-                cnt2.movenext()
+                oNode = tvwShares.Nodes.Add(Trim(rsHostShares("Shares Path").Value), rsHostShares("Shares Name").Value, "uncheckednew", "uncheckednew")
+                rsHostShares.movenext()
             Loop
 
 
@@ -436,11 +436,11 @@ Friend Class FolderPermissionsDialog
             Me.Enabled = True
 
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                mGlob.CloseRecordset(cnt2, True)
-                mGlob.CloseConnection(cnt)
+                mGlob.CloseRecordset(rsHostShares, True)
+                mGlob.CloseConnection(objConnection)
             ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                mGlob.CloseRecordsetEx(cnt2)
-                mGlob.CloseDBConnectionEx(cnt)
+                mGlob.CloseRecordsetEx(rsHostShares)
+                mGlob.CloseDBConnectionEx(objConnection)
             End If
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, ModuleName, "FillTreeWithShares")
