@@ -22,12 +22,12 @@ Partial Module DomainTreeHelpers
         On Error GoTo Error_Handler
 
         Dim RecordSet, Connection As Object
-        ' Starts as a detached node so RSNode is never Nothing when the first row's domain is
-        ' already in the tree.
-        Dim RSNode As New TreeNode
+        ' Starts as a detached node so objDomainNode is never Nothing when the first row's domain
+        ' is already in the tree.
+        Dim objDomainNode As New TreeNode
         Dim objServers As Object
         Dim SQLStr As String = String.Empty
-        Dim rsq As Object = Nothing
+        Dim objSQLConn As Object = Nothing
         Dim rs As Object = Nothing
 
         Connection = Nothing
@@ -71,7 +71,7 @@ Partial Module DomainTreeHelpers
                 objServers.IsMDB = False
                 ' The "where 1=2" filter opens an empty recordset that still carries the table's
                 ' columns, which the scanning component is given to write into.
-                If Not GetSQLRecordSet(rsq, rs, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [MainDBtblDomains] where 1=2") Then
+                If Not GetSQLRecordSet(objSQLConn, rs, "NTFSSecurityManager-" & My.Computer.Name, "Select * from [MainDBtblDomains] where 1=2") Then
                     GetDomains = False
                     Exit Function
                 End If
@@ -82,7 +82,7 @@ Partial Module DomainTreeHelpers
             ' are released right after.
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseRecordsetEx(rs)
-                CloseDBConnectionEx(rsq)
+                CloseDBConnectionEx(objSQLConn)
             End If
             objServers = Nothing
         End If
@@ -114,23 +114,23 @@ Partial Module DomainTreeHelpers
                 Do While Not RecordSet.EOF
                     If ABWithRoot Then
                         If Not ATree.Nodes(0).Nodes.ContainsKey(DomainNodeKey(ATree, ABOnlyDomains, RecordSet("Domain Name").Value)) Then
-                            RSNode = ATree.Nodes(0).Nodes.Add(RecordSet("Domain Name").Value, RecordSet("Domain Name").Value, AStr_SelPict, AStr_SelPict)
+                            objDomainNode = ATree.Nodes(0).Nodes.Add(RecordSet("Domain Name").Value, RecordSet("Domain Name").Value, AStr_SelPict, AStr_SelPict)
                         End If
                     Else
                         If Not ATree.Nodes.ContainsKey(DomainNodeKey(ATree, ABOnlyDomains, RecordSet("Domain Name").Value)) Then
-                            RSNode = ATree.Nodes.Add(RecordSet("Domain Name").Value, RecordSet("Domain Name").Value, AStr_SelPict, AStr_SelPict)
+                            objDomainNode = ATree.Nodes.Add(RecordSet("Domain Name").Value, RecordSet("Domain Name").Value, AStr_SelPict, AStr_SelPict)
                         End If
                     End If
                     If Not ABOnlyDomains Then
                         ' The placeholder child gives the domain node an expand sign before any
                         ' servers are added.
-                        If Not RSNode.Nodes.ContainsKey("Searching computers...") Then
-                            RSNode.Nodes.Add("Searching computers...", "Searching computers...", "torch", "torch")
+                        If Not objDomainNode.Nodes.ContainsKey("Searching computers...") Then
+                            objDomainNode.Nodes.Add("Searching computers...", "Searching computers...", "torch", "torch")
                         End If
                         ' Example: domain "CORP" gets the key "DCORP" on this form.
-                        If ATree.FindForm.Name = "frmChooseComputers" Then RSNode.Name = "D" & RSNode.Text
+                        If ATree.FindForm.Name = "frmChooseComputers" Then objDomainNode.Name = "D" & objDomainNode.Text
                     Else
-                        RSNode.Name = RSNode.Text
+                        objDomainNode.Name = objDomainNode.Text
                     End If
                     RecordSet.MoveNext()
                 Loop
@@ -146,7 +146,7 @@ Error_Handler_Exit:
             CloseRecordsetEx(RecordSet)
             CloseDBConnectionEx(Connection)
             CloseRecordsetEx(rs)
-            CloseDBConnectionEx(rsq)
+            CloseDBConnectionEx(objSQLConn)
         End If
         Exit Function
 
