@@ -223,8 +223,8 @@ Partial Friend Class ResourcesForm
         ' F5 (116).
         Call RefreshData(KeyCode, NTFSManagerCommon.SourceControlEnum.SourceControlNothing)
 
-        ' 13 is the Enter key code. Enter searches the grid only while the find box has focus.
-        If KeyCode = 13 And Me.txtFind.Focused Then
+        ' Enter searches the grid only while the find box has focus.
+        If KeyCode = System.Windows.Forms.Keys.Enter And Me.txtFind.Focused Then
             SearchData(Me.txtFind.Text.Trim, Me.Grd1)
         End If
     End Sub
