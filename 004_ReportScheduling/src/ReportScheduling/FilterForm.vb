@@ -238,7 +238,7 @@ Friend Class FilterForm
         ' alone deletes.
         Dim Shift As Short = eventArgs.KeyData \ &H10000
         On Error GoTo err_KeyDown
-        If KeyCode = 46 Then
+        If KeyCode = Keys.Delete Then
             If Shift = 2 Then
                 toolbar1_Click(Toolbar1.Items.Item("clear"), New System.EventArgs())
             Else
