@@ -340,8 +340,8 @@ err_KeyPress:
     Public Function IsValid() As Boolean
         Dim cIdx As Short
         Dim iStrt As Short
-        Dim lStrt As Short
-        Dim rStrt As Short
+        Dim shtOpenBrackets As Short
+        Dim shtCloseBrackets As Short
         Dim strTemp As String
         iStrt = 0
         ' Counts leading "(" and trailing ")" over all rows, after dropping the four-character
@@ -351,15 +351,15 @@ err_KeyPress:
             strTemp = VB6.GetItemString(lbConditions, cIdx)
             If cIdx <> 0 Then strTemp = Mid(strTemp, 5)
             Do While Microsoft.VisualBasic.Left(strTemp, 1) = "("
-                lStrt = lStrt + 1
+                shtOpenBrackets = shtOpenBrackets + 1
                 strTemp = Mid(strTemp, 2)
             Loop
             Do While Microsoft.VisualBasic.Right(strTemp, 1) = ")"
-                rStrt = rStrt + 1
+                shtCloseBrackets = shtCloseBrackets + 1
                 strTemp = Microsoft.VisualBasic.Left(strTemp, Len(strTemp) - 1)
             Loop
         Next cIdx
-        If lStrt <> rStrt Then
+        If shtOpenBrackets <> shtCloseBrackets Then
             MsgBox("Missing brackets'()' in the expression", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "NTFSSecurityManager - Error")
             IsValid = False
             Exit Function
