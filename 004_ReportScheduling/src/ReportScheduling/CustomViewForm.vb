@@ -178,9 +178,7 @@ ErrHandler:
         End If
 
         With GObj_DataHandler
-            Dim tmptext As String
-            tmptext = GetDisplayTabNameFromInternalTabName(.GStr_Tab)
-            Me.Text = "Custom View - " + tmptext + ""
+            Me.Text = "Custom View - " + GetDisplayTabNameFromInternalTabName(.GStr_Tab) + ""
             ' Drops the last character of the resource name, e.g. "Registrys" becomes "Registry".
             ' An empty name would throw here.
             Obj_Prop = CreateObjectForARKManager(.GStr_Resource.Substring(0, Len(.GStr_Resource) - 1))
