@@ -36,7 +36,6 @@ Partial Friend Class ScheduledTasksForm
     ''' </summary>
     Private Sub cmdDelServ_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdDelServ.Click
         Dim strTaskName As String
-        Dim tmpFile As String
         strTaskName = ""
         If tvwEnterprise.SelectedNode.Name <> "" Then
             strTaskName = tvwEnterprise.SelectedNode.Text
@@ -56,10 +55,9 @@ Partial Friend Class ScheduledTasksForm
             tvwEnterprise_NodeMouseClick(tvwEnterprise, New System.Windows.Forms.TreeNodeMouseClickEventArgs(tvwEnterprise.SelectedNode, System.Windows.Forms.MouseButtons.None, 0, 0, 0))
             ' Only the root node left means no tasks, so Edit and Delete are disabled.
             SetButtonState(tvwEnterprise.GetNodeCount(True) <= 1)
-            tmpFile = "Schedules.XML"
             ' This runs whatever the scheduler reported, because DeleteScheduledTask ignores its
             ' own errors.
-            DomainTreeHelpers.RemoveFromTaskXML(NTFSManagerCommon.mGlob.CurrentPath(tmpFile, True), strTaskName)
+            DomainTreeHelpers.RemoveFromTaskXML(NTFSManagerCommon.mGlob.CurrentPath("Schedules.XML", True), strTaskName)
         End If
     End Sub
 	
