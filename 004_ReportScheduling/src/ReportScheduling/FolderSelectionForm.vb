@@ -54,8 +54,8 @@ Friend Class FolderSelectionForm
 		bAllowFormActivatedEvent = False
 	End Sub
 	
-	Private Sub PrepareListview(ByRef ListView_Renamed As System.Windows.Forms.ListView)
-		With ListView_Renamed
+	Private Sub PrepareListview(ByRef lvwList As System.Windows.Forms.ListView)
+		With lvwList
 			.LabelEdit = False
 			.FullRowSelect = True
 			.CheckBoxes = True
@@ -68,8 +68,8 @@ Friend Class FolderSelectionForm
 		End With
 	End Sub
 	
-	Private Sub InitializeSourceSharedFoldersListview(ByRef ListView_Renamed As System.Windows.Forms.ListView)
-		If ListView_Renamed Is Nothing Then Exit Sub
+	Private Sub InitializeSourceSharedFoldersListview(ByRef lvwList As System.Windows.Forms.ListView)
+		If lvwList Is Nothing Then Exit Sub
 		
 		' A Short counter overflows past 32767 items.
 		Dim i As Short
@@ -78,8 +78,8 @@ Friend Class FolderSelectionForm
 		Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 		
 		Me.lvwFolders.Items.Clear()
-		For i = 0 To ListView_Renamed.Items.Count - 1
-			sThisText = ListView_Renamed.Items.Item(i).Text
+		For i = 0 To lvwList.Items.Count - 1
+			sThisText = lvwList.Items.Item(i).Text
 			' The lower-cased path is the key that the destination lookup uses.
 			Call Me.lvwFolders.Items.Add(LCase(sThisText), sThisText, "")
 		Next 
@@ -87,8 +87,8 @@ Friend Class FolderSelectionForm
 		Cursor.Current = System.Windows.Forms.Cursors.Default
 	End Sub
 	
-	Private Sub CopyCheckedListItemsToOtherListview(ByRef ListView_Renamed As System.Windows.Forms.ListView)
-		If ListView_Renamed Is Nothing Then Exit Sub
+	Private Sub CopyCheckedListItemsToOtherListview(ByRef lvwList As System.Windows.Forms.ListView)
+		If lvwList Is Nothing Then Exit Sub
 		
 		Dim i As Short
 		Dim sThisText As String
@@ -96,32 +96,32 @@ Friend Class FolderSelectionForm
 		Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 		
 		' Clearing first leaves exactly the ticked set, so unticked folders drop out.
-		ListView_Renamed.Items.Clear()
+		lvwList.Items.Clear()
 		
 		For i = 0 To Me.lvwFolders.Items.Count - 1
 			If Me.lvwFolders.Items.Item(i).Checked = True Then
 				sThisText = Me.lvwFolders.Items.Item(i).Text
 				
-				Call ListView_Renamed.Items.Add(LCase(sThisText), sThisText, "")
+				Call lvwList.Items.Add(LCase(sThisText), sThisText, "")
 			End If
 		Next 
 		
 		Cursor.Current = System.Windows.Forms.Cursors.Default
 	End Sub
 	
-	Private Sub InitializeDestinatioListview(ByRef ListView_Renamed As System.Windows.Forms.ListView)
+	Private Sub InitializeDestinatioListview(ByRef lvwList As System.Windows.Forms.ListView)
 		' Destination entries with no matching source item are skipped through this handler.
 		On Error Resume Next
 		
 		Dim i As Short
 		Dim sThisText As String
 		
-		If ListView_Renamed Is Nothing Then
+		If lvwList Is Nothing Then
 			Exit Sub
 		End If
 		
-		For i = 0 To ListView_Renamed.Items.Count - 1
-			sThisText = ListView_Renamed.Items.Item(i).Name
+		For i = 0 To lvwList.Items.Count - 1
+			sThisText = lvwList.Items.Item(i).Name
 			Me.lvwFolders.Items.Item(sThisText).Checked = True
 		Next 
 	End Sub
