@@ -16,7 +16,7 @@ Partial Friend Class HostSelectionForm
     Public GB_IsCancelled As Boolean
     Public GStrSrcTaskName As String
     Public GStrDomain As String
-    Private Const GStrFFMT As String = "NTFSMANAGER-Main-frmSelectHosts"
+    Private Const MODULE_NAME As String = "NTFSMANAGER-Main-frmSelectHosts"
     Private GInputOption As NTFSManagerCommon.ReportHostInputOptionEnum
     Private GStrScanProfileName As String
     Private GExpProfileType As NTFSManagerCommon.ScanProfileTypeEnum
@@ -162,7 +162,7 @@ LOCAL_EXIT:
         Exit Sub
 
 LOCAL_ERR:
-        Call WriteToLog(Err.Number, Err.Description, GStrFFMT, "SaveComputerListForDomain")
+        Call WriteToLog(Err.Number, Err.Description, MODULE_NAME, "SaveComputerListForDomain")
         Resume LOCAL_EXIT
 
     End Sub
@@ -228,7 +228,7 @@ LOCAL_EXIT:
         Exit Sub
 
 LOCAL_ERR:
-        Call WriteToLog(Err.Number, Err.Description, GStrFFMT, "SaveComputerListForDomainSQL")
+        Call WriteToLog(Err.Number, Err.Description, MODULE_NAME, "SaveComputerListForDomainSQL")
         Resume LOCAL_EXIT
 
     End Sub
@@ -443,7 +443,7 @@ LOCAL_EXIT:
         Exit Sub
 
 LOCAL_ERR:
-        Call WriteToLog(Err.Number, Err.Description, GStrFFMT, "Form_Activate")
+        Call WriteToLog(Err.Number, Err.Description, MODULE_NAME, "Form_Activate")
         Resume LOCAL_EXIT
 
     End Sub
@@ -875,7 +875,7 @@ PLGBL_EXIT_PROC:
         Exit Sub
 
 LOCAL_ERR:
-        Call WriteToLog(Err.Number, Err.Description, GStrFFMT, "cmdOK_Click")
+        Call WriteToLog(Err.Number, Err.Description, MODULE_NAME, "cmdOK_Click")
         Resume PLGBL_EXIT_PROC
     End Sub
 
