@@ -85,9 +85,9 @@ Friend Class SearchSettingsForm
             intInputOption = GetReportHostInputOption(strSourceBDName, strSeverNameIdentifier, blnAllServerSelected, strScanProfile, eListType)
         End If
 
-        If intInputOption = 0 Then
+        If intInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
             LoadSummaryList(True, DEFAULT_SEARCHSUMMARY_TABLENAME)
-        ElseIf intInputOption = 1 Then
+        ElseIf intInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
             LoadAppliedScanProfileForReport(strSourceBDName, strScanProfile, eListType)
         End If
 
