@@ -268,7 +268,7 @@ Err_activate:
     ''' SetWidthOfGridElement.
     ''' </summary>
     Private Sub FillFormWithTaskDetails()
-        Dim ctr As Integer
+        Dim intReportNumber As Integer
         Dim intExtra As Short
         Dim Task As Object = Nothing
         Dim RptObj As Object
@@ -363,8 +363,8 @@ Err_activate:
                         ' number is kept in the row Tag. For example "Report12" gives 12, and the
                         ' cell click handler rebuilds "Report12" from it. The assignment to an
                         ' Integer relies on Option Strict Off converting the remainder.
-                        ctr = Replace(rs("Report Name").value, "Report", "", 1, -1)
-                        .Rows(.RowCount - 1).Tag = ctr
+                        intReportNumber = Replace(rs("Report Name").value, "Report", "", 1, -1)
+                        .Rows(.RowCount - 1).Tag = intReportNumber
                     End If
                     lblCaption.Width = .Columns(0).Width
                     lblCaption.Height = VB6.TwipsToPixelsY(15)
