@@ -453,13 +453,13 @@ Partial Friend Class ResourcesForm
                         ' (Keys.F5 = &H74), so RefreshData treats this like an F5 press. The
                         ' second argument sets the refresh source: here the tab or grid side,
                         ' below the tree.
-                        If bRefresh Then Call RefreshData(116, NTFSManagerCommon.SourceControlEnum.SourceControlNothing)
+                        If bRefresh Then Call RefreshData(Keys.F5, NTFSManagerCommon.SourceControlEnum.SourceControlNothing)
                     Else
                         If tvwEnterprise.Visible = True And tvwEnterprise.Enabled = True Then
                             tvwEnterprise.Focus()
                             bRefresh = True
                         End If
-                        If bRefresh Then Call RefreshData(116, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
+                        If bRefresh Then Call RefreshData(Keys.F5, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
                     End If
 
                     ' The toolbar stays disabled after a refresh unless the grid ends up with at
@@ -652,7 +652,7 @@ ErrorHandler:
         Dim DomainName As String = ""
         Dim bUseCurrentCredential As Boolean
         ADConnectionManager.GetBindingOptions(DomainName, bUseCurrentCredential, Nothing)
-        Call RefreshData(116, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
+        Call RefreshData(Keys.F5, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
     End Sub
 
     Private Sub AddDomainButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles AddDomainButton.Click
@@ -665,7 +665,7 @@ ErrorHandler:
                 ADConnectionManager.GetBindingOptions(DomainName, bUseCurrentCredential, Nothing)
                 ' After the binding options are read, the tree is refreshed through the F5 path
                 ' (116).
-                Call RefreshData(116, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
+                Call RefreshData(Keys.F5, NTFSManagerCommon.SourceControlEnum.SourceControlTreeView)
             Else
                 MessageBox.Show("This option is applicable for enumerating computers in a domain using Active Directory Services.", mGlob.PRODUCT_NAME, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
