@@ -52,16 +52,16 @@ Partial Module DomainTreeHelpers
     Public Sub GetPreviousSettings(ByRef SmtpServerName As String, ByRef emailaddress As String)
         Dim objCn, objRs As Object
         Dim SQL As String = String.Empty
-        Dim rs As Boolean
+        Dim blnOpened As Boolean
         Try
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objCn = CreateObject("ADODB.Connection")
                 objRs = CreateObject("ADODB.Recordset")
-                rs = OpenConnection(objCn, CurrentPath("NTFSManagerInfo.src", True))
-                If rs Then
+                blnOpened = OpenConnection(objCn, CurrentPath("NTFSManagerInfo.src", True))
+                If blnOpened Then
                     SQL = "Select * from [tblConfigSettings]"
-                    rs = OpenRecordSet(objRs, SQL, objCn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
-                    If rs Then
+                    blnOpened = OpenRecordSet(objRs, SQL, objCn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
+                    If blnOpened Then
                         If Not objRs.Eof Then
                             SmtpServerName = objRs("Server Name").value
                             emailaddress = objRs("Email Address").value
@@ -71,11 +71,11 @@ Partial Module DomainTreeHelpers
                 End If
                 CloseConnection(objCn)
             Else
-                rs = OpenDBConnectionEx(objCn, "NTFSSecurityManager-" & My.Computer.Name)
-                If rs Then
+                blnOpened = OpenDBConnectionEx(objCn, "NTFSSecurityManager-" & My.Computer.Name)
+                If blnOpened Then
                     SQL = "Select * from [InfotblConfigSettings]"
-                    rs = OpenRecordsetEx(objCn, objRs, SQL)
-                    If rs Then
+                    blnOpened = OpenRecordsetEx(objCn, objRs, SQL)
+                    If blnOpened Then
                         If Not objRs.Eof Then
                             SmtpServerName = objRs("Server Name").value
                             emailaddress = objRs("Email Address").value
@@ -92,19 +92,19 @@ Partial Module DomainTreeHelpers
     Public Sub StoreConfigSettings(ByVal SmtpServerName As String, ByVal emailaddress As String)
         Dim objCn, objRs As Object
         Dim SQL As String = String.Empty
-        Dim rs As Boolean
+        Dim blnOpened As Boolean
         Dim backupdir As String = String.Empty, DatabasePath As String = String.Empty
 
         Try
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 objCn = CreateObject("ADODB.Connection")
                 objRs = CreateObject("ADODB.Recordset")
-                rs = OpenConnection(objCn, CurrentPath("NTFSManagerInfo.src", True))
-                If rs Then
+                blnOpened = OpenConnection(objCn, CurrentPath("NTFSManagerInfo.src", True))
+                If blnOpened Then
                     Zap("tblConfigSettings", CurrentPath("NTFSManagerInfo.src", True), "")
                     SQL = "select * from [tblConfigSettings] where 1=2"
-                    rs = OpenRecordSet(objRs, SQL, objCn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
-                    If rs Then
+                    blnOpened = OpenRecordSet(objRs, SQL, objCn, CursorType.adOpenForwardOnly, LockType.adLockOptimistic)
+                    If blnOpened Then
                         objRs.AddNew()
                         If String.IsNullOrEmpty(SmtpServerName) Then
                             objRs("Server Name") = ""
@@ -118,12 +118,12 @@ Partial Module DomainTreeHelpers
                 End If
                 CloseConnection(objCn)
             Else
-                rs = OpenDBConnectionEx(objCn, "NTFSSecurityManager-" & My.Computer.Name)
-                If rs Then
+                blnOpened = OpenDBConnectionEx(objCn, "NTFSSecurityManager-" & My.Computer.Name)
+                If blnOpened Then
                     ZapSQLTable("[InfotblConfigSettings]", "NTFSSecurityManager-" & My.Computer.Name, "")
                     SQL = "Select * from [InfotblConfigSettings] where 1=2"
-                    rs = OpenRecordsetEx(objCn, objRs, SQL)
-                    If rs Then
+                    blnOpened = OpenRecordsetEx(objCn, objRs, SQL)
+                    If blnOpened Then
                         objRs.AddNew()
                         If String.IsNullOrEmpty(SmtpServerName) Then
                             objRs("Server Name") = ""
