@@ -135,9 +135,9 @@ Partial Public Module mGlob
         OpenSQLConnection = False
         Try
             If ADConnectionManager.BackEndDatabase = DatabaseOption.SQL Then
-                If ADConnectionManager.CurrentAuthMode = 1 Then
+                If ADConnectionManager.CurrentAuthMode = AuthenticationMode.SQLAuthentication Then
                     connectionString = "Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDatabaseName & ";User ID=" & ADConnectionManager.SQLServerUserName & ";Password=" & ADConnectionManager.SQLServerUserPassword
-                ElseIf ADConnectionManager.CurrentAuthMode = 0 Then
+                ElseIf ADConnectionManager.CurrentAuthMode = AuthenticationMode.WindowsAuthentication Then
                     connectionString = "Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDatabaseName & ";Integrated Security=SSPI"
                 End If
                 objConnectionObject = New SqlConnection(connectionString)
@@ -217,9 +217,9 @@ Partial Public Module mGlob
             If ADConnectionManager.BackEndDatabase = DatabaseOption.SQL Then
 
                 objCnSrc = CreateObject("ADODB.Connection")
-                If ADConnectionManager.CurrentAuthMode = 1 Then
+                If ADConnectionManager.CurrentAuthMode = AuthenticationMode.SQLAuthentication Then
                     objCnSrc.ConnectionString = "Provider=sqloledb;Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDestDBId & ";User ID=" & ADConnectionManager.SQLServerUserName & ";Password=" & ADConnectionManager.SQLServerUserPassword
-                ElseIf ADConnectionManager.CurrentAuthMode = 0 Then
+                ElseIf ADConnectionManager.CurrentAuthMode = AuthenticationMode.WindowsAuthentication Then
                     objCnSrc.ConnectionString = "Provider=sqloledb;Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDestDBId & ";Integrated Security=SSPI"
                 End If
 

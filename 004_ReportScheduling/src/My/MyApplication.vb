@@ -121,10 +121,10 @@ Namespace My
                 'and the password from the saved profile
                 '*****************************************************************
                 If lblnMultiUserAccess = False Then
-                    NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = 1
+                    NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication
                     NTFSManagerCommon.ADConnectionManager.SQLServerUserPassword = ProfileManagment.GetPasswordForProfile(NTFSManagerCommon.ADConnectionManager.SQLServerUserName)
                 Else
-                    NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = 0
+                    NTFSManagerCommon.ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication
                 End If
 
                 If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then

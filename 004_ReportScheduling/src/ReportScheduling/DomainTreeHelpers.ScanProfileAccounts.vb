@@ -374,7 +374,7 @@ ErrHandler:
                 ' BackEndDatabase is 0 and "SQL" otherwise, and the integrated-authentication flag
                 ' is True only when CurrentAuthMode is 0.
                 CheckandCreateDatabaseSettings(Path.Combine(CurrentPath("Settings", True), SQL_SERVER_SETTINGS), IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, MDB_DATABASE, SQL_DATABASE), _
-                                 IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), _
+                                 IIf(ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication, True, False), _
                                   ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, _
                                   ADConnectionManager.EnumerationMode, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate)
             Catch ex As Exception

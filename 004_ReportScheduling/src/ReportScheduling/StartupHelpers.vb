@@ -416,7 +416,7 @@ Cleanup:
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' SQL tables are checked only when the stored server and credentials pass
                 ' validation. The second argument is True when CurrentAuthMode is 0.
-                If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
+                If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                     .CheckSQLDBTables("DomainList")
                     .CheckSQLDBTables("Filter")
                 End If
@@ -461,7 +461,7 @@ Cleanup:
         mGlob.Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
 
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
+            If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                 frmSplash.Lbldbcheck.Text = "Creating SQL databases..."
                 frmSplash.Refresh()
                 GObj_DataHandler.CheckSQLDBTables("DomainList")
@@ -485,7 +485,7 @@ Cleanup:
             Call objArkInfo.GetDomainList(mGlob.CurrentPath("NTFSManagerMain.lst", True))
         Else
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
+                If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                     objArkInfo.IsMDB = False
                     GObj_DataHandler.CheckSQLDBTables("DomainList")
                     ' The condition 1=2 returns no rows, so rs carries only the table's columns
@@ -530,7 +530,7 @@ Cleanup:
         GObj_DataHandler.CheckDb("Power Search")
 
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
+            If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                 ' The SQL copies of the tree tables are emptied after the local databases have
                 ' been checked.
                 mGlob.ZapSQLTable("[MainDBtblDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
@@ -762,9 +762,9 @@ Cleanup:
                     ' Only the text "true", in any letter case, gives CurrentAuthMode 1. Every
                     ' other value, including an empty one, gives 0.
                     If String.Equals(CStr(drRow(2)), "true", StringComparison.InvariantCultureIgnoreCase) Then
-                        ADConnectionManager.CurrentAuthMode = 1
+                        ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication
                     Else
-                        ADConnectionManager.CurrentAuthMode = 0
+                        ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication
                     End If
 
                     ADConnectionManager.SQLServerUserName = drRow(1).ToString
@@ -909,10 +909,10 @@ Cleanup:
         ' bIsMDB receives the Iswindows column from the settings file. When it is False, the
         ' password is looked up from the stored profile for the SQL user name.
         If bIsMDB = False Then
-            ADConnectionManager.CurrentAuthMode = 1
+            ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication
             ADConnectionManager.SQLServerUserPassword = ProfileManagment.GetPasswordForProfile(ADConnectionManager.SQLServerUserName)
         Else
-            ADConnectionManager.CurrentAuthMode = 0
+            ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication
         End If
 
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
@@ -939,7 +939,7 @@ Cleanup:
         mGlob.Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
 
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
+            If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                 With GObj_DataHandler
                     .CheckSQLDBTables("DomainList")
                     .CheckSQLDBTables("Filter")
@@ -964,7 +964,7 @@ Cleanup:
             Call objArkInfo.GetDomainList(mGlob.CurrentPath("NTFSManagerMain.lst", True))
         Else
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
+                If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                     objArkInfo.IsMDB = False
                     GObj_DataHandler.CheckSQLDBTables("DomainList")
                     ' If this call fails, Exit Sub also skips the printer check, the CheckDb calls
@@ -1008,7 +1008,7 @@ Cleanup:
 
 
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
+            If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                 mGlob.ZapSQLTable("[MainDBtblDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 mGlob.ZapSQLTable("[MainDBtblServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 mGlob.ZapSQLTable("[MainDBtblADDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
