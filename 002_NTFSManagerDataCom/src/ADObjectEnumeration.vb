@@ -320,7 +320,7 @@ EH:
         ' BackEndDatabase 0 selects the local Enumeration.ark file. Any other value selects
         ' the database named "NTFSSecurityManager-" followed by this computer's name, the same
         ' choice EnumerateObjects makes.
-        SetReportStatusForEnumeration("\\" & mstrServer, "", REPORT_NAME, IIf(ADConnectionManager.BackEndDatabase = 0, CurrentPath("Enumeration.ark", True), ("NTFSSecurityManager-" & My.Computer.Name)), strRet)
+        SetReportStatusForEnumeration("\\" & mstrServer, "", REPORT_NAME, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, CurrentPath("Enumeration.ark", True), ("NTFSSecurityManager-" & My.Computer.Name)), strRet)
 
 ExitHere:
         Cursor.Current = Cursors.WaitCursor
@@ -407,10 +407,10 @@ EH:
             ' Groups are collected before users, into the same table. A cancel during the
             ' group pass leaves mblnCanceled set, so the user pass stops at its first result.
             EnumerateGroups(strServerName, _
-                            IIf(ADConnectionManager.BackEndDatabase = 0, CurrentPath("Enumeration.ark", True), ("NTFSSecurityManager-" & My.Computer.Name)), strDomainName)
+                            IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, CurrentPath("Enumeration.ark", True), ("NTFSSecurityManager-" & My.Computer.Name)), strDomainName)
             'Enumerate Users
             EnumerateUsers(strServerName, _
-                           IIf(ADConnectionManager.BackEndDatabase = 0, CurrentPath("Enumeration.ark", True), ("NTFSSecurityManager-" & My.Computer.Name)), strDomainName)
+                           IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, CurrentPath("Enumeration.ark", True), ("NTFSSecurityManager-" & My.Computer.Name)), strDomainName)
 
         Catch ex As Exception
 
@@ -442,7 +442,7 @@ EH:
         Dim Servername As String = String.Empty
         Dim groupName As String
         Dim SID As String
-        Dim mypath As String = String.Empty
+        Dim propertyName As String = String.Empty
         Dim sr As SearchResult
 
         mypropertyobject = Nothing
@@ -480,13 +480,13 @@ EH:
 
             ' Each search result opens its own connection and recordset, and both are closed
             ' before the next result.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mblnIsOpen = DataAccessHelpers.OpenConnection(cmd, strDataBaseName)
             Else
                 mblnIsOpen = DataAccessHelpers.OpenDBConnectionEx(cmd, strDataBaseName)
             End If
             If mblnIsOpen Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     ' WHERE 1=2 matches no rows. The recordset is opened empty only so that
                     ' AddNew has the table's columns to append to.
                     typeSID = "SELECT * FROM [tblDCAllAccounts] " & _
@@ -498,8 +498,8 @@ EH:
                     mblnRecSetOpen = DataAccessHelpers.OpenRecordsetEx(cmd, ADOrs, typeSID)
                 End If
                 If mblnRecSetOpen Then
-                    For Each mypath In sr.Properties.PropertyNames
-                        If String.Equals(mypath, "ObjectSID", StringComparison.InvariantCultureIgnoreCase) Then
+                    For Each propertyName In sr.Properties.PropertyNames
+                        If String.Equals(propertyName, "ObjectSID", StringComparison.InvariantCultureIgnoreCase) Then
 
                             Dim tempcopy As Object = sr.Properties("ObjectSID").Item(0)
                             Dim objsid(100) As Byte
@@ -512,11 +512,11 @@ EH:
                             SID = objSecId.ToString
 
 
-                            Dim utrl As New Utilities
+                            Dim TempUtility As New Utilities
                             Dim pstrHost As String = String.Empty
                             Dim pstrDomain As String = String.Empty
                             Dim DomListUsedForAuth As String = String.Empty
-                            utrl.GetNetBiosName(mstrHostName, mstrUserName, mstrPassword, pstrHost, DomListUsedForAuth, pstrDomain)
+                            TempUtility.GetNetBiosName(mstrHostName, mstrUserName, mstrPassword, pstrHost, DomListUsedForAuth, pstrDomain)
 
                             TranslateAccountSidWithoutType(SID, mstrHostName, groupName)
                         End If
@@ -550,7 +550,7 @@ EH:
         src = Nothing
         typeSID = Nothing
         Servername = Nothing
-        mypath = Nothing
+        propertyName = Nothing
         mypropertyobject = Nothing
         groupName = Nothing
         SID = Nothing
@@ -575,7 +575,7 @@ EH:
         Dim Servername As String = String.Empty
         Dim groupName As String
         Dim SID As String
-        Dim mypath As String = String.Empty
+        Dim propertyName As String = String.Empty
         Dim sr As SearchResult
 
         mypropertyobject = Nothing
@@ -605,13 +605,13 @@ EH:
         For Each sr In src.FindAll()
             If mblnCanceled Then Exit For
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mblnIsOpen = DataAccessHelpers.OpenConnection(cmd, strDataBaseName)
             Else
                 mblnIsOpen = DataAccessHelpers.OpenDBConnectionEx(cmd, strDataBaseName)
             End If
             If mblnIsOpen Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     typeSID = "SELECT * FROM [tblDCAllAccounts] " & _
                        "WHERE 1=2"
                     mblnRecSetOpen = DataAccessHelpers.OpenRecordSet(ADOrs, typeSID, cmd, AppDefinitions.CursorType.adOpenForwardOnly, AppDefinitions.RecordLockType.adLockOptimistic, AppDefinitions.CursorLocation.adUseServer)
@@ -621,8 +621,8 @@ EH:
                     mblnRecSetOpen = DataAccessHelpers.OpenRecordsetEx(cmd, ADOrs, typeSID)
                 End If
                 If mblnRecSetOpen Then
-                    For Each mypath In sr.Properties.PropertyNames
-                        If String.Equals(mypath, "ObjectSID", StringComparison.InvariantCultureIgnoreCase) Then
+                    For Each propertyName In sr.Properties.PropertyNames
+                        If String.Equals(propertyName, "ObjectSID", StringComparison.InvariantCultureIgnoreCase) Then
 
                             Dim tempcopy As Object = sr.Properties("ObjectSID").Item(0)
                             Dim objsid(100) As Byte
@@ -633,11 +633,11 @@ EH:
                             SID = objSecId.ToString
 
 
-                            Dim utrl As New Utilities
+                            Dim TempUtility As New Utilities
                             Dim pstrHost As String = String.Empty
                             Dim pstrDomain As String = String.Empty
                             Dim DomListUsedForAuth As String = String.Empty
-                            utrl.GetNetBiosName(mstrHostName, mstrUserName, mstrPassword, pstrHost, DomListUsedForAuth, pstrDomain)
+                            TempUtility.GetNetBiosName(mstrHostName, mstrUserName, mstrPassword, pstrHost, DomListUsedForAuth, pstrDomain)
 
                             TranslateAccountSidWithoutType(SID, mstrHostName, groupName)
                         End If
@@ -669,7 +669,7 @@ EH:
         src = Nothing
         typeSID = Nothing
         Servername = Nothing
-        mypath = Nothing
+        propertyName = Nothing
         mypropertyobject = Nothing
         groupName = Nothing
         SID = Nothing

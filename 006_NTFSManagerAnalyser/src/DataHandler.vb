@@ -67,15 +67,15 @@ Partial Public Class DataHandler
     Public ReadOnly Property CompCategories() As String()
         Get
             ' Dim (4) declares indexes 0 to 4, giving five categories.
-            Dim CompCategories_Renamed(4) As String
-            CompCategories_Renamed(0) = "Users"
-            CompCategories_Renamed(1) = "Policies"
-            CompCategories_Renamed(2) = "Services"
-            CompCategories_Renamed(3) = "SystemInfos"
-            CompCategories_Renamed(4) = "Resources"
+            Dim categoryNames(4) As String
+            categoryNames(0) = "Users"
+            categoryNames(1) = "Policies"
+            categoryNames(2) = "Services"
+            categoryNames(3) = "SystemInfos"
+            categoryNames(4) = "Resources"
             ' A new array is built on every call, so a caller can change the result without
             ' affecting later calls.
-            CompCategories = CompCategories_Renamed
+            CompCategories = categoryNames
         End Get
     End Property
 
@@ -85,12 +85,12 @@ Partial Public Class DataHandler
     Public ReadOnly Property RegRootKeys() As String()
         Get
             ' Dim (3) declares four root keys, at indexes 0 to 3.
-            Dim RegRootKeys_Renamed(3) As String
-            RegRootKeys_Renamed(0) = "HKEY_LOCAL_MACHINE"
-            RegRootKeys_Renamed(1) = "HKEY_USERS"
-            RegRootKeys_Renamed(2) = "HKEY_CLASSES_ROOT"
-            RegRootKeys_Renamed(3) = "HKEY_CURRENT_USER"
-            RegRootKeys = RegRootKeys_Renamed
+            Dim rootKeyNames(3) As String
+            rootKeyNames(0) = "HKEY_LOCAL_MACHINE"
+            rootKeyNames(1) = "HKEY_USERS"
+            rootKeyNames(2) = "HKEY_CLASSES_ROOT"
+            rootKeyNames(3) = "HKEY_CURRENT_USER"
+            RegRootKeys = rootKeyNames
         End Get
     End Property
 
@@ -200,8 +200,7 @@ ErrorHandler:
                 ' Default options (Option Number 0) are always copied with Report Name
                 ' "Domains-Summary" and no TaskName.
                 VStrCmd = VSrtSQL & ") Values(" & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & VlngOptionNumber & ", " & DatabaseModule.Quotes("Domains-Summary") & ")"
-                ' 128 is adExecuteNoRecords, since the insert returns no rows.
-                VObjConn.execute(VStrCmd, , CShort(128))
+                VObjConn.execute(VStrCmd, , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                 VrdoRecordSet_.MoveNext()
             End While
             VrdoRecordSet_.Close()
@@ -224,7 +223,7 @@ ErrorHandler:
                 Else
                     VStrCmd = VSrtSQL & ") Values(" & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & VlngOptionNumber & ", " & DatabaseModule.Quotes("Domains-Summary") & ")"
                 End If
-                If Len(VStrCmd) > 0 Then VObjConn.execute(VStrCmd, , CShort(128))
+                If Len(VStrCmd) > 0 Then VObjConn.execute(VStrCmd, , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                 VrdoRecordSet_.MoveNext()
             End While
             VrdoRecordSet_.Close()
@@ -238,7 +237,7 @@ ErrorHandler:
                 VBlnHasData = DatabaseModule.HasData("Select [TaskName] from tblScheduleMain where [TaskName] = " & DatabaseModule.Quotes(VrdoRecordSet_("TaskName").Value), GStrDataPath)
                 If VBlnHasData Then
                     VStrCmd = VSrtSQL & ", [TaskName]) Values(" & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Option Number").Value) & ", " & DatabaseModule.Quotes("Domains-Summary") & ", " & DatabaseModule.Quotes(VrdoRecordSet_("TaskName").Value) & ")"
-                    VObjConn.execute(VStrCmd, , CShort(128))
+                    VObjConn.execute(VStrCmd, , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                 End If
                 VrdoRecordSet_.MoveNext()
             End While
@@ -278,7 +277,7 @@ ErrorHandler:
                 While Not VrdoRecordSet_.EOF
 
                     VStrCmd = VSrtSQL & ") Values(" & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Host Name").Value) & ", " & DatabaseModule.Quotes("Domains-Summary") & ")"
-                    VObjConn.execute(VStrCmd, , CShort(128))
+                    VObjConn.execute(VStrCmd, , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                     VrdoRecordSet_.MoveNext()
                 End While
                 VrdoRecordSet_.Close()
@@ -297,7 +296,7 @@ ErrorHandler:
                     VBlnHasData = DatabaseModule.HasData("Select [TaskName] from tblScheduleMain where [TaskName] = " & DatabaseModule.Quotes(VrdoRecordSet_("TaskName").Value), GStrDataPath)
                     If VBlnHasData Then
                         VStrCmd = VSrtSQL & ") Values(" & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Host Name").Value) & ", " & DatabaseModule.Quotes("Domains-Summary") & ", " & DatabaseModule.Quotes(VrdoRecordSet_("TaskName").Value) & ")"
-                        VObjConn.execute(VStrCmd, , CShort(128))
+                        VObjConn.execute(VStrCmd, , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                     End If
                     VrdoRecordSet_.MoveNext()
 

@@ -9,15 +9,16 @@ Imports System.Security.AccessControl
 Imports System.Windows.Forms
 
 ''' <summary>
-''' Runs one permission job per call on a single PermissionManager, takes its inputs from bx and
-''' writes the outcome to bx.IsErrorFreeStatus and bx.ErrorDescription. This object's own
-''' IsErrorFreeStatus is only ever set to True at the start of a job and never gets the result, so
-''' callers read bx, not this object.
+''' Runs one permission job per call on a single PermissionManager, takes its inputs from
+''' objSelectionInfo and writes the outcome to objSelectionInfo.IsErrorFreeStatus and
+''' objSelectionInfo.ErrorDescription. This object's own IsErrorFreeStatus is only ever set to True
+''' at the start of a job and never gets the result, so callers read objSelectionInfo, not this
+''' object.
 ''' </summary>
 Public Class PermissionAnalyser
 
-    Dim bx As New NTFSManagerCommon.PermissionManagerinfo
-    Dim minmPermissionRpt As New NTFSManagerDataCom.PermissionManager
+    Dim objSelectionInfo As New NTFSManagerCommon.PermissionManagerinfo
+    Dim objPermissionManager As New NTFSManagerDataCom.PermissionManager
     Private WithEvents objStatusUpdater As New ProcessStatusUpdater(False)
     Private WithEvents objProcessingDlg As New NTFSManagerDataCom.StatusDialogManager
 
@@ -61,11 +62,12 @@ Public Class PermissionAnalyser
 
     ''' <summary>
     ''' This replaces the PermissionManagerinfo created with the field. Set it before starting a
-    ''' job, because every job reads its inputs from bx and writes its result back there.
+    ''' job, because every job reads its inputs from objSelectionInfo and writes its result back
+    ''' there.
     ''' </summary>
     Public WriteOnly Property BRSelectionInfoObject As PermissionManagerinfo
         Set(ByVal value As PermissionManagerinfo)
-            Me.bx = value
+            Me.objSelectionInfo = value
         End Set
     End Property
 
@@ -199,21 +201,21 @@ Public Class PermissionAnalyser
             Me.PermissionReportFolderTexbox = objProcessingDlg.GetReportNameIndicatorTextControl
             Me.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
             Me.PermissionReportCurrentProcessingTaskTexbox = objProcessingDlg.GetReportTasknameTextControl
-            Me.ResetAllPermissions = bx.ResetAllPermissions
-            Me.AddwithExistAccPermissions = bx.AddwithExistAccPermissions
-            Me.ResetExistAccPermissions = bx.ResetExistAccPermissions
-            Me.RemoveChildExplicity = bx.RemoveChildExplicity
-            Me.IncludeDescendants = bx.IncludeDescendants
-            Me.AllowInheritance = bx.AllowInheritance
-            Me.CopyInheritance = bx.CopyInheritance
-            Me.RemoveInheritance = bx.RemoveInheritance
+            Me.ResetAllPermissions = objSelectionInfo.ResetAllPermissions
+            Me.AddwithExistAccPermissions = objSelectionInfo.AddwithExistAccPermissions
+            Me.ResetExistAccPermissions = objSelectionInfo.ResetExistAccPermissions
+            Me.RemoveChildExplicity = objSelectionInfo.RemoveChildExplicity
+            Me.IncludeDescendants = objSelectionInfo.IncludeDescendants
+            Me.AllowInheritance = objSelectionInfo.AllowInheritance
+            Me.CopyInheritance = objSelectionInfo.CopyInheritance
+            Me.RemoveInheritance = objSelectionInfo.RemoveInheritance
 
             ' The dialog's text controls and the window handle are handed to PermissionManager
             ' before any permission work starts.
-            minmPermissionRpt.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
-            minmPermissionRpt.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
+            objPermissionManager.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
 
             ' This copies the error list and status from this object into PermissionManager. It
             ' must follow the reset at the top of this method, or the previous job's errors are
@@ -222,42 +224,42 @@ Public Class PermissionAnalyser
             'here we are doing eight process
             'First process is reset all permission and applying permission on selected folder path
             If ResetAllPermissions Then
-                minmPermissionRpt.RemoveAllExplicitPermission()
-                minmPermissionRpt.ApplyPermissiontoshare()
+                objPermissionManager.RemoveAllExplicitPermission()
+                objPermissionManager.ApplyPermissiontoshare()
                 'Second Process is apply permissions to selected folder path
             ElseIf AddwithExistAccPermissions Then
-                minmPermissionRpt.ApplyPermissiontoshare()
+                objPermissionManager.ApplyPermissiontoshare()
                 'Third Process is Reset existing permission and applying permission to all folder path
             ElseIf ResetExistAccPermissions Then
-                minmPermissionRpt.ResetExistpermission()
+                objPermissionManager.ResetExistpermission()
             End If
             'Fourth Process is Remove explicit permission from all sub node
             If RemoveChildExplicity Then
-                minmPermissionRpt.RemoveExplicitPermissionfromSubNode()
+                objPermissionManager.RemoveExplicitPermissionfromSubNode()
             End If
             'Fifth Process is apply permission all sub nodes explicity
             If IncludeDescendants Then
                 ' The descendants get the same three mode flags that chose the top-level step.
-                minmPermissionRpt.ApplyPermissionOnDescendants(AddwithExistAccPermissions, ResetExistAccPermissions, ResetAllPermissions)
+                objPermissionManager.ApplyPermissionOnDescendants(AddwithExistAccPermissions, ResetExistAccPermissions, ResetAllPermissions)
             End If
             'Sixth Process is enabling Inheritance on folder or sub nodes
             If AllowInheritance Then
-                minmPermissionRpt.AllowInheritance()
+                objPermissionManager.AllowInheritance()
                 'Seveth Process is Copy parent inheritance settings to sub nodes
             ElseIf CopyInheritance Then
-                minmPermissionRpt.CopyInheritance()
+                objPermissionManager.CopyInheritance()
                 'Eith Process is remove inheritance for all selected path
             ElseIf RemoveInheritance Then
-                minmPermissionRpt.RemoveInheritance()
+                objPermissionManager.RemoveInheritance()
             End If
-            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             ' Err holds the caught exception here. A failure anywhere above skips the normal
-            ' copy-back to bx, so the status in bx is marked failed here and the dialog is closed.
+            ' copy-back to objSelectionInfo, so the status in objSelectionInfo is marked failed here and the dialog is closed.
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "GrantRules")
-            bx.IsErrorFreeStatus = False
+            objSelectionInfo.IsErrorFreeStatus = False
             If objProcessingDlg IsNot Nothing Then objProcessingDlg.CloseDialog()
         End Try
     End Sub
@@ -273,55 +275,55 @@ Public Class PermissionAnalyser
             objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportTasknameTextControl.Refresh()
-            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
-            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            objPermissionManager.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
 
-            Me.ExactMatchPermissions = bx.ExactMatch
-            Me.RemoveSelectedAccount = bx.RemoveSelectedAccount
-            Me.RemoveAllAccount = bx.RemoveAllAccount
-            Me.RemoveallPermissionsEntry = bx.RemoveallPermissionsEntry
-            Me.RemoveselectedPermissionsEntry = bx.RemoveselectedPermissionsEntry
-            Me.RemoveoptionAllAccount = bx.RemoveoptionAllAccount
-            Me.RemoveoptionselectedAccount = bx.RemoveoptionselectedAccount
-            Me.ApplySubDirs = bx.ApplySubDirs
-            Me.ApplySubFiles = bx.ApplySubFiles
+            Me.ExactMatchPermissions = objSelectionInfo.ExactMatch
+            Me.RemoveSelectedAccount = objSelectionInfo.RemoveSelectedAccount
+            Me.RemoveAllAccount = objSelectionInfo.RemoveAllAccount
+            Me.RemoveallPermissionsEntry = objSelectionInfo.RemoveallPermissionsEntry
+            Me.RemoveselectedPermissionsEntry = objSelectionInfo.RemoveselectedPermissionsEntry
+            Me.RemoveoptionAllAccount = objSelectionInfo.RemoveoptionAllAccount
+            Me.RemoveoptionselectedAccount = objSelectionInfo.RemoveoptionselectedAccount
+            Me.ApplySubDirs = objSelectionInfo.ApplySubDirs
+            Me.ApplySubFiles = objSelectionInfo.ApplySubFiles
             GetpermissionRevokeDetailfor_searchselectedpath()
             'First method is Removing all accounts without permission selection
             If Me.RemoveAllAccount Then
-                minmPermissionRpt.RemoveallAccountswithoutPermissionSelection(Me.ApplySubDirs, Me.ApplySubFiles)
+                objPermissionManager.RemoveallAccountswithoutPermissionSelection(Me.ApplySubDirs, Me.ApplySubFiles)
             ElseIf Not Me.ExactMatchPermissions Then
                 If Me.RemoveoptionAllAccount And Me.RemoveallPermissionsEntry Then
                     'First method is Removing all accounts without permission selection
-                    minmPermissionRpt.RemoveallAccountswithoutPermissionSelection(Me.ApplySubDirs, Me.ApplySubFiles)
+                    objPermissionManager.RemoveallAccountswithoutPermissionSelection(Me.ApplySubDirs, Me.ApplySubFiles)
                 ElseIf Me.RemoveoptionAllAccount And Me.RemoveselectedPermissionsEntry Then
                     'second method is Remove all account with selected permissions
-                    minmPermissionRpt.RemoveAllaccountwithselectedPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
+                    objPermissionManager.RemoveAllaccountwithselectedPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
                 ElseIf Me.RemoveoptionselectedAccount And Me.RemoveallPermissionsEntry Then
                     'third method is Remove selected account without permission selection
-                    minmPermissionRpt.RemoveselectedAccountwithoutpermissionSelection(Me.ApplySubDirs, Me.ApplySubFiles)
+                    objPermissionManager.RemoveselectedAccountwithoutpermissionSelection(Me.ApplySubDirs, Me.ApplySubFiles)
                 ElseIf Me.RemoveSelectedAccount And Me.RemoveselectedPermissionsEntry Then
                     'fourth method is Remove selected account with option selected permissions
-                    minmPermissionRpt.RemoveSelectedAccountandPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
+                    objPermissionManager.RemoveSelectedAccountandPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
                 End If
             Else
                 ' With exact match, only RemoveoptionselectedAccount is tested. The
                 ' permission-entry options are not read on this path.
                 If Me.RemoveoptionselectedAccount Then
                     'fifth method is Remove selected account with option selected exact permission
-                    minmPermissionRpt.RemoveSelectedAccountwithExactPermission(Me.ApplySubDirs, Me.ApplySubFiles)
+                    objPermissionManager.RemoveSelectedAccountwithExactPermission(Me.ApplySubDirs, Me.ApplySubFiles)
                     'sixth method is Remove all account with option selected exact permission
                 Else
-                    minmPermissionRpt.RemoveAllAccountwithExactPermission(Me.ApplySubDirs, Me.ApplySubFiles)
+                    objPermissionManager.RemoveAllAccountwithExactPermission(Me.ApplySubDirs, Me.ApplySubFiles)
                 End If
             End If
-            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "RevokeRules")
-            bx.IsErrorFreeStatus = False
+            objSelectionInfo.IsErrorFreeStatus = False
             If objProcessingDlg IsNot Nothing Then objProcessingDlg.CloseDialog()
         End Try
     End Sub
@@ -331,19 +333,19 @@ Public Class PermissionAnalyser
     ''' below sets the opposite pair.
     ''' </summary>
     Private Sub GetPermissionGrantDetailfor_searchselectedpath()
-        minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
-        minmPermissionRpt.SharedFolderCounter = bx.SharedFolderCounter
+        objPermissionManager.SelectedAccounts = objSelectionInfo.SelectedAccounts
+        objPermissionManager.SharedFolderCounter = objSelectionInfo.SharedFolderCounter
 
-        minmPermissionRpt.SharedFolderList = bx.SharedFolderList
-        minmPermissionRpt.SelectedAceTypes = bx.SelectedAceTypes
-        minmPermissionRpt.SelectedApplyonto = bx.SelectedApplyonto
-        minmPermissionRpt.SearchReportName = bx.SearchReportName
-        minmPermissionRpt.ApplyImmediate = bx.ApplyImmediate
-        minmPermissionRpt.ApplyPermissions = bx.ApplyPermissions
-        minmPermissionRpt.IsGrantActive = True
-        minmPermissionRpt.IsCopyActive = False
-        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
-        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+        objPermissionManager.SharedFolderList = objSelectionInfo.SharedFolderList
+        objPermissionManager.SelectedAceTypes = objSelectionInfo.SelectedAceTypes
+        objPermissionManager.SelectedApplyonto = objSelectionInfo.SelectedApplyonto
+        objPermissionManager.SearchReportName = objSelectionInfo.SearchReportName
+        objPermissionManager.ApplyImmediate = objSelectionInfo.ApplyImmediate
+        objPermissionManager.ApplyPermissions = objSelectionInfo.ApplyPermissions
+        objPermissionManager.IsGrantActive = True
+        objPermissionManager.IsCopyActive = False
+        objPermissionManager.ErrorDescription = Me.ErrorDescription
+        objPermissionManager.IsErrorFreeStatus = Me.IsErrorFreeStatus
     End Sub
 
     ''' <summary>
@@ -353,14 +355,14 @@ Public Class PermissionAnalyser
     Private Sub GetpermissionRevokeDetailfor_searchselectedpath()
         'getting required object from PermissionManagerinfo class.
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
-        minmPermissionRpt.SharedFolderCounter = bx.SharedFolderCounter
-        minmPermissionRpt.SharedFolderList = bx.SharedFolderList
-        minmPermissionRpt.SelectedAceTypelist = bx.SelectedAceTypeList
-        minmPermissionRpt.SearchReportName = bx.SearchReportName
-        minmPermissionRpt.ApplyPermissions = bx.ApplyPermissions
-        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
-        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+        objPermissionManager.SelectedAccounts = objSelectionInfo.SelectedAccounts
+        objPermissionManager.SharedFolderCounter = objSelectionInfo.SharedFolderCounter
+        objPermissionManager.SharedFolderList = objSelectionInfo.SharedFolderList
+        objPermissionManager.SelectedAceTypelist = objSelectionInfo.SelectedAceTypeList
+        objPermissionManager.SearchReportName = objSelectionInfo.SearchReportName
+        objPermissionManager.ApplyPermissions = objSelectionInfo.ApplyPermissions
+        objPermissionManager.ErrorDescription = Me.ErrorDescription
+        objPermissionManager.IsErrorFreeStatus = Me.IsErrorFreeStatus
     End Sub
 
     ''' <summary>
@@ -411,7 +413,7 @@ Public Class PermissionAnalyser
         End Select
     End Sub
     ''' <summary>
-    ''' The error state is not reset before this report, but it is copied back to bx afterwards.
+    ''' The error state is not reset before this report, but it is copied back to objSelectionInfo afterwards.
     ''' </summary>
     Public Sub GrantReport()
         Try
@@ -425,22 +427,22 @@ Public Class PermissionAnalyser
             Me.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
             Me.PermissionReportCurrentProcessingTaskTexbox = objProcessingDlg.GetReportTasknameTextControl
 
-            minmPermissionRpt.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
-            minmPermissionRpt.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
-            minmPermissionRpt.SharedFolderList = bx.SharedFolderList
-            Me.IncludeDescendants = bx.IncludeDescendants
-            minmPermissionRpt.SearchShareSubnodeExplicitpermissions(Me.IncludeDescendants)
-            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objPermissionManager.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
+            objPermissionManager.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.SharedFolderList = objSelectionInfo.SharedFolderList
+            Me.IncludeDescendants = objSelectionInfo.IncludeDescendants
+            objPermissionManager.SearchShareSubnodeExplicitpermissions(Me.IncludeDescendants)
+            objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "GrantReport")
         End Try
     End Sub
     ''' <summary>
-    ''' No error state is copied back to bx here, so bx keeps the status from whatever ran before.
+    ''' No error state is copied back to objSelectionInfo here, so objSelectionInfo keeps the status from whatever ran before.
     ''' </summary>
     Public Sub CAPReport()
         Try
@@ -454,18 +456,18 @@ Public Class PermissionAnalyser
             Me.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
             Me.PermissionReportCurrentProcessingTaskTexbox = objProcessingDlg.GetReportTasknameTextControl
 
-            minmPermissionRpt.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
-            minmPermissionRpt.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
-            minmPermissionRpt.PolicyName = bx.PolicyName
-            Me.RevokeCAP = bx.RevokeCAP
-            Me.RevokeSpecifiedCAP = bx.RevokeSpecifiedCAP
-            Me.ApplySubDirs = bx.ApplySubDirs
-            Me.ApplySubFiles = bx.ApplySubFiles
-            minmPermissionRpt.SharedFolderList = bx.SharedFolderList
+            objPermissionManager.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
+            objPermissionManager.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.PolicyName = objSelectionInfo.PolicyName
+            Me.RevokeCAP = objSelectionInfo.RevokeCAP
+            Me.RevokeSpecifiedCAP = objSelectionInfo.RevokeSpecifiedCAP
+            Me.ApplySubDirs = objSelectionInfo.ApplySubDirs
+            Me.ApplySubFiles = objSelectionInfo.ApplySubFiles
+            objPermissionManager.SharedFolderList = objSelectionInfo.SharedFolderList
 
-            minmPermissionRpt.SearchselectedpathCAP(Me.ApplySubDirs, Me.ApplySubFiles, Me.RevokeSpecifiedCAP)
+            objPermissionManager.SearchselectedpathCAP(Me.ApplySubDirs, Me.ApplySubFiles, Me.RevokeSpecifiedCAP)
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "RevokeCAPReport")
@@ -487,27 +489,27 @@ Public Class PermissionAnalyser
             Me.PermissionReportFolderProcessingTexbox = objProcessingDlg.GetReportItemIndicatorTextControl
             Me.PermissionReportCurrentProcessingTaskTexbox = objProcessingDlg.GetReportTasknameTextControl
 
-            minmPermissionRpt.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
-            minmPermissionRpt.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
-            Me.RemoveSelectedAccount = bx.RemoveSelectedAccount
-            Me.RemoveAllAccount = bx.RemoveAllAccount
-            ' The two *option properties are filled from the same bx values that RevokeRules loads
+            objPermissionManager.PermissionReportFolderTexboxORG = Me.PermissionReportFolderTexbox
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = Me.PermissionReportFolderProcessingTexbox
+            objPermissionManager.PermissionReportProcessingTaskName = Me.PermissionReportCurrentProcessingTaskTexbox
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            Me.RemoveSelectedAccount = objSelectionInfo.RemoveSelectedAccount
+            Me.RemoveAllAccount = objSelectionInfo.RemoveAllAccount
+            ' The two *option properties are filled from the same objSelectionInfo values that RevokeRules loads
             ' into the Removeoption* pair.
-            Me.RemoveSelectedAccountoption = bx.RemoveoptionselectedAccount
-            Me.RemoveAllAccountoption = bx.RemoveoptionAllAccount
-            Me.ApplySubDirs = bx.ApplySubDirs
-            Me.ApplySubFiles = bx.ApplySubFiles
+            Me.RemoveSelectedAccountoption = objSelectionInfo.RemoveoptionselectedAccount
+            Me.RemoveAllAccountoption = objSelectionInfo.RemoveoptionAllAccount
+            Me.ApplySubDirs = objSelectionInfo.ApplySubDirs
+            Me.ApplySubFiles = objSelectionInfo.ApplySubFiles
             ' A search by account needs both RemoveSelectedAccount and the selected-account
             ' option. Any other combination searches the paths for all accounts.
             If Me.RemoveSelectedAccount And Me.RemoveSelectedAccountoption Then
-                minmPermissionRpt.SharedFolderList = bx.SharedFolderList
-                minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
-                minmPermissionRpt.SearchselectedAccountpathPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
+                objPermissionManager.SharedFolderList = objSelectionInfo.SharedFolderList
+                objPermissionManager.SelectedAccounts = objSelectionInfo.SelectedAccounts
+                objPermissionManager.SearchselectedAccountpathPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
             Else
-                minmPermissionRpt.SharedFolderList = bx.SharedFolderList
-                minmPermissionRpt.SearchselectedpathPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
+                objPermissionManager.SharedFolderList = objSelectionInfo.SharedFolderList
+                objPermissionManager.SearchselectedpathPermissions(Me.ApplySubDirs, Me.ApplySubFiles)
             End If
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
@@ -524,10 +526,10 @@ Public Class PermissionAnalyser
             objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportTasknameTextControl.Refresh()
-            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
-            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            objPermissionManager.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
 
             ' This fills Allowpermissions, Denypermissions, Basicpermission and the special flags
             ' on this object. The tests below read them, so this call must come first.
@@ -540,18 +542,18 @@ Public Class PermissionAnalyser
                     Denypermissions = 0 Then
                     ' Both masks are 0, so the account's advanced entry is removed. When this
                     ' branch is not taken, the ElseIf below is always true.
-                    minmPermissionRpt.RemoveAdvancedEmptyRightsAccount()
+                    objPermissionManager.RemoveAdvancedEmptyRightsAccount()
                 ElseIf Allowpermissions <> 0 Or _
                     Denypermissions <> 0 Then
                     ' Allow and deny are handled separately. A change with both masks non-zero
                     ' runs both updates, allow first.
                     If Allowpermissions <> 0 Then
                         'GrantRules advanced allow permissions to existing account
-                        minmPermissionRpt.UpdateAdvancedAllowpermissiononAccount()
+                        objPermissionManager.UpdateAdvancedAllowpermissiononAccount()
                     End If
                     If Denypermissions <> 0 Then
                         'GrantRules advanced deny permissions to existing account
-                        minmPermissionRpt.UpdateAdvancedDenypermissiononAccount()
+                        objPermissionManager.UpdateAdvancedDenypermissiononAccount()
                     End If
                 End If
             Else
@@ -563,8 +565,8 @@ Public Class PermissionAnalyser
                     ' This runs only when both masks are 0 and both special flags are False. Under
                     ' Option Strict Off, False compares equal to 0. For example, Allow 0, Deny 0
                     ' and both flags False removes both the allow entry and the deny entry.
-                    minmPermissionRpt.RemoveBasicEmptyAllowRightsAccount()
-                    minmPermissionRpt.RemoveBasicEmptyDenyRightsAccount()
+                    objPermissionManager.RemoveBasicEmptyAllowRightsAccount()
+                    objPermissionManager.RemoveBasicEmptyDenyRightsAccount()
                 Else
                     ' With Allowpermissions 0, the allow entry is removed even when
                     ' SpecialBasicAllowper is True.
@@ -573,37 +575,37 @@ Public Class PermissionAnalyser
                         ' special rights afterwards.
                         If SpecialBasicAllowper = True Then
                             'GrantRules special basic allow permission 
-                            minmPermissionRpt.UpdateBasicAllowpermissiononAccount()
-                            minmPermissionRpt.PersistSpecialAllowpermissions()
+                            objPermissionManager.UpdateBasicAllowpermissiononAccount()
+                            objPermissionManager.PersistSpecialAllowpermissions()
                         Else
                             'GrantRules basic allow permission 
-                            minmPermissionRpt.UpdateBasicAllowpermissiononAccount()
+                            objPermissionManager.UpdateBasicAllowpermissiononAccount()
                         End If
                     Else
                         'Remove empty permissio from container
-                        minmPermissionRpt.RemoveBasicEmptyAllowRightsAccount()
+                        objPermissionManager.RemoveBasicEmptyAllowRightsAccount()
                     End If
                     ' The deny side differs from the allow side. With Denypermissions 0 and
                     ' SpecialBasicDenyper True, nothing is updated or removed for deny.
                     If Denypermissions <> 0 Then
                         If SpecialBasicDenyper = True Then
                             'GrantRules special basic deny permission 
-                            minmPermissionRpt.UpdateBasicDenypermissiononAccount()
-                            minmPermissionRpt.PersistSpecialDenypermissions()
+                            objPermissionManager.UpdateBasicDenypermissiononAccount()
+                            objPermissionManager.PersistSpecialDenypermissions()
                         Else
                             'GrantRules basic deny permission 
-                            minmPermissionRpt.UpdateBasicDenypermissiononAccount()
+                            objPermissionManager.UpdateBasicDenypermissiononAccount()
                         End If
                     ElseIf SpecialBasicDenyper = False Then
                         'Remove empty permissio from container
-                        minmPermissionRpt.RemoveBasicEmptyDenyRightsAccount()
+                        objPermissionManager.RemoveBasicEmptyDenyRightsAccount()
                     End If
                 End If
             End If
-            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
-            minmPermissionRpt = New NTFSManagerDataCom.PermissionManager
+            objPermissionManager = New NTFSManagerDataCom.PermissionManager
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "Updatepermissions")
         End Try
@@ -618,15 +620,15 @@ Public Class PermissionAnalyser
             objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportTasknameTextControl.Refresh()
-            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
-            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            objPermissionManager.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
 
             GetaccountRemovePermissionDetails()
-            minmPermissionRpt.RemoveSelectedModifierAccountstoRemove()
-            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objPermissionManager.RemoveSelectedModifierAccountstoRemove()
+            objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "RemoveAccountforModifier")
@@ -642,22 +644,22 @@ Public Class PermissionAnalyser
             objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportTasknameTextControl.Refresh()
-            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
-            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            objPermissionManager.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
 
             GetaccountAddPermissionDetails()
-            minmPermissionRpt.AddSelectedModifierAccounts()
-            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objPermissionManager.AddSelectedModifierAccounts()
+            objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "AddAccountintoSharespermissionlist")
         End Try
     End Sub
     ''' <summary>
-    ''' This method has no Try block. An exception leaves the method before the copy-back to bx and
+    ''' This method has no Try block. An exception leaves the method before the copy-back to objSelectionInfo and
     ''' before CloseDialog.
     ''' </summary>
     Public Sub ReplaceAccountinSharesPermissionlist()
@@ -669,20 +671,20 @@ Public Class PermissionAnalyser
         objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
         objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
         objProcessingDlg.GetReportTasknameTextControl.Refresh()
-        minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
-        minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
-        minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
-        minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+        objPermissionManager.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+        objPermissionManager.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+        objPermissionManager.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+        objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
         'Get the permission for replacing account in all shares
         GetreplaceAccountinSharesPermissionlist_Detail()
-        Me.ApplySubDirs = bx.ApplySubDirs
-        Me.ApplySubFiles = bx.ApplySubFiles
-        Me.ApplyLeafNodes = bx.ApplyLeafNodes
+        Me.ApplySubDirs = objSelectionInfo.ApplySubDirs
+        Me.ApplySubFiles = objSelectionInfo.ApplySubFiles
+        Me.ApplyLeafNodes = objSelectionInfo.ApplyLeafNodes
         ' The account SID is passed as an argument here, not set as a property during the setup
         ' call above.
-        minmPermissionRpt.ReplaceSelectedModifierAccounts(bx.SelectedAccountsid, Me.ApplySubDirs, Me.ApplySubFiles, Me.ApplyLeafNodes)
-        bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-        bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+        objPermissionManager.ReplaceSelectedModifierAccounts(objSelectionInfo.SelectedAccountsid, Me.ApplySubDirs, Me.ApplySubFiles, Me.ApplyLeafNodes)
+        objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+        objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
         'Close the Status display window
         objProcessingDlg.CloseDialog()
     End Sub
@@ -698,27 +700,27 @@ Public Class PermissionAnalyser
             objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportTasknameTextControl.Refresh()
-            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
-            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            objPermissionManager.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
 
             GetuserInheritanceoptions()
-            inheritanceoption = bx.inheritanceoptions
+            inheritanceoption = objSelectionInfo.inheritanceoptions
             ' Only 0, 1 and 3 trigger an action. Any other value, 2 included, makes no change, but
-            ' the status is still copied back to bx.
+            ' the status is still copied back to objSelectionInfo.
             If inheritanceoption = 0 Then
-                minmPermissionRpt.CopyinheritanceforModifier()
+                objPermissionManager.CopyinheritanceforModifier()
                 'Copy parent inheritance settings to sub nodes
             ElseIf inheritanceoption = 1 Then
-                minmPermissionRpt.RemoveinheritanceforModifier()
+                objPermissionManager.RemoveinheritanceforModifier()
                 'Remove inheritance
             ElseIf inheritanceoption = 3 Then
-                minmPermissionRpt.AllowinheritanceforModifier()
+                objPermissionManager.AllowinheritanceforModifier()
                 'Enable Inheritance
             End If
-            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "ApplyselectedInheritanceoptions")
@@ -726,13 +728,13 @@ Public Class PermissionAnalyser
     End Sub
     Private Sub GetuserInheritanceoptions()
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        ' The error state here comes from bx, not from this object, and the method above does not
-        ' reset it first. Whatever bx held after the previous job is what PermissionManager starts
+        ' The error state here comes from objSelectionInfo, not from this object, and the method above does not
+        ' reset it first. Whatever objSelectionInfo held after the previous job is what PermissionManager starts
         ' with.
-        minmPermissionRpt.IsErrorFreeStatus = bx.IsErrorFreeStatus
-        minmPermissionRpt.ErrorDescription = bx.ErrorDescription
-        minmPermissionRpt.SharedFolder = bx.SharedFolder
-        minmPermissionRpt.selectedinheritanceoption = bx.inheritanceoptions
+        objPermissionManager.IsErrorFreeStatus = objSelectionInfo.IsErrorFreeStatus
+        objPermissionManager.ErrorDescription = objSelectionInfo.ErrorDescription
+        objPermissionManager.SharedFolder = objSelectionInfo.SharedFolder
+        objPermissionManager.selectedinheritanceoption = objSelectionInfo.inheritanceoptions
     End Sub
     ''' <summary>
     ''' Accounts are picked by lstSelectedIndex and SelectedAccountIndex. SelectedAccounts is not
@@ -740,22 +742,22 @@ Public Class PermissionAnalyser
     ''' </summary>
     Private Sub GetaccountRemovePermissionDetails()
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        minmPermissionRpt.SharedFolder = bx.SharedFolder
-        minmPermissionRpt.lstSelectedIndex = bx.lstSelectedIndex
-        minmPermissionRpt.SelectedAccountIndex = bx.SelectedAccountIndex
-        minmPermissionRpt.IslocalDrive = bx.IslocalDrive
+        objPermissionManager.SharedFolder = objSelectionInfo.SharedFolder
+        objPermissionManager.lstSelectedIndex = objSelectionInfo.lstSelectedIndex
+        objPermissionManager.SelectedAccountIndex = objSelectionInfo.SelectedAccountIndex
+        objPermissionManager.IslocalDrive = objSelectionInfo.IslocalDrive
         'Error Handling component
-        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
-        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+        objPermissionManager.ErrorDescription = Me.ErrorDescription
+        objPermissionManager.IsErrorFreeStatus = Me.IsErrorFreeStatus
     End Sub
     Private Sub GetaccountAddPermissionDetails()
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        minmPermissionRpt.SharedFolder = bx.SharedFolder
-        minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
-        minmPermissionRpt.IslocalDrive = bx.IslocalDrive
+        objPermissionManager.SharedFolder = objSelectionInfo.SharedFolder
+        objPermissionManager.SelectedAccounts = objSelectionInfo.SelectedAccounts
+        objPermissionManager.IslocalDrive = objSelectionInfo.IslocalDrive
         'Error Handling component 
-        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
-        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+        objPermissionManager.ErrorDescription = Me.ErrorDescription
+        objPermissionManager.IsErrorFreeStatus = Me.IsErrorFreeStatus
     End Sub
     ''' <summary>
     ''' Besides the account and folder, this passes the search strings and the sub-folder level
@@ -764,47 +766,47 @@ Public Class PermissionAnalyser
     Private Sub GetreplaceAccountinSharesPermissionlist_Detail()
         'getting required object from PermissionManagerinfo class.
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        minmPermissionRpt.lstSelectedIndex = bx.lstSelectedIndex
-        minmPermissionRpt.SelectedAccountIndex = bx.SelectedAccountIndex
-        minmPermissionRpt.SharedFolder = bx.SharedFolder
-        minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
+        objPermissionManager.lstSelectedIndex = objSelectionInfo.lstSelectedIndex
+        objPermissionManager.SelectedAccountIndex = objSelectionInfo.SelectedAccountIndex
+        objPermissionManager.SharedFolder = objSelectionInfo.SharedFolder
+        objPermissionManager.SelectedAccounts = objSelectionInfo.SelectedAccounts
 
-        minmPermissionRpt.IslocalDrive = bx.IslocalDrive
-        minmPermissionRpt.SearchStartString = bx.SearchStartString
-        minmPermissionRpt.SearchEndString = bx.SearchEndString
-        minmPermissionRpt.Subfolderlevel = bx.Subfolderlevel
-        minmPermissionRpt.IncludeLevels = bx.IncludeLevels
-        minmPermissionRpt.ApplyonNlevel = bx.ApplyonNlevel
-        minmPermissionRpt.ApplyUptoNlevel = bx.ApplyUptoNlevel
-        minmPermissionRpt.ApplyafterNlevel = bx.ApplyafterNlevel
+        objPermissionManager.IslocalDrive = objSelectionInfo.IslocalDrive
+        objPermissionManager.SearchStartString = objSelectionInfo.SearchStartString
+        objPermissionManager.SearchEndString = objSelectionInfo.SearchEndString
+        objPermissionManager.Subfolderlevel = objSelectionInfo.Subfolderlevel
+        objPermissionManager.IncludeLevels = objSelectionInfo.IncludeLevels
+        objPermissionManager.ApplyonNlevel = objSelectionInfo.ApplyonNlevel
+        objPermissionManager.ApplyUptoNlevel = objSelectionInfo.ApplyUptoNlevel
+        objPermissionManager.ApplyafterNlevel = objSelectionInfo.ApplyafterNlevel
         'Error Handling component 
-        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
-        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+        objPermissionManager.ErrorDescription = Me.ErrorDescription
+        objPermissionManager.IsErrorFreeStatus = Me.IsErrorFreeStatus
     End Sub
     Private Sub Getpermissiongrantdetailsforupdation()
         'getting required object from PermissionManagerinfo class.
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        Me.Allowpermissions = bx.Allowpermissions
-        Me.Denypermissions = bx.Denypermissions
-        Me.Basicpermission = bx.Basicpermission
-        ' The bx names SpecialAllowper and SpecialDenyper map onto SpecialBasicAllowper and
+        Me.Allowpermissions = objSelectionInfo.Allowpermissions
+        Me.Denypermissions = objSelectionInfo.Denypermissions
+        Me.Basicpermission = objSelectionInfo.Basicpermission
+        ' The objSelectionInfo names SpecialAllowper and SpecialDenyper map onto SpecialBasicAllowper and
         ' SpecialBasicDenyper here.
-        Me.SpecialBasicAllowper = bx.SpecialAllowper
-        Me.SpecialBasicDenyper = bx.SpecialDenyper
-        minmPermissionRpt.Allowpermissions = bx.Allowpermissions
-        minmPermissionRpt.Denypermissions = bx.Denypermissions
-        minmPermissionRpt.Inheritenceflag = bx.Inheritenceflag
-        minmPermissionRpt.Propagationflag = bx.Propagationflag
-        minmPermissionRpt.SelectedAccountname = bx.SelectedAccountname
-        minmPermissionRpt.SelectedAccountSid = bx.SelectedAccountsid
-        minmPermissionRpt.SharedFolder = bx.SharedFolder
-        minmPermissionRpt.ApplyImmediate = bx.ApplyImmediate
-        minmPermissionRpt.lstSelectedIndex = bx.lstSelectedIndex
-        minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
-        minmPermissionRpt.IslocalDrive = bx.IslocalDrive
+        Me.SpecialBasicAllowper = objSelectionInfo.SpecialAllowper
+        Me.SpecialBasicDenyper = objSelectionInfo.SpecialDenyper
+        objPermissionManager.Allowpermissions = objSelectionInfo.Allowpermissions
+        objPermissionManager.Denypermissions = objSelectionInfo.Denypermissions
+        objPermissionManager.Inheritenceflag = objSelectionInfo.Inheritenceflag
+        objPermissionManager.Propagationflag = objSelectionInfo.Propagationflag
+        objPermissionManager.SelectedAccountname = objSelectionInfo.SelectedAccountname
+        objPermissionManager.SelectedAccountSid = objSelectionInfo.SelectedAccountsid
+        objPermissionManager.SharedFolder = objSelectionInfo.SharedFolder
+        objPermissionManager.ApplyImmediate = objSelectionInfo.ApplyImmediate
+        objPermissionManager.lstSelectedIndex = objSelectionInfo.lstSelectedIndex
+        objPermissionManager.SelectedAccounts = objSelectionInfo.SelectedAccounts
+        objPermissionManager.IslocalDrive = objSelectionInfo.IslocalDrive
         'Error Handling component
-        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
-        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+        objPermissionManager.ErrorDescription = Me.ErrorDescription
+        objPermissionManager.IsErrorFreeStatus = Me.IsErrorFreeStatus
     End Sub
     Public Sub ApplyCAP()
         Try
@@ -816,30 +818,30 @@ Public Class PermissionAnalyser
             objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportTasknameTextControl.Refresh()
-            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
-            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
-            minmPermissionRpt.ErrorDescription = Me.ErrorDescription
-            minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+            objPermissionManager.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            objPermissionManager.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.ErrorDescription = Me.ErrorDescription
+            objPermissionManager.IsErrorFreeStatus = Me.IsErrorFreeStatus
             ' The apply path passes both the policy name and PolicySid. The revoke path passes
             ' only the name.
-            minmPermissionRpt.PolicyName = bx.PolicyName
-            minmPermissionRpt.PolicySid = bx.PolicySid
-            minmPermissionRpt.SharedFolderList = bx.SharedFolderList
-            Me.ApplySubDirs = bx.ApplySubDirs
-            Me.ApplySubFiles = bx.ApplySubFiles
+            objPermissionManager.PolicyName = objSelectionInfo.PolicyName
+            objPermissionManager.PolicySid = objSelectionInfo.PolicySid
+            objPermissionManager.SharedFolderList = objSelectionInfo.SharedFolderList
+            Me.ApplySubDirs = objSelectionInfo.ApplySubDirs
+            Me.ApplySubFiles = objSelectionInfo.ApplySubFiles
             ' The share itself is always done first. Sub-folders and then files are done only when
             ' their flag is set, each independently.
-            minmPermissionRpt.ApplyCAPtoshare()
+            objPermissionManager.ApplyCAPtoshare()
             If Me.ApplySubDirs Then
-                minmPermissionRpt.ApplyingCAPtoSubNode()
+                objPermissionManager.ApplyingCAPtoSubNode()
             End If
             If Me.ApplySubFiles Then
-                minmPermissionRpt.ApplyingCAPtoSubFiles()
+                objPermissionManager.ApplyingCAPtoSubFiles()
             End If
-            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "ApplyCAP")
@@ -847,7 +849,7 @@ Public Class PermissionAnalyser
     End Sub
     ''' <summary>
     ''' This method has no Try block, unlike most jobs. An exception leaves the method, CloseDialog
-    ''' is not reached, and bx is not updated.
+    ''' is not reached, and objSelectionInfo is not updated.
     ''' </summary>
     Public Sub RevokeCAPRules()
         Me.IsErrorFreeStatus = True
@@ -858,44 +860,44 @@ Public Class PermissionAnalyser
         objProcessingDlg.GetReportNameIndicatorTextControl.Refresh()
         objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
         objProcessingDlg.GetReportTasknameTextControl.Refresh()
-        minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
-        minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
-        minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
-        minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
-        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
-        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
-        minmPermissionRpt.PolicyName = bx.PolicyName
-        minmPermissionRpt.SharedFolderList = bx.SharedFolderList
-        Me.ApplySubDirs = bx.ApplySubDirs
-        Me.ApplySubFiles = bx.ApplySubFiles
-        Me.RevokeCAP = bx.RevokeCAP
-        Me.RevokeSpecifiedCAP = bx.RevokeSpecifiedCAP
+        objPermissionManager.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+        objPermissionManager.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+        objPermissionManager.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+        objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+        objPermissionManager.ErrorDescription = Me.ErrorDescription
+        objPermissionManager.IsErrorFreeStatus = Me.IsErrorFreeStatus
+        objPermissionManager.PolicyName = objSelectionInfo.PolicyName
+        objPermissionManager.SharedFolderList = objSelectionInfo.SharedFolderList
+        Me.ApplySubDirs = objSelectionInfo.ApplySubDirs
+        Me.ApplySubFiles = objSelectionInfo.ApplySubFiles
+        Me.RevokeCAP = objSelectionInfo.RevokeCAP
+        Me.RevokeSpecifiedCAP = objSelectionInfo.RevokeSpecifiedCAP
         ' At share level both flags can run, all policies first and then the named one. Below
         ' share level the named policy takes precedence, so only one revoke runs per level.
         If Me.RevokeCAP Then
-            minmPermissionRpt.RevokeCAPfromshare()
+            objPermissionManager.RevokeCAPfromshare()
         End If
         If Me.RevokeSpecifiedCAP Then
-            ' The policy name is read back from minmPermissionRpt, where it was set from
-            ' bx.PolicyName a few lines up.
-            minmPermissionRpt.RevokeSpecifiedCAPfromshare(minmPermissionRpt.PolicyName)
+            ' The policy name is read back from objPermissionManager, where it was set from
+            ' objSelectionInfo.PolicyName a few lines up.
+            objPermissionManager.RevokeSpecifiedCAPfromshare(objPermissionManager.PolicyName)
         End If
         If Me.ApplySubDirs Then
             If Me.RevokeSpecifiedCAP Then
-                minmPermissionRpt.RevokingSpecifiedCAPfromSubNode(minmPermissionRpt.PolicyName)
+                objPermissionManager.RevokingSpecifiedCAPfromSubNode(objPermissionManager.PolicyName)
             ElseIf Me.RevokeCAP Then
-                minmPermissionRpt.RevokingCAPfromSubNode()
+                objPermissionManager.RevokingCAPfromSubNode()
             End If
         End If
         If Me.ApplySubFiles Then
             If Me.RevokeSpecifiedCAP Then
-                minmPermissionRpt.RevokingSpecifiedCAPfromSubFiles(minmPermissionRpt.PolicyName)
+                objPermissionManager.RevokingSpecifiedCAPfromSubFiles(objPermissionManager.PolicyName)
             ElseIf Me.RevokeCAP Then
-                minmPermissionRpt.RevokingCAPfromSubFiles()
+                objPermissionManager.RevokingCAPfromSubFiles()
             End If
         End If
-        bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-        bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+        objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+        objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
         objProcessingDlg.CloseDialog()
     End Sub
     Property IncludeDescendants As Boolean
@@ -911,51 +913,51 @@ Public Class PermissionAnalyser
             objProcessingDlg.GetReportItemIndicatorTextControl.Refresh()
             objProcessingDlg.GetReportTasknameTextControl.Refresh()
 
-            minmPermissionRpt.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
-            minmPermissionRpt.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
-            minmPermissionRpt.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
-            minmPermissionRpt.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
+            objPermissionManager.PermissionReportFolderTexboxORG = objProcessingDlg.GetReportNameIndicatorTextControl
+            objPermissionManager.PermissionReportFolderProcessingTexboxORG = objProcessingDlg.GetReportItemIndicatorTextControl
+            objPermissionManager.PermissionReportProcessingTaskName = objProcessingDlg.GetReportTasknameTextControl
+            objPermissionManager.MainWindowHandle = Me.PermissionsReportFolderNameWindowHandle
 
-            Me.CheckeditemCount = bx.Count
-            Me.SourceFolderName = bx.SourceFolderName
-            Me.ResetAllPermissions = bx.ResetAllPermissions
-            Me.AddwithExistAccPermissions = bx.AddwithExistAccPermissions
-            Me.ResetExistAccPermissions = bx.ResetExistAccPermissions
-            Me.RemoveChildExplicity = bx.RemoveChildExplicity
-            Me.IncludeDescendants = bx.IncludeDescendants
-            Me.AllowInheritance = bx.AllowInheritance
-            Me.CopyInheritance = bx.CopyInheritance
-            Me.RemoveInheritance = bx.RemoveInheritance
+            Me.CheckeditemCount = objSelectionInfo.Count
+            Me.SourceFolderName = objSelectionInfo.SourceFolderName
+            Me.ResetAllPermissions = objSelectionInfo.ResetAllPermissions
+            Me.AddwithExistAccPermissions = objSelectionInfo.AddwithExistAccPermissions
+            Me.ResetExistAccPermissions = objSelectionInfo.ResetExistAccPermissions
+            Me.RemoveChildExplicity = objSelectionInfo.RemoveChildExplicity
+            Me.IncludeDescendants = objSelectionInfo.IncludeDescendants
+            Me.AllowInheritance = objSelectionInfo.AllowInheritance
+            Me.CopyInheritance = objSelectionInfo.CopyInheritance
+            Me.RemoveInheritance = objSelectionInfo.RemoveInheritance
             GetPermissionCopyDetailsfor_searchselectedpath()
 
             ' This follows the same order and precedence as GrantRules. The copy variants of the
             ' top-level calls are used.
             If ResetAllPermissions Then
-                minmPermissionRpt.RemoveAllExplicitPermission()
-                minmPermissionRpt.AddPermissiontoshare()
+                objPermissionManager.RemoveAllExplicitPermission()
+                objPermissionManager.AddPermissiontoshare()
             ElseIf AddwithExistAccPermissions Then
-                minmPermissionRpt.AddPermissiontoshare()
+                objPermissionManager.AddPermissiontoshare()
             ElseIf ResetExistAccPermissions Then
-                minmPermissionRpt.ResetExistpermissionforCopy()
+                objPermissionManager.ResetExistpermissionforCopy()
             End If
 
             If RemoveChildExplicity Then
-                minmPermissionRpt.RemoveExplicitPermissionfromSubNode()
+                objPermissionManager.RemoveExplicitPermissionfromSubNode()
             End If
 
             If IncludeDescendants Then
-                minmPermissionRpt.ApplyPermissionOnDescendants(AddwithExistAccPermissions, ResetExistAccPermissions, ResetAllPermissions)
+                objPermissionManager.ApplyPermissionOnDescendants(AddwithExistAccPermissions, ResetExistAccPermissions, ResetAllPermissions)
             End If
 
             If AllowInheritance Then
-                minmPermissionRpt.AllowInheritance()
+                objPermissionManager.AllowInheritance()
             ElseIf CopyInheritance Then
-                minmPermissionRpt.CopyInheritance()
+                objPermissionManager.CopyInheritance()
             ElseIf RemoveInheritance Then
-                minmPermissionRpt.RemoveInheritance()
+                objPermissionManager.RemoveInheritance()
             End If
-            bx.IsErrorFreeStatus = minmPermissionRpt.IsErrorFreeStatus
-            bx.ErrorDescription = minmPermissionRpt.ErrorDescription
+            objSelectionInfo.IsErrorFreeStatus = objPermissionManager.IsErrorFreeStatus
+            objSelectionInfo.ErrorDescription = objPermissionManager.ErrorDescription
             objProcessingDlg.CloseDialog()
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSManager-Manager-modglob", "CopyRules")
@@ -969,22 +971,22 @@ Public Class PermissionAnalyser
     Private Sub GetPermissionCopyDetailsfor_searchselectedpath()
         'getting required object from PermissionManagerinfo class.
         objStatusUpdater.OnProcessStatusUpdate("Collecting data...")
-        minmPermissionRpt.SourceFolder = bx.SourceFolderName
-        minmPermissionRpt.CheckedCount = bx.Count
-        minmPermissionRpt.CopyPermission = bx.CopyPermission
-        minmPermissionRpt.FlagsList = bx.Flaglist
-        minmPermissionRpt.SID = bx.SID
-        minmPermissionRpt.SelectedAccounts = bx.SelectedAccounts
-        minmPermissionRpt.SharedFolderCounter = bx.SharedFolderCounter
-        minmPermissionRpt.SharedFolderList = bx.SharedFolderList
-        minmPermissionRpt.SelectedACE = bx.SelectedACE
-        minmPermissionRpt.ApplyOnTo = bx.ApplyOnTo
-        minmPermissionRpt.SearchReportName = bx.SearchReportName
-        minmPermissionRpt.Rights = bx.Rights
-        minmPermissionRpt.IsGrantActive = False
-        minmPermissionRpt.IsCopyActive = True
-        minmPermissionRpt.ErrorDescription = Me.ErrorDescription
-        minmPermissionRpt.IsErrorFreeStatus = Me.IsErrorFreeStatus
+        objPermissionManager.SourceFolder = objSelectionInfo.SourceFolderName
+        objPermissionManager.CheckedCount = objSelectionInfo.Count
+        objPermissionManager.CopyPermission = objSelectionInfo.CopyPermission
+        objPermissionManager.FlagsList = objSelectionInfo.Flaglist
+        objPermissionManager.SID = objSelectionInfo.SID
+        objPermissionManager.SelectedAccounts = objSelectionInfo.SelectedAccounts
+        objPermissionManager.SharedFolderCounter = objSelectionInfo.SharedFolderCounter
+        objPermissionManager.SharedFolderList = objSelectionInfo.SharedFolderList
+        objPermissionManager.SelectedACE = objSelectionInfo.SelectedACE
+        objPermissionManager.ApplyOnTo = objSelectionInfo.ApplyOnTo
+        objPermissionManager.SearchReportName = objSelectionInfo.SearchReportName
+        objPermissionManager.Rights = objSelectionInfo.Rights
+        objPermissionManager.IsGrantActive = False
+        objPermissionManager.IsCopyActive = True
+        objPermissionManager.ErrorDescription = Me.ErrorDescription
+        objPermissionManager.IsErrorFreeStatus = Me.IsErrorFreeStatus
     End Sub
     ''' <summary>
     ''' Runs a job under a modal status dialog. The new StatusDialogManager gets this object and the

@@ -152,11 +152,9 @@ Public Class frmAddDomainsFromForest
             End If
 
             If cboUserName.Items.Count > 0 Then
-                Dim index As Integer = 0
-                index = cboUserName.FindStringExact(My.User.Name)
                 ' Setting SelectedIndex raises SelectedIndexChanged, which fills the password from
                 ' a stored profile if one exists.
-                cboUserName.SelectedIndex = index
+                cboUserName.SelectedIndex = cboUserName.FindStringExact(My.User.Name)
             End If
 
 
@@ -623,7 +621,7 @@ Public Class frmAddDomainsFromForest
         End Try
     End Sub
 
-    Public Sub ConnectToDCWithUpdateruuuu()
+    Public Sub SaveForestConnectionWithUpdater()
 
         Dim DefaultPort As Integer = 0
         Dim CheckUsingAdmin As Boolean = False
@@ -631,7 +629,7 @@ Public Class frmAddDomainsFromForest
         Dim Password As String = String.Empty
         Dim Applet As Boolean = False
         Dim DomainName As String = String.Empty
-        Dim Connted As String = String.Empty
+        Dim strConnectionStatus As String = String.Empty
 
         Try
             Updater.OnProcessStatusUpdate("Initializing connection...")
@@ -655,7 +653,7 @@ Public Class frmAddDomainsFromForest
                 Applet = False
             End If
 
-            Connted = "Not Connected"
+            strConnectionStatus = "Not Connected"
 
             If CheckUsingAdmin Then
                 Password = System.Net.CredentialCache.DefaultNetworkCredentials.Password
@@ -669,7 +667,7 @@ Public Class frmAddDomainsFromForest
 
             If ADConnectionManager.MakeForestBinding(DomainName, UserName, Password, CheckUsingAdmin, Updater.UpdaterUI) Then
 
-                Connted = "Connected"
+                strConnectionStatus = "Connected"
 
 
                 If Applet Then
@@ -693,7 +691,7 @@ Public Class frmAddDomainsFromForest
                 Updater.OnProcessStatusUpdate("Saving connection details....")
 
 
-                If CheckandCreateForestConnectionSettings(Path.Combine(CurrentPath("Settings", True), "ForestConnectionDetails.xml"), DomainName, DefaultPort, CheckUsingAdmin, UserName, Applet, Connted) Then
+                If CheckandCreateForestConnectionSettings(Path.Combine(CurrentPath("Settings", True), "ForestConnectionDetails.xml"), DomainName, DefaultPort, CheckUsingAdmin, UserName, Applet, strConnectionStatus) Then
                     Dim blnEditMode As Boolean = False
 
                     If (Not ConnectInfo Is Nothing) Then
@@ -702,7 +700,7 @@ Public Class frmAddDomainsFromForest
                         End If
                     End If
 
-                    If ADConnectionManager.SaveInForestConnectionTable(Updater.UpdaterUI, DomainName, DefaultPort, CheckUsingAdmin, UserName, Applet, Connted, Password, blnEditMode) Then
+                    If ADConnectionManager.SaveInForestConnectionTable(Updater.UpdaterUI, DomainName, DefaultPort, CheckUsingAdmin, UserName, Applet, strConnectionStatus, Password, blnEditMode) Then
 
                         Me.DialogResult = DialogResult.OK
                         Me.Close()

@@ -287,10 +287,8 @@ Public Class frmForestManager
         statusupdater.MarqueeStyle = True
         statusupdater.OnProcessStatusUpdate("Connecting.....")
 
-        Dim StartProcessName As String = e.ProcessName
-
         ' Only the "Connect" process name is handled; any other name is ignored.
-        Select Case StartProcessName
+        Select Case e.ProcessName
             Case ("Connect")
                 Me.ConnectWithStatusUpdater(statusupdater.UpdaterUI)
         End Select
@@ -627,22 +625,22 @@ Public Class frmForestManager
     ''' </summary>
     Public Sub IsProcessedConnection()
 
-        Dim strDomainName As String = String.Empty
+        Dim strUserName As String = String.Empty
         Dim strPassword As String = String.Empty
 
         Try
 
             If Not (String.IsNullOrEmpty(_DomainToProcess)) Then
 
-                If (ADConnectionManager.IsDomainControlerConnected(_DomainToProcess, strDomainName)) Then
+                If (ADConnectionManager.IsDomainControlerConnected(_DomainToProcess, strUserName)) Then
 
                     ADConnectionManager.ForestEnumUserName = String.Empty
                     ADConnectionManager.ForestEnumPassword = String.Empty
 
-                    ADConnectionManager.FindCredentialsofForestConnectionManager(_DomainToProcess, strDomainName, strPassword)
+                    ADConnectionManager.FindCredentialsofForestConnectionManager(_DomainToProcess, strUserName, strPassword)
 
-                    ' The value returned in strDomainName is handed back as the user name.
-                    ADConnectionManager.ForestEnumUserName = strDomainName
+                    ' The user name IsDomainControlerConnected returned in strUserName is handed back.
+                    ADConnectionManager.ForestEnumUserName = strUserName
                     ADConnectionManager.ForestEnumPassword = strPassword
 
                     Me.DialogResult = DialogResult.Retry

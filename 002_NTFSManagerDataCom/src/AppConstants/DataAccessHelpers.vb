@@ -431,7 +431,7 @@ ErrHandle:
 
         If OpenConnection(objConnection, strReportDBName) Then
 
-            objConnection.Execute("Insert into tblStatus ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strDomainName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , 128S)
+            objConnection.Execute("Insert into tblStatus ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strDomainName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , mGlob.adExecuteNoRecords)
             CloseConnection(objConnection)
         End If
 
@@ -455,15 +455,15 @@ ErrHandle:
         objConnection = Nothing
         ' A BackEndDatabase of 0 uses the Access file through Jet. Any other value goes through
         ' OpenDBConnectionEx, which only connects for SQL Server.
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
             If OpenConnection(objConnection, strReportDBName) Then
-                objConnection.Execute("Insert into tblStatus ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , 128S)
+                objConnection.Execute("Insert into tblStatus ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , mGlob.adExecuteNoRecords)
                 CloseConnection(objConnection)
             End If
         Else
             If OpenDBConnectionEx(objConnection, strReportDBName) Then
-                objConnection.Execute("Insert into [tblStatus] ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , 128S)
+                objConnection.Execute("Insert into [tblStatus] ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , mGlob.adExecuteNoRecords)
                 CloseDBConnectionEx(objConnection)
             End If
         End If
@@ -473,7 +473,7 @@ CleanUp:
         If objConnection IsNot Nothing Then
             ' Cleanup picks the closer by the same setting, using CloseDBConnectionEx only for the
             ' value 1.
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseDBConnectionEx(objConnection)
             Else
                 CloseConnection(objConnection)
@@ -496,15 +496,15 @@ ErrHandle:
         On Error GoTo ErrHandle
         Dim objConnection As Object
         objConnection = Nothing
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objConnection = CreateObject("ADODB.Connection")
             If OpenConnection(objConnection, strReportDBName) Then
-                objConnection.Execute("Insert into tblStatus ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , 128S)
+                objConnection.Execute("Insert into tblStatus ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , mGlob.adExecuteNoRecords)
                 CloseConnection(objConnection)
             End If
         Else
             If OpenDBConnectionEx(objConnection, strReportDBName) Then
-                objConnection.Execute("Insert into [EnumerationtblStatus] ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , 128S)
+                objConnection.Execute("Insert into [EnumerationtblStatus] ([Src], [ReportName], [ReportStatus]) Values(" & Quotes(strHostName) & "," & Quotes(strReportName) & "," & Quotes(strStatus) & ")", , mGlob.adExecuteNoRecords)
                 CloseDBConnectionEx(objConnection)
             End If
         End If
@@ -512,7 +512,7 @@ ErrHandle:
 CleanUp:
 
         If objConnection IsNot Nothing Then
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 CloseDBConnectionEx(objConnection)
             Else
                 CloseConnection(objConnection)
@@ -650,7 +650,7 @@ ErrHandle:
         objConnection = Nothing
 
         If OpenConnection(objConnection, strDBName) = True Then
-            objConnection.Execute("Delete from " & strTableName & IIf(Len(strCondition) > 0, " Where " & strCondition, ""), , 128S)
+            objConnection.Execute("Delete from " & strTableName & IIf(Len(strCondition) > 0, " Where " & strCondition, ""), , mGlob.adExecuteNoRecords)
             CloseConnection(objConnection)
 
             Return True
@@ -1305,7 +1305,7 @@ ErrHandle:
     End Sub
 
     Public Function Checkconnectionstatus(ByVal servername As String, ByVal ispowerexport As Boolean) As Boolean
-        Dim checkbol As Boolean = False
+        Dim isConnected As Boolean = False
         Try
 
             ' Here False for ispowerexport allows the connection prompt and True checks the
@@ -1314,31 +1314,31 @@ ErrHandle:
             If Not ispowerexport Then
 
                 If IsRegistryAccessAllowed(servername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") Then
-                    checkbol = True
+                    isConnected = True
                 Else
 
                     If ShowWindowsConnectionDialog(0, servername) Then
-                        checkbol = True
+                        isConnected = True
                     Else
-                        checkbol = False
+                        isConnected = False
                     End If
 
                 End If
 
             Else
                 If IsRegistryAccessAllowed(servername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") Then
-                    checkbol = True
+                    isConnected = True
                 End If
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, msZModuleName, "Checkconnectionstatus")
         End Try
-        Return (checkbol)
+        Return (isConnected)
     End Function
 
     Public Function CheckSessionStatus(ByVal servername As String, ByVal ispowerexport As String) As Boolean
 
-        Dim checkbol As Boolean = False
+        Dim isConnected As Boolean = False
         Try
 
             ' Only the exact string "Y" allows the prompt; any other value checks the registry
@@ -1346,54 +1346,54 @@ ErrHandle:
             If ispowerexport = "Y" Then
 
                 If IsRegistryAccessAllowed(servername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") Then
-                    checkbol = True
+                    isConnected = True
                 Else
 
                     If ShowWindowsConnectionDialog(0, servername) Then
-                        checkbol = True
+                        isConnected = True
                     Else
-                        checkbol = False
+                        isConnected = False
                     End If
 
                 End If
             Else
                 If IsRegistryAccessAllowed(servername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") Then
-                    checkbol = True
+                    isConnected = True
                 End If
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, msZModuleName, "CheckSessionStatus")
         End Try
-        Return (checkbol)
+        Return (isConnected)
     End Function
 
     Public Function CheckSessionStatusWithHandle(ByVal handle As Integer, ByVal servername As String, ByVal ispowerexport As String) As Boolean
 
-        Dim checkbol As Boolean = False
+        Dim isConnected As Boolean = False
         Try
 
             If ispowerexport = "Y" Then
 
                 If IsRegistryAccessAllowed(servername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") Then
-                    checkbol = True
+                    isConnected = True
                 Else
 
                     If ShowWindowsConnectionDialog(handle, servername) Then
-                        checkbol = True
+                        isConnected = True
                     Else
-                        checkbol = False
+                        isConnected = False
                     End If
 
                 End If
             Else
                 If IsRegistryAccessAllowed(servername, "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall") Then
-                    checkbol = True
+                    isConnected = True
                 End If
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, msZModuleName, "CheckSessionStatusWithHandle")
         End Try
-        Return (checkbol)
+        Return (isConnected)
     End Function
 
     ''' <summary>
@@ -1473,7 +1473,7 @@ ErrHandle:
 
             If OpenDBConnectionEx(objConnection, Astr_DbName) = True Then
 
-                objConnection.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , 128S)
+                objConnection.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , mGlob.adExecuteNoRecords)
                 CloseDBConnectionEx(objConnection)
 
                 bolRes = True

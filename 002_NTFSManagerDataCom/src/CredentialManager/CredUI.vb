@@ -22,7 +22,7 @@ Public Class CredUI
 
 #Region "win32API Calls"
     <DllImport("credui", EntryPoint:="CredUIPromptForCredentialsW", CharSet:=CharSet.Unicode, SetLastError:=True, ExactSpelling:=True, CallingConvention:=CallingConvention.StdCall)> _
-    Private Shared Function CredUIPromptForCredentials(ByRef creditUR As CREDUI_INFO, _
+    Private Shared Function CredUIPromptForCredentials(ByRef credInfo As CREDUI_INFO, _
     ByVal targetName As String, _
     ByVal reserved1 As IntPtr, _
     ByVal iError As Integer, _
@@ -72,15 +72,15 @@ Public Class CredUI
         ' The native call reads cbSize to learn the structure's length, so it must be set before
         ' every call.
         creditUI.cbSize = Marshal.SizeOf(creditUI)
-        Dim returValue As CredUIReturnCodes
+        Dim returnValue As CredUIReturnCodes
         ' The buffer lengths are counts of characters, not bytes, and must match the StringBuilder
         ' capacities above.
-        returValue = CredUIPromptForCredentials(creditUI, targetName, IntPtr.Zero, netError, usernameBuf, CREDUI_MAX_USERNAME_LENGTH, passwordBuf, CREDUI_MAX_PASSWORD_LENGTH, iSave, flags)
+        returnValue = CredUIPromptForCredentials(creditUI, targetName, IntPtr.Zero, netError, usernameBuf, CREDUI_MAX_USERNAME_LENGTH, passwordBuf, CREDUI_MAX_PASSWORD_LENGTH, iSave, flags)
         save = Convert.ToBoolean(iSave)
         userName = usernameBuf.ToString()
         password = passwordBuf.ToString()
 
-        Return returValue
+        Return returnValue
 
     End Function
     ''' <summary>
@@ -172,14 +172,14 @@ Public Class CredUI
     Public Function IsRegistryAccessAllowed(ByVal strHostName As String, ByVal Registrypath As String) As Boolean
         Dim regOpen As RegistryKey
         Dim resvalue As Boolean = False
-        Dim resValue1 As Boolean
+        Dim isAllowed As Boolean
         Try
             Using baseKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, strHostName)
                 regOpen = baseKey.OpenSubKey(Registrypath, False)
                 If regOpen IsNot Nothing Then regOpen.Close()
             End Using
             resvalue = True
-            resValue1 = resvalue
+            isAllowed = resvalue
         Catch ex As Exception
             Dim intErr As Long = Err.Number
             Dim strErr As String = Err.Description
@@ -190,8 +190,8 @@ Public Class CredUI
             End If
             resvalue = False
         End Try
-        ' resValue1 keeps its default of False when the Try block fails.
-        Return resValue1
+        ' isAllowed keeps its default of False when the Try block fails.
+        Return isAllowed
 
     End Function
 

@@ -191,10 +191,10 @@ Public Class frmPermissionReports
     Public Sub Collect(Optional ByVal blnRefresh As Boolean = False)
         isReferesh = blnRefresh
 
-        Dim aProgDlg2 As Object = New ProgressDialogForm
+        Dim objProgressDialog As Object = New ProgressDialogForm
         objProcessingDlg = New ReportScheduling.ProgressDialogController
 
-        objProcessingDlg.ProgressDialog = aProgDlg2
+        objProcessingDlg.ProgressDialog = objProgressDialog
         objProcessingDlg.DataCollectorObject = Me
         objProcessingDlg.ShowDialog()
     End Sub
@@ -582,12 +582,11 @@ Public Class frmPermissionReports
         Dim objRs As Object = Nothing
         Dim StrColumnHeaderName As String
         Dim Sqlstr As String
-        Dim strUserPermissionDataFile As String = "TempPermissionForPrint.ark"
-        Dim strPreviewtemppath As String = CurrentPath(strUserPermissionDataFile, True)
+        Dim strPreviewtemppath As String = CurrentPath("TempPermissionForPrint.ark", True)
         Dim reportTypeKey As Integer
 
         Dim blnReturn As Boolean = False
-        Dim b As Object
+        Dim ColHeaders As Object
         Try
 
             ' Removing the .ark file already exists in the temp folder
@@ -598,7 +597,7 @@ Public Class frmPermissionReports
             StrColumnHeaderName = slpitColumnHeader(objGrid, True)
             ' Headers are split on commas, so a header text that contains a comma shifts every
             ' later field name.
-            b = StrColumnHeaderName.Split(",")
+            ColHeaders = StrColumnHeaderName.Split(",")
 
             If Not mBuiltinReportSelectionInfo.ReportKey = "" Then
                 ' Example: "Report222" becomes 222. A non-numeric remainder throws, which is
@@ -639,7 +638,7 @@ Public Class frmPermissionReports
 
                 If OpenConnection(objCn, strPreviewtemppath) = True Then
                     ' 128 is the ADO adExecuteNoRecords option; the DDL statement returns no rows.
-                    objCn.execute(Sqlstr, , CShort(128))
+                    objCn.execute(Sqlstr, , mGlob.adExecuteNoRecords)
 
 
                     ' The condition 1=2 opens an empty recordset that carries the table's schema,
@@ -653,7 +652,7 @@ Public Class frmPermissionReports
                                 ' match a column name in the CREATE TABLE above, in any order.
                                 ' Values longer than the declared Text size (6 for Inherited) fail
                                 ' on Update.
-                                objRs(Trim(b(Col))) = objGrid.Rows(Row).Cells(Col).Value
+                                objRs(Trim(ColHeaders(Col))) = objGrid.Rows(Row).Cells(Col).Value
                             Next
                             objRs.Update()
                             If Err.Number <> 0 Then
@@ -718,11 +717,11 @@ Public Class frmPermissionReports
         SavePermissionDataInTableForReportViwer = False
         Dim StrColumnHeaderName As String
         Dim blnReturn As Boolean = False
-        Dim c As Object
+        Dim ColHeaders As Object
         Try
             StrColumnHeaderName = slpitColumnHeader(objGrid, True)
-            c = StrColumnHeaderName.Split(",")
-            For Each colname As String In c
+            ColHeaders = StrColumnHeaderName.Split(",")
+            For Each colname As String In ColHeaders
                 ResultTable.Columns.Add(colname)
             Next
             For row = 0 To objGrid.RowCount - 1
@@ -851,12 +850,10 @@ Bye1:
 
     Public Sub FillDataReportonGrid()
         Dim DatabaseName As String = String.Empty
-        Dim strFileName As String
         Dim strSQLCommand As String = String.Empty
         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
 
-            strFileName = "PermissionManager.dat"
-            DatabaseName = CurrentPath(strFileName, True)
+            DatabaseName = CurrentPath("PermissionManager.dat", True)
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             DatabaseName = "NTFSSecurityManager-" & My.Computer.Name
         End If

@@ -317,8 +317,8 @@ Friend Class FolderPermissionsDialog
 
     Private Sub FillTreeWithShares(ByRef ctlTree As System.Windows.Forms.TreeView)
 
-        Dim cnt As Object = Nothing
-        Dim cnt2 As Object = Nothing
+        Dim objConnection As Object = Nothing
+        Dim rsHostShares As Object = Nothing
         Dim oNode As System.Windows.Forms.TreeNode
         Dim sHostName As String
         Dim rs As Object
@@ -346,27 +346,27 @@ Friend Class FolderPermissionsDialog
             ' Takes the text after the first backslash, so "DOMAIN\SERVER" gives "SERVER"; text
             ' without a backslash is used whole.
             sHostName = IIf(InStr(rs.SelectedNode.Text, "\") = 0, rs.SelectedNode.Text, Mid(rs.SelectedNode.Text, InStr(rs.SelectedNode.Text, "\") + 1))
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 ' Host names are stored with a leading "\\" and compared upper-cased, so "server"
                 ' matches "\\SERVER". The MDB back end (0) uses UCase and the SQL back end (1)
                 ' uses UPPER.
                 strSQLcheckComp = "Select * from tblShares Where UCase([Host Name])=" & mGlob.Quotes("\\" & UCase(sHostName))
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 strSQLcheckComp = "Select * from [ResourcetblShares] Where UPPER([Host Name])=" & mGlob.Quotes("\\" & UCase(sHostName))
             End If
 
             ' The computer is queried for its shares only when the shares table has no rows for
             ' this host; otherwise the stored rows are listed as they are.
-            If Not mGlob.HasData(strSQLcheckComp, CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0, StartupHelpers.GObj_DataHandler.DbName("Resources"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")))) Then
+            If Not mGlob.HasData(strSQLcheckComp, CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Resources"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")))) Then
                 ctlTree.Nodes.Clear()
 
                 oComputer = CreateObject("NTFSManagerSupport.ARKInfo")
                 oComputer.bstrInteractive = StartupHelpers.GObj_DataHandler.GStr_Interactive
                 oComputer.WindowHWND = Me.Handle.ToInt32()
                 oComputer.ErrorLogFileName = NTFSManagerCommon.mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     oComputer.IsMDB = True
-                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     oComputer.IsMDB = False
                     ' The condition 1=2 matches no row, so these recordsets open empty and only
                     ' carry the table columns to the COM object.
@@ -394,7 +394,7 @@ Friend Class FolderPermissionsDialog
 
                 oComputer.GetSharesInComputer(sHostName, strUserName, strPassword, StartupHelpers.GObj_DataHandler.DbName("Resources"))
 
-                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                     mGlob.CloseRecordsetEx(rsShares)
                     mGlob.CloseRecordsetEx(rsStatus)
                     mGlob.CloseRecordsetEx(rsErrorInfo)
@@ -408,26 +408,26 @@ Friend Class FolderPermissionsDialog
             rs = Nothing
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                cnt = CreateObject("ADODB.Connection")
-                cnt2 = CreateObject("ADODB.Recordset")
-                mGlob.OpenConnection(cnt, StartupHelpers.GObj_DataHandler.DbName("Resources"))
-                mGlob.OpenRecordSet(cnt2, "Select * from tblShares where [Host Name] = " & mGlob.Quotes("\\" & sHostName) & " order by [Shares Name]", cnt, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                objConnection = CreateObject("ADODB.Connection")
+                rsHostShares = CreateObject("ADODB.Recordset")
+                mGlob.OpenConnection(objConnection, StartupHelpers.GObj_DataHandler.DbName("Resources"))
+                mGlob.OpenRecordSet(rsHostShares, "Select * from tblShares where [Host Name] = " & mGlob.Quotes("\\" & sHostName) & " order by [Shares Name]", objConnection, DomainTreeHelpers.CursorType.adOpenDynamic, DomainTreeHelpers.LockType.adLockPessimistic)
 
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
-                If mGlob.OpenDBConnectionEx(cnt, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")) Then
-                    mGlob.OpenRecordsetEx(cnt, cnt2, "Select * from [" & StartupHelpers.GObj_DataHandler.GetTableResName("Resources") & "tblShares] where [Host Name] = " & mGlob.Quotes("\\" & sHostName) & " order by [Shares Name]")
+                If mGlob.OpenDBConnectionEx(objConnection, StartupHelpers.GObj_DataHandler.SingleSQLDbName("Resources")) Then
+                    mGlob.OpenRecordsetEx(objConnection, rsHostShares, "Select * from [" & StartupHelpers.GObj_DataHandler.GetTableResName("Resources") & "tblShares] where [Host Name] = " & mGlob.Quotes("\\" & sHostName) & " order by [Shares Name]")
                 End If
 
             End If
 
             tvwShares.Nodes.Clear()
-            Do While Not cnt2.EOF
+            Do While Not rsHostShares.EOF
                 ' The key (Name) is the trimmed share path and Text is the share name, which is
                 ' why OK writes Text then Name. Every node starts unchecked, in Shares Name order.
-                oNode = tvwShares.Nodes.Add(Trim(cnt2("Shares Path").Value), cnt2("Shares Name").Value, "uncheckednew", "uncheckednew")
-                cnt2.movenext()
+                oNode = tvwShares.Nodes.Add(Trim(rsHostShares("Shares Path").Value), rsHostShares("Shares Name").Value, "uncheckednew", "uncheckednew")
+                rsHostShares.movenext()
             Loop
 
 
@@ -435,12 +435,12 @@ Friend Class FolderPermissionsDialog
 
             Me.Enabled = True
 
-            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                mGlob.CloseRecordset(cnt2, True)
-                mGlob.CloseConnection(cnt)
-            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                mGlob.CloseRecordsetEx(cnt2)
-                mGlob.CloseDBConnectionEx(cnt)
+            If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                mGlob.CloseRecordset(rsHostShares, True)
+                mGlob.CloseConnection(objConnection)
+            ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+                mGlob.CloseRecordsetEx(rsHostShares)
+                mGlob.CloseDBConnectionEx(objConnection)
             End If
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, ModuleName, "FillTreeWithShares")

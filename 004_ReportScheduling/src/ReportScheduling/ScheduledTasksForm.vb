@@ -36,7 +36,6 @@ Partial Friend Class ScheduledTasksForm
     ''' </summary>
     Private Sub cmdDelServ_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdDelServ.Click
         Dim strTaskName As String
-        Dim tmpFile As String
         strTaskName = ""
         If tvwEnterprise.SelectedNode.Name <> "" Then
             strTaskName = tvwEnterprise.SelectedNode.Text
@@ -56,10 +55,9 @@ Partial Friend Class ScheduledTasksForm
             tvwEnterprise_NodeMouseClick(tvwEnterprise, New System.Windows.Forms.TreeNodeMouseClickEventArgs(tvwEnterprise.SelectedNode, System.Windows.Forms.MouseButtons.None, 0, 0, 0))
             ' Only the root node left means no tasks, so Edit and Delete are disabled.
             SetButtonState(tvwEnterprise.GetNodeCount(True) <= 1)
-            tmpFile = "Schedules.XML"
             ' This runs whatever the scheduler reported, because DeleteScheduledTask ignores its
             ' own errors.
-            DomainTreeHelpers.RemoveFromTaskXML(NTFSManagerCommon.mGlob.CurrentPath(tmpFile, True), strTaskName)
+            DomainTreeHelpers.RemoveFromTaskXML(NTFSManagerCommon.mGlob.CurrentPath("Schedules.XML", True), strTaskName)
         End If
     End Sub
 	
@@ -270,7 +268,7 @@ Err_activate:
     ''' SetWidthOfGridElement.
     ''' </summary>
     Private Sub FillFormWithTaskDetails()
-        Dim ctr As Integer
+        Dim intReportNumber As Integer
         Dim intExtra As Short
         Dim Task As Object = Nothing
         Dim RptObj As Object
@@ -365,8 +363,8 @@ Err_activate:
                         ' number is kept in the row Tag. For example "Report12" gives 12, and the
                         ' cell click handler rebuilds "Report12" from it. The assignment to an
                         ' Integer relies on Option Strict Off converting the remainder.
-                        ctr = Replace(rs("Report Name").value, "Report", "", 1, -1)
-                        .Rows(.RowCount - 1).Tag = ctr
+                        intReportNumber = Replace(rs("Report Name").value, "Report", "", 1, -1)
+                        .Rows(.RowCount - 1).Tag = intReportNumber
                     End If
                     lblCaption.Width = .Columns(0).Width
                     lblCaption.Height = VB6.TwipsToPixelsY(15)
@@ -726,7 +724,7 @@ Err_activate:
         On Error GoTo ErrHandler
         ' Dir with the Directory and Hidden attributes returns the folder name when the folder
         ' exists, including hidden ones. An empty result means it was not found.
-        If Len(Dir(CStr(strDefaultFullHostName), FileAttribute.Directory Or FileAttribute.Hidden)) = 0 Then
+        If Len(Dir(strDefaultFullHostName, FileAttribute.Directory Or FileAttribute.Hidden)) = 0 Then
             Dim tmpErrorMessage As String
             tmpErrorMessage = "Unable to locate the export directory:" & vbNewLine & strDefaultFullHostName & vbNewLine & "The task may not have run yet."
             lblExportedFiles.Cursor = Cursors.Default
@@ -825,25 +823,25 @@ ErrHandler:
     Private Function TaskContainsCustomData(ByRef strTaskName As String, ByRef strDbPathAndName As String, ByVal OptionTableName As String) As Boolean
         Dim blnRetVal As Boolean
         Dim blnConnected As Boolean
-        Dim PowerClus As Object = Nothing
+        Dim objConnection As Object = Nothing
         Dim RptObj As Object
         Dim rsPower As Object = Nothing
         blnConnected = False
         Dim blnOpened As Boolean = False
 
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-            PowerClus = CreateObject("ADODB.Connection")
-            blnConnected = OpenConnection(PowerClus, strDbPathAndName)
+            objConnection = CreateObject("ADODB.Connection")
+            blnConnected = OpenConnection(objConnection, strDbPathAndName)
         Else
-            blnConnected = OpenDBConnectionEx(PowerClus, strDbPathAndName)
+            blnConnected = OpenDBConnectionEx(objConnection, strDbPathAndName)
         End If
 
         If blnConnected Then
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rsPower = CreateObject("ADODB.Recordset")
-                blnOpened = OpenRecordSet(rsPower, "Select [TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer] from [tblScheduledReports] where taskname=" & Quotes(strTaskName) & " order by [Report Name]", PowerClus, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                blnOpened = OpenRecordSet(rsPower, "Select [TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer] from [tblScheduledReports] where taskname=" & Quotes(strTaskName) & " order by [Report Name]", objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             Else
-                blnOpened = OpenRecordsetEx(PowerClus, rsPower, "Select [TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer] from [" & OptionTableName & "tblScheduledReports] where taskname=" & Quotes(strTaskName) & " order by [Report Name]")
+                blnOpened = OpenRecordsetEx(objConnection, rsPower, "Select [TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer] from [" & OptionTableName & "tblScheduledReports] where taskname=" & Quotes(strTaskName) & " order by [Report Name]")
             End If
             If blnOpened Then
                 RptObj = New NTFSManagerAnalyser.Reports
@@ -860,9 +858,9 @@ ErrHandler:
                 End If
             End If
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                CloseConnection(PowerClus)
+                CloseConnection(objConnection)
             Else
-                CloseDBConnectionEx(PowerClus)
+                CloseDBConnectionEx(objConnection)
             End If
         End If
         RptObj = Nothing
@@ -877,24 +875,24 @@ ErrHandler:
     Private Function GetExportFormatForTask(ByRef strReportname As String, ByRef strDbPathAndName As String, ByRef strExportFormat As String, ByVal OptionTableName As String) As Boolean
         Dim blnConnected As Boolean
         Dim blnRetVal As Boolean
-        Dim PowerClus As Object = Nothing
+        Dim objConnection As Object = Nothing
         Dim rst As Object = Nothing
         blnConnected = False
         Dim blnOpened As Boolean = False
 
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-            PowerClus = CreateObject("ADODB.Connection")
-            blnConnected = OpenConnection(PowerClus, strDbPathAndName)
+            objConnection = CreateObject("ADODB.Connection")
+            blnConnected = OpenConnection(objConnection, strDbPathAndName)
         Else
-            blnConnected = OpenDBConnectionEx(PowerClus, strDbPathAndName)
+            blnConnected = OpenDBConnectionEx(objConnection, strDbPathAndName)
         End If
 
         If blnConnected Then
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 rst = CreateObject("ADODB.Recordset")
-                blnOpened = OpenRecordSet(rst, "Select [Export Format] from [tblScheduledReports] where taskname=" & Quotes(strReportname), PowerClus, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
+                blnOpened = OpenRecordSet(rst, "Select [Export Format] from [tblScheduledReports] where taskname=" & Quotes(strReportname), objConnection, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockReadOnly)
             Else
-                blnOpened = OpenRecordsetEx(PowerClus, rst, "Select [Export Format] from [" & OptionTableName & "tblScheduledReports] where taskname=" & Quotes(strReportname))
+                blnOpened = OpenRecordsetEx(objConnection, rst, "Select [Export Format] from [" & OptionTableName & "tblScheduledReports] where taskname=" & Quotes(strReportname))
             End If
 
             If blnOpened Then
@@ -906,9 +904,9 @@ ErrHandler:
                 End If
             End If
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                CloseConnection(PowerClus)
+                CloseConnection(objConnection)
             Else
-                CloseDBConnectionEx(PowerClus)
+                CloseDBConnectionEx(objConnection)
             End If
         End If
         Return blnRetVal

@@ -413,10 +413,10 @@ Cleanup:
             .CheckDb("TempScheduleInfo")
             ' BackEndDatabase 1 is the SQL Server back end and 0 the local MDB, matching the
             ' mapping in InitializeForAppChanges.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                 ' SQL tables are checked only when the stored server and credentials pass
                 ' validation. The second argument is True when CurrentAuthMode is 0.
-                If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
+                If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                     .CheckSQLDBTables("DomainList")
                     .CheckSQLDBTables("Filter")
                 End If
@@ -460,8 +460,8 @@ Cleanup:
         mGlob.Zap("tblADDomains", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
         mGlob.Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
-            If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+            If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                 frmSplash.Lbldbcheck.Text = "Creating SQL databases..."
                 frmSplash.Refresh()
                 GObj_DataHandler.CheckSQLDBTables("DomainList")
@@ -478,14 +478,14 @@ Cleanup:
         objArkInfo = CreateObject("NTFSManagerSupport.ARKInfo")
 
         objArkInfo.ErrorLogFileName = mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objArkInfo.IsMDB = True
 
             'Read Domains list from main database
             Call objArkInfo.GetDomainList(mGlob.CurrentPath("NTFSManagerMain.lst", True))
         Else
-            If ADConnectionManager.BackEndDatabase = 1 Then
-                If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+                If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                     objArkInfo.IsMDB = False
                     GObj_DataHandler.CheckSQLDBTables("DomainList")
                     ' The condition 1=2 returns no rows, so rs carries only the table's columns
@@ -500,7 +500,7 @@ Cleanup:
         End If
 
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             mGlob.CloseRecordsetEx(rs)
             mGlob.CloseDBConnectionEx(ConSQL)
         End If
@@ -529,8 +529,8 @@ Cleanup:
         GObj_DataHandler.CheckDb("Enumerator")
         GObj_DataHandler.CheckDb("Power Search")
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
-            If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+            If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                 ' The SQL copies of the tree tables are emptied after the local databases have
                 ' been checked.
                 mGlob.ZapSQLTable("[MainDBtblDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
@@ -762,9 +762,9 @@ Cleanup:
                     ' Only the text "true", in any letter case, gives CurrentAuthMode 1. Every
                     ' other value, including an empty one, gives 0.
                     If String.Equals(CStr(drRow(2)), "true", StringComparison.InvariantCultureIgnoreCase) Then
-                        ADConnectionManager.CurrentAuthMode = 1
+                        ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication
                     Else
-                        ADConnectionManager.CurrentAuthMode = 0
+                        ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication
                     End If
 
                     ADConnectionManager.SQLServerUserName = drRow(1).ToString
@@ -901,21 +901,21 @@ Cleanup:
         strdbType = FindDatabase(System.IO.Path.Combine(mGlob.CurrentPath("Settings", True), "DatabaseDetails.xml"), bIsMDB, ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName)
         Select Case strdbType
             Case "MDB"
-                ADConnectionManager.BackEndDatabase = 0
+                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
             Case Else
-                ADConnectionManager.BackEndDatabase = 1
+                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL
         End Select
 
         ' bIsMDB receives the Iswindows column from the settings file. When it is False, the
         ' password is looked up from the stored profile for the SQL user name.
         If bIsMDB = False Then
-            ADConnectionManager.CurrentAuthMode = 1
+            ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication
             ADConnectionManager.SQLServerUserPassword = ProfileManagment.GetPasswordForProfile(ADConnectionManager.SQLServerUserName)
         Else
-            ADConnectionManager.CurrentAuthMode = 0
+            ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication
         End If
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
             If bIsMDB = False Then
                 ' A missing server name, user name or password forces the first-time load path,
                 ' even though a SQL back end is selected.
@@ -938,8 +938,8 @@ Cleanup:
         mGlob.Zap("tblADDomains", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
         mGlob.Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "")
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
-            If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+            If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                 With GObj_DataHandler
                     .CheckSQLDBTables("DomainList")
                     .CheckSQLDBTables("Filter")
@@ -957,14 +957,14 @@ Cleanup:
         objArkInfo = CreateObject("NTFSManagerSupport.ARKInfo")
 
         objArkInfo.ErrorLogFileName = mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             objArkInfo.IsMDB = True
 
             'Read Domains list from main database
             Call objArkInfo.GetDomainList(mGlob.CurrentPath("NTFSManagerMain.lst", True))
         Else
-            If ADConnectionManager.BackEndDatabase = 1 Then
-                If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+                If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                     objArkInfo.IsMDB = False
                     GObj_DataHandler.CheckSQLDBTables("DomainList")
                     ' If this call fails, Exit Sub also skips the printer check, the CheckDb calls
@@ -978,7 +978,7 @@ Cleanup:
             End If
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
             mGlob.CloseRecordsetEx(rs)
             mGlob.CloseDBConnectionEx(ConSQL)
         End If
@@ -1007,8 +1007,8 @@ Cleanup:
         GObj_DataHandler.CheckDb("ViewReport")
 
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
-            If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
+        If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
+            If DomainTreeHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                 mGlob.ZapSQLTable("[MainDBtblDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 mGlob.ZapSQLTable("[MainDBtblServers]", "NTFSSecurityManager-" & My.Computer.Name, "")
                 mGlob.ZapSQLTable("[MainDBtblADDomains]", "NTFSSecurityManager-" & My.Computer.Name, "")

@@ -184,10 +184,10 @@ ErrorHandler:
 
                 If nodDomain IsNot Nothing Then
                     'Load the computer list according to the enumeration type.
-                    If ADConnectionManager.EnumerationMode = 0 Then
+                    If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService Then
                         ' Store selector used throughout: the Hosts.lst path when BackEndDatabase
                         ' is 0, otherwise a name built from this computer's name.
-                        LoadComputersToTree(IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" + My.Computer.Name), nodDomain, mComputerView, EnterpriseTree, UserProfInfoObject.ErrorLogFileName, "SCPRUSER")
+                        LoadComputersToTree(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" + My.Computer.Name), nodDomain, mComputerView, EnterpriseTree, UserProfInfoObject.ErrorLogFileName, "SCPRUSER")
                     Else
                         LoadComputersToTreeForAD(nodDomain, EnterpriseTree, UserProfInfoObject.ErrorLogFileName, "SCPRUSER")
                     End If
@@ -205,7 +205,7 @@ ErrorHandler:
     Private Sub AddSubDomainsToDomains(ByRef node As System.Windows.Forms.TreeNode)
         Dim tmpNode As System.Windows.Forms.TreeNode
         Dim tmpNode1 As System.Windows.Forms.TreeNode
-        Dim treeNod As System.Windows.Forms.TreeNode
+        Dim nodSourceChild As System.Windows.Forms.TreeNode
         Dim nodDomain As System.Windows.Forms.TreeNode
         Dim nodComputer As System.Windows.Forms.TreeNode
         tmpNode = Nothing
@@ -217,14 +217,14 @@ ErrorHandler:
         GetTreeNode(strNodeName, HiddenSourceTree, nodDomain)
         If Not nodDomain Is Nothing Then
             If nodDomain.GetNodeCount(False) > 0 Then
-                treeNod = nodDomain.FirstNode
-                Do Until treeNod Is Nothing
-                    strNodeName = treeNod.Name
+                nodSourceChild = nodDomain.FirstNode
+                Do Until nodSourceChild Is Nothing
+                    strNodeName = nodSourceChild.Name
                     GetTreeNode(strNodeName, EnterpriseTree, nodComputer)
                     If Not nodComputer Is Nothing Then
                         tvwEnterprise_NodeMouseClick(EnterpriseTree, New System.Windows.Forms.TreeNodeMouseClickEventArgs(nodComputer, System.Windows.Forms.MouseButtons.None, 0, 0, 0))
                     End If
-                    treeNod = treeNod.NextNode
+                    nodSourceChild = nodSourceChild.NextNode
                 Loop
 
             End If
@@ -613,7 +613,7 @@ ErrorHandler:
         mComputerView.ErrorLogFileName = UserProfInfoObject.ErrorLogFileName
         mComputerView.UserProfileObject = UserProfInfoObject.mobjUserProfile
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             ' Dir returns an empty string when Hosts.lst is absent, and the attribute mask also
             ' matches read-only, hidden and system files. So Loaddefaultrecords is True only when
             ' the file is missing.
@@ -631,7 +631,7 @@ ErrorHandler:
         ' DeleteRecords is called on the computer table whenever Loaddefaultrecords is False: for
         ' the file store, whenever Hosts.lst exists.
         If Loaddefaultrecords = False Then
-            mComputerView.DeleteRecords(strComputerListTableName, IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" + My.Computer.Name), "")
+            mComputerView.DeleteRecords(strComputerListTableName, IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" + My.Computer.Name), "")
         End If
 
 
@@ -661,7 +661,7 @@ ErrorHandler:
     End Sub
     Public Overrides Sub Load()
         ' Same visibility rule as in optClick; keep the two in step.
-        If (ADConnectionManager.EnumerationMode = 1 And ServersRadio.Checked = True) Then
+        If (ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory And ServersRadio.Checked = True) Then
             AddToolButton.Visible = True
         Else
             AddToolButton.Visible = False
@@ -835,7 +835,7 @@ ErrorHandler:
 
 
         'Handles the + sign for the Computers Tree 
-        If (ADConnectionManager.EnumerationMode = 1 And ServersRadio.Checked = True) Then
+        If (ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory And ServersRadio.Checked = True) Then
             AddToolButton.Visible = True
         Else
             AddToolButton.Visible = False
@@ -1122,9 +1122,9 @@ ErrorHandler:
 
             End If
         End If
-        If ADConnectionManager.EnumerationMode = 0 Then
+        If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService Then
             AddDomainsToTree(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
-        ElseIf ADConnectionManager.EnumerationMode = 1 Then
+        ElseIf ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
             ADConnectionManager.GetADDomainsEX(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
         End If
 
@@ -1275,9 +1275,9 @@ ErrorHandler:
         'this Function will add the selectd computer seperately
         'the same procedure can also be used for adding after the computers are unchecked
 
-        If ADConnectionManager.EnumerationMode = 0 Then
+        If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService Then
             GetComputersInDomainEx(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf ADConnectionManager.EnumerationMode = 1 Then
+        ElseIf ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
             Dim DomainName As String = String.Empty
             'Retrieve Credentials from CollectionLoginCredentials
             If ABWithRoot = True And Not ANodeDomain Is Nothing Then
@@ -1341,11 +1341,11 @@ ErrorHandler:
     Public Sub AddNodes_temp(ByRef ATree As System.Windows.Forms.TreeView, ByRef ANodeDomain As System.Windows.Forms.TreeNode, ByRef ABWithSelectedPicture As Boolean, ByRef AStr_SelPict As String, Optional ByRef AStr_DomainName As String = "", Optional ByRef ABWithRoot As Boolean = True)
 
         Dim Domain_Handle As Boolean = False
-        Dim var_dbhandle As Boolean = False
+        Dim blnIsRecordsetOpen As Boolean = False
         Dim i As Short
         Dim ADOCon As Object = Nothing
         Dim rs_Computers As Object = Nothing
-        Dim ADOCon1 As System.Windows.Forms.TreeNode
+        Dim nodComputer As System.Windows.Forms.TreeNode
         Dim rssql As Object = Nothing
         Dim blnIsConnectionOpen As Boolean = False
         Dim DomainName As String = String.Empty
@@ -1356,7 +1356,7 @@ ErrorHandler:
                 DomainName = AStr_DomainName
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                 ADOCon = CreateObject("ADODB.Connection")
                 rs_Computers = CreateObject("ADODB.Recordset")
@@ -1370,16 +1370,16 @@ ErrorHandler:
 
             If Domain_Handle = True Then
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    var_dbhandle = mGlob.OpenRecordSet(rs_Computers, "Select * from tblADServers where [Domain Name]='" & Replace(DomainName, "'", "''") & "'", ADOCon, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
+                    blnIsRecordsetOpen = mGlob.OpenRecordSet(rs_Computers, "Select * from tblADServers where [Domain Name]='" & Replace(DomainName, "'", "''") & "'", ADOCon, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
 
                 Else
 
-                    var_dbhandle = mGlob.OpenRecordsetEx(ADOCon, rs_Computers, "Select * from [MainDBtblADServers] where [Domain Name]='" & Replace(DomainName, "'", "''") & "'")
+                    blnIsRecordsetOpen = mGlob.OpenRecordsetEx(ADOCon, rs_Computers, "Select * from [MainDBtblADServers] where [Domain Name]='" & Replace(DomainName, "'", "''") & "'")
 
                 End If
 
-                If var_dbhandle = True Then
+                If blnIsRecordsetOpen = True Then
                     i = 0
                     If ABWithRoot = True And Not ANodeDomain Is Nothing Then
                         If rs_Computers.EOF Then
@@ -1391,11 +1391,11 @@ ErrorHandler:
                         Else
                             ANodeDomain.Nodes(0).Remove()
                             Do While Not rs_Computers.EOF
-                                ADOCon1 = ANodeDomain.Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").value, rs_Computers("Host Name").value, AStr_SelPict, AStr_SelPict)
+                                nodComputer = ANodeDomain.Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").value, rs_Computers("Host Name").value, AStr_SelPict, AStr_SelPict)
 
 
                                 If ABWithSelectedPicture = True Then
-                                    ADOCon1.SelectedImageKey = "greencomputersel"
+                                    nodComputer.SelectedImageKey = "greencomputersel"
                                 End If
                                 rs_Computers.MoveNext()
                             Loop
@@ -1409,9 +1409,9 @@ ErrorHandler:
                         Else
                             'Loop through for each Computer record in Recordset "rs_Computers"        
                             Do While Not rs_Computers.EOF
-                                ADOCon1 = ATree.Nodes.Add("D" & DomainName & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
+                                nodComputer = ATree.Nodes.Add("D" & DomainName & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
                                 If ABWithSelectedPicture = True Then
-                                    ADOCon1.SelectedImageKey = "greencomputersel"
+                                    nodComputer.SelectedImageKey = "greencomputersel"
                                 End If
 
                                 rs_Computers.MoveNext()
@@ -1421,7 +1421,7 @@ ErrorHandler:
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
 
                     mGlob.CloseRecordset(rs_Computers)
@@ -1432,7 +1432,7 @@ ErrorHandler:
 
 
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
 
                 mGlob.CloseConnection(ADOCon)
@@ -1465,12 +1465,12 @@ ErrorHandler:
         'Adds the servers of the domain grouped as domain controllers and workstations
 
         Dim Domain_Handle As Boolean = False
-        Dim var_dbhandle As Boolean = False
+        Dim blnIsRecordsetOpen As Boolean = False
         Dim i As Short
         Dim ADOCon As Object = Nothing
         Dim rs_Computers As Object = Nothing
-        Dim ADOCon1 As System.Windows.Forms.TreeNode = Nothing
-        Dim ADOCon2 As System.Windows.Forms.TreeNode
+        Dim nodComputer As System.Windows.Forms.TreeNode = Nothing
+        Dim nodGroup As System.Windows.Forms.TreeNode
         Dim rssql As Object = Nothing
         Dim blnIsConnectionOpen As Boolean = False
         Dim strServerType As String
@@ -1483,7 +1483,7 @@ ErrorHandler:
                 DomainName = AStr_DomainName
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                 ADOCon = CreateObject("ADODB.Connection")
                 rs_Computers = CreateObject("ADODB.Recordset")
@@ -1496,17 +1496,17 @@ ErrorHandler:
 
 
             If Domain_Handle = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     ' Single quotes in the domain name are doubled so the SQL string literal stays
                     ' intact.
-                    var_dbhandle = mGlob.OpenRecordSet(rs_Computers, "Select * from tblADServers where [Domain Name]='" & Replace(DomainName, "'", "''") & "'", ADOCon, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
+                    blnIsRecordsetOpen = mGlob.OpenRecordSet(rs_Computers, "Select * from tblADServers where [Domain Name]='" & Replace(DomainName, "'", "''") & "'", ADOCon, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
 
                 Else
 
-                    var_dbhandle = mGlob.OpenRecordsetEx(ADOCon, rs_Computers, "Select * from [MainDBtblADServers] where [Domain Name]='" & Replace(DomainName, "'", "''") & "'")
+                    blnIsRecordsetOpen = mGlob.OpenRecordsetEx(ADOCon, rs_Computers, "Select * from [MainDBtblADServers] where [Domain Name]='" & Replace(DomainName, "'", "''") & "'")
 
                 End If
-                If var_dbhandle = True Then
+                If blnIsRecordsetOpen = True Then
                     i = 0
 
                     If ABWithRoot = True And Not ANodeDomain Is Nothing Then
@@ -1527,24 +1527,24 @@ ErrorHandler:
                                 ' group.
                                 If strServerType = "DC" Then
                                     If Not ANodeDomain.Nodes.ContainsKey("DC") Then
-                                        ADOCon2 = ANodeDomain.Nodes.Add("DC", "Domain Controller(s)")
+                                        nodGroup = ANodeDomain.Nodes.Add("DC", "Domain Controller(s)")
                                     End If
                                     If Not ANodeDomain.Nodes.Item(UCase("DC")).Nodes.ContainsKey("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value) = True Then
-                                        ADOCon1 = ANodeDomain.Nodes("DC").Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
-                                        ADOCon1.Tag = "server"
+                                        nodComputer = ANodeDomain.Nodes("DC").Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
+                                        nodComputer.Tag = "server"
                                         If ABWithSelectedPicture = True Then
-                                            ADOCon1.SelectedImageKey = "greencomputersel"
+                                            nodComputer.SelectedImageKey = "greencomputersel"
                                         End If
                                     End If
                                 Else
                                     If Not ANodeDomain.Nodes.ContainsKey("WKC") Then
-                                        ADOCon2 = ANodeDomain.Nodes.Add("WKC", "Workstation(s)")
+                                        nodGroup = ANodeDomain.Nodes.Add("WKC", "Workstation(s)")
                                     End If
                                     If Not ANodeDomain.Nodes.Item(UCase("WKC")).Nodes.ContainsKey("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value) = True Then
-                                        ADOCon1 = ANodeDomain.Nodes("WKC").Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
-                                        ADOCon1.Tag = "server"
+                                        nodComputer = ANodeDomain.Nodes("WKC").Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
+                                        nodComputer.Tag = "server"
                                         If ABWithSelectedPicture = True Then
-                                            ADOCon1.SelectedImageKey = "greencomputersel"
+                                            nodComputer.SelectedImageKey = "greencomputersel"
                                         End If
                                     End If
                                 End If
@@ -1565,25 +1565,25 @@ ErrorHandler:
 
                                 If strServerType = "DC" Then
                                     If Not ANodeDomain.Nodes.ContainsKey("DC") Then
-                                        ADOCon2 = ANodeDomain.Nodes.Add("DC", "Domain Controller(s)")
+                                        nodGroup = ANodeDomain.Nodes.Add("DC", "Domain Controller(s)")
                                     End If
                                     If Not ANodeDomain.Nodes.Item(UCase("DC")).Nodes.ContainsKey("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value) = True Then
-                                        ADOCon1 = ANodeDomain.Nodes("DC").Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
-                                        ADOCon1.Tag = "server"
+                                        nodComputer = ANodeDomain.Nodes("DC").Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
+                                        nodComputer.Tag = "server"
                                         If ABWithSelectedPicture = True Then
-                                            ADOCon1.SelectedImageKey = "greencomputersel"
+                                            nodComputer.SelectedImageKey = "greencomputersel"
                                         End If
                                     End If
                                 Else
                                     If Not ANodeDomain.Nodes.ContainsKey("WKC") Then
-                                        ADOCon2 = ANodeDomain.Nodes.Add("WKC", "Workstation(s)")
+                                        nodGroup = ANodeDomain.Nodes.Add("WKC", "Workstation(s)")
                                     End If
                                     If Not ANodeDomain.Nodes.Item(UCase("WKC")).Nodes.ContainsKey("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value) = True Then
-                                        ADOCon1 = ANodeDomain.Nodes("WKC").Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
-                                        ADOCon1.Tag = "server"
+                                        nodComputer = ANodeDomain.Nodes("WKC").Nodes.Add("D" & ANodeDomain.Text & "\" & rs_Computers("Host Name").Value, rs_Computers("Host Name").Value, AStr_SelPict, AStr_SelPict)
+                                        nodComputer.Tag = "server"
                                         If ABWithSelectedPicture = True Then
                                             'to identify the greencomputersel changes the image what ever it is 
-                                            ADOCon1.SelectedImageKey = "greencomputersel"
+                                            nodComputer.SelectedImageKey = "greencomputersel"
                                         End If
                                     End If
                                 End If
@@ -1594,7 +1594,7 @@ ErrorHandler:
                         End If
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                     mGlob.CloseRecordset(rs_Computers)
                 Else
@@ -1603,7 +1603,7 @@ ErrorHandler:
                 End If
 
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(ADOCon)
             Else
                 mGlob.CloseDBConnectionEx(ADOCon)
@@ -1658,9 +1658,9 @@ ErrorHandler:
         ADOCon1 = CreateObject("ADODB.Recordset")
         blnIsComputerhandle = False
 
-        If mComputerView.GetComputerListForUserProfile(IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" + My.Computer.Name), DomainName) = True Then
+        If mComputerView.GetComputerListForUserProfile(IIf(ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, mGlob.CurrentPath("Hosts.lst", True), "NTFSSecurityManager-" + My.Computer.Name), DomainName) = True Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                 Domain_Handle = mComputerView.OpenConnection(ADOCon, mGlob.CurrentPath("Hosts.lst", True))
             Else
@@ -1668,7 +1668,7 @@ ErrorHandler:
                 Domain_Handle = mGlob.OpenDBConnectionEx(ADOCon, "NTFSSecurityManager-" + My.Computer.Name)
             End If
             If Domain_Handle = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     blnIsComputerhandle = mComputerView.OpenRecordSet(rs_Computers, "SELECT [Host Name] FROM [tblServers] WHERE [Domain Name]=" & Quotes(DomainName), ADOCon, ScanProfileConstants.CursorType.adOpenForwardOnly, ScanProfileConstants.LockType.adLockReadOnly, ScanProfileConstants.CursorLocation.adUseServer)
                 Else
                     blnIsComputerhandle = mGlob.OpenRecordsetEx(ADOCon, rs_Computers, "SELECT [Host Name] FROM [SCPRCOMPtblServers] WHERE [Domain Name]=" & Quotes(DomainName))
@@ -1729,7 +1729,7 @@ ErrorHandler:
                     GetComputersInDomainEx = False
 
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     mGlob.CloseRecordset(rs_Computers)
                 Else
                     mGlob.CloseRecordsetEx(rs_Computers)
@@ -1742,7 +1742,7 @@ ErrorHandler:
             End If
 
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             mGlob.CloseConnection(ADOCon)
         Else
             mGlob.CloseDBConnectionEx(ADOCon)
@@ -1817,7 +1817,7 @@ HandleError:
 
         Try
             ' Domains are appended only when forest enumeration succeeds; existing nodes stay.
-            If ADConnectionManager.EnumerationMode = 1 AndAlso ADConnectionManager.EnumerateDomainsInForest() = True Then
+            If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory AndAlso ADConnectionManager.EnumerateDomainsInForest() = True Then
                 FillTreeWithDomainsEX(EnterpriseTree, False, False, "unchecked", False)
             End If
 
@@ -1832,7 +1832,7 @@ HandleError:
         Try
 
 
-            If ADConnectionManager.EnumerationMode = 1 Then
+            If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
                 Call ADConnectionManager.GetBindingOptions("", False)
                 FillTreeWithDomainsEX(EnterpriseTree, False, False, "unchecked", False)
 
@@ -1874,10 +1874,10 @@ HandleError:
                 nodRoot.Text &= String.Empty
             End If
         End If
-        If ADConnectionManager.EnumerationMode = 0 Then
+        If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService Then
 
             AddDomainsToTree(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
-        ElseIf ADConnectionManager.EnumerationMode = 1 Then
+        ElseIf ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
             ADConnectionManager.GetADDomainsEX(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
         End If
 
@@ -1899,7 +1899,7 @@ HandleError:
     ''' </summary>
     Private Sub AddToolButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles AddToolButton.Click
         Try
-            If ADConnectionManager.EnumerationMode = 1 Then
+            If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.ActiveDirectory Then
                 Call ADConnectionManager.GetBindingOptions("", False)
                 FillTreeWithDomainsEX(EnterpriseTree, False, False, "unchecked", False)
             End If

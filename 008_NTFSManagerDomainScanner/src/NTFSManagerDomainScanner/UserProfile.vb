@@ -123,7 +123,7 @@ Public Class UserProfile
         Try
             InitializeUserProfileDB()
             mobjUserProfileInfo.AppPath = AppPath
-            mobjUserProfileInfo.ScanProfileMode = 0
+            mobjUserProfileInfo.ScanProfileMode = UserProfileInfo.ProfileType.Server
             mobjUserProfileInfo.ErrorLogFileName = ErrorLogFileName
             mobjUserProfileInfo.ProductVersion = "2.0"
             ' Gives the form a reference back to this object, so it can call members such as
@@ -180,10 +180,10 @@ Public Class UserProfile
     ''' </summary>
     Public Function InitializeUserProfileDB() As Boolean
         'Creates an empty profile database at the application path
-        Dim bln As Boolean = False
+        Dim blnResult As Boolean = False
         Dim tempStr As String
         Dim blnFileExist As Boolean = False
-        Dim blnFileExist1 As Boolean = False
+        Dim blnEnumeratorFileExist As Boolean = False
 
         Try
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
@@ -204,45 +204,45 @@ Public Class UserProfile
             If Not blnFileExist Then
                 ' IIf evaluates both branches, so CurrentPath is called here even on the SQL
                 ' Server path.
-                bln = CreateSavedProfilesDatabase(
+                blnResult = CreateSavedProfilesDatabase(
                         IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB,
                         NTFSManagerCommon.mGlob.CurrentPath(ENTERPRISE_USER_PROFILE_DATABASE, True), "NTFSSecurityManager-" & My.Computer.Name))
-                If Not bln Then
+                If Not blnResult Then
                     ScanUtilities.WriteToLogFile(mErrorLogFileName, Err.Number, pUNABLE_TO_CREATE_PROFILE_DB, MODULE_NAME, "InitializeUserProfileDB", String.Empty)
                 End If
             Else
-                bln = True
+                blnResult = True
             End If
 
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 tempStr = ENTERPRISE_ENUMERATOR
                 If (Len(Dir(NTFSManagerCommon.mGlob.CurrentPath(tempStr, True), vbReadOnly Or vbHidden Or vbSystem)) = 0) Then
-                    blnFileExist1 = False
+                    blnEnumeratorFileExist = False
                 Else
-                    blnFileExist1 = True
+                    blnEnumeratorFileExist = True
                 End If
             Else
                 ' On SQL Server, the presence of EnumerationtblShares decides whether the
                 ' enumeration tables are created.
-                blnFileExist1 = ScanUtilities.CheckProfileTableExistence("NTFSSecurityManager-" & My.Computer.Name, ErrorLogFileName, "EnumerationtblShares")
+                blnEnumeratorFileExist = ScanUtilities.CheckProfileTableExistence("NTFSSecurityManager-" & My.Computer.Name, ErrorLogFileName, "EnumerationtblShares")
             End If
 
-            If Not blnFileExist1 Then
+            If Not blnEnumeratorFileExist Then
 
                 ' Builds the enumeration store with its five tables, not the two-table host list.
-                bln = CreateHostListDatabase_(
+                blnResult = CreateHostListDatabase_(
                             IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB,
                             NTFSManagerCommon.mGlob.CurrentPath(ENTERPRISE_ENUMERATOR, True), "NTFSSecurityManager-" & My.Computer.Name))
-                If Not bln Then
+                If Not blnResult Then
                     ScanUtilities.WriteToLogFile(mErrorLogFileName, Err.Number, pUNABLE_TO_CREATE_PROFILE_DB, MODULE_NAME, "InitializeUserProfileDB", String.Empty)
                 End If
             Else
-                bln = True
+                blnResult = True
             End If
         Catch e As Exception
             ScanUtilities.WriteToLogFile(mErrorLogFileName, Err.Number, Err.Description, MODULE_NAME, "InitializeUserProfileDB", String.Empty)
         End Try
-        InitializeUserProfileDB = bln
+        InitializeUserProfileDB = blnResult
     End Function
 
 #End Region
@@ -421,18 +421,18 @@ Public Class UserProfile
                             ' no rows, so no recordset is built.
                             objConnection.execute("Create Table [tblAllAccounts] " & _
                                     "([DomainName] Text(255),[ServerName] Text(255), [Account Name] Text(255), " & _
-                                    "[Account Type] Text(25),[Account SID] Text(255))", , &H80S)
+                                    "[Account Type] Text(25),[Account SID] Text(255))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
 
                             objConnection.execute("Create Table [tblShares] " & _
-                             "     ([DomainName] Text(255), [ServerName] Text(255), [Share Name] Text(255), [Share Path] Text(255))", , &H80S)
+                             "     ([DomainName] Text(255), [ServerName] Text(255), [Share Name] Text(255), [Share Path] Text(255))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                             objConnection.execute("Create Table [tblError] " & _
-                                " (Src Text(255), ReportName Text(255), ErrorNumber Long, ErrorItemName Text(255), ErrorMessage Memo)", , &H80S)
+                                " (Src Text(255), ReportName Text(255), ErrorNumber Long, ErrorItemName Text(255), ErrorMessage Memo)", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
 
                             objConnection.execute("Create Table [tblStatus] " & _
-                     "(Src Text(255), ReportName Text(255), ReportStatus Text(2))", , &H80S)
+                     "(Src Text(255), ReportName Text(255), ReportStatus Text(2))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
 
                             objConnection.execute("Create Table [tblComparison] " & _
-                    "(Category Text(255), Property Text(255), Value1 Memo, Value2 Memo, Value3 Memo, Value4 Memo, Value5 Memo, Value6 Memo, Sno Integer)", , &H80S)
+                    "(Category Text(255), Property Text(255), Value1 Memo, Value2 Memo, Value3 Memo, Value4 Memo, Value5 Memo, Value6 Memo, Sno Integer)", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                             blnFuncResult = True
 
                         End If
@@ -447,20 +447,20 @@ Public Class UserProfile
 
                             objConnection.execute("Create Table [EnumerationtblAllAccounts] " & _
                                     "([DomainName] nvarchar(255),[ServerName] nvarchar(255), [Account Name] nvarchar(255), " & _
-                                    "[Account Type] nvarchar(25),[Account SID] nvarchar(255))", , &H80S)
+                                    "[Account Type] nvarchar(25),[Account SID] nvarchar(255))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
 
                             ' No space is needed before the column list, because the closing
                             ' bracket ends the table name.
                             objConnection.execute("Create Table [EnumerationtblShares]" & _
-                             "([DomainName] nvarchar(255), [ServerName] nvarchar(255), [Share Name] nvarchar(255), [Share Path] nvarchar(255))", , &H80S)
+                             "([DomainName] nvarchar(255), [ServerName] nvarchar(255), [Share Name] nvarchar(255), [Share Path] nvarchar(255))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                             objConnection.execute("Create Table [EnumerationtblError] " & _
-                                " (Src nvarchar(255), ReportName nvarchar(255), ErrorNumber Integer, ErrorItemName nvarchar(255), ErrorMessage nvarchar(max))", , &H80S)
+                                " (Src nvarchar(255), ReportName nvarchar(255), ErrorNumber Integer, ErrorItemName nvarchar(255), ErrorMessage nvarchar(max))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
 
                             objConnection.execute("Create Table [EnumerationtblStatus] " & _
-                "(Src nvarchar(255), ReportName nvarchar(255), ReportStatus nvarchar(2))", , &H80S)
+                "(Src nvarchar(255), ReportName nvarchar(255), ReportStatus nvarchar(2))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
 
                             objConnection.execute("Create Table [EnumerationtblComparison] " & _
-                    "(Category nvarchar(255), Property nvarchar(255), Value1 nvarchar(max), Value2 nvarchar(max), Value3 nvarchar(max), Value4 nvarchar(max), Value5 nvarchar(max), Value6 nvarchar(max), Sno Integer)", , &H80S)
+                    "(Category nvarchar(255), Property nvarchar(255), Value1 nvarchar(max), Value2 nvarchar(max), Value3 nvarchar(max), Value4 nvarchar(max), Value5 nvarchar(max), Value6 nvarchar(max), Sno Integer)", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                             blnFuncResult = True
                             NTFSManagerCommon.mGlob.CloseDBConnectionEx(objConnection)
                         End If
@@ -473,18 +473,18 @@ Public Class UserProfile
                         If Not ScanUtilities.ResourceTableExistsSQL(objConnection, "EnumerationtblAllAccounts", mErrorLogFileName) Then
                             objConnection.execute("Create Table [EnumerationtblAllAccounts] " & _
                                     "([DomainName] nvarchar(255),[ServerName] nvarchar(255), [Account Name] nvarchar(255), " & _
-                                    "[Account Type] nvarchar(25),[Account SID] nvarchar(255))", , &H80S)
+                                    "[Account Type] nvarchar(25),[Account SID] nvarchar(255))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
 
                             objConnection.execute("Create Table [EnumerationtblShares]" & _
-                             "([DomainName] nvarchar(255), [ServerName] nvarchar(255), [Share Name] nvarchar(255), [Share Path] nvarchar(255))", , &H80S)
+                             "([DomainName] nvarchar(255), [ServerName] nvarchar(255), [Share Name] nvarchar(255), [Share Path] nvarchar(255))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                             objConnection.execute("Create Table [EnumerationtblError] " & _
-                                " (Src nvarchar(255), ReportName nvarchar(255), ErrorNumber Integer, ErrorItemName nvarchar(255), ErrorMessage nvarchar(max))", , &H80S)
+                                " (Src nvarchar(255), ReportName nvarchar(255), ErrorNumber Integer, ErrorItemName nvarchar(255), ErrorMessage nvarchar(max))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
 
                             objConnection.execute("Create Table [EnumerationtblStatus] " & _
-                "(Src nvarchar(255), ReportName nvarchar(255), ReportStatus nvarchar(2))", , &H80S)
+                "(Src nvarchar(255), ReportName nvarchar(255), ReportStatus nvarchar(2))", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
 
                             objConnection.execute("Create Table [EnumerationtblComparison] " & _
-                    "(Category nvarchar(255), Property nvarchar(255), Value1 nvarchar(max), Value2 nvarchar(max), Value3 nvarchar(max), Value4 nvarchar(max), Value5 nvarchar(max), Value6 nvarchar(max), Sno Integer)", , &H80S)
+                    "(Category nvarchar(255), Property nvarchar(255), Value1 nvarchar(max), Value2 nvarchar(max), Value3 nvarchar(max), Value4 nvarchar(max), Value5 nvarchar(max), Value6 nvarchar(max), Sno Integer)", , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                             NTFSManagerCommon.mGlob.CloseDBConnectionEx(objConnection)
                         End If
                         blnFuncResult = True
@@ -613,7 +613,7 @@ ErrLabel:
         Try
             InitializeUserProfileDB()
             mobjUserProfileInfo.AppPath = AppPath
-            mobjUserProfileInfo.ScanProfileMode = 0
+            mobjUserProfileInfo.ScanProfileMode = UserProfileInfo.ProfileType.Server
             mobjUserProfileInfo.ErrorLogFileName = ErrorLogFileName
             mobjUserProfileInfo.ProductVersion = "2.0"
             mobjUserProfileInfo.ProfileObject = Me
@@ -645,7 +645,7 @@ ErrLabel:
         Try
             InitializeUserProfileDB()
             mobjUserProfileInfo.AppPath = AppPath
-            mobjUserProfileInfo.ScanProfileMode = 0
+            mobjUserProfileInfo.ScanProfileMode = UserProfileInfo.ProfileType.Server
             mobjUserProfileInfo.ErrorLogFileName = ErrorLogFileName
             mobjUserProfileInfo.ProductVersion = "2.0"
             mobjUserProfileInfo.ProfileObject = Me
@@ -679,7 +679,7 @@ ErrLabel:
         Try
             InitializeUserProfileDB()
             mobjUserProfileInfo.AppPath = AppPath
-            mobjUserProfileInfo.ScanProfileMode = 0
+            mobjUserProfileInfo.ScanProfileMode = UserProfileInfo.ProfileType.Server
             mobjUserProfileInfo.ErrorLogFileName = ErrorLogFileName
             mobjUserProfileInfo.ProductVersion = "2.0"
             mobjUserProfileInfo.ProfileObject = Me
@@ -717,7 +717,7 @@ ErrLabel:
         Try
             InitializeUserProfileDB()
             mobjUserProfileInfo.AppPath = AppPath
-            mobjUserProfileInfo.ScanProfileMode = 0
+            mobjUserProfileInfo.ScanProfileMode = UserProfileInfo.ProfileType.Server
             mobjUserProfileInfo.ErrorLogFileName = ErrorLogFileName
             mobjUserProfileInfo.ProductVersion = "2.0"
             mobjUserProfileInfo.ProfileObject = Me

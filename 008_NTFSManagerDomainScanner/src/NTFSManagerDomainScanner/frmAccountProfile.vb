@@ -211,11 +211,11 @@ Namespace NTFSManagerDomainScanner
                     ' name already in use replaces that profile instead of adding to it. Detail
                     ' rows go before profile rows, and this must run before any insert in
                     ' cmdFinish_Click or it would remove the rows just written.
-                    objConnection.Execute("DELETE FROM [tblUserSavedProfileDetails] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(strProfileName), , CShort(128))
-                    objConnection.execute("DELETE FROM [tblUserSavedProfiles] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(Me.UserProfInfoObject.ProfileName), , CShort(128))
+                    objConnection.Execute("DELETE FROM [tblUserSavedProfileDetails] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(strProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
+                    objConnection.execute("DELETE FROM [tblUserSavedProfiles] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(Me.UserProfInfoObject.ProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                 Else
-                    objConnection.Execute("DELETE FROM [SCPRUSERtblUserSavedProfileDetails] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(strProfileName), , CShort(128))
-                    objConnection.execute("DELETE FROM [SCPRUSERtblUserSavedProfiles] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(Me.UserProfInfoObject.ProfileName), , CShort(128))
+                    objConnection.Execute("DELETE FROM [SCPRUSERtblUserSavedProfileDetails] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(strProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
+                    objConnection.execute("DELETE FROM [SCPRUSERtblUserSavedProfiles] WHERE [Profile Name] = " + NTFSManagerCommon.mGlob.Quotes(Me.UserProfInfoObject.ProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
                 End If
 
             End If
@@ -238,7 +238,7 @@ Namespace NTFSManagerDomainScanner
                 blnOpenDB = NTFSManagerCommon.mGlob.OpenDBConnectionEx(objConnection, strDatabasePath)
             End If
             If blnOpenDB Then
-                objConnection.Execute(strQuery, , CShort(128))
+                objConnection.Execute(strQuery, , NTFSManagerCommon.mGlob.adExecuteNoRecords)
             End If
             If (ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB) Then
                 NTFSManagerCommon.mGlob.CloseConnection(objConnection)
@@ -380,7 +380,7 @@ ErrorHandler:
                 End If
                 If blnRecordset Then
 
-                    Dim strAccountntype As String = String.Empty
+                    Dim strAccountType As String = String.Empty
                     Dim strDomainName As String = String.Empty
                     Dim strHostName As String = String.Empty
                     objRecordset.AddNew()
@@ -397,7 +397,7 @@ ErrorHandler:
                     ' Item 0 of the list is the account type and item 1 the domain or host;
                     ' missing items leave those columns as empty strings.
                     If objvalue.Count > 0 Then
-                        strAccountntype = objvalue.Item(0).ToString()
+                        strAccountType = objvalue.Item(0).ToString()
 
                         If objvalue.Count >= 2 Then
                             strDomainName = objvalue.Item(1).ToString()
@@ -412,9 +412,9 @@ ErrorHandler:
                         End If
                     End If
 
-                    If Not String.IsNullOrEmpty(strAccountntype) Then
+                    If Not String.IsNullOrEmpty(strAccountType) Then
 
-                        objRecordset("Account Type") = strAccountntype
+                        objRecordset("Account Type") = strAccountType
                     Else
                         objRecordset("Account Type") = String.Empty
                     End If

@@ -237,14 +237,14 @@ ErrHandler:
     ''' yields False.
     ''' </summary>
     Public Function GetComputerNameFromUncPath(ByVal strUncpath As String, ByRef strComputerName As String) As Boolean
-        Dim int1 As Int16
+        Dim intSeparatorPos As Int16
 
         On Error GoTo ErrHandler
 
         Dim blnRetVal As Boolean = False
-        int1 = InStr(3, strUncpath, "\")
-        If int1 > 0 Then
-            strComputerName = Mid(strUncpath, 3, int1 - 3)
+        intSeparatorPos = InStr(3, strUncpath, "\")
+        If intSeparatorPos > 0 Then
+            strComputerName = Mid(strUncpath, 3, intSeparatorPos - 3)
             blnRetVal = True
         End If
 ExitHere:
@@ -743,18 +743,18 @@ ErrHandler:
     Public Function ImportUNCFolderPathListFromFile(ByVal strFilePathName As String) As Boolean
         'This procedure loads the selected folder UNC list from txt file.
         Dim blnRetVal As Boolean 'holds the return value.
-        Dim Int1 As Int16
+        Dim intFileNumber As Int16
         On Error GoTo ErrHandler
         Dim strTemp As String
         strTemp = ""
         If Not NTFSManagerCommon.mGlob.ISEmpty(strFilePathName) Then
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-            Int1 = CShort(FreeFile())
-            FileOpen(Int1, strFilePathName, OpenMode.Input)
+            intFileNumber = CShort(FreeFile())
+            FileOpen(intFileNumber, strFilePathName, OpenMode.Input)
 
-            Do While Not EOF(Int1)
-                Input(Int1, strTemp)
+            Do While Not EOF(intFileNumber)
+                Input(intFileNumber, strTemp)
                 strTemp = Trim(strTemp)
 
                 If Microsoft.VisualBasic.Right(strTemp, 1) = "\" Then
@@ -799,10 +799,10 @@ ErrHandler:
         End If
 ExitHere:
         'close the file.
-        If Int1 <> 0 Then
-            ' Int1 stays 0 when no file number was taken, as for an empty path, so only a taken
+        If intFileNumber <> 0 Then
+            ' intFileNumber stays 0 when no file number was taken, as for an empty path, so only a taken
             ' number is closed.
-            FileClose(Int1)
+            FileClose(intFileNumber)
         End If
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
@@ -957,7 +957,7 @@ ErrHandler:
         Dim blnIsDBOpened As Boolean = False
         Dim blnIsRsOpened As Boolean = False
 
-        If ADConnectionManager.BackEndDatabase() = 0 Then
+        If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             blnIsDBOpened = mGlob.OpenConnection(objConn, objShareProfile.DatabasePath)
         Else
             blnIsDBOpened = mGlob.OpenDBConnectionEx(objConn, objShareProfile.DatabasePath)
@@ -965,10 +965,10 @@ ErrHandler:
 
         If blnIsDBOpened Then
 
-            If ADConnectionManager.BackEndDatabase() = 0 Then
+            If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 ' The WHERE 1=2 query returns no rows, only the table's columns for AddNew;
                 ' existing rows are not read.
-                blnIsRsOpened = mGlob.OpenRecordSet(objRs, "SELECT * FROM [tblShareSavedProfileDetails] WHERE 1=2", objConn, 0, 3)
+                blnIsRsOpened = mGlob.OpenRecordSet(objRs, "SELECT * FROM [tblShareSavedProfileDetails] WHERE 1=2", objConn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic)
             Else
                 blnIsRsOpened = mGlob.OpenRecordsetEx(objConn, objRs, "SELECT * FROM [SCPRSHAREtblShareSavedProfileDetails] WHERE 1=2")
             End If
@@ -988,7 +988,7 @@ ErrHandler:
         End If
 
         'Now Unload the connection object.
-        If ADConnectionManager.BackEndDatabase() = 0 Then
+        If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             mGlob.CloseConnection(objConn)
         Else
             mGlob.CloseDBConnectionEx(objConn)
@@ -996,7 +996,7 @@ ErrHandler:
 ExitHere:
         SaveShareProfileInDB = blnRetVal
         If objRs IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase() = 0 Then
+            If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseRecordset(objRs, True)
             Else
                 mGlob.CloseRecordsetEx(objRs)
@@ -1004,7 +1004,7 @@ ExitHere:
         End If
 
         If objConn IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase() = 0 Then
+            If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(objConn)
             Else
                 mGlob.CloseDBConnectionEx(objConn)
@@ -1057,7 +1057,7 @@ ErrHandler:
         Dim blnRetVal As Boolean = False
 
         Dim blnIsDBOpen As Boolean = False
-        If ADConnectionManager.BackEndDatabase() = 0 Then
+        If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             blnIsDBOpen = mGlob.OpenConnection(objConn, strDatabase)
         Else
             blnIsDBOpen = mGlob.OpenDBConnectionEx(objConn, strDatabase)
@@ -1065,15 +1065,15 @@ ErrHandler:
 
         If blnIsDBOpen Then
 
-            If ADConnectionManager.BackEndDatabase() = 0 Then
-                objConn.Execute("DELETE FROM [tblShareSavedProfileDetails] WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , CShort(128))
+            If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
+                objConn.Execute("DELETE FROM [tblShareSavedProfileDetails] WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
             Else
-                objConn.Execute("DELETE FROM [SCPRSHAREtblShareSavedProfileDetails] WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , CShort(128))
+                objConn.Execute("DELETE FROM [SCPRSHAREtblShareSavedProfileDetails] WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(strProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
             End If
         End If
 
         'release the connection object.
-        If ADConnectionManager.BackEndDatabase() = 0 Then
+        If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             mGlob.CloseConnection(objConn)
         Else
             mGlob.CloseDBConnectionEx(objConn)
@@ -1095,7 +1095,7 @@ ErrHandler:
         Try
             strCriteria = "[Profile Name]=" & NTFSManagerCommon.mGlob.Quotes(strProfileName)
 
-            If ADConnectionManager.BackEndDatabase() = 0 Then
+            If ADConnectionManager.BackEndDatabase() = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 strTableWithPath = "[tblShareSavedProfileDetails]"
             Else
                 strTableWithPath = "[SCPRSHAREtblShareSavedProfileDetails]"

@@ -264,7 +264,7 @@ Public Class frmShareProfileManager
         End If
 
         If bOpen Then
-            cn.Execute("DELETE FROM " & QueryParam & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(ProfileName), , 128)
+            cn.Execute("DELETE FROM " & QueryParam & " WHERE [Profile Name] = " & NTFSManagerCommon.mGlob.Quotes(ProfileName), , NTFSManagerCommon.mGlob.adExecuteNoRecords)
             If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(cn)
             Else
@@ -325,7 +325,7 @@ Err_:
     End Sub
 
     Private Sub cmdEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EditButton.Click
-        Dim sarray As List(Of ShareDomainWrapper) = New List(Of ShareDomainWrapper)
+        Dim savedShares As List(Of ShareDomainWrapper) = New List(Of ShareDomainWrapper)
         Try
             If lstProfiles.Items.Count > 0 Then
                 If Not lstProfiles.SelectedItem Is Nothing Then
@@ -337,8 +337,8 @@ Err_:
                         ' them. The saved shares and details are loaded into the same object the
                         ' dialog receives.
                         ResetPreviousItems(ShareProfObject)
-                        sarray = ScanUtilities.GetShareProfileSavedShares(lstProfiles.SelectedItem.ToString(), ShareProfObject.DatabasePath)
-                        ShareProfObject.ShareDomWrapper = sarray
+                        savedShares = ScanUtilities.GetShareProfileSavedShares(lstProfiles.SelectedItem.ToString(), ShareProfObject.DatabasePath)
+                        ShareProfObject.ShareDomWrapper = savedShares
                         ShareProfObject.OperationMode = 1
                         ShareProfObject.ProfileName = lstProfiles.SelectedItem.ToString()
 

@@ -284,7 +284,7 @@ ErrMsg:
 
                 ' Back end 0 goes through mobjUtil and reads tblServers. Any other value uses the
                 ' module's Ex helpers with strResourceName prefixed to the table name.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                     varOpenConnectionSuccess = mobjUtil.OpenConnection(mconDB, strDatabaseName)
 
@@ -298,7 +298,7 @@ ErrMsg:
 
             If varOpenConnectionSuccess Then
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                     varOpenRecordsetSuccess = mobjUtil.OpenRecordSet(objComputerSet, "SELECT * FROM [tblServers] WHERE [Domain Name]=" & Quotes(strDomainName), mconDB, ScanProfileConstants.CursorType.adOpenForwardOnly, ScanProfileConstants.LockType.adLockReadOnly, ScanProfileConstants.CursorLocation.adUseServer)
 
@@ -354,7 +354,7 @@ ErrMsg:
 
         ' Each object is closed with the helper that matches the back end that opened it.
         If Not (objComputerSet Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
 
                 mobjUtil.CloseRecordset(objComputerSet, True)
 
@@ -365,7 +365,7 @@ ErrMsg:
 
         'Second Stage Close of the Connection
         If Not (mconDB Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 mobjUtil.CloseConnection(mconDB)
             Else
                 CloseDBConnectionEx(mconDB)
@@ -694,14 +694,14 @@ End_IsItemPresentInList:
             ' The caller's list is cleared even when the database cannot be opened.
             varListOfProfiles.Clear()
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bIsDBOpenSuccess = OpenConnection(mconDB, strDatabaseName)
             Else
                 bIsDBOpenSuccess = OpenDBConnectionEx(mconDB, strDatabaseName)
             End If
             If bIsDBOpenSuccess Then
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bIsOpenRecordsetSuccess = OpenRecordSet(mrdsDB, "SELECT distinct [Profile Name] FROM [tblUserSavedProfiles] ORDER BY [Profile Name]", mconDB, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
                 Else
                     bIsOpenRecordsetSuccess = OpenRecordsetExWithLocation(mconDB, mrdsDB, "SELECT distinct [Profile Name] FROM [SCPRUSERtblUserSavedProfiles] ORDER BY [Profile Name]", mGlob.CursorLocationEnum.adUseClient)
@@ -727,14 +727,14 @@ End_IsItemPresentInList:
                     varReturnValue = True
 
                     'Frees the memory used by the Db recordset object
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         CloseRecordset(mrdsDB, True)
                     Else
                         CloseRecordsetEx(mrdsDB)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
@@ -751,14 +751,14 @@ End_IsItemPresentInList:
             ' This runs after the explicit closes above as well, so on the success path the close
             ' helpers are called a second time.
             If Not mrdsDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseRecordset(mrdsDB, True)
                 Else
                     CloseRecordsetEx(mrdsDB)
                 End If
             End If
             If Not mconDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
@@ -790,13 +790,13 @@ End_IsItemPresentInList:
         Dim listOfAccountNames As List(Of String)
 
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bIsDBOpenSuccess = OpenConnection(mconDB, strDatabaseName)
             Else
                 bIsDBOpenSuccess = OpenDBConnectionEx(mconDB, strDatabaseName)
             End If
             If bIsDBOpenSuccess Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bIsOpenRecordsetSuccess = OpenRecordSet(mrdsDB, "SELECT distinct [Account Name],[Account Type],[Host Name] FROM [tblUserSavedProfileDetails] where [Profile Name]=" & Quotes(strprofilename), mconDB, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
                 Else
                     bIsOpenRecordsetSuccess = OpenRecordsetExWithLocation(mconDB, mrdsDB, "SELECT distinct [Account Name],[Account Type],[Host Name] FROM [SCPRUSERtblUserSavedProfileDetails] where [Profile Name]=" & Quotes(strprofilename), mGlob.CursorLocationEnum.adUseClient)
@@ -812,13 +812,13 @@ End_IsItemPresentInList:
                         End If
                         mrdsDB.MoveNext()
                     End While
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         CloseRecordset(mrdsDB, True)
                     Else
                         CloseRecordsetEx(mrdsDB)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
@@ -835,14 +835,14 @@ End_IsItemPresentInList:
             End If
         Finally
             If Not mrdsDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseRecordset(mrdsDB, True)
                 Else
                     CloseRecordsetEx(mrdsDB)
                 End If
             End If
             If Not mconDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
@@ -985,14 +985,14 @@ ErrorHandler:
 
         varTotalRecords = 0
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             bIsDBOpenSuccess = OpenConnection(mconDB, strDatabaseName)
         Else
             bIsDBOpenSuccess = OpenDBConnectionEx(mconDB, strDatabaseName)
         End If
         If bIsDBOpenSuccess Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bIsOpenRecordsetSuccess = OpenRecordSet(mrdsDB, "SELECT * FROM [tblUserSavedProfiles] where [Profile Name]=" & Quotes(strProfileName), mconDB, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
             Else
                 bIsOpenRecordsetSuccess = OpenRecordsetExWithLocation(mconDB, mrdsDB, "SELECT * FROM [SCPRUSERtblUserSavedProfiles] where [Profile Name]=" & Quotes(strProfileName), mGlob.CursorLocationEnum.adUseClient)
@@ -1017,14 +1017,14 @@ ErrorHandler:
                 varReturnValue_1 = True
 
                 'Frees the memory used by the Db recordset object
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseRecordset(mrdsDB, True)
                 Else
                     CloseRecordsetEx(mrdsDB)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(mconDB)
             Else
                 CloseDBConnectionEx(mconDB)
@@ -1039,14 +1039,14 @@ GetSavedProfilesListFromDB_Exit:
         'Retrieve the return value
         GetSavedUserProfilesDetails = varReturnValue_1
         If Not mrdsDB Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseRecordset(mrdsDB, True)
             Else
                 CloseRecordsetEx(mrdsDB)
             End If
         End If
         If Not mconDB Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(mconDB)
             Else
                 CloseDBConnectionEx(mconDB)
@@ -1086,14 +1086,14 @@ ErrorHandler:
 
         varTotalRecords = 0
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
             bIsDBOpenSuccess = OpenConnection(mconDB, strDatabaseName)
         Else
             bIsDBOpenSuccess = OpenDBConnectionEx(mconDB, strDatabaseName)
         End If
         If bIsDBOpenSuccess Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bIsOpenRecordsetSuccess = OpenRecordSet(mrdsDB, "SELECT * FROM [tblShareSavedProfileDetails] where [Profile Name]=" & Quotes(strProfileName), mconDB, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
             Else
                 bIsOpenRecordsetSuccess = OpenRecordsetExWithLocation(mconDB, mrdsDB, "SELECT * FROM [SCPRUSERtblShareSavedProfileDetails] where [Profile Name]=" & Quotes(strProfileName), mGlob.CursorLocationEnum.adUseClient)
@@ -1108,14 +1108,14 @@ ErrorHandler:
                 End While
 
                 'Frees the memory used by the Db recordset object
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseRecordset(mrdsDB, True)
                 Else
                     CloseRecordsetEx(mrdsDB)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(mconDB)
             Else
                 CloseDBConnectionEx(mconDB)
@@ -1128,14 +1128,14 @@ GetSavedProfilesListFromDB_Exit:
         'Retrieve the return value
         GetSavedShareProfilesDetails = varReturnValue_1
         If Not mrdsDB Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseRecordset(mrdsDB, True)
             Else
                 CloseRecordsetEx(mrdsDB)
             End If
         End If
         If Not mconDB Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 CloseConnection(mconDB)
             Else
                 CloseDBConnectionEx(mconDB)
@@ -1178,14 +1178,14 @@ ErrorHandler:
 
             varListOfProfiles.Clear()
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bIsDBOpenSuccess = OpenConnection(mconDB, strDatabaseName)
             Else
                 bIsDBOpenSuccess = OpenDBConnectionEx(mconDB, strDatabaseName)
             End If
 
             If bIsDBOpenSuccess Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bIsOpenRecordsetSuccess = OpenRecordSet(mrdsDB, "SELECT distinct [Profile Name] FROM [tblShareSavedProfileDetails] ORDER BY [Profile Name]", mconDB, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
                 Else
                     bIsOpenRecordsetSuccess = OpenRecordsetExWithLocation(mconDB, mrdsDB, "SELECT distinct [Profile Name] FROM [SCPRSHAREtblShareSavedProfileDetails] ORDER BY [Profile Name]", mGlob.CursorLocationEnum.adUseClient)
@@ -1205,13 +1205,13 @@ ErrorHandler:
                         mrdsDB.MoveNext()
                     End While
                     'Frees the memory used by the Db recordset object
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         CloseRecordset(mrdsDB, True)
                     Else
                         CloseRecordsetEx(mrdsDB)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
@@ -1228,14 +1228,14 @@ ErrorHandler:
         Finally
             GetShareSavedProfileListFromDB = varReturnValue
             If Not mrdsDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseRecordset(mrdsDB, True)
                 Else
                     CloseRecordsetEx(mrdsDB)
                 End If
             End If
             If Not mconDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
@@ -1339,10 +1339,10 @@ ErrorHandler:
         Dim varSearchStringList As Object = Split(strStringToFind, "+")
 
         'Size the index list to the number of search parts
-        Dim chrCharToFindIndex As Object = New Object(UBound(varSearchStringList)) {}
+        Dim partPositions As Object = New Object(UBound(varSearchStringList)) {}
 
         For nCount = 0 To UBound(varSearchStringList)
-            chrCharToFindIndex(nCount) = "*"
+            partPositions(nCount) = "*"
         Next
 
         ' An empty search string splits into one empty part. InStr returns 1 for it and the prefix
@@ -1352,26 +1352,26 @@ ErrorHandler:
             'Fill the CharToFindIndex
             If varSearchStringList(nCount) <> "*" And Not IsNothing(varSearchStringList(nCount)) Then
                 ' Each part is looked for after the end of the part found before it.
-                chrCharToFindIndex(nCount) = InStr(nStartAt, strParentString, varSearchStringList(nCount))
-                If chrCharToFindIndex(nCount) > 0 Then nStartAt = chrCharToFindIndex(nCount) + Len(varSearchStringList(nCount))
+                partPositions(nCount) = InStr(nStartAt, strParentString, varSearchStringList(nCount))
+                If partPositions(nCount) > 0 Then nStartAt = partPositions(nCount) + Len(varSearchStringList(nCount))
 
                 ' Without a leading wildcard the first part must be a prefix of the cell text. A
                 ' value of -1 records that failure, and the check further down rejects it.
                 If nCount = 0 Then
                     If Left(strParentString, Len(varSearchStringList(nCount))) <> varSearchStringList(nCount) Then
-                        chrCharToFindIndex(nCount) = -1
+                        partPositions(nCount) = -1
                     End If
                 End If
 
                 'See if we missed last character it is necessary
-                If chrCharToFindIndex(nCount) <> 0 Then
+                If partPositions(nCount) <> 0 Then
                     ' The last part must also be a suffix when no trailing wildcard follows. With
                     ' no wildcard at all, the single part is both first and last. So "abc" matches
                     ' "abc" but not "xabc" or "abcx".
                     If nCount = UBound(varSearchStringList) Then
-                        If chrCharToFindIndex(UBound(chrCharToFindIndex)).ToString <> "*" Then
+                        If partPositions(UBound(partPositions)).ToString <> "*" Then
                             If Right(strParentString, Len(varSearchStringList(nCount))) <> varSearchStringList(nCount) Then
-                                chrCharToFindIndex(nCount) = -1
+                                partPositions(nCount) = -1
                             End If
                         End If
                     End If
@@ -1384,10 +1384,10 @@ ErrorHandler:
 
         ' Each part is searched for after the end of the one before, so "*ab*ab*" matches "xabyab"
         ' but not "xaby". The match is rejected when two literal parts report the same position.
-        For nCount = 0 To UBound(chrCharToFindIndex, 1)
-            For nInnerCount = 0 To UBound(chrCharToFindIndex, 1)
-                If CStr(chrCharToFindIndex(nInnerCount)) <> "*" AndAlso nInnerCount <> nCount Then
-                    If CStr(chrCharToFindIndex(nCount)) = CStr(chrCharToFindIndex(nInnerCount)) Then
+        For nCount = 0 To UBound(partPositions, 1)
+            For nInnerCount = 0 To UBound(partPositions, 1)
+                If CStr(partPositions(nInnerCount)) <> "*" AndAlso nInnerCount <> nCount Then
+                    If CStr(partPositions(nCount)) = CStr(partPositions(nInnerCount)) Then
                         bIsMatched = False
                         Exit For
                     End If
@@ -1399,9 +1399,9 @@ ErrorHandler:
         If bIsMatched Then
             ' A part that was not found (0) or that failed the prefix or suffix rule (-1) rejects
             ' the whole pattern. Entries still holding "*" are skipped.
-            For nCount = 0 To UBound(chrCharToFindIndex, 1)
-                If CStr(chrCharToFindIndex(nCount)) <> "*" Then
-                    If chrCharToFindIndex(nCount) <= 0 Then
+            For nCount = 0 To UBound(partPositions, 1)
+                If CStr(partPositions(nCount)) <> "*" Then
+                    If partPositions(nCount) <= 0 Then
                         bIsMatched = False
                         Exit For
                     End If
@@ -1420,16 +1420,16 @@ ErrorHandler:
         Dim varReturnValue As Boolean
         Dim sqlCmd As Object
         Dim sqlCounter As Integer
-        Dim slqConn As New SqlConnection
+        Dim sqlConn As New SqlConnection
         Dim strQueryText As String = String.Empty
         sqlCmd = Nothing
         sqlCounter = 0
         varReturnValue = False
         Try
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 strQueryText = "Select count(*) from sys.databases where name= @DatabaseName"
-                If OpenSQLConnection(slqConn, "Master", ErrorLogFileName) Then
-                    sqlCmd = New SqlCommand(strQueryText, slqConn)
+                If OpenSQLConnection(sqlConn, "Master", ErrorLogFileName) Then
+                    sqlCmd = New SqlCommand(strQueryText, sqlConn)
                     ' The query is parameterized, and Nothing is sent as an empty string.
                     sqlCmd.Parameters.AddWithValue("@DatabaseName", If(SQLDBName, String.Empty))
                     sqlCounter = sqlCmd.ExecuteScalar
@@ -1444,7 +1444,7 @@ ErrorHandler:
             ' Errors are not logged here, and the result stays False.
         Finally
             ' The master connection is closed on every path.
-            CloseSQLConnection(slqConn)
+            CloseSQLConnection(sqlConn)
         End Try
         'Return the value
 CheckSQLExistence_Exit:
@@ -1457,16 +1457,16 @@ CheckSQLExistence_Exit:
         Dim objCreateQuery As SqlCommand
         Dim varReturnValue As Boolean
         Dim objSQLConnection As Object = Nothing
-        Dim slqConn As New SqlConnection
+        Dim sqlConn As New SqlConnection
         Try
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 'Create the SQL database
-                If OpenSQLConnection(slqConn, String.Empty, ErrorLogFileName) Then
+                If OpenSQLConnection(sqlConn, String.Empty, ErrorLogFileName) Then
                     Dim strCreateQuery As String
                     ' Closing brackets are doubled to keep the name inside the bracketed
                     ' identifier, so a]b becomes [a]]b].
                     strCreateQuery = "Create database [" & Replace(SQLDBName, "]", "]]") & "]"
-                    objCreateQuery = New SqlCommand(strCreateQuery, slqConn)
+                    objCreateQuery = New SqlCommand(strCreateQuery, sqlConn)
                     objCreateQuery.ExecuteNonQuery()
                     varReturnValue = True
                 End If
@@ -1477,7 +1477,7 @@ CheckSQLExistence_Exit:
             End If
         Finally
             ' The connection is closed also when the Create statement fails.
-            CloseSQLConnection(slqConn)
+            CloseSQLConnection(sqlConn)
         End Try
         Return varReturnValue
     End Function
@@ -1487,7 +1487,7 @@ CheckSQLExistence_Exit:
         Try
             ' Does nothing unless the back end is 1 and the connection is open. True means a Close
             ' actually happened.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 If Not objConnectionObject Is Nothing AndAlso objConnectionObject.State = ConnectionState.Open Then
                     objConnectionObject.Close()
                     varReturnValue = True
@@ -1516,9 +1516,9 @@ Exit_CloseSQLConnection:
             Try
                 ' Auth mode 1 uses the stored SQL login, and 0 uses Windows integrated security.
                 ' Any other value leaves the string empty, so Open fails and False is returned.
-                If ADConnectionManager.CurrentAuthMode = 1 Then
+                If ADConnectionManager.CurrentAuthMode = NTFSManagerCommon.mGlob.AuthenticationMode.SQLAuthentication Then
                     strConnectionString = "Data Source=" & ADConnectionManager.SQLServerName & ";" & "Initial Catalog=" & strDatabaseName & ";" & "User ID=" & ADConnectionManager.SQLServerUserName & ";" & "Password=" & ADConnectionManager.SQLServerUserPassword
-                ElseIf ADConnectionManager.CurrentAuthMode = 0 Then
+                ElseIf ADConnectionManager.CurrentAuthMode = NTFSManagerCommon.mGlob.AuthenticationMode.WindowsAuthentication Then
                     strConnectionString = "Data Source=" & ADConnectionManager.SQLServerName & ";" & "Initial Catalog=" & strDatabaseName & ";" & "Integrated Security=SSPI"
                 End If
                 ' The reference is replaced, so a connection passed in is neither reused nor
@@ -1585,17 +1585,17 @@ Exit_OpenSQLConnection:
         Dim sqlCmd As Object
         Dim sqlCounter As Integer
         Dim varObject As Object
-        Dim slqConn As New SqlConnection
+        Dim sqlConn As New SqlConnection
         Dim strQueryText As String = String.Empty
         sqlCmd = Nothing
         sqlCounter = 0
         varReturnValue = False
         varObject = Nothing
         Try
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.SQL Then
                 strQueryText = "Select count(*) from sys.databases where name= @DatabaseName"
-                If OpenSQLConnection(slqConn, "Master", ErrorLogFileName) Then
-                    sqlCmd = New SqlCommand(strQueryText, slqConn)
+                If OpenSQLConnection(sqlConn, "Master", ErrorLogFileName) Then
+                    sqlCmd = New SqlCommand(strQueryText, sqlConn)
                     sqlCmd.Parameters.AddWithValue("@DatabaseName", If(SQLDBName, String.Empty))
                     sqlCounter = sqlCmd.ExecuteScalar
                     If sqlCounter > 0 Then
@@ -1615,7 +1615,7 @@ Exit_OpenSQLConnection:
         Catch ex As Exception
         Finally
             ' The master connection is closed on every path.
-            CloseSQLConnection(slqConn)
+            CloseSQLConnection(sqlConn)
         End Try
         'Return the value
 CheckProfileTableExistence_Exit:
@@ -1700,13 +1700,13 @@ ErrorHandler:
         Dim bIsOpenRecordsetSuccess As Boolean = False
         Dim list As New List(Of String)
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bIsDBOpenSuccess = OpenConnection(mconDB, strDatabaseName)
             Else
                 bIsDBOpenSuccess = OpenDBConnectionEx(mconDB, strDatabaseName)
             End If
             If bIsDBOpenSuccess Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bIsOpenRecordsetSuccess = OpenRecordSet(mrdsDB, "SELECT distinct [Profile Name],[Share Path],[Domain Name] FROM [tblShareSavedProfileDetails] where [Profile Name]=" & Quotes(strprofilename), mconDB, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
                 Else
                     bIsOpenRecordsetSuccess = OpenRecordsetExWithLocation(mconDB, mrdsDB, "SELECT distinct [Profile Name],[Share Path],[Domain Name] FROM [SCPRSHAREtblShareSavedProfileDetails] where [Profile Name]=" & Quotes(strprofilename), mGlob.CursorLocationEnum.adUseClient)
@@ -1718,13 +1718,13 @@ ErrorHandler:
                         End If
                         mrdsDB.MoveNext()
                     End While
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         CloseRecordset(mrdsDB, True)
                     Else
                         CloseRecordsetEx(mrdsDB)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
@@ -1735,14 +1735,14 @@ ErrorHandler:
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetProfileSavedShares")
         Finally
             If Not mrdsDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseRecordset(mrdsDB, True)
                 Else
                     CloseRecordsetEx(mrdsDB)
                 End If
             End If
             If Not mconDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
@@ -1769,13 +1769,13 @@ ErrorHandler:
         Dim bIsOpenRecordsetSuccess As Boolean = False
         Dim list As New List(Of ShareDomainWrapper)
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                 bIsDBOpenSuccess = OpenConnection(mconDB, strDatabaseName)
             Else
                 bIsDBOpenSuccess = OpenDBConnectionEx(mconDB, strDatabaseName)
             End If
             If bIsDBOpenSuccess Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     bIsOpenRecordsetSuccess = OpenRecordSet(mrdsDB, "SELECT distinct [Profile Name],[Share Path],[Domain Name] FROM [tblShareSavedProfileDetails] where [Profile Name]=" & Quotes(strprofilename), mconDB, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
                 Else
                     bIsOpenRecordsetSuccess = OpenRecordsetExWithLocation(mconDB, mrdsDB, "SELECT distinct [Profile Name],[Share Path],[Domain Name] FROM [SCPRSHAREtblShareSavedProfileDetails] where [Profile Name]=" & Quotes(strprofilename), mGlob.CursorLocationEnum.adUseClient)
@@ -1788,13 +1788,13 @@ ErrorHandler:
                         mrdsDB.MoveNext()
                         list.Add(obj)
                     End While
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                         CloseRecordset(mrdsDB, True)
                     Else
                         CloseRecordsetEx(mrdsDB)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
@@ -1804,14 +1804,14 @@ ErrorHandler:
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetShareProfileSavedShares")
         Finally
             If Not mrdsDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseRecordset(mrdsDB, True)
                 Else
                     CloseRecordsetEx(mrdsDB)
                 End If
             End If
             If Not mconDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
                     CloseConnection(mconDB)
                 Else
                     CloseDBConnectionEx(mconDB)
