@@ -283,13 +283,9 @@ Public Class frmComparison
             CompareSpecifiedtable.Tables.Clear()
             DomainTreeHelpers.GetRootCategoryForStandardReports(SelectedReport, strRoot)
             GetPrimayKeyList(strRoot, lstPrimaryKeys)
-            Dim strpath As String
-            Dim ComparedArchiveStr As String
-            strpath = ReferenceArchive & "\" & SelectedReport & ".csv"
-            ComparedArchiveStr = ComparedArchive & "\" & SelectedReport & ".csv"
             ' Here the results are read from CompareSpecifiedtable itself, which is expected to
             ' hold tables named Added, Deleted and Modified.
-            ArchiveComparer.CompareGivenInputs(SelectedReport, strpath, ComparedArchiveStr, lstPrimaryKeys, NTFSManagerCommon.mGlob.CurrentPath("", False), CompareSpecifiedtable, "Shares")
+            ArchiveComparer.CompareGivenInputs(SelectedReport, ReferenceArchive & "\" & SelectedReport & ".csv", ComparedArchive & "\" & SelectedReport & ".csv", lstPrimaryKeys, NTFSManagerCommon.mGlob.CurrentPath("", False), CompareSpecifiedtable, "Shares")
             Call CategoryTabControl_SelectedIndexChanged(objresult, New System.EventArgs)
             objProcessingDlg.SetProgress(1, 1)
         Catch ex As Exception
