@@ -417,7 +417,7 @@ Public Class UserProfile
                         'open connection to the new database and add tables
                         If NTFSManagerCommon.mGlob.OpenConnection(objConnection, strDBName) Then
 
-                            ' &H80S is the ADO Execute option adExecuteNoRecords. The DDL returns
+                            ' adExecuteNoRecords (ADO's &H80) is the Execute option here. The DDL returns
                             ' no rows, so no recordset is built.
                             objConnection.execute("Create Table [tblAllAccounts] " & _
                                     "([DomainName] Text(255),[ServerName] Text(255), [Account Name] Text(255), " & _
