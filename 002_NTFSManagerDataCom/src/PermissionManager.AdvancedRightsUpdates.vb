@@ -31,19 +31,18 @@ Partial Public Class PermissionManager
                        mGlob.shareEnum.Shares(Indexer).inheritanceflag, _
                        mGlob.shareEnum.Shares(Indexer).Propagationflag, _
                        mGlob.shareEnum.Shares(Indexer).AccessType)
-                    ' RemoveAccessRuleSpecific removes an entry only if its rights, flags and type
-                    ' all match exactly. If nothing matches, nothing is removed and no error is
-                    ' raised.
-                    _directorySecurity.RemoveAccessRuleSpecific(allowrule)
-                    ' The removal is written before the new account is even parsed. If
-                    ' SidvaltoReplace is not a valid SID string, the constructor below throws and
-                    ' the old entry stays removed on disk.
-                    _directoryInfo.SetAccessControl(_directorySecurity)
+                    ' The new account is parsed before the old entry is removed, and the removal
+                    ' is written together with the add. If SidvaltoReplace is not a valid SID
+                    ' string, the constructor throws and the entry stays, in memory and on disk.
                     accessRule = New FileSystemAccessRule(New SecurityIdentifier(SidvaltoReplace), _
                                        mGlob.shareEnum.Shares(Indexer).Permissions, _
                                        mGlob.shareEnum.Shares(Indexer).inheritanceflag, _
                                        mGlob.shareEnum.Shares(Indexer).Propagationflag, _
                                        mGlob.shareEnum.Shares(Indexer).AccessType)
+                    ' RemoveAccessRuleSpecific removes an entry only if its rights, flags and type
+                    ' all match exactly. If nothing matches, nothing is removed and no error is
+                    ' raised.
+                    _directorySecurity.RemoveAccessRuleSpecific(allowrule)
                     ' AddAccessRule merges into an existing entry of the same account, type and
                     ' flags, so a repeated replace does not stack duplicates.
                     _directorySecurity.AddAccessRule(accessRule)
@@ -54,13 +53,12 @@ Partial Public Class PermissionManager
                       mGlob.shareEnum.Shares(Indexer).inheritanceflag, _
                       mGlob.shareEnum.Shares(Indexer).Propagationflag, _
                       mGlob.shareEnum.Shares(Indexer).AccessType)
-                    _directorySecurity.RemoveAccessRuleSpecific(AccessSelect)
-                    _directoryInfo.SetAccessControl(_directorySecurity)
                     accessRule = New FileSystemAccessRule(New SecurityIdentifier(SidvaltoReplace.ToString), _
                           mGlob.shareEnum.Shares(Indexer).Permissions, _
                           mGlob.shareEnum.Shares(Indexer).inheritanceflag, _
                           mGlob.shareEnum.Shares(Indexer).Propagationflag, _
                           mGlob.shareEnum.Shares(Indexer).AccessType)
+                    _directorySecurity.RemoveAccessRuleSpecific(AccessSelect)
                     _directorySecurity.AddAccessRule(accessRule)
                     _directoryInfo.SetAccessControl(_directorySecurity)
                 End If
@@ -99,15 +97,14 @@ Partial Public Class PermissionManager
                       mGlob.shareEnum.Shares(Indexer).inheritanceflag, _
                       mGlob.shareEnum.Shares(Indexer).Propagationflag, _
                       mGlob.shareEnum.Shares(Indexer).AccessType)
-                    ' Removal is committed before the add. A failure while adding leaves the file
-                    ' without the old account's entry.
-                    _fileSecurity.RemoveAccessRule(allowrule)
-                    _fileInfo.SetAccessControl(_fileSecurity)
+                    ' The new rule is built before the removal, and removal and add are written
+                    ' together, so a failure on the way leaves the old account's entry.
                     accessRule = New FileSystemAccessRule(New SecurityIdentifier(SidvaltoReplace), _
                        mGlob.shareEnum.Shares(Indexer).Permissions, _
                        mGlob.shareEnum.Shares(Indexer).inheritanceflag, _
                        mGlob.shareEnum.Shares(Indexer).Propagationflag, _
                        mGlob.shareEnum.Shares(Indexer).AccessType)
+                    _fileSecurity.RemoveAccessRule(allowrule)
                     _fileSecurity.AddAccessRule(accessRule)
                     _fileInfo.SetAccessControl(_fileSecurity)
                 Else
@@ -116,15 +113,14 @@ Partial Public Class PermissionManager
                        mGlob.shareEnum.Shares(Indexer).inheritanceflag, _
                        mGlob.shareEnum.Shares(Indexer).Propagationflag, _
                        mGlob.shareEnum.Shares(Indexer).AccessType)
-                    ' RemoveAccessRuleAll drops every entry of this account with this access type
-                    ' and ignores the rights given.
-                    _fileSecurity.RemoveAccessRuleAll(AccessSelect)
-                    _fileInfo.SetAccessControl(_fileSecurity)
                     accessRule = New FileSystemAccessRule(New SecurityIdentifier(SidvaltoReplace), _
                                        mGlob.shareEnum.Shares(Indexer).Permissions, _
                                        mGlob.shareEnum.Shares(Indexer).inheritanceflag, _
                                        mGlob.shareEnum.Shares(Indexer).Propagationflag, _
                                        mGlob.shareEnum.Shares(Indexer).AccessType)
+                    ' RemoveAccessRuleAll drops every entry of this account with this access type
+                    ' and ignores the rights given.
+                    _fileSecurity.RemoveAccessRuleAll(AccessSelect)
                     _fileSecurity.AddAccessRule(accessRule)
                     _fileInfo.SetAccessControl(_fileSecurity)
                 End If

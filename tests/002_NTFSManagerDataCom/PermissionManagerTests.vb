@@ -27,4 +27,26 @@ Public Class PermissionManagerTests
         Assert.Equal(3, manager.GetselectedPropagationflag())
     End Sub
 
+    ' Replacing an entry's account with a SID that cannot be read fails before the old entry
+    ' is taken out, on a folder and on a file: the entry stays.
+    <Fact>
+    Public Sub ReplaceWithUnreadableSidKeepsTheOldEntry()
+        Dim manager As New PermissionManager
+        Dim users As New Security.Principal.SecurityIdentifier("S-1-5-32-545")
+        Dim folderAcl As New DirectorySecurity, fileAcl As New FileSecurity
+        folderAcl.AddAccessRule(New FileSystemAccessRule(users, FileSystemRights.Modify, AccessControlType.Allow))
+        fileAcl.AddAccessRule(New FileSystemAccessRule(users, FileSystemRights.Modify, AccessControlType.Allow))
+        mGlob.shareEnum.Clear()
+        mGlob.shareEnum.Add(Path.GetTempPath(), "Users", FileSystemRights.Modify, 0, 0, 0, False, users)
+        Dim field = Sub(name As String, value As Object) GetType(PermissionManager).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(manager, value)
+        Dim method = Function(name As String) GetType(PermissionManager).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance)
+        field("_directorySecurity", folderAcl) : field("_directoryInfo", New DirectoryInfo(Path.GetTempPath()))
+        field("_fileSecurity", fileAcl) : field("_fileInfo", New FileInfo(Path.Combine(Path.GetTempPath(), "Report.txt")))
+        method("ReplaceSelectedAccountOnDirectory").Invoke(manager, {0, "Users", "Alice", False})
+        method("ReplaceSelectedAccountOnFile").Invoke(manager, {0, "Users", "Alice"})
+        Assert.Equal(1, folderAcl.GetAccessRules(True, False, GetType(Security.Principal.SecurityIdentifier)).Count)
+        Assert.Equal(1, fileAcl.GetAccessRules(True, False, GetType(Security.Principal.SecurityIdentifier)).Count)
+        mGlob.shareEnum.Clear()
+    End Sub
+
 End Class
