@@ -64,4 +64,17 @@ Public Class EmailReportTests
         IO.File.Delete(folder & ".log")
     End Sub
 
+    ' A report exported without error is reported as exported.
+    <Fact>
+    Public Sub ExportedReportReportsSuccess()
+        Dim table As New DataTable
+        table.Columns.Add("Share Name")
+        table.Rows.Add("Public")
+        Dim folder As String = IO.Path.GetTempPath() & Guid.NewGuid().ToString("N")
+        Dim helper As Type = GetType(Pelvera.DirectoryServices.Mailer).Assembly.GetType("Contacts.DirectoryServiceHelper")
+        Assert.True(helper.GetMethod("ShowReportViewerInNonInteractiveMode").Invoke(Nothing, {table, folder, "csv", "p", "2.2", "p", folder & ".log", folder, "Shares", False, 10, New Dictionary(Of String, String)}))
+        Assert.True(IO.File.Exists(IO.Path.Combine(folder, "Shares.csv")))
+        IO.Directory.Delete(folder, True)
+    End Sub
+
 End Class

@@ -279,9 +279,10 @@ Namespace Contacts
                 ' nothing is written.
                 If (objReportManager.CreateReportUsingDataTable(mReportDTable)) Then
                     If (objReportManager.LoadReportViewer()) Then
-                        Call objReportManager.Export(strTimeStampFolderPath, strReportName, strExportFormat, True, "")
+                        blnIsSuccess = objReportManager.Export(strTimeStampFolderPath, strReportName, strExportFormat, True, "")
                     End If
                 End If
+                Return blnIsSuccess
 
             Catch ex As Exception
                 DirectoryServiceHelper.WriteToLogFile(ModName, "ShowReportViewerInNonInteractiveMode", ex.Message, strErrorLogFileName)
