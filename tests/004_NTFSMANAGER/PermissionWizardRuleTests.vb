@@ -11,6 +11,26 @@ Namespace NTFSManagerPermissionWizardTests
             Assert.False(ReportScheduling.DomainTreeHelpers.IsValidUNCPath("\\srv\share\"))
         End Sub
 
+        ' Built-in report wizard, after one import: Import again and Cancel in the file dialog starts no
+        ' import (no progress dialog) of the file imported before.
+        <Fact>
+        Public Sub CancelledImportDialogImportsNothing()
+            Dim shown As New List(Of String)
+            Using wizard As New NTFSMANAGER.frmBRWizardForPermission(), closer As New System.Windows.Forms.Timer With {.Interval = 100}
+                wizard.GetType().GetField("_currentProfileName", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(wizard, "/tmp/imported-before.txt")
+                AddHandler closer.Tick, Sub()
+                                            For Each dialog As Form In Application.OpenForms.OfType(Of Form)().Where(Function(f) f.Modal).ToList()
+                                                shown.Add(dialog.GetType().Name)
+                                                dialog.Close()
+                                            Next
+                                        End Sub
+                closer.Start()
+                wizard.GetType().GetMethod("BrowseImportFile", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, {Nothing, EventArgs.Empty})
+            End Using
+            Assert.NotEmpty(shown)
+            Assert.DoesNotContain("ProgressDialogForm", shown)
+        End Sub
+
         ' The permissions modifier adds the ticked rows' rights with +: a row covered by a broader
         ' ticked row adds nothing, so Full Control with Modify and Read stays exactly FullControl.
         <Fact>

@@ -23,6 +23,7 @@ Partial Public Class frmBRWizardForPermission
             '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
             .FileName = ""
             .Filter = "Text Documents (*.txt)|*.txt"
+            _currentProfileName = ""
             '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
             '~ OPEN DIALOG BOX ~
             '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~

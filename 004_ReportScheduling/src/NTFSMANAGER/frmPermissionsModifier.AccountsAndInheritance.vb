@@ -51,6 +51,7 @@ Partial Public Class frmPermissionsModifier
         ' The file name is cleared so the dialog does not open prefilled with the previous choice.
         My.Forms.MainForm.dlgOpen.FileName = ""
         My.Forms.MainForm.dlgOpen.Filter = "Text Documents (*.txt)|*.txt"
+        _importFilePath = ""
         If My.Forms.MainForm.dlgOpen.ShowDialog() = Windows.Forms.DialogResult.OK Then
             _importFilePath = My.Forms.MainForm.dlgOpen.FileName
         End If

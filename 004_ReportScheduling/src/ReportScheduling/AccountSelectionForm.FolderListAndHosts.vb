@@ -307,6 +307,7 @@ L0:
 		
 		' Clears the previous file name so the dialog does not preselect it.
 		My.Forms.MainForm.dlgOpen.FileName = ""
+		_currentFolder = ""
 		If My.Forms.MainForm.dlgOpen.ShowDialog = System.Windows.Forms.DialogResult.OK Then
 			_currentFolder = My.Forms.MainForm.dlgOpen.FileName
 		End If

@@ -57,13 +57,13 @@ Partial Friend Class ArchiveExportForm
 
         My.Forms.MainForm.dlgOpen.FileName = ""
         My.Forms.MainForm.dlgOpen.Filter = "Text Documents (*.txt)|*.txt"
+        _currentFolderPath = Nothing
 
         If My.Forms.MainForm.dlgOpen.ShowDialog = Windows.Forms.DialogResult.OK Then
             _currentFolderPath = My.Forms.MainForm.dlgOpen.FileName
         End If
 
-        ' The field holds the last chosen file and stays Nothing only until a file has been picked
-        ' once.
+        ' The field holds the file chosen this time and stays Nothing when the dialog is cancelled.
         If Not IsNothing(_currentFolderPath) Then
             mobjProcessingDialog = New ProgressDialogController
             mobjProcessingDialog.DialogCaption = "Importing..."

@@ -379,6 +379,7 @@ Partial Friend Class PowerExportForm
 
         My.Forms.MainForm.dlgOpen.FileName = ""
         My.Forms.MainForm.dlgOpen.Filter = "Text Documents (*.txt)|*.txt"
+        _exportFolder = Nothing
 
         If My.Forms.MainForm.dlgOpen.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             _exportFolder = My.Forms.MainForm.dlgOpen.FileName
