@@ -115,5 +115,38 @@ Namespace NTFSManagerPermissionWizardTests
             Assert.Equal("Finance", policy)
         End Sub
 
+        ' Deleting a saved Apply CAP template (answered Yes) takes it off the list; a revoke template
+        ' of the same name stays.
+        <Fact>
+        Public Sub DeletedApplyCapTemplateLeavesTheListAndTheRevokeTemplateStays()
+            NTFSManagerCommon.mGlob.CommonAppDataPath = folder
+            ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = folder
+            ProductConfiguration.ConfigurationManager.Serialize()
+            Try
+                IO.Directory.CreateDirectory(NTFSManagerCommon.mGlob.RetrieveDataFromConfiguration())
+                ReportScheduling.StartupHelpers.GObj_DataHandler.GStr_Path = NTFSManagerCommon.mGlob.CurrentPath()
+                ReportScheduling.StartupHelpers.GObj_DataHandler.CheckDb("Permission Manager")
+                Dim cn As Object = CreateObject("ADODB.Connection")
+                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                cn.Execute("Insert into [tblApplyCAPSearchReports] ([TaskName],[Description]) values ('T1','cap')")
+                cn.Execute("Insert into [tblRevokeSearchReports] ([TaskName],[Description]) values ('T1','revoke')")
+                cn.Close()
+                Using templates As New NTFSMANAGER.frmPermissionsTemplate(), answer As New System.Windows.Forms.Timer With {.Interval = 100}
+                    templates.Show()
+                    templates.lstSavedReports.Items.Cast(Of ListViewItem)().First(Function(i) i.SubItems(2).Text = "ApplyCAP").Selected = True
+                    AddHandler answer.Tick, Sub()
+                                                Dim dialog = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Modal)
+                                                If dialog IsNot Nothing Then answer.Stop() : dialog.DialogResult = DialogResult.Yes
+                                            End Sub
+                    answer.Start()
+                    templates.DeleteButton.PerformClick()
+                End Using
+                Assert.False(ReportScheduling.DomainTreeHelpers.LoadSavedReportsforApplyCAP("Permission Manager").ContainsKey("T1"))
+                Assert.True(ReportScheduling.DomainTreeHelpers.LoadSavedReportsforRevoke("Permission Manager").ContainsKey("T1"))
+            Finally
+                NTFSManagerCommon.mGlob.CommonAppDataPath = Nothing
+            End Try
+        End Sub
+
     End Class
 End Namespace

@@ -258,6 +258,10 @@ Err_Handler:
                         RemoveGrantSearch(SearchName)
                     ElseIf String.Equals(Reporttype, "Copy", StringComparison.InvariantCultureIgnoreCase) Then
                         RemoveCopySearch(SearchName)
+                    ElseIf String.Equals(Reporttype, "ApplyCAP", StringComparison.InvariantCultureIgnoreCase) Then
+                        RemoveCAPSearch(SearchName, New String() {"tblApplyCAPSharedFoldersList", "tblCentralPolicyDetails", "tblApplyCAPSearchReports"})
+                    ElseIf String.Equals(Reporttype, "RevokeCAP", StringComparison.InvariantCultureIgnoreCase) Then
+                        RemoveCAPSearch(SearchName, New String() {"tblRevokeCAPSharedFoldersList", "tblRevokeCentralPolicyDetails", "tblRevokeCAPOptions", "tblRevokeCAPSearchReports"})
                     Else
                         RemoveRevokeSearch(SearchName)
                     End If
@@ -956,6 +960,32 @@ Err_Handler:
                 objTable = arrNTFSAuditorTables(arrIndex)
 
                 'Delete the search from each table(Shares, accounts, permissions ... )
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    mGlob.Zap(objTable, mGlob.CurrentPath("PermissionManager.dat", True), "[TaskName]=" & mGlob.Quotes(SearchName))
+                Else
+                    mGlob.ZapSQLTable("PermissionManager" & objTable, "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & mGlob.Quotes(SearchName))
+                End If
+            Next
+
+            'Reload reports
+            ReloadReports()
+
+            IsSearchLoaded = False
+            ReturnValue = True
+        Catch ex As Exception
+            Call WriteToLog(Err.Number, Err.Description, MODULE_NAME, "RemoveSearch")
+        End Try
+
+        Return ReturnValue
+
+    End Function
+    ''' <summary>
+    ''' Same as RemoveRevokeSearch, over the given Apply CAP or Revoke CAP tables.
+    ''' </summary>
+    Public Function RemoveCAPSearch(ByVal SearchName As String, ByVal arrNTFSAuditorTables() As String) As Boolean
+        Dim ReturnValue As Boolean = False
+        Try
+            For Each objTable As String In arrNTFSAuditorTables
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.Zap(objTable, mGlob.CurrentPath("PermissionManager.dat", True), "[TaskName]=" & mGlob.Quotes(SearchName))
                 Else
