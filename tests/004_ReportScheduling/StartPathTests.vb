@@ -44,6 +44,23 @@ Namespace ReportSchedulingTests
             Assert.False(include)
         End Sub
 
+        ' The configuration wizard's database settings: SQL Server with Windows authentication is
+        ' saved as Windows login, with the server named.
+        <Fact>
+        Public Sub WizardSavesWindowsLoginWithTheServerName()
+            Dim file As String = Path.Combine(MakeDataFolder(), "Settings", "DatabaseDetails.xml")
+            Using wizard As New NTFSMANAGER.frmStartupWizard()
+                wizard.SqlDatabaseRadio.Checked = True
+                wizard.WindowsAuthRadio.Checked = True
+                wizard.SqlServerNameTextBox.Text = "SRV01"
+                wizard.UpdateDatabaseSettings()
+            End Using
+            Dim isWindows As Boolean, server As String = "", user As String = ""
+            Assert.Equal("SQL", StartupHelpers.FindDatabase(file, isWindows, server, user))
+            Assert.True(isWindows)
+            Assert.Equal("SRV01", server)
+        End Sub
+
         ' No settings file: FindDatabase gives an empty name and leaves the outputs as passed.
         <Fact>
         Public Sub FindDatabaseWithoutSettingsFileGivesNothing()

@@ -1291,14 +1291,14 @@ Partial Public Class frmStartupWizard
                 DBType = "SQL"
             End If
 
-            If SqlAuthRadio.Checked Then
+            If SqlDatabaseRadio.Checked Then
+                strServerName = SqlServerNameTextBox.Text.Trim
                 If WindowsAuthRadio.Checked Then
 
                     IsWindows = True
                 Else
                     IsWindows = False
 
-                    strServerName = SqlServerNameTextBox.Text.Trim
                     strUserName = SqlUserNameComboBox.Text.Trim
 
                 End If
