@@ -56,6 +56,29 @@ Namespace NTFSManagerPermissionWizardTests
             End Using
         End Sub
 
+        ' The permissions modifier turns a browsed path written with "/" (//host/share) away with the
+        ' incorrect-path message; nothing is added to the folder tree.
+        <Fact>
+        Public Sub BrowsedPathWithSlashesIsTurnedAway()
+            Dim folder As String = Path.Combine(Path.GetTempPath(), "modifier-" & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(folder)
+            Dim shown As Boolean = False
+            Using modifier As New NTFSMANAGER.frmPermissionsModifier(), closer As New System.Windows.Forms.Timer With {.Interval = 100}
+                AddHandler closer.Tick, Sub()
+                                            Dim dialog = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Modal)
+                                            If dialog Is Nothing Then Return
+                                            closer.Stop()
+                                            shown = True
+                                            dialog.Close()
+                                        End Sub
+                closer.Start()
+                GetType(NTFSMANAGER.frmPermissionsModifier).GetMethod("AddCustomFolderToList", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(modifier, {"/" & folder})
+                Assert.False(modifier.FolderTree.Nodes.ContainsKey("Custom"))
+            End Using
+            Directory.Delete(folder)
+            Assert.True(shown)
+        End Sub
+
         ' Revoke wizard: ticked rows are collected broadest first; a row a ticked broader one covers is
         ' left out (Write and Delete under Modify), one only Full Control covers stays.
         <Fact>

@@ -433,7 +433,7 @@ Partial Public Class frmPermissionsModifier
         Dim domainEntry As Object = Nothing
         Try
             folderPath = path
-            If String.Equals(folderPath.IndexOf(1), "/", System.StringComparison.InvariantCultureIgnoreCase) Then
+            If String.Equals(Microsoft.VisualBasic.Mid(folderPath, 2, 1), "/", System.StringComparison.InvariantCultureIgnoreCase) Then
                 If Not ReportScheduling.DomainTreeHelpers.IsValidUNCPath(folderPath) Then
                     MsgBox("The share/folder UNC path is incorrect.", MsgBoxStyle.Exclamation, "NTFS Security Manager")
                     Exit Sub
