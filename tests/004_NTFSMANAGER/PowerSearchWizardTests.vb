@@ -107,5 +107,19 @@ Namespace NTFSManagerPowerSearchWizardTests
             End Try
         End Sub
 
+        ' The permission check of step 2 collects checked permissions only: an unchecked child visited
+        ' after a checked node is not added.
+        <Fact>
+        Public Sub UncheckedChildAfterACheckedNodeIsNotCollected()
+            Using wizard As New NTFSMANAGER.frmPowerSearchWizard(), tree As New TreeView
+                tree.Nodes.Add("Basic Permissions").Checked = True
+                tree.Nodes.Add("Advanced Permissions").Nodes.Add("Append Data")
+                Dim args As Object() = {tree}
+                Assert.True(wizard.GetType().GetMethod("IsNodeChecked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, args))
+                Assert.Equal({"Basic Permissions"}, wizard.BasicPermissions)
+                Assert.Empty(wizard.AdvancedPermissions)
+            End Using
+        End Sub
+
     End Class
 End Namespace

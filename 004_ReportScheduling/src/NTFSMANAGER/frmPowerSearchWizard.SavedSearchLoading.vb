@@ -26,10 +26,9 @@ Partial Public Class frmPowerSearchWizard
 
         For Each tn As TreeNode In e.Nodes
             CollectCheckedPermissions(tn, out_blnAnyOneChecked)
-            ' The flag is ByRef and never reset, so once any earlier node in this walk was
-            ' checked, each child visited after it is added by its prefix even when it is
-            ' unchecked.
-            If out_blnAnyOneChecked Then
+            ' The flag is ByRef and never reset, so it stays True once any earlier node in this
+            ' walk was checked; the child's own checked state decides whether it is added.
+            If out_blnAnyOneChecked AndAlso tn.Checked Then
                 If tn.Text.StartsWith("b", StringComparison.InvariantCultureIgnoreCase) Then
                     If BasicPermissions.Contains(tn.Text) = False Then
                         BasicPermissions.Add(tn.Text)
