@@ -169,7 +169,7 @@ ErrHandler:
                     L_objRS = CreateObject("ADODB.Recordset")
                     L_blnRSOpen = mGlob.OpenRecordSet(L_objRS, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & mGlob.Quotes(_lastDomainName), L_objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
-                    L_blnRSOpen = mGlob.OpenRecordsetEx(L_objConn, L_objRS, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & mGlob.Quotes(_lastDomainName))
+                    L_blnRSOpen = mGlob.OpenRecordsetEx(L_objConn, L_objRS, "Select [TaskName] from [" & StartupHelpers.GObj_DataHandler.GetTableResName("Power Search") & "tblHostsListForObjectEnum] where [Taskname]=" & mGlob.Quotes(_lastDomainName))
                 End If
                 ' Each matching record is given the new name and saved before the cursor moves on.
                 ' If no record matches, EOF is already true and the loop body never runs.
@@ -255,7 +255,7 @@ ErrHandler:
                     L_objRS = CreateObject("ADODB.Recordset")
                     L_blnRSOpen = mGlob.OpenRecordSet(L_objRS, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & mGlob.Quotes(_lastDomainName), L_objConn, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 ElseIf (ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL) Then
-                    L_blnRSOpen = mGlob.OpenRecordsetEx(L_objConn, L_objRS, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & mGlob.Quotes(_lastDomainName))
+                    L_blnRSOpen = mGlob.OpenRecordsetEx(L_objConn, L_objRS, "Select [TaskName] from [" & StartupHelpers.GObj_DataHandler.GetTableResName("Power Search") & "tblReportHostInputSettings] where [Taskname]=" & mGlob.Quotes(_lastDomainName))
                 End If
                 If (L_blnRSOpen = True) Then
                     While Not L_objRS.EOF

@@ -252,8 +252,8 @@ Err:
     End Sub
     ''' <summary>
     ''' Renames the task in the hosts table of the "Power Search" database. Matching rows are edited
-    ''' one at a time through an updatable recordset. On SQL Server the table name carries no
-    ''' prefix.
+    ''' one at a time through an updatable recordset. On SQL Server the table name carries the
+    ''' GetTableResName prefix.
     ''' </summary>
     Private Sub UpdateHostsTaskName(ByVal strOldTaskName As String, ByVal strNewTaskName As String)
         Dim blnConnection As Boolean
@@ -278,7 +278,7 @@ Err:
                     blnRecordsetOpen = mGlob.OpenRecordSet(rsDB, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & mGlob.Quotes(_currentStatus), dbCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                        blnRecordsetOpen = mGlob.OpenRecordsetEx(dbCon, rsDB, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & mGlob.Quotes(_currentStatus))
+                        blnRecordsetOpen = mGlob.OpenRecordsetEx(dbCon, rsDB, "Select [TaskName] from [" & StartupHelpers.GObj_DataHandler.GetTableResName("Power Search") & "tblHostsListForObjectEnum] where [Taskname]=" & mGlob.Quotes(_currentStatus))
                     End If
                 End If
                 If blnRecordsetOpen = True Then
@@ -370,7 +370,7 @@ Err:
                     blnRecordsetOpen = mGlob.OpenRecordSet(rsDB, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & mGlob.Quotes(_currentStatus), dbCon, DomainTreeHelpers.CursorType.adOpenForwardOnly, DomainTreeHelpers.LockType.adLockOptimistic)
                 Else
                     If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-                        blnRecordsetOpen = mGlob.OpenRecordsetEx(dbCon, rsDB, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & mGlob.Quotes(_currentStatus))
+                        blnRecordsetOpen = mGlob.OpenRecordsetEx(dbCon, rsDB, "Select [TaskName] from [" & StartupHelpers.GObj_DataHandler.GetTableResName("Power Search") & "tblReportHostInputSettings] where [Taskname]=" & mGlob.Quotes(_currentStatus))
                     End If
                 End If
                 If blnRecordsetOpen = True Then
