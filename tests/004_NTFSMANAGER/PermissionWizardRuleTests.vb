@@ -94,5 +94,19 @@ Namespace NTFSManagerPermissionWizardTests
             End Using
         End Sub
 
+        ' Revoke wizard: the tree walk collects checked permissions only; an unchecked child visited
+        ' after a checked node is not added.
+        <Fact>
+        Public Sub RevokeWalkSkipsUncheckedChildAfterACheckedNode()
+            Using wizard As New NTFSMANAGER.frmRevokePermissionWizard(), tree As New TreeView
+                tree.Nodes.Add("Basic Permissions").Checked = True
+                tree.Nodes.Add("Advanced Permissions").Nodes.Add("Append Data")
+                Dim args As Object() = {tree}
+                Assert.True(wizard.GetType().GetMethod("CollectCheckedPermissions", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, args))
+                Assert.Equal({"Basic Permissions"}, wizard.BasicPermissions)
+                Assert.Empty(wizard.AdvancedPermissions)
+            End Using
+        End Sub
+
     End Class
 End Namespace

@@ -528,7 +528,7 @@ Partial Public Class frmRevokePermissionWizard
 
         For Each subNode As TreeNode In tn.Nodes
             CollectCheckedPermissionNodes(subNode, value)
-            If value Then
+            If value AndAlso subNode.Checked Then
                 Dim strChildPermission As String = subNode.Text
                 If strChildPermission.StartsWith("b", StringComparison.InvariantCultureIgnoreCase) Then
                     If Not BasicPermissions.Contains(strChildPermission) Then
