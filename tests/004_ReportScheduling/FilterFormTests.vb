@@ -43,5 +43,37 @@ Namespace ReportSchedulingTests
             End Try
         End Sub
 
+        ' Customize opened with no host matches the saved views of every host of the domain; OK with
+        ' every field ticked removes them all, so the next opening shows every field.
+        <Fact>
+        Public Sub OkWithEveryFieldRemovesEachMatchingView()
+            Dim folder = Path.Combine(Path.GetTempPath(), "view-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+            Directory.CreateDirectory(folder)
+            Try
+                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
+                StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder, .GStr_Resource = "Domains"}
+                StartupHelpers.GObj_DataHandler.CheckDb("CustomView")
+                Dim cn As Object = CreateObject("ADODB.Connection")
+                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("CustomView"))
+                cn.Execute("Insert into tblCustomView values ('Domains', 'CORP', '', 'Domains-Shares', '[Host Name], [Path]')")
+                cn.Execute("Insert into tblCustomView values ('Domains', 'CORP', 'SRV1', 'Domains-Shares', '[Host Name], [Comment]')")
+                cn.Close()
+                Using f As New CustomViewForm
+                    For Each field In {"mStr_RLevel=Domains", "mStr_Domain=CORP", "mStr_Host=", "mStr_Tab=Domains-Shares"}
+                        GetType(CustomViewForm).GetField(field.Split("="c)(0), BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, field.Split("="c)(1))
+                    Next
+                    f.LstFields.Items.AddRange({"Path", "Comment"})
+                    f.LstFields.SetItemChecked(0, True)
+                    f.LstFields.SetItemChecked(1, True)
+                    GetType(CustomViewForm).GetMethod("CmdOk_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {Nothing, EventArgs.Empty})
+                End Using
+                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("CustomView"))
+                Assert.Equal(0, CInt(cn.Execute("Select Count(*) from tblCustomView")(0).Value))
+                cn.Close()
+            Finally
+                Directory.Delete(folder, True)
+            End Try
+        End Sub
+
     End Class
 End Namespace

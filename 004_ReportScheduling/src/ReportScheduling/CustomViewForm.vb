@@ -43,7 +43,7 @@ Friend Class CustomViewForm
             MsgBox("Select at least one field", MsgBoxStyle.Exclamation, "NTFS Security Manager")
             Exit Sub
         End If
-        ' When every field is checked, no field list is built, so the saved row is deleted and
+        ' When every field is checked, no field list is built, so the saved rows are deleted and
         ' none is added. No saved row means all columns are shown, because the load step leaves
         ' every item checked when nothing matches.
         If Not LstFields.CheckedIndices.Count = LstFields.Items.Count Then
@@ -81,12 +81,13 @@ Friend Class CustomViewForm
             End If
 
             If Bool_Status Then
-                ' Any existing row for this level, tab, domain and host is removed before the new
-                ' one is added. The requery makes the recordset reflect the delete before AddNew.
-                If Not mObj_ActiveTable.EOF Then
+                ' Every existing row for this level, tab, domain and host is removed before the new
+                ' one is added. The requery after each delete brings up the next matching row, and
+                ' makes the recordset reflect the deletes before AddNew.
+                Do While Not mObj_ActiveTable.EOF
                     mObj_ActiveTable.Delete()
                     mObj_ActiveTable.requery()
-                End If
+                Loop
                 If Len(Str_SFields) > 0 Then
                     ' Drops the trailing ", " left by the loop, e.g. "[Name], [Size], " becomes
                     ' "[Name], [Size]".
