@@ -121,5 +121,26 @@ Namespace NTFSManagerPowerSearchWizardTests
             End Using
         End Sub
 
+        ' A saved search's user flag is read back as it was stored.
+        <Fact>
+        Public Sub SavedSearchReadsBackItsUserFlag()
+            Dim folder As String = Path.Combine(Path.GetTempPath(), "ps" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+            Directory.CreateDirectory(folder)
+            Try
+                NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB
+                ReportScheduling.StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
+                ReportScheduling.StartupHelpers.GObj_DataHandler.CheckDb("Power Search")
+                Dim cn As Object = CreateObject("ADODB.Connection")
+                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                cn.Execute("Insert into [tblSearchReports] values ('Search1', '', 'N', 0, '', 'Y', 'N', 'N', 'DACL', 'Y')")
+                cn.Close()
+                Dim user As Boolean = False
+                ReportScheduling.DomainTreeHelpers.GetReportDetails("Search1", False, 0, "", User:=user)
+                Assert.True(user)
+            Finally
+                Directory.Delete(folder, True)
+            End Try
+        End Sub
+
     End Class
 End Namespace

@@ -202,6 +202,7 @@ Partial Friend Module DomainTreeHelpers
                         ' the Boolean outputs are then left unchanged.
                         iInheritanceMode = CInt(objReports("Inheritance Mode").value.ToString)
                         blnIsAllUsers = IIf(strIsAllUsers = "Y", True, False)
+                        strUser = objReports("User").value.ToString
                         User = IIf(strUser = "Y", True, False)
                         LocalGroup = IIf(strLocalGroup = "Y", True, False)
                         GlobalGroup = IIf(strGlobalGroup = "Y", True, False)
