@@ -108,5 +108,33 @@ Namespace ReportSchedulingTests
             End Using
         End Sub
 
+        ' A domain's controllers filled at the top of a tree, with no domain node, in Active Directory
+        ' mode: the credentials dialog closed, the fill lists its result there and ends.
+        <Fact>
+        Public Sub ControllersFilledWithoutADomainNodeEndTheFill()
+            Dim root As String = folder & "data"
+            Dim mode As Integer = ADConnectionManager.EnumerationMode
+            mGlob.CommonAppDataPath = root
+            ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = root
+            ProductConfiguration.ConfigurationManager.Serialize()
+            Try
+                Directory.CreateDirectory(mGlob.RetrieveDataFromConfiguration())
+                StartupHelpers.GObj_DataHandler.GStr_Path = mGlob.CurrentPath("", True)
+                StartupHelpers.GObj_DataHandler.CheckDb("DomainList")
+                ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory
+                Using window As New Form, tree As New TreeView, closer As New System.Windows.Forms.Timer With {.Interval = 200}
+                    window.Controls.Add(tree)
+                    AddHandler closer.Tick, Sub() System.Windows.Forms.Application.OpenForms.OfType(Of frmConnectionManager)().ToList().ForEach(Sub(dialog) dialog.Close())
+                    closer.Start()
+                    DomainTreeHelpers.FillTreeWithComputers_OnlyDC(tree, Nothing, False, "greencomputer", "CORP", False)
+                    Assert.Equal("No Servers/Workstations found", tree.Nodes(0).Text)
+                    Assert.False(DomainTreeHelpers.Processing)
+                End Using
+            Finally
+                ADConnectionManager.EnumerationMode = mode
+                mGlob.CommonAppDataPath = Nothing
+            End Try
+        End Sub
+
     End Class
 End Namespace

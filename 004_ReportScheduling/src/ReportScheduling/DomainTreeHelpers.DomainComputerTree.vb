@@ -88,7 +88,7 @@ Partial Module DomainTreeHelpers
                 AddNodes(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
                 ' A "domainerror" key marks an empty result. The domain node must already have a
                 ' first child here, because its text and images are replaced.
-                If ANodeDomain.ImageKey = "domainerror" Then
+                If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
 
                     ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                     ANodeDomain.ImageKey = "domainerror"
@@ -98,7 +98,7 @@ Partial Module DomainTreeHelpers
             End If
         Else
             AddNodes(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-            If ANodeDomain.ImageKey = "domainerror" Then
+            If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
                 ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                 ANodeDomain.ImageKey = "domainerror"
                 ANodeDomain.FirstNode.ImageKey = "computererror"

@@ -211,8 +211,8 @@ ErrorHandler:
 
                 AddNodes_OnlyDC(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
 
-                ' ANodeDomain must not be Nothing here, even when ABWithRoot is False.
-                If ANodeDomain.ImageKey = "domainerror" Then
+                ' A fill at the tree's top level has no domain node to mark.
+                If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
                     ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                     ANodeDomain.ImageKey = "domainerror"
                     ANodeDomain.FirstNode.ImageKey = "computererror"
@@ -224,7 +224,7 @@ ErrorHandler:
 
             'If user has selected Domain Controllers and there are no dc's in this 
             'particular domain, the domain node needs to be marked in red indication
-            If ANodeDomain.ImageKey = "domainerror" Then
+            If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
                 ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                 ANodeDomain.ImageKey = "domainerror"
                 ANodeDomain.FirstNode.ImageKey = "computererror"
