@@ -58,5 +58,31 @@ Namespace NTFSManagerPermissionWizardTests
             End Try
         End Sub
 
+        ' A saved copy task's user flag is read back as it was stored, as are those of saved grant
+        ' and revoke tasks.
+        <Fact>
+        Public Sub SavedTasksReadBackTheirUserFlag()
+            Dim folder As String = Path.Combine(Path.GetTempPath(), "copy-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+            Directory.CreateDirectory(folder)
+            Try
+                StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
+                StartupHelpers.GObj_DataHandler.CheckDb("Permission Manager")
+                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
+                Dim cn As Object = CreateObject("ADODB.Connection")
+                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                For Each table As String In {"Copy", "Grant", "Revoke"}
+                    cn.Execute("Insert into [tbl" & table & "SearchReports] ([TaskName],[Type],[User]) values ('task','N','Y')")
+                Next
+                cn.Close()
+                Dim copyUser, grantUser, revokeUser As Boolean
+                DomainTreeHelpers.GetReportDetailsforCopy("task", False, "", "", Nothing, copyUser)
+                DomainTreeHelpers.GetReportDetailsforGrant("task", False, "", "", Nothing, grantUser)
+                DomainTreeHelpers.GetReportDetailsforRevoke("task", False, "", "", Nothing, revokeUser)
+                Assert.Equal({True, True, True}, {copyUser, grantUser, revokeUser})
+            Finally
+                Directory.Delete(folder, True)
+            End Try
+        End Sub
+
     End Class
 End Namespace

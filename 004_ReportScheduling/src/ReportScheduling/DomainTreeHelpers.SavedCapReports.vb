@@ -214,6 +214,7 @@ Partial Module DomainTreeHelpers
                         ' Only the exact value "Y" counts as all users. Any other Type value,
                         ' including an empty one, gives False.
                         blnIsAllUsers = IIf(strType = "Y", True, False)
+                        userCheck = AdoRsSearchReport("User").value.ToString
                         User = IIf(userCheck = "Y", True, False)
                         LocalGroup = IIf(localgroupCheck = "Y", True, False)
                         GlobalGroup = IIf(globalgroupCheck = "Y", True, False)

@@ -246,6 +246,7 @@ Namespace ReportScheduling
                             ShareProfileName = objRs("ShareProfile").value.ToString
                             ' For example, Type "Y" gives True, while "N" or "" gives False.
                             blnIsAllUsers = IIf(strTypeGrant = "Y", True, False)
+                            ResultFaC = objRs("User").value.ToString
                             User = IIf(ResultFaC = "Y", True, False)
                             LocalGroup = IIf(ResultTaO = "Y", True, False)
                             GlobalGroup = IIf(ResultAdv = "Y", True, False)
@@ -313,6 +314,7 @@ Namespace ReportScheduling
                             UserProfileName = objRs("UserProfile").value.ToString
                             ShareProfileName = objRs("ShareProfile").value.ToString
                             blnIsAllUsers = IIf(strTypeRevoke = "Y", True, False)
+                            ResultFaC = objRs("User").value.ToString
                             User = IIf(ResultFaC = "Y", True, False)
                             LocalGroup = IIf(ResultTaO = "Y", True, False)
                             GlobalGroup = IIf(ResultAdv = "Y", True, False)
