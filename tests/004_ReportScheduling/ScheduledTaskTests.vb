@@ -81,5 +81,31 @@ Namespace ReportSchedulingTests
             Assert.Equal({"Weekly audit/Servers", "/Workstations"}, rows.ToArray())
         End Sub
 
+        ' Hosts from the network saved for two permission reports at once (EnterpriseForm's apply
+        ' list): the scan-profile source each report had is cleared, not only the last report's.
+        <Fact>
+        Public Sub NetworkHostsClearEveryReportsProfileSource()
+            Dim folder As String = Path.Combine(root, "data") & Path.DirectorySeparatorChar
+            Directory.CreateDirectory(folder)
+            ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
+            StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
+            StartupHelpers.GObj_DataHandler.CheckDb("TempScheduleInfo")
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            For Each report As String In {"Report16", "Report17"}
+                cn.Execute("Insert into tblReportHostInputSettings ([Report Name],[Host Input Option],[Profile Name],[Profile Type]) values ('" & report & "',1,'Servers',2)")
+            Next
+            Using dialog As New EnterpriseForm
+                dialog.tvwApplyToReports.Nodes.Add("Report16", "Report16")
+                dialog.tvwApplyToReports.Nodes.Add("Report17", "Report17")
+                dialog.tvwSelected.Nodes.Add("DCORP\SRV01", "SRV01")
+                dialog.GetType().GetMethod("SaveHostsForObjectEnum", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, {dialog.tvwApplyToReports, dialog.tvwSelected, "Reports-Enumeration-Shares"})
+            End Using
+            Dim rs As Object = cn.Execute("Select count(*) from tblReportHostInputSettings")
+            Dim left As Integer = CInt(rs(0).Value)
+            cn.Close()
+            Assert.Equal(0, left)
+        End Sub
+
     End Class
 End Namespace

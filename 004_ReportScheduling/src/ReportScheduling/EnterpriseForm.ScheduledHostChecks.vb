@@ -172,6 +172,10 @@ Partial Friend Class EnterpriseForm
                     End If
                 End If
 
+                Dim strTempHostsListForObjectEnum As String = Nothing
+                ' Marks the network as this report's host source.
+                SaveReportHostInputOption(strNode, strTempHostsListForObjectEnum, True, NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, vbNullString)
+
             Next
 
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
@@ -179,10 +183,6 @@ Partial Friend Class EnterpriseForm
             Else
                 CloseDBConnectionEx(oConn)
             End If
-
-            Dim strTempHostsListForObjectEnum As String = Nothing
-            ' Runs once after all reports are saved and marks the network as the host source.
-            SaveReportHostInputOption(strNode, strTempHostsListForObjectEnum, True, NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, vbNullString)
 
         End If
     End Sub

@@ -260,15 +260,14 @@ Partial Class ShareSelectionForm
                         mGlob.CloseRecordsetEx(hosts)
                     End If
                 End If
+                ' Marks the network as this report's host source.
+                Call DomainTreeHelpers.SaveReportHostInputOption(reportName, CType(Nothing, String), True, NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, CType(CType(Nothing, String), NTFSManagerCommon.ScanProfileTypeEnum))
             Next
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseConnection(connection)
             Else
                 mGlob.CloseDBConnectionEx(connection)
             End If
-            ' Runs once, after the loop, with the name of the last report node. If reportTree has
-            ' no nodes, the name is String.Empty.
-            Call DomainTreeHelpers.SaveReportHostInputOption(reportName, CType(Nothing, String), True, NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromNetwork, Nothing, CType(CType(Nothing, String), NTFSManagerCommon.ScanProfileTypeEnum))
         End If
     End Sub
 End Class

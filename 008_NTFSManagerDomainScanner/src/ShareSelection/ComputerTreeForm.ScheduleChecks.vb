@@ -247,6 +247,9 @@ Partial Friend Class ComputerTreeForm
                         CloseRecordsetEx(hostsRs)
                     End If
                 End If
+
+                ' Called for each report node, so each one's saved host input option is reset.
+                SaveReportHostInputOption(reportName, Nothing, True, Nothing, Nothing, Nothing)
             Next
 
             If ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB Then
@@ -254,10 +257,6 @@ Partial Friend Class ComputerTreeForm
             Else
                 CloseDBConnectionEx(connection)
             End If
-
-            ' This is called once, with the name of the last report node, or with an empty name
-            ' when reportTree has no nodes.
-            SaveReportHostInputOption(reportName, Nothing, True, Nothing, Nothing, Nothing)
         End If
 
     End Sub
