@@ -136,5 +136,15 @@ Namespace ReportSchedulingTests
             End Try
         End Sub
 
+        ' The folder report's share dialog: when filling its share tree fails (here no report
+        ' window to read the host from), the dialog is enabled again, so it can still be cancelled.
+        <Fact>
+        Public Sub ShareDialogIsEnabledAfterAFailedFill()
+            Using dialog As New FolderPermissionsDialog
+                dialog.GetType().GetMethod("FillTreeWithShares", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, {dialog.tvwShares})
+                Assert.True(dialog.Enabled)
+            End Using
+        End Sub
+
     End Class
 End Namespace

@@ -430,11 +430,6 @@ Friend Class FolderPermissionsDialog
                 rsHostShares.movenext()
             Loop
 
-
-            mGlob.LockWindowUpdate(0)
-
-            Me.Enabled = True
-
             If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                 mGlob.CloseRecordset(rsHostShares, True)
                 mGlob.CloseConnection(objConnection)
@@ -444,6 +439,10 @@ Friend Class FolderPermissionsDialog
             End If
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, ModuleName, "FillTreeWithShares")
+        Finally
+            mGlob.LockWindowUpdate(0)
+
+            Me.Enabled = True
         End Try
     End Sub
     Private Sub tvwShares_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles tvwShares.KeyDown
