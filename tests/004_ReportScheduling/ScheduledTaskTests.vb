@@ -107,5 +107,27 @@ Namespace ReportSchedulingTests
             Assert.Equal(0, left)
         End Sub
 
+        ' The host selection window opened for a named task lists the hosts saved for that task.
+        <Fact>
+        Public Sub HostSelectionForATaskListsItsSavedHosts()
+            mGlob.CommonAppDataPath = root
+            ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = root
+            ProductConfiguration.ConfigurationManager.Serialize()
+            Directory.CreateDirectory(mGlob.RetrieveDataFromConfiguration())
+            Dim file As String = mGlob.CurrentPath("NTFSManagerInfo.src", True)
+            CreateObject("ADOX.Catalog").Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & file)
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & file)
+            cn.Execute("Create table tblDomainSummaryHostsList ([TaskName] Text(255), [Report Name] Text(80), [Domain Name] Text(255), [Host Name] Text(255))")
+            cn.Execute("Insert into tblDomainSummaryHostsList ([TaskName],[Domain Name],[Host Name]) values ('Weekly audit','CORP','SRV01')")
+            cn.Close()
+            ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
+            Using dialog As New HostSelectionForm With {.GStrSrcTaskName = "Weekly audit", .GStrDomain = "CORP"}
+                dialog.GetType().GetField("GbFormLoading", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(dialog, True)
+                dialog.GetType().GetMethod("FillListBox", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, Nothing)
+                Assert.Equal({"SRV01"}, dialog.lstFavourites.Items.Cast(Of Object)().Select(Function(i) CStr(i)).ToArray())
+            End Using
+        End Sub
+
     End Class
 End Namespace

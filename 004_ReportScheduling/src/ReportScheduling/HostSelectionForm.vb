@@ -735,7 +735,7 @@ LOCAL_EXIT:
 
         lstFavourites.Items.Clear()
 
-        If Not GbFormLoading Then StrTable = "tblDomainSummaryHostsList"
+        StrTable = "tblDomainSummaryHostsList"
         StrSQL = "Select * from " & StrTable & " where lcase([Domain Name]) = " & LCase(Quotes(GStrDomain))
 
         Select Case GStrSrcTaskName
@@ -893,7 +893,7 @@ LOCAL_ERR:
 
         lstFavourites.Items.Clear()
 
-        If Not GbFormLoading Then StrTable = "[InfotblDomainSummaryHostsList]"
+        StrTable = "[InfotblDomainSummaryHostsList]"
         StrSQL = "Select * from " & StrTable & " where LOWER([Domain Name]) = " & LCase(Quotes(GStrDomain))
 
         Select Case GStrSrcTaskName
