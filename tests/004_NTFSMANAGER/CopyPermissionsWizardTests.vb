@@ -32,6 +32,22 @@ Namespace NTFSManagerPermissionWizardTests
             Assert.Equal(FileSystemRights.FullControl, New NTFSManagerDataCom.PermissionManager().GetRights(rule))
         End Sub
 
+        ' The first share selection keeps the options of the checked share alone, not of the unchecked
+        ' share beside it.
+        <Fact>
+        Public Sub FirstShareSelectionCollectsOnlyCheckedShares()
+            Using wizard As New NTFSMANAGER.FrmCopyPermissionsWizard(), tree As New TreeView()
+                Dim server As TreeNode = tree.Nodes.Add("Scan Profiles").Nodes.Add("SRV")
+                server.Tag = "server"
+                server.Nodes.Add(New TreeNode("\\SRV\a") With {.Tag = "*$^&@\\SRV\a", .ImageKey = "checked1"})
+                server.Nodes.Add(New TreeNode("\\SRV\b") With {.Tag = "*$^&@\\SRV\b", .ImageKey = "unchecked1"})
+                wizard.CollectSelectedShares(tree, False, True)
+                Dim collected = CType(wizard.GetType().GetField("SearchCollection", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(wizard), Collection)
+                Assert.True(collected.Contains("\\srv\a"))
+                Assert.False(collected.Contains("\\srv\b"))
+            End Using
+        End Sub
+
         ' A saved task's account without rights flags keeps an empty flags row, so the flags of the
         ' account after it stay on that account's row.
         <Fact>

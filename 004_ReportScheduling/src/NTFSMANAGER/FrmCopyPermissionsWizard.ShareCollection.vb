@@ -352,7 +352,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     If Not objNextSharedNode Is Nothing Then
                         strSerInShares = String.Empty
                         strSerInShares = objNextSharedNode.Tag
-                        If blnCollect AndAlso Not String.IsNullOrEmpty(strSerInShares) AndAlso strSerInShares.StartsWith("*$^&@") Then
+                        If blnCollect AndAlso objNextSharedNode.ImageKey = "checked1" AndAlso Not String.IsNullOrEmpty(strSerInShares) AndAlso strSerInShares.StartsWith("*$^&@") Then
                             objShares = New SharedFolderOptions
                             objShares.SharedFolderName = objNextSharedNode.Text
                             blnIncludeSubFolder = objShares.IncludeSubFolders

@@ -118,7 +118,7 @@ Partial Public Class frmApplyCAP
                     If Not curNode Is Nothing Then
                         strSharefolder = String.Empty
                         strSharefolder = curNode.Tag
-                        If blnCollect AndAlso Not String.IsNullOrEmpty(strSharefolder) AndAlso strSharefolder.StartsWith("*$^&@") Then
+                        If blnCollect AndAlso curNode.ImageKey = "checked1" AndAlso Not String.IsNullOrEmpty(strSharefolder) AndAlso strSharefolder.StartsWith("*$^&@") Then
 
                             objCustomFolder = New ReportScheduling.SharedFolderOptions
                             'Call Add property values in Custom Objects  

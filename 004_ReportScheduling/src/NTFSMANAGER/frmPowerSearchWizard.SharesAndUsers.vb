@@ -46,7 +46,7 @@ Partial Public Class frmPowerSearchWizard
                     If Not ChildNode Is Nothing Then
                         strTag = String.Empty
                         strTag = ChildNode.Tag
-                        If blnCollect = True And Not String.IsNullOrEmpty(strTag) AndAlso strTag.StartsWith("*$^&@") = True Then
+                        If blnCollect = True And ChildNode.ImageKey = "checked1" And Not String.IsNullOrEmpty(strTag) AndAlso strTag.StartsWith("*$^&@") = True Then
                             myObjNTFSShare = New SharedFolderOptions()
                             myObjNTFSShare.SharedFolderName = ChildNode.Text
                             IncludeSubFolders = myObjNTFSShare.IncludeSubFolders
@@ -184,7 +184,7 @@ Partial Public Class frmPowerSearchWizard
                     If Not ChildNode Is Nothing Then
                         strTag = String.Empty
                         strTag = ChildNode.Tag
-                        If blnCollect = True And Not String.IsNullOrEmpty(strTag) AndAlso strTag.StartsWith("*$^&@") = True Then
+                        If blnCollect = True And ChildNode.ImageKey = "checked1" And Not String.IsNullOrEmpty(strTag) AndAlso strTag.StartsWith("*$^&@") = True Then
                             myObjNTFSShare = New SharedFolderOptions()
                             myObjNTFSShare.SharedFolderName = ChildNode.Text
                             IncludeSubFolders = myObjNTFSShare.IncludeSubFolders

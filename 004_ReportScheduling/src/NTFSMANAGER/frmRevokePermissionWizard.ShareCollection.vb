@@ -228,9 +228,8 @@ Partial Public Class frmRevokePermissionWizard
                     If Not nd Is Nothing Then
                         strSharedFolderTagText = String.Empty
                         strSharedFolderTagText = nd.Tag 'Condition checked by create Account audit and permission Revoke
-                        ' Children are collected by tag prefix alone. Their tick image and server
-                        ' tags are not looked at for collecting.
-                        If blnCollect AndAlso (Not String.IsNullOrEmpty(strSharedFolderTagText)) AndAlso strSharedFolderTagText.StartsWith("*$^&@") Then 'Checked by Create Account Audit
+                        ' Children are collected only when ticked and tagged with the share prefix.
+                        If blnCollect AndAlso nd.ImageKey = "checked1" AndAlso (Not String.IsNullOrEmpty(strSharedFolderTagText)) AndAlso strSharedFolderTagText.StartsWith("*$^&@") Then 'Checked by Create Account Audit
                             objFolderToScan = New SharedFolderOptions
                             objFolderToScan.SharedFolderName = nd.Text
                             mblnIncludeSubFolders = objFolderToScan.IncludeSubFolders
@@ -371,9 +370,8 @@ Partial Public Class frmRevokePermissionWizard
                     If Not nd Is Nothing Then
                         strSharedFolderTagText = String.Empty
                         strSharedFolderTagText = nd.Tag 'Condition checked by create Account audit and permission Revoke
-                        ' Children are collected by tag prefix alone. Unlike PresentNode, their
-                        ' tick image and server tags are not tested for collecting.
-                        If blnCollect AndAlso (Not String.IsNullOrEmpty(strSharedFolderTagText)) AndAlso strSharedFolderTagText.StartsWith("*$^&@") Then 'Checked by Create Account Audit
+                        ' Children are collected only when ticked and tagged with the share prefix.
+                        If blnCollect AndAlso nd.ImageKey = "checked1" AndAlso (Not String.IsNullOrEmpty(strSharedFolderTagText)) AndAlso strSharedFolderTagText.StartsWith("*$^&@") Then 'Checked by Create Account Audit
                             objFolderToScan = New SharedFolderOptions
                             objFolderToScan.SharedFolderName = nd.Text
                             mblnIncludeSubFolders = objFolderToScan.IncludeSubFolders

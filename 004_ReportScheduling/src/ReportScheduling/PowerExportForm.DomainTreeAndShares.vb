@@ -302,7 +302,7 @@ Partial Friend Class PowerExportForm
                         tagValue = String.Empty
 
                         tagValue = neededNode.Tag
-                        If blnCollect AndAlso Not String.IsNullOrEmpty(tagValue) AndAlso tagValue.StartsWith("*$^&@") Then
+                        If blnCollect AndAlso neededNode.ImageKey = "checked1" AndAlso Not String.IsNullOrEmpty(tagValue) AndAlso tagValue.StartsWith("*$^&@") Then
                             objShareOptions = New SharedFolderOptions
                             objShareOptions.SharedFolderName = neededNode.Text
                             Includesubfolders = objShareOptions.IncludeSubFolders

@@ -126,7 +126,7 @@ Partial Friend Class PowerExportForm
                         ' sibling cannot carry over.
                         strSelectedFolders = String.Empty
                         strSelectedFolders = Node.Tag
-                        If blnCollect AndAlso Not String.IsNullOrEmpty(strSelectedFolders) AndAlso strSelectedFolders.StartsWith("*$^&@") Then
+                        If blnCollect AndAlso Node.ImageKey = "checked1" AndAlso Not String.IsNullOrEmpty(strSelectedFolders) AndAlso strSelectedFolders.StartsWith("*$^&@") Then
                             ShareClsRef = New SharedFolderOptions
                             ShareClsRef.SharedFolderName = Node.Text
                             blnIncludeSubs = ShareClsRef.IncludeSubFolders

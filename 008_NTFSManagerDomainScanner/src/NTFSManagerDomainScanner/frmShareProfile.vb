@@ -541,7 +541,7 @@ ErrHandler:
                         strPath = String.Empty
                         strPath = objNode.Tag
 
-                        If blnCollect AndAlso Not String.IsNullOrEmpty(strPath) AndAlso strPath.StartsWith("*$^&@") Then
+                        If blnCollect AndAlso objNode.ImageKey = "checked1" AndAlso Not String.IsNullOrEmpty(strPath) AndAlso strPath.StartsWith("*$^&@") Then
                             'Add to collection if it doesn't exist already
                             Dim objSharedFolderInfo As SharedFolderInfo = New SharedFolderInfo
                             objSharedFolderInfo.SharedFolderName = objNode.Text
