@@ -71,6 +71,21 @@ Namespace ReportSchedulingTests
             End Try
         End Sub
 
+        ' Finishing by reports hands the result window (a child of the main window) one input set per pass,
+        ' each with its own report.
+        <Fact>
+        Public Sub FinishByReportsGivesEachInputSetItsOwnReport()
+            Using wizard As New NTFSMANAGER.frmArchiveComparisonwizard()
+                wizard.optByreport.Checked = True
+                wizard.GetType().GetMethod("OnFinishClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, {wizard.cmdFinish, EventArgs.Empty})
+            End Using
+            Dim forms As Object = GetType(NTFSMANAGER.frmComparison).Assembly.GetType("My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+            Using main As Form = CType(forms.GetType().GetProperty("MainForm").GetValue(forms), Form)
+                Dim result As NTFSMANAGER.frmComparison = main.MdiChildren.OfType(Of NTFSMANAGER.frmComparison)().Single()
+                Assert.Equal({"0", "1", "2"}, result.ReportCompareParameters.Select(Function(inputs) String.Join(",", inputs.Absolutereports)))
+            End Using
+        End Sub
+
         ' By reports, Previous brings forward the panel of the step it lands on: from the summary
         ' (step 7) the export settings, from there (step 6) the compared time periods.
         <Fact>

@@ -479,7 +479,7 @@ Namespace NTFSMANAGER
             ElseIf ReportScheduling.DomainTreeHelpers.SelectedCategory = "By reports" Then
                 For i = 0 To 2 'At least 3 times will be executed.
                     Dim tempdata1 As New ComparisonInputs
-                    _compReportNames.Clear()
+                    _compReportNames = New List(Of String)
                     _compReportNames.Add(CStr(i))
                     tempdata1.ReferenceArchive = "TempReportName" & i
                     tempdata1.CompareArchive = _comparedReports
