@@ -86,6 +86,24 @@ Namespace ReportSchedulingTests
             End Using
         End Sub
 
+        ' A time period clicked with the mouse in the compared or the reference tree (selection, then the
+        ' click) can be removed, and no period is added under it.
+        <Fact>
+        Public Sub MouseClickedTimePeriodCanBeRemoved()
+            Using wizard As New NTFSMANAGER.frmArchiveComparisonwizard()
+                For Each pair In {(wizard.trvCompTimeSelection, "Comptimeperiod", "CompTimePeriodSelected", wizard.cmdRemove, wizard.cmdAddComparedTimeByreports),
+                                  (wizard.trvRefServerTimeSelByreports, "Reftimeperiod", "RefTimePeriodSelected", wizard.cmdRemoveRefServerTimeByreports, wizard.cmdAddRefServerTimeByreports)}
+                    Dim tree As TreeView = pair.Item1
+                    Assert.NotEqual(IntPtr.Zero, tree.Handle)
+                    Dim period As TreeNode = tree.Nodes.Add(pair.Item2 & "reportShares", "Shares").Nodes.Add(pair.Item2 & "serverSRV", "SRV").Nodes.Add(pair.Item3 & "2026-12-13", "2026-12-13")
+                    tree.SelectedNode = period
+                    GetType(TreeView).GetMethod("OnNodeMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tree, {New TreeNodeMouseClickEventArgs(period, MouseButtons.Left, 1, 0, 0)})
+                    Assert.True(pair.Item4.Enabled)
+                    Assert.False(pair.Item5.Enabled)
+                Next
+            End Using
+        End Sub
+
         ' By reports, Previous brings forward the panel of the step it lands on: from the summary
         ' (step 7) the export settings, from there (step 6) the compared time periods.
         <Fact>

@@ -45,12 +45,12 @@ Partial Public Class frmArchiveComparisonwizard
     Private Sub OnCompTimeSelectionNodeMouseClick(ByVal sender As Object, _
 ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles trvCompTimeSelection.NodeMouseClick
         Try
-            ' Any node that is not a report node enables adding time periods, including
-            ' time-period nodes, which AfterSelect treats differently.
+            ' Any node that is neither a report node nor a time-period node enables adding time
+            ' periods. A time-period node keeps the buttons AfterSelect set for it.
             If e.Node.Name = "Comptimeperiodreport" + e.Node.Text Then
                 cmdRemove.Enabled = False
                 cmdAddComparedTimeByreports.Enabled = False
-            Else
+            ElseIf e.Node.Name <> "CompTimePeriodSelected" + e.Node.Text Then
                 cmdRemove.Enabled = False
                 cmdAddComparedTimeByreports.Enabled = True
             End If

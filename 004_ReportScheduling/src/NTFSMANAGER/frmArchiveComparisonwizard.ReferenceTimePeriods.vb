@@ -124,12 +124,12 @@ Partial Public Class frmArchiveComparisonwizard
 
     Private Sub OnTreeNodeMouseClick3(ByVal sender As Object, ByVal e As TreeNodeMouseClickEventArgs) Handles trvRefServerTimeSelByreports.NodeMouseClick
         Try
-            ' Any node that is not a report node, including a selected period node, enables the
-            ' server delete button on mouse click.
+            ' Any node that is neither a report node nor a selected period node enables adding
+            ' time periods on mouse click. A period node keeps the buttons AfterSelect set for it.
             If e.Node.Name = "Reftimeperiodreport" & e.Node.Text Then
                 cmdRemoveRefServerTimeByreports.Enabled = False
                 cmdAddRefServerTimeByreports.Enabled = False
-            Else
+            ElseIf e.Node.Name <> "RefTimePeriodSelected" & e.Node.Text Then
                 cmdRemoveRefServerTimeByreports.Enabled = False
                 cmdAddRefServerTimeByreports.Enabled = True
             End If
