@@ -71,6 +71,39 @@ Namespace ReportSchedulingTests
             End Try
         End Sub
 
+        ' Finishing by reports hands the result window (a child of the main window) one input set per pass,
+        ' each with its own report.
+        <Fact>
+        Public Sub FinishByReportsGivesEachInputSetItsOwnReport()
+            Using wizard As New NTFSMANAGER.frmArchiveComparisonwizard()
+                wizard.optByreport.Checked = True
+                wizard.GetType().GetMethod("OnFinishClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, {wizard.cmdFinish, EventArgs.Empty})
+            End Using
+            Dim forms As Object = GetType(NTFSMANAGER.frmComparison).Assembly.GetType("My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+            Using main As Form = CType(forms.GetType().GetProperty("MainForm").GetValue(forms), Form)
+                Dim result As NTFSMANAGER.frmComparison = main.MdiChildren.OfType(Of NTFSMANAGER.frmComparison)().Single()
+                Assert.Equal({"0", "1", "2"}, result.ReportCompareParameters.Select(Function(inputs) String.Join(",", inputs.Absolutereports)))
+            End Using
+        End Sub
+
+        ' A time period clicked with the mouse in the compared or the reference tree (selection, then the
+        ' click) can be removed, and no period is added under it.
+        <Fact>
+        Public Sub MouseClickedTimePeriodCanBeRemoved()
+            Using wizard As New NTFSMANAGER.frmArchiveComparisonwizard()
+                For Each pair In {(wizard.trvCompTimeSelection, "Comptimeperiod", "CompTimePeriodSelected", wizard.cmdRemove, wizard.cmdAddComparedTimeByreports),
+                                  (wizard.trvRefServerTimeSelByreports, "Reftimeperiod", "RefTimePeriodSelected", wizard.cmdRemoveRefServerTimeByreports, wizard.cmdAddRefServerTimeByreports)}
+                    Dim tree As TreeView = pair.Item1
+                    Assert.NotEqual(IntPtr.Zero, tree.Handle)
+                    Dim period As TreeNode = tree.Nodes.Add(pair.Item2 & "reportShares", "Shares").Nodes.Add(pair.Item2 & "serverSRV", "SRV").Nodes.Add(pair.Item3 & "2026-12-13", "2026-12-13")
+                    tree.SelectedNode = period
+                    GetType(TreeView).GetMethod("OnNodeMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tree, {New TreeNodeMouseClickEventArgs(period, MouseButtons.Left, 1, 0, 0)})
+                    Assert.True(pair.Item4.Enabled)
+                    Assert.False(pair.Item5.Enabled)
+                Next
+            End Using
+        End Sub
+
         ' By reports, Previous brings forward the panel of the step it lands on: from the summary
         ' (step 7) the export settings, from there (step 6) the compared time periods.
         <Fact>

@@ -32,6 +32,22 @@ Namespace NTFSManagerPermissionWizardTests
             Assert.Equal(FileSystemRights.FullControl, New NTFSManagerDataCom.PermissionManager().GetRights(rule))
         End Sub
 
+        ' The first share selection keeps the options of the checked share alone, not of the unchecked
+        ' share beside it.
+        <Fact>
+        Public Sub FirstShareSelectionCollectsOnlyCheckedShares()
+            Using wizard As New NTFSMANAGER.FrmCopyPermissionsWizard(), tree As New TreeView()
+                Dim server As TreeNode = tree.Nodes.Add("Scan Profiles").Nodes.Add("SRV")
+                server.Tag = "server"
+                server.Nodes.Add(New TreeNode("\\SRV\a") With {.Tag = "*$^&@\\SRV\a", .ImageKey = "checked1"})
+                server.Nodes.Add(New TreeNode("\\SRV\b") With {.Tag = "*$^&@\\SRV\b", .ImageKey = "unchecked1"})
+                wizard.CollectSelectedShares(tree, False, True)
+                Dim collected = CType(wizard.GetType().GetField("SearchCollection", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(wizard), Collection)
+                Assert.True(collected.Contains("\\srv\a"))
+                Assert.False(collected.Contains("\\srv\b"))
+            End Using
+        End Sub
+
         ' A saved task's account without rights flags keeps an empty flags row, so the flags of the
         ' account after it stay on that account's row.
         <Fact>
@@ -53,6 +69,32 @@ Namespace NTFSManagerPermissionWizardTests
                     Assert.Equal("CORP\Auditors", wizard.ResultsList.Items(1).Text)
                     Assert.Equal("3", wizard.Flagslist.Items(1).Text)
                 End Using
+            Finally
+                Directory.Delete(folder, True)
+            End Try
+        End Sub
+
+        ' A saved copy task's user flag is read back as it was stored, as are those of saved grant
+        ' and revoke tasks.
+        <Fact>
+        Public Sub SavedTasksReadBackTheirUserFlag()
+            Dim folder As String = Path.Combine(Path.GetTempPath(), "copy-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+            Directory.CreateDirectory(folder)
+            Try
+                StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
+                StartupHelpers.GObj_DataHandler.CheckDb("Permission Manager")
+                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
+                Dim cn As Object = CreateObject("ADODB.Connection")
+                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
+                For Each table As String In {"Copy", "Grant", "Revoke"}
+                    cn.Execute("Insert into [tbl" & table & "SearchReports] ([TaskName],[Type],[User]) values ('task','N','Y')")
+                Next
+                cn.Close()
+                Dim copyUser, grantUser, revokeUser As Boolean
+                DomainTreeHelpers.GetReportDetailsforCopy("task", False, "", "", Nothing, copyUser)
+                DomainTreeHelpers.GetReportDetailsforGrant("task", False, "", "", Nothing, grantUser)
+                DomainTreeHelpers.GetReportDetailsforRevoke("task", False, "", "", Nothing, revokeUser)
+                Assert.Equal({True, True, True}, {copyUser, grantUser, revokeUser})
             Finally
                 Directory.Delete(folder, True)
             End Try

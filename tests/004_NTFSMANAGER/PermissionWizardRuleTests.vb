@@ -11,6 +11,26 @@ Namespace NTFSManagerPermissionWizardTests
             Assert.False(ReportScheduling.DomainTreeHelpers.IsValidUNCPath("\\srv\share\"))
         End Sub
 
+        ' Built-in report wizard, after one import: Import again and Cancel in the file dialog starts no
+        ' import (no progress dialog) of the file imported before.
+        <Fact>
+        Public Sub CancelledImportDialogImportsNothing()
+            Dim shown As New List(Of String)
+            Using wizard As New NTFSMANAGER.frmBRWizardForPermission(), closer As New System.Windows.Forms.Timer With {.Interval = 100}
+                wizard.GetType().GetField("_currentProfileName", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(wizard, "/tmp/imported-before.txt")
+                AddHandler closer.Tick, Sub()
+                                            For Each dialog As Form In Application.OpenForms.OfType(Of Form)().Where(Function(f) f.Modal).ToList()
+                                                shown.Add(dialog.GetType().Name)
+                                                dialog.Close()
+                                            Next
+                                        End Sub
+                closer.Start()
+                wizard.GetType().GetMethod("BrowseImportFile", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, {Nothing, EventArgs.Empty})
+            End Using
+            Assert.NotEmpty(shown)
+            Assert.DoesNotContain("ProgressDialogForm", shown)
+        End Sub
+
         ' The permissions modifier adds the ticked rows' rights with +: a row covered by a broader
         ' ticked row adds nothing, so Full Control with Modify and Read stays exactly FullControl.
         <Fact>
@@ -36,6 +56,29 @@ Namespace NTFSManagerPermissionWizardTests
             End Using
         End Sub
 
+        ' The permissions modifier turns a browsed path written with "/" (//host/share) away with the
+        ' incorrect-path message; nothing is added to the folder tree.
+        <Fact>
+        Public Sub BrowsedPathWithSlashesIsTurnedAway()
+            Dim folder As String = Path.Combine(Path.GetTempPath(), "modifier-" & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(folder)
+            Dim shown As Boolean = False
+            Using modifier As New NTFSMANAGER.frmPermissionsModifier(), closer As New System.Windows.Forms.Timer With {.Interval = 100}
+                AddHandler closer.Tick, Sub()
+                                            Dim dialog = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Modal)
+                                            If dialog Is Nothing Then Return
+                                            closer.Stop()
+                                            shown = True
+                                            dialog.Close()
+                                        End Sub
+                closer.Start()
+                GetType(NTFSMANAGER.frmPermissionsModifier).GetMethod("AddCustomFolderToList", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(modifier, {"/" & folder})
+                Assert.False(modifier.FolderTree.Nodes.ContainsKey("Custom"))
+            End Using
+            Directory.Delete(folder)
+            Assert.True(shown)
+        End Sub
+
         ' Revoke wizard: ticked rows are collected broadest first; a row a ticked broader one covers is
         ' left out (Write and Delete under Modify), one only Full Control covers stays.
         <Fact>
@@ -48,6 +91,20 @@ Namespace NTFSManagerPermissionWizardTests
                 rows(5).Nodes(9).Checked = True
                 wizard.CollectSelectedPermissions()
                 Assert.Equal({"Modify", "Delete Subfolders and Files"}, wizard.ApplyPermissionList)
+            End Using
+        End Sub
+
+        ' Revoke wizard: the tree walk collects checked permissions only; an unchecked child visited
+        ' after a checked node is not added.
+        <Fact>
+        Public Sub RevokeWalkSkipsUncheckedChildAfterACheckedNode()
+            Using wizard As New NTFSMANAGER.frmRevokePermissionWizard(), tree As New TreeView
+                tree.Nodes.Add("Basic Permissions").Checked = True
+                tree.Nodes.Add("Advanced Permissions").Nodes.Add("Append Data")
+                Dim args As Object() = {tree}
+                Assert.True(wizard.GetType().GetMethod("CollectCheckedPermissions", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, args))
+                Assert.Equal({"Basic Permissions"}, wizard.BasicPermissions)
+                Assert.Empty(wizard.AdvancedPermissions)
             End Using
         End Sub
 

@@ -107,5 +107,40 @@ Namespace NTFSManagerPowerSearchWizardTests
             End Try
         End Sub
 
+        ' The permission check of step 2 collects checked permissions only: an unchecked child visited
+        ' after a checked node is not added.
+        <Fact>
+        Public Sub UncheckedChildAfterACheckedNodeIsNotCollected()
+            Using wizard As New NTFSMANAGER.frmPowerSearchWizard(), tree As New TreeView
+                tree.Nodes.Add("Basic Permissions").Checked = True
+                tree.Nodes.Add("Advanced Permissions").Nodes.Add("Append Data")
+                Dim args As Object() = {tree}
+                Assert.True(wizard.GetType().GetMethod("IsNodeChecked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, args))
+                Assert.Equal({"Basic Permissions"}, wizard.BasicPermissions)
+                Assert.Empty(wizard.AdvancedPermissions)
+            End Using
+        End Sub
+
+        ' A saved search's user flag is read back as it was stored.
+        <Fact>
+        Public Sub SavedSearchReadsBackItsUserFlag()
+            Dim folder As String = Path.Combine(Path.GetTempPath(), "ps" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+            Directory.CreateDirectory(folder)
+            Try
+                NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB
+                ReportScheduling.StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
+                ReportScheduling.StartupHelpers.GObj_DataHandler.CheckDb("Power Search")
+                Dim cn As Object = CreateObject("ADODB.Connection")
+                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ReportScheduling.StartupHelpers.GObj_DataHandler.DbName("Power Search"))
+                cn.Execute("Insert into [tblSearchReports] values ('Search1', '', 'N', 0, '', 'Y', 'N', 'N', 'DACL', 'Y')")
+                cn.Close()
+                Dim user As Boolean = False
+                ReportScheduling.DomainTreeHelpers.GetReportDetails("Search1", False, 0, "", User:=user)
+                Assert.True(user)
+            Finally
+                Directory.Delete(folder, True)
+            End Try
+        End Sub
+
     End Class
 End Namespace

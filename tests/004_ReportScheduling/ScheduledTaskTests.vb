@@ -81,5 +81,53 @@ Namespace ReportSchedulingTests
             Assert.Equal({"Weekly audit/Servers", "/Workstations"}, rows.ToArray())
         End Sub
 
+        ' Hosts from the network saved for two permission reports at once (EnterpriseForm's apply
+        ' list): the scan-profile source each report had is cleared, not only the last report's.
+        <Fact>
+        Public Sub NetworkHostsClearEveryReportsProfileSource()
+            Dim folder As String = Path.Combine(root, "data") & Path.DirectorySeparatorChar
+            Directory.CreateDirectory(folder)
+            ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
+            StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
+            StartupHelpers.GObj_DataHandler.CheckDb("TempScheduleInfo")
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            For Each report As String In {"Report16", "Report17"}
+                cn.Execute("Insert into tblReportHostInputSettings ([Report Name],[Host Input Option],[Profile Name],[Profile Type]) values ('" & report & "',1,'Servers',2)")
+            Next
+            Using dialog As New EnterpriseForm
+                dialog.tvwApplyToReports.Nodes.Add("Report16", "Report16")
+                dialog.tvwApplyToReports.Nodes.Add("Report17", "Report17")
+                dialog.tvwSelected.Nodes.Add("DCORP\SRV01", "SRV01")
+                dialog.GetType().GetMethod("SaveHostsForObjectEnum", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, {dialog.tvwApplyToReports, dialog.tvwSelected, "Reports-Enumeration-Shares"})
+            End Using
+            Dim rs As Object = cn.Execute("Select count(*) from tblReportHostInputSettings")
+            Dim left As Integer = CInt(rs(0).Value)
+            cn.Close()
+            Assert.Equal(0, left)
+        End Sub
+
+        ' The host selection window opened for a named task lists the hosts saved for that task.
+        <Fact>
+        Public Sub HostSelectionForATaskListsItsSavedHosts()
+            mGlob.CommonAppDataPath = root
+            ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = root
+            ProductConfiguration.ConfigurationManager.Serialize()
+            Directory.CreateDirectory(mGlob.RetrieveDataFromConfiguration())
+            Dim file As String = mGlob.CurrentPath("NTFSManagerInfo.src", True)
+            CreateObject("ADOX.Catalog").Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & file)
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & file)
+            cn.Execute("Create table tblDomainSummaryHostsList ([TaskName] Text(255), [Report Name] Text(80), [Domain Name] Text(255), [Host Name] Text(255))")
+            cn.Execute("Insert into tblDomainSummaryHostsList ([TaskName],[Domain Name],[Host Name]) values ('Weekly audit','CORP','SRV01')")
+            cn.Close()
+            ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
+            Using dialog As New HostSelectionForm With {.GStrSrcTaskName = "Weekly audit", .GStrDomain = "CORP"}
+                dialog.GetType().GetField("GbFormLoading", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(dialog, True)
+                dialog.GetType().GetMethod("FillListBox", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, Nothing)
+                Assert.Equal({"SRV01"}, dialog.lstFavourites.Items.Cast(Of Object)().Select(Function(i) CStr(i)).ToArray())
+            End Using
+        End Sub
+
     End Class
 End Namespace
