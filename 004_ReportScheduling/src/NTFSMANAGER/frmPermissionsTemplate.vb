@@ -259,9 +259,9 @@ Err_Handler:
                     ElseIf String.Equals(Reporttype, "Copy", StringComparison.InvariantCultureIgnoreCase) Then
                         RemoveCopySearch(SearchName)
                     ElseIf String.Equals(Reporttype, "ApplyCAP", StringComparison.InvariantCultureIgnoreCase) Then
-                        RemoveCAPSearch(SearchName, New String() {"tblApplyCAPSharedFoldersList", "tblCentralPolicyDetails", "tblApplyCAPSearchReports"})
+                        RemoveRevokeSearch(SearchName, , New String() {"tblApplyCAPSharedFoldersList", "tblCentralPolicyDetails", "tblApplyCAPSearchReports"})
                     ElseIf String.Equals(Reporttype, "RevokeCAP", StringComparison.InvariantCultureIgnoreCase) Then
-                        RemoveCAPSearch(SearchName, New String() {"tblRevokeCAPSharedFoldersList", "tblRevokeCentralPolicyDetails", "tblRevokeCAPOptions", "tblRevokeCAPSearchReports"})
+                        RemoveRevokeSearch(SearchName, , New String() {"tblRevokeCAPSharedFoldersList", "tblRevokeCentralPolicyDetails", "tblRevokeCAPOptions", "tblRevokeCAPSearchReports"})
                     Else
                         RemoveRevokeSearch(SearchName)
                     End If
@@ -275,11 +275,12 @@ Err_Handler:
         End Try
     End Sub
     ''' <summary>
-    ''' Deletes every row for SearchName from each Revoke table, then rebuilds the list. Tables are
+    ''' Deletes every row for SearchName from each Revoke table (or from the tables given, as the
+    ''' Apply CAP and Revoke CAP templates give theirs), then rebuilds the list. Tables are
     ''' cleared one at a time. An exception stops the loop with earlier tables already cleared,
     ''' skips the reload and returns False.
     ''' </summary>
-    Public Function RemoveRevokeSearch(ByVal SearchName As String, Optional ByVal ParentWindow As IWin32Window = Nothing) As Boolean
+    Public Function RemoveRevokeSearch(ByVal SearchName As String, Optional ByVal ParentWindow As IWin32Window = Nothing, Optional ByVal arrTables() As String = Nothing) As Boolean
 
         Dim ReturnValue As Boolean = False
 
@@ -287,7 +288,7 @@ Err_Handler:
         Try
             ' A Revoke table that stores rows by TaskName has to be listed here, or its rows stay
             ' behind after a delete.
-            arrNTFSAuditorTables = New String() {"tblRevokeSharedFoldersList", "tblRevokeAccountsList", "tblRevokeReportHostInputSettings", "tblRevokeHostsListForObjectEnum", "tblRevokeSelectedAceTypes", "tblRevokeSearchReports", "tblRevokeoptions", "tblRevokeSelectedPermissions", "tblRevokeAccountEnumerationInfo"}
+            arrNTFSAuditorTables = If(arrTables, New String() {"tblRevokeSharedFoldersList", "tblRevokeAccountsList", "tblRevokeReportHostInputSettings", "tblRevokeHostsListForObjectEnum", "tblRevokeSelectedAceTypes", "tblRevokeSearchReports", "tblRevokeoptions", "tblRevokeSelectedPermissions", "tblRevokeAccountEnumerationInfo"})
             Dim arrIndex As Integer
             For arrIndex = 0 To arrNTFSAuditorTables.Length - 1
 
@@ -960,32 +961,6 @@ Err_Handler:
                 objTable = arrNTFSAuditorTables(arrIndex)
 
                 'Delete the search from each table(Shares, accounts, permissions ... )
-                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    mGlob.Zap(objTable, mGlob.CurrentPath("PermissionManager.dat", True), "[TaskName]=" & mGlob.Quotes(SearchName))
-                Else
-                    mGlob.ZapSQLTable("PermissionManager" & objTable, "NTFSSecurityManager-" & My.Computer.Name, "[TaskName]=" & mGlob.Quotes(SearchName))
-                End If
-            Next
-
-            'Reload reports
-            ReloadReports()
-
-            IsSearchLoaded = False
-            ReturnValue = True
-        Catch ex As Exception
-            Call WriteToLog(Err.Number, Err.Description, MODULE_NAME, "RemoveSearch")
-        End Try
-
-        Return ReturnValue
-
-    End Function
-    ''' <summary>
-    ''' Same as RemoveRevokeSearch, over the given Apply CAP or Revoke CAP tables.
-    ''' </summary>
-    Public Function RemoveCAPSearch(ByVal SearchName As String, ByVal arrNTFSAuditorTables() As String) As Boolean
-        Dim ReturnValue As Boolean = False
-        Try
-            For Each objTable As String In arrNTFSAuditorTables
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
                     mGlob.Zap(objTable, mGlob.CurrentPath("PermissionManager.dat", True), "[TaskName]=" & mGlob.Quotes(SearchName))
                 Else
