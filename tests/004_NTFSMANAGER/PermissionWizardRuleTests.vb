@@ -79,6 +79,25 @@ Namespace NTFSManagerPermissionWizardTests
             Assert.True(shown)
         End Sub
 
+        ' The permissions modifier's import stops at a listed path that is neither a folder nor a file
+        ' (incorrect-path message), and still closes the list file and drops the wait cursor.
+        <Fact>
+        Public Sub ImportStoppedAtAMissingPathClosesTheListFile()
+            Dim list As String = Path.Combine(Path.GetTempPath(), "modifier-" & Guid.NewGuid().ToString("N") & ".txt")
+            File.WriteAllText(list, "\\" & Environment.MachineName & "\no-such-share" & vbCrLf)
+            Using modifier As New NTFSMANAGER.frmPermissionsModifier(), closer As New System.Windows.Forms.Timer With {.Interval = 100}
+                AddHandler closer.Tick, Sub()
+                                            Dim dialog = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Modal)
+                                            If dialog IsNot Nothing Then dialog.Close()
+                                        End Sub
+                closer.Start()
+                Assert.False(modifier.ImportUNCFolderPathListFromFile(list))
+            End Using
+            Assert.Equal(Cursors.Default, Cursor.Current)
+            File.Open(list, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
+            File.Delete(list)
+        End Sub
+
         ' Revoke wizard: ticked rows are collected broadest first; a row a ticked broader one covers is
         ' left out (Write and Delete under Modify), one only Full Control covers stays.
         <Fact>

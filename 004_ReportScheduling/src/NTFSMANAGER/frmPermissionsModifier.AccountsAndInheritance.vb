@@ -168,7 +168,8 @@ Partial Public Class frmPermissionsModifier
                                 ' The first entry that is neither an existing folder nor an
                                 ' existing file stops the whole import and returns False, even if
                                 ' earlier entries were already added to the tree.
-                                Exit Function
+                                bResult = False
+                                GoTo ExitHandler
                             End If
                         End If
                     End If
