@@ -108,6 +108,26 @@ Namespace ReportSchedulingTests
             End Using
         End Sub
 
+        ' Share selection reloading a domain scheduled host by host: a saved host that has no node
+        ' in the tree leaves the host ticked before it ticked.
+        <Fact>
+        Public Sub SavedHostWithoutANodeLeavesTheHostBeforeItTicked()
+            StartupHelpers.GObj_DataHandler.CheckDb("TempScheduleInfo")
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            cn.Execute("Insert into tblSchedules ([Src Name],[STab]) values ('CORP','Weekly')")
+            cn.Execute("Insert into tblDomainScanOption ([Report Name],[Domain Name],[Scan Option]) values ('Weekly','CORP',1)")
+            cn.Execute("Insert into tblDomainSummaryHostsList ([Domain Name],[Host Name]) values ('CORP','SRV1')")
+            cn.Execute("Insert into tblDomainSummaryHostsList ([Domain Name],[Host Name]) values ('CORP','SRV2')")
+            cn.Close()
+            Using dialog As New ShareSelectionForm
+                dialog.gobjReportInfo = New NTFSMANAGER.SearchInfo With {.IsDomainReport = True}
+                Dim host As TreeNode = dialog.tvwEnterprise.Nodes.Add("CORP", "CORP").Nodes.Add("DCORP\SRV1", "SRV1")
+                dialog.GetType().GetMethod("LoadDomainHostChecks", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, {dialog.tvwEnterprise, "Weekly", True})
+                Assert.True(host.Checked)
+            End Using
+        End Sub
+
         ' A domain's controllers filled at the top of a tree, with no domain node, in Active Directory
         ' mode: the credentials dialog closed, the fill lists its result there and ends.
         <Fact>

@@ -75,6 +75,7 @@ Partial Class ShareSelectionForm
                                             ' host. Domain "CORP" and host "SRV1" give
                                             ' "DCORP\SRV1".
                                             nodeKey = "D" & hosts("Domain Name").value & "\" & hosts("Host Name").value
+                                            node = Nothing
                                             node = treeObject.Nodes.Find(nodeKey, True)(0)
                                             If Not node Is Nothing Then
                                                 ' Clears the box so the toggle below ends in the
