@@ -108,6 +108,39 @@ Namespace ReportSchedulingTests
             End Using
         End Sub
 
+        ' A permission wizard's share selection (operation mode) with its hosts from a scan
+        ' profile: OK saves the profile's hosts for the report.
+        <Fact>
+        Public Sub OkSavesTheScanProfilesHostsForAWizardsReport()
+            Dim root As String = folder & "data"
+            mGlob.CommonAppDataPath = root
+            ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = root
+            ProductConfiguration.ConfigurationManager.Serialize()
+            Try
+                Directory.CreateDirectory(mGlob.RetrieveDataFromConfiguration())
+                StartupHelpers.GObj_DataHandler.GStr_Path = mGlob.CurrentPath("", True)
+                StartupHelpers.GObj_DataHandler.CheckDb("Reports")
+                Dim profile As New ScanProfile
+                Assert.True(profile.Initialize(mGlob.CurrentPath("", True), mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True), "2.0"))
+                Assert.True(profile.CreateProfileFromComputerList("Lab", ScanProfile.ScanProfileTypeEnum.spTypeSelectedComputerList, ScanProfile.ScanProfileCreationDispositionEnum.spDispositionCreateNew, New String() {"CORP\FS1"}))
+                Using dialog As New ShareSelectionForm
+                    dialog.gobjReportInfo = New NTFSMANAGER.SearchInfo With {.IsPermissionsReport = True, .OperationMode = True, .ReportName = "Report211", .EnumObjectType = "Reports-Enumeration-Shares"}
+                    dialog.GetType().GetField("_hostInputOption", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(dialog, ReportHostInputOptionEnum.HostInputOptionFromScanProfile)
+                    DomainTreeHelpers.LoadSavedProfiles(dialog.cboScanProfiles)
+                    dialog.cboScanProfiles.SelectedIndex = 1
+                    dialog.GetType().GetMethod("OnOkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, {dialog.cmdOK, EventArgs.Empty})
+                End Using
+                Dim cn As Object = CreateObject("ADODB.Connection")
+                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("Reports"))
+                Dim rs As Object = cn.Execute("Select [Host Name] from tblHostsListForObjectEnum where [Report Name] = 'Report211'")
+                Dim host As String = If(rs.EOF, "", CStr(rs(0).Value))
+                cn.Close()
+                Assert.Equal("DCORP\FS1", host)
+            Finally
+                mGlob.CommonAppDataPath = Nothing
+            End Try
+        End Sub
+
         ' Share selection reloading a domain scheduled host by host: a saved host that has no node
         ' in the tree leaves the host ticked before it ticked.
         <Fact>

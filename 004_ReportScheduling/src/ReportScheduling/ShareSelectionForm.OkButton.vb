@@ -231,7 +231,7 @@ Namespace ReportScheduling
                                 End If
                             End If
                         Else
-                            If _hostInputOption <> NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
+                            If _hostInputOption = NTFSManagerCommon.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                                 If cboScanProfiles.Items.Count > 0 Then
                                     If cboScanProfiles.SelectedIndex > -1 Then
                                         If GetItemData(cboScanProfiles, cboScanProfiles.SelectedIndex) <> -1 Then
