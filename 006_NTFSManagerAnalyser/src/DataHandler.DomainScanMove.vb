@@ -44,7 +44,8 @@ Partial Public Class DataHandler
 
             OpenRecordsetExWithLocation(rsTemp, rs, sSQL, mGlob.CursorLocationEnum.adUseClient)
 
-            While rs.EOF = False
+            ' A source that could not be opened leaves rs closed (State 0), and its loop is skipped.
+            While rs.State AndAlso rs.EOF = False
                 sSQL = sInsert & ") Values(" & DatabaseModule.Quotes(rs("Domain Name").Value) & ", " & iTopCounter & ", " & DatabaseModule.Quotes("Domains-Summary") & ")"
                 ' 128 is the ADO no-records option, so the insert returns no recordset.
                 rsTemp.execute(sSQL, , mGlob.adExecuteNoRecords)
@@ -60,7 +61,7 @@ Partial Public Class DataHandler
             iTopCounter = 1
             sSQL = "Select [TaskName], [Domain Name], [Option Number] from " & sTableNameSource & " Where [TaskName] = " & DatabaseModule.Quotes("summary") & " And [Option Number] = " & iTopCounter
             OpenRecordsetEx(rsTemp, rs, sSQL)
-            While rs.EOF = False
+            While rs.State AndAlso rs.EOF = False
                 'First check is for TopList=0 which is for summary report. Check first if anything exists for Summary
                 'If Errors occur during summary and assignment then we do not create any new TopLists
                 sSQL = "Select [TaskName] from [" & DBName & "tblDomSummaryHostsList] " & " where [TaskName] = " & DatabaseModule.Quotes("summary") & " and [Domain Name] = " & DatabaseModule.Quotes(rs("Domain Name").Value)
@@ -84,7 +85,7 @@ Partial Public Class DataHandler
             'Final list for other
             OpenRecordsetEx(rsTemp, rs, "Select [TaskName], [Domain Name], [Option Number] from " & sTableNameSource & " Where [TaskName] <> " & DatabaseModule.Quotes("summary") & "")
 
-            While rs.EOF = False
+            While rs.State AndAlso rs.EOF = False
                 ' Rows of other tasks are kept only if their task is still in tblScheduleMain; the
                 ' rest are dropped.
                 If DatabaseModule.HasData("Select [TaskName] from [" & DBName & "tblScheduleMain] where [TaskName] = " & DatabaseModule.Quotes(rs("TaskName").Value), sDBPath) = True Then

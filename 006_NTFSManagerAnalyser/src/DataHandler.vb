@@ -196,7 +196,8 @@ ErrorHandler:
             'Upgrade default scan option settings
             VlngOptionNumber = 0
             VrdoRecordSet_.Open("Select [TaskName], [Domain Name], [Option Number] from " & strTableName & " Where [TaskName] = " & DatabaseModule.Quotes("summary") & " And [Option Number] = " & VlngOptionNumber, VObjConn, 0, 1)
-            While Not VrdoRecordSet_.EOF
+            ' A source that could not be opened leaves the recordset closed (State 0), and its loop is skipped.
+            While VrdoRecordSet_.State AndAlso Not VrdoRecordSet_.EOF
                 ' Default options (Option Number 0) are always copied with Report Name
                 ' "Domains-Summary" and no TaskName.
                 VStrCmd = VSrtSQL & ") Values(" & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & VlngOptionNumber & ", " & DatabaseModule.Quotes("Domains-Summary") & ")"
@@ -211,7 +212,7 @@ ErrorHandler:
             'Upgrade custom scan option settings 
             VlngOptionNumber = 1
             VrdoRecordSet_.Open("Select [TaskName], [Domain Name], [Option Number] from " & strTableName & " Where [TaskName] = " & DatabaseModule.Quotes("summary") & " And [Option Number] = " & VlngOptionNumber, VObjConn, 0, 1)
-            While Not VrdoRecordSet_.EOF
+            While VrdoRecordSet_.State AndAlso Not VrdoRecordSet_.EOF
                 VBlnHasData = DatabaseModule.HasData("Select [TaskName] from tblDomSummaryHostsList  where [TaskName] = " & DatabaseModule.Quotes("summary") & " and [Domain Name] = " & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value), GStrDataPath)
                 VStrCmd = vbNullString
                 ' A domain with no hosts list is inserted without TaskName. A domain with a hosts
@@ -233,7 +234,7 @@ ErrorHandler:
             VrdoRecordSet_.Open("Select [TaskName], [Domain Name], [Option Number] from " & strTableName & " Where [TaskName] <> " & DatabaseModule.Quotes("summary"), VObjConn, 0, 1)
             ' Rows for named tasks are copied with their own Option Number, but only when the task
             ' still exists in tblScheduleMain.
-            While Not VrdoRecordSet_.EOF
+            While VrdoRecordSet_.State AndAlso Not VrdoRecordSet_.EOF
                 VBlnHasData = DatabaseModule.HasData("Select [TaskName] from tblScheduleMain where [TaskName] = " & DatabaseModule.Quotes(VrdoRecordSet_("TaskName").Value), GStrDataPath)
                 If VBlnHasData Then
                     VStrCmd = VSrtSQL & ", [TaskName]) Values(" & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Domain Name").Value) & ", " & DatabaseModule.Quotes(VrdoRecordSet_.Fields("Option Number").Value) & ", " & DatabaseModule.Quotes("Domains-Summary") & ", " & DatabaseModule.Quotes(VrdoRecordSet_("TaskName").Value) & ")"

@@ -76,4 +76,35 @@ Public Class DataHandlerTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub CheckDbUpgradesASettingsFileThatHasNoDomainScanOptionTable()
+        Dim folder = Path.Combine(Path.GetTempPath(), "h006-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(folder)
+        Try
+            Dim handler As New DataHandler
+            handler.GStr_Path = folder
+            Assert.True(handler.CheckDb("DomainList"))
+            ' An older settings file with its schedule tables and summary hosts list, but no
+            ' tblDomScanOption to move.
+            Dim db = handler.DbName("Filter")
+            CreateObject("ADOX.Catalog").Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & db)
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & db)
+            For Each statement As String In {"Create Table [tblSchedules] ([TaskName] Text(255), [Src Name] Text(255), [RLevel] Text(25), [STab] Text(50), [Option] Text(50))",
+                             "Create Table [tblScheduleMast] ([TaskName] Text(255), [Src Name] Text(255), [File Name] Text(255), [Report Title] Text(255))",
+                             "Create Table [tblScheduleMain] ([TaskName] Text(255), [TaskType] Text(50))",
+                             "Create table tblDomSummaryHostsList (TaskName Text(255),[Domain Name] Text(25), [Host Name] Text(25))"}
+                cn.Execute(statement, , 128)
+            Next
+            cn.Close()
+            ' The move of the missing table's rows ends, and the upgrade goes on to the later tables.
+            Dim upgrade = Task.Run(Function() handler.CheckDb("Filter"))
+            Assert.True(upgrade.Wait(60000))
+            Assert.True(upgrade.Result)
+            Assert.Equal(1, RowCount(db, "Select * from [tblTipSetting]"))
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
 End Class
