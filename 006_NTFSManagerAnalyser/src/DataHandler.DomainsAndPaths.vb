@@ -27,9 +27,9 @@ Partial Public Class DataHandler
                 Data.DatabaseModule.DeleteTableRows("tblDomains", DbName("DomainList"), "")
                 Data.DatabaseModule.DeleteTableRows("tblServers", DbName("DomainList"), "")
             Else
-                ' The SQL table names get this prefix, e.g. [MAIN_DBtblDomains]. On Access it
+                ' The SQL table names get this prefix, e.g. [MainDBtblDomains]. On Access it
                 ' stays empty, giving [tblDomains].
-                LStr_APPDB = "MAIN_DB"
+                LStr_APPDB = "MainDB"
                 Data.DatabaseModule.ZapSQLTable("[" & LStr_APPDB & "tblDomains]", SingleSQLDbName("DomainList"), "")
                 Data.DatabaseModule.ZapSQLTable("[" & LStr_APPDB & "tblServers]", SingleSQLDbName("DomainList"), "")
             End If
