@@ -316,7 +316,7 @@ Partial Public Class Reports
                                 ' The Like pattern is a prefix match, so "Report1" also clears
                                 ' status rows named "Report16". This delete sits inside the table
                                 ' loop and runs once per entry in Tables.
-                                ZapSQLTable("tblStatus", "NTFSSecurityManager-" & My.Computer.Name, "Src=" & Quotes(varServers(lngLoop)) & " And ReportName" & _
+                                ZapSQLTable("[" & _dataHandler.Gstr_TableTimeStamp & "tblStatus]", "NTFSSecurityManager-" & My.Computer.Name, "Src=" & Quotes(varServers(lngLoop)) & " And ReportName" & _
                                         " Like " & Quotes(strReportID & "%"))
 
                             Next
