@@ -115,7 +115,7 @@ Partial Public Class Reports
 
                         DatabaseModule.GetBuiltinReportStatus(sTableInfo, sReportID, IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB, .DbName("."), .SingleSQLDbName(".")), sStatus, _dataHandler.Gstr_TableTimeStamp)
 
-                        If sStatus = "C" Then
+                        If sStatus = "C" And windowHandle > 0 Then
                             iMB = MessageBox.Show("The previous data collection was canceled." & Chr(13) & Chr(10) & "Do you want to refresh data ?", "NTFS Security Manager", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                         End If
                         ' for yes

@@ -39,4 +39,33 @@ Public Class ReportsTests
         Assert.EndsWith(" And ([Folder/File Path] like '%\\SRV\Data%') ORDER BY [SNo], [Folder/File Type] DESC", r.Query)
     End Sub
 
+    ' A collection run without a window (handle zero, the unattended export) over a folder whose
+    ' previous collection was canceled: no refresh prompt is shown, as its answer would not count.
+    <Fact>
+    Public Sub UnattendedFolderReportAsksNothingAboutACanceledCollection()
+        Dim folder = Path.Combine(Path.GetTempPath(), "r006-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(folder)
+        Dim prompted As Boolean = False
+        Try
+            Dim handler As New DataHandler With {.GStr_Tab = "Reports-Report213", .GStr_Path = folder, .GGrid = New System.Windows.Forms.DataGridView, .GStr_Resource = "Reports"}
+            Dim r As New Reports With {.GObj_DataHandler = handler}
+            handler.CheckDb("Reports")
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & handler.DbName("Reports"))
+            cn.Execute("Insert into [tblStatus] ([ReportName],[ReportStatus],[Folder Path]) values ('Report213','C','/vm/none|False|0|False')")
+            cn.Close()
+            Using closer As New System.Windows.Forms.Timer With {.Interval = 100}
+                AddHandler closer.Tick, Sub()
+                                            Dim dialog = System.Windows.Forms.Application.OpenForms.OfType(Of System.Windows.Forms.Form)().FirstOrDefault(Function(f) f.Modal)
+                                            If dialog IsNot Nothing Then prompted = True : dialog.DialogResult = System.Windows.Forms.DialogResult.No
+                                        End Sub
+                closer.Start()
+                r.Collect("Report213", 0, False, , , , New Object() {"/vm/none", Nothing})
+            End Using
+            Assert.False(prompted)
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
 End Class
