@@ -129,12 +129,12 @@ Partial Public Class Reports
 
                 If mGlob.OpenRecordsetEx(lCn, lrstTemp, strSQL) Then
                     If Not lrstTemp.EOF Then
-                        ' The SQL Server path reads only the hide and files flags. Membership and
-                        ' SID keep the caller's values on this backend.
                         pbHideIdenticalPermissions = IIf(lrstTemp("Hide Identical Permissions").Value = "Y", True, False)
                         If IsSearchReport Then
                             pbIncludeFiles = IIf(lrstTemp("Include Files").Value = "Y", True, False)
                         End If
+                        pbIncludeMembership = IIf(lrstTemp("Include Membership").Value = "Y", True, False)
+                        pbIncludeSID = IIf(lrstTemp("Include SID").Value = "Y", True, False)
                     End If
                     mGlob.CloseRecordsetEx(lrstTemp)
                 End If
