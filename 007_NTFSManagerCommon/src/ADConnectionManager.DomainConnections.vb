@@ -195,7 +195,7 @@ L1:
 
                 ConnInfo.OperationMode = Global.NTFSManagerCommon.frmEnumeration.Mode.Edit
 
-                If String.Equals(CurrRow(2).ToString, "1", StringComparison.InvariantCultureIgnoreCase) Then
+                If String.Equals(CurrRow(1).ToString, "1", StringComparison.InvariantCultureIgnoreCase) Then
                     ConnInfo.SelectDomain = True
                     DomainIndex = -1
                     ConnInfo.DomainName = CurrRow(0).ToString

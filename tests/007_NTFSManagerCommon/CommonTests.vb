@@ -47,6 +47,26 @@ Namespace NTFSManagerCommonTests
             Assert.Equal("operator", table.Rows.Find("CORP")("User Name"))
         End Sub
 
+        ' Editing a stored connection whose option column says "select a domain" opens the dialog
+        ' with that choice, read from its own column and not from the logon-context flag.
+        <Fact>
+        Public Sub EditingAConnectionReadsTheSelectDomainOptionFromItsColumn()
+            ADConnectionManager.ConnectionTable = New DataTable("Profile Details")
+            ADConnectionManager.SaveInConnectionTable(Nothing, "CORP", "corp.local", 1, True, "admin", True, "Connected", "", True)
+            Dim shown As ConnectionSelInfo = Nothing
+            Using closer As New System.Windows.Forms.Timer With {.Interval = 100}, grid As New DataGridView
+                AddHandler closer.Tick, Sub()
+                                            For Each dialog In Application.OpenForms.OfType(Of frmEnumeration)().ToList()
+                                                shown = dialog.ConnectInfo : dialog.Close()
+                                            Next
+                                        End Sub
+                closer.Start()
+                ADConnectionManager.EditExistingConnection("CORP", grid)
+            End Using
+            Assert.True(shown.SelectDomain)
+            Assert.True(shown.Connect)
+        End Sub
+
         ' Every permission wizard's first step asks for the domain of the folder's computer (netapi32
         ' NetWkstaGetInfo): this machine answers its name and domain; a computer that can't be reached fails.
         <Fact>
