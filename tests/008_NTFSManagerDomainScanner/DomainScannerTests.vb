@@ -158,6 +158,30 @@ Namespace DomainScannerTests
             form.Dispose()
         End Sub
 
+        ' The accounts dialog's and the share chooser's domain trees, filled with their root (the
+        ' default) from the stored domains, list the domain under that root.
+        <Fact>
+        Public Sub DomainTreeFilledWithItsRootListsTheDomainsUnderIt()
+            NewProfile()
+            Dim handler As New DataHandler With {.GStr_Path = mGlob.CurrentPath("", True)}
+            handler.CheckDb("DomainList")
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & handler.DbName("DomainList"))
+            cn.Execute("Insert into tblDomains ([Domain Name]) values ('CORP')")
+            cn.Close()
+            Dim dialog As New frmAccLoadDlg, chooser As Object = Activator.CreateInstance(GetType(ScanProfile).Assembly.GetType("ShareSelection.ComputerTreeForm"), True)
+            For Each fill As Action(Of TreeView) In {Sub(tree) dialog.FillTreeWithDomainsEXWithSeperator(tree, True),
+                                                     Sub(tree) chooser.FillTreeWithDomainsEXWithSeperator(tree, True),
+                                                     Sub(tree) chooser.FillTreeWithDomainsEX(tree, True)}
+                Dim tree As New TreeView
+                dialog.Controls.Add(tree)
+                fill(tree)
+                Assert.True(tree.Nodes(0).Nodes.ContainsKey("CORP"))
+            Next
+            dialog.Dispose()
+            chooser.Dispose()
+        End Sub
+
         ' New and Edit in the scan profile manager dispose their ScanProfileForm once it has closed. Under
         ' Mono one left to the finalizer is laid out there with fonts already freed, and the process dies.
         <Fact>

@@ -166,7 +166,9 @@ Partial Public Class frmAccLoadDlg
 
         ATTreeView.ImageList = Me.img16by16
 
+        ' The domains below go under the tree's first node: this root, once the tree is empty or cleared.
         If ABWithRoot Then
+            AddRootTreeNode(ATTreeView, "Users", AP_Node, "net")
         End If
         ' Only these two enumeration modes fill the tree. Any other mode leaves it as it is after
         ' the optional clear.

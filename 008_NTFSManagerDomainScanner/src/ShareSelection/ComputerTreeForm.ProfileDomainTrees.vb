@@ -144,7 +144,7 @@ Partial Friend Class ComputerTreeForm
     ''' <summary>
     ''' Fills the tree with domains using the configured enumeration mode. Mode 0 uses
     ''' LoadDomainTree and mode 1 uses the AD connection manager. For any other mode, the only
-    ''' changes are the optional clear and the image list.
+    ''' changes are the optional clear, the image list and the root.
     ''' </summary>
     Sub FillTreeWithDomainsEXWithSeperator(ByRef ATTreeView As TreeView, ByRef ABOnlyDomains As Boolean, Optional ByRef ABWithRoot As Boolean = True, Optional ByRef AStr_SelPict As String = "computers", Optional ByRef AB_Forced As Boolean = False)
 
@@ -161,6 +161,8 @@ Partial Friend Class ComputerTreeForm
 
 
         ATTreeView.ImageList = Me.img16by16
+        ' The domains below go under the tree's first node: this root, once the tree is empty or cleared.
+        If ABWithRoot Then ARN_Root = ATTreeView.Nodes.Add("", "Enterprise", "net", "net")
         If NTFSManagerCommon.ADConnectionManager.EnumerationMode = 0 Then
             LoadDomainTree(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
         ElseIf NTFSManagerCommon.ADConnectionManager.EnumerationMode = 1 Then

@@ -347,6 +347,8 @@ L1:
         If AB_Forced Then ATTreeView.Nodes.Clear()
 
         ATTreeView.ImageList = img16by16
+        ' The domains below go under the tree's first node: this root, once the tree is empty or cleared.
+        If ABWithRoot Then nodDomain = ATTreeView.Nodes.Add("", "Enterprise", "net", "net")
 
         If ADConnectionManager.EnumerationMode = NTFSManagerCommon.mGlob.ServerEnumeration.BrowserService Then
             LoadDomains(ATTreeView, ABOnlyDomains, ABWithRoot, AStr_SelPict, AB_Forced)
