@@ -182,6 +182,24 @@ Namespace DomainScannerTests
             chooser.Dispose()
         End Sub
 
+        ' The scan profile trees, filled with their root (the default), select that root, a node of
+        ' the tree.
+        <Fact>
+        Public Sub ScanProfileTreeFilledWithItsRootSelectsThatRoot()
+            NewProfile()
+            Dim dialog As New frmAccLoadDlg, chooser As Object = Activator.CreateInstance(GetType(ScanProfile).Assembly.GetType("ShareSelection.ComputerTreeForm"), True)
+            For Each fill As Action(Of TreeView) In {Sub(tree) chooser.FillTreeWithScanProfileComputers(tree, False),
+                                                     Sub(tree) chooser.FillTreeWithScanProfileComputersWithDomains(tree, False, True, "computers", False, True),
+                                                     Sub(tree) dialog.FillTreeWithScanProfileComputersWithDomains(tree, False, True, "computers", False, True)}
+                Dim tree As New TreeView
+                dialog.Controls.Add(tree)
+                fill(tree)
+                Assert.Same(tree, tree.SelectedNode.TreeView)
+            Next
+            dialog.Dispose()
+            chooser.Dispose()
+        End Sub
+
         ' New and Edit in the scan profile manager dispose their ScanProfileForm once it has closed. Under
         ' Mono one left to the finalizer is laid out there with fonts already freed, and the process dies.
         <Fact>

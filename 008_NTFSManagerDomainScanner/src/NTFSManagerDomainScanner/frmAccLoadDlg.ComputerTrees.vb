@@ -42,6 +42,7 @@ Partial Public Class frmAccLoadDlg
                 ATTreeView.Nodes.Clear()
             End If
             ATTreeView.ImageList = img16by16
+            If ABWithRoot Then AddRootTreeNode(ATTreeView, "Users", TreeNoderoot, "net")
 
             If ShowLine Then
                 If Not (ATTreeView.Nodes.ContainsKey("SCANROOTSlash")) Then

@@ -37,6 +37,7 @@ Partial Friend Class ComputerTreeForm
             End If
 
             ATTreeView.ImageList = Me.img16by16
+            If ABWithRoot Then LRN_Seperator = ATTreeView.Nodes.Add("", "Enterprise", "net", "net")
             If ShowLine Then
                 ' The code below looks up "SCANROOTSlash" by key, so this root must exist, either from
                 ' this block or from an earlier call.

@@ -27,9 +27,10 @@ Partial Friend Class ComputerTreeForm
             ' Forcing clears every node in the tree, not only the scan profile nodes.
             ATTreeView.Nodes.Clear()
         End If
+        If ABWithRoot Then oDomainNode = ATTreeView.Nodes.Add("", "Enterprise", "net", "net")
         strLogInfo = mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)
-        ' If no saved profiles are returned, the tree is left as it is, which means empty after a
-        ' forced clear.
+        ' If no saved profiles are returned, the tree is left as it is, which means empty (or only
+        ' the root) after a forced clear.
         If ScanUtilities.GetSavedProfiles(ScanProfilesName, strLogInfo, mGlob.CurrentPathNew("", True)) Then
             For lint_Loop = 0 To UBound(ScanProfilesName)
                 Dim strScanProfileName As String = String.Empty
@@ -50,8 +51,8 @@ Partial Friend Class ComputerTreeForm
                                 If Not (IsNothing(ComputerArray)) Then
                                     For lngComputerLoop = 0 To UBound(ComputerArray)
                                         ' Nodes are added only when ABWithRoot is False. With the
-                                        ' default True, profiles are read but the tree gets no new
-                                        ' nodes.
+                                        ' default True, profiles are read but the tree gets only its
+                                        ' root.
                                         If Not (ABWithRoot) Then
                                             'if it already exists
                                             If (ATTreeView.Nodes.ContainsKey("SCANROOT") = False) Then
