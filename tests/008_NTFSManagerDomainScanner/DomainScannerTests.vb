@@ -143,6 +143,20 @@ Namespace DomainScannerTests
             Assert.False(profile.ScanProfileExists("Lab"))
         End Sub
 
+        ' OK in the share profile dialog when the profile file cannot be opened saves nothing, and
+        ' the dialog does not close as saved.
+        <Fact>
+        Public Sub ShareProfileThatSavesNothingDoesNotCloseWithOK()
+            ADConnectionManager.BackEndDatabase = 0
+            Dim info As New ShareProfileInfo With {.OperationMode = 1, .DatabasePath = Path.Combine(root, "gone.dat")}
+            Using form As New frmShareProfile(info)
+                form.Controls.Find("txtProfileName", True)(0).Text = "P1"
+                CType(form.Controls.Find("lvwFolders", True)(0), ListView).Items.Add("\\VM\F1").Tag = "VM"
+                GetType(frmShareProfile).GetMethod("cmdOK_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {form, EventArgs.Empty})
+                Assert.NotEqual(DialogResult.OK, form.DialogResult)
+            End Using
+        End Sub
+
         ' The host tree: collapsing a domain node, which has no checkbox image, leaves the next click
         ' on a checkbox-image node to tick it.
         <Fact>

@@ -883,7 +883,7 @@ ErrHandler:
     ''' <summary>
     ''' Saving replaces the profile. Rows stored under the name are deleted first, then one row per
     ''' list item is written, so shares removed from the list do not survive an edit. DialogResult,
-    ''' which closes a modal dialog, is set only when validation passes.
+    ''' which closes a modal dialog, is set only when validation passes and the rows are written.
     ''' </summary>
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles OkButton.Click
         Dim FileServerDomainDetails As New List(Of NTFSManagerCommon.ShareDomainWrapper)
@@ -893,9 +893,9 @@ ErrHandler:
                 'delete the existing profile from DB if any and add the new profile
                 DeleteProfileFromDB(ShareInfo.ProfileName, ShareInfo.DatabasePath, ShareInfo.ErrorLogFile)
                 FileServerDomainDetails = CollectShareFolders(lvwFolders)
-                SaveShareProfileInDB(ShareInfo, FileServerDomainDetails)
-
-                Me.DialogResult = Windows.Forms.DialogResult.OK
+                If SaveShareProfileInDB(ShareInfo, FileServerDomainDetails) Then
+                    Me.DialogResult = Windows.Forms.DialogResult.OK
+                End If
             End If
         Catch ex As Exception
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "cmdOK_Click")
