@@ -157,6 +157,19 @@ Namespace DomainScannerTests
             End Using
         End Sub
 
+        ' Finish in the account profile dialog when the profile file cannot be opened writes no row,
+        ' and the dialog does not close as saved.
+        <Fact>
+        Public Sub AccountProfileThatSavesNothingDoesNotCloseWithOK()
+            ADConnectionManager.BackEndDatabase = 0
+            Dim info As New UserProfileInfo With {.ProfileName = "A1", .DatabasePath = Path.Combine(root, "gone.dat")}
+            info.SelectedUserAccounts.Add("VM\root", New List(Of String) From {"User", "VM"})
+            Using form As New frmAccountProfile(info)
+                GetType(frmAccountProfile).GetMethod("cmdFinish_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {form, EventArgs.Empty})
+                Assert.NotEqual(DialogResult.OK, form.DialogResult)
+            End Using
+        End Sub
+
         ' The host tree: collapsing a domain node, which has no checkbox image, leaves the next click
         ' on a checkbox-image node to tick it.
         <Fact>

@@ -136,6 +136,7 @@ Namespace NTFSManagerDomainScanner
         End Sub
 
         Private Sub cmdFinish_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FinishButton.Click
+            Dim blnSaved As Boolean = True
             ' Nothing is saved unless the navigator accepts the finish step; otherwise the dialog
             ' stays open.
             If Me._navigator.Navigate("finish") Then
@@ -150,14 +151,14 @@ Namespace NTFSManagerDomainScanner
                     ' Servers whose domain value is null or empty are left out of the profile.
                     If Not String.IsNullOrEmpty(strdomainname) Then
 
-                        SaveProfileInDB(Me.UserProfInfoObject, strdomainname, strKeys)
+                        blnSaved = SaveProfileInDB(Me.UserProfInfoObject, strdomainname, strKeys) And blnSaved
 
                     End If
                 Next
                 ' Writes one more profile row with empty host and domain after the per-server
                 ' rows, so a profile always has at least one row even when no server was selected.
                 ' With two servers the table gets three rows.
-                SaveProfileInDB(Me.UserProfInfoObject, "", "")
+                blnSaved = SaveProfileInDB(Me.UserProfInfoObject, "", "") And blnSaved
 
                 'set selected useraccounts 
                 For Each struserName As String In Me.UserProfInfoObject.SelectedUserAccounts.Keys
@@ -173,13 +174,13 @@ Namespace NTFSManagerDomainScanner
                             strType = objList.Item(0).ToString()
                         End If
 
-                        SaveUserName(Me.UserProfInfoObject.ProfileName, Me.UserProfInfoObject, struserName, objList)
+                        blnSaved = SaveUserName(Me.UserProfInfoObject.ProfileName, Me.UserProfInfoObject, struserName, objList) And blnSaved
                     End If
                 Next
 
-                ' Set after all save calls whatever they return; a failed insert shows only in the
-                ' error log, when one is set.
-                Me.DialogResult = Windows.Forms.DialogResult.OK
+                ' Set only when every save call wrote its row; after a failed insert the dialog
+                ' stays open and the error is in the error log, when one is set.
+                If blnSaved Then Me.DialogResult = Windows.Forms.DialogResult.OK
             End If
         End Sub
 
