@@ -132,6 +132,9 @@ Partial Public Class BuiltinReports
 
                     Dim arrsbuffer As New List(Of String)
                     Dim cmdTextForDB As String = String.Empty
+                    CreateFolderSearchBulkInsertQuery(_secondTableName, HostName, ShareName, FileName, FilePath, AccountsearchType, _
+                                                      sbSpecialPermissions.ToString(), String.Empty, Sid, Acessrights, Inherited, ObjectType, _
+                                                      arrsbuffer, String.Empty, String.Empty, sbAdditionalSpecialPermissions.ToString(), False)
                     If arrsbuffer.Count > 0 Then
                         cmdTextForDB = String.Join(";", arrsbuffer.ToArray)
                         InsertSearchBulkFolderSecuritySQL(_secondTableName, cmdTextForDB)
