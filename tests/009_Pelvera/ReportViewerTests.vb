@@ -113,6 +113,21 @@ Public Class ReportViewerTests
         Assert.DoesNotContain("carol", csv)
     End Sub
 
+    ' An Access export reports what became of its data table, not only that the file is there: a
+    ' Long column, which has no Jet type in the export's list, leaves the file without it.
+    <Fact>
+    Public Sub AccessExportFailsWhenItsDataTableIsNotMade()
+        Dim m = NewManager()
+        m.CreateReportUsingDataTable(Table())
+        Assert.True(m.Export(Path.Combine(Path.GetTempPath(), "rvmtest", Guid.NewGuid().ToString("N")), "rights", "mdb"))
+        Dim dt = Table()
+        dt.Columns.Add("Size", GetType(Long))
+        m.CreateReportUsingDataTable(dt)
+        Dim dir = Path.Combine(Path.GetTempPath(), "rvmtest", Guid.NewGuid().ToString("N"))
+        Assert.False(m.Export(dir, "rights", "mdb"))
+        Assert.Single(Directory.GetFiles(dir, "*.mdb"))
+    End Sub
+
     ' The viewer window as 004 opens it: the report built from a table, then LoadReportViewer.
     Private Shared Function ViewerForm(Optional ByRef m As Main = Nothing) As Form
         Dim dir = Path.Combine(Path.GetTempPath(), "rvmtest")

@@ -369,7 +369,7 @@ Namespace Pelvera.ReportViewer.Manager
                         objConn = Nothing
                     End If
                 End If
-                Return System.IO.File.Exists(Filename)
+                Return ExportMSAccess
             Catch excep As Exception
                 ExportMSAccess = False
                 Appli.WriteToLog(ExportErrorMessage, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number.ToString, excep.Message)
