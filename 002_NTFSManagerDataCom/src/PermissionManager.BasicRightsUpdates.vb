@@ -407,7 +407,7 @@ Partial Public Class PermissionManager
                         If shareEnum.Shares(shareIndex).Permissions <> CType(&H10000000, FileSystemRights) And _
                         shareEnum.Shares(shareIndex).Permissions <> CType(&HE0010000, FileSystemRights) And _
                         shareEnum.Shares(shareIndex).Permissions <> CType(&HA0000000, FileSystemRights) Then
-                            If Not (shareEnum.Shares(shareIndex).Permissions And FileSystemRights.FullControl = FileSystemRights.FullControl Or shareEnum.Shares(shareIndex).Permissions And FileSystemRights.ReadAndExecute = FileSystemRights.ReadAndExecute Or shareEnum.Shares(shareIndex).Permissions And FileSystemRights.Write = FileSystemRights.Write Or shareEnum.Shares(shareIndex).Permissions And FileSystemRights.Delete = FileSystemRights.Delete Or shareEnum.Shares(shareIndex).Permissions And 0 = 0) Then
+                            If Not ((shareEnum.Shares(shareIndex).Permissions And FileSystemRights.FullControl) = FileSystemRights.FullControl Or (shareEnum.Shares(shareIndex).Permissions And FileSystemRights.ReadAndExecute) = FileSystemRights.ReadAndExecute Or (shareEnum.Shares(shareIndex).Permissions And FileSystemRights.Write) = FileSystemRights.Write Or (shareEnum.Shares(shareIndex).Permissions And FileSystemRights.Delete) = FileSystemRights.Delete Or (shareEnum.Shares(shareIndex).Permissions And 0) <> 0) Then
                                 ' The descriptor is read again here for the same reason as above:
                                 ' each add must start from the current rules on disk.
                                 _directoryInfo = New DirectoryInfo(strSharedFolder)
@@ -479,7 +479,7 @@ Partial Public Class PermissionManager
                             End If
                         End If
                     Else
-                        If Not (shareEnum.Shares(shareIndex).Permissions And FileSystemRights.FullControl = FileSystemRights.FullControl Or shareEnum.Shares(shareIndex).Permissions And FileSystemRights.ReadAndExecute = FileSystemRights.ReadAndExecute Or shareEnum.Shares(shareIndex).Permissions And FileSystemRights.Write = FileSystemRights.Write Or shareEnum.Shares(shareIndex).Permissions And FileSystemRights.Delete = FileSystemRights.Delete Or shareEnum.Shares(shareIndex).Permissions And 0 = 0) Then
+                        If Not ((shareEnum.Shares(shareIndex).Permissions And FileSystemRights.FullControl) = FileSystemRights.FullControl Or (shareEnum.Shares(shareIndex).Permissions And FileSystemRights.ReadAndExecute) = FileSystemRights.ReadAndExecute Or (shareEnum.Shares(shareIndex).Permissions And FileSystemRights.Write) = FileSystemRights.Write Or (shareEnum.Shares(shareIndex).Permissions And FileSystemRights.Delete) = FileSystemRights.Delete Or (shareEnum.Shares(shareIndex).Permissions And 0) <> 0) Then
                             ' The descriptor is read before the mask test in this branch. An entry
                             ' that is then excluded causes a read but no write.
                             _directoryInfo = New DirectoryInfo(strSharedFolder)
@@ -532,7 +532,7 @@ Partial Public Class PermissionManager
                         shareEnum.Shares(shareIndex).Permissions <> CType(&HE0010000, FileSystemRights) And _
                         shareEnum.Shares(shareIndex).Permissions <> CType(&HA0000000, FileSystemRights) Then
 
-                        If Not (shareEnum.Shares(shareIndex).Permissions And FileSystemRights.FullControl = FileSystemRights.FullControl Or shareEnum.Shares(shareIndex).Permissions And FileSystemRights.ReadAndExecute = FileSystemRights.ReadAndExecute Or shareEnum.Shares(shareIndex).Permissions And FileSystemRights.Write = FileSystemRights.Write Or shareEnum.Shares(shareIndex).Permissions And FileSystemRights.Delete = FileSystemRights.Delete Or shareEnum.Shares(shareIndex).Permissions And 0 = 0) Then
+                        If Not ((shareEnum.Shares(shareIndex).Permissions And FileSystemRights.FullControl) = FileSystemRights.FullControl Or (shareEnum.Shares(shareIndex).Permissions And FileSystemRights.ReadAndExecute) = FileSystemRights.ReadAndExecute Or (shareEnum.Shares(shareIndex).Permissions And FileSystemRights.Write) = FileSystemRights.Write Or (shareEnum.Shares(shareIndex).Permissions And FileSystemRights.Delete) = FileSystemRights.Delete Or (shareEnum.Shares(shareIndex).Permissions And 0) <> 0) Then
                             ' The file rules are read again for each entry, so earlier adds in
                             ' this loop are kept.
                             _fileInfo = New FileInfo(strSharedFolder)

@@ -27,7 +27,7 @@ Partial Public Class PermissionManager
             For countPermStructcopy = 0 To lstSelectedIndex.Count - 1
                 SelAcount = lstSelectedIndex(countPermStructcopy)
 
-                If (mGlob.shareEnum.Shares(SelAcount).AccessType = 1) And Not (mGlob.shareEnum.Shares(SelAcount).Isinherited = True) AndAlso (Not (mGlob.shareEnum.Shares(SelAcount).Permissions Or mGlob.shareEnum.Shares(SelAcount).Permissions Or mGlob.shareEnum.Shares(SelAcount).Permissions Or mGlob.shareEnum.Shares(SelAcount).Permissions Or mGlob.shareEnum.Shares(SelAcount).Permissions)) <> 0 Then
+                If (mGlob.shareEnum.Shares(SelAcount).AccessType = 1) And Not (mGlob.shareEnum.Shares(SelAcount).Isinherited = True) AndAlso Not ((mGlob.shareEnum.Shares(SelAcount).Permissions And FileSystemRights.FullControl) = FileSystemRights.FullControl Or (mGlob.shareEnum.Shares(SelAcount).Permissions And FileSystemRights.ReadAndExecute) = FileSystemRights.ReadAndExecute Or (mGlob.shareEnum.Shares(SelAcount).Permissions And FileSystemRights.Write) = FileSystemRights.Write Or (mGlob.shareEnum.Shares(SelAcount).Permissions And FileSystemRights.Delete) = FileSystemRights.Delete Or (mGlob.shareEnum.Shares(SelAcount).Permissions And 0) <> 0) Then
                     _fileInfo = New System.IO.FileInfo(ShareItem)
 
                     'First get the FileSecurity object that contains the Files's current security settings

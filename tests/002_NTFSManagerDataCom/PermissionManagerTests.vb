@@ -49,4 +49,26 @@ Public Class PermissionManagerTests
         mGlob.shareEnum.Clear()
     End Sub
 
+    ' Keeping an account's special rights after its basic rights are set re-adds only entries that
+    ' hold no basic right, on a folder and a file, allow and deny: a Modify entry is skipped and no
+    ' ACL is read for it (reading one fails here), an entry of Read Attributes alone is re-added.
+    <Fact>
+    Public Sub KeepingSpecialRightsSkipsEntriesWithABasicRight()
+        Dim users As New Security.Principal.SecurityIdentifier("S-1-5-32-545")
+        Dim file = Path.GetTempFileName()
+        For Each target In {Path.GetTempPath(), file}
+            For Each accessType As Short In {0, 1}
+                For Each rights In {FileSystemRights.Modify, FileSystemRights.ReadAttributes}
+                    Dim manager As New PermissionManager With {.SharedFolder = target, .SelectedAccountSid = users, .IsErrorFreeStatus = True, .lstSelectedIndex = New List(Of Integer) From {0}}
+                    mGlob.shareEnum.Clear()
+                    mGlob.shareEnum.Add(target, "Users", rights, accessType, If(target = file, 0S, 3S), 0, False, users)
+                    If accessType = 0 Then manager.PersistSpecialAllowpermissions() Else manager.PersistSpecialDenypermissions()
+                    Assert.Equal(rights = FileSystemRights.Modify, manager.IsErrorFreeStatus)
+                Next
+            Next
+        Next
+        mGlob.shareEnum.Clear()
+        IO.File.Delete(file)
+    End Sub
+
 End Class
