@@ -143,6 +143,33 @@ Namespace DomainScannerTests
             Assert.False(profile.ScanProfileExists("Lab"))
         End Sub
 
+        ' OK in the share profile dialog when the profile file cannot be opened saves nothing, and
+        ' the dialog does not close as saved.
+        <Fact>
+        Public Sub ShareProfileThatSavesNothingDoesNotCloseWithOK()
+            ADConnectionManager.BackEndDatabase = 0
+            Dim info As New ShareProfileInfo With {.OperationMode = 1, .DatabasePath = Path.Combine(root, "gone.dat")}
+            Using form As New frmShareProfile(info)
+                form.Controls.Find("txtProfileName", True)(0).Text = "P1"
+                CType(form.Controls.Find("lvwFolders", True)(0), ListView).Items.Add("\\VM\F1").Tag = "VM"
+                GetType(frmShareProfile).GetMethod("cmdOK_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {form, EventArgs.Empty})
+                Assert.NotEqual(DialogResult.OK, form.DialogResult)
+            End Using
+        End Sub
+
+        ' Finish in the account profile dialog when the profile file cannot be opened writes no row,
+        ' and the dialog does not close as saved.
+        <Fact>
+        Public Sub AccountProfileThatSavesNothingDoesNotCloseWithOK()
+            ADConnectionManager.BackEndDatabase = 0
+            Dim info As New UserProfileInfo With {.ProfileName = "A1", .DatabasePath = Path.Combine(root, "gone.dat")}
+            info.SelectedUserAccounts.Add("VM\root", New List(Of String) From {"User", "VM"})
+            Using form As New frmAccountProfile(info)
+                GetType(frmAccountProfile).GetMethod("cmdFinish_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {form, EventArgs.Empty})
+                Assert.NotEqual(DialogResult.OK, form.DialogResult)
+            End Using
+        End Sub
+
         ' The host tree: collapsing a domain node, which has no checkbox image, leaves the next click
         ' on a checkbox-image node to tick it.
         <Fact>
@@ -156,6 +183,48 @@ Namespace DomainScannerTests
             form.GetType().GetMethod("HandleNodeCheckClick", flags).Invoke(form, {tree, New TreeNodeMouseClickEventArgs(account, MouseButtons.Left, 1, 0, 0)})
             Assert.Equal("checked1", account.ImageKey)
             form.Dispose()
+        End Sub
+
+        ' The accounts dialog's and the share chooser's domain trees, filled with their root (the
+        ' default) from the stored domains, list the domain under that root.
+        <Fact>
+        Public Sub DomainTreeFilledWithItsRootListsTheDomainsUnderIt()
+            NewProfile()
+            Dim handler As New DataHandler With {.GStr_Path = mGlob.CurrentPath("", True)}
+            handler.CheckDb("DomainList")
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & handler.DbName("DomainList"))
+            cn.Execute("Insert into tblDomains ([Domain Name]) values ('CORP')")
+            cn.Close()
+            Dim dialog As New frmAccLoadDlg, chooser As Object = Activator.CreateInstance(GetType(ScanProfile).Assembly.GetType("ShareSelection.ComputerTreeForm"), True)
+            For Each fill As Action(Of TreeView) In {Sub(tree) dialog.FillTreeWithDomainsEXWithSeperator(tree, True),
+                                                     Sub(tree) chooser.FillTreeWithDomainsEXWithSeperator(tree, True),
+                                                     Sub(tree) chooser.FillTreeWithDomainsEX(tree, True)}
+                Dim tree As New TreeView
+                dialog.Controls.Add(tree)
+                fill(tree)
+                Assert.True(tree.Nodes(0).Nodes.ContainsKey("CORP"))
+            Next
+            dialog.Dispose()
+            chooser.Dispose()
+        End Sub
+
+        ' The scan profile trees, filled with their root (the default), select that root, a node of
+        ' the tree.
+        <Fact>
+        Public Sub ScanProfileTreeFilledWithItsRootSelectsThatRoot()
+            NewProfile()
+            Dim dialog As New frmAccLoadDlg, chooser As Object = Activator.CreateInstance(GetType(ScanProfile).Assembly.GetType("ShareSelection.ComputerTreeForm"), True)
+            For Each fill As Action(Of TreeView) In {Sub(tree) chooser.FillTreeWithScanProfileComputers(tree, False),
+                                                     Sub(tree) chooser.FillTreeWithScanProfileComputersWithDomains(tree, False, True, "computers", False, True),
+                                                     Sub(tree) dialog.FillTreeWithScanProfileComputersWithDomains(tree, False, True, "computers", False, True)}
+                Dim tree As New TreeView
+                dialog.Controls.Add(tree)
+                fill(tree)
+                Assert.Same(tree, tree.SelectedNode.TreeView)
+            Next
+            dialog.Dispose()
+            chooser.Dispose()
         End Sub
 
         ' New and Edit in the scan profile manager dispose their ScanProfileForm once it has closed. Under
