@@ -187,7 +187,7 @@ Partial Public Class frmBRWizardForPermission
                     Else
                         Cursor.Current = Cursors.WaitCursor
                         If NeedsEnumeration(tvwSelected.Nodes("shares"), "Reports-Enumeration-Shares", CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))) Then EnumerateShares()
-                        PopulateFoldersFromDatabase(lvwFolders, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _sharedFolderCollection)
+                        PopulateFoldersFromDatabase(lvwFolders, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))), _sharedFolderCollection)
                         UpdateFolderButtons()
                         cmdCancel.Enabled = DomainTreeHelpers.IsAnySharedFolderSelectedInListview(lvwFolders)
                         Cursor.Current = Cursors.Default
@@ -226,7 +226,7 @@ Partial Public Class frmBRWizardForPermission
                     If reportNumber > 220 Then
                         Cursor.Current = Cursors.WaitCursor
                         If NeedsEnumeration(tvwSelected.Nodes("shares"), "Reports-Enumeration-Shares", CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))) Then EnumerateShares()
-                        PopulateFoldersFromDatabase(lvwFolders, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _sharedFolderCollection)
+                        PopulateFoldersFromDatabase(lvwFolders, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))), _sharedFolderCollection)
                         UpdateFolderButtons()
                         cmdCancel.Enabled = DomainTreeHelpers.IsAnySharedFolderSelectedInListview(lvwFolders)
                         Cursor.Current = Cursors.Default

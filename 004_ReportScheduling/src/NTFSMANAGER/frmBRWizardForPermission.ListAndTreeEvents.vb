@@ -94,6 +94,7 @@ Partial Public Class frmBRWizardForPermission
       rstADO = Nothing
 
       Dim tmpUser As String
+      Dim isOpen As Boolean
 
       tmpUser = ""
 
@@ -133,11 +134,23 @@ Partial Public Class frmBRWizardForPermission
          tmpUser = "(" & Strings.Left(tmpUser, Len(tmpUser) - 1) & ")"
 
          conADO = CreateObject("ADODB.Connection")
-         If mGlob.OpenConnection(conADO, strComputerName) Then
+         ' strComputerName is the Access file, or on SQL Server the database whose Enumeration
+         ' tables the enumerator fills.
+         If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+            isOpen = mGlob.OpenConnection(conADO, strComputerName)
+         Else
+            isOpen = mGlob.OpenDBConnectionEx(conADO, strComputerName)
+         End If
+         If isOpen Then
 
             rstADO = CreateObject("ADODB.Recordset")
 
-            If mGlob.OpenRecordSet(rstADO, "Select * from [tblShares] where [ServerName] in " & tmpUser, conADO, CursorType.adOpenForwardOnly, LockType.adLockReadOnly) Then
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+               isOpen = mGlob.OpenRecordSet(rstADO, "Select * from [tblShares] where [ServerName] in " & tmpUser, conADO, CursorType.adOpenForwardOnly, LockType.adLockReadOnly)
+            Else
+               isOpen = mGlob.OpenRecordsetEx(conADO, rstADO, "Select * from [" & StartupHelpers.GObj_DataHandler.GetTableResName("Enumerator") & "tblShares] where [ServerName] in " & tmpUser)
+            End If
+            If isOpen Then
                Do Until rstADO.EOF
 
                   AddFolderItem(Me.lvwFolders, rstADO("Share Path").Value, _sharedFolderCollection, rstADO("DomainName").Value)

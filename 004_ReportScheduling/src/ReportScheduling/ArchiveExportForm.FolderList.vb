@@ -248,15 +248,28 @@ Partial Friend Class ArchiveExportForm
         Dim recordset As Object = Nothing
         Dim serverFilter As String
         Dim sharePath As String
+        Dim isOpen As Boolean
 
         serverFilter = BuildServerFilter(reportName)
         ' An empty filter means no host rows were read, and the query is skipped because an empty
         ' "in" list cannot be built.
         If Not mGlob.ISEmpty(serverFilter) Then
             connection = CreateObject("ADODB.Connection")
-            If mGlob.OpenConnection(connection, databasePath) Then
+            ' databasePath is the Access file, or on SQL Server the database whose Enumeration
+            ' tables the enumerator fills.
+            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                isOpen = mGlob.OpenConnection(connection, databasePath)
+            Else
+                isOpen = mGlob.OpenDBConnectionEx(connection, databasePath)
+            End If
+            If isOpen Then
                 recordset = CreateObject("ADODB.Recordset")
-                If mGlob.OpenRecordSet(recordset, "Select * from [tblShares] where [ServerName] in " & serverFilter, connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly) Then
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                    isOpen = mGlob.OpenRecordSet(recordset, "Select * from [tblShares] where [ServerName] in " & serverFilter, connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly)
+                Else
+                    isOpen = mGlob.OpenRecordsetEx(connection, recordset, "Select * from [" & StartupHelpers.GObj_DataHandler.GetTableResName("Enumerator") & "tblShares] where [ServerName] in " & serverFilter)
+                End If
+                If isOpen Then
                     Do Until recordset.EOF
                         ' Share paths are lower-cased here, so list text, list keys and collection
                         ' keys all use one case.

@@ -390,7 +390,7 @@ Partial Friend Class ArchiveExportForm
             If CheckReportStatus(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
                 LoadReportFolders(tvwReports.SelectedNode.Name)
             End If
-            LoadSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _folderCollection)
+            LoadSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))), _folderCollection)
             UpdateControlStates()
             Cursor.Current = Cursors.Default
         Else

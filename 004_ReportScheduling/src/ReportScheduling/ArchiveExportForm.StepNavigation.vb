@@ -204,10 +204,10 @@ Partial Friend Class ArchiveExportForm
 						End If
 					ElseIf _isPasswordSet Then
 						System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-						If CheckReportStatus(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", StartupHelpers.GObj_DataHandler.DbName("Enumerator")) Then
+						If CheckReportStatus(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))) Then
 							LoadReportFolders(tvwReports.SelectedNode.Name)
 						End If
-						LoadSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _folderCollection)
+						LoadSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))), _folderCollection)
 						' The second load runs only on the first visit, so later visits do not add
 						' the same folders again.
 						If Not _isEditing Then
@@ -264,10 +264,10 @@ Partial Friend Class ArchiveExportForm
 				Case 4
 					If _includeUserGroupColumn Then
 						System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-						If CheckReportStatus(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", StartupHelpers.GObj_DataHandler.DbName("Enumerator")) Then
+						If CheckReportStatus(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator")))) Then
 							LoadReportFolders(tvwReports.SelectedNode.Name)
 						End If
-						LoadSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), _folderCollection)
+						LoadSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, CStr(IIf(NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, StartupHelpers.GObj_DataHandler.DbName("Enumerator"), StartupHelpers.GObj_DataHandler.SingleSQLDbName("Enumerator"))), _folderCollection)
 						If Not _isEditing Then
 							LoadSharedFolders(lvwFolders, tvwReports.SelectedNode.Name, _folderCollection)
 							_isEditing = True
