@@ -170,6 +170,28 @@ Namespace DomainScannerTests
             End Using
         End Sub
 
+        ' Ticking the scan root reads the accounts of a server directly under it once (here from an
+        ' enumeration store without an account table, whose failed read the error log records).
+        <Fact>
+        Public Sub ServerDirectlyUnderTheScanRootIsListedOnce()
+            NewProfile()
+            Dim store As String = mGlob.CurrentPath(frmAccLoadDlg.ENUMERATION, True)
+            Dim catalog As Object = CreateObject("ADOX.Catalog")
+            catalog.Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & store)
+            catalog.ActiveConnection.Close()
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & store)
+            cn.Execute("Create table tblStatus ([Src] text, [ReportName] text, [ReportStatus] text)")
+            cn.Execute("Insert into tblStatus values ('\\PC01', 'Enumeration-UserGroups', 'D')")
+            cn.Close()
+            Dim rootNode As New TreeNode("Enterprise")
+            rootNode.Nodes.Add("PC01").Tag = "scanserver"
+            Using dialog As New frmAccLoadDlg
+                dialog.TraverseEachServerNodeAndEnumerateUsers(rootNode)
+            End Using
+            Assert.Single(File.ReadAllLines(mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True)).Where(Function(l) l.Contains("OpenRecordset")))
+        End Sub
+
         ' The host tree: collapsing a domain node, which has no checkbox image, leaves the next click
         ' on a checkbox-image node to tick it.
         <Fact>

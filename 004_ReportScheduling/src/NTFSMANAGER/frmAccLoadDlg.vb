@@ -749,7 +749,9 @@ Public Class frmAccLoadDlg
                             End If
                         End If
                     End If
-                    TraverseSubNodeAndEnumerateUsers(objsubNodes)
+                    For Each objChildNode As TreeNode In objsubNodes.Nodes
+                        TraverseSubNodeAndEnumerateUsers(objChildNode)
+                    Next
                 Next
             End If
         Catch objError As Exception

@@ -600,8 +600,8 @@ ErrHandler:
 
     End Sub
     ''' <summary>
-    ''' This checks only the direct children for the "scanserver" tag. Each child is then passed to
-    ''' the recursive walk, which checks the tag again for that same child.
+    ''' This checks only the direct children for the "scanserver" tag. The children of each child
+    ''' are then passed to the recursive walk.
     ''' </summary>
     Public Sub TraverseEachServerNodeAndEnumerateShares(ByRef RootNode As TreeNode)
         Try
@@ -626,7 +626,9 @@ ErrHandler:
                         System.Windows.Forms.Application.DoEvents()
                         MainForm.MessageLabel.Text = ""
                     End If
-                    TraverseSubNodeAndEnumerateShares(subSERVERNODE)
+                    For Each SubNode1 As TreeNode In subSERVERNODE.Nodes
+                        TraverseSubNodeAndEnumerateShares(SubNode1)
+                    Next
                 Next
             End If
         Catch Ex As Exception

@@ -142,7 +142,9 @@ Partial Friend Class ShareSelectionForm
                         System.Windows.Forms.Application.DoEvents()
                         MainForm.MessageLabel.Text = ""
                     End If
-                    TraverseSubNodeAndEnumerateShares(SubNode)
+                    For Each tvn As TreeNode In SubNode.Nodes
+                        TraverseSubNodeAndEnumerateShares(tvn)
+                    Next
                 Next
             End If
         Catch ex As Exception

@@ -76,11 +76,12 @@ Partial Public Class frmAccLoadDlg
 
                         End If
                     End If
-                    ' TraverseSubNodeAndEnumerateUsers tests this node's own tag before it visits
-                    ' the node's children. A "scanserver" node directly under RootNode therefore
-                    ' goes through Collect and the account listing here, and again inside that
-                    ' call.
-                    TraverseSubNodeAndEnumerateUsers(ALSubNode)
+                    ' TraverseSubNodeAndEnumerateUsers tests a node's own tag before it visits the
+                    ' node's children, so it is given only the children of this node, which was
+                    ' handled above.
+                    For Each ALChildNode As TreeNode In ALSubNode.Nodes
+                        TraverseSubNodeAndEnumerateUsers(ALChildNode)
+                    Next
                 Next
             End If
         Catch Exc As Exception

@@ -86,7 +86,9 @@ Partial Friend Class ComputerTreeForm
                         Me.ProcessManualUserServerInput(SubNode.Parent.Text & "\" & SubNode.Text, False, SubNode, True)
                         System.Windows.Forms.Application.DoEvents()
                     End If
-                    TraverseSubNodeAndEnumerateShares(SubNode)
+                    For Each ChildNode As TreeNode In SubNode.Nodes
+                        TraverseSubNodeAndEnumerateShares(ChildNode)
+                    Next
                 Next
             End If
         Catch ex As Exception
