@@ -170,6 +170,26 @@ Namespace DomainScannerTests
             End Using
         End Sub
 
+        ' New from the share profile manager's CreateNewAccountProfile after an edit opens the
+        ' dialog for a new profile: the name box is empty and can be typed in.
+        <Fact>
+        Public Sub ShareProfileCreatedAfterAnEditOpensAsNew()
+            ADConnectionManager.BackEndDatabase = 0
+            Dim info As New ShareProfileInfo With {.OperationMode = 1, .ProfileName = "P1", .DatabasePath = Path.Combine(root, "gone.dat")}
+            Dim seen As String = Nothing
+            Using manager As New frmShareProfileManager(info), closer As New System.Windows.Forms.Timer With {.Interval = 50, .Enabled = True}
+                AddHandler closer.Tick, Sub()
+                                            For Each dialog As frmShareProfile In Application.OpenForms.OfType(Of frmShareProfile)().Where(Function(f) f.Visible).ToList()
+                                                Dim box As TextBox = CType(dialog.Controls.Find("txtProfileName", True)(0), TextBox)
+                                                seen = box.Text & "|" & box.ReadOnly
+                                                dialog.Close()
+                                            Next
+                                        End Sub
+                manager.CreateNewAccountProfile("")
+            End Using
+            Assert.Equal("|False", seen)
+        End Sub
+
         ' Ticking the scan root reads the accounts of a server directly under it once (here from an
         ' enumeration store without an account table, whose failed read the error log records).
         <Fact>

@@ -138,6 +138,7 @@ Public Class frmShareProfileManager
         Dim dRet As DialogResult
 
         Try
+            ResetPreviousItems(ShareProfObject)
             objfrm = New frmShareProfile(ShareProfObject)
             dRet = objfrm.ShowDialog()
             objfrm = Nothing
