@@ -114,18 +114,31 @@ Public Class ReportViewerTests
     End Sub
 
     ' An Access export reports what became of its data table, not only that the file is there: a
-    ' Long column, which has no Jet type in the export's list, leaves the file without it.
+    ' column whose name holds a closing bracket, which ends the bracketed name in the SQL, leaves
+    ' the file without it.
     <Fact>
     Public Sub AccessExportFailsWhenItsDataTableIsNotMade()
         Dim m = NewManager()
         m.CreateReportUsingDataTable(Table())
         Assert.True(m.Export(Path.Combine(Path.GetTempPath(), "rvmtest", Guid.NewGuid().ToString("N")), "rights", "mdb"))
         Dim dt = Table()
-        dt.Columns.Add("Size", GetType(Long))
+        dt.Columns.Add("Size]")
         m.CreateReportUsingDataTable(dt)
         Dim dir = Path.Combine(Path.GetTempPath(), "rvmtest", Guid.NewGuid().ToString("N"))
         Assert.False(m.Export(dir, "rights", "mdb"))
         Assert.Single(Directory.GetFiles(dir, "*.mdb"))
+    End Sub
+
+    ' An Access export makes a column of a type that has no Jet type of its own in the export's
+    ' list, such as Long, and succeeds.
+    <Fact>
+    Public Sub AccessExportMakesALongColumn()
+        Dim m = NewManager()
+        Dim dt = Table()
+        dt.Columns.Add("Size", GetType(Long))
+        dt.Rows(0)("Size") = 5000000000L
+        m.CreateReportUsingDataTable(dt)
+        Assert.True(m.Export(Path.Combine(Path.GetTempPath(), "rvmtest", Guid.NewGuid().ToString("N")), "rights", "mdb"))
     End Sub
 
     ' The viewer window as 004 opens it: the report built from a table, then LoadReportViewer.

@@ -76,7 +76,8 @@ Namespace Pelvera.ReportViewer.Manager
                                     For Each PS As ReportStructures.TableProperties In Appli.InstRdlGenerator.lstTableFinalProperties
                                         If PS.ColumnName.ToString = col.ToString Then
                                             ' The lowercased .NET type name selects the Jet SQL
-                                            ' type for the column.
+                                            ' type for the column; any other type is made MEMO,
+                                            ' which holds the text the values are written as.
                                             fieldType = LCase(col.DataType.ToString)
                                             Select Case fieldType
                                                 Case "system.string"
@@ -101,6 +102,8 @@ Namespace Pelvera.ReportViewer.Manager
                                                     fieldType = " BINARY, "
                                                 Case "system.guid"
                                                     fieldType = " UNIQUEIDENTIFIER, "
+                                                Case Else
+                                                    fieldType = " MEMO, "
                                             End Select
                                             objMsg &= "[" & col.ToString & "]"
                                             objMsg &= fieldType
@@ -131,6 +134,8 @@ Namespace Pelvera.ReportViewer.Manager
                                             fieldType = " BINARY, "
                                         Case "system.guid"
                                             fieldType = " UNIQUEIDENTIFIER, "
+                                        Case Else
+                                            fieldType = " MEMO, "
                                     End Select
                                     objMsg &= "[" & col.ToString & "]"
                                     objMsg &= fieldType
