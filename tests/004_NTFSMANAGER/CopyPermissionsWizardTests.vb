@@ -100,5 +100,33 @@ Namespace NTFSManagerPermissionWizardTests
             End Try
         End Sub
 
+        ' So are the local and global group flags of saved copy, grant, revoke and power search tasks.
+        <Fact>
+        Public Sub SavedTasksReadBackTheirGroupFlags()
+            Dim folder As String = Path.Combine(Path.GetTempPath(), "copy-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+            Directory.CreateDirectory(folder)
+            Try
+                StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
+                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
+                StartupHelpers.GObj_DataHandler.CheckDb("Permission Manager")
+                StartupHelpers.GObj_DataHandler.CheckDb("Power Search")
+                For Each table As String In {"Copy", "Grant", "Revoke", ""}
+                    Dim cn As Object = CreateObject("ADODB.Connection")
+                    cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName(If(table = "", "Power Search", "Permission Manager")))
+                    cn.Execute("Insert into [tbl" & table & "SearchReports] ([TaskName],[Type],[User],[LocalGroup],[GlobalGroup]) values ('task','N','N','Y','Y')")
+                    If table = "" Then cn.Execute("Update [tblSearchReports] set [Inheritance Mode]=0")
+                    cn.Close()
+                Next
+                Dim flags(7) As Boolean
+                DomainTreeHelpers.GetReportDetailsforCopy("task", False, "", "", Nothing, False, flags(0), flags(1))
+                DomainTreeHelpers.GetReportDetailsforGrant("task", False, "", "", Nothing, False, flags(2), flags(3))
+                DomainTreeHelpers.GetReportDetailsforRevoke("task", False, "", "", Nothing, False, flags(4), flags(5))
+                DomainTreeHelpers.GetReportDetails("task", False, 0, "", Nothing, False, flags(6), flags(7))
+                Assert.Equal(Enumerable.Repeat(True, 8), flags)
+            Finally
+                Directory.Delete(folder, True)
+            End Try
+        End Sub
+
     End Class
 End Namespace

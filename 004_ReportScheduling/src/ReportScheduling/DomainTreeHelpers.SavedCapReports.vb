@@ -171,7 +171,7 @@ Partial Module DomainTreeHelpers
     ''' Loads a saved copy report by TaskName into the ByRef arguments. If the connection or
     ''' recordset cannot be opened, every argument keeps the value the caller passed.
     ''' </summary>
-    Public Sub GetReportDetailsforCopy(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef SourceShareProfileName As String, ByRef TargetShareProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByVal LocalGroup As Boolean = True, Optional ByVal GlobalGroup As Boolean = True)
+    Public Sub GetReportDetailsforCopy(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef SourceShareProfileName As String, ByRef TargetShareProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByRef LocalGroup As Boolean = True, Optional ByRef GlobalGroup As Boolean = True)
         Dim AdoCnSearchReport As Object = Nothing
         Dim AdoRsSearchReport As Object = Nothing
         Dim blnOpenConnection As Boolean = False
@@ -216,6 +216,8 @@ Partial Module DomainTreeHelpers
                         blnIsAllUsers = IIf(strType = "Y", True, False)
                         userCheck = AdoRsSearchReport("User").value.ToString
                         User = IIf(userCheck = "Y", True, False)
+                        localgroupCheck = AdoRsSearchReport("LocalGroup").value.ToString
+                        globalgroupCheck = AdoRsSearchReport("GlobalGroup").value.ToString
                         LocalGroup = IIf(localgroupCheck = "Y", True, False)
                         GlobalGroup = IIf(globalgroupCheck = "Y", True, False)
 

@@ -171,7 +171,7 @@ Partial Friend Module DomainTreeHelpers
     ''' The ReportName parameter hides the module-level ReportName field, so this method neither
     ''' reads nor sets that field. Only the first matching row of tblSearchReports is read.
     ''' </summary>
-    Public Sub GetReportDetails(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef iInheritanceMode As Integer, ByRef UserProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByVal LocalGroup As Boolean = True, Optional ByVal GlobalGroup As Boolean = True, Optional ByRef ReportType As String = DACL, Optional ByRef IsBasic As String = Nothing)
+    Public Sub GetReportDetails(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef iInheritanceMode As Integer, ByRef UserProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByRef LocalGroup As Boolean = True, Optional ByRef GlobalGroup As Boolean = True, Optional ByRef ReportType As String = DACL, Optional ByRef IsBasic As String = Nothing)
         Dim objConnection = Nothing, objReports = Nothing, blnOpened As Boolean = False, blnObjRecOpen As Boolean = False, strIsAllUsers As String = String.Empty, strUser As String = String.Empty, strLocalGroup As String = String.Empty, strGlobalGroup As String = String.Empty
         Try
             If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
@@ -204,6 +204,8 @@ Partial Friend Module DomainTreeHelpers
                         blnIsAllUsers = IIf(strIsAllUsers = "Y", True, False)
                         strUser = objReports("User").value.ToString
                         User = IIf(strUser = "Y", True, False)
+                        strLocalGroup = objReports("LocalGroup").value.ToString
+                        strGlobalGroup = objReports("GlobalGroup").value.ToString
                         LocalGroup = IIf(strLocalGroup = "Y", True, False)
                         GlobalGroup = IIf(strGlobalGroup = "Y", True, False)
                         ReportType = objReports("ReportType").value.ToString

@@ -210,7 +210,7 @@ Namespace ReportScheduling
         ''' and share profile. blnIsAllUsers is True only when the Type column equals "Y". Any other
         ''' value, including an empty one, gives False.
         ''' </summary>
-        Public Sub GetReportDetailsforGrant(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef UserProfileName As String, ByRef ShareProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByVal LocalGroup As Boolean = True, Optional ByVal GlobalGroup As Boolean = True)
+        Public Sub GetReportDetailsforGrant(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef UserProfileName As String, ByRef ShareProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByRef LocalGroup As Boolean = True, Optional ByRef GlobalGroup As Boolean = True)
             Dim objConn As Object = Nothing
             Dim objRs As Object = Nothing
             Dim blnResult As Boolean = False
@@ -248,6 +248,8 @@ Namespace ReportScheduling
                             blnIsAllUsers = IIf(strTypeGrant = "Y", True, False)
                             ResultFaC = objRs("User").value.ToString
                             User = IIf(ResultFaC = "Y", True, False)
+                            ResultTaO = objRs("LocalGroup").value.ToString
+                            ResultAdv = objRs("GlobalGroup").value.ToString
                             LocalGroup = IIf(ResultTaO = "Y", True, False)
                             GlobalGroup = IIf(ResultAdv = "Y", True, False)
                         End If
@@ -279,7 +281,7 @@ Namespace ReportScheduling
         ''' Mirrors the grant version against the revoke report table. blnIsAllUsers is True only
         ''' when Type equals "Y".
         ''' </summary>
-        Public Sub GetReportDetailsforRevoke(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef UserProfileName As String, ByRef ShareProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByVal LocalGroup As Boolean = True, Optional ByVal GlobalGroup As Boolean = True)
+        Public Sub GetReportDetailsforRevoke(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef UserProfileName As String, ByRef ShareProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByRef LocalGroup As Boolean = True, Optional ByRef GlobalGroup As Boolean = True)
             Dim objConn As Object = Nothing
             Dim objRs As Object = Nothing
             Dim blnResult As Boolean = False
@@ -316,6 +318,8 @@ Namespace ReportScheduling
                             blnIsAllUsers = IIf(strTypeRevoke = "Y", True, False)
                             ResultFaC = objRs("User").value.ToString
                             User = IIf(ResultFaC = "Y", True, False)
+                            ResultTaO = objRs("LocalGroup").value.ToString
+                            ResultAdv = objRs("GlobalGroup").value.ToString
                             LocalGroup = IIf(ResultTaO = "Y", True, False)
                             GlobalGroup = IIf(ResultAdv = "Y", True, False)
 
