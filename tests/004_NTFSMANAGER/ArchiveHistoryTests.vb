@@ -124,5 +124,19 @@ Namespace ReportSchedulingTests
                 Next
             End Using
         End Sub
+
+        ' E-mail from a change history window: a mail the dialog sends reads as sent.
+        <Fact>
+        Public Sub ChangeHistoryMailSentReadsAsSent()
+            Archives()
+            Dim table As New DataTable
+            table.Columns.Add("Share Name")
+            table.Rows.Add("Public")
+            Using window As New NTFSMANAGER.frmCAPHistory With {.ReportHeaderName = "Change History"}, sender As New System.Windows.Forms.Timer With {.Interval = 100}
+                AddHandler sender.Tick, Sub() Application.OpenForms.OfType(Of Form)().Where(Function(f) f.Modal).ToList().ForEach(Sub(dialog) dialog.DialogResult = DialogResult.OK)
+                sender.Start()
+                Assert.True(DomainTreeHelpers.EmailReportViewerDataEXForPermissionChangeData(window, table, Today, Today, "All"))
+            End Using
+        End Sub
     End Class
 End Namespace

@@ -334,6 +334,8 @@ Partial Friend Module DomainTreeHelpers
                     Call StoreConfigSettings(objMailer.SMTPServerName, objMailer.FromAddress)
                 End If
             End If
+            ' -1 marks a sent mail and becomes True through CBool in the Finally block.
+            If intMailStatus = Pelvera.DirectoryServices.EMailStaus.Success Then sngToDisplay = -1
 
         Catch
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "EmailReportViewerDataExForPermissionData")
