@@ -8,8 +8,8 @@ Partial Public Class frmPowerSearchWizard
     ''' <summary>
     ''' Writes every part of the search under one task name and, unless blnProceedDataCollection is
     ''' True, prepares the folder permissions report. strSearchReportName is ByRef and receives the
-    ''' name actually used. Errors are logged, not rethrown, so the caller cannot tell a failed save
-    ''' from a finished one.
+    ''' name actually used. Errors are logged, not rethrown; IsDialogCancelled is set then, so a
+    ''' caller that closes the form next does not take a failed save as a finished one.
     ''' </summary>
     Public Sub SaveSearch(ByVal blnProceedDataCollection As Boolean, Optional ByRef strSearchReportName As String = Nothing)
 
@@ -248,6 +248,7 @@ Partial Public Class frmPowerSearchWizard
         Catch ex As Exception
             ' Err still reflects the caught exception here, so the log gets its number and text.
             Call mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "SaveSearch")
+            _builtinReportSelection.IsDialogCancelled = True
         End Try
 
     End Sub

@@ -248,9 +248,11 @@ Partial Public Class frmRevokePermissionWizard
             End If
 
         Catch ex As Exception
-            ' Errors are logged and not rethrown. The caller cannot tell that the save stopped
-            ' partway, and strSearchReportName may not have been assigned.
+            ' Errors are logged and not rethrown. IsDialogCancelled is set, so a caller that
+            ' closes the form next does not take the save that stopped partway as done, and
+            ' strSearchReportName may not have been assigned.
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "SaveSearch")
+            _managerSelectionInfo.IsDialogCancelled = True
         End Try
 
     End Sub
