@@ -1192,6 +1192,7 @@ eeClose:
                 Loop
 
             End If
+            ret = True
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetServerList")
