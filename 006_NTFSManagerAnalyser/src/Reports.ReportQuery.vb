@@ -34,11 +34,11 @@ Partial Public Class Reports
             Case "Report1"
                 ' This lists trusts only for domains selected in tblReportConfig, whose detail1
                 ' column holds the chosen domains and servers for every report.
-                BuildReportQuery = " From tblTrust Where DomainName in  (Select detail1 from tblReportConfig Where detail1 <> null)"
+                BuildReportQuery = " From tblTrust Where DomainName in  (Select detail1 from tblReportConfig Where detail1 is not null)"
             Case "Report2"
                 ' Joining tblDomainMaster on both DomainName and ServerName ties each row to
                 ' exactly one server record.
-                BuildReportQuery = " From tblOSDetails,tblDomainMaster Where tblOSDetails.DomainName = tblDomainMaster.DomainName  And tblOSDetails.ServerName = tblDomainMaster.ServerName  And tblOSDetails.DomainName in  (Select detail1 from tblReportConfig Where detail1 <> null)"
+                BuildReportQuery = " From tblOSDetails,tblDomainMaster Where tblOSDetails.DomainName = tblDomainMaster.DomainName  And tblOSDetails.ServerName = tblDomainMaster.ServerName  And tblOSDetails.DomainName in  (Select detail1 from tblReportConfig Where detail1 is not null)"
             Case "Report3"
                 ' Servers whose OSType starts with "Error" are kept even when their OS type is not
                 ' selected, so failed lookups still appear in the report.
@@ -50,15 +50,15 @@ Partial Public Class Reports
             Case "Report5"
                 ' The join to tblDomainMaster supplies OSType, so application servers can be
                 ' filtered by the selected OS types.
-                BuildReportQuery = " From tblAppServers,tblDomainMaster Where tblAppServers.DomainName = tblDomainMaster.DomainName  And tblAppServers.ServerName = tblDomainMaster.ServerName  And ( OSType in (Select Name from tblReportConfig Where Name <> null) or OSType like 'Error%') And tblAppServers.DomainName in  (Select detail1 from tblReportConfig Where detail1 <> null)"
+                BuildReportQuery = " From tblAppServers,tblDomainMaster Where tblAppServers.DomainName = tblDomainMaster.DomainName  And tblAppServers.ServerName = tblDomainMaster.ServerName  And ( OSType in (Select Name from tblReportConfig Where Name is not null) or OSType like 'Error%') And tblAppServers.DomainName in  (Select detail1 from tblReportConfig Where detail1 is not null)"
             Case "Report6"
                 ' Services follow the same join and filters as Report5.
-                BuildReportQuery = " From tblService,tblDomainMaster Where tblService.DomainName = tblDomainMaster.DomainName  And tblService.ServerName = tblDomainMaster.ServerName And ( OSType in (Select Name from tblReportConfig Where Name <> null) or OSType like 'Error%') And tblService.DomainName in (Select detail1 from tblReportConfig Where detail1 <> null)"
+                BuildReportQuery = " From tblService,tblDomainMaster Where tblService.DomainName = tblDomainMaster.DomainName  And tblService.ServerName = tblDomainMaster.ServerName And ( OSType in (Select Name from tblReportConfig Where Name is not null) or OSType like 'Error%') And tblService.DomainName in (Select detail1 from tblReportConfig Where detail1 is not null)"
             Case "Report7"
                 ' Audit rows must match a selected domain, a selected audit status (detail) and a
                 ' selected OS type (name). Status or OS errors keep the row through the "Error"
                 ' patterns.
-                BuildReportQuery = " From tblAudit,tblDomainMaster Where tblAudit.DomainName = tblDomainMaster.DomainName And tblAudit.ServerName = tblDomainMaster.ServerName And tblAudit.DomainName in (Select detail1 from tblReportConfig Where detail1 <> null) And (Auditstatus in (Select detail from tblreportconfig where detail <> null) Or AuditStatus like 'Error%' or ostype like 'Error%') And (OSType in (Select name from tblreportconfig where name <> null) or ostype like 'Error%')"
+                BuildReportQuery = " From tblAudit,tblDomainMaster Where tblAudit.DomainName = tblDomainMaster.DomainName And tblAudit.ServerName = tblDomainMaster.ServerName And tblAudit.DomainName in (Select detail1 from tblReportConfig Where detail1 is not null) And (Auditstatus in (Select detail from tblreportconfig where detail is not null) Or AuditStatus like 'Error%' or ostype like 'Error%') And (OSType in (Select name from tblreportconfig where name is not null) or ostype like 'Error%')"
             Case "Report8"
                 ' For each criterion that is actually stored in tblReportConfig, this adds an
                 ' error filter on UserName for a criterion containing "User", or on GroupName for
@@ -86,11 +86,11 @@ Partial Public Class Reports
                 ' whose DomainName is a single space. Every other row must match a selected domain
                 ' instead. The same pattern recurs in every tbluser, share and inventory report
                 ' below.
-                BuildReportQuery = " From tbluser where (type in (Select name from tblReportConfig where name <> null)" & IIf(Where = "", "", " or " & Where) & ") And ReportID = 'Report8' And (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+                BuildReportQuery = " From tbluser where (type in (Select name from tblReportConfig where name is not null)" & IIf(Where = "", "", " or " & Where) & ") And ReportID = 'Report8' And (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')"
             Case "Report9"
                 ' tbluser holds rows for several reports, so the ReportID condition keeps only
                 ' this report's rows.
-                BuildReportQuery = " From tbluser where (type in (Select name from tblReportConfig where name <> null) or UserName like 'Error:%') And ReportID = 'Report9' And (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+                BuildReportQuery = " From tbluser where (type in (Select name from tblReportConfig where name is not null) or UserName like 'Error:%') And ReportID = 'Report9' And (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')"
             Case "Report10"
                 ' Only criteria found in tblReportConfig are used. Each one gets " Info." appended
                 ' and is passed through DatabaseModule.Quotes, and the results are joined with
@@ -108,26 +108,26 @@ Partial Public Class Reports
                 ' Error rows only pass when their Type is one of the "<criterion> Info." values
                 ' built above. Rows of other types pass only through the tblReportConfig name
                 ' list.
-                BuildReportQuery = " From tbluser where (type in (Select name from tblReportConfig where name <> null)" & IIf(Where = "", "", " or (GroupName like 'Error%' and Type in " & Where & ")") & ") And ReportID = 'Report10' And (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+                BuildReportQuery = " From tbluser where (type in (Select name from tblReportConfig where name is not null)" & IIf(Where = "", "", " or (GroupName like 'Error%' and Type in " & Where & ")") & ") And ReportID = 'Report10' And (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')"
             Case "Report11"
                 ' Because AND binds tighter than OR, a row whose UserName starts with "Error"
                 ' passes without matching the type or Status lists.
-                BuildReportQuery = " From tbluser where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ') and (type in (Select name from tblReportConfig where name <> null) And Status in (Select detail from tblReportConfig where detail <> null) or UserName like 'Error%') And ReportID = 'Report11'"
+                BuildReportQuery = " From tbluser where (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ') and (type in (Select name from tblReportConfig where name is not null) And Status in (Select detail from tblReportConfig where detail is not null) or UserName like 'Error%') And ReportID = 'Report11'"
             Case "Report12"
                 ' Error rows bypass both the type and the AccountStatus filters here.
-                BuildReportQuery = " From tbluser where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ') And (type in (Select name from tblReportConfig where name <> null) And AccountStatus in (Select detail from tblReportConfig where detail <> null) or UserName like 'Error%') And ReportID = 'Report12'"
+                BuildReportQuery = " From tbluser where (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ') And (type in (Select name from tblReportConfig where name is not null) And AccountStatus in (Select detail from tblReportConfig where detail is not null) or UserName like 'Error%') And ReportID = 'Report12'"
             Case "Report13"
                 ' Error rows skip the type and PwdStatus filters but still need ReportID
                 ' 'Report13' and a selected domain or server. Normal rows need all of these.
-                BuildReportQuery = " From tbluser where (UserName like 'Error%' and ReportID = 'Report13' and (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')) or ((DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ') And type in (Select name from tblReportConfig where name <> null) And (PwdStatus in (Select detail from tblReportConfig where detail <> null) And ReportID = 'Report13'))"
+                BuildReportQuery = " From tbluser where (UserName like 'Error%' and ReportID = 'Report13' and (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')) or ((DomainName in (Select detail1 from tblReportConfig where detail1 is not null) or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ') And type in (Select name from tblReportConfig where name is not null) And (PwdStatus in (Select detail from tblReportConfig where detail is not null) And ReportID = 'Report13'))"
             Case "Report114"
                 ' There are three alternatives, each limited to ReportID 'Report114', the selected
                 ' groups and the selected domains or servers. They are: placeholder rows with
                 ' UserName 'No members found', error rows, and normal rows whose type is selected.
-                BuildReportQuery = " From tbluser where (UserName = 'No members found' and ReportID = 'Report114' And trim(GroupName) in (Select detail from tblReportConfig where detail <> null) and (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')) or (UserName like 'Error%' and ReportID = 'Report114' And trim(GroupName) in (Select detail from tblReportConfig where detail <> null) and (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')) or ((DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ') And type in (Select name from tblReportConfig where name <> null) And (trim(GroupName) in (Select detail from tblReportConfig where detail <> null) And ReportID = 'Report114'))"
+                BuildReportQuery = " From tbluser where (UserName = 'No members found' and ReportID = 'Report114' And trim(GroupName) in (Select detail from tblReportConfig where detail is not null) and (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')) or (UserName like 'Error%' and ReportID = 'Report114' And trim(GroupName) in (Select detail from tblReportConfig where detail is not null) and (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')) or ((DomainName in (Select detail1 from tblReportConfig where detail1 is not null) or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ') And type in (Select name from tblReportConfig where name is not null) And (trim(GroupName) in (Select detail from tblReportConfig where detail is not null) And ReportID = 'Report114'))"
             Case "Report15"
                 ' Error rows bypass both the type and the Privilege filters here.
-                BuildReportQuery = " From tbluser where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ') And (type in (Select name from tblReportConfig where name <> null) And Privilege in (Select detail from tblReportConfig where detail <> null) or UserName like 'Error%') And ReportID = 'Report15'"
+                BuildReportQuery = " From tbluser where (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ') And (type in (Select name from tblReportConfig where name is not null) And Privilege in (Select detail from tblReportConfig where detail is not null) or UserName like 'Error%') And ReportID = 'Report15'"
             Case "Report16"
                 If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
 
@@ -141,7 +141,7 @@ Partial Public Class Reports
                 Else
                     ' The Access branch uses bare table names against the same logical schema, so
                     ' both branches must be changed together.
-                    BuildReportQuery = " From tblShare where ([ShareType] in (Select name from tblReportConfig where name <> null) or ShareName like 'Error:%') And (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+                    BuildReportQuery = " From tblShare where ([ShareType] in (Select name from tblReportConfig where name is not null) or ShareName like 'Error:%') And (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')"
 
                 End If
             Case "Report17"
@@ -149,7 +149,7 @@ Partial Public Class Reports
 
                     BuildReportQuery = " From [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare],[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShareSecurity] where ([ShareType] in (Select [name] from [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblReportConfig] where [name] is not null) or [ShareName] like 'Error%') And ([NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].DomainName in (Select detail1 from [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblReportConfig] where detail1 is not null) or [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].[ServerName] in (Select detail1 from [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblReportConfig] where [detail1] is not null) and [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].[DomainName ]= ' ') And [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].DomainName =[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShareSecurity].[DomainName] And [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].ServerName =[" & _dataHandler.Gstr_TableTimeStamp & "tblShareSecurity].ServerName And [NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShare].[ShareName] =[NTFSSecurityManager-" & My.Computer.Name & "].dbo.[" & _dataHandler.Gstr_TableTimeStamp & "tblShareSecurity].[SecShareName]"
                 Else
-                    BuildReportQuery = " From tblShare,tblShareSecurity where ([ShareType] in (Select name from tblReportConfig where name <> null) or [ShareName] like 'Error%') And (tblShare.DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or tblShare.ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and tblShare.DomainName = ' ') And tblShare.DomainName = tblShareSecurity.DomainName And tblShare.ServerName = tblShareSecurity.ServerName And tblShare.ShareName = tblShareSecurity.SecShareName"
+                    BuildReportQuery = " From tblShare,tblShareSecurity where ([ShareType] in (Select name from tblReportConfig where name is not null) or [ShareName] like 'Error%') And (tblShare.DomainName in (Select detail1 from tblReportConfig where detail1 is not null) or tblShare.ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and tblShare.DomainName = ' ') And tblShare.DomainName = tblShareSecurity.DomainName And tblShare.ServerName = tblShareSecurity.ServerName And tblShare.ShareName = tblShareSecurity.SecShareName"
                 End If
             ' The path-based reports share this shape: a property table and its security table
             ' joined on host, name, path and share, plus an optional path condition.
@@ -312,18 +312,18 @@ Partial Public Class Reports
             Case "Report301"
                 ' The inventory reports from 301 onward filter only by the selected domains and
                 ' servers, with no type or error filter.
-                BuildReportQuery = " From tblLoggedOnUsers where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null)  or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+                BuildReportQuery = " From tblLoggedOnUsers where (DomainName in (Select detail1 from tblReportConfig where detail1 is not null)  or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')"
             Case "Report302"
-                BuildReportQuery = " From tblPrinter where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null)  or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+                BuildReportQuery = " From tblPrinter where (DomainName in (Select detail1 from tblReportConfig where detail1 is not null)  or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')"
             Case "Report303"
-                BuildReportQuery = " From tblDrive where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null)  or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+                BuildReportQuery = " From tblDrive where (DomainName in (Select detail1 from tblReportConfig where detail1 is not null)  or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')"
             Case "Report304"
-                BuildReportQuery = " From tblScheduledTasks where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null)  or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+                BuildReportQuery = " From tblScheduledTasks where (DomainName in (Select detail1 from tblReportConfig where detail1 is not null)  or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')"
             Case "Report305"
-                BuildReportQuery = " From tblInstalledApps where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null)  or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+                BuildReportQuery = " From tblInstalledApps where (DomainName in (Select detail1 from tblReportConfig where detail1 is not null)  or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')"
 
             Case "Report318"
-                BuildReportQuery = " From tblPrivileges where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null)  or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+                BuildReportQuery = " From tblPrivileges where (DomainName in (Select detail1 from tblReportConfig where detail1 is not null)  or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')"
             Case Else
                 ' Any tab not listed above is a search report, or gets an empty clause. Search
                 ' reports filter on [Folder Path] even though their join uses the file columns.

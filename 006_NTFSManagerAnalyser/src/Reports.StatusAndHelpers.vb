@@ -183,7 +183,7 @@ Partial Public Class Reports
         ' Always opens the Reports database through Jet, whichever back end is configured.
         objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _dataHandler.DbName("Reports"))
 
-        objRs.Open("Select detail from tblReportConfig where detail <> null", objConn, CursorKind.adOpenForwardOnly, LockKind.adLockReadOnly)
+        objRs.Open("Select detail from tblReportConfig where detail is not null", objConn, CursorKind.adOpenForwardOnly, LockKind.adLockReadOnly)
 
         Dim strCondition As String = " ("
 
@@ -248,7 +248,7 @@ Partial Public Class Reports
             From = " From tblOSDetails,tblDomainMaster Where tblOSDetails.DomainName = tblDomainMaster.DomainName " & _
             " And tblOSDetails.ServerName = tblDomainMaster.ServerName " & _
             " And tblOSDetails.ServerName in " & _
-            " (Select detail1 from tblReportConfig Where detail1 <> null)"
+            " (Select detail1 from tblReportConfig Where detail1 is not null)"
 
         ElseIf String.Equals(Replace(_dataHandler.GStr_Tab, "Reports-", ""), "Report3") Then
             From = ""
@@ -261,15 +261,15 @@ Partial Public Class Reports
             From = ""
             From = " From tblAppServers,tblDomainMaster Where tblAppServers.DomainName = tblDomainMaster.DomainName " & _
             " And tblAppServers.ServerName = tblDomainMaster.ServerName " & _
-            " And ( OSType in (Select Name from tblReportConfig Where Name <> null) or OSType like 'Error%') And " & _
-            "tblAppServers.ServerName in  (Select detail1 from tblReportConfig Where detail1 <> null)"
+            " And ( OSType in (Select Name from tblReportConfig Where Name is not null) or OSType like 'Error%') And " & _
+            "tblAppServers.ServerName in  (Select detail1 from tblReportConfig Where detail1 is not null)"
         ElseIf String.Equals(Replace(_dataHandler.GStr_Tab, "Reports-", ""), "Report6") Then
             From = ""
             From = " From tblService,tblDomainMaster" & _
             " Where tblService.DomainName = tblDomainMaster.DomainName " & _
             " And tblService.ServerName = tblDomainMaster.ServerName And ( OSType in (Select Name " & _
-            "from tblReportConfig Where Name <> null) or OSType like 'Error%') And " & _
-            "tblService.ServerName in (Select detail1 from tblReportConfig Where detail1 <> null)"
+            "from tblReportConfig Where Name is not null) or OSType like 'Error%') And " & _
+            "tblService.ServerName in (Select detail1 from tblReportConfig Where detail1 is not null)"
 
         ElseIf String.Equals(Replace(_dataHandler.GStr_Tab, "Reports-", ""), "Report7") Then
             From = ""
@@ -277,10 +277,10 @@ Partial Public Class Reports
             ' "Error".
             From = " From tblAudit,tblDomainMaster Where " & _
             "tblAudit.DomainName = tblDomainMaster.DomainName And tblAudit.ServerName = tblDomainMaster.ServerName And " & _
-            "tblAudit.ServerName in (Select detail1 from tblReportConfig Where detail1 <> null) And " & _
-            "(Auditstatus in (Select detail from tblreportconfig where detail <> null) Or " & _
+            "tblAudit.ServerName in (Select detail1 from tblReportConfig Where detail1 is not null) And " & _
+            "(Auditstatus in (Select detail from tblreportconfig where detail is not null) Or " & _
             "AuditStatus like 'Error%' or ostype like 'Error%') And (OSType in (Select name from " & _
-            "tblreportconfig where name <> null) or ostype like 'Error%')"
+            "tblreportconfig where name is not null) or ostype like 'Error%')"
 
         End If
     End Sub

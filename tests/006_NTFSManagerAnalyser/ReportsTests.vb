@@ -68,4 +68,30 @@ Public Class ReportsTests
         End Try
     End Sub
 
+    ' The report wizard's choices stand in tblReportConfig: the account filter and the share
+    ' report's query both keep the rows whose column holds a value.
+    <Fact>
+    Public Sub ReportConfigChoicesReachTheAccountFilterAndTheSharesReport()
+        Dim folder = Path.Combine(Path.GetTempPath(), "r006-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(folder)
+        Try
+            NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB
+            Dim handler As New DataHandler With {.GStr_Tab = "Reports-Report16", .GStr_Path = folder, .GStr_Resource = "Reports"}
+            Dim r As New Reports With {.GObj_DataHandler = handler}
+            handler.CheckDb("Reports")
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & handler.DbName("Reports"))
+            cn.Execute("Insert into tblReportConfig (ReportID, Name, Detail, Detail1) values ('Report16', 'Folder Share', 'Admins', 'HOST1')")
+            cn.Execute("Insert into tblShare (DomainName, ServerName, ShareName, ShareType) values (' ', 'HOST1', 'Data', 'Folder Share')")
+            Assert.Equal(" ((AccountName like '%\Admins'))", GetType(Reports).GetMethod("BuildAccountFilter", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(r, Nothing))
+            Dim rs As Object = CreateObject("ADODB.Recordset")
+            rs.Open(r.Query, cn, 0, 1)
+            Assert.False(rs.EOF)
+            rs.Close()
+            cn.Close()
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
 End Class
