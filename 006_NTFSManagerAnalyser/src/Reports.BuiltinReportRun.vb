@@ -122,7 +122,7 @@ Partial Public Class Reports
                         ' lDlgResult is not reset between folders, so an answer given for one
                         ' cancelled folder also decides the branch taken for every later folder in
                         ' the list.
-                        If lstr_ReportStatus = "C" Then
+                        If lstr_ReportStatus = "C" And pLng_ProcessCancel <> 0 Then
                             lDlgResult = MessageBox.Show("The previous data collection was canceled." & vbCrLf & "Do you want to refresh data ?", "NTFS Security Manager", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                         End If
 

@@ -109,16 +109,16 @@ Partial Public Class Reports
                         strParam = share.ShareName & "|" & bOwnerUsingLongPath & "|" & iPathType & "|" & bOwnerUsingLongName
 
                         DatabaseModule.GetBuiltinReportStatus(strParam, strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB, dataHandler.DbName("."), dataHandler.SingleSQLDbName(".")), strStatus, dataHandler.GetTableResName("Power Search"))
-                        If strStatus = "C" Then
+                        If strStatus = "C" And WndHandle <> 0 Then
                             msgResult = MessageBox.Show("The previous data collection was canceled." & vbCrLf & _
                          "Do you want to refresh data ?", "NTFS Security Manager", MessageBoxButtons.YesNo,
                             MessageBoxIcon.Question)
                         End If
-                        ' msgResult is assigned only when the stored status is "C", and it keeps
-                        ' its value across later shares. While it is still None, the Else branch
-                        ' queues the share just as Yes would. Answering No ends the whole method,
-                        ' so no share is searched or given a status, including shares already
-                        ' queued.
+                        ' msgResult is assigned only when the stored status is "C" and a window
+                        ' is given (WndHandle not 0), and it keeps its value across later shares.
+                        ' While it is still None, the Else branch queues the share just as Yes
+                        ' would. Answering No ends the whole method, so no share is searched or
+                        ' given a status, including shares already queued.
                         If msgResult = DialogResult.Yes Then
                             iShareCount = iShareCount + 1
                             ' ReDim Preserve sets the upper bound to the count, which leaves one

@@ -534,6 +534,7 @@ Public Class Resource
                             End If
                         End If
                     ElseIf AStr_Status = "Canceled" Then
+                        If Not bInteractive Then GoTo Es
                         ' MsgBoxStyle.OkCancel (1) plus MsgBoxStyle.AbortRetryIgnore (2) gives 3,
                         ' which is the Yes/No/Cancel button set. That is why the result is tested
                         ' against Yes, No and Cancel rather than Ok.

@@ -1,4 +1,5 @@
-' Tests of 006 Reports: the report catalogue and the SELECT text Query builds for a report tab.
+' Tests of 006 Reports: the report catalogue and the SELECT text Query builds for a report tab;
+' and the canceled-collection prompt of an unattended run, in Reports and in Resource.
 
 Public Class ReportsTests
 
@@ -63,6 +64,37 @@ Public Class ReportsTests
                 r.Collect("Report213", 0, False, , , , New Object() {"/vm/none", Nothing})
             End Using
             Assert.False(prompted)
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    ' The same for a share collection that is not interactive (006 Resource): no prompt, and the
+    ' canceled run is returned as it stands.
+    <Fact>
+    Public Sub UnattendedShareCollectionAsksNothingAboutACanceledCollection()
+        Dim folder = Path.Combine(Path.GetTempPath(), "r006-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(folder)
+        Dim prompted As Boolean = False
+        Try
+            NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB
+            Dim handler As New DataHandler With {.GStr_Tab = "Resources-Shares", .GStr_Path = folder, .GGrid = New System.Windows.Forms.DataGridView, .GStr_Resource = "Resources", .GStr_Host = "HOST1", .GStr_Interactive = "N"}
+            handler.CheckDb("Resources")
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & handler.DbName("Resources"))
+            cn.Execute("Insert into [tblStatus] ([Src],[ReportName],[ReportStatus],[ReportDate]) values ('\\HOST1','Resources','C','01 Jan 2020')")
+            cn.Close()
+            Dim status As String = ""
+            Using closer As New System.Windows.Forms.Timer With {.Interval = 100}
+                AddHandler closer.Tick, Sub()
+                                            Dim dialog = System.Windows.Forms.Application.OpenForms.OfType(Of System.Windows.Forms.Form)().FirstOrDefault(Function(f) f.Modal)
+                                            If dialog IsNot Nothing Then prompted = True : dialog.DialogResult = System.Windows.Forms.DialogResult.No
+                                        End Sub
+                closer.Start()
+                Assert.True(New Resource With {.GObj_DataHandler = handler}.Collect(status, False))
+            End Using
+            Assert.False(prompted)
+            Assert.Equal("Canceled", status)
         Finally
             Directory.Delete(folder, True)
         End Try
