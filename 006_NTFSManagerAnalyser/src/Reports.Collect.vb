@@ -244,6 +244,7 @@ Partial Public Class Reports
             Exit Sub
         End If
 
+        Err.Clear()
         Select Case strReportID
 
             Case "Report1"
@@ -560,6 +561,8 @@ Partial Public Class Reports
 
 
         End Select
+        ' A collector that could not be made or failed leaves its sources without a status row.
+        If Err.Number <> 0 Then Exit Sub
 
         If EnumMode <> 1 Then
             If ix > 0 Then

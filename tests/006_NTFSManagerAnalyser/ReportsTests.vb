@@ -1,5 +1,6 @@
-' Tests of 006 Reports: the report catalogue and the SELECT text Query builds for a report tab;
-' and the canceled-collection prompt of an unattended run, in Reports and in Resource.
+' Tests of 006 Reports: the report catalogue, the SELECT text Query builds for a report tab, the
+' status rows a collection leaves, and the canceled-collection prompt of an unattended run, in
+' Reports and in Resource.
 
 Public Class ReportsTests
 
@@ -95,6 +96,30 @@ Public Class ReportsTests
             End Using
             Assert.False(prompted)
             Assert.Equal("Canceled", status)
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    ' A report whose collector cannot be made here (the local users report's ARKRpt70.UsersGroups):
+    ' the host is not marked as collected, so the next run collects it again.
+    <Fact>
+    Public Sub FailedCollectorLeavesTheHostUncollected()
+        Dim folder = Path.Combine(Path.GetTempPath(), "r006-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(folder)
+        Try
+            NTFSManagerCommon.ADConnectionManager.BackEndDatabase = NTFSManagerCommon.mGlob.DatabaseOption.MDB
+            Dim handler As New DataHandler With {.GStr_Tab = "Reports-Report9", .GStr_Path = folder, .GGrid = New System.Windows.Forms.DataGridView, .GStr_Resource = "Reports"}
+            handler.CheckDb("Reports")
+            Dim r As New Reports With {.GObj_DataHandler = handler}
+            r.Collect("Report9", 0, False, Nothing, New Object() {"\\HOST1", ""})
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & handler.DbName("Reports"))
+            Dim rs As Object = CreateObject("ADODB.Recordset")
+            rs.Open("Select Src from tblStatus", cn, 0, 1)
+            Assert.True(rs.EOF)
+            rs.Close()
+            cn.Close()
         Finally
             Directory.Delete(folder, True)
         End Try
