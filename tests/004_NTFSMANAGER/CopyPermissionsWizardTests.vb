@@ -74,6 +74,38 @@ Namespace NTFSManagerPermissionWizardTests
             End Try
         End Sub
 
+        ' Saving a task with every share and account unchecked clears the checks saved before, so
+        ' none come back on reload.
+        <Fact>
+        Public Sub SavingWithNothingCheckedClearsTheSavedChecks()
+            Dim folder As String = Path.Combine(Path.GetTempPath(), "copy-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+            Directory.CreateDirectory(folder)
+            Try
+                StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
+                StartupHelpers.GObj_DataHandler.CheckDb("Permission Manager")
+                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
+                Dim db As String = StartupHelpers.GObj_DataHandler.DbName("Permission Manager")
+                Dim cn As Object = CreateObject("ADODB.Connection")
+                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & db)
+                cn.Execute("Insert into [tblCopyShareIndex] ([TaskName],[ShareIndex]) values ('task',0)")
+                cn.Execute("Insert into [tblCopyAccountIndex] ([TaskName],[ShareIndex]) values ('task',0)")
+                cn.Close()
+                Using wizard As New NTFSMANAGER.FrmCopyPermissionsWizard()
+                    wizard.SourcePermissionsList.Items.Add("\\srv\a")
+                    wizard.ResultsList.Items.Add("CORP\Auditors")
+                    wizard.GetType().GetMethod("SaveCheckedShare", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, {wizard.SourcePermissionsList.CheckedIndices, "", "task", Nothing, db, ""})
+                    wizard.GetType().GetMethod("SaveCheckedAccount", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, {wizard.ResultsList.CheckedIndices, "", "task", Nothing, db, ""})
+                End Using
+                cn = CreateObject("ADODB.Connection")
+                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & db)
+                Dim rs As Object = cn.Execute("Select (Select Count(*) from [tblCopyShareIndex]) + (Select Count(*) from [tblCopyAccountIndex])")
+                Assert.Equal(0, CInt(rs(0).Value))
+                cn.Close()
+            Finally
+                Directory.Delete(folder, True)
+            End Try
+        End Sub
+
         ' A saved copy task's user flag is read back as it was stored, as are those of saved grant
         ' and revoke tasks.
         <Fact>

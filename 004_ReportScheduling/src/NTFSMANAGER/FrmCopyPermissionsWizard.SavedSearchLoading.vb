@@ -229,14 +229,10 @@ Err_GetFolderPermBuiltinReportLevelOptions:
         Dim strShareName As String = String.Empty
         Dim strDomainName As String = String.Empty
 
-        ' With nothing checked the method returns before the delete, so rows already saved for the
-        ' task are kept.
+        ' With nothing checked the task's saved rows are still deleted below and none are written,
+        ' so unchecking every share clears the saved checks.
         If chkedNode Is Nothing Then
             Exit Sub
-        Else
-            If chkedNode.Count = 0 Then
-                Exit Sub
-            End If
         End If
 
         ' Old rows for the task are deleted before the connection opens. If the open then fails,
@@ -299,7 +295,7 @@ Err_GetFolderPermBuiltinReportLevelOptions:
     ''' Method to save the checked account indices of the task
     ''' </summary>
     Private Sub SaveCheckedAccount(ByRef chkedNode As ListView.CheckedIndexCollection, ByRef strReportID As String, ByRef TaskName As String, ByRef Namecol As Collection, ByRef DB As String, ByVal strResName As String)
-        ' Same rules as SaveCheckedShare: every error is skipped, and an empty selection keeps the
+        ' Same rules as SaveCheckedShare: every error is skipped, and an empty selection clears the
         ' old rows.
         On Error Resume Next
         Dim Objconn As Object = Nothing
@@ -312,10 +308,6 @@ Err_GetFolderPermBuiltinReportLevelOptions:
 
         If chkedNode Is Nothing Then
             Exit Sub
-        Else
-            If chkedNode.Count = 0 Then
-                Exit Sub
-            End If
         End If
 
         If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
