@@ -49,8 +49,9 @@ Partial Public Class frmApplyCAP
             templist.Add(ItemListView.Items(i).Text)
         Next
         objPermissionInfo.SharedFolderList = templist
-        ' SelectedItem must be set; if no policy is chosen, this line throws.
-        objPermissionInfo.PolicyName = TypeComboBox.SelectedItem.ToString()
+        ' The chosen policy's text, as PrepareFolderPermissionsReport reads it; empty when no policy
+        ' is chosen.
+        objPermissionInfo.PolicyName = TypeComboBox.Text
 
         objPermissionInfo.ApplySubDirs = IIf(EnableCheckBox.CheckState = CheckState.Checked, True, False)
         objPermissionInfo.ApplySubFiles = IIf(OptionCheckBox.CheckState = CheckState.Checked, True, False)
