@@ -31,5 +31,17 @@ Namespace ReportSchedulingTests
             End Using
         End Sub
 
+        ' The archive export wizard's export step, loaded from settings saved as CSV, checks the CSV
+        ' button, so the format it saves back is CSV.
+        <Fact>
+        Public Sub ExportStepRestoresTheSavedFormat()
+            Using wizard As New ArchiveExportForm
+                Dim settings As New ExportSettings2 With {.ExportFormat = "CSV"}
+                GetType(ArchiveExportForm).GetMethod("LoadFromSettings", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, {settings})
+                Assert.True(wizard.OptExportType2.Checked)
+                Assert.Equal("CSV", GetType(ArchiveExportForm).GetField("_exportFormat", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(wizard))
+            End Using
+        End Sub
+
     End Class
 End Namespace

@@ -136,9 +136,22 @@ Partial Friend Class ArchiveExportForm
 
         txtExportPath.Text = settings.ExportPath
         ExportPath = settings.ExportFormat
-        ' Only "Archive" selects a radio button here. Any other saved format leaves the current
-        ' choice as it is.
-        If ExportPath = "Archive" Then OptExportType0.Checked = True
+        ' Checking the saved format's radio button sets _exportFormat through its CheckedChanged.
+        ' An unknown format leaves the current choice as it is.
+        Select Case ExportPath
+            Case "Archive"
+                OptExportType0.Checked = True
+            Case "CSV"
+                OptExportType2.Checked = True
+            Case "PDF"
+                OptExportType3.Checked = True
+            Case "MDB"
+                OptExportType1.Checked = True
+            Case "XLS"
+                OptExportType4.Checked = True
+            Case "TIFF"
+                OptExportType5.Checked = True
+        End Select
 
     End Sub
 
