@@ -127,5 +127,19 @@ Namespace NTFSManagerPermissionWizardTests
             End Using
         End Sub
 
+        ' Grant, revoke and power search wizards: selecting a tree node with no child, such as a leaf
+        ' server node, shows no search status and throws nothing.
+        <Fact>
+        Public Sub SelectingANodeWithNoChildThrowsNothing()
+            Dim leaf As New TreeViewEventArgs(New TreeNode("SRV"))
+            Using grant As New NTFSMANAGER.frmGrantPermissionWizard(), revoke As New NTFSMANAGER.frmRevokePermissionWizard(), search As New NTFSMANAGER.frmPowerSearchWizard()
+                For Each handler As Tuple(Of Form, String) In {Tuple.Create(Of Form, String)(grant, "OnDomainNodeSelected"), Tuple.Create(Of Form, String)(grant, "OnTreeNodeAfterSelect"),
+                                                                Tuple.Create(Of Form, String)(revoke, "OnFolderTreeSelectShowStatus"), Tuple.Create(Of Form, String)(revoke, "OnTreeSelectShowSearchStatus"),
+                                                                Tuple.Create(Of Form, String)(search, "OnDomainNodeSelected"), Tuple.Create(Of Form, String)(search, "OnTreeAfterSelectStatus")}
+                    handler.Item1.GetType().GetMethod(handler.Item2, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(handler.Item1, {Nothing, leaf})
+                Next
+            End Using
+        End Sub
+
     End Class
 End Namespace

@@ -144,7 +144,7 @@ Partial Public Class frmGrantPermissionWizard
 
     Private Sub OnDomainNodeSelected(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.TreeViewEventArgs)
         Dim objNode As TreeNode = eventArgs.Node
-        If objNode.FirstNode.ImageKey = "torch" Then
+        If objNode.FirstNode IsNot Nothing AndAlso objNode.FirstNode.ImageKey = "torch" Then
             MainForm.MessageLabel.Text = "Searching servers in '" & objNode.Text & "' domain..."
             ' DoEvents lets the status text repaint before it is cleared.
             Application.DoEvents()
@@ -205,7 +205,7 @@ Partial Public Class frmGrantPermissionWizard
 
     Private Sub OnTreeNodeAfterSelect(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.TreeViewEventArgs)
         Dim objNode As TreeNode = eventArgs.Node
-        If objNode.FirstNode.ImageKey = "torch" Then
+        If objNode.FirstNode IsNot Nothing AndAlso objNode.FirstNode.ImageKey = "torch" Then
             MainForm.MessageLabel.Text = "Searching servers in '" & objNode.Text & "' domain..."
             Application.DoEvents()
             MainForm.MessageLabel.Text = ""

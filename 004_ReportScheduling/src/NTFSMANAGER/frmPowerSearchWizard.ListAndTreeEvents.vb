@@ -201,7 +201,7 @@ Partial Public Class frmPowerSearchWizard
     Private Sub OnDomainNodeSelected(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
         Dim tvwnode As System.Windows.Forms.TreeNode = e.Node
         ' The status text shows only while DoEvents lets the label repaint, then it is cleared.
-        If tvwnode.FirstNode.ImageKey = "torch" Then
+        If tvwnode.FirstNode IsNot Nothing AndAlso tvwnode.FirstNode.ImageKey = "torch" Then
             My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & tvwnode.Text & "' domain..."
             System.Windows.Forms.Application.DoEvents()
             My.Forms.MainForm.MessageLabel.Text = ""
@@ -267,7 +267,7 @@ Partial Public Class frmPowerSearchWizard
 
     Private Sub OnTreeAfterSelectStatus(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
         Dim tvwnode As System.Windows.Forms.TreeNode = e.Node
-        If tvwnode.FirstNode.ImageKey = "torch" Then
+        If tvwnode.FirstNode IsNot Nothing AndAlso tvwnode.FirstNode.ImageKey = "torch" Then
             My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & tvwnode.Text & "' domain..."
             System.Windows.Forms.Application.DoEvents()
             My.Forms.MainForm.MessageLabel.Text = ""

@@ -317,9 +317,9 @@ Partial Public Class frmRevokePermissionWizard
 
     Private Sub OnFolderTreeSelectShowStatus(ByVal sender As Object, ByVal e As TreeViewEventArgs)
         Dim node As TreeNode = e.Node
-        ' Assumes the node has at least one child; a first child with the "torch" image gets a
-        ' status message.
-        If node.FirstNode.ImageKey = "torch" Then
+        ' A node with no child shows nothing; a first child with the "torch" image gets a status
+        ' message.
+        If node.FirstNode IsNot Nothing AndAlso node.FirstNode.ImageKey = "torch" Then
             My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & node.Text & "' domain..."
             ' DoEvents lets the status text paint before it is cleared.
             Application.DoEvents()
@@ -375,7 +375,7 @@ Partial Public Class frmRevokePermissionWizard
 
     Private Sub OnTreeSelectShowSearchStatus(ByVal sender As Object, ByVal e As TreeViewEventArgs)
         Dim node As TreeNode = e.Node
-        If node.FirstNode.ImageKey = "torch" Then
+        If node.FirstNode IsNot Nothing AndAlso node.FirstNode.ImageKey = "torch" Then
             My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & node.Text & "' domain..."
             Application.DoEvents()
             My.Forms.MainForm.MessageLabel.Text = ""
