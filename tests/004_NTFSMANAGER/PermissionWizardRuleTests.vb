@@ -141,5 +141,19 @@ Namespace NTFSManagerPermissionWizardTests
             End Using
         End Sub
 
+        ' Grant, revoke and power search wizards: an account copied into another list keeps its second
+        ' column (the account type), not its own name again.
+        <Fact>
+        Public Sub CopiedListItemKeepsItsSecondColumn()
+            Using grant As New NTFSMANAGER.frmGrantPermissionWizard(), revoke As New NTFSMANAGER.frmRevokePermissionWizard(), search As New NTFSMANAGER.frmPowerSearchWizard()
+                For Each copy As Tuple(Of Form, String) In {Tuple.Create(Of Form, String)(grant, "AddListViewItemCopy"), Tuple.Create(Of Form, String)(revoke, "AddListItemToList"), Tuple.Create(Of Form, String)(search, "AddListItemToListView")}
+                    Dim target As New ListView
+                    Dim args As Object() = {target, New ListViewItem({"CORP\Auditors", "Group"})}
+                    copy.Item1.GetType().GetMethod(copy.Item2, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(copy.Item1, args)
+                    Assert.Equal("Group", target.Items(0).SubItems(1).Text)
+                Next
+            End Using
+        End Sub
+
     End Class
 End Namespace

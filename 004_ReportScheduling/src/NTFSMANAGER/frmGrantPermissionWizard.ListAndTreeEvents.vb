@@ -331,7 +331,7 @@ Partial Public Class frmGrantPermissionWizard
         If objItem.SubItems.Count > 1 Then
             objItem.SubItems(0).Text = objSourceItem.SubItems(0).Text
         Else
-            objItem.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, objSourceItem.SubItems(0).Text))
+            objItem.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, objSourceItem.SubItems(1).Text))
         End If
     End Sub
 

@@ -426,7 +426,7 @@ Partial Public Class frmPowerSearchWizard
         If objItem.SubItems.Count > 1 Then
             objItem.SubItems(0).Text = TheListViewItem.SubItems(0).Text
         Else
-            objItem.SubItems.Insert(1, New System.Windows.Forms.ListViewItem.ListViewSubItem(Nothing, TheListViewItem.SubItems(0).Text))
+            objItem.SubItems.Insert(1, New System.Windows.Forms.ListViewItem.ListViewSubItem(Nothing, TheListViewItem.SubItems(1).Text))
         End If
     End Sub
 

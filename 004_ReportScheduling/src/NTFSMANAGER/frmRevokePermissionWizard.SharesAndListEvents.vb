@@ -459,12 +459,12 @@ Partial Public Class frmRevokePermissionWizard
     End Sub
 
     Private Sub AddListItemToList(ByRef targetListView As ListView, ByRef sourceItem As ListViewItem)
-        ' The copy keeps the source item's key and text with no image.
+        ' The copy keeps the source item's key, text and second column, with no image.
         Dim newItem As ListViewItem = targetListView.Items.Add(sourceItem.Name, sourceItem.Text, "")
         If newItem.SubItems.Count > 1 Then
             newItem.SubItems(0).Text = sourceItem.SubItems(0).Text
         Else
-            newItem.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, sourceItem.SubItems(0).Text))
+            newItem.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, sourceItem.SubItems(1).Text))
         End If
     End Sub
 
