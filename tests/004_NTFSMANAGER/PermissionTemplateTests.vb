@@ -115,6 +115,27 @@ Namespace NTFSManagerPermissionWizardTests
             Assert.Equal("Finance", policy)
         End Sub
 
+        ' A saved template without a description is listed with an empty one, and so is the
+        ' template after it, in each template list and in the saved power searches.
+        <Fact>
+        Public Sub TemplateWithoutDescriptionIsListed()
+            ReportScheduling.StartupHelpers.GObj_DataHandler.CheckDb("Power Search")
+            For Each db In {"Permission Manager", "Power Search"}
+                Dim cn As Object = CreateObject("ADODB.Connection")
+                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ReportScheduling.StartupHelpers.GObj_DataHandler.DbName(db))
+                For Each table In If(db = "Power Search", {""}, {"Grant", "Revoke", "Copy", "ApplyCAP", "RevokeCAP"})
+                    cn.Execute("Insert into [tbl" & table & "SearchReports] ([TaskName]) values ('T1')")
+                    cn.Execute("Insert into [tbl" & table & "SearchReports] ([TaskName],[Description]) values ('T2','b')")
+                Next
+                cn.Close()
+            Next
+            For Each templates In {ReportScheduling.DomainTreeHelpers.LoadSavedReportsforGrant("Permission Manager"), ReportScheduling.DomainTreeHelpers.LoadSavedReportsforRevoke("Permission Manager"),
+                                   ReportScheduling.DomainTreeHelpers.LoadSavedReportsforCopy("Permission Manager"), ReportScheduling.DomainTreeHelpers.LoadSavedReportsforApplyCAP("Permission Manager"),
+                                   ReportScheduling.DomainTreeHelpers.LoadSavedReportsforRevokeCAP("Permission Manager"), ReportScheduling.DomainTreeHelpers.LoadSavedSearchReports()}
+                Assert.Equal({"", "b"}, templates.Values)
+            Next
+        End Sub
+
         ' Deleting a saved Apply CAP template (answered Yes) takes it off the list; a revoke template
         ' of the same name stays.
         <Fact>

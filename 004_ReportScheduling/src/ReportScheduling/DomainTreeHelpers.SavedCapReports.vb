@@ -284,7 +284,7 @@ Partial Module DomainTreeHelpers
                                 ' Dictionary.Add throws on a TaskName already added. The catch
                                 ' then logs it, and the function returns only the rows read before
                                 ' the duplicate.
-                                revokeCAPList.Add(AdoRsSearchReport("TaskName").value, AdoRsSearchReport("Description").value)
+                                revokeCAPList.Add(AdoRsSearchReport("TaskName").value, AdoRsSearchReport("Description").value.ToString)
                             End If
                         End If
                         AdoRsSearchReport.MoveNext()
@@ -348,7 +348,7 @@ Partial Module DomainTreeHelpers
 
                                 ' A repeated TaskName throws here. The catch keeps the entries
                                 ' read so far, and those are returned.
-                                applyCAPList.Add(AdoRsSearchReport("TaskName").value, AdoRsSearchReport("Description").value)
+                                applyCAPList.Add(AdoRsSearchReport("TaskName").value, AdoRsSearchReport("Description").value.ToString)
                             End If
                         End If
                         AdoRsSearchReport.MoveNext()

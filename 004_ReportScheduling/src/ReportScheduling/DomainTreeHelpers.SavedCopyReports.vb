@@ -42,7 +42,7 @@ Partial Module DomainTreeHelpers
                                     ' A task name that appears twice makes Add throw. The catch
                                     ' below logs it, and the entries read before that row are
                                     ' returned.
-                                    objDictionary.Add(CStr(rs("TaskName").value), CStr(rs("Description").value))
+                                    objDictionary.Add(CStr(rs("TaskName").value), rs("Description").value.ToString)
                                 End If
                             End If
                             rs.MoveNext

@@ -52,7 +52,7 @@ Partial Module DomainTreeHelpers
                             '//If task Name is not empty
                             If Not String.Equals(CStr(rs("TaskName").value), UNSAVED_SEARCH, StringComparison.InvariantCultureIgnoreCase) Then
                                 '//If task Name is not "<New search(unsaved)>"
-                                ndic.Add(CStr(rs("TaskName").value), CStr(rs("Description").value))
+                                ndic.Add(CStr(rs("TaskName").value), rs("Description").value.ToString)
                             End If
                         End If
                         rs.MoveNext
@@ -127,7 +127,7 @@ Partial Module DomainTreeHelpers
                             '//If task Name is not empty
                             If Not String.Equals(CStr(rs("TaskName").value), UNSAVED_SEARCH, StringComparison.InvariantCultureIgnoreCase) Then
                                 '//If task Name is not "<New search(unsaved)>"
-                                ndic.Add(CStr(rs("TaskName").value), CStr(rs("Description").value))
+                                ndic.Add(CStr(rs("TaskName").value), rs("Description").value.ToString)
                             End If
                         End If
                         rs.MoveNext

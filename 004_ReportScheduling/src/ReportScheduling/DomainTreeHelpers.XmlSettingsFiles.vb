@@ -469,7 +469,7 @@ L1:
                             If Not String.Equals(rsSearchReportCollection("TaskName").value, UNSAVED_SEARCH, StringComparison.InvariantCultureIgnoreCase) Then
                                 ' Dictionary.Add throws on a repeated TaskName. The exception ends
                                 ' the loop, and the entries read so far are still returned.
-                                Col.Add(rsSearchReportCollection("TaskName").value, rsSearchReportCollection("Description").value)
+                                Col.Add(rsSearchReportCollection("TaskName").value, rsSearchReportCollection("Description").value.ToString)
                             End If
                         End If
                         rsSearchReportCollection.MoveNext()
