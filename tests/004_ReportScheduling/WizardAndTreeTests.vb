@@ -189,6 +189,30 @@ Namespace ReportSchedulingTests
             End Try
         End Sub
 
+        ' A domain node already marked in error with no child left, filled again in Active Directory
+        ' mode (credentials dialog closed): the fill fails on the missing child and still ends, with
+        ' the wait cursor dropped; so does the fill of all its computers.
+        <Fact>
+        Public Sub FailedFillOfADomainNodeEndsTheFill()
+            Dim mode As Integer = ADConnectionManager.EnumerationMode
+            ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory
+            Try
+                Using window As New Form, tree As New TreeView, closer As New System.Windows.Forms.Timer With {.Interval = 200}
+                    window.Controls.Add(tree)
+                    Dim domain As TreeNode = tree.Nodes.Add("CORP", "CORP", "domainerror")
+                    AddHandler closer.Tick, Sub() System.Windows.Forms.Application.OpenForms.OfType(Of frmConnectionManager)().ToList().ForEach(Sub(dialog) dialog.Close())
+                    closer.Start()
+                    Assert.Throws(Of NullReferenceException)(Sub() DomainTreeHelpers.FillTreeWithComputers_OnlyDC(tree, domain, False, "greencomputer", "", True))
+                    Assert.False(DomainTreeHelpers.Processing)
+                    Assert.Equal(Cursors.Default, Cursor.Current)
+                    Assert.Throws(Of NullReferenceException)(Sub() DomainTreeHelpers.FillTreeWithComputersEX(tree, domain, False, "greencomputer", "", True))
+                    Assert.False(DomainTreeHelpers.Processing)
+                End Using
+            Finally
+                ADConnectionManager.EnumerationMode = mode
+            End Try
+        End Sub
+
         ' The folder report's share dialog: when filling its share tree fails (here no report
         ' window to read the host from), the dialog is enabled again, so it can still be cancelled.
         <Fact>

@@ -55,62 +55,65 @@ Partial Module DomainTreeHelpers
         ' that line.
         w = LockWindowUpdate(ATTreeView.FindForm().Handle.ToInt32())
         Processing = True
-        ' Domain mode hands the work to LoadServerNodes. Server mode resolves binding options and
-        ' credentials first. Any other mode adds the nodes directly.
-        If NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
-            LoadServerNodes(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-        ElseIf NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
-            l_str_Domain = String.Empty
-            ' With a root and a node, the domain name is the node text. Otherwise it comes from
-            ' AStr_DomainName.
-            If ABWithRoot And ANodeDomain Is Nothing = False Then
-                l_str_Domain = ANodeDomain.Text
-            Else
-                l_str_Domain = AStr_DomainName
-            End If
-            blnUseAlternateCredentials = False
-            ' True means this domain has binding options. The stored user name and password are
-            ' cleared first so one domain's credentials never carry over to the next.
-            If NTFSManagerCommon.ADConnectionManager.GetBindingOptions(l_str_Domain, blnUseAlternateCredentials, Nothing) = True Then
-                NTFSManagerCommon.ADConnectionManager.ServerEnumUserName = String.Empty
-                NTFSManagerCommon.ADConnectionManager.ServerEnumPassword = String.Empty
-                ' This is reset here because GetBindingCredentials sets it by reference, and the
-                ' result becomes IsLocalBinding.
+        Try
+            ' Domain mode hands the work to LoadServerNodes. Server mode resolves binding options and
+            ' credentials first. Any other mode adds the nodes directly.
+            If NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
+                LoadServerNodes(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+            ElseIf NTFSManagerCommon.ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
+                l_str_Domain = String.Empty
+                ' With a root and a node, the domain name is the node text. Otherwise it comes from
+                ' AStr_DomainName.
+                If ABWithRoot And ANodeDomain Is Nothing = False Then
+                    l_str_Domain = ANodeDomain.Text
+                Else
+                    l_str_Domain = AStr_DomainName
+                End If
                 blnUseAlternateCredentials = False
-                NTFSManagerCommon.ADConnectionManager.GetBindingCredentials(l_str_Domain, NTFSManagerCommon.ADConnectionManager.ServerEnumUserName, NTFSManagerCommon.ADConnectionManager.ServerEnumPassword, blnUseAlternateCredentials)
-                NTFSManagerCommon.ADConnectionManager.IsLocalBinding = blnUseAlternateCredentials
-                NTFSManagerCommon.ADConnectionManager.ShowStatusEnumeration("enumerateex", NTFSManagerCommon.ADConnectionManager.ServerEnumUserName, NTFSManagerCommon.ADConnectionManager.ServerEnumPassword, NTFSManagerCommon.ADConnectionManager.IsLocalBinding, ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-                AddNodes(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-            Else
-                ' With no binding options, the cached server rows for this domain are deleted
-                ' before AddNodes reads the list.
-                Zap("tblADServers", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(l_str_Domain))
-                AddNodes(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-                ' A "domainerror" key marks an empty result. The domain node must already have a
-                ' first child here, because its text and images are replaced.
-                If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
+                ' True means this domain has binding options. The stored user name and password are
+                ' cleared first so one domain's credentials never carry over to the next.
+                If NTFSManagerCommon.ADConnectionManager.GetBindingOptions(l_str_Domain, blnUseAlternateCredentials, Nothing) = True Then
+                    NTFSManagerCommon.ADConnectionManager.ServerEnumUserName = String.Empty
+                    NTFSManagerCommon.ADConnectionManager.ServerEnumPassword = String.Empty
+                    ' This is reset here because GetBindingCredentials sets it by reference, and the
+                    ' result becomes IsLocalBinding.
+                    blnUseAlternateCredentials = False
+                    NTFSManagerCommon.ADConnectionManager.GetBindingCredentials(l_str_Domain, NTFSManagerCommon.ADConnectionManager.ServerEnumUserName, NTFSManagerCommon.ADConnectionManager.ServerEnumPassword, blnUseAlternateCredentials)
+                    NTFSManagerCommon.ADConnectionManager.IsLocalBinding = blnUseAlternateCredentials
+                    NTFSManagerCommon.ADConnectionManager.ShowStatusEnumeration("enumerateex", NTFSManagerCommon.ADConnectionManager.ServerEnumUserName, NTFSManagerCommon.ADConnectionManager.ServerEnumPassword, NTFSManagerCommon.ADConnectionManager.IsLocalBinding, ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                    AddNodes(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                Else
+                    ' With no binding options, the cached server rows for this domain are deleted
+                    ' before AddNodes reads the list.
+                    Zap("tblADServers", NTFSManagerCommon.mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(l_str_Domain))
+                    AddNodes(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                    ' A "domainerror" key marks an empty result. The domain node must already have a
+                    ' first child here, because its text and images are replaced.
+                    If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
 
+                        ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
+                        ANodeDomain.ImageKey = "domainerror"
+                        ANodeDomain.FirstNode.ImageKey = "computererror"
+                        ANodeDomain.FirstNode.SelectedImageKey = "computererror"
+                    End If
+                End If
+            Else
+                AddNodes(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
                     ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                     ANodeDomain.ImageKey = "domainerror"
                     ANodeDomain.FirstNode.ImageKey = "computererror"
                     ANodeDomain.FirstNode.SelectedImageKey = "computererror"
+
                 End If
             End If
-        Else
-            AddNodes(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-            If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
-                ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
-                ANodeDomain.ImageKey = "domainerror"
-                ANodeDomain.FirstNode.ImageKey = "computererror"
-                ANodeDomain.FirstNode.SelectedImageKey = "computererror"
-
-            End If
-        End If
-        ' The form is re-enabled on every path.
-        ATTreeView.FindForm().Enabled = True
-        Processing = False
-        w = LockWindowUpdate(0)
-        System.Windows.Forms.Cursor.Current = Cursors.Default
+        Finally
+            ' The form is re-enabled on every path.
+            ATTreeView.FindForm().Enabled = True
+            Processing = False
+            w = LockWindowUpdate(0)
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+        End Try
     End Sub
 
     ''' <summary>

@@ -163,55 +163,68 @@ ErrorHandler:
         ' releases the lock.
         LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
         Processing = True
+        Try
 
-        ' FromFile reads tblServers; FromAD enumerates first when the domain has binding options;
-        ' any other mode reads tblADServers as it stands.
-        If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
+            ' FromFile reads tblServers; FromAD enumerates first when the domain has binding options;
+            ' any other mode reads tblADServers as it stands.
+            If ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService Then
 
-            GetComputersInDomain_OnlyDC(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName,
-                ABWithRoot)
-        ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
-            Dim l_strADomainName As String = String.Empty
-            Dim lMDBName As Object = String.Empty
-            Dim lbWithBindingOptions As Boolean
-            Dim lbIsLocalBinding As Boolean
+                GetComputersInDomain_OnlyDC(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName,
+                    ABWithRoot)
+            ElseIf ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory Then
+                Dim l_strADomainName As String = String.Empty
+                Dim lMDBName As Object = String.Empty
+                Dim lbWithBindingOptions As Boolean
+                Dim lbIsLocalBinding As Boolean
 
-            If ABWithRoot = True And (ANodeDomain Is Nothing) = False Then
-                l_strADomainName = ANodeDomain.Text
-            Else
-                l_strADomainName = AStr_DomainName
-            End If
-
-            ' SQL Server table names carry the MainDB prefix, e.g. "[MainDBtblADServers]"; the
-            ' Access path uses the bare name.
-            If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then lMDBName = MAIN_DB
-            lbWithBindingOptions = ADConnectionManager.GetBindingOptions(l_strADomainName, False, Nothing)
-            If lbWithBindingOptions Then
-                ' Both are reset so values from an earlier domain are not the starting values
-                ' passed ByRef into GetBindingCredentials.
-                ADConnectionManager.ServerEnumUserName = String.Empty
-                ADConnectionManager.ServerEnumPassword = String.Empty
-                lbIsLocalBinding = False
-
-                ADConnectionManager.GetBindingCredentials(l_strADomainName, ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, lbIsLocalBinding)
-                ADConnectionManager.IsLocalBinding = lbIsLocalBinding
-
-                ' AddNodes_OnlyDC below reads tblADServers, so this enumeration must run before
-                ' it.
-                ADConnectionManager.ShowStatusEnumeration("enumerate", ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, ADConnectionManager.IsLocalBinding, ATTreeView,
-                        ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-                AddNodes_OnlyDC(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
-            Else
-                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-                    ' The filter limits this call to rows of the current domain only.
-                    Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(l_strADomainName))
+                If ABWithRoot = True And (ANodeDomain Is Nothing) = False Then
+                    l_strADomainName = ANodeDomain.Text
                 Else
-                    ZapSQLTable("[" & lMDBName & "tblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "[Domain Name]=" & Quotes(l_strADomainName))
+                    l_strADomainName = AStr_DomainName
                 End If
 
+                ' SQL Server table names carry the MainDB prefix, e.g. "[MainDBtblADServers]"; the
+                ' Access path uses the bare name.
+                If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then lMDBName = MAIN_DB
+                lbWithBindingOptions = ADConnectionManager.GetBindingOptions(l_strADomainName, False, Nothing)
+                If lbWithBindingOptions Then
+                    ' Both are reset so values from an earlier domain are not the starting values
+                    ' passed ByRef into GetBindingCredentials.
+                    ADConnectionManager.ServerEnumUserName = String.Empty
+                    ADConnectionManager.ServerEnumPassword = String.Empty
+                    lbIsLocalBinding = False
+
+                    ADConnectionManager.GetBindingCredentials(l_strADomainName, ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, lbIsLocalBinding)
+                    ADConnectionManager.IsLocalBinding = lbIsLocalBinding
+
+                    ' AddNodes_OnlyDC below reads tblADServers, so this enumeration must run before
+                    ' it.
+                    ADConnectionManager.ShowStatusEnumeration("enumerate", ADConnectionManager.ServerEnumUserName, ADConnectionManager.ServerEnumPassword, ADConnectionManager.IsLocalBinding, ATTreeView,
+                            ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                    AddNodes_OnlyDC(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+                Else
+                    If ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
+                        ' The filter limits this call to rows of the current domain only.
+                        Zap("tblADServers", mGlob.CurrentPath("NTFSManagerMain.lst", True), "[Domain Name]=" & Quotes(l_strADomainName))
+                    Else
+                        ZapSQLTable("[" & lMDBName & "tblADServers]", "NTFSSecurityManager-" & My.Computer.Name, "[Domain Name]=" & Quotes(l_strADomainName))
+                    End If
+
+                    AddNodes_OnlyDC(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+
+                    ' A fill at the tree's top level has no domain node to mark.
+                    If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
+                        ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
+                        ANodeDomain.ImageKey = "domainerror"
+                        ANodeDomain.FirstNode.ImageKey = "computererror"
+                        ANodeDomain.FirstNode.SelectedImageKey = "computererror"
+                    End If
+                End If
+            Else
                 AddNodes_OnlyDC(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
 
-                ' A fill at the tree's top level has no domain node to mark.
+                'If user has selected Domain Controllers and there are no dc's in this 
+                'particular domain, the domain node needs to be marked in red indication
                 If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
                     ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
                     ANodeDomain.ImageKey = "domainerror"
@@ -219,24 +232,14 @@ ErrorHandler:
                     ANodeDomain.FirstNode.SelectedImageKey = "computererror"
                 End If
             End If
-        Else
-            AddNodes_OnlyDC(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
 
-            'If user has selected Domain Controllers and there are no dc's in this 
-            'particular domain, the domain node needs to be marked in red indication
-            If ANodeDomain IsNot Nothing AndAlso ANodeDomain.ImageKey = "domainerror" Then
-                ANodeDomain.FirstNode.Text = "No Servers/Workstations found"
-                ANodeDomain.ImageKey = "domainerror"
-                ANodeDomain.FirstNode.ImageKey = "computererror"
-                ANodeDomain.FirstNode.SelectedImageKey = "computererror"
-            End If
-        End If
-
-        ' The form is left enabled after every branch, whatever state the calls above left it in.
-        ATTreeView.FindForm.Enabled = True
-        Processing = False
-        LockWindowUpdate(0)
-        System.Windows.Forms.Cursor.Current = Cursors.Default
+        Finally
+            ' The form is left enabled after every branch, whatever state the calls above left it in.
+            ATTreeView.FindForm.Enabled = True
+            Processing = False
+            LockWindowUpdate(0)
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+        End Try
 
     End Sub
 
