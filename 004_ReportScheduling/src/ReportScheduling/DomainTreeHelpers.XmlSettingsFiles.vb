@@ -401,11 +401,11 @@ L1:
                     End If
                 End If
             End If
-            LockWindowUpdate(0)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "ShowReportViewerForPermissionReports")
             intResult = 0
         Finally
+            LockWindowUpdate(0)
             ReportviewerControl = Nothing
             ShowReportViewerForPermissionReports = intResult
         End Try
