@@ -348,7 +348,7 @@ LOCAL_ERR:
                             ElseIf ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
                                 l_objARKInfo.IsMDB = False
                                 If Not GetSQLRecordSet(LObjCn, LObjRs, "NTFSSecurityManager-" & My.Computer.Name, _
-                                            "Select * from [" & LStrSourceTable & "tblServers]" & " where 1=2") Then Exit Sub
+                                            "Select * from [" & LStrSourceTable & "tblServers]" & " where 1=2") Then GoTo LOCAL_EXIT
 
                                 l_objARKInfo.rsSQLConnct = LObjRs
                             End If
