@@ -433,9 +433,11 @@ Friend Class ProgressDialogController
         ' update is skipped.
         lPercent = lngCompleted * 100 / lngTotal
 
-        ' Value must lie within the bar's Minimum and Maximum. Otherwise the call ends here, and
-        ' the caption and text do not change.
-        objProgressDlg.ProgressControl.Value = lPercent
+        ' The bar gets the completed share scaled to its Maximum: the percent on the default 100, the
+        ' count on a bar that SetMaxProgressBarValue set to the total. A completed value above the
+        ' total is outside the bar's range, so the call ends here and the caption and text do not
+        ' change.
+        objProgressDlg.ProgressControl.Value = CInt((CLng(objProgressDlg.ProgressControl.Maximum) * lngCompleted) / lngTotal)
 
         ' The caption changes only when the percent changes. mintNewPercentValue starts at 0, so
         ' the caption is first written at 1 percent.
