@@ -129,5 +129,32 @@ Namespace ReportSchedulingTests
             End Using
         End Sub
 
+        ' The scheduled tasks window rebuilds its tree (FillTreeWithTasks) on each activation and after
+        ' each delete; the rebuild leaves no handle open on the schedule database.
+        <Fact>
+        Public Sub TaskTreeRebuildClosesTheScheduleDatabase()
+            mGlob.CommonAppDataPath = root
+            Dim folder As String = Path.Combine(root, "data") & Path.DirectorySeparatorChar
+            Directory.CreateDirectory(folder)
+            ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
+            StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
+            StartupHelpers.GObj_DataHandler.CheckDb("Schedule")
+            ' The catalog that made the database lets its connection go only when collected.
+            GC.Collect()
+            GC.WaitForPendingFinalizers()
+            Dim target(4095) As Byte
+            Dim openHandles = Function() Directory.GetFiles("/proc/self/fd").Count(Function(fd) Text.Encoding.UTF8.GetString(target, 0, Math.Max(0, readlink(fd, target, target.Length))) = StartupHelpers.GObj_DataHandler.DbName("Schedule"))
+            Dim before As Integer = openHandles()
+            Using window As New ScheduledTasksForm
+                Assert.True(window.GetType().GetMethod("FillTreeWithTasks", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(window, Nothing))
+                Assert.Equal(1, window.tvwEnterprise.Nodes.Count)
+            End Using
+            Assert.Equal(before, openHandles())
+        End Sub
+
+        <Runtime.InteropServices.DllImport("libc")>
+        Private Shared Function readlink(ByVal path As String, ByVal buf As Byte(), ByVal size As Integer) As Integer
+        End Function
+
     End Class
 End Namespace
