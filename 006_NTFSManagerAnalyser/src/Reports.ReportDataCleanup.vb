@@ -208,8 +208,8 @@ Partial Public Class Reports
 
     ''' <summary>
     ''' Returns a parenthesised OR filter over the report's saved shared folders, meant to be
-    ''' combined with other conditions, or Nothing after an error; strFieldName lets callers filter
-    ''' a column other than [Folder Path].
+    ''' combined with other conditions, or Nothing when the report has none or after an error;
+    ''' strFieldName lets callers filter a column other than [Folder Path].
     ''' </summary>
     Private Function BuildSharedFolderFilter(ByRef strReportID As String, Optional ByVal strFieldName As String = "[Folder Path]") As String
 
@@ -246,7 +246,7 @@ Partial Public Class Reports
 
         End While
 
-        If (IsNothing(strValue) = False) Then
+        If (strValue <> "") Then
 
             ' The outer parentheses keep the OR terms grouped when the filter is joined to other
             ' conditions with AND.

@@ -189,12 +189,12 @@ Partial Public Class Reports
 
         While Not objRs.EOF()
             ' Each detail becomes "AccountName like" a "%\" pattern, so "Admins" matches any
-            ' "DOMAIN\Admins". The terms are joined with " or ", and with no rows the result is "
-            ' ()".
+            ' "DOMAIN\Admins". The terms are joined with " or ", and with no rows the result is
+            ' Nothing, as an empty " ()" is no valid condition.
             strCondition = strCondition & CType(IIf(strCondition = " (", "", " or "), String) & "(AccountName like " + Quotes("%\" & objRs("detail").Value) & ")"
             objRs.MoveNext()
         End While
-        strCondition = strCondition & ")"
+        strCondition = IIf(strCondition = " (", vbNullString, strCondition & ")")
 
         strFilter = strCondition
 

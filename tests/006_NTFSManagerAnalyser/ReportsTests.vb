@@ -131,4 +131,16 @@ Public Class ReportsTests
         cn.Close()
     End Sub
 
+    ' A report with no saved shared folders, or no chosen accounts, gets no filter rather than an
+    ' empty "()", which breaks the query it is joined to.
+    <Fact>
+    Public Sub FiltersOverNoSavedRowsAreNothing()
+        Dim handler As New DataHandler With {.GStr_Tab = "Reports-Report211", .GStr_Path = folder, .GStr_Resource = "Reports"}
+        Dim r As New Reports With {.GObj_DataHandler = handler}
+        handler.CheckDb("Reports")
+        Dim flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+        Assert.Null(GetType(Reports).GetMethod("BuildSharedFolderFilter", flags).Invoke(r, {"Report211", "[Folder Path]"}))
+        Assert.Null(GetType(Reports).GetMethod("BuildAccountFilter", flags).Invoke(r, Nothing))
+    End Sub
+
 End Class
