@@ -50,7 +50,8 @@ Namespace ReportSchedulingTests
         End Sub
 
         ' A domain list filled without a root (DomainSelectionForm2, the report wizards) from the
-        ' browser service's cached domains: filled again without clearing, each domain stays one node.
+        ' browser service's cached domains: filled again without clearing, each domain stays one node,
+        ' also under Domains in the share chooser's tree (with or without computers under them).
         <Fact>
         Public Sub DomainTreeWithoutRootKeepsOneNodePerDomain()
             Dim root As String = folder & "data"
@@ -73,6 +74,12 @@ Namespace ReportSchedulingTests
                     DomainTreeHelpers.FillTreeWithDomainsEX(tree, False, False, "computers", False)
                     DomainTreeHelpers.FillTreeWithDomainsEX(tree, False, False, "computers", False)
                     Assert.Equal({"CORP", "LAB"}, tree.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray())
+                    For Each onlyDomains As Boolean In {True, False}
+                        tree.Nodes.Clear()
+                        DomainTreeHelpers.FillTreeWithDomainsEXWithSeperator(tree, onlyDomains, False, "computers", False)
+                        DomainTreeHelpers.FillTreeWithDomainsEXWithSeperator(tree, onlyDomains, False, "computers", False)
+                        Assert.Equal({"CORP", "LAB"}, tree.Nodes("Slash").Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray())
+                    Next
                 End Using
             Finally
                 ADConnectionManager.EnumerationMode = mode

@@ -228,7 +228,8 @@ Namespace DomainScannerTests
         End Sub
 
         ' The accounts dialog's and the share chooser's domain trees, filled with their root (the
-        ' default) from the stored domains, list the domain under that root.
+        ' default) from the stored domains, list the domain under that root; the dialog's tree
+        ' without a root, filled again without clearing, keeps one node for it under Domains.
         <Fact>
         Public Sub DomainTreeFilledWithItsRootListsTheDomainsUnderIt()
             NewProfile()
@@ -247,6 +248,11 @@ Namespace DomainScannerTests
                 fill(tree)
                 Assert.True(tree.Nodes(0).Nodes.ContainsKey("CORP"))
             Next
+            Dim flat As New TreeView
+            dialog.Controls.Add(flat)
+            dialog.FillTreeWithDomainsEXWithSeperator(flat, False, False)
+            dialog.FillTreeWithDomainsEXWithSeperator(flat, False, False)
+            Assert.Equal(1, flat.Nodes("Slash").Nodes.Count)
             dialog.Dispose()
             chooser.Dispose()
         End Sub

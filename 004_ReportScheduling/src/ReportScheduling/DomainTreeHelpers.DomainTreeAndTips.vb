@@ -163,9 +163,7 @@ Partial Module DomainTreeHelpers
                             If (objTV.Nodes.ContainsKey("Slash")) Then
                                 If (objTV.Nodes("Slash").Nodes.ContainsKey(rs.Fields("Domain Name").Value)) Then
                                 Else
-                                    ' The node key is empty here, so the ContainsKey check above
-                                    ' only matches once Name is set further down.
-                                    tmpNode = objTV.Nodes("Slash").Nodes.Add("", rs.Fields("Domain Name").Value, strTopRootNodeKey, strTopRootNodeKey)
+                                    tmpNode = objTV.Nodes("Slash").Nodes.Add(rs.Fields("Domain Name").Value, rs.Fields("Domain Name").Value, strTopRootNodeKey, strTopRootNodeKey)
                                 End If
                             End If
                         End If
@@ -185,7 +183,7 @@ Partial Module DomainTreeHelpers
 
                         If (objTV.Nodes("Slash").Nodes.ContainsKey(rs.Fields("Domain Name").Value)) Then
                         Else
-                            tmpNode = objTV.Nodes("Slash").Nodes.Add("", rs.Fields("Domain Name").Value, strTopRootNodeKey, strTopRootNodeKey)
+                            tmpNode = objTV.Nodes("Slash").Nodes.Add(rs.Fields("Domain Name").Value, rs.Fields("Domain Name").Value, strTopRootNodeKey, strTopRootNodeKey)
                         End If
                     End If
                     If Not blnAddInTree Then

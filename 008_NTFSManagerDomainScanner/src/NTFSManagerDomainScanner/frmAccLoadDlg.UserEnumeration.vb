@@ -339,7 +339,7 @@ Partial Public Class frmAccLoadDlg
                         End If
 
                         If ATTreeview.Nodes("Slash").Nodes.ContainsKey(ALSuppotsRecSet("Domain Name").Value) = False Then
-                            ALX_DomName = ATTreeview.Nodes("Slash").Nodes.Add("", ALSuppotsRecSet("Domain Name").Value, AStr_SelPict, AStr_SelPict)
+                            ALX_DomName = ATTreeview.Nodes("Slash").Nodes.Add(ALSuppotsRecSet("Domain Name").Value, ALSuppotsRecSet("Domain Name").Value, AStr_SelPict, AStr_SelPict)
                         End If
                     End If
 
