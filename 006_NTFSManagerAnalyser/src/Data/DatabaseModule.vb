@@ -1192,10 +1192,15 @@ eeClose:
                 Loop
 
             End If
+            reader.Close()
             ret = True
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetServerList")
+
+        Finally
+            ' The connection is closed on every path, so it goes back to the pool.
+            NTFSManagerCommon.CloseSQLConnection(sqlconObj, False)
 
         End Try
 
