@@ -16,7 +16,8 @@ Partial Public Class frmPowerSearchWizard
 
     Public Sub SaveAccountsListForScanProfileSearch(ByRef objListView As ListView, ByVal strTaskName As String,
                                                    ByVal strReportID As String, ByVal strDBName As String)
-        ' A failing step is logged and stops the save; rows added before it remain saved.
+        ' A failing step is logged and stops the save; rows added before it remain saved, and the
+        ' error reaches the caller once the connection is released.
         On Error GoTo ErrHandler
         Dim intIndex As Integer
         Dim g_ADOGenForTree As Object = Nothing
@@ -62,9 +63,11 @@ Partial Public Class frmPowerSearchWizard
         End If
         Exit Sub
 ErrHandler:
+        Dim exSave As Exception = Err.GetException()
         NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "SaveAccountsListForScanProfileSearch")
         Call mGlob.CloseRecordset(g_ADOGenForTree, True)
         Call mGlob.CloseConnection(g_ADOConnForTree)
+        Throw exSave
     End Sub
 
     Private Sub SaveEnumTypeHosts(ByVal strTaskName As String, ByRef objType As String,

@@ -69,10 +69,11 @@ Partial Public Class frmPowerSearchWizard
         Catch ex As Exception
             ' Inside a Catch, Err carries the caught exception's number and description. Both
             ' close helpers are called here because the failure may have happened with either one
-            ' still open.
+            ' still open; the error then reaches the caller.
             NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "SaveAccountsListSQLSearch")
             Call mGlob.CloseRecordsetEx(objADORs)
             Call mGlob.CloseDBConnectionEx(objADOCmd)
+            Throw
         Finally
             objADORs = Nothing
         End Try
@@ -82,7 +83,8 @@ Partial Public Class frmPowerSearchWizard
     'Save the listview values for Scan profile Permissions Report
     Public Sub SaveAccountsListForScanProfileSQLSearch(ByRef objListView As ListView, ByVal strTaskName As String, _
                                     ByVal strReportID As String, ByVal strDBName As String)
-        ' A failing statement is logged and stops the save; rows added before it remain saved.
+        ' A failing statement is logged and stops the save; rows added before it remain saved, and
+        ' the error reaches the caller once the connection is released.
         On Error GoTo ErrHandler
 
         Dim objADOCmd As Object = Nothing
@@ -143,9 +145,11 @@ Partial Public Class frmPowerSearchWizard
 
         Exit Sub
 ErrHandler:
+        Dim exSave As Exception = Err.GetException()
         NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "SaveAccountsListForScanProfileSQLSearch")
         Call mGlob.CloseRecordsetEx(objADORs)
         Call mGlob.CloseDBConnectionEx(objADOCmd)
+        Throw exSave
     End Sub
 
 #End Region
