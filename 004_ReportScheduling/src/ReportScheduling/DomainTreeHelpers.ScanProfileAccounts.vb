@@ -106,7 +106,7 @@ ErrGetRecordCount:
 
         ' Deleting the existing rows for this ReportID first makes the save a replace, so saving
         ' again does not duplicate accounts. A failed step is logged and stops the save; rows added
-        ' before it remain saved.
+        ' before it remain saved, and the error reaches the caller once the connection is released.
         Zap("tblAccountsList", strDBName, "[ReportID] = " & Quotes(strReportID))
         objADOConnection = CreateObject("ADODB.Connection")
 
@@ -148,9 +148,11 @@ ErrGetRecordCount:
         End If
         Exit Sub
 ErrHandler:
+        Dim exSave As Exception = Err.GetException()
         WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "SaveAccountsListForScanProfile")
         CloseRecordset(objADORecordSet, True)
         CloseConnection(objADOConnection)
+        Throw exSave
     End Sub
     Public Sub SaveAccountsListForScanProfilePowerExport(ByRef objListView As ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String, ByVal strResName As String)
         Dim blnSuccess As Boolean = False

@@ -262,7 +262,8 @@ ErrHandler:
     ''' </summary>
     ''' -----------------------------------------------------------------------------
     Public Sub SaveAccountsListForScanProfileSQL(ByRef objListView As ListView, ByVal strTaskName As String, ByVal strReportID As String, ByVal strDBName As String)
-        ' A failed statement is logged and stops the save; rows added before it remain saved.
+        ' A failed statement is logged and stops the save; rows added before it remain saved, and
+        ' the error reaches the caller once the connection is released.
         On Error GoTo ErrHandler
         Dim _IntCnt As Integer
         Dim objRecordset As Object = Nothing
@@ -299,9 +300,11 @@ ErrHandler:
         objRecordset = Nothing
         Exit Sub
 ErrHandler:
+        Dim exSave As Exception = Err.GetException()
         NTFSManagerCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "SaveAccountsListForScanProfileSQL")
         CloseRecordsetEx(objRecordset)
         CloseDBConnectionEx(_ObjConn)
+        Throw exSave
     End Sub
 
 #End Region
