@@ -208,7 +208,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
                     Dim strServername As String = String.Empty
 
-                    strServername = objListView.Item(intCount).Text
+                    strServername = objListView.Item(intCount).SubItems(1).Tag
                     If Not String.IsNullOrEmpty(strServername) Then
                         If strServername.StartsWith("\\") Then
                             strServername = strServername.Remove(0, 2)
@@ -251,7 +251,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
                     Dim strServername As String = String.Empty
 
-                    strServername = objListView.Item(intCount).Text
+                    strServername = objListView.Item(intCount).SubItems(1).Tag
                     If Not String.IsNullOrEmpty(strServername) Then
                         If strServername.StartsWith("\\") Then
                             strServername = strServername.Remove(0, 2)
