@@ -50,7 +50,8 @@ Namespace ReportSchedulingTests
         End Sub
 
         ' A domain list filled without a root (DomainSelectionForm2, the report wizards) from the
-        ' browser service's cached domains: filled again without clearing, each domain stays one node.
+        ' browser service's cached domains: filled again without clearing, each domain stays one node,
+        ' also under Domains in the share chooser's tree (with or without computers under them).
         <Fact>
         Public Sub DomainTreeWithoutRootKeepsOneNodePerDomain()
             Dim root As String = folder & "data"
@@ -73,6 +74,12 @@ Namespace ReportSchedulingTests
                     DomainTreeHelpers.FillTreeWithDomainsEX(tree, False, False, "computers", False)
                     DomainTreeHelpers.FillTreeWithDomainsEX(tree, False, False, "computers", False)
                     Assert.Equal({"CORP", "LAB"}, tree.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray())
+                    For Each onlyDomains As Boolean In {True, False}
+                        tree.Nodes.Clear()
+                        DomainTreeHelpers.FillTreeWithDomainsEXWithSeperator(tree, onlyDomains, False, "computers", False)
+                        DomainTreeHelpers.FillTreeWithDomainsEXWithSeperator(tree, onlyDomains, False, "computers", False)
+                        Assert.Equal({"CORP", "LAB"}, tree.Nodes("Slash").Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray())
+                    Next
                 End Using
             Finally
                 ADConnectionManager.EnumerationMode = mode
@@ -186,6 +193,30 @@ Namespace ReportSchedulingTests
             Finally
                 ADConnectionManager.EnumerationMode = mode
                 mGlob.CommonAppDataPath = Nothing
+            End Try
+        End Sub
+
+        ' A domain node already marked in error with no child left, filled again in Active Directory
+        ' mode (credentials dialog closed): the fill fails on the missing child and still ends, with
+        ' the wait cursor dropped; so does the fill of all its computers.
+        <Fact>
+        Public Sub FailedFillOfADomainNodeEndsTheFill()
+            Dim mode As Integer = ADConnectionManager.EnumerationMode
+            ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory
+            Try
+                Using window As New Form, tree As New TreeView, closer As New System.Windows.Forms.Timer With {.Interval = 200}
+                    window.Controls.Add(tree)
+                    Dim domain As TreeNode = tree.Nodes.Add("CORP", "CORP", "domainerror")
+                    AddHandler closer.Tick, Sub() System.Windows.Forms.Application.OpenForms.OfType(Of frmConnectionManager)().ToList().ForEach(Sub(dialog) dialog.Close())
+                    closer.Start()
+                    Assert.Throws(Of NullReferenceException)(Sub() DomainTreeHelpers.FillTreeWithComputers_OnlyDC(tree, domain, False, "greencomputer", "", True))
+                    Assert.False(DomainTreeHelpers.Processing)
+                    Assert.Equal(Cursors.Default, Cursor.Current)
+                    Assert.Throws(Of NullReferenceException)(Sub() DomainTreeHelpers.FillTreeWithComputersEX(tree, domain, False, "greencomputer", "", True))
+                    Assert.False(DomainTreeHelpers.Processing)
+                End Using
+            Finally
+                ADConnectionManager.EnumerationMode = mode
             End Try
         End Sub
 

@@ -201,7 +201,7 @@ Partial Public Class frmPowerSearchWizard
     Private Sub OnDomainNodeSelected(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
         Dim tvwnode As System.Windows.Forms.TreeNode = e.Node
         ' The status text shows only while DoEvents lets the label repaint, then it is cleared.
-        If tvwnode.FirstNode.ImageKey = "torch" Then
+        If tvwnode.FirstNode IsNot Nothing AndAlso tvwnode.FirstNode.ImageKey = "torch" Then
             My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & tvwnode.Text & "' domain..."
             System.Windows.Forms.Application.DoEvents()
             My.Forms.MainForm.MessageLabel.Text = ""
@@ -267,7 +267,7 @@ Partial Public Class frmPowerSearchWizard
 
     Private Sub OnTreeAfterSelectStatus(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
         Dim tvwnode As System.Windows.Forms.TreeNode = e.Node
-        If tvwnode.FirstNode.ImageKey = "torch" Then
+        If tvwnode.FirstNode IsNot Nothing AndAlso tvwnode.FirstNode.ImageKey = "torch" Then
             My.Forms.MainForm.MessageLabel.Text = "Searching servers in '" & tvwnode.Text & "' domain..."
             System.Windows.Forms.Application.DoEvents()
             My.Forms.MainForm.MessageLabel.Text = ""
@@ -426,7 +426,7 @@ Partial Public Class frmPowerSearchWizard
         If objItem.SubItems.Count > 1 Then
             objItem.SubItems(0).Text = TheListViewItem.SubItems(0).Text
         Else
-            objItem.SubItems.Insert(1, New System.Windows.Forms.ListViewItem.ListViewSubItem(Nothing, TheListViewItem.SubItems(0).Text))
+            objItem.SubItems.Insert(1, New System.Windows.Forms.ListViewItem.ListViewSubItem(Nothing, TheListViewItem.SubItems(1).Text))
         End If
     End Sub
 

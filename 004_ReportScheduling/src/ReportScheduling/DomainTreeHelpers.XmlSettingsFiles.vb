@@ -401,11 +401,11 @@ L1:
                     End If
                 End If
             End If
-            LockWindowUpdate(0)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-mGlob", "ShowReportViewerForPermissionReports")
             intResult = 0
         Finally
+            LockWindowUpdate(0)
             ReportviewerControl = Nothing
             ShowReportViewerForPermissionReports = intResult
         End Try
@@ -469,7 +469,7 @@ L1:
                             If Not String.Equals(rsSearchReportCollection("TaskName").value, UNSAVED_SEARCH, StringComparison.InvariantCultureIgnoreCase) Then
                                 ' Dictionary.Add throws on a repeated TaskName. The exception ends
                                 ' the loop, and the entries read so far are still returned.
-                                Col.Add(rsSearchReportCollection("TaskName").value, rsSearchReportCollection("Description").value)
+                                Col.Add(rsSearchReportCollection("TaskName").value, rsSearchReportCollection("Description").value.ToString)
                             End If
                         End If
                         rsSearchReportCollection.MoveNext()
