@@ -628,13 +628,7 @@ Err_activate:
         If tvwEnterprise.Nodes.Count > 0 Then tvwEnterprise.Nodes(0).Expand()
         Schedule = Nothing
         Task = Nothing
-        If NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB Then
-            CloseRecordset(Rs, True)
-            CloseConnection(Conn)
-        ElseIf NTFSManagerCommon.ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.SQL Then
-            CloseRecordsetEx(Rs)
-            CloseDBConnectionEx(Conn)
-        End If
+        CloseReportDbObjects(Conn, Rs)
 
         LockWindowUpdate(0)
         My.Forms.MainForm.MessageLabel.Text = ""
