@@ -3,6 +3,25 @@ Namespace NTFSManagerPermissionWizardTests
     ' of a saved task.
     <Collection("mGlob state")>
     Public Class CopyPermissionsWizardTests
+        Implements IDisposable
+
+        ' Each test that saves or reads a task gets its own data folder, removed after it.
+        Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "copy-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            If Directory.Exists(folder) Then Directory.Delete(folder, True)
+        End Sub
+
+        ' Makes the named database in the test's folder, on the Access back end, and opens it.
+        Private Function OpenDatabase(ByVal name As String) As Object
+            Directory.CreateDirectory(folder)
+            StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
+            ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
+            StartupHelpers.GObj_DataHandler.CheckDb(name)
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName(name))
+            Return cn
+        End Function
 
         ' A second click on a column header sorts the other way.
         <Fact>
@@ -52,112 +71,71 @@ Namespace NTFSManagerPermissionWizardTests
         ' account after it stay on that account's row.
         <Fact>
         Public Sub FlagsOfASavedTaskStayOnTheirAccount()
-            Dim folder As String = Path.Combine(Path.GetTempPath(), "copy-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
-            Directory.CreateDirectory(folder)
-            Try
-                StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
-                StartupHelpers.GObj_DataHandler.CheckDb("Permission Manager")
-                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
-                Dim cn As Object = CreateObject("ADODB.Connection")
-                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
-                cn.Execute("Insert into [tblCopySelectedAccounts] ([TaskName],[Account Name],[Access Type],[Rights],[IsInherited],[AccountSID]) values ('task','CORP\Guest','Allow','Read','False','S-1-5-21-1-501')")
-                cn.Execute("Insert into [tblCopySelectedAccounts] values ('task','CORP\Auditors','Allow','Modify','False','This folder only','S-1-5-21-1-1000','3','2')")
-                cn.Close()
-                Using wizard As New NTFSMANAGER.FrmCopyPermissionsWizard()
-                    Dim args As Object() = {wizard.ResultsList, wizard.Flagslist, wizard.SID, "task"}
-                    wizard.GetType().GetMethod("PopulateListViewAccounts", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, args)
-                    Assert.Equal("CORP\Auditors", wizard.ResultsList.Items(1).Text)
-                    Assert.Equal("3", wizard.Flagslist.Items(1).Text)
-                End Using
-            Finally
-                Directory.Delete(folder, True)
-            End Try
+            Dim cn As Object = OpenDatabase("Permission Manager")
+            cn.Execute("Insert into [tblCopySelectedAccounts] ([TaskName],[Account Name],[Access Type],[Rights],[IsInherited],[AccountSID]) values ('task','CORP\Guest','Allow','Read','False','S-1-5-21-1-501')")
+            cn.Execute("Insert into [tblCopySelectedAccounts] values ('task','CORP\Auditors','Allow','Modify','False','This folder only','S-1-5-21-1-1000','3','2')")
+            cn.Close()
+            Using wizard As New NTFSMANAGER.FrmCopyPermissionsWizard()
+                Dim args As Object() = {wizard.ResultsList, wizard.Flagslist, wizard.SID, "task"}
+                wizard.GetType().GetMethod("PopulateListViewAccounts", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, args)
+                Assert.Equal("CORP\Auditors", wizard.ResultsList.Items(1).Text)
+                Assert.Equal("3", wizard.Flagslist.Items(1).Text)
+            End Using
         End Sub
 
         ' Saving a task with every share and account unchecked clears the checks saved before, so
         ' none come back on reload.
         <Fact>
         Public Sub SavingWithNothingCheckedClearsTheSavedChecks()
-            Dim folder As String = Path.Combine(Path.GetTempPath(), "copy-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
-            Directory.CreateDirectory(folder)
-            Try
-                StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
-                StartupHelpers.GObj_DataHandler.CheckDb("Permission Manager")
-                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
-                Dim db As String = StartupHelpers.GObj_DataHandler.DbName("Permission Manager")
-                Dim cn As Object = CreateObject("ADODB.Connection")
-                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & db)
-                cn.Execute("Insert into [tblCopyShareIndex] ([TaskName],[ShareIndex]) values ('task',0)")
-                cn.Execute("Insert into [tblCopyAccountIndex] ([TaskName],[ShareIndex]) values ('task',0)")
-                cn.Close()
-                Using wizard As New NTFSMANAGER.FrmCopyPermissionsWizard()
-                    wizard.SourcePermissionsList.Items.Add("\\srv\a")
-                    wizard.ResultsList.Items.Add("CORP\Auditors")
-                    wizard.GetType().GetMethod("SaveCheckedShare", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, {wizard.SourcePermissionsList.CheckedIndices, "", "task", Nothing, db, ""})
-                    wizard.GetType().GetMethod("SaveCheckedAccount", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, {wizard.ResultsList.CheckedIndices, "", "task", Nothing, db, ""})
-                End Using
-                cn = CreateObject("ADODB.Connection")
-                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & db)
-                Dim rs As Object = cn.Execute("Select (Select Count(*) from [tblCopyShareIndex]) + (Select Count(*) from [tblCopyAccountIndex])")
-                Assert.Equal(0, CInt(rs(0).Value))
-                cn.Close()
-            Finally
-                Directory.Delete(folder, True)
-            End Try
+            Dim cn As Object = OpenDatabase("Permission Manager")
+            Dim db As String = StartupHelpers.GObj_DataHandler.DbName("Permission Manager")
+            cn.Execute("Insert into [tblCopyShareIndex] ([TaskName],[ShareIndex]) values ('task',0)")
+            cn.Execute("Insert into [tblCopyAccountIndex] ([TaskName],[ShareIndex]) values ('task',0)")
+            cn.Close()
+            Using wizard As New NTFSMANAGER.FrmCopyPermissionsWizard()
+                wizard.SourcePermissionsList.Items.Add("\\srv\a")
+                wizard.ResultsList.Items.Add("CORP\Auditors")
+                wizard.GetType().GetMethod("SaveCheckedShare", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, {wizard.SourcePermissionsList.CheckedIndices, "", "task", Nothing, db, ""})
+                wizard.GetType().GetMethod("SaveCheckedAccount", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(wizard, {wizard.ResultsList.CheckedIndices, "", "task", Nothing, db, ""})
+            End Using
+            cn = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & db)
+            Dim rs As Object = cn.Execute("Select (Select Count(*) from [tblCopyShareIndex]) + (Select Count(*) from [tblCopyAccountIndex])")
+            Assert.Equal(0, CInt(rs(0).Value))
+            cn.Close()
         End Sub
 
         ' A saved copy task's user flag is read back as it was stored, as are those of saved grant
         ' and revoke tasks.
         <Fact>
         Public Sub SavedTasksReadBackTheirUserFlag()
-            Dim folder As String = Path.Combine(Path.GetTempPath(), "copy-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
-            Directory.CreateDirectory(folder)
-            Try
-                StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
-                StartupHelpers.GObj_DataHandler.CheckDb("Permission Manager")
-                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
-                Dim cn As Object = CreateObject("ADODB.Connection")
-                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("Permission Manager"))
-                For Each table As String In {"Copy", "Grant", "Revoke"}
-                    cn.Execute("Insert into [tbl" & table & "SearchReports] ([TaskName],[Type],[User]) values ('task','N','Y')")
-                Next
-                cn.Close()
-                Dim copyUser, grantUser, revokeUser As Boolean
-                DomainTreeHelpers.GetReportDetailsforCopy("task", False, "", "", Nothing, copyUser)
-                DomainTreeHelpers.GetReportDetailsforGrant("task", False, "", "", Nothing, grantUser)
-                DomainTreeHelpers.GetReportDetailsforRevoke("task", False, "", "", Nothing, revokeUser)
-                Assert.Equal({True, True, True}, {copyUser, grantUser, revokeUser})
-            Finally
-                Directory.Delete(folder, True)
-            End Try
+            Dim cn As Object = OpenDatabase("Permission Manager")
+            For Each table As String In {"Copy", "Grant", "Revoke"}
+                cn.Execute("Insert into [tbl" & table & "SearchReports] ([TaskName],[Type],[User]) values ('task','N','Y')")
+            Next
+            cn.Close()
+            Dim copyUser, grantUser, revokeUser As Boolean
+            DomainTreeHelpers.GetReportDetailsforCopy("task", False, "", "", Nothing, copyUser)
+            DomainTreeHelpers.GetReportDetailsforGrant("task", False, "", "", Nothing, grantUser)
+            DomainTreeHelpers.GetReportDetailsforRevoke("task", False, "", "", Nothing, revokeUser)
+            Assert.Equal({True, True, True}, {copyUser, grantUser, revokeUser})
         End Sub
 
         ' So are the local and global group flags of saved copy, grant, revoke and power search tasks.
         <Fact>
         Public Sub SavedTasksReadBackTheirGroupFlags()
-            Dim folder As String = Path.Combine(Path.GetTempPath(), "copy-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
-            Directory.CreateDirectory(folder)
-            Try
-                StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
-                ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
-                StartupHelpers.GObj_DataHandler.CheckDb("Permission Manager")
-                StartupHelpers.GObj_DataHandler.CheckDb("Power Search")
-                For Each table As String In {"Copy", "Grant", "Revoke", ""}
-                    Dim cn As Object = CreateObject("ADODB.Connection")
-                    cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName(If(table = "", "Power Search", "Permission Manager")))
-                    cn.Execute("Insert into [tbl" & table & "SearchReports] ([TaskName],[Type],[User],[LocalGroup],[GlobalGroup]) values ('task','N','N','Y','Y')")
-                    If table = "" Then cn.Execute("Update [tblSearchReports] set [Inheritance Mode]=0")
-                    cn.Close()
-                Next
-                Dim flags(7) As Boolean
-                DomainTreeHelpers.GetReportDetailsforCopy("task", False, "", "", Nothing, False, flags(0), flags(1))
-                DomainTreeHelpers.GetReportDetailsforGrant("task", False, "", "", Nothing, False, flags(2), flags(3))
-                DomainTreeHelpers.GetReportDetailsforRevoke("task", False, "", "", Nothing, False, flags(4), flags(5))
-                DomainTreeHelpers.GetReportDetails("task", False, 0, "", Nothing, False, flags(6), flags(7))
-                Assert.Equal(Enumerable.Repeat(True, 8), flags)
-            Finally
-                Directory.Delete(folder, True)
-            End Try
+            For Each table As String In {"Copy", "Grant", "Revoke", ""}
+                Dim cn As Object = OpenDatabase(If(table = "", "Power Search", "Permission Manager"))
+                cn.Execute("Insert into [tbl" & table & "SearchReports] ([TaskName],[Type],[User],[LocalGroup],[GlobalGroup]) values ('task','N','N','Y','Y')")
+                If table = "" Then cn.Execute("Update [tblSearchReports] set [Inheritance Mode]=0")
+                cn.Close()
+            Next
+            Dim flags(7) As Boolean
+            DomainTreeHelpers.GetReportDetailsforCopy("task", False, "", "", Nothing, False, flags(0), flags(1))
+            DomainTreeHelpers.GetReportDetailsforGrant("task", False, "", "", Nothing, False, flags(2), flags(3))
+            DomainTreeHelpers.GetReportDetailsforRevoke("task", False, "", "", Nothing, False, flags(4), flags(5))
+            DomainTreeHelpers.GetReportDetails("task", False, 0, "", Nothing, False, flags(6), flags(7))
+            Assert.Equal(Enumerable.Repeat(True, 8), flags)
         End Sub
 
     End Class

@@ -12,6 +12,16 @@ Namespace ReportSchedulingTests
             If Directory.Exists(root) Then Directory.Delete(root, True)
         End Sub
 
+        ' Points the data handler at the test's data folder on the Access back end, makes the named
+        ' database there and returns its file.
+        Private Function MakeDatabase(ByVal name As String) As String
+            Dim folder As String = Directory.CreateDirectory(Path.Combine(root, "data")).FullName & Path.DirectorySeparatorChar
+            ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
+            StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
+            StartupHelpers.GObj_DataHandler.CheckDb(name)
+            Return StartupHelpers.GObj_DataHandler.DbName(name)
+        End Function
+
         <Fact>
         Public Sub TaskIsSavedReadBackAndDeleted()
             NTFSManagerCommon.mGlob.CommonAppDataPath = root
@@ -60,13 +70,8 @@ Namespace ReportSchedulingTests
         ' report stays.
         <Fact>
         Public Sub HostInputSavedWithoutTaskKeepsTheTaskRow()
-            Dim folder As String = Path.Combine(root, "data") & Path.DirectorySeparatorChar
-            Directory.CreateDirectory(folder)
-            ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
-            StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
-            StartupHelpers.GObj_DataHandler.CheckDb("Schedule")
             Dim cn As Object = CreateObject("ADODB.Connection")
-            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("Schedule"))
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & MakeDatabase("Schedule"))
             cn.Execute("Insert into tblReportHostInputSettings ([TaskName],[Report Name],[Host Input Option],[Profile Name],[Profile Type]) values ('Weekly audit','Report16',1,'Servers',2)")
 
             DomainTreeHelpers.SaveReportHostInputOption("Report16", Nothing, False, ReportHostInputOptionEnum.HostInputOptionFromScanProfile, "Workstations", ScanProfileTypeEnum.spTypeSelectedComputerList)
@@ -85,13 +90,8 @@ Namespace ReportSchedulingTests
         ' list): the scan-profile source each report had is cleared, not only the last report's.
         <Fact>
         Public Sub NetworkHostsClearEveryReportsProfileSource()
-            Dim folder As String = Path.Combine(root, "data") & Path.DirectorySeparatorChar
-            Directory.CreateDirectory(folder)
-            ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
-            StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
-            StartupHelpers.GObj_DataHandler.CheckDb("TempScheduleInfo")
             Dim cn As Object = CreateObject("ADODB.Connection")
-            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("TempScheduleInfo"))
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & MakeDatabase("TempScheduleInfo"))
             For Each report As String In {"Report16", "Report17"}
                 cn.Execute("Insert into tblReportHostInputSettings ([Report Name],[Host Input Option],[Profile Name],[Profile Type]) values ('" & report & "',1,'Servers',2)")
             Next
@@ -134,16 +134,12 @@ Namespace ReportSchedulingTests
         <Fact>
         Public Sub TaskTreeRebuildClosesTheScheduleDatabase()
             mGlob.CommonAppDataPath = root
-            Dim folder As String = Path.Combine(root, "data") & Path.DirectorySeparatorChar
-            Directory.CreateDirectory(folder)
-            ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
-            StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
-            StartupHelpers.GObj_DataHandler.CheckDb("Schedule")
+            Dim db As String = MakeDatabase("Schedule")
             ' The catalog that made the database lets its connection go only when collected.
             GC.Collect()
             GC.WaitForPendingFinalizers()
             Dim target(4095) As Byte
-            Dim openHandles = Function() Directory.GetFiles("/proc/self/fd").Count(Function(fd) Text.Encoding.UTF8.GetString(target, 0, Math.Max(0, readlink(fd, target, target.Length))) = StartupHelpers.GObj_DataHandler.DbName("Schedule"))
+            Dim openHandles = Function() Directory.GetFiles("/proc/self/fd").Count(Function(fd) Text.Encoding.UTF8.GetString(target, 0, Math.Max(0, readlink(fd, target, target.Length))) = db)
             Dim before As Integer = openHandles()
             Using window As New ScheduledTasksForm
                 Assert.True(window.GetType().GetMethod("FillTreeWithTasks", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(window, Nothing))

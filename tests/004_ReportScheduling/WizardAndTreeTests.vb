@@ -5,6 +5,8 @@ Namespace ReportSchedulingTests
 
         Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "wizard-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
 
+        Private ReadOnly mode As Integer = ADConnectionManager.EnumerationMode
+
         Public Sub New()
             Directory.CreateDirectory(folder)
             StartupHelpers.GObj_DataHandler = New NTFSManagerAnalyser.DataHandler With {.GStr_Path = folder}
@@ -12,7 +14,21 @@ Namespace ReportSchedulingTests
 
         Public Sub Dispose() Implements IDisposable.Dispose
             ADConnectionManager.BackEndDatabase = mGlob.DatabaseOption.MDB
+            ADConnectionManager.EnumerationMode = mode
+            mGlob.CommonAppDataPath = Nothing
             Directory.Delete(folder, True)
+        End Sub
+
+        ' Configures the test's "data" folder as the product's data folder, points the data handler
+        ' at it and makes the named database there.
+        Private Sub UseConfiguredDataFolder(ByVal database As String)
+            Dim root As String = folder & "data"
+            mGlob.CommonAppDataPath = root
+            ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = root
+            ProductConfiguration.ConfigurationManager.Serialize()
+            Directory.CreateDirectory(mGlob.RetrieveDataFromConfiguration())
+            StartupHelpers.GObj_DataHandler.GStr_Path = mGlob.CurrentPath("", True)
+            StartupHelpers.GObj_DataHandler.CheckDb(database)
         End Sub
 
         ' Opened at start (ShowWizard) on the database node, the wizard shows that page with the
@@ -54,37 +70,25 @@ Namespace ReportSchedulingTests
         ' also under Domains in the share chooser's tree (with or without computers under them).
         <Fact>
         Public Sub DomainTreeWithoutRootKeepsOneNodePerDomain()
-            Dim root As String = folder & "data"
-            Dim mode As Integer = ADConnectionManager.EnumerationMode
-            mGlob.CommonAppDataPath = root
-            ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = root
-            ProductConfiguration.ConfigurationManager.Serialize()
-            Try
-                Directory.CreateDirectory(mGlob.RetrieveDataFromConfiguration())
-                StartupHelpers.GObj_DataHandler.GStr_Path = mGlob.CurrentPath("", True)
-                StartupHelpers.GObj_DataHandler.CheckDb("DomainList")
-                Dim cn As Object = CreateObject("ADODB.Connection")
-                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("DomainList"))
-                cn.Execute("Insert into tblDomains ([Domain Name]) values ('CORP')")
-                cn.Execute("Insert into tblDomains ([Domain Name]) values ('LAB')")
-                cn.Close()
-                ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService
-                Using window As New Form, tree As New TreeView
-                    window.Controls.Add(tree)
-                    DomainTreeHelpers.FillTreeWithDomainsEX(tree, False, False, "computers", False)
-                    DomainTreeHelpers.FillTreeWithDomainsEX(tree, False, False, "computers", False)
-                    Assert.Equal({"CORP", "LAB"}, tree.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray())
-                    For Each onlyDomains As Boolean In {True, False}
-                        tree.Nodes.Clear()
-                        DomainTreeHelpers.FillTreeWithDomainsEXWithSeperator(tree, onlyDomains, False, "computers", False)
-                        DomainTreeHelpers.FillTreeWithDomainsEXWithSeperator(tree, onlyDomains, False, "computers", False)
-                        Assert.Equal({"CORP", "LAB"}, tree.Nodes("Slash").Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray())
-                    Next
-                End Using
-            Finally
-                ADConnectionManager.EnumerationMode = mode
-                mGlob.CommonAppDataPath = Nothing
-            End Try
+            UseConfiguredDataFolder("DomainList")
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("DomainList"))
+            cn.Execute("Insert into tblDomains ([Domain Name]) values ('CORP')")
+            cn.Execute("Insert into tblDomains ([Domain Name]) values ('LAB')")
+            cn.Close()
+            ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.BrowserService
+            Using window As New Form, tree As New TreeView
+                window.Controls.Add(tree)
+                DomainTreeHelpers.FillTreeWithDomainsEX(tree, False, False, "computers", False)
+                DomainTreeHelpers.FillTreeWithDomainsEX(tree, False, False, "computers", False)
+                Assert.Equal({"CORP", "LAB"}, tree.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray())
+                For Each onlyDomains As Boolean In {True, False}
+                    tree.Nodes.Clear()
+                    DomainTreeHelpers.FillTreeWithDomainsEXWithSeperator(tree, onlyDomains, False, "computers", False)
+                    DomainTreeHelpers.FillTreeWithDomainsEXWithSeperator(tree, onlyDomains, False, "computers", False)
+                    Assert.Equal({"CORP", "LAB"}, tree.Nodes("Slash").Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray())
+                Next
+            End Using
         End Sub
 
         ' The report wizards' folder list (tick boxes) counts only ticked folders as chosen; a
@@ -119,33 +123,23 @@ Namespace ReportSchedulingTests
         ' profile: OK saves the profile's hosts for the report.
         <Fact>
         Public Sub OkSavesTheScanProfilesHostsForAWizardsReport()
-            Dim root As String = folder & "data"
-            mGlob.CommonAppDataPath = root
-            ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = root
-            ProductConfiguration.ConfigurationManager.Serialize()
-            Try
-                Directory.CreateDirectory(mGlob.RetrieveDataFromConfiguration())
-                StartupHelpers.GObj_DataHandler.GStr_Path = mGlob.CurrentPath("", True)
-                StartupHelpers.GObj_DataHandler.CheckDb("Reports")
-                Dim profile As New ScanProfile
-                Assert.True(profile.Initialize(mGlob.CurrentPath("", True), mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True), "2.0"))
-                Assert.True(profile.CreateProfileFromComputerList("Lab", ScanProfile.ScanProfileTypeEnum.spTypeSelectedComputerList, ScanProfile.ScanProfileCreationDispositionEnum.spDispositionCreateNew, New String() {"CORP\FS1"}))
-                Using dialog As New ShareSelectionForm
-                    dialog.gobjReportInfo = New NTFSMANAGER.SearchInfo With {.IsPermissionsReport = True, .OperationMode = True, .ReportName = "Report211", .EnumObjectType = "Reports-Enumeration-Shares"}
-                    dialog.GetType().GetField("_hostInputOption", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(dialog, ReportHostInputOptionEnum.HostInputOptionFromScanProfile)
-                    DomainTreeHelpers.LoadSavedProfiles(dialog.cboScanProfiles)
-                    dialog.cboScanProfiles.SelectedIndex = 1
-                    dialog.GetType().GetMethod("OnOkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, {dialog.cmdOK, EventArgs.Empty})
-                End Using
-                Dim cn As Object = CreateObject("ADODB.Connection")
-                cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("Reports"))
-                Dim rs As Object = cn.Execute("Select [Host Name] from tblHostsListForObjectEnum where [Report Name] = 'Report211'")
-                Dim host As String = If(rs.EOF, "", CStr(rs(0).Value))
-                cn.Close()
-                Assert.Equal("DCORP\FS1", host)
-            Finally
-                mGlob.CommonAppDataPath = Nothing
-            End Try
+            UseConfiguredDataFolder("Reports")
+            Dim profile As New ScanProfile
+            Assert.True(profile.Initialize(mGlob.CurrentPath("", True), mGlob.CurrentPath("NTFSSecurityManagerErrorLog.Log", True), "2.0"))
+            Assert.True(profile.CreateProfileFromComputerList("Lab", ScanProfile.ScanProfileTypeEnum.spTypeSelectedComputerList, ScanProfile.ScanProfileCreationDispositionEnum.spDispositionCreateNew, New String() {"CORP\FS1"}))
+            Using dialog As New ShareSelectionForm
+                dialog.gobjReportInfo = New NTFSMANAGER.SearchInfo With {.IsPermissionsReport = True, .OperationMode = True, .ReportName = "Report211", .EnumObjectType = "Reports-Enumeration-Shares"}
+                dialog.GetType().GetField("_hostInputOption", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(dialog, ReportHostInputOptionEnum.HostInputOptionFromScanProfile)
+                DomainTreeHelpers.LoadSavedProfiles(dialog.cboScanProfiles)
+                dialog.cboScanProfiles.SelectedIndex = 1
+                dialog.GetType().GetMethod("OnOkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, {dialog.cmdOK, EventArgs.Empty})
+            End Using
+            Dim cn As Object = CreateObject("ADODB.Connection")
+            cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & StartupHelpers.GObj_DataHandler.DbName("Reports"))
+            Dim rs As Object = cn.Execute("Select [Host Name] from tblHostsListForObjectEnum where [Report Name] = 'Report211'")
+            Dim host As String = If(rs.EOF, "", CStr(rs(0).Value))
+            cn.Close()
+            Assert.Equal("DCORP\FS1", host)
         End Sub
 
         ' Share selection reloading a domain scheduled host by host: a saved host that has no node
@@ -172,28 +166,16 @@ Namespace ReportSchedulingTests
         ' mode: the credentials dialog closed, the fill lists its result there and ends.
         <Fact>
         Public Sub ControllersFilledWithoutADomainNodeEndTheFill()
-            Dim root As String = folder & "data"
-            Dim mode As Integer = ADConnectionManager.EnumerationMode
-            mGlob.CommonAppDataPath = root
-            ProductConfiguration.ConfigurationManager.ProductConfig.CommonAppPath = root
-            ProductConfiguration.ConfigurationManager.Serialize()
-            Try
-                Directory.CreateDirectory(mGlob.RetrieveDataFromConfiguration())
-                StartupHelpers.GObj_DataHandler.GStr_Path = mGlob.CurrentPath("", True)
-                StartupHelpers.GObj_DataHandler.CheckDb("DomainList")
-                ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory
-                Using window As New Form, tree As New TreeView, closer As New System.Windows.Forms.Timer With {.Interval = 200}
-                    window.Controls.Add(tree)
-                    AddHandler closer.Tick, Sub() System.Windows.Forms.Application.OpenForms.OfType(Of frmConnectionManager)().ToList().ForEach(Sub(dialog) dialog.Close())
-                    closer.Start()
-                    DomainTreeHelpers.FillTreeWithComputers_OnlyDC(tree, Nothing, False, "greencomputer", "CORP", False)
-                    Assert.Equal("No Servers/Workstations found", tree.Nodes(0).Text)
-                    Assert.False(DomainTreeHelpers.Processing)
-                End Using
-            Finally
-                ADConnectionManager.EnumerationMode = mode
-                mGlob.CommonAppDataPath = Nothing
-            End Try
+            UseConfiguredDataFolder("DomainList")
+            ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory
+            Using window As New Form, tree As New TreeView, closer As New System.Windows.Forms.Timer With {.Interval = 200}
+                window.Controls.Add(tree)
+                AddHandler closer.Tick, Sub() System.Windows.Forms.Application.OpenForms.OfType(Of frmConnectionManager)().ToList().ForEach(Sub(dialog) dialog.Close())
+                closer.Start()
+                DomainTreeHelpers.FillTreeWithComputers_OnlyDC(tree, Nothing, False, "greencomputer", "CORP", False)
+                Assert.Equal("No Servers/Workstations found", tree.Nodes(0).Text)
+                Assert.False(DomainTreeHelpers.Processing)
+            End Using
         End Sub
 
         ' A domain node already marked in error with no child left, filled again in Active Directory
@@ -201,23 +183,18 @@ Namespace ReportSchedulingTests
         ' the wait cursor dropped; so does the fill of all its computers.
         <Fact>
         Public Sub FailedFillOfADomainNodeEndsTheFill()
-            Dim mode As Integer = ADConnectionManager.EnumerationMode
             ADConnectionManager.EnumerationMode = mGlob.ServerEnumeration.ActiveDirectory
-            Try
-                Using window As New Form, tree As New TreeView, closer As New System.Windows.Forms.Timer With {.Interval = 200}
-                    window.Controls.Add(tree)
-                    Dim domain As TreeNode = tree.Nodes.Add("CORP", "CORP", "domainerror")
-                    AddHandler closer.Tick, Sub() System.Windows.Forms.Application.OpenForms.OfType(Of frmConnectionManager)().ToList().ForEach(Sub(dialog) dialog.Close())
-                    closer.Start()
-                    Assert.Throws(Of NullReferenceException)(Sub() DomainTreeHelpers.FillTreeWithComputers_OnlyDC(tree, domain, False, "greencomputer", "", True))
-                    Assert.False(DomainTreeHelpers.Processing)
-                    Assert.Equal(Cursors.Default, Cursor.Current)
-                    Assert.Throws(Of NullReferenceException)(Sub() DomainTreeHelpers.FillTreeWithComputersEX(tree, domain, False, "greencomputer", "", True))
-                    Assert.False(DomainTreeHelpers.Processing)
-                End Using
-            Finally
-                ADConnectionManager.EnumerationMode = mode
-            End Try
+            Using window As New Form, tree As New TreeView, closer As New System.Windows.Forms.Timer With {.Interval = 200}
+                window.Controls.Add(tree)
+                Dim domain As TreeNode = tree.Nodes.Add("CORP", "CORP", "domainerror")
+                AddHandler closer.Tick, Sub() System.Windows.Forms.Application.OpenForms.OfType(Of frmConnectionManager)().ToList().ForEach(Sub(dialog) dialog.Close())
+                closer.Start()
+                Assert.Throws(Of NullReferenceException)(Sub() DomainTreeHelpers.FillTreeWithComputers_OnlyDC(tree, domain, False, "greencomputer", "", True))
+                Assert.False(DomainTreeHelpers.Processing)
+                Assert.Equal(Cursors.Default, Cursor.Current)
+                Assert.Throws(Of NullReferenceException)(Sub() DomainTreeHelpers.FillTreeWithComputersEX(tree, domain, False, "greencomputer", "", True))
+                Assert.False(DomainTreeHelpers.Processing)
+            End Using
         End Sub
 
         ' The folder report's share dialog: when filling its share tree fails (here no report
